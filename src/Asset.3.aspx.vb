@@ -1,0 +1,25 @@
+Partial Class Asset
+    Inherits System.Web.UI.Page
+
+
+
+
+#Region " Web Form Designer Generated Code "
+
+    'This call is required by the Web Form Designer.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+    ''' <summary>
+    ''' Handles Me.Init runs this before Load, so whatever InitializeComponent sets up is ready
+    ''' before any load handler. InitializeComponent is empty now, so this call does nothing yet.
+    ''' </summary>
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
+#End Region
+
+End Class

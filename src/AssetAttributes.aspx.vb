@@ -1,0 +1,23 @@
+Imports System.Web
+Partial Public Class AssetAttributes
+    Inherits System.Web.UI.Page
+
+#Region "Web Form Designer Generated Code"
+
+  'This call is required by the Web Form Designer.
+  <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+  End Sub
+
+    ''' <summary>
+    ''' Runs on every request, postbacks included, before Load.
+    ''' </summary>
+    Private Sub Page_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
+#End Region
+
+End Class

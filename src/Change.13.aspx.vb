@@ -1,0 +1,222 @@
+Option Strict Off
+Option Explicit On 
+Imports System.Threading
+Partial Class Change
+    Inherits System.Web.UI.Page
+
+    Private Sub YesButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles YesButton.Click
+        ' When tracing is on, no handler is set and errors surface. Otherwise they jump to
+        ' PROC_ERR and the delete stops quietly at that step.
+        If Session("Tracing") = "False" Then
+            On Error GoTo PROC_ERR
+        End If
+        Dim RS As Object
+        Dim NewID As Object
+        Dim blnResults As Boolean
+        Dim SearchString As String
+        Dim strAttachmentUNC As String
+
+        If Session("LoggedIn") Is Nothing Then
+            'They got logged out by the timeout check in Page.Init
+            Response.Redirect("Login.aspx?SessionTimeout=True")
+        End If
+
+        If ChangeID.Text = "" Then
+            Exit Sub
+        End If
+
+        Dim ParsedChangeID As Long
+        ' Only a value that parses as Long gets past here, so the ID pasted into every filter
+        ' below is digits only. Anything else exits without a message.
+        If Not Long.TryParse(ChangeID.Text, ParsedChangeID) Then
+            Exit Sub
+        End If
+
+        'Check permissions
+        RS = CreateObject("EasyAccess.biz")
+        ' The first argument has quotes doubled for use in a filter. The later arguments pass the
+        ' login unchanged.
+        blnResults = RS.CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Delete", "Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        RS = Nothing
+        ' A denied user gets both buttons disabled and no redirect, so the request cannot be
+        ' repeated from this page.
+        If blnResults = False Then
+            YesButton.Enabled = False
+            NoButton.Enabled = False
+            Exit Sub
+        End If
+
+        NewID = ParsedChangeID
+        'Delete record
+        RS = CreateObject("EasyAccess.biz")
+        ' Each result overwrites blnResults and is never checked, so a failed delete does not stop
+        ' the later steps.
+        blnResults = RS.EADelete("Change", "ChangeID= " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        RS = Nothing
+
+        'Delete associated impacted area records
+        RS = CreateObject("EasyAccess.biz")
+        blnResults = RS.EADelete("ImpactedArea", "EAModule = 'Change' and EAModuleID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        RS = Nothing
+
+        '***Delete associated Approval records
+        RS = CreateObject("EasyAccess.biz")
+        blnResults = RS.EADelete("Approval", "EAModule = 'Change' and EAModuleID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        RS = Nothing
+        '***Delete associated worklog records
+        RS = CreateObject("EasyAccess.biz")
+        blnResults = RS.EADelete("ChangeWorklog", "ChangeID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        RS = Nothing
+        '***End delete associated records***
+        '***Delete associated finance records***
+        RS = CreateObject("EasyAccess.biz")
+        blnResults = RS.EADelete("Finance", "EAModule = 'Change' and EAModuleID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        RS = Nothing
+        '***End delete associated finance records***
+        '***Delete associated association records***
+        SearchString = "(EAModule = 'Change' and EAModuleID = " & NewID & ") or (AssociatedEAModule = 'Change' and AssociatedEAModuleID = " & NewID & ")"
+        RS = CreateObject("EasyAccess.biz")
+        blnResults = RS.EADelete("Association", SearchString, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        RS = Nothing
+        '***End delete associated association records***
+
+        'Add audit record
+        If Session("Auditing") = "Enabled" Then
+            ' Only slots 0 to 5 are filled. The rest stay Nothing.
+            Dim SearchArray(255) As Object
+            SearchArray(0) = "ID = " & NewID
+            SearchArray(1) = "AuditField = 'Delete Change'"
+            SearchArray(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
+            SearchArray(3) = "Action = 'Delete'"
+            SearchArray(4) = "EAModule = 'Change'"
+            ' Date parts are not zero-padded, so a time of 9:07:02 is written as 9:7:2.
+            SearchArray(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+            RS = CreateObject("EasyAccess.biz")
+            blnResults = RS.EASave("Audit", "AuditID", SearchArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            RS = Nothing
+        End If
+        'End add audit record
+
+        'Delete Attachment records
+        RS = CreateObject("EasyAccess.biz")
+        blnResults = RS.EADelete("Attachments", "EAModule = 'Change' And EAModuleID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        RS = Nothing
+        strAttachmentUNC = Session("AttachmentUNC")
+        'Delete actual attachments - will cause error in IIS log if none, but suppress with on error resume next
+        On Error Resume Next
+        ' This avoids a doubled separator. "X:\Att" and "X:\Att\" both give "X:\Att\Change42" for
+        ' change 42.
+        If Right(strAttachmentUNC, 1) = "\" Then
+            strAttachmentUNC = strAttachmentUNC & "Change" & NewID
+        Else
+            strAttachmentUNC = strAttachmentUNC & "\Change" & NewID
+        End If
+        ' Files must go before RmDir, which only removes an empty folder. A subfolder left inside
+        ' makes RmDir fail silently.
+        Kill(strAttachmentUNC & "\*.*")
+        RmDir(strAttachmentUNC)
+        'End delete attachments
+
+        'Delete linked tasks
+        Dim NewTaskID As Integer
+        Dim rsTemp As New ADODB.Recordset
+        Dim TaskRS As Object
+        TaskRS = CreateObject("EasyAccess.biz")
+        ' At most 99999 linked tasks are returned, oldest TaskID first.
+        rsTemp = TaskRS.EAGet("Task", "TaskID", "EAModule='Change' and EAModuleID = " & NewID, 99999, "TaskID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        With rsTemp
+            ' With no linked tasks, MoveFirst raises an error. The Resume Next above skips it, and
+            ' the loop sees EOF straight away.
+            .MoveFirst()
+            Do While Not .EOF
+                ' Task rows with a null or non-numeric TaskID are skipped, leaving their records
+                ' in place.
+                If Not IsDBNull(rsTemp.Fields("TaskID").Value) Then
+                    If IsNumeric(rsTemp.Fields("TaskID").Value) Then
+                        NewTaskID = rsTemp.Fields("TaskID").Value
+                        'Delete task record
+                        RS = CreateObject("EasyAccess.biz")
+                        blnResults = RS.EADelete("Task", "TaskID = " & CStr(NewTaskID), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        RS = Nothing
+
+                        '***Delete associated worklog records
+                        RS = CreateObject("EasyAccess.biz")
+                        blnResults = RS.EADelete("TaskWorklog", "TaskID = " & CStr(NewTaskID), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        RS = Nothing
+                        '***End delete associated records***
+                        SearchString = "(EAModule = 'Task' and EAModuleID = " & CStr(NewTaskID) & ") or (AssociatedEAModule = 'Task' and AssociatedEAModuleID = " & CStr(NewTaskID) & ")"
+                        RS = CreateObject("EasyAccess.biz")
+                        blnResults = RS.EADelete("Association", SearchString, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        RS = Nothing
+
+                        'Delete SLAMeasurement records
+                        RS = CreateObject("BizClass.NET")
+                        ' These three tables are cleared with raw SQL through BizClass.NET rather
+                        ' than EADelete.
+                        blnResults = RS.EASQL("Delete From SLAMeasurement Where EAModuleID = " & CStr(NewTaskID) & " And EAModule = 'Task'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        RS = Nothing
+
+                        'Delete EscalationAudit records
+                        RS = CreateObject("BizClass.NET")
+                        blnResults = RS.EASQL("Delete From EscalationAudit Where EAModuleID = " & CStr(NewTaskID) & " And EAModule = 'Task'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        RS = Nothing
+
+                        'Delete NotificationAudit records
+                        RS = CreateObject("BizClass.NET")
+                        blnResults = RS.EASQL("Delete From NotificationAudit Where EAModuleID = " & CStr(NewTaskID) & " And EAModule = 'Task'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        RS = Nothing
+                        'Done with deleteing SLAMeasurement and audit records
+
+                        'Delete attachment records
+                        RS = CreateObject("EasyAccess.biz")
+                        blnResults = RS.EADelete("Attachments", "EAModule = 'Task' And EAModuleID = " & CStr(NewTaskID), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        RS = Nothing
+                        strAttachmentUNC = Session("AttachmentUNC")
+                        'Build the attachment folder path - suppress errors with on error resume next
+                        On Error Resume Next
+                        If Right(strAttachmentUNC, 1) = "\" Then
+                            strAttachmentUNC = strAttachmentUNC & "Task" & CStr(NewTaskID)
+                        Else
+                            strAttachmentUNC = strAttachmentUNC & "\Task" & CStr(NewTaskID)
+                        End If
+                        'End delete attachments
+                        'End of the deletes
+
+                        'Add audit record
+                        If Session("Auditing") = "Enabled" Then
+                            Dim SearchArray(255) As Object
+                            SearchArray(0) = "ID = " & NewTaskID
+                            SearchArray(1) = "AuditField = 'Delete Task because delete of Change'"
+                            SearchArray(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
+                            SearchArray(3) = "Action = 'Delete'"
+                            SearchArray(4) = "EAModule = 'Task'"
+                            SearchArray(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+                            RS = CreateObject("EasyAccess.biz")
+                            blnResults = RS.EASave("Audit", "AuditID", SearchArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                            RS = Nothing
+                        End If
+                        'End add audit record
+
+                        'Update the Application timestamp for task notifications
+                        Application("TaskDBTimestamp") = Now()
+                        Application("TaskSubmitterSessionID") = Request("ASP.NET_SessionID")
+                    End If
+                End If
+                .MoveNext()
+            Loop
+        End With
+        'End of Delete linked tasks
+
+        'Update the Application timestamp for change notifications
+        Application("ChangeDBTimestamp") = Now()
+        Application("ChangeSubmitterSessionID") = Request("ASP.NET_SessionID")
+
+        'Reset and go back to change page
+        Session.Remove("ChangeSearchDatagridPage")
+        ClearChange()
+        Response.Redirect("Change.aspx")
+' Errors trapped while tracing is off land here and end the procedure with no message or redirect.
+PROC_ERR:
+    End Sub
+
+End Class

@@ -1,0 +1,26 @@
+Imports System.Data.SqlClient
+
+Imports System.Drawing.Color
+
+Partial Class ChangeImpactedAreas
+    Inherits System.Web.UI.Page
+
+#Region " Web Form Designer Generated Code "
+
+    'This call is required by the Web Form Designer.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+
+    ''' <summary>
+    ''' Runs at Init, before Load and postback events.
+    ''' </summary>
+    Private Sub Page_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
+#End Region
+
+End Class

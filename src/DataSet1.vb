@@ -1,0 +1,2 @@
+Partial Public Class DataSet1
+End Class

@@ -1,0 +1,216 @@
+Partial Public Class Global_asax
+    Inherits System.Web.HttpApplication
+
+    Sub Session_Start(ByVal sender As Object, ByVal e As EventArgs)
+        ' Fires when the session is started
+
+    End Sub
+
+    Sub Application_BeginRequest(ByVal sender As Object, ByVal e As EventArgs)
+        ' Fires at the beginning of each request
+
+    End Sub
+
+    Sub Application_AuthenticateRequest(ByVal sender As Object, ByVal e As EventArgs)
+        ' Fires upon attempting to authenticate the user
+
+    End Sub
+
+    Sub Application_Error(ByVal sender As Object, ByVal e As EventArgs)
+        ' Fires when an error occurs
+
+
+    End Sub
+
+    Sub Session_End(ByVal sender As Object, ByVal e As EventArgs)
+        ' Fires when the session ends
+
+
+        If Session("Tracing") = "False" Then
+            ' Only when Tracing is "False" are errors trapped. A failure then skips every
+            ' remaining cleanup step and Session.Abandon, so with Tracing on, errors propagate
+            ' instead.
+            On Error GoTo EndSession
+        End If
+
+        ' only want users to be active once
+
+        If Session("InitialLoad") = "False" Then
+
+            ' Cleanup runs only when InitialLoad is "False". Any other session is just abandoned.
+            Dim crit As String
+            Dim obj As Object
+            Dim e1 As Object
+            Dim x1 As String
+
+            ' clean out RecordLock
+            crit = "LockOwner = '" & Replace(Session("LoginID"), "'", "''") & "'"
+            ' Single quotes are doubled so the ID sits inside a quoted literal, e.g. O'Neil gives
+            ' LockOwner = 'O''Neil'.
+            e1 = CreateObject("EasyAccess.biz")
+            With e1
+
+                obj = .EADelete("RecordLock", _
+                       crit, _
+                       Session("LoginType"), _
+                       Session("LoginID"), _
+                       Session.SessionID)
+            End With
+            x1 = Replace(Session("LoginID"), "'", "''")
+            e1 = Nothing
+
+            e1 = CreateObject("EasyAccess.biz")
+            With e1
+                obj = .SaveLoginStatus(Session("LoginID"), _
+                                       Session("LoginIDPassword"), _
+                                       "Logged Out", _
+                                       Session.SessionID, _
+                                       Session("LoginType"), _
+                                       False)
+            End With
+            e1 = Nothing
+
+            ' need to update the metrics
+            crit = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
+            e1 = CreateObject("EasyAccess.biz")
+            With e1
+                obj = .EADelete("SLAMetric", _
+                       crit, _
+                       Session("LoginType"), _
+                       Session("LoginID"), _
+                       Session.SessionID)
+            End With
+            e1 = Nothing
+
+            ' clean out SLAStatistic
+            e1 = CreateObject("EasyAccess.biz")
+            With e1
+                ' This reuses the AgentID criterion built for SLAMetric, so it must stay after
+                ' that assignment and before crit is rebuilt for Attribute.
+                obj = .EADelete("SLAStatistic", _
+                       crit, _
+                       Session("LoginType"), _
+                       Session("LoginID"), _
+                       Session.SessionID)
+            End With
+            e1 = Nothing
+
+            ' remove all LDAP logins
+            e1 = CreateObject("EasyAccess.biz")
+            With e1
+                ' This matches on the session ID, not the login, so only rows from this session
+                ' are removed.
+                obj = .EADelete("LDAPLogin", _
+                       "SessionID = '" & Session.SessionID & "'", _
+                       Session("LoginType"), _
+                       Session("LoginID"), _
+                       Session.SessionID)
+            End With
+            e1 = Nothing
+
+            '   other server cleanup
+            crit = "EAModuleID = 0 and AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
+            ' Only attributes with module ID 0 are cleared for this agent.
+            e1 = CreateObject("EasyAccess.biz")
+            With e1
+                obj = .EADelete("Attribute", _
+                       crit, _
+                       Session("LoginType"), _
+                       Session("LoginID"), _
+                       Session.SessionID)
+            End With
+            e1 = Nothing
+
+
+        End If
+
+        Session.Abandon()
+
+EndSession:
+    End Sub
+
+    Sub Application_End(ByVal sender As Object, ByVal e As EventArgs)
+        ' Fires when the application ends
+        Dim auditID As String
+        Dim myArray() As Object
+        Dim obj As Object
+        Dim x As Object
+        Dim objRuntime As System.Web.HttpRuntime
+        Dim sordner As String
+        Dim internalname As String
+
+        ' The runtime is read from a non-public static field. If it comes back Nothing, no audit
+        ' entry is written.
+        objRuntime = _
+            CType(GetType(System.Web.HttpRuntime).InvokeMember( _
+                "_theRuntime", _
+                System.Reflection.BindingFlags.NonPublic Or _
+                System.Reflection.BindingFlags.Static Or _
+                System.Reflection.BindingFlags.GetField, _
+                Nothing, _
+                Nothing, _
+                Nothing), _
+            System.Web.HttpRuntime)
+
+        If objRuntime Is Nothing Then
+            GoTo EndApp
+        End If
+
+        ' The runtime's shutdown message is appended to the audit Action text.
+        internalname = CType(objRuntime.GetType().InvokeMember( _
+            "_shutDownMessage", _
+            System.Reflection.BindingFlags.NonPublic Or _
+            System.Reflection.BindingFlags.Instance Or _
+            System.Reflection.BindingFlags.GetField, _
+            Nothing, _
+            objRuntime, _
+            Nothing), _
+            String)
+
+        sordner = CType(objRuntime.GetType().InvokeMember( _
+            "_shutDownStack", _
+            System.Reflection.BindingFlags.NonPublic Or _
+            System.Reflection.BindingFlags.Instance Or _
+            System.Reflection.BindingFlags.GetField, _
+            Nothing, _
+            objRuntime, _
+            Nothing), _
+            String)
+
+
+        ' An audit row is written only when the shutdown reason is anything other than None.
+        If InStr(System.Web.Hosting.HostingEnvironment.ShutdownReason.ToString, "None") = 0 Then
+            auditID = CStr(Year(Now)) & "-" & CStr(Month(Now)) & "-" & CStr(Day(Now)) & " " & CStr(Hour(Now)) & ":" & CStr(Minute(Now)) & ":" & CStr(Second(Now))
+            ReDim myArray(255)
+            myArray(0) = "ID = 2"
+            myArray(1) = "AuditField = '.Biz Application End'"
+            myArray(2) = "AgentID = 'System'"
+            ' The reason plus message is cut to 245 characters before the surrounding quotes and
+            ' the "Reason: " prefix are added.
+            myArray(3) = "Action = 'Reason: " & Left(Replace(System.Web.Hosting.HostingEnvironment.ShutdownReason.ToString, "'", "''") & ". Message:" & Replace(internalname, "'", "''"), 245) & "'"
+            myArray(4) = "EAModule = 'System'"
+            ' Parts are not zero-padded, so March 5 at 09:07:02 yields -3-5 9:7:2.
+            myArray(5) = "AuditDate = '" & CStr(Year(Now())) & "-" & CStr(Month(Now())) & "-" & CStr(Day(Now())) & " " & CStr(Hour(Now())) & ":" & CStr(Minute(Now())) & ":" & CStr(Second(Now())) & "'"
+            ' Err holds whatever error was last raised in this handler. The text is capped at 2030
+            ' characters.
+            myArray(6) = "BeforeValue = 'Return Code: " & Left(Err.Number & " - " & Replace(Err.Description, "'", "''"), 2030) & "'"
+
+            x = CreateObject("BizClass.NET")
+
+            With x
+                obj = .EASave("Audit", _
+                       "AuditID", _
+                       myArray, _
+                       "SYSTEM", _
+                       "SYSTEM", _
+                       "YOUR_AUDIT_SERVICE_KEY")
+            End With
+
+        End If
+EndApp:
+
+
+
+    End Sub
+
+End Class

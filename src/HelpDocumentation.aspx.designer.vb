@@ -1,0 +1,228 @@
+Partial Public Class HelpDocumentation
+
+    '''<summary>
+    '''AddAttachment control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents AddAttachment As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''ShowAttachment control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ShowAttachment As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''DeleteAttachment control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents DeleteAttachment As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''DeleteYes control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents DeleteYes As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''FileInput control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents FileInput As Global.System.Web.UI.HtmlControls.HtmlInputFile
+
+    '''<summary>
+    '''DeleteNo control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents DeleteNo As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''About control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents About As Global.System.Web.UI.WebControls.LinkButton
+
+    '''<summary>
+    '''ChangeSettings control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ChangeSettings As Global.System.Web.UI.WebControls.LinkButton
+
+    '''<summary>
+    '''ChangePassword control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ChangePassword As Global.System.Web.UI.WebControls.LinkButton
+
+    '''<summary>
+    '''Logout control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Logout As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''HelpLink control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents HelpLink As Global.System.Web.UI.WebControls.HyperLink
+
+    '''<summary>
+    '''AttachmentLabel control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents AttachmentLabel As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''MainConsole control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents MainConsole As Global.System.Web.UI.WebControls.LinkButton
+
+    '''<summary>
+    '''Panel9 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Panel9 As Global.System.Web.UI.WebControls.Panel
+
+    '''<summary>
+    '''Attachments control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Attachments As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''IncidentConsole control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents IncidentConsole As Global.System.Web.UI.WebControls.LinkButton
+
+    '''<summary>
+    '''StartNewIncident control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents StartNewIncident As Global.System.Web.UI.WebControls.LinkButton
+
+    '''<summary>
+    '''ErrorMessage control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ErrorMessage As Global.System.Web.UI.WebControls.Literal
+
+    '''<summary>
+    '''SaveToDisk control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents SaveToDisk As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''DataGrid1 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents DataGrid1 As Global.System.Web.UI.WebControls.DataGrid
+
+    '''<summary>
+    '''NumFoundLabel control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents NumFoundLabel As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''PageLabel1 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents PageLabel1 As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''DBID control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents DBID As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''Description control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Description As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''DescriptionLabel control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents DescriptionLabel As Global.System.Web.UI.WebControls.Label
+
+End Class

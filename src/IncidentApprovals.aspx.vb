@@ -1,0 +1,19 @@
+Imports System.Data.SqlTypes
+Imports System.Data.SqlClient
+Imports System.Web.UI.WebControls
+
+
+Partial Public Class IncidentApprovals
+    Inherits System.Web.UI.Page
+
+    ''' <summary>
+    ''' Init runs before view state is loaded and before Load, so whatever is set up here exists
+    ''' when postback data and events are applied.
+    ''' </summary>
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
+End Class

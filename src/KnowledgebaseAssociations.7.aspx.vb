@@ -1,0 +1,106 @@
+Imports System.Data.SqlClient
+Imports System.Web.UI
+
+Partial Class KnowledgebaseAssociations
+    Inherits System.Web.UI.Page
+
+    Private Sub Search_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Search.Click
+        If Session("Tracing") = "False" Then On Error GoTo TheEnd
+
+        Dim [Module] As String
+        Dim BV As String
+        Dim oGet As Object
+        Dim GoAhead As Boolean
+        GoAhead = True
+
+        Session.Remove("KnowledgebaseAssociationsDatagrid2PageIndex")
+        Session.Add("KnowledgebaseAssociationsDatagrid2PageIndex", "0")
+        Datagrid2.CurrentPageIndex = 0
+
+        If Trim(EAModule.SelectedItem.Text) = "" Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " Please select a Module to Search on.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+            Exit Sub
+        End If
+
+        [Module] = EAModule.SelectedItem.Text
+        BV = ""
+
+        If Not IsNothing(PreSavedCriteria.SelectedItem) Then
+            If Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
+
+                If Trim(SearchCriteria.Text) <> "" Then
+                    BV = "(" & SearchCriteria.Text & ")"
+                Else
+                    BV = "1=1"
+                End If
+
+                If Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
+                    If Len(BV) > 0 Then
+                        BV = BV & " And (" & PreSavedCriteria.SelectedItem.Text & ")"
+                    Else
+                        BV = "(" & PreSavedCriteria.SelectedItem.Text & ")"
+                    End If
+                End If
+            End If
+        End If
+
+        If Trim(SearchCriteria.Text) <> "" Then
+            If Len(BV) > 0 Then
+                BV = BV & " And (" & SearchCriteria.Text & ")"
+            Else
+                BV = SearchCriteria.Text
+            End If
+        End If
+
+        If BV = "" Then
+            BV = "1=1"
+            Session.Remove("KnowledgeBaseAssociationSearchCriteria")
+            Session.Add("KnowledgeBaseAssociationSearchCriteria", "1=1")
+            GoAhead = True
+        Else
+            oGet = Server.CreateObject("EasyAccess.biz")
+            GoAhead = oGet.CheckCriteria([Module], BV, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            oGet = Nothing
+
+            If GoAhead = False Then
+                Session.Remove("KnowledgeBaseAssociationSearchCriteria")
+                Session.Add("KnowledgeBaseAssociationSearchCriteria", "1=2")
+                ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " The Advanced Search Criteria is invalid. Please using SQL Where clause syntax.") & """, vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+                Exit Sub
+            Else
+                Session.Remove("KnowledgeBaseAssociationSearchCriteria")
+                Session.Add("KnowledgeBaseAssociationSearchCriteria", BV)
+            End If
+        End If
+        If GoAhead = True Then
+            BindData2()
+        End If
+        Session.Remove("HighlightedKnowledgeBaseAssociationID")
+        Session.Remove("RecordLockKnowledgeBaseAssociationID")
+        Session.Remove("KnowledgeBaseHighlightedModuleAssociationID")
+
+        AssociationType.SelectedIndex = 0
+        Status.SelectedIndex = 0
+
+        AssociationDBID.Text = ""
+        AssociatedID.Text = ""
+        Description.Text = ""
+        AssociatedEAModule.SelectedIndex = 0
+        EAModuleID.Text = ""
+        AssociatedDescription.Text = ""
+
+        DeleteAssociation.Text = Application.Item(Session("Language") & " Delete Association")
+        DeleteAssociation.Enabled = True
+        Yes.Enabled = False
+        No.Enabled = False
+
+        AddAssociation.Text = Application.Item(Session("Language") & " Add Association")
+
+        EAModuleID.Enabled = False
+        AssociatedEAModule.Enabled = False
+
+        BindData()
+TheEnd:
+    End Sub
+
+End Class

@@ -1,0 +1,4 @@
+Partial Public Class KnownError
+    Inherits System.Web.UI.Page
+
+End Class

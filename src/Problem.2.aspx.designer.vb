@@ -1,0 +1,4 @@
+Partial Public Class Problem
+    Inherits System.Web.UI.Page
+
+End Class

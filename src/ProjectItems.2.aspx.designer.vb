@@ -1,0 +1,4 @@
+Partial Public Class ProjectItems
+    Inherits System.Web.UI.Page
+
+End Class

@@ -1,0 +1,4 @@
+Partial Public Class ProjectResources
+    Inherits System.Web.UI.Page
+
+End Class

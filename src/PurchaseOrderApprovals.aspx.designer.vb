@@ -1,0 +1,338 @@
+Option Strict On
+Option Explicit On
+
+Partial Public Class PurchaseOrderApprovals
+
+    '''<summary>
+    '''No control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents No As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''Linkbutton4 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Linkbutton4 As Global.System.Web.UI.WebControls.LinkButton
+
+    '''<summary>
+    '''Yes control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Yes As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''IncidentButton control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents IncidentButton As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''SearchButton control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents SearchButton As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''LinkButton3 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents LinkButton3 As Global.System.Web.UI.WebControls.LinkButton
+
+    '''<summary>
+    '''LinkButton2 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents LinkButton2 As Global.System.Web.UI.WebControls.LinkButton
+
+    '''<summary>
+    '''LinkButton1 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents LinkButton1 As Global.System.Web.UI.WebControls.LinkButton
+
+    '''<summary>
+    '''ChangeSettings control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ChangeSettings As Global.System.Web.UI.WebControls.LinkButton
+
+    '''<summary>
+    '''ChangePassword control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ChangePassword As Global.System.Web.UI.WebControls.LinkButton
+
+    '''<summary>
+    '''Logout control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Logout As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''WorklogLabel control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents WorklogLabel As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''MainConsole control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents MainConsole As Global.System.Web.UI.WebControls.LinkButton
+
+    '''<summary>
+    '''WorklogButton control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents WorklogButton As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''Attachments control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Attachments As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''Knowledgebasebutton control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Knowledgebasebutton As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''Audit control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Audit As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''Associations control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Associations As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''DataGrid1 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents DataGrid1 As Global.System.Web.UI.WebControls.DataGrid
+
+    '''<summary>
+    '''Label2 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Label2 As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''Label1 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Label1 As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''ApprovalPhaseLabel control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ApprovalPhaseLabel As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''ApprovalStatusLabel control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ApprovalStatusLabel As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''Sequence control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Sequence As Global.System.Web.UI.WebControls.DropDownList
+
+    '''<summary>
+    '''SequenceLabel control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents SequenceLabel As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''RejectionReasonLabel control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents RejectionReasonLabel As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''ApproverNameLabel control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ApproverNameLabel As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''ApprovalGroupLabel control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ApprovalGroupLabel As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''DeleteApproval control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents DeleteApproval As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''SaveApproval control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents SaveApproval As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''ClearApproval control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ClearApproval As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''ActualApproverLabel control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ActualApproverLabel As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''ApprovalInformationLabel control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ApprovalInformationLabel As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''CommentsLabel control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents CommentsLabel As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''IndividualApproverRadioButton control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents IndividualApproverRadioButton As Global.System.Web.UI.WebControls.CheckBox
+
+    '''<summary>
+    '''GroupApprovalRadioButton control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents GroupApprovalRadioButton As Global.System.Web.UI.WebControls.CheckBox
+
+    '''<summary>
+    '''HelpLink control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents HelpLink As Global.System.Web.UI.WebControls.LinkButton
+End Class

@@ -1,0 +1,4 @@
+Partial Public Class ServiceRequestPurchaseOrder
+    Inherits System.Web.UI.Page
+
+End Class

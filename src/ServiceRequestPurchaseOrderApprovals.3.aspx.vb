@@ -1,0 +1,58 @@
+Imports System.Data.SqlClient
+Imports Microsoft.VisualBasic
+Imports System.Web.UI
+Imports System.Web.UI.WebControls
+Imports System.Net.Mail
+Partial Public Class ServiceRequestPurchaseOrderApprovals
+    Inherits System.Web.UI.Page
+
+    Protected Sub Yes_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Yes.Click
+        ' Errors are trapped only when tracing is "False"; otherwise they surface normally.
+        If Session("Tracing") = "False" Then
+            On Error GoTo ErrorHandler
+        End If
+        If Session("LoggedIn") Is Nothing Then
+            Response.Redirect("Login.aspx?SessionTimeout=True")
+        End If
+        dim  L_Text
+        L_Text=DBID.Text
+        if DBID.Text="" then
+            exit sub
+        end if
+        Dim L_ID As Long
+        ' Only a parsed whole number reaches the filter strings built below; non-numeric input
+        ' leaves without deleting anything.
+        If Not Long.TryParse(DBID.Text, L_ID) Then
+            Exit Sub
+        End If
+        L_Text = L_ID
+        Dim L_EASiteSecurity_dll As Object
+        Dim MyApp As Object
+        Dim L_Err As Boolean
+        L_EASiteSecurity_dll = CreateObject("EasyAccess.biz")
+        L_Err = L_EASiteSecurity_dll.EADelete("Approval", "ApprovalID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        L_EASiteSecurity_dll = Nothing
+        'Delete associated Notification, Escalation and SLA records
+        L_EASiteSecurity_dll = CreateObject("EasyAccess.biz")
+        ' The EAModule condition keeps other modules' audit records that share this ID out of the
+        ' delete.
+        L_Err = L_EASiteSecurity_dll.EADelete("NotificationAudit", "EAModule = 'Approval' and EAModuleID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        L_EASiteSecurity_dll = Nothing
+        L_EASiteSecurity_dll = CreateObject("EasyAccess.biz")
+        L_Err = L_EASiteSecurity_dll.EADelete("EscalationAudit", "EAModule = 'Approval' and EAModuleID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        L_EASiteSecurity_dll = Nothing
+        L_EASiteSecurity_dll = CreateObject("EasyAccess.biz")
+        L_Err = L_EASiteSecurity_dll.EADelete("SLAMeasurement", "EAModule = 'Approval' and EAModuleID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        L_EASiteSecurity_dll = Nothing
+        ClearFields()
+        Yes.Enabled = False
+        No.Enabled = False
+        DeleteApproval.Text = Application(Session("Language") & " Delete")
+        DeleteApproval.Enabled = False
+        Response.Redirect("ServiceRequestPurchaseOrderApprovals.aspx")
+        ' Keeps the normal path from running into ErrorHandler.
+        Exit Sub
+' Trapped errors end here without being reported.
+ErrorHandler:
+    End Sub
+End Class

@@ -1,0 +1,4 @@
+Partial Public Class SurveyTemplate
+    Inherits System.Web.UI.Page
+
+End Class

@@ -1,0 +1,4 @@
+Partial Public Class Task
+    Inherits System.Web.UI.Page
+
+End Class
