@@ -1,6 +1,22 @@
 Partial Public Class Global_asax
     Inherits System.Web.HttpApplication
 
+    Sub Application_Start(ByVal sender As Object, ByVal e As EventArgs)
+        ' Fires when the application is started: loads the display texts that the pages read as
+        ' Application(Language & text) and Application("Item")(Language & text).
+        Dim Item As New Hashtable
+        Dim oBiz As Object = CreateObject("EasyAccess.biz")
+        Dim RS As ADODB.Recordset = oBiz.EAGet("Translation", "Language, Caption, Translation", "1=1", 999999, "Language Asc", "", "", "")
+        While RS.EOF = False
+            Application(RS.Fields("Language").Value & RS.Fields("Caption").Value) = RS.Fields("Translation").Value
+            Item(RS.Fields("Language").Value & RS.Fields("Caption").Value) = RS.Fields("Translation").Value
+            RS.MoveNext()
+        End While
+        RS.Close()
+        Application("Item") = Item
+        Application("EAObjectsName") = "EasyAccess.biz"
+    End Sub
+
     Sub Session_Start(ByVal sender As Object, ByVal e As EventArgs)
         ' Fires when the session is started
 
@@ -139,8 +155,9 @@ EndSession:
         Dim sordner As String
         Dim internalname As String
 
-        ' The runtime is read from a non-public static field. If it comes back Nothing, no audit
-        ' entry is written.
+        ' The runtime is read from a non-public static field. If it comes back Nothing, or the
+        ' runtime has no such field (Mono), no audit entry is written.
+        On Error GoTo EndApp
         objRuntime = _
             CType(GetType(System.Web.HttpRuntime).InvokeMember( _
                 "_theRuntime", _

@@ -1,0 +1,1 @@
+<%@ Application Inherits="Biz.Global_asax" Language="C#" %>
