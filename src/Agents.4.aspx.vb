@@ -197,7 +197,7 @@ Partial Public Class Agents
             BusinessUnit.Items(0).Text = " "
             BusinessUnit.Items(0).Value = 0
             intCounter = 0
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rsAgents = objBiz.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", _
                         "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rsAgents.EOF = False Then
@@ -226,7 +226,7 @@ Partial Public Class Agents
             SiteDropDown.Items(0).Text = " "
             SiteDropDown.Items(0).Value = 0
             intCounter = 0
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rsAgents = objBiz.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rsAgents.EOF = False Then
                 rsAgents.MoveFirst()
@@ -251,7 +251,7 @@ Partial Public Class Agents
             Organization.Items(0).Text = " "
             Organization.Items(0).Value = 0
             intCounter = 0
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rsAgents = objBiz.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rsAgents.EOF = False Then
                 rsAgents.MoveFirst()
@@ -276,7 +276,7 @@ Partial Public Class Agents
             Department.Items(0).Text = " "
             Department.Items(0).Value = 0
             intCounter = 0
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rsAgents = objBiz.EAGet("Department", "DepartmentID, DepartmentName", _
                         "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rsAgents.EOF = False Then
@@ -298,7 +298,7 @@ Partial Public Class Agents
 
         If State.Items.Count < 1 Then
             State.Items.Add(" ")
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rsAgents = objBiz.getStates(Session("LoginType"), _
               Session("LoginID"), Session.SessionID)
             If rsAgents.EOF = False Then
@@ -316,7 +316,7 @@ Partial Public Class Agents
         If Country.Items.Count < 1 Then
             intCounter = 1
             Country.Items.Add(" ")
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rsAgents = objBiz.EAget("Country", "*", "1=1", _
                 99999, "CountryID", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rsAgents.EOF = False Then
@@ -334,7 +334,7 @@ Partial Public Class Agents
         If CostCenter.Items.Count < 1 Then
             intCounter = 1
             CostCenter.Items.Add(" ")
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             ' Only cost centers of the Contact module are listed.
             rsAgents = objBiz.EAget("CostCenter", "*", "EAModule='Contact'", _
                 99999, "CostCenterID", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -723,7 +723,7 @@ Partial Public Class Agents
             strReplaceString = Replace(LoginID.Text, "'", "''")
             If AgentGroupList.Items.Count < 1 Then
                 AgentGroupList.Items.Add(" ")
-                objBiz = Server.CreateObject("EasyAccess.biz")
+                objBiz = CreateObject("EasyAccess.biz")
                 ' Groups are read for the loaded agent's ID with its quotes doubled.
                 rsAgents = objBiz.getAgentGroupList(strReplaceString, Session("LoginType"), _
                     Session("LoginID"), Session.SessionID)
@@ -740,7 +740,7 @@ Partial Public Class Agents
             strReplaceString = Replace(LoginID.Text, "'", "''")
             If DefaultGroup.Items.Count < 1 Then
                 DefaultGroup.Items.Add(" ")
-                objBiz = Server.CreateObject("EasyAccess.biz")
+                objBiz = CreateObject("EasyAccess.biz")
                 rsAgents = objBiz.getAgentGroupList(strReplaceString, Session("LoginType"), _
                     Session("LoginID"), Session.SessionID)
                 If rsAgents.EOF = False Then
@@ -755,7 +755,7 @@ Partial Public Class Agents
             End If
             If AgentPermissions.Items.Count < 1 Then
                 AgentPermissions.Items.Add(" ")
-                objBiz = Server.CreateObject("EasyAccess.biz")
+                objBiz = CreateObject("EasyAccess.biz")
                 rsAgents = objBiz.getAgentPermissionList(strReplaceString, Session("LoginType"), _
                     Session("LoginID"), Session.SessionID)
                 If rsAgents.EOF = False Then

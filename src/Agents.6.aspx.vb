@@ -26,7 +26,7 @@ Partial Public Class Agents
 
         strAgentID = Replace(LoginID.Text, "'", "''")
 
-        objBiz = Server.CreateObject("EasyAccess.biz")
+        objBiz = CreateObject("EasyAccess.biz")
 
         With objBiz
             RetVal = .deleteAgent(strAgentID, Session("LoginType"), Session("LoginID"), Session.SessionID)

@@ -48,7 +48,7 @@ Partial Public Class Agents
         BusinessUnit.Items(0).Text = " "
         BusinessUnit.Items(0).Value = 0
         x = 0
-        [myClass] = Server.CreateObject("BizClass.NET")
+        [myClass] = CreateObject("BizClass.NET")
         With [myClass]
             DS = .EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", SQLWhere, 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End With
@@ -81,7 +81,7 @@ Partial Public Class Agents
         SiteDropDown.Items(0).Text = " "
         SiteDropDown.Items(0).Value = 0
         x = 0
-        [myClass] = Server.CreateObject("BizClass.NET")
+        [myClass] = CreateObject("BizClass.NET")
         With [myClass]
             DS = .EAGet("Site", "SiteID, SiteName", SQLWhere, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End With
@@ -117,7 +117,7 @@ Partial Public Class Agents
         Organization.Items(0).Text = " "
         Organization.Items(0).Value = 0
         x = 0
-        [myClass] = Server.CreateObject("BizClass.NET")
+        [myClass] = CreateObject("BizClass.NET")
         With [myClass]
             DS = .EAGet("Organization", "OrganizationID, OrganizationName", SQLWhere, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End With
@@ -153,7 +153,7 @@ Partial Public Class Agents
         Department.Items(0).Text = " "
         Department.Items(0).Value = 0
         x = 0
-        [myClass] = Server.CreateObject("BizClass.NET")
+        [myClass] = CreateObject("BizClass.NET")
         With [myClass]
             DS = .EAGet("Department", "DepartmentID, DepartmentName", SQLWhere, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End With
@@ -233,7 +233,7 @@ ErrorTrap:
 
         'Load Site drop down based on Company selected
         x = 0
-        [myClass] = Server.CreateObject("BizClass.NET")
+        [myClass] = CreateObject("BizClass.NET")
         With [myClass]
             ' Only SiteName is fetched and no value is set, so each site item's value is its name.
             ' The company handler gives site items their SiteID instead.
@@ -251,7 +251,7 @@ ErrorTrap:
 
         'Load Organization drop down based on Company selected
         x = 0
-        [myClass] = Server.CreateObject("BizClass.NET")
+        [myClass] = CreateObject("BizClass.NET")
         With [myClass]
             DS = .EAGet("Organization", "OrganizationID, OrganizationName", SQLWhere, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End With
@@ -269,7 +269,7 @@ ErrorTrap:
 
         'Load Department drop down based on Company selected
         x = 0
-        [myClass] = Server.CreateObject("BizClass.NET")
+        [myClass] = CreateObject("BizClass.NET")
         With [myClass]
             DS = .EAGet("Department", "DepartmentID, DepartmentName", SQLWhere, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End With

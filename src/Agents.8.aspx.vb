@@ -52,7 +52,7 @@ Partial Public Class Agents
 
         'Populate the dropdown
         i = 0
-        cn = Server.CreateObject("BizClass.NET")
+        cn = CreateObject("BizClass.NET")
         dataset1 = cn.EAGet("Organization", "OrganizationID, OrganizationName", WhereClause, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each datarows In dataset1.Tables(0).Rows
             If Not IsDBNull(datarows("OrganizationName").ToString()) Then
@@ -72,7 +72,7 @@ Partial Public Class Agents
         Department.Items.Clear()
         Department.Items.Add(New ListItem("", ""))
         i = 0
-        cn = Server.CreateObject("BizClass.NET")
+        cn = CreateObject("BizClass.NET")
         ' This reuses the organization filter, so departments are limited by company, business
         ' unit and site, not by organization.
         dataset1 = cn.EAGet("Department", "DepartmentID, DepartmentName", WhereClause, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -142,7 +142,7 @@ ErrorHandler:
         Department.Items.Item(0).Value = 0
 
         i = 0
-        cn = Server.CreateObject("BizClass.NET")
+        cn = CreateObject("BizClass.NET")
         dataset1 = cn.EAGet("Department", "DepartmentID, DepartmentName", WhereClause, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each datarows In dataset1.Tables(0).Rows
             If Not IsDBNull(datarows("DepartmentName").ToString()) Then

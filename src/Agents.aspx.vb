@@ -144,7 +144,7 @@ Partial Class Agents
     Protected WithEvents AddressLabel As System.Web.UI.WebControls.Label
     Protected WithEvents Address As System.Web.UI.WebControls.TextBox
     Protected WithEvents TitleLabel As System.Web.UI.WebControls.Label
-    Protected WithEvents Title As System.Web.UI.WebControls.TextBox
+    Protected Title As System.Web.UI.WebControls.TextBox
     Protected WithEvents SLALabel As System.Web.UI.WebControls.Label
     Protected WithEvents SLA As System.Web.UI.WebControls.DropDownList
     Protected WithEvents DepartmentLabel As System.Web.UI.WebControls.Label

@@ -99,7 +99,7 @@ Public Class Attachments
         If Not (IncidentID Is Nothing) And (Page.IsPostBack = False) Then
             AttachmentList.Items.Clear()
             Dim objAttachments As Object
-            objAttachments = Server.CreateObject("BizClass.NET")
+            objAttachments = CreateObject("BizClass.NET")
             Dim AttachmentDS As DataSet
             AttachmentDS = objAttachments.EAGet("Attachments", "FileName", "EAModule='Incident' and EAModuleID = " & IncidentID, 9999, "FileName Asc", _
                                 Session("LoginType"), Session("LoginID"), _
@@ -125,7 +125,7 @@ Public Class Attachments
         End If
 
         Dim objWorklogs As Object
-        objWorklogs = Server.CreateObject("BizClass.NET")
+        objWorklogs = CreateObject("BizClass.NET")
         Dim WorklogsDS As DataSet
         WorklogsDS = objWorklogs.EAGet("IncidentWorkLog", "IncidentID", "IncidentID = " & Session("RecordLockIncidentID"), 999, "WorkLogDate Desc", _
                                 Session("LoginType"), Session("LoginID"), _
@@ -145,7 +145,7 @@ Public Class Attachments
 
         objWorklogs = Nothing
 
-        objWorklogs = Server.CreateObject("BizClass.NET")
+        objWorklogs = CreateObject("BizClass.NET")
         Dim AttachmentsDS As DataSet
         AttachmentsDS = objWorklogs.EAGet("Attachments", "EAModuleID", "EAModule = 'Incident' and EAModuleID = " & Session("RecordLockIncidentID"), 999, "EAModuleID Desc", _
                                 Session("LoginType"), Session("LoginID"), _
@@ -165,7 +165,7 @@ Public Class Attachments
 
         objWorklogs = Nothing
 
-        objWorklogs = Server.CreateObject("BizClass.NET")
+        objWorklogs = CreateObject("BizClass.NET")
         Dim ApprovalsDS As DataSet
         ApprovalsDS = objWorklogs.EAGet("Approval", "ApprovalID", "EAModule = 'Incident' and EAModuleID = " & Session("RecordLockIncidentID"), 999, "EAModuleID Desc", _
                                 Session("LoginType"), Session("LoginID"), _
@@ -185,7 +185,7 @@ Public Class Attachments
 
         objWorklogs = Nothing
 
-        objWorklogs = Server.CreateObject("BizClass.NET")
+        objWorklogs = CreateObject("BizClass.NET")
         Dim AttributesDS As DataSet
         AttributesDS = objWorklogs.EAGet("Attribute", "AttributeID", "EAModule = 'Incident' and EAModuleID = " & Session("RecordLockIncidentID"), 999, "EAModuleID Desc", _
                                 Session("LoginType"), Session("LoginID"), _
@@ -326,7 +326,7 @@ ErrorHandler:
 
         AttachmentList.Items.Clear()
         Dim objAttachments As Object
-        objAttachments = Server.CreateObject("BizClass.NET")
+        objAttachments = CreateObject("BizClass.NET")
         Dim AttachmentDS As DataSet
         AttachmentDS = objAttachments.EAGet("Attachments", "FileName", "EAModule='Incident' and EAModuleID = " & RecordLockIncidentID, 9999, "FileName Asc", _
                                 Session("LoginType"), Session("LoginID"), _
@@ -441,7 +441,7 @@ ErrorHandler:
         File.Delete(Session("AttachmentUNC") & "\i" & Session("RecordLockIncidentID") & "\" & AttachmentList.SelectedItem.Text)
 
         AttachmentList.Items.Clear()
-        objAttachments = Server.CreateObject("BizClass.NET")
+        objAttachments = CreateObject("BizClass.NET")
         Dim AttachmentDS As DataSet
         AttachmentDS = objAttachments.EAGet("Attachments", "FileName", "EAModule='Incident' and EAModuleID = " & RecordLockIncidentID, 9999, "FileName Asc", _
                                 Session("LoginType"), Session("LoginID"), _

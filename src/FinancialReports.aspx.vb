@@ -209,7 +209,7 @@ ErrorHandler:
 
         If Not IsNothing(CostCenterCode.SelectedItem) And Not (Trim(ElementText) = "") Then
             i = 0
-            Dim objEasyAccess = Server.CreateObject("EasyAccess.biz")
+            Dim objEasyAccess = CreateObject("EasyAccess.biz")
             ' The code is embedded as a quoted literal, with its quotes doubled.
             rst = objEasyAccess.EASelect("Select Distinct CostCenterName  FROM CostCenter where EAModule='Software' and CostCenterCode='" & Replace(ElementText, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -256,7 +256,7 @@ ErrorHandler:
 
         If Not IsNothing(CostCenterName.SelectedItem) And Not (Trim(ElementText) = "") Then
             i = 0
-            Dim objEasyAccess = Server.CreateObject("EasyAccess.biz")
+            Dim objEasyAccess = CreateObject("EasyAccess.biz")
             ' EAGet is given a row limit of 9999 and an ascending sort on the code.
             rst = objEasyAccess.EAGet("CostCenter", "CostCenterCode", "CostCenterName = '" + Replace(ElementText, "'", "''") & "'", 9999, "CostCenterCode Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -302,7 +302,7 @@ ErrorHandler:
 
         If Not IsNothing(CostCategory.SelectedItem) And Not (Trim(ElementText) = "") Then
             NumFound = 0
-            Dim objEasyAccess = Server.CreateObject("EasyAccess.biz")
+            Dim objEasyAccess = CreateObject("EasyAccess.biz")
             rst = objEasyAccess.EAGet("CostCategorization", "Type", "Category = '" + Replace(ElementText, "'", "''") & "'", 9999, "Type  Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
 

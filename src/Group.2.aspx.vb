@@ -152,7 +152,7 @@ Partial Public Class Group
 
         If GroupManager.Items.Count < 1 Then
             GroupManager.Items.Add(" ")
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
             rcdSet = obj.getGroupMembers(2, Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rcdSet.EOF Then
                 rcdSet.MoveFirst()
@@ -232,7 +232,7 @@ Partial Public Class Group
             impCats = dbid.Text
             If GroupPermissions.Items.Count < 1 Then
                 GroupPermissions.Items.Add(" ")
-                obj = Server.CreateObject("EasyAccess.biz")
+                obj = CreateObject("EasyAccess.biz")
                 rcdSet = obj.getGroupPermissions(impCats, Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not rcdSet.EOF Then
                     rcdSet.MoveFirst()
@@ -247,7 +247,7 @@ Partial Public Class Group
 
             If GroupMembers.Items.Count < 1 Then
                 GroupMembers.Items.Add(" ")
-                obj = Server.CreateObject("EasyAccess.biz")
+                obj = CreateObject("EasyAccess.biz")
                 rcdSet = obj.getGroupMembers(impCats, Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not rcdSet.EOF Then
                     rcdSet.MoveFirst()
@@ -295,7 +295,7 @@ Partial Public Class Group
 
             If GroupName.Text = "Contacts" Then
                 If SelectAgent.Items.Count < 1 Then
-                    obj = Server.CreateObject("EasyAccess.biz")
+                    obj = CreateObject("EasyAccess.biz")
                     rcdSet = obj.getGroupMembers(impCats, Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If Not rcdSet.EOF Then
                         rcdSet.MoveFirst()

@@ -301,7 +301,7 @@ Partial Public Class Incident
             Product.Items.Add(TempProduct)
             Product.Items.Add(" ")
             PrevProduct = ""
-            ContactOBJ = Server.CreateObject("BizClass.NET")
+            ContactOBJ = CreateObject("BizClass.NET")
             ' Products for the Incident module or for no module, for this company, for no company,
             ' or for a group the agent belongs to. "Group by Product" is appended to the filter
             ' text so each product comes back once.

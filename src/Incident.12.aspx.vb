@@ -253,7 +253,7 @@ ErrorHandler:
 	StatusReason.Items( 0 ).Text = " "
 	If Not IsNothing(Status.SelectedItem) And Trim(strStatus) <> "" Then
 		intID = 0
-		objResult = Server.CreateObject( "BizClass.NET" )
+		objResult = CreateObject( "BizClass.NET" )
 		dsReasons = objResult.EAGet( "StatusReason", "Reason", "Status = '" & Replace( strStatus, "'", "''" ) & "' AND EAModule = 'Incident'", 9999, "Reason Asc", Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
 		If dsReasons.Tables(0).Rows.Count > 0 Then
 			For Each drReason In dsReasons.Tables(0).Rows

@@ -226,7 +226,7 @@ Partial Public Class Incident
         If Session("LoginType") = "Agent" Or Session("LoginType") = "LDAP-Agent" Then
             CompanyDropDownList.Items.Add(" ")
             Dim [myClass] As Object
-            [myClass] = Server.CreateObject("BizClass.NET")
+            [myClass] = CreateObject("BizClass.NET")
             CreateDataSet = [myClass].EAGet("Company", "*", "1=1", 99999, "CompanyName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             [myClass] = Nothing
             For Each Row In CreateDataSet.Tables(0).Rows
@@ -245,7 +245,7 @@ Partial Public Class Incident
         ' blank.
         BusinessUnit.Items(0).Value = 0
         Dim myClass6 As Object
-        myClass6 = Server.CreateObject("BizClass.NET")
+        myClass6 = CreateObject("BizClass.NET")
         CreateDataSet = myClass6.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         myClass6 = Nothing
         If CreateDataSet.Tables(0).Rows.Count > 0 Then
@@ -274,7 +274,7 @@ Partial Public Class Incident
         SiteDropDownList.Items(0).Value = 0
         CurrentIncidentID = 0
         Dim myClass5 As Object
-        myClass5 = Server.CreateObject("BizClass.NET")
+        myClass5 = CreateObject("BizClass.NET")
         CreateDataSet = myClass5.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         myClass5 = Nothing
         If CreateDataSet.Tables(0).Rows.Count > 0 Then
@@ -299,7 +299,7 @@ Partial Public Class Incident
         Organization.Items(0).Value = 0
         CurrentIncidentID = 0
         Dim myClass4 As Object
-        myClass4 = Server.CreateObject("BizClass.NET")
+        myClass4 = CreateObject("BizClass.NET")
         CreateDataSet = myClass4.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         myClass4 = Nothing
         If CreateDataSet.Tables(0).Rows.Count > 0 Then
@@ -324,7 +324,7 @@ Partial Public Class Incident
         Department.Items(0).Value = 0
         CurrentIncidentID = 0
         Dim myClass1 As Object
-        myClass1 = Server.CreateObject("BizClass.NET")
+        myClass1 = CreateObject("BizClass.NET")
         CreateDataSet = myClass1.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         myClass1 = Nothing
 
@@ -347,7 +347,7 @@ Partial Public Class Incident
         ContactID.Items.Clear()
         ContactID.Items.Add(" ")
         Dim myClass32 As Object
-        myClass32 = Server.CreateObject("BizClass.NET")
+        myClass32 = CreateObject("BizClass.NET")
 
         ' A Contact or LDAP-Contact login may only pick its own ContactID. Any other login sees
         ' every contact.
@@ -369,7 +369,7 @@ Partial Public Class Incident
         Product.Items.Clear()
         Product.Items.Add(" ")
         Dim myClass2 As Object
-        myClass2 = Server.CreateObject("BizClass.NET")
+        myClass2 = CreateObject("BizClass.NET")
         ' This loads products for the Incident module or for no module. Each product must either
         ' belong to no company or to a company whose name matches a group the logged-in user
         ' belongs to. The filter text ends in "Group by Product", so each product name comes back
@@ -397,7 +397,7 @@ Partial Public Class Incident
         SLA.Items.Clear()
         SLA.Items.Add(" ")
         Dim myClass14 As Object
-        myClass14 = Server.CreateObject("BizClass.NET")
+        myClass14 = CreateObject("BizClass.NET")
         ' Only enabled SLAs tagged for the Incident module are loaded. The vendor SLA list below
         ' takes enabled SLAs from any module.
         CreateDataSet = myClass14.EAGet("SLA", "SLAName", "EAModule = 'Incident' and Enabled = 'TRUE'", 9999, "SLAName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -412,7 +412,7 @@ Partial Public Class Incident
         AssignedToGroup.Items.Add(" ")
 
         Dim myClass11 As Object
-        myClass11 = Server.CreateObject("BizClass.NET")
+        myClass11 = CreateObject("BizClass.NET")
         ' Inactive groups and the group named 'Contacts' are left out of the assignment list.
         CreateDataSet = myClass11.EAGet("Groups", "*", "GroupStatus <> 'Inactive' and GroupName <> 'Contacts'", 9999, "GroupName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         myClass11 = Nothing
@@ -439,7 +439,7 @@ Partial Public Class Incident
         If VendorSLA.Items.Count < 1 Then
             VendorSLA.Items.Add(" ")
             Dim myClass13 As Object
-            myClass13 = Server.CreateObject("BizClass.NET")
+            myClass13 = CreateObject("BizClass.NET")
             CreateDataSet = myClass13.EAGet("SLA", "SLAName", "Enabled = 'TRUE'", 9999, "SLAName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             myClass13 = Nothing
             For Each Row In CreateDataSet.Tables(0).Rows
@@ -452,7 +452,7 @@ Partial Public Class Incident
         If ServiceType.Items.Count < 1 Then
             ServiceType.Items.Add(" ")
             Dim myClass30 As Object
-            myClass30 = Server.CreateObject("BizClass.NET")
+            myClass30 = CreateObject("BizClass.NET")
             CreateDataSet = myClass30.EAGet("ServiceType", "*", "EAModule='Incident'", 99999, "ServiceType Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             myClass30 = Nothing
             For Each Row In CreateDataSet.Tables(0).Rows
@@ -464,7 +464,7 @@ Partial Public Class Incident
         If Impact.Items.Count < 1 Then
             Impact.Items.Add(" ")
             Dim myClass16 As Object
-            myClass16 = Server.CreateObject("BizClass.NET")
+            myClass16 = CreateObject("BizClass.NET")
             CreateDataSet = myClass16.EAGet("Impact", "*", "EAModule='Incident'", 99999, "Impact Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             myClass16 = Nothing
             For Each Row In CreateDataSet.Tables(0).Rows
@@ -476,7 +476,7 @@ Partial Public Class Incident
         If Urgency.Items.Count < 1 Then
             Urgency.Items.Add(" ")
             Dim myClass17 As Object
-            myClass17 = Server.CreateObject("BizClass.NET")
+            myClass17 = CreateObject("BizClass.NET")
             CreateDataSet = myClass17.EAGet("Urgency", "*", "EAModule='Incident'", 99999, "Urgency Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             myClass17 = Nothing
             For Each Row In CreateDataSet.Tables(0).Rows

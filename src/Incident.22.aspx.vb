@@ -116,7 +116,7 @@ HandleError:
         Dim myObject As Object
 
         ListCount = 0
-        myObject = Server.CreateObject("BizClass.NET")
+        myObject = CreateObject("BizClass.NET")
         Dim ds As DataSet = myObject.EAGet("Site", "SiteName", WhereClause, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Dim dr As System.Data.DataRow
         For Each dr In ds.Tables(0).Rows
@@ -131,7 +131,7 @@ HandleError:
 
         'Fill the Organization list
         ListCount = 0
-        myObject = Server.CreateObject("BizClass.NET")
+        myObject = CreateObject("BizClass.NET")
         ds = myObject.EAGet("Organization", "OrganizationID, OrganizationName", WhereClause, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         For Each dr In ds.Tables(0).Rows
@@ -147,7 +147,7 @@ HandleError:
 
         'Fill the Department list
         ListCount = 0
-        myObject = Server.CreateObject("BizClass.NET")
+        myObject = CreateObject("BizClass.NET")
         ds = myObject.EAGet("Department", "DepartmentID, DepartmentName", WhereClause, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each dr In ds.Tables(0).Rows
             If Not IsDBNull(dr("DepartmentName").ToString) Then
@@ -199,7 +199,7 @@ HandleError:
 
         ListCount = 0
         Dim myObject As Object
-        myObject = Server.CreateObject("BizClass.NET")
+        myObject = CreateObject("BizClass.NET")
         Dim ds As DataSet = myObject.EAGet("Organization", "OrganizationID, OrganizationName", WhereClause, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         Dim dr As System.Data.DataRow
@@ -218,7 +218,7 @@ HandleError:
         Me.Department.Items.Clear()
         Me.Department.Items.Add(New System.Web.UI.WebControls.ListItem("", ""))
         ListCount = 0
-        myObject = Server.CreateObject("BizClass.NET")
+        myObject = CreateObject("BizClass.NET")
         ds = myObject.EAGet("Department", "DepartmentID, DepartmentName", WhereClause, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each dr In ds.Tables(0).Rows
             If Not IsDBNull(dr("DepartmentName").ToString) Then
@@ -278,7 +278,7 @@ HandleError:
 
         ListCount = 0
         Dim myObject As Object
-        myObject = Server.CreateObject("BizClass.NET")
+        myObject = CreateObject("BizClass.NET")
         Dim ds As DataSet = myObject.EAGet("Department", "DepartmentID, DepartmentName", WhereClause, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         Dim dr As System.Data.DataRow

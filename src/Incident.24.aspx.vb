@@ -22,7 +22,7 @@ Partial Public Class Incident
         Dim oData As DataSet
         Dim oRow As DataRow
         Dim oClass As Object
-        oClass = Server.CreateObject("BizClass.NET")
+        oClass = CreateObject("BizClass.NET")
         
         ' Rows come back in ascending DefaultValuesID order. If a field appears twice, the later
         ' row overwrites the earlier one.
@@ -123,7 +123,7 @@ Partial Public Class Incident
         oData.Dispose()
         oClass = Nothing
         
-        oClass = Server.CreateObject("BizClass.NET")
+        oClass = CreateObject("BizClass.NET")
         
         ' Single quotes in the login ID are doubled so it stays inside the quoted literal. For
         ' example, O'Neil becomes O''Neil. Unlike the global query, this filter has no EAModule

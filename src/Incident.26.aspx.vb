@@ -113,7 +113,7 @@ Partial Public Class Incident
             Dim Results As DataSet
             Dim CompanySearch As Object
             Dim Row As DataRow
-            CompanySearch = Server.CreateObject("BizClass.NET")
+            CompanySearch = CreateObject("BizClass.NET")
             ' A quote in the vendor name is doubled, so the name stays inside the quoted literal
             ' of the filter. For example, one apostrophe becomes two. Every filter built in this
             ' class follows this rule.

@@ -221,7 +221,7 @@ errorhandler:
         Dim objICDS As DataSet
         ' BizClass.NET is created late-bound, so EAGet and its arguments are resolved only at
         ' runtime.
-        Dim Incident As Object = Server.CreateObject("BizClass.NET")
+        Dim Incident As Object = CreateObject("BizClass.NET")
 
         Dim objICDR As DataRow
         ' Contact logins see only their own ContactID. Every other login type gets all contacts.

@@ -99,7 +99,7 @@ Partial Public Class Incident
             ' The blank first item is a placeholder. When a record loads, its stored value is
             ' written into Items(0), so a value missing from the lookup table still shows.
             State.Items.Add(" ")
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
             ' Each item shows "ShortName - State" and has ShortName as its value. A row with short
             ' name XY and state Name gives the text "XY - Name" and the value "XY".
             objStatesDS = objBC.EAGet("States", "State, ShortName", "1=1", 9999, "State Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -112,7 +112,7 @@ Partial Public Class Incident
 
         If Status.Items.Count < 1 Then
             Status.Items.Add(" ")
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
             objStatusDS = objBC.EAGet("Status", "Status", "EAModule = 'Incident'", 9999, "Status Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objStatusDR In objStatusDS.Tables(0).Rows
                 Status.Items.Add(New ListItem(objStatusDR("Status").ToString))
@@ -126,7 +126,7 @@ Partial Public Class Incident
 
         If Priority.Items.Count < 1 Then
             Priority.Items.Add(" ")
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
             objPriorityDS = objBC.EAGet("Priority", "PriorityID, PriorityValue", "EAModule = 'Incident'", 9999, "PriorityID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objPriorityDR In objPriorityDS.Tables(0).Rows
                 ' Text is "ID - value" and the value is the ID alone. ID 2 with value High shows
@@ -140,7 +140,7 @@ Partial Public Class Incident
         'Set Categorizations dropdowns and load Product dropdown
         If Product.Items.Count < 1 Then
             Product.Items.Add(" ")
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
 
             ' Products for the Incident module or for no module are offered if they have no
             ' company, or if their company matches a group the agent belongs to. Group by makes
@@ -161,7 +161,7 @@ Partial Public Class Incident
 
         If SLA.Items.Count < 1 Then
             SLA.Items.Add(" ")
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
             objStatusDS = objBC.EAGet("SLA", "SLAName", "EAModule='Incident' and Enabled = 'TRUE'", 9999, "SLAName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objStatusDR In objStatusDS.Tables(0).Rows
                 SLA.Items.Add(objStatusDR("SLAName").ToString)
@@ -171,7 +171,7 @@ Partial Public Class Incident
 
         If VendorSLA.Items.Count < 1 Then
             VendorSLA.Items.Add(" ")
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
             objStatusDS = objBC.EAGet("SLA", "SLAName", "EAModule='Incident' and Enabled = 'TRUE'", 9999, "SLAName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objStatusDR In objStatusDS.Tables(0).Rows
                 VendorSLA.Items.Add(objStatusDR("SLAName").ToString)
@@ -181,7 +181,7 @@ Partial Public Class Incident
 
         If Vendor.Items.Count < 1 Then
             Vendor.Items.Add(" ")
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
             objStatusDS = objBC.EAGet("Company", "CompanyName", "Category = 'Vendor'", 9999, "CompanyName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objStatusDR In objStatusDS.Tables(0).Rows
                 Vendor.Items.Add(objStatusDR("CompanyName").ToString)
@@ -195,7 +195,7 @@ Partial Public Class Incident
 
         If CompanyDropDownList.Items.Count < 1 Then
             CompanyDropDownList.Items.Add(New ListItem("", ""))
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
             objCompaniesDS = objBC.EAGet("Company", "CompanyName, CompanyID", "1=1", 9999, "CompanyName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objCompanyDR In objCompaniesDS.Tables(0).Rows
                 CompanyDropDownList.Items.Add(New ListItem(objCompanyDR("CompanyName").ToString, objCompanyDR("CompanyID").ToString))
@@ -214,7 +214,7 @@ Partial Public Class Incident
             BusinessUnit.Items(0).Value = 0
             intCount = 0
             'Load company-level Business Units
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
             objBusinessUnitDS = objBC.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objBusinessUnitDR In objBusinessUnitDS.Tables(0).Rows
                 intCount = intCount + 1
@@ -238,7 +238,7 @@ Partial Public Class Incident
             intCount = 0
             'Load company-level Sites
 
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
             ' Only sites tied to neither a company nor a business unit are loaded here. The scoped
             ' lists are built from the record further down.
             objSiteDS = objBC.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -267,7 +267,7 @@ Partial Public Class Incident
             Organization.Items(0).Value = 0
             intCount = 0
             'Load company-level Organizations
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
             objOrganizationDS = objBC.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objOrganizationDR In objOrganizationDS.Tables(0).Rows
                 If IsDBNull(objOrganizationDR("OrganizationName").ToString) Then
@@ -294,7 +294,7 @@ Partial Public Class Incident
             Department.Items(0).Value = 0
             intCount = 0
 
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
             objDepartmentDS = objBC.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objDepartmentDR In objDepartmentDS.Tables(0).Rows
                 If IsDBNull(objDepartmentDR("DepartmentName").ToString) Then
@@ -314,7 +314,7 @@ Partial Public Class Incident
 
         If ContactID.Items.Count < 1 Then
             ContactID.Items.Add(" ")
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
             If IsNothing(Session("IncidentContactSearchCriteria")) = True Then
                 Session.Add("IncidentContactSearchCriteria", "1=1")
             End If
@@ -340,7 +340,7 @@ Partial Public Class Incident
         If AssignedToGroup.Items.Count < 2 Then
             AssignedToGroup.Items.Clear()
             AssignedToGroup.Items.Add(" ")
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
             objAgentGroupDS = objBC.EAGet("Groups", "GroupName", "GroupStatus <> 'Inactive' and GroupName <> 'Contacts'", 99999, "GroupName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objAgentGroupDR In objAgentGroupDS.Tables(0).Rows
                 AssignedToGroup.Items.Add(objAgentGroupDR("GroupName").ToString)
@@ -376,7 +376,7 @@ Partial Public Class Incident
 
         If ServiceType.Items.Count < 1 Then
             ServiceType.Items.Add(" ")
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
             objServiceTypeDS = objBC.EAGet("ServiceType", "*", "EAModule='Incident'", 99999, "ServiceType Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objServiceTypeDR In objServiceTypeDS.Tables(0).Rows
                 ServiceType.Items.Add(objServiceTypeDR("ServiceType").ToString)
@@ -387,7 +387,7 @@ Partial Public Class Incident
 
         If Impact.Items.Count < 1 Then
             Impact.Items.Add(" ")
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
             objImpactDS = objBC.EAGet("Impact", "*", "EAModule='Incident'", 99999, "Impact Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objImpactDR In objImpactDS.Tables(0).Rows
                 Impact.Items.Add(objImpactDR("Impact").ToString)
@@ -398,7 +398,7 @@ Partial Public Class Incident
 
         If Urgency.Items.Count < 1 Then
             Urgency.Items.Add(" ")
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
             objUrgencyDS = objBC.EAGet("Urgency", "*", "EAModule='Incident'", 99999, "Urgency Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objUrgencyDR In objUrgencyDS.Tables(0).Rows
                 Urgency.Items.Add(objUrgencyDR("Urgency").ToString)
@@ -541,7 +541,7 @@ Partial Public Class Incident
 
             'Get the incident record from the database
 
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
             ' The ID is put into the filter without quotes, so it must be numeric. The hand-off in
             ' this method stores it only after an IsNumeric check. One row is requested, and
             ' Rows(0) below relies on that.
@@ -867,7 +867,7 @@ Partial Public Class Incident
                 Product.Items.Clear()
                 Product.Items.Add(objIncidentDR("Product").ToString)
                 Product.Items.Add(" ")
-                objBC = Server.CreateObject("BizClass.NET")
+                objBC = CreateObject("BizClass.NET")
 
                 objProductDS = objBC.EAGet("Categorizations", "Product", "(EAModule='Incident' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each objProductDR In objProductDS.Tables(0).Rows
@@ -1172,7 +1172,7 @@ Partial Public Class Incident
 
             strOldProduct = ""
 
-            objBC = Server.CreateObject("BizClass.NET")
+            objBC = CreateObject("BizClass.NET")
             If IsNothing(CompanyDropDownList.SelectedItem) = False Then
                 ' A product qualifies if it belongs to the selected company, has no company, or
                 ' belongs to one of the agent's groups.

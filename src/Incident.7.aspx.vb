@@ -47,7 +47,7 @@ Partial Class Incident
 
             ' Late-bound COM object, so member names and argument lists are only checked at run
             ' time.
-            lcObject = Server.CreateObject("BizClass.NET")
+            lcObject = CreateObject("BizClass.NET")
             If Not IsNothing(CompanyDropDownList.SelectedItem) Then
                 ' Versions come from rows for the Incident module or no module, for this product,
                 ' whose Company is the selected company, unset, or a group name the agent belongs
@@ -255,7 +255,7 @@ PageError:
             'Set Platform list
             lastPlatform = ""
 
-            lcObject = Server.CreateObject("BizClass.NET")
+            lcObject = CreateObject("BizClass.NET")
 
             If Not IsNothing(CompanyDropDownList.SelectedItem) Then
                 ' Same company and group filter as the version list, with Version also required.

@@ -37,7 +37,7 @@ Partial Public Class Incident
             Dim oldDB As String = ""
         
             'Call business object
-            Dim objBiz As Object = Server.CreateObject("BizClass.NET")
+            Dim objBiz As Object = CreateObject("BizClass.NET")
 
             ' A row matches if it is for this company, for no company, or for a group the
             ' signed-in agent belongs to. Single quotes are doubled to keep the SQL literals

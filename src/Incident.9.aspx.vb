@@ -39,7 +39,7 @@ Partial Public Class Incident
         BusinessUnit.Items.Item(0).Text = " "
         BusinessUnit.Items.Item(0).Value = 0
         LoopCnt = 0
-        Obj = Server.CreateObject("BizClass.NET")
+        Obj = CreateObject("BizClass.NET")
         DS = Obj.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", Filter, 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If DS.Tables(0).Rows.Count >= 1 Then
             For Each MyRow In DS.Tables(0).Rows
@@ -67,7 +67,7 @@ Partial Public Class Incident
         SiteDropDownList.Items.Item(0).Text = " "
         SiteDropDownList.Items.Item(0).Value = 0
         LoopCnt = 0
-        Obj = Server.CreateObject("BizClass.NET")
+        Obj = CreateObject("BizClass.NET")
         DS = Obj.EAGet("Site", "SiteID, SiteName", Filter, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If DS.Tables(0).Rows.Count > 0 Then
             For Each MyRow In DS.Tables(0).Rows
@@ -98,7 +98,7 @@ Partial Public Class Incident
         Organization.Items.Item(0).Text = " "
         Organization.Items.Item(0).Value = 0
         LoopCnt = 0
-        Obj = Server.CreateObject("BizClass.NET")
+        Obj = CreateObject("BizClass.NET")
         DS = Obj.EAGet("Organization", "OrganizationID, OrganizationName", Filter, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If DS.Tables(0).Rows.Count > 0 Then
             For Each MyRow In DS.Tables(0).Rows
@@ -129,7 +129,7 @@ Partial Public Class Incident
         Department.Items.Item(0).Text = " "
         Department.Items.Item(0).Value = 0
         LoopCnt = 0
-        Obj = Server.CreateObject("BizClass.NET")
+        Obj = CreateObject("BizClass.NET")
         DS = Obj.EAGet("Department", "DepartmentID, DepartmentName", Filter, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If DS.Tables(0).Rows.Count > 0 Then
             For Each MyRow In DS.Tables(0).Rows
@@ -154,7 +154,7 @@ Partial Public Class Incident
         Product.Items.Add(" ")
 
         If Not IsNothing(CompanyDropDownList.SelectedItem) Then
-            Obj = Server.CreateObject("BizClass.NET")
+            Obj = CreateObject("BizClass.NET")
             DS = Obj.EAGet("Categorizations", _
                            "Product", _
                            "(EAModule = 'Incident' or EAModule = '' or EAModule is Null) " & _
@@ -188,7 +188,7 @@ Partial Public Class Incident
             ContactID.Items.Clear()
             ContactID.Items.Add(ID)
             ContactID.Items.Add("")
-            Obj = Server.CreateObject("BizClass.NET")
+            Obj = CreateObject("BizClass.NET")
             DS = Obj.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each MyRow In DS.Tables(0).Rows
                 If Not IsDBNull(MyRow("ContactID").ToString) Then

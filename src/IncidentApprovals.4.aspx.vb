@@ -180,7 +180,7 @@ Partial Public Class IncidentApprovals
         '------------------------------------------------
         strStatus = "Approved"
         Dim objApprovals As Object
-        objApprovals = Server.CreateObject("BizClass.NET")
+        objApprovals = CreateObject("BizClass.NET")
         dstApprovals = objApprovals.EAGet("Approval", "ApprovalID, Status", "EAModule = 'Incident' and EAModuleID = " & Session("RecordLockIncidentID"), 99999, "ApprovalID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         For Each dtrApprovals In dstApprovals.Tables(0).Rows

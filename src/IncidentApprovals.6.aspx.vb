@@ -27,7 +27,7 @@ Private Sub Reject_Click(ByVal sender As System.Object, ByVal e As System.EventA
 
     If RejectionReason.Items.Count < 1 Then 'check to see if status values have already been added.
         RejectionReason.Items.Add(" ")
-        mycomponent = Server.CreateObject("BizClass.NET")
+        mycomponent = CreateObject("BizClass.NET")
         ds = mycomponent.EAGet("RejectionReason", "RejectionReason", "EAModule='Approval'", 9999, "RejectionReasonID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each DataRow1 As DataRow In ds.Tables(0).Rows
             RejectionReason.Items.Add(DataRow1.Item("RejectionReason").ToString)

@@ -60,7 +60,7 @@ Partial Public Class IncidentAssociations
             success = True
         Else
             Dim objBiz As Object
-            objBiz = Server.CreateObject("BizClass.NET")
+            objBiz = CreateObject("BizClass.NET")
             success = objBiz.CheckCriteria(ModuleName, SearchCriteria2, Session("LoginType"), Session("LoginID"), Session.SessionID)
             objBiz = Nothing
             If success = False Then

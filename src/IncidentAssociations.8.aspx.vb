@@ -38,7 +38,7 @@ Partial Public Class IncidentAssociations
                 [Module] = "TaskWorkLog"
             End If
 
-            oSearch = Server.CreateObject("BizDataSet")
+            oSearch = CreateObject("BizDataSet")
             If Not oSearch.CheckCriteria([Module], TestSearch, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " The Advanced Search Criteria is Invalid. Please use standard SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub
@@ -46,7 +46,7 @@ Partial Public Class IncidentAssociations
         End If
 
         'check to see that the search critria has not already been saved.
-        oSearch = Server.CreateObject("BizClass.NET")
+        oSearch = CreateObject("BizClass.NET")
         dsSearch = oSearch.EAGet("SearchCriteria", "CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') and  EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Replace(SearchCriteria.Text, "'", "''") & "'", 1, "CriteriaID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If dsSearch.Tables(0).Rows.Count > 0 Then
             dsSearch.Dispose()

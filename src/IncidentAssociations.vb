@@ -174,7 +174,7 @@ Partial Public Class IncidentAssociations
             AssociatedEAModule.Items.Add(" ")
             Dim MyData As Object
             Dim MyDS As Data.DataSet
-            MyData = Server.CreateObject("BizClass.NET")
+            MyData = CreateObject("BizClass.NET")
             'Get the EAModule
             MyDS = MyData.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Dim MyRow As Data.DataRow
@@ -210,7 +210,7 @@ Partial Public Class IncidentAssociations
             Status.Items.Add(" ")
             Dim MyData As Object
             Dim MyDS As Data.DataSet
-            MyData = Server.CreateObject("BizClass.NET")
+            MyData = CreateObject("BizClass.NET")
             'Get the Status values
             MyDS = MyData.EAGet("Status", "Status", "EAModule = 'Association'", 100, "Status Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Dim MyRow As Data.DataRow
@@ -241,7 +241,7 @@ Partial Public Class IncidentAssociations
         If Not IsNothing(Session("RecordLockIncidentAssociationID")) And Page.IsPostBack = False Then
             Dim MyData As Object
             Dim MyDS As Data.DataSet
-            MyData = Server.CreateObject("BizClass.NET")
+            MyData = CreateObject("BizClass.NET")
             'Get all the info of the Association you want to modify.
             MyDS = MyData.EAGet("Association", "*", "AssociationID =" & SqlNumber(Session("RecordLockIncidentAssociationID")), 1, "AssociationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Dim MyRow As Data.DataRow

@@ -113,7 +113,7 @@ Partial Class IncidentAttributes
         'Bind Worklogs count to top of tabbed form.
         If Not IsNothing(Session("RecordLockIncidentID")) AndAlso IsNumeric(Session("RecordLockIncidentID")) Then
 
-            obj = Server.CreateObject("BizClass.NET")
+            obj = CreateObject("BizClass.NET")
 
             ds = obj.EAGet("IncidentWorkLog", _
                 "IncidentID", _
@@ -135,7 +135,7 @@ Partial Class IncidentAttributes
             obj = Nothing
 
             'Bind Attachment count to top of tabbed form.
-            obj = Server.CreateObject("BizClass.NET")
+            obj = CreateObject("BizClass.NET")
 
             ds = obj.EAGet("Attachments", _
                 "EAModuleID", _
@@ -156,7 +156,7 @@ Partial Class IncidentAttributes
             ds.Dispose()
             obj = Nothing
             'Bind Approval count to top of tabbed form.
-            obj = Server.CreateObject("BizClass.NET")
+            obj = CreateObject("BizClass.NET")
 
             ds = obj.EAGet("Approval", _
                 "ApprovalID", _
@@ -177,7 +177,7 @@ Partial Class IncidentAttributes
             ds.Dispose()
             obj = Nothing
             'Bind Attribute Count to top of tabbed form.
-            obj = Server.CreateObject("BizClass.NET")
+            obj = CreateObject("BizClass.NET")
 
             ds = obj.EAGet("Attribute", _
                 "AttributeID", _

@@ -45,7 +45,7 @@ Partial Public Class IncidentImpactedAreas
         ' query runs. The leading blank item leaves status unset.
         If Status.Items.Count < 1 Then
             Status.Items.Add(" ")
-            BizObject = Server.CreateObject("BizClass.NET")
+            BizObject = CreateObject("BizClass.NET")
             MyDataSet = BizObject.EASelect("Select Distinct Status FROM Status where EAModule='Impacted Area' ORDER BY Status ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each MyDataRow In MyDataSet.Tables(0).Rows
                 Status.Items.Add(MyDataRow("Status").ToString)
@@ -79,7 +79,7 @@ Partial Public Class IncidentImpactedAreas
             Me.BusinessUnit.Items(0).Value = 0
             y = 0
             'Connect to the database and create the object
-            BizObject = Server.CreateObject("BizClass.NET")
+            BizObject = CreateObject("BizClass.NET")
             MyDataSet = BizObject.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each MyDataRow In MyDataSet.Tables(0).Rows
                 If IsDBNull(MyDataRow("BusinessUnitName").ToString) = False Then
@@ -104,7 +104,7 @@ Partial Public Class IncidentImpactedAreas
             ImpactedAreaSite.Items(0).Value = 0
             y = 0
             'Connect to the database and create the object
-            BizObject = Server.CreateObject("BizClass.NET")
+            BizObject = CreateObject("BizClass.NET")
             ' Without a chosen parent, each list shows only entries not assigned higher up. Sites
             ' have no business unit or company. Organizations have no site, unit or company.
             ' Departments have none of the four.
@@ -131,7 +131,7 @@ Partial Public Class IncidentImpactedAreas
             Organization.Items(0).Value = 0
             y = 0
             'Connect to the database and create the object
-            BizObject = Server.CreateObject("BizClass.NET")
+            BizObject = CreateObject("BizClass.NET")
             MyDataSet = BizObject.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each MyDataRow In MyDataSet.Tables(0).Rows
                 If IsDBNull(MyDataRow("OrganizationName").ToString) = False Then
@@ -155,7 +155,7 @@ Partial Public Class IncidentImpactedAreas
             Me.Department.Items(0).Value = 0
             y = 0
             'Connect to the database and create the object
-            BizObject = Server.CreateObject("BizClass.NET")
+            BizObject = CreateObject("BizClass.NET")
             MyDataSet = BizObject.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each MyDataRow In MyDataSet.Tables(0).Rows
                 If IsDBNull(MyDataRow("DepartmentName").ToString) = False Then
@@ -198,7 +198,7 @@ Partial Public Class IncidentImpactedAreas
             'Open and edit an existing tickdlet.
             DeleteImpactedArea.Enabled = True
             'Connect to the database and create the object
-            BizObject = Server.CreateObject("BizClass.NET")
+            BizObject = CreateObject("BizClass.NET")
             MyDataSet = BizObject.EAGet("ImpactedArea", "*", "ImpactedAreaID = " & CurrentImpactedAreaID, 1, "ImpactedAreaID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             MyDataRow = MyDataSet.Tables(0).Rows(0) 'It's guaranteed exactly one row by the ID (if ID > -1)
             If IsDBNull(MyDataRow("Status").ToString) = False Then

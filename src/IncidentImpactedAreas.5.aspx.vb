@@ -50,7 +50,7 @@ Partial Public Class IncidentImpactedAreas
 
         ' The session's login type, login ID and session ID go to the component with each query,
         ' so results are scoped to the current user.
-        oResource = Server.CreateObject("BizClass.NET")
+        oResource = CreateObject("BizClass.NET")
         lcResourceSet = oResource.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", lcWhere, 9999, "BusinessUnitName Asc", _
                     Session("LoginType"), _
                     Session("LoginID"), _
@@ -88,7 +88,7 @@ Partial Public Class IncidentImpactedAreas
 
         lcCount = 0
 
-        oResource = Server.CreateObject("BizClass.NET")
+        oResource = CreateObject("BizClass.NET")
         lcResourceSet = oResource.EAGet("Site", "SiteID, SiteName", lcWhere, 9999, "SiteName Asc", _
                     Session("LoginType"), _
                     Session("LoginID"), _
@@ -123,7 +123,7 @@ Partial Public Class IncidentImpactedAreas
 
         lcCount = 0
 
-        oResource = Server.CreateObject("BizClass.NET")
+        oResource = CreateObject("BizClass.NET")
         lcResourceSet = oResource.EAGet("Organization", "OrganizationID, OrganizationName", lcWhere, 9999, "OrganizationName Asc", _
                     Session("LoginType"), _
                     Session("LoginID"), _
@@ -158,7 +158,7 @@ Partial Public Class IncidentImpactedAreas
 
         lcCount = 0
 
-        oResource = Server.CreateObject("BizClass.NET")
+        oResource = CreateObject("BizClass.NET")
         lcResourceSet = oResource.EAGet("Department", "DepartmentID, DepartmentName", lcWhere, 9999, "DepartmentName Asc", _
                     Session("LoginType"), _
                     Session("LoginID"), _
@@ -236,7 +236,7 @@ EndPage:
 
         lcCount = 0
 
-        oResource = Server.CreateObject("BizClass.NET")
+        oResource = CreateObject("BizClass.NET")
         ' Only SiteName is requested, so site items here carry the name and no separate ID.
         lcResourceSet = oResource.EAGet("Site", "SiteName", lcWhere, 9999, "SiteName Asc", _
                     Session("LoginType"), _
@@ -256,7 +256,7 @@ EndPage:
         'Organization
         lcCount = 0
 
-        oResource = Server.CreateObject("BizClass.NET")
+        oResource = CreateObject("BizClass.NET")
         ' Organizations and departments reuse the same filter, so they depend on company and
         ' business unit but not on the site.
         lcResourceSet = oResource.EAGet("Organization", "OrganizationID, OrganizationName", lcWhere, 9999, "OrganizationName Asc", _
@@ -278,7 +278,7 @@ EndPage:
         ' Department
         lcCount = 0
 
-        oResource = Server.CreateObject("BizClass.NET")
+        oResource = CreateObject("BizClass.NET")
         lcResourceSet = oResource.EAGet("Department", "DepartmentID, DepartmentName", lcWhere, 9999, "DepartmentName Asc", _
                     Session("LoginType"), _
                     Session("LoginID"), _

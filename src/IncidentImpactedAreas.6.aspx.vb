@@ -53,7 +53,7 @@ Partial Public Class IncidentImpactedAreas
 
 
         i = 0
-        iBizObject = Server.CreateObject("BizClass.NET")
+        iBizObject = CreateObject("BizClass.NET")
         ' Returns rows matching the WHERE clause in Tmp, sorted by name, with the caller's login
         ' type, login ID and session ID passed along.
         DSi = iBizObject.EAGet("Organization", _
@@ -79,7 +79,7 @@ Partial Public Class IncidentImpactedAreas
         ' Unlike the organization list, this blank entry has empty text and an empty value.
         Department.Items.Add(New ListItem("", ""))
         i = 0
-        iBizObject = Server.CreateObject("BizClass.NET")
+        iBizObject = CreateObject("BizClass.NET")
         DSi = iBizObject.EAGet("Department", _
                               "DepartmentID, DepartmentName", _
                               Tmp, 9999, "DepartmentName Asc", _
@@ -147,7 +147,7 @@ ErrorHandler:
 
 
         i = 0
-        iBizObject = Server.CreateObject("BizClass.NET")
+        iBizObject = CreateObject("BizClass.NET")
         DSi = iBizObject.EAGet("Department", _
                               "DepartmentID, DepartmentName", _
                               Tmp, 9999, "DepartmentName Asc", _

@@ -51,7 +51,7 @@ Partial Public Class IncidentResolution
             ' The blank item 0 is a placeholder. The incident load later overwrites its text with
             ' the stored RootCause, ClosureSource or Status, so it must stay first in the list.
             Status.Items.Add(" ")
-            objTemp = Server.CreateObject("BizClass.NET")
+            objTemp = CreateObject("BizClass.NET")
             rstTemp = objTemp.EAGet("Status", "Status", "EAModule='Incident'", 9999, "Status Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each rowTemp In rstTemp.Tables(0).Rows
                 Status.Items.Add(rowTemp("Status").ToString)
@@ -63,7 +63,7 @@ Partial Public Class IncidentResolution
         'populate the ClosureSource dropdown
         If ClosureSource.Items.Count < 1 Then
             ClosureSource.Items.Add(" ")
-            objTemp = Server.CreateObject("BizClass.NET")
+            objTemp = CreateObject("BizClass.NET")
             rstTemp = objTemp.EAGet("ClosureSource", "ClosureSource", "EAModule='Incident'", 9999, "ClosureSourceID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each rowTemp In rstTemp.Tables(0).Rows
                 ClosureSource.Items.Add(rowTemp("ClosureSource").ToString)
@@ -75,7 +75,7 @@ Partial Public Class IncidentResolution
         'populate the RootCause dropdown
         If RootCause.Items.Count < 1 Then
             RootCause.Items.Add(" ")
-            objTemp = Server.CreateObject("BizClass.NET")
+            objTemp = CreateObject("BizClass.NET")
             rstTemp = objTemp.eaget("RootCause", "RootCause", "EAModule='Incident'", 9999, "RootCauseID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each rowTemp In rstTemp.Tables(0).Rows
                 RootCause.Items.Add(rowTemp("RootCause").ToString)
@@ -124,7 +124,7 @@ Partial Public Class IncidentResolution
                     WorklogLabel.Text = Application.Item(Session("Language") & " " & "Resolution") & " " & Application.Item(Session("Language") & " " & " For Incident") & " " & Session("RecordLockIncidentID")
 
                     'lookup the attributes of the record being edited
-                    objTemp = Server.CreateObject("BizClass.NET")
+                    objTemp = CreateObject("BizClass.NET")
                     ' CLng forces the ID to a number before it is put into the filter text. A
                     ' non-numeric ID raises an error here instead of reaching the query.
                     rstTemp = objTemp.EAGet("Incident", "*", "IncidentID = " & CLng(Session("RecordLockIncidentID")), 1, "IncidentID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)

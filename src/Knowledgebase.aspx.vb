@@ -127,7 +127,7 @@ Public Class Knowledgebase
 
         If Product.Items.Count < 1 Then
             Product.Items.Add(" ")
-            UserNTID = Server.CreateObject("EasyAccess.biz").getProductlist("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            UserNTID = CreateObject("EasyAccess.biz").getProductlist("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If UserNTID.EOF = False Then UserNTID.MoveFirst()
             While UserNTID.EOF = False
                 Product.Items.Add(UserNTID.Fields("Product").Value)
@@ -147,7 +147,7 @@ Public Class Knowledgebase
         If Status.Items.Count < 1 Then
             Status.Items.Add(" ")
 
-            UserNTID = Server.CreateObject("EasyAccess.biz").getKBStatusList(Session("LoginType"), Session("LoginID"), Session.SessionID)
+            UserNTID = CreateObject("EasyAccess.biz").getKBStatusList(Session("LoginType"), Session("LoginID"), Session.SessionID)
             If UserNTID.EOF = False Then UserNTID.MoveFirst()
             While UserNTID.EOF = False
                 Status.Items.Add(UserNTID.Fields("KBStatus").Value)

@@ -58,7 +58,7 @@ Partial Public Class KnowledgebaseAssociations
             AssociatedEAModule.Items.Add(" ")
 
             'get a list of associated EAModules for the dropdownlists
-            objDBCalls = Server.CreateObject("EasyAccess.biz")
+            objDBCalls = CreateObject("EasyAccess.biz")
 
             ' At most 100 licensed modules are listed.
             rsKnowledgeBaseAssociation = objDBCalls.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -106,7 +106,7 @@ Partial Public Class KnowledgebaseAssociations
             Status.Items.Add(" ")
 
             'get a list of statuses for the association
-            objDBCalls = Server.CreateObject("EasyAccess.biz")
+            objDBCalls = CreateObject("EasyAccess.biz")
 
             rsKnowledgeBaseAssociation = objDBCalls.getStatusList("Association", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -141,7 +141,7 @@ Partial Public Class KnowledgebaseAssociations
         If Not IsNothing(Session("RecordLockKnowledgeBaseAssociationID")) And Not Page.IsPostBack Then
             'if you have record lock information in your session - put it on the aspx
 
-            objDBCalls = Server.CreateObject("EasyAccess.biz")
+            objDBCalls = CreateObject("EasyAccess.biz")
 
             rsKnowledgeBaseAssociation = objDBCalls.EAGet("Association", "*", "AssociationID =" & Session("RecordLockKnowledgeBaseAssociationID"), 1, "AssociationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 

@@ -4,7 +4,6 @@ Imports System.Web.UI.WebControls            'Allows references to controls such
 Imports System.Web.Mail                      'Allow reference to mail functions
 Imports System.Configuration                'Allows access to configuration file entries
 Imports ADODB							    'Allow reference to ADO 2.5 type library
-Imports System.Web.HttpServerUtility
 Imports System.Data.SqlClient
 Imports System.Data.SqlTypes
 

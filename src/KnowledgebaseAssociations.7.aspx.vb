@@ -58,7 +58,7 @@ Partial Class KnowledgebaseAssociations
             Session.Add("KnowledgeBaseAssociationSearchCriteria", "1=1")
             GoAhead = True
         Else
-            oGet = Server.CreateObject("EasyAccess.biz")
+            oGet = CreateObject("EasyAccess.biz")
             GoAhead = oGet.CheckCriteria([Module], BV, Session("LoginType"), Session("LoginID"), Session.SessionID)
             oGet = Nothing
 

@@ -134,7 +134,7 @@ Err_Renamed:
         If Not IsNothing(SearchCriteria.Text) And Trim(SearchCriteria.Text) <> "" Then
             Criteria = SearchCriteria.Text & " and 1=2"
             SelectedModule = EAModule.SelectedItem.Text
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             returned_data2 = biz.CheckCriteria(SelectedModule, Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
             biz = Nothing
             If CBool(returned_data2) = False Then
@@ -143,7 +143,7 @@ Err_Renamed:
             End If
         End If
         EASearchCriteria = New ADODB.Recordset
-        biz = Server.CreateObject("EasyAccess.biz")
+        biz = CreateObject("EasyAccess.biz")
         returned_data2 = biz.EAGet("SearchCriteria", "CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') and  EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Replace(SearchCriteria.Text, "'", "''") & "'", 1, "CriteriaID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         EASearchCriteria = returned_data2
         If Not EASearchCriteria.EOF Then

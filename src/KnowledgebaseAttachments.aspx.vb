@@ -105,7 +105,7 @@ Public Class KnowledgebaseAttachments
         varKBID = Session("RecordLockKBID")
         If Not varKBID Is Nothing And Page.IsPostBack = False Then
             AttachmentLabel.Text = Application.Item(Session("Language") & " Attachments for Knowledgebase") & " " & varKBID
-            objEasy = Server.CreateObject("EasyAccess.biz")
+            objEasy = CreateObject("EasyAccess.biz")
             rsKBEntries = objEasy.getKBEntry(varKBID, Session("LoginType"), Session("LoginID"), Session.SessionID)
             rsKBEntries.Close()
             objEasy = Nothing

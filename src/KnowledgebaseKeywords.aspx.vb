@@ -188,7 +188,7 @@ Err_Proc:
         Dim KnowledgebaseID As Long
         If Session.Item("Tracing") = "False" Then On Error GoTo Err_Proc
         KnowledgebaseID = CLng(Session.Item("RecordLockKBID"))
-        objBizLogic = Server.CreateObject("EasyAccess.biz")
+        objBizLogic = CreateObject("EasyAccess.biz")
         recBizLogic = objBizLogic.EAGet("KnowledgeBaseKeyWords", "KBKeyWord, KBKeywordID", "KBID = " & KnowledgebaseID, 999, "KBKeyWord Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         RecCount = recBizLogic.RecordCount
         MySqlAdapter = New System.Data.OleDb.OleDbDataAdapter

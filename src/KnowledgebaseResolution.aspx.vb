@@ -70,7 +70,7 @@ Public Class KnowledgebaseResolution
         RecordLockKBID = Session("RecordLockKBID")
         If Not RecordLockKBID Is Nothing And Not Page.IsPostBack Then
             KnowledgebaseResolutionlabel.Text = Application.Item(Session("Language") & " Resolution for Knowledgebase") & " " & RecordLockKBID
-            EAObj = Server.CreateObject("EasyAccess.biz")
+            EAObj = CreateObject("EasyAccess.biz")
             rs = EAObj.getKBEntry(RecordLockKBID, Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not IsDBNull(rs.Fields("KBResolution").Value) Then Resolution.Text = rs.Fields("KBResolution").Value
             rs.Close()

@@ -125,7 +125,7 @@ Public Class KnowledgebaseSearch
         'if we have not previously loaded the Status options then load them.
         If Statusdropdownlist.Items.Count < 1 Then
             Statusdropdownlist.Items.Add(" ")
-            BizObj = Server.CreateObject("EasyAccess.biz")
+            BizObj = CreateObject("EasyAccess.biz")
             ConfigurationSettings = BizObj.getKBStatusList(Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If ConfigurationSettings.EOF = False Then
                 ConfigurationSettings.MoveFirst()
@@ -151,7 +151,7 @@ Public Class KnowledgebaseSearch
 
         If Tier1.Items.Count < 1 Then
             Tier1.Items.Add(" ") 'do this once or multiple records appear.  The Add sub may not be persistent between postbacks.
-            BizObj = Server.CreateObject("EasyAccess.biz")
+            BizObj = CreateObject("EasyAccess.biz")
             'This function call to the COM object will return an ADO recordset filled with the Products.
             ConfigurationSettings = BizObj.getProductlist("Incident", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             'Now set the sort of the ADO recordset and then add a new dim choice to the dropdown for each row in the recordset.
@@ -501,7 +501,7 @@ UnexpectedError:
         ' Repopulate the Product DD
         Tier1.Items.Clear()
         Tier1.Items.Add(" ") 'do this once or multiple records appear.  The Add sub may not be persistent between postbacks.
-        BizObj = Server.CreateObject("EasyAccess.biz")
+        BizObj = CreateObject("EasyAccess.biz")
         ConfigurationSettings = BizObj.getProductlist("Incident", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         If ConfigurationSettings.EOF = False Then
             ConfigurationSettings.MoveFirst()
@@ -1002,7 +1002,7 @@ UnexpectedError:
 
         If Not (IsNothing(AdvancedSearchCriteria.Text)) And (Trim(AdvancedSearchCriteria.Text) <> "") Then
             DateCriteriaString = AdvancedSearchCriteria.Text & " and 1=2"
-            BizObj = Server.CreateObject("EasyAccess.biz")
+            BizObj = CreateObject("EasyAccess.biz")
             If Not (BizObj.CheckCriteria("Knowledgebase", DateCriteriaString, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session.Item("Language") & " The Advanced Search Criteria is invalid. Please using SQL Where clause syntax.") & " "", vbInformation, """ & Session.Item("MsgBoxTitle") & """</script>"
                 Exit Sub

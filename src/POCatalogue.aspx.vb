@@ -5,7 +5,6 @@ Imports System.Web.UI.WebControls
 Imports System.Web.Mail
 Imports System.Data.SqlClient
 Imports Biz.Util
-Imports System.Web.HttpServerUtility
 Imports System.Math
 Imports CrystalDecisions.CrystalReports.Engine
 Imports CrystalDecisions.Shared

@@ -59,7 +59,7 @@ Partial Class ServiceRequestPurchaseOrder
         If State.Items.Count < 1 Then
             State.Items.Add(" ")
             BillingState.Items.Add(" ")
-            oBiz = Server.CreateObject("BizClass.NET")
+            oBiz = CreateObject("BizClass.NET")
             ' The state query is capped at 9999 rows. Each item shows "short name - state" and
             ' keeps the short name as its value.
             ds = oBiz.EAGet("States", "State, ShortName", "1=1", 9999, "State Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -74,7 +74,7 @@ Partial Class ServiceRequestPurchaseOrder
 
         If SupplierState.Items.Count < 1 Then
             SupplierState.Items.Add(" ")
-            oBiz = Server.CreateObject("BizClass.NET")
+            oBiz = CreateObject("BizClass.NET")
             ds = oBiz.EAGet("States", "State, ShortName", "1=1", 9999, "State Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each NewDataRow In ds.Tables(0).Rows
                 SupplierState.Items.Add(New System.Web.UI.WebControls.ListItem(NewDataRow.Item("ShortName").ToString() & " - " & NewDataRow.Item("State").ToString(), NewDataRow.Item("ShortName").ToString()))
@@ -105,7 +105,7 @@ Partial Class ServiceRequestPurchaseOrder
         If Supplier.Items.Count < 1 Then
             Supplier.Items.Add(New System.Web.UI.WebControls.ListItem("", ""))
             BillingCompany.Items.Add(New System.Web.UI.WebControls.ListItem("", ""))
-            oBiz = Server.CreateObject("BizClass.NET")
+            oBiz = CreateObject("BizClass.NET")
             ds = oBiz.EAGet("Company", "CompanyName, CompanyID", "1=1", 9999, "CompanyName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each NewDataRow In ds.Tables(0).Rows
                 Supplier.Items.Add(New System.Web.UI.WebControls.ListItem(NewDataRow.Item("CompanyName").ToString(), NewDataRow.Item("CompanyID").ToString()))
@@ -116,7 +116,7 @@ Partial Class ServiceRequestPurchaseOrder
 
         If AttentionTo.Items.Count < 1 Then
             AttentionTo.Items.Add(" ")
-            oBiz = Server.CreateObject("BizClass.NET")
+            oBiz = CreateObject("BizClass.NET")
             If IsNothing(Session("PurchaseOrderAttentionToSearchCriteria")) Then
                 Session.Add("PurchaseOrderAttentionToSearchCriteria", "1=1")
             End If
@@ -140,7 +140,7 @@ Partial Class ServiceRequestPurchaseOrder
 
         If Company.Items.Count < 1 Then
             Company.Items.Add(New System.Web.UI.WebControls.ListItem("", ""))
-            oBiz = Server.CreateObject("BizClass.NET")
+            oBiz = CreateObject("BizClass.NET")
             ds = oBiz.EAGet("Company", "CompanyName", "1=1", 9999, "CompanyName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each NewDataRow In ds.Tables(0).Rows
                 Company.Items.Add(New System.Web.UI.WebControls.ListItem(NewDataRow.Item("CompanyName").ToString()))
@@ -150,7 +150,7 @@ Partial Class ServiceRequestPurchaseOrder
 
         If SupplierContact.Items.Count < 1 Then
             SupplierContact.Items.Add(" ")
-            oBiz = Server.CreateObject("BizClass.NET")
+            oBiz = CreateObject("BizClass.NET")
             If Session("LoginType") = "Contact" Or Session("LoginType") = "LDAP-Contact" Then
                 ds = oBiz.EAGet("Contact", "ContactID", "ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
@@ -169,7 +169,7 @@ Partial Class ServiceRequestPurchaseOrder
 
         If BillingAttentionTo.Items.Count < 1 Then
             BillingAttentionTo.Items.Add(" ")
-            oBiz = Server.CreateObject("BizClass.NET")
+            oBiz = CreateObject("BizClass.NET")
             If Session("LoginType") = "Contact" Or Session("LoginType") = "LDAP-Contact" Then
                 ds = oBiz.EAGet("Contact", "ContactID", "ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
@@ -237,7 +237,7 @@ Partial Class ServiceRequestPurchaseOrder
         If Product.Items.Count < 1 Then
             Product.Items.Add(" ")
 
-            oBiz = Server.CreateObject("BizClass.NET")
+            oBiz = CreateObject("BizClass.NET")
             ' Products are limited to the Requisition module or no module, and to categorizations
             ' with no company or a company matching a group the user belongs to. The trailing
             ' Group by inside the filter makes each product appear once.
@@ -320,7 +320,7 @@ Partial Class ServiceRequestPurchaseOrder
             End If
 
             ' load Her Form
-            oBiz = Server.CreateObject("BeldaLia.biz")
+            oBiz = CreateObject("BeldaLia.biz")
             ' CLng keeps the filter numeric and throws on a non-numeric id. Only one row is asked
             ' for.
             rsData = oBiz.EAGet("PurchaseOrder", "*", "PurchaseOrderID = " & CLng(PurchaseOrderID), 1, "PurchaseOrderID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -532,7 +532,7 @@ Partial Class ServiceRequestPurchaseOrder
                 Product.Items.Add(rsData.Fields("Tier1").Value)
                 ' The blank entry lets the user clear the product choice.
                 Product.Items.Add(" ")
-                oCategories = Server.CreateObject("BeldaLia.biz")
+                oCategories = CreateObject("BeldaLia.biz")
                 RS = oCategories.getProductlist("Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 ' MoveFirst is called only on a non-empty recordset; an empty one would raise an
                 ' error.

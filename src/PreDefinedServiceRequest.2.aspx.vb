@@ -5,7 +5,6 @@ Imports System.Data.SqlClient
 Imports System.Web
 Imports System.Net.Mail
 Imports ADODB
-Imports System.Web.HttpServerUtility
 Imports System.Web.SessionState
 Imports System.Web.Mail
 Imports System.Web.Security
@@ -76,7 +75,7 @@ Partial Public Class PreDefinedServiceRequest
 
             Status.Items.Add(" ")
 
-            NewObject = Server.CreateObject("EasyAccess.biz")
+            NewObject = CreateObject("EasyAccess.biz")
 
             ' The status list follows the request type, and a missing type counts as Incident. Any
             ' other type string leaves LookupRS unset, so the EOF test below raises an error.
@@ -118,7 +117,7 @@ Partial Public Class PreDefinedServiceRequest
 
             Priority.Items.Add(" ")
 
-            NewObject = Server.CreateObject("EasyAccess.biz")
+            NewObject = CreateObject("EasyAccess.biz")
 
             ' Priority and SLA are always looked up for the Incident module, whatever the request
             ' type.
@@ -151,7 +150,7 @@ Partial Public Class PreDefinedServiceRequest
 
             SLA.Items.Add(" ")
 
-            NewObject = Server.CreateObject("EasyAccess.biz")
+            NewObject = CreateObject("EasyAccess.biz")
 
             RS = NewObject.getSLAShortList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -180,7 +179,7 @@ Partial Public Class PreDefinedServiceRequest
             AssignedToGroup.Items.Clear()
             AssignedToGroup.Items.Add(" ")
 
-            NewObject = Server.CreateObject("EasyAccess.biz")
+            NewObject = CreateObject("EasyAccess.biz")
 
             RS = NewObject.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -239,7 +238,7 @@ Partial Public Class PreDefinedServiceRequest
             Product.Items.Clear()
             Product.Items.Add("")
 
-            NewObject = Server.CreateObject("EasyAccess.biz")
+            NewObject = CreateObject("EasyAccess.biz")
 
             LookupRS = NewObject.getProductlist("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -375,7 +374,7 @@ Partial Public Class PreDefinedServiceRequest
 
                 End If
 
-                NewObject = Server.CreateObject("EasyAccess.biz")
+                NewObject = CreateObject("EasyAccess.biz")
 
                 RS = NewObject.getIncident(CurrentIncidentID, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -465,7 +464,7 @@ Partial Public Class PreDefinedServiceRequest
                     Product.Items.Add(RS.Fields("Product").Value)
                     Product.Items.Add("")
 
-                    NewObject = Server.CreateObject("EasyAccess.biz")
+                    NewObject = CreateObject("EasyAccess.biz")
 
                     LookupRS = NewObject.getProductlist("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -700,7 +699,7 @@ Partial Public Class PreDefinedServiceRequest
 
                 End If
 
-                NewObject = Server.CreateObject("EasyAccess.biz")
+                NewObject = CreateObject("EasyAccess.biz")
 
                 ' The ID is appended unquoted into the filter, so it must be numeric.
                 RS = NewObject.EAGet("Change", "*", "ChangeID = " & CurrentIncidentID, 1, "ChangeID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -771,7 +770,7 @@ Partial Public Class PreDefinedServiceRequest
                     Product.Items.Add(RS.Fields("Tier1").Value)
                     Product.Items.Add("")
 
-                    NewObject = Server.CreateObject("EasyAccess.biz")
+                    NewObject = CreateObject("EasyAccess.biz")
 
                     LookupRS = NewObject.getProductlist("Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -999,7 +998,7 @@ Partial Public Class PreDefinedServiceRequest
 
                 End If
 
-                NewObject = Server.CreateObject("EasyAccess.biz")
+                NewObject = CreateObject("EasyAccess.biz")
 
                 RS = NewObject.EAGet("Requisition", "*", "RequisitionID = " & CurrentIncidentID, 1, "RequisitionID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -1069,7 +1068,7 @@ Partial Public Class PreDefinedServiceRequest
                     Product.Items.Add(RS.Fields("Product").Value)
                     Product.Items.Add("")
 
-                    NewObject = Server.CreateObject("EasyAccess.biz")
+                    NewObject = CreateObject("EasyAccess.biz")
 
                     LookupRS = NewObject.getProductlist("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
 

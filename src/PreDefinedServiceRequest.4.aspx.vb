@@ -38,7 +38,7 @@ Partial Class PreDefinedServiceRequest
             Version.Items.Add(" ")
 
             Dim lastValue As String = ""
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
 
             mrs = obj.EAGet("Categorizations", _
                             "Version", _
@@ -96,7 +96,7 @@ err_handler:
 
         If Not IsNothing(Product.SelectedItem) And Not IsNothing(Version.SelectedItem) Then
             Dim lastValue As String = ""
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
 
             mrs = obj.EAGet("Categorizations", _
                             "Platform", _
@@ -152,7 +152,7 @@ err_handler:
 
         If Not IsNothing(Product.SelectedItem) And Not IsNothing(Version.SelectedItem) And Not IsNothing(Platform.SelectedItem) Then
             Dim lastValue As String = ""
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
 
             mrs = obj.EAGet("Categorizations", _
                             "DB", _

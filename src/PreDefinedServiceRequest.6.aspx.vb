@@ -63,7 +63,7 @@ Partial Public Class PreDefinedServiceRequest
         rs = New ADODB.Recordset()
         Status.Items.Clear()
         Status.Items.Add(" ")
-        objrs = Server.CreateObject("EasyAccess.biz")
+        objrs = CreateObject("EasyAccess.biz")
         rs = objrs.getStatusList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
         ' MoveFirst on an empty recordset raises an error, so it is only called when rows exist.
         If Not rs.EOF Then rs.MoveFirst()
@@ -123,7 +123,7 @@ Partial Public Class PreDefinedServiceRequest
         Product.Items.Clear()
         Product.Items.Add("")
 
-        objrs = Server.CreateObject("EasyAccess.biz")
+        objrs = CreateObject("EasyAccess.biz")
         rs = objrs.getProductlist("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then rs.MoveFirst()
         Do While Not rs.EOF
@@ -150,7 +150,7 @@ Partial Public Class PreDefinedServiceRequest
         SLA.Items.Clear()
         SLA.Items.Add(" ")
 
-        objrs = Server.CreateObject("EasyAccess.biz")
+        objrs = CreateObject("EasyAccess.biz")
         rs = objrs.getSLAShortList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then rs.MoveFirst()
         Do While Not rs.EOF
@@ -164,7 +164,7 @@ Partial Public Class PreDefinedServiceRequest
         AssignedToGroup.Items.Clear()
         AssignedToGroup.Items.Add(" ")
 
-        objrs = Server.CreateObject("EasyAccess.biz")
+        objrs = CreateObject("EasyAccess.biz")
         rs = objrs.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then rs.MoveFirst()
         Do While Not rs.EOF

@@ -102,7 +102,7 @@ PROC_ERR:
             ' A blank first entry lets the product stay unselected. Product uses "" while Status
             ' and SLA use " ".
             Product.Items.Add("")
-            OK = Server.CreateObject("EasyAccess.biz")
+            OK = CreateObject("EasyAccess.biz")
             ObjRs = OK.getProductlist("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' Only step through the rows when the recordset is not empty. MoveFirst on an empty
             ' ADO recordset raises an error.
@@ -140,7 +140,7 @@ PROC_ERR:
             ' This is always true right after Clear, so the SLA list is always reloaded.
             If SLA.Items.Count < 1 Then
                 SLA.Items.Add(" ")
-                OK = Server.CreateObject("EasyAccess.biz")
+                OK = CreateObject("EasyAccess.biz")
                 ObjRs = OK.getSLAShortList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not ObjRs.EOF = True Then
                     ObjRs.MoveFirst()
@@ -177,7 +177,7 @@ PROC_ERR:
             'Populating Product for newly selected Type = Change
             Product.Items.Clear()
             Product.Items.Add("")
-            OK = Server.CreateObject("EasyAccess.biz")
+            OK = CreateObject("EasyAccess.biz")
             ObjRs = OK.getProductlist("Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not ObjRs.EOF = True Then
                 ObjRs.MoveFirst()
@@ -192,7 +192,7 @@ PROC_ERR:
             SLA.Items.Clear()
             If SLA.Items.Count < 1 Then
                 SLA.Items.Add(" ")
-                OK = Server.CreateObject("EasyAccess.biz")
+                OK = CreateObject("EasyAccess.biz")
                 ObjRs = OK.getSLAShortList("Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not ObjRs.EOF = True Then
                     ObjRs.MoveFirst()
@@ -212,7 +212,7 @@ PROC_ERR:
             'Populating Product for newly selected Type = Requisition
             Product.Items.Clear()
             Product.Items.Add("")
-            OK = Server.CreateObject("EasyAccess.biz")
+            OK = CreateObject("EasyAccess.biz")
             ObjRs = OK.getProductlist("Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not ObjRs.EOF = True Then
                 ObjRs.MoveFirst()
@@ -235,7 +235,7 @@ PROC_ERR:
             ' statuses are always loaded.
             If Status.Items.Count < 1 Then
                 Status.Items.Add(" ")
-                OK = Server.CreateObject("EasyAccess.biz")
+                OK = CreateObject("EasyAccess.biz")
                 ObjRs = OK.getStatusList("Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not ObjRs.EOF = True Then
                     ObjRs.MoveFirst()

@@ -8,7 +8,6 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Data.SqlClient
 Imports System.Web.Mail
-Imports System.Web.HttpServerUtility
 
 #End Region
 

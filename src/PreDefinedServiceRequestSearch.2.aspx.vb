@@ -164,7 +164,7 @@ Partial Public Class PreDefinedServiceRequestSearch
         End If
         If Product.Items.Count < 1 Then
             Product.Items.Add(" ")
-            objBizServer = Server.CreateObject("EasyAccess.biz")
+            objBizServer = CreateObject("EasyAccess.biz")
             RS = objBizServer.EAGet("Categorizations", "Product", "EAModule='Incident' or EAModule = 'Change' or EAModule = '' or EAModule is Null  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If RS.EOF = False Then
                 RS.MoveFirst()

@@ -77,7 +77,7 @@ ErrorTrap:
             Version.Items.Clear()
             Version.Items.Add(" ")
 
-            oBiz = Server.CreateObject("EasyAccess.biz")
+            oBiz = CreateObject("EasyAccess.biz")
             ' Categorization rows count if EAModule is Incident, Change, empty or null.
             oRecordset = oBiz.EAGet("Categorizations", "Version", "(EAModule='Incident' or EAModule='Change' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "')", 9999, "Version Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -122,7 +122,7 @@ ErrorTrap:
         Database.Items.Add(" ")
 
         If IsNothing(Product.SelectedItem) = False And IsNothing(Version.SelectedItem) = False Then
-            oBiz = Server.CreateObject("EasyAccess.biz")
+            oBiz = CreateObject("EasyAccess.biz")
 
             oRecordset = oBiz.EAGet("Categorizations", "Platform", "(EAModule='Incident' or EAModule='Change' or EAModule = '' or EAModule is Null) and (Product = '" &
                                      Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "')", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -164,7 +164,7 @@ ErrorTrap:
         ' Databases depend on all three choices. Without product, version and platform, the list
         ' stays blank.
         If IsNothing(Product.SelectedItem) = False And IsNothing(Version.SelectedItem) = False And IsNothing(Platform.SelectedItem) = False Then
-            oBiz = Server.CreateObject("EasyAccess.biz")
+            oBiz = CreateObject("EasyAccess.biz")
 
             oRecordset = oBiz.EAGet("Categorizations", "DB", "(EAModule='Incident' or EAModule='Change' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'  And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "')", 9999, "DB Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 

@@ -3,7 +3,6 @@ Option Explicit On
 Imports System.Web.UI.WebControls
 Imports System.Web.UI
 Imports RightFax.Encrypt
-Imports System.Web.HttpServerUtility
 Imports System.Web
 Imports System.Data.OleDb
 Imports CrystalDecisions.Shared

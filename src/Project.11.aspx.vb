@@ -47,7 +47,7 @@ Partial Public Class Project
         BusinessUnit.Items(0).Value = 0
 
         RecCount = 0
-        BusinessObject = Server.CreateObject("EasyAccess.biz")
+        BusinessObject = CreateObject("EasyAccess.biz")
         MyRST = BusinessObject.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", Comp, 9999, "BusinessUnitName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
          If Not MyRST.EOF Then
@@ -85,7 +85,7 @@ Partial Public Class Project
         SiteDropDown.Items(0).Value = 0
 
         RecCount = 0
-        BusinessObject = Server.CreateObject("EasyAccess.biz")
+        BusinessObject = CreateObject("EasyAccess.biz")
         MyRST = BusinessObject.EAGet("Site", "SiteID, SiteName", Comp, 9999, "SiteName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
         If Not MyRST.EOF Then
@@ -123,7 +123,7 @@ Partial Public Class Project
         Organization.Items(0).Value = 0
 
         RecCount = 0
-        BusinessObject = Server.CreateObject("EasyAccess.biz")
+        BusinessObject = CreateObject("EasyAccess.biz")
         MyRST = BusinessObject.EAGet("Organization", "OrganizationID, OrganizationName", Comp, 9999, "OrganizationName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
         If Not MyRST.EOF Then
@@ -160,7 +160,7 @@ Partial Public Class Project
         Department.Items(0).Value = 0
 
         RecCount = 0
-        BusinessObject = Server.CreateObject("EasyAccess.biz")
+        BusinessObject = CreateObject("EasyAccess.biz")
         MyRST = BusinessObject.EAGet("Department", "DepartmentID, DepartmentName", Comp, 9999, "DepartmentName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
          If Not MyRST.EOF Then
@@ -198,7 +198,7 @@ Partial Public Class Project
             AssignedTo.Items.Clear()
             AssignedTo.Items.Add(Oldvalue)
             AssignedTo.Items.Add(" ")
-            BusinessObject = Server.CreateObject("EasyAccess.biz")
+            BusinessObject = CreateObject("EasyAccess.biz")
             ' Contacts are filtered by company name alone and ignore the unit, site and
             ' organization chosen below.
             MyRST = BusinessObject.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Company.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)

@@ -66,7 +66,7 @@ Partial Public Class Project
         '******************* Load Sites ************************************************
         '*******************************************************************************
         iSite = 0
-        obj = Server.CreateObject("EasyAccess.biz")
+        obj = CreateObject("EasyAccess.biz")
         rs = obj.EAGet("Site", "SiteName", SearchFor, 9999, "SiteName Asc", True, Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.eof Then
             rs.movefirst()
@@ -85,7 +85,7 @@ Partial Public Class Project
         '******************* Load Organization *****************************************
         '*******************************************************************************
         iOrganization = 0
-        obj = Server.CreateObject("EasyAccess.biz")
+        obj = CreateObject("EasyAccess.biz")
         rs = obj.EAGet("Organization", "OrganizationID, OrganizationName", SearchFor, 9999, "OrganizationName Asc", True, Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.eof Then
             rs.movefirst()
@@ -105,7 +105,7 @@ Partial Public Class Project
         '******************* Load Department *******************************************
         '*******************************************************************************
         iDepartment = 0
-        obj = Server.CreateObject("EasyAccess.biz")
+        obj = CreateObject("EasyAccess.biz")
         rs = obj.EAGet("Department", "DepartmentID, DepartmentName", SearchFor, 9999, "DepartmentName Asc", True, Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.eof Then
             rs.movefirst()
@@ -167,7 +167,7 @@ ErrorHandler:
         Organization.Items(0).Text = " "
         Organization.Items(0).Value = 0
         iOrganization = 0
-        obj = Server.CreateObject("EasyAccess.biz")
+        obj = CreateObject("EasyAccess.biz")
         rs = obj.EAGet("Organization", "OrganizationID, OrganizationName", SearchFor, 9999, "OrganizationName Asc", True, Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.eof Then
             rs.movefirst()
@@ -189,7 +189,7 @@ ErrorHandler:
         Department.Items.Clear()
         Department.Items.Add(New ListItem("", ""))
         iDepartment = 0
-        obj = Server.CreateObject("EasyAccess.biz")
+        obj = CreateObject("EasyAccess.biz")
         rs = obj.EAGet("Department", "DepartmentID, DepartmentName", SearchFor, 9999, "DepartmentName Asc", True, Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.eof Then
             rs.movefirst()
@@ -253,7 +253,7 @@ ErrorHandler:
         Department.Items(0).Text = " "
         Department.Items(0).Value = 0
         iDepartment = 0
-        obj = Server.CreateObject("EasyAccess.biz")
+        obj = CreateObject("EasyAccess.biz")
         rs = obj.EAGet("Department", "DepartmentID, DepartmentName", SearchFor, 9999, "DepartmentName Asc", True, Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.eof Then
             rs.movefirst()

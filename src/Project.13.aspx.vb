@@ -27,7 +27,7 @@ Partial Public Class Project
 
         If Not IsNothing(Department.SelectedItem) And Trim(LastFoundDepartment) <> "" Then
             Count = 0
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             rsContacts = biz.EAGet("Contact", "ContactID",
                                    "CompanyName = '" + Replace(Trim(LastFoundCompany), "'", "''") + "' " +
                                    "and (BusinessUnitName = '" + Replace(LastFoundBusinessUnit, "'", "''") + "' " +

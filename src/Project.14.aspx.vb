@@ -75,7 +75,7 @@ Partial Public Class Project
             ' The blank first entry keeps any company from being preselected. Non-agents get only
             ' this blank entry.
             Me.Company.Items.Add(" ")
-            Item = Server.CreateObject ("EasyAccess.biz")
+            Item = CreateObject("EasyAccess.biz")
             ' The "1=1" condition matches every company, and the login type, ID and session ID are
             ' passed along with it.
             oRecordSet = Item.getCompanyNameList("1=1", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)

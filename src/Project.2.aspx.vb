@@ -126,7 +126,7 @@ Partial Public Class Project
 
         If Owner.Items.Count < 1 Then
             Owner.Items.Add("")
-            Oracle = Server.CreateObject("BeldaLia.biz")
+            Oracle = CreateObject("BeldaLia.biz")
             RS = Oracle.EAGet("Agents", "AgentID, AgentIDInt", "1=1", 9999, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not RS.EOF Then
                 RS.MoveFirst()
@@ -144,7 +144,7 @@ Partial Public Class Project
 
         If AssignedTo.Items.Count < 1 Then
             Manager.Items.Add("")
-            Oracle = Server.CreateObject("BeldaLia.biz")
+            Oracle = CreateObject("BeldaLia.biz")
             RS = Oracle.EAGet("Agents", "AgentID, AgentIDInt", "1=1", 9999, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not RS.EOF Then
                 RS.MoveFirst()
@@ -161,7 +161,7 @@ Partial Public Class Project
 
         If SLA.Items.Count < 1 Then
             SLA.Items.Add(" ")
-            Oracle = Server.CreateObject("BeldaLia.biz")
+            Oracle = CreateObject("BeldaLia.biz")
             RS = Oracle.EAGet("SLA", "SLAName, SLAID", "EAModule = 'Project'", 9999, "SLAName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' No EOF check is needed first because the While already tests it. An empty result
             ' leaves only the blank entry.
@@ -175,7 +175,7 @@ Partial Public Class Project
 
         If ProjectType.Items.Count < 1 Then
             ProjectType.Items.Add(" ")
-            Oracle = Server.CreateObject("BeldaLia.biz")
+            Oracle = CreateObject("BeldaLia.biz")
             RS = Oracle.EAGet("Type", "Type, TypeID", "EAModule = 'Project'", 9999, "Type", Session("LoginType"), Session("LoginID"), Session.SessionID)
             While Not RS.EOF
                 ProjectType.Items.Add(New ListItem(RS.Fields("Type").Value, RS.Fields("TypeID").Value))
@@ -212,7 +212,7 @@ Partial Public Class Project
             BusinessUnit.Items(0).Text = " "
             BusinessUnit.Items(0).Value = 0
             I = 0
-            Oracle = Server.CreateObject("BeldaLia.biz")
+            Oracle = CreateObject("BeldaLia.biz")
             RS = Oracle.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not RS.EOF Then
                 RS.MoveFirst()
@@ -237,7 +237,7 @@ Partial Public Class Project
             SiteDropDown.Items(0).Text = " "
             SiteDropDown.Items(0).Value = 0
             I = 0
-            Oracle = Server.CreateObject("BeldaLia.biz")
+            Oracle = CreateObject("BeldaLia.biz")
             ' Only sites tied to neither a business unit nor a company are listed on the first
             ' request.
             RS = Oracle.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -265,7 +265,7 @@ Partial Public Class Project
             Organization.Items(0).Text = " "
             Organization.Items(0).Value = 0
             I = 0
-            Oracle = Server.CreateObject("BeldaLia.biz")
+            Oracle = CreateObject("BeldaLia.biz")
             ' Only organizations tied to no site, business unit or company are listed.
             RS = Oracle.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not RS.EOF Then
@@ -291,7 +291,7 @@ Partial Public Class Project
             Department.Items(0).Text = " "
             Department.Items(0).Value = 0
             I = 0
-            Oracle = Server.CreateObject("BeldaLia.biz")
+            Oracle = CreateObject("BeldaLia.biz")
             ' Only departments tied to none of the four higher levels are listed.
             RS = Oracle.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not RS.EOF Then
@@ -313,7 +313,7 @@ Partial Public Class Project
 
         If AssignedTo.Items.Count < 1 Then
             AssignedTo.Items.Add(" ")
-            Oracle = Server.CreateObject("BeldaLia.biz")
+            Oracle = CreateObject("BeldaLia.biz")
             If Session("LoginType") = "Contact" Then
                 RS = Oracle.getContactList("ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else

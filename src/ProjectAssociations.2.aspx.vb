@@ -51,7 +51,7 @@ Partial Public Class ProjectAssociations
         If EAModule.Items.Count < 1 Then
             EAModule.Items.Add(" ")
             AssociatedEAModule.Items.Add(" ")
-            EasyAccess = Server.CreateObject("EasyAccess.biz")
+            EasyAccess = CreateObject("EasyAccess.biz")
             rstModule = EasyAccess.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rstModule.EOF Then rstModule.MoveFirst()
             While Not rstModule.EOF
@@ -84,7 +84,7 @@ Partial Public Class ProjectAssociations
 
         If Status.Items.Count < 1 Then
             Status.Items.Add(" ")
-            EasyAccess = Server.CreateObject("EasyAccess.biz")
+            EasyAccess = CreateObject("EasyAccess.biz")
             rstModule = EasyAccess.getStatusList("Association", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rstModule.EOF Then rstModule.MoveFirst()
             While Not rstModule.EOF
@@ -118,7 +118,7 @@ Partial Public Class ProjectAssociations
         ' A locked association is loaded only on the first request. On a postback, the user's
         ' edits in the form must not be overwritten.
         If Not IsNothing(Session("RecordLockProjectAssociationID")) And Page.IsPostBack = False Then
-            EasyAccess = Server.CreateObject("EasyAccess.biz")
+            EasyAccess = CreateObject("EasyAccess.biz")
             rstModule = EasyAccess.EAGet("Association", "*", "AssociationID =" & Session("RecordLockProjectAssociationID"), 1, "AssociationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rstModule.EOF Then rstModule.MoveFirst()
             If Not rstModule.EOF Then

@@ -64,7 +64,7 @@ Partial Class ProjectAssociations
 
             Validate = True
         Else
-            Screen = Server.CreateObject("EasyAccess.biz")
+            Screen = CreateObject("EasyAccess.biz")
             Validate = Screen.CheckCriteria(strEAModule, SearchCriteria1, Session("LoginType"), Session("LoginID"), Session.SessionID)
             Screen = Nothing
 

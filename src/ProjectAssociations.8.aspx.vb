@@ -36,7 +36,7 @@ Partial Public Class ProjectAssociations
 
             strEAModuleName = EAModule.SelectedItem.Text
 
-            resultobj = Server.CreateObject("EasyAccess.biz")
+            resultobj = CreateObject("EasyAccess.biz")
             If Not resultobj.CheckCriteria(strEAModuleName, strSQLCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID) Then
 
 
@@ -53,7 +53,7 @@ Partial Public Class ProjectAssociations
         'Check if CriteriaID with same Criteria for the user already exists....
         '-----------------------------------------------------------------------------------------------------------------------------------
         sqlString = ("(AgentID = 'Global' or AgentID = '" & Replace(Session.Item("LoginID"), "'", "''") & "') and  EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Replace(SearchCriteria.Text, "'", "''") & "'")
-        resultobj = Server.CreateObject("EasyAccess.biz")
+        resultobj = CreateObject("EasyAccess.biz")
         rs = resultobj.EAGet("SearchCriteria", "CriteriaID", sqlString, 1, "CriteriaID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then
             rs.Close()

@@ -46,7 +46,7 @@ Partial Class ProjectItems
                 BusinessUnit.Items.Item(0).Text = " "
                 BusinessUnit.Items.Item(0).Value = 0
                 i = 0
-                obj = Server.CreateObject("EasyAccess.biz")
+                obj = CreateObject("EasyAccess.biz")
                 Employee = obj.EAGet("BusinessUnit", _
                         "BusinessUnitID, BusinessUnitName", _
                         "CompanyID = 0 or CompanyID Is Null", _
@@ -81,7 +81,7 @@ Partial Class ProjectItems
                 SiteDropDown.Items(0).Text = " "
                 SiteDropDown.Items(0).Value = 0
                 i = 0
-                obj = Server.CreateObject("EasyAccess.biz")
+                obj = CreateObject("EasyAccess.biz")
                 ' Sites shown here must be free of both a business unit and a company.
                 Employee = obj.EAGet("Site", _
                         "SiteID, SiteName", _
@@ -120,7 +120,7 @@ Partial Class ProjectItems
                 Organization.Items(0).Text = " "
                 Organization.Items(0).Value = 0
                 i = 0
-                obj = Server.CreateObject("EasyAccess.biz")
+                obj = CreateObject("EasyAccess.biz")
                 ' Organizations shown here must be free of site, business unit and company.
                 Employee = obj.EAGet("Organization", _
                         "OrganizationID, OrganizationName", _
@@ -158,7 +158,7 @@ Partial Class ProjectItems
                 Department.Items(0).Text = " "
                 Department.Items(0).Value = 0
                 i = 0
-                obj = Server.CreateObject("EasyAccess.biz")
+                obj = CreateObject("EasyAccess.biz")
                 ' Departments shown here must be free of all four parent levels.
                 Employee = obj.EAGet("Department", _
                         "DepartmentID, DepartmentName", _
@@ -203,7 +203,7 @@ Partial Class ProjectItems
                     BusinessUnit.Items.Item(0).Text = " "
                     BusinessUnit.Items.Item(0).Value = 0
                     i = 0
-                    obj = Server.CreateObject("EasyAccess.biz")
+                    obj = CreateObject("EasyAccess.biz")
                     ' Apostrophes are doubled to keep the name inside the SQL string literal. For
                     ' example, Smith's becomes 'Smith''s'.
                     Employee = obj.EAGet("BusinessUnit", _
@@ -307,7 +307,7 @@ Partial Class ProjectItems
             'to get the list of AssignedToIDs for that company.
             'Filtering out the ones who's names are Null, then add a Null value at the end
             AssignedTo.Items.Add(" ")
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
             ' The rows are ordered by ContactID, so repeated IDs arrive next to each other.
             Employee = obj.EAGet("Contact", _
                     "ContactID", _

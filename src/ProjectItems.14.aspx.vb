@@ -42,7 +42,7 @@ Partial Class ProjectItems
 
             intCount = 0
 
-            objCon = Server.CreateObject("EasyAccess.biz")
+            objCon = CreateObject("EasyAccess.biz")
             ' Doubling single quotes keeps the name inside the quoted SQL literal, e.g. O'Neil
             ' becomes 'O''Neil'. At most 9999 rows are returned, sorted by name.
             objRs1 = objCon.EAGet("Site", "SiteID, SiteName", "BusinessUnitName = '" & Replace(Trim(strBusiness), "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -96,7 +96,7 @@ ErrHandler:
             Organization.Items.Item(0).Value = 0
 
             intCount = 0
-            objCon = Server.CreateObject("EasyAccess.biz")
+            objCon = CreateObject("EasyAccess.biz")
             objRs1 = objCon.EAGet("Organization", "OrganizationID, OrganizationName", "SiteName = '" & Replace(Trim(strSite), "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             objRs = CType(objRs1, ADODB.Recordset)
             If Not objRs.EOF Then
@@ -145,7 +145,7 @@ ErrHandler:
             Department.Items.Item(0).Value = 0
 
             intCount = 0
-            objCon = Server.CreateObject("EasyAccess.biz")
+            objCon = CreateObject("EasyAccess.biz")
             objRs1 = objCon.EAGet("Department", "DepartmentID, DepartmentName", "OrganizationName = '" & Replace(Trim(strOrganization), "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             objRs = CType(objRs1, ADODB.Recordset)
             If Not objRs.EOF Then
@@ -196,7 +196,7 @@ ErrHandler:
         If Not IsNothing(Department.SelectedItem) And Trim(strDepartment) <> "" Then
 
             intCount = 0
-            objCon = Server.CreateObject("EasyAccess.biz")
+            objCon = CreateObject("EasyAccess.biz")
             ' Each level matches its exact name or is NULL, so contacts recorded only at a higher
             ' level (for example, a company with no department) still appear in the list.
             objRs1 = objCon.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Trim(strCompany), "'", "''") & "' and (BusinessUnitName = '" & Replace(strBusiness, "'", "''") & "' OR BusinessUnitName IS NULL )and (SiteName = '" & Replace(strSite, "'", "''") & "'OR SiteName IS NULL) and (OrganizationName = '" & Replace(strOrganization, "'", "''") & "' OR OrganizationName IS NULL) and (DepartmentName = '" & Replace(strDepartment, "'", "''") & "' OR DepartmentName IS NULL)", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)

@@ -49,7 +49,7 @@ Partial Class ProjectItems
         SelectResource.Items.Clear()
         SelectResource.Items.Add(" ")
         'add all agents besides the one just added
-        Dim objService As Object = Server.CreateObject("EasyAccess.biz")
+        Dim objService As Object = CreateObject("EasyAccess.biz")
 
         Results = objService.EAGet("ProjectResource", "ResourceName as AgentID", "ResourceName Not in (Select AgentID from ProjectItemResource where ProjectID = " & Session("RecordLockProjectID") & " )", 9999, "ResourceName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not Results.EOF Then

@@ -190,7 +190,7 @@ Partial Class ProjectItems
             ' keeps Count equal to the last index. For example, rows A, Null, B give indexes 1 and
             ' 2.
             Count = 0
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             Recordset1 = Obj.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc ", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Recordset1.EOF = False Then
                 Recordset1.MoveFirst()
@@ -218,7 +218,7 @@ Partial Class ProjectItems
             SiteDropDown.Items(0).Value = 0
 
             Count = 0
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             Recordset1 = Obj.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc ", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Recordset1.EOF = False Then
                 Recordset1.MoveFirst()
@@ -248,7 +248,7 @@ Partial Class ProjectItems
             Organization.Items(0).Value = 0
 
             Count = 0
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             Recordset1 = Obj.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Recordset1.EOF = False Then
                 Recordset1.MoveFirst()
@@ -276,7 +276,7 @@ Partial Class ProjectItems
             Department.Items(0).Value = 0
 
             Count = 0
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             Recordset1 = Obj.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc ", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Recordset1.EOF = False Then
                 Recordset1.MoveFirst()
@@ -303,7 +303,7 @@ Partial Class ProjectItems
         ' ADODB recordset.
         If AssignedTo.Items.Count < 1 = True Then
             AssignedTo.Items.Add(" ")
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
 
             If Session("LoginType") = "Contact" Then
                 ' Single quotes are doubled so the ID stays inside the SQL string literal. For
@@ -730,7 +730,7 @@ Partial Class ProjectItems
         SelectResource.Items.Clear()
         SelectResource.Items.Add(" ")
 
-        Obj = Server.CreateObject("EasyAccess.biz")
+        Obj = CreateObject("EasyAccess.biz")
         ' Lists project resources not yet assigned to any item of this project, not just this
         ' item. ResourceName is aliased to AgentID so the read below uses the same field name as
         ' the other resource lists.

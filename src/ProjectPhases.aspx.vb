@@ -2,7 +2,6 @@ Imports System.Data
 Imports System.Data.SqlClient
 Imports System.Drawing
 Imports System.Web
-Imports System.Web.HttpServerUtility
 Imports System.Web.UI.WebControls
 
 Partial Class ProjectPhases

@@ -52,7 +52,7 @@ Partial Public Class ProjectResources
 
         Dim ADOAgents As New ADODB.Recordset
         Dim Conn As Object
-        Conn = Server.CreateObject("EasyAccess.biz")
+        Conn = CreateObject("EasyAccess.biz")
 
         ADOAgents = Conn.EAGet("Agents", "AgentID", "AgentID Not in (Select AgentID from GroupMembers where GroupID = " & Session("RecordLockProjectPlayersID") & ")", 9999, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not ADOAgents.EOF Then

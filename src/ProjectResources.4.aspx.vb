@@ -75,7 +75,7 @@ Partial Public Class ProjectResources
             ' The leading blank entry keeps index 0 as "nothing chosen" and is the item later
             ' relabelled when an existing assignment is loaded.
             ppAgentList.Items.Add("")
-            Dim oBiz = Server.CreateObject("EasyAccess.biz")
+            Dim oBiz = CreateObject("EasyAccess.biz")
             oRs = oBiz.EAGet("Agents", "AgentID", "1=1", 9999, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not oRs.EOF Then
                 oRs.MoveFirst()
@@ -92,7 +92,7 @@ Partial Public Class ProjectResources
         End If
         If scAgentList.Items.Count < 1 Then
             scAgentList.Items.Add("")
-            Dim oBiz = Server.CreateObject("EasyAccess.biz")
+            Dim oBiz = CreateObject("EasyAccess.biz")
             oRs = oBiz.EAGet("Agents", "AgentID", "1=1", 9999, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not oRs.EOF Then
                 oRs.MoveFirst()
@@ -128,7 +128,7 @@ Partial Public Class ProjectResources
         End If
         If ppBookingType.Items.Count < 1 Then
             ppBookingType.Items.Add("")
-            Dim oBiz = Server.CreateObject("EasyAccess.biz")
+            Dim oBiz = CreateObject("EasyAccess.biz")
             oRs = oBiz.EAGet("BookingType", "BookingType", "EAModule = 'Project'", 9999, "BookingTypeID", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not oRs.EOF Then
                 oRs.MoveFirst()
@@ -144,7 +144,7 @@ Partial Public Class ProjectResources
         End If
         If ppRole.Items.Count < 1 Then
             ppRole.Items.Add("")
-            Dim oBiz = Server.CreateObject("EasyAccess.biz")
+            Dim oBiz = CreateObject("EasyAccess.biz")
             oRs = oBiz.EAGet("Role", "Role", "EAModule = 'Project'", 9999, "Role Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not oRs.EOF Then
                 oRs.MoveFirst()
@@ -161,7 +161,7 @@ Partial Public Class ProjectResources
         End If
         If aAsset.Items.Count < 1 Then
             aAsset.Items.Add("")
-            Dim oBiz = Server.CreateObject("EasyAccess.biz")
+            Dim oBiz = CreateObject("EasyAccess.biz")
             ' Any asset whose name already appears as a ResourceName in ProjectResource is left
             ' out, whichever project that row belongs to, so one asset is offered for one
             ' assignment only.
@@ -196,7 +196,7 @@ Partial Public Class ProjectResources
         End If
         If scBookingType.Items.Count < 1 Then
             scBookingType.Items.Add("")
-            Dim oBiz = Server.CreateObject("EasyAccess.biz")
+            Dim oBiz = CreateObject("EasyAccess.biz")
             oRs = oBiz.EAGet("BookingType", "BookingType", "EAModule = 'Project'", 9999, "BookingTypeID", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not oRs.EOF Then
                 oRs.MoveFirst()
@@ -229,7 +229,7 @@ Partial Public Class ProjectResources
         End If
         If scRole.Items.Count < 1 Then
             scRole.Items.Add("")
-            Dim oBiz = Server.CreateObject("EasyAccess.biz")
+            Dim oBiz = CreateObject("EasyAccess.biz")
             oRs = oBiz.EAGet("Role", "Role", "EAModule = 'Project'", 9999, "Role Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not oRs.EOF Then
                 oRs.MoveFirst()

@@ -3,7 +3,6 @@ Imports System.Web.Mail
 Imports System.Web.mail.SmtpMail
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports System.web.HttpServerUtility
 Imports System.Data
 Imports System.Data.OleDb
 

@@ -26,7 +26,7 @@ Partial Public Class ProjectSearch
 
         If (Not IsNothing(AdvancedSearchCriteria.Text)) And (Trim(AdvancedSearchCriteria.Text) <> "") Then
             checkwhere = AdvancedSearchCriteria.Text + " and 1=2"
-            tobj = Server.CreateObject("EasyAccess.biz")
+            tobj = CreateObject("EasyAccess.biz")
             bIsValid = tobj.CheckCriteria("Project", checkwhere, Session("LoginType"), Session("LoginID"), Session.SessionID)
             tobj = Nothing
             If bIsValid = False Then

@@ -33,7 +33,7 @@ Partial Public Class ProjectWorklog
         If Resource.Items.Count <1 Then
             Resource.Items.Add("")
             Dim Biz
-            Biz = Server.CreateObject("BeldaLia.biz")
+            Biz = CreateObject("BeldaLia.biz")
             PR = Biz.EASelect("Select Distinct AgentID from GroupMembers where GroupID = " & Session("RecordLockProjectPlayersID") & " or GroupID = " & Session("RecordLockSteeringCommitteeID"), Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not PR.EOF then
                 PR.MoveFirst
@@ -54,7 +54,7 @@ Partial Public Class ProjectWorklog
             Tier2.Items.Clear
             Tier2.items.Add (" ")
             Dim BizClass
-            BizClass = Server.CreateObject("BeldaLia.biz")
+            BizClass = CreateObject("BeldaLia.biz")
             PR = BizClass.getVersionList("Project",ProjTier1,Session("LoginType"),Session("LoginID"), Session.SessionID)
             If not PR.EOF then PR.MoveFirst
             While not PR.EOF

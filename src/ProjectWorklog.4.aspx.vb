@@ -1,6 +1,5 @@
 Imports System.Web.Mail
 Imports EasyAccess
-Imports System.Web.HttpServerUtility
 Imports FreeTextBoxControls
 
 Partial Class ProjectWorklog

@@ -261,7 +261,7 @@ Err_Handler:
         Long.TryParse(WorklogID.Text, DeleteWorklogID)
 
         Dim MyBiz
-        MyBiz = Server.CreateObject("EasyAccess.biz")
+        MyBiz = CreateObject("EasyAccess.biz")
         ConfirmCode = MyBiz.EADelete("ProjectWorklog", _
                                       "ProjectWorklogID = " & DeleteWorklogID, _
                                        Session("LoginType"), _
@@ -314,7 +314,7 @@ Err_Handler:
             Tier2.Items.Clear()
             Tier2.Items.Add(" ")
             'Populate the Project Tier2 DropDownlist control
-            MyBiz = Server.CreateObject("EasyAccess.biz")
+            MyBiz = CreateObject("EasyAccess.biz")
             Rs = MyBiz.getVersionList("Project", _
                                        SearchString, _
                                        Session("LoginType"), _

@@ -48,7 +48,7 @@ Public Sub Clear_Worklog()
         Tier2.Items.Clear()
         ' A blank first entry keeps any real version from being preselected.
         Tier2.Items.Add(" ")
-        objBiz = Server.CreateObject("EasyAccess.biz")
+        objBiz = CreateObject("EasyAccess.biz")
         objRS = objBiz.getVersionList("Project", strTier1, Session("LoginType"), Session("LoginID"), Session.SessionID)
         If objRS.EOF = False Then
             objRS.MoveFirst()
@@ -376,7 +376,7 @@ ErrorHandler:
         Tier4.Items.Add(" ")
         If Not IsNothing(Tier1.Text) And Not IsNothing(Tier2.SelectedItem) Then
             strPlatform = ""
-            Dim objBiz = Server.CreateObject("EasyAccess.biz")
+            Dim objBiz = CreateObject("EasyAccess.biz")
             ' Returns platforms for the chosen product and version that either have no company or
             ' whose company is a group the logged-in agent belongs to, sorted by platform.
             objRS = objBiz.EAGet("Categorizations", "Platform", "Product = '" & Replace(Tier1.Text, "'", "''") & "' And Version = '" _

@@ -37,7 +37,7 @@ Partial Public Class ProjectWorklog
             'remembers the last database added so that repeated rows are skipped
             strItem = ""
             'data access component that loads the databases for the Tier 4 drop down
-            objAccess = Server.CreateObject("EasyAccess.biz")
+            objAccess = CreateObject("EasyAccess.biz")
             ' Rows match when they are shared (Company null or empty) or belong to a group the
             ' user is a member of. Quotes are doubled to keep each value inside its SQL literal.
             rs = objAccess.EAGet("Categorizations", "DB", "Product = '" & Replace(Tier1.Text, "'", "''") & "' And Version = '" & Replace(Tier2.SelectedItem.Text, "'", "''") & "'  And Platform = '" & Replace(Tier3.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Tier1.Text, "'", "''") & "' And Version = '" & Replace(Tier2.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Tier3.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))", 9999, "DB Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)

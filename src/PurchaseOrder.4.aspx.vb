@@ -42,7 +42,7 @@ Partial Public Class PurchaseOrder
             Dim lastData As String
             lastData = ""
 
-            BizUser = Server.CreateObject("BizClass.NET")
+            BizUser = CreateObject("BizClass.NET")
             MyDataSet = BizUser.EAGet("Categorizations", "Version", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '')  or ( Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Version Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             For Each myRow In MyDataSet.Tables(0).Rows
@@ -85,7 +85,7 @@ ErrorHandler:
             Dim lastData As String
             lastData = ""
 
-            BizUser = Server.CreateObject("BizClass.NET")
+            BizUser = CreateObject("BizClass.NET")
             MyDataSet = BizUser.EAGet("Categorizations", "Platform", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             For Each myRow In MyDataSet.Tables(0).Rows
@@ -122,7 +122,7 @@ ErrorHandler:
             Dim lastData As String
             lastData = ""
 
-            BizUser = Server.CreateObject("BizClass.NET")
+            BizUser = CreateObject("BizClass.NET")
             MyDataSet = BizUser.EAGet("Categorizations", "DB", "(EAModule='Requisition' or EAModule = '' or EAModule Is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'  And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "DB Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             For Each myRow In MyDataSet.Tables(0).Rows

@@ -181,7 +181,7 @@ Partial Public Class PurchaseOrder
 
 			Dim Biz As Object
 
-			Biz = Server.CreateObject("BizClass.NET")
+			Biz = CreateObject("BizClass.NET")
 
 			' "1=1" is a criterion that matches every row, used when no search criteria has
 			' been stored yet.
@@ -215,7 +215,7 @@ Partial Public Class PurchaseOrder
 		Product.Items.Add(" ")
 
 		Dim Biz2 As Object
-		Biz2 = Server.CreateObject("EasyAccess.biz")
+		Biz2 = CreateObject("EasyAccess.biz")
 		Dim ProductRS As Recordset
 		ProductRS = Biz2.EAGet("Categorizations", "Product", "EAModule='Requisition' Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -255,7 +255,7 @@ Partial Public Class PurchaseOrder
 
 		Dim Biz3 As Object
 
-		Biz3 = Server.CreateObject("BizClass.NET")
+		Biz3 = CreateObject("BizClass.NET")
 
 		Rs = Biz3.EAGet("Categorizations", "Product", "(EAModule='Requisition' or EAModule = '' or EAModule Is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -398,7 +398,7 @@ PurchaseOrder_Error:
 
 			SupplierContact.Items.Add("")
 
-			R = Server.CreateObject("BizClass.NET")
+			R = CreateObject("BizClass.NET")
 
 			Rs = R.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Supplier.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 

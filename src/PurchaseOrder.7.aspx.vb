@@ -96,7 +96,7 @@ ErrorTrap:
             BillingAttentionTo.Items.Add(strRestoreAttentionTo)
             BillingAttentionTo.Items.Add("")
 
-            objContact = Server.CreateObject("BizClass.NET")
+            objContact = CreateObject("BizClass.NET")
             dstContact = objContact.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(BillingCompany.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             For Each drwContact In dstContact.Tables(0).Rows
                 If Not IsDBNull(drwContact("ContactID").ToString()) Then

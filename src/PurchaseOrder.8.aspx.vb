@@ -118,7 +118,7 @@ Partial Public Class ServiceRequestPurchaseOrder
         If AttentionTo.Items.Count < 1 Then
             AttentionTo.Items.Add(" ")
             Dim Attention As Object
-            Attention = Server.CreateObject("BizClass.NET")
+            Attention = CreateObject("BizClass.NET")
             Dim ObjRow As DataRow
             ' The default "1=1" matches every row. It is set only when no criteria exist yet,
             ' so criteria already in the session are kept.
@@ -148,7 +148,7 @@ Partial Public Class ServiceRequestPurchaseOrder
 
         Dim Products As Object
         Dim RS As ADODB.Recordset
-        Products = Server.CreateObject("EasyAccess.biz")
+        Products = CreateObject("EasyAccess.biz")
         RS = CType(Products.EAGet("Categorizations", "Product", "EAModule='Requisition' Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID), ADODB.Recordset)
 
 
@@ -183,7 +183,7 @@ Partial Public Class ServiceRequestPurchaseOrder
         Dim ProductList As Object
         Dim ds As DataSet
         Dim Row As DataRow
-        ProductList = Server.CreateObject("BizClass.NET")
+        ProductList = CreateObject("BizClass.NET")
         ds = CType(ProductList.EAGet("Categorizations", "Product", "(EAModule='Requisition' or EAModule = '' or EAModule Is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID), DataSet)
 
         For Each Row In ds.Tables(0).Rows
@@ -289,7 +289,7 @@ ErrorHandler:
                 SupplierContact.Items.Add(ObjContactID)
             End If
             SupplierContact.Items.Add("")
-            ObjContacts = Server.CreateObject("BizClass.NET")
+            ObjContacts = CreateObject("BizClass.NET")
             Objds = CType(ObjContacts.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Supplier.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID), DataSet)
             For Each ObjDataRow In Objds.Tables(0).Rows
                 If Not IsDBNull(ObjDataRow.Item("ContactID").ToString()) Then

@@ -66,7 +66,7 @@ Partial Public Class PurchaseOrder
             State.Items.Add(" ")
             BillingState.Items.Add(" ")
 
-            objBizRequest = Server.CreateObject("BizClass.NET")
+            objBizRequest = CreateObject("BizClass.NET")
 
             dsRecords = objBizRequest.EAGet("States", "State, ShortName", "1=1", 9999, "State Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -82,7 +82,7 @@ Partial Public Class PurchaseOrder
         If SupplierState.Items.Count < 1 Then
             SupplierState.Items.Add(" ")
 
-            objBizRequest = Server.CreateObject("BizClass.NET")
+            objBizRequest = CreateObject("BizClass.NET")
 
             dsRecords = objBizRequest.EAGet("States", "State, ShortName", "1=1", 9999, "State Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -120,7 +120,7 @@ Partial Public Class PurchaseOrder
             Supplier.Items.Add(New ListItem("", ""))
             BillingCompany.Items.Add(New ListItem("", ""))
 
-            objBizRequest = Server.CreateObject("BizClass.NET")
+            objBizRequest = CreateObject("BizClass.NET")
 
             dsRecords = objBizRequest.EAGet("Company", "CompanyName, CompanyID", "1=1", 9999, "CompanyName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -135,7 +135,7 @@ Partial Public Class PurchaseOrder
 
             AttentionTo.Items.Add(" ")
 
-            objBizRequest = Server.CreateObject("BizClass.NET")
+            objBizRequest = CreateObject("BizClass.NET")
 
             If IsNothing(Session("PurchaseOrderAttentionToSearchCriteria")) Then
                 Session.Add("PurchaseOrderAttentionToSearchCriteria", "1=1")
@@ -161,7 +161,7 @@ Partial Public Class PurchaseOrder
         If Company.Items.Count < 1 Then
             Company.Items.Add(New ListItem("", ""))
 
-            objBizRequest = Server.CreateObject("BizClass.NET")
+            objBizRequest = CreateObject("BizClass.NET")
 
             dsRecords = objBizRequest.EAGet("Company", "CompanyName", "1=1", 9999, "CompanyName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -176,7 +176,7 @@ Partial Public Class PurchaseOrder
         If SupplierContact.Items.Count < 1 Then
             SupplierContact.Items.Add(" ")
 
-            objBizRequest = Server.CreateObject("BizClass.NET")
+            objBizRequest = CreateObject("BizClass.NET")
 
             If Session("LoginType") = "Contact" Or Session("LoginType") = "LDAP-Contact" Then
                 dsRecords = objBizRequest.EAGet("Contact", "ContactID", "ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -196,7 +196,7 @@ Partial Public Class PurchaseOrder
 
             BillingAttentionTo.Items.Add(" ")
 
-            objBizRequest = Server.CreateObject("BizClass.NET")
+            objBizRequest = CreateObject("BizClass.NET")
 
             If Session("LoginType") = "Contact" Or Session("LoginType") = "LDAP-Contact" Then
                 dsRecords = objBizRequest.EAGet("Contact", "ContactID", "ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -264,7 +264,7 @@ Partial Public Class PurchaseOrder
 
             Product.Items.Add(" ")
 
-            objBizRequest = Server.CreateObject("BizClass.NET")
+            objBizRequest = CreateObject("BizClass.NET")
 
             ' Lists products for the Requisition module or for no module. It keeps those with no
             ' company or with a company that is a group the current agent belongs to. "Group by
@@ -346,7 +346,7 @@ Partial Public Class PurchaseOrder
                 End If
             End If
 
-            objBizRequest = Server.CreateObject("BeldaLia.biz")
+            objBizRequest = CreateObject("BeldaLia.biz")
 
             ' One row is requested by ID. If no order matches, reading Fields raises an ADO error,
             ' and the error handling above decides what follows.
@@ -458,7 +458,7 @@ Partial Public Class PurchaseOrder
                 Product.Items.Add(rstRecords.Fields("Tier1").Value)
                 Product.Items.Add(" ")
 
-                objBizRequest = Server.CreateObject("BeldaLia.biz")
+                objBizRequest = CreateObject("BeldaLia.biz")
                 rstProducts = objBizRequest.getProductlist("Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not rstProducts.EOF Then rstProducts.MoveFirst()
                 Do While Not rstProducts.EOF()

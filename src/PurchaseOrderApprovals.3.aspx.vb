@@ -9,7 +9,6 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.WebControls.WebControl
 Imports System.Web
-Imports System.Web.HttpServerUtility
 Imports System.Collections.CollectionBase
 Imports System.Web.UI.HtmlControls
 Imports System.Math

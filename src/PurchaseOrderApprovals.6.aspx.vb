@@ -199,7 +199,7 @@ Partial Class PurchaseOrderApprovals
 
         Status = "Approved"
 
-        DataObject = Server.CreateObject("EasyAccess.biz")
+        DataObject = CreateObject("EasyAccess.biz")
         rstApproval = DataObject.EAGet("Approval", "ApprovalID, Status", "EAModule = 'PurchaseOrder' and " & "EAModuleID = " & Session("RecordLockPurchaseOrderID"), 99999, "ApprovalID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If rstApproval.EOF = False Then

@@ -62,7 +62,7 @@ Partial Public Class PurchaseOrderAssociations
             Me.AssociatedEAModule.Items.Add(" ")
 
             'Creates the Com component
-            Results = Server.CreateObject("EasyAccess.biz")
+            Results = CreateObject("EasyAccess.biz")
 
             'Calls the 'EAGet' method from the Com to get the dropdown lists
             myRecordset = Results.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -111,7 +111,7 @@ Partial Public Class PurchaseOrderAssociations
 
             Me.Status.Items.Add(" ")
 
-            Results = Server.CreateObject("EasyAccess.biz")
+            Results = CreateObject("EasyAccess.biz")
 
             myRecordset = Results.getStatusList("Association", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -146,7 +146,7 @@ Partial Public Class PurchaseOrderAssociations
         If Not IsNothing(Session("RecordLockPurchaseOrderAssociationID")) And Page.IsPostBack = False Then
 
             'Creates the Com component
-            Results = Server.CreateObject("EasyAccess.biz")
+            Results = CreateObject("EasyAccess.biz")
 
             ' Only one record is asked for, by its AssociationID.
             myRecordset = Results.EAGet("Association", "*", "AssociationID =" & Session("RecordLockPurchaseOrderAssociationID"), 1, "AssociationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)

@@ -50,7 +50,7 @@ Partial Class PurchaseOrderAssociations
             Session.Add("PurchaseOrderAssociationSearchCriteria", "1=1")
             ErrorFound = True
         Else
-            AdvancedSearch = Server.CreateObject("EasyAccess.biz")
+            AdvancedSearch = CreateObject("EasyAccess.biz")
             ErrorFound = AdvancedSearch.CheckCriteria(EAModuleName, FinalSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
             AdvancedSearch = Nothing
             If ErrorFound = False Then

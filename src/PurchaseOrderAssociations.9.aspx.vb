@@ -21,7 +21,7 @@ Partial Public Class PurchaseOrderAssociations
             Dim sSql As String = SearchCriteria.Text
             sSql = sSql & " and 1=2"
             Dim sModule As String = EAModule.SelectedItem.Text
-            oComp = Server.CreateObject("EasyAccess.biz")
+            oComp = CreateObject("EasyAccess.biz")
             If CBool(oComp.CheckCriteria(sModule, sSql, Session("LoginType"), Session("LoginID"), Session.SessionID)) = False Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Advanced Search Criteria is invalid. Please use Valid SQL Where Clause Syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub
@@ -29,7 +29,7 @@ Partial Public Class PurchaseOrderAssociations
         End If
 
         Dim Rs As New ADODB.Recordset
-        oComp = Server.CreateObject("EasyAccess.biz")
+        oComp = CreateObject("EasyAccess.biz")
         Rs = oComp.EAGet("SearchCriteria", "CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') and  EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Replace(SearchCriteria.Text, "'", "''") & "'", 1, "CriteriaID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Rs.EOF = False Then
             Rs.Close()

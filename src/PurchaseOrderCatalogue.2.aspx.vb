@@ -60,7 +60,7 @@ Partial Public Class PurchaseOrderCatalogue
             If CompanyDropDownList.Items.Count < 1 Then
                 Count = 1
                 CompanyDropDownList.Items.Add(New ListItem("", 0))
-                EA = Server.CreateObject("EasyAccess.biz")
+                EA = CreateObject("EasyAccess.biz")
                 ' Blank or null status and category also count as suppliers. Rows are capped at
                 ' 99999 and sorted by company name.
                 Rs = EA.EAGet("Company", "CompanyName, CompanyID, StreetAddress, City, StateProv, Country", _
@@ -85,7 +85,7 @@ Partial Public Class PurchaseOrderCatalogue
         ' The form is filled only on the first request, so a postback keeps the values the user
         ' typed.
         If Not LineItemID Is Nothing And Not Page.IsPostBack Then
-            EA = Server.CreateObject("EasyAccess.biz")
+            EA = CreateObject("EasyAccess.biz")
             rs = EA.EAGet("LineItem", "*", "LineItemID = " & LineItemID, 1 _
                            , "LineItemID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             DBID.Text = LineItemID

@@ -1,6 +1,5 @@
 Imports System.Resources
 Imports fi.foundation.fco.r9
-Imports System.Web.HttpServerUtility
 Imports CrystalDecisions
 Imports CrystalDecisions.Web
 Imports CrystalDecisions.ReportSource

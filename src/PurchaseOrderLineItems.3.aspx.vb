@@ -76,7 +76,7 @@ Partial Class PurchaseOrderLineItems
         ItemID = Session("SelectedLineItem")
         ' Fields load only on first view. On postback the text boxes keep what the user typed.
         If (ItemID Is Nothing) = False And Page.IsPostBack = False Then
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             Recordset1 = objBiz.EAGet("LineItem", "*", "LineItemID = " & ItemID, 1, "LineItemID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' DBID is set only for a positive ID. The "Modify Line Item" caption below depends on
             ' DBID.Text not being empty.

@@ -154,7 +154,7 @@ Error_Handler:
         ' type is treated as a contact.
         If Session("LoginType") = "Agent" Or Session("LoginType") = "LDAP-Agent" Then
 
-            ID = Server.CreateObject("EasyAccess.biz")
+            ID = CreateObject("EasyAccess.biz")
             With ID
                 objRecordset = .EAGet("Agents", "AgentIDInt", "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'", 1, "AgentIDInt Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End With
@@ -172,7 +172,7 @@ Error_Handler:
 
         Else
 
-            ID = Server.CreateObject("EasyAccess.biz")
+            ID = CreateObject("EasyAccess.biz")
             With ID
                 objRecordset = .EAGet("Contact", "Contact_ID", "ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", 1, "ContactID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End With

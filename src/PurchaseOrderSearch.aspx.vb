@@ -71,7 +71,7 @@ Public Class PurchaseOrderSearch
             ' The blank first item is the "no filter" choice. The search skips blank trimmed
             ' values, and Clear goes back to index 0.
             Product.Items.Add(" ")
-            oBizObject = Server.CreateObject("BizClass.NET")
+            oBizObject = CreateObject("BizClass.NET")
             oDS = oBizObject.EAGet("Categorizations", "Product", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             '''''''''12/13/05Only have the products that Categorizations have been assigned to.
             For Each oDR In oDS.Tables(0).Rows
@@ -100,7 +100,7 @@ Public Class PurchaseOrderSearch
             ' Supplier items hold the CompanyID as their value, but the search filters on the item
             ' text, the company name.
             Supplier.Items.Add(New ListItem("", ""))
-            oBizObject = Server.CreateObject("BizClass.NET")
+            oBizObject = CreateObject("BizClass.NET")
             oDS = oBizObject.EAGet("Company", "CompanyName, CompanyID", "1=1", 9999, "CompanyName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each oDR In oDS.Tables(0).Rows
                 Supplier.Items.Add(New ListItem(oDR("CompanyName").ToString, oDR("CompanyID").ToString))
@@ -109,7 +109,7 @@ Public Class PurchaseOrderSearch
         End If
         If AttentionTo.Items.Count < 1 Then
             AttentionTo.Items.Add(" ")
-            oBizObject = Server.CreateObject("BizClass.NET")
+            oBizObject = CreateObject("BizClass.NET")
             If IsNothing(Session("PurchaseOrderAttentionToSearchCriteria")) Then
                 Session.Add("PurchaseOrderAttentionToSearchCriteria", "1=1")
             End If
@@ -128,7 +128,7 @@ Public Class PurchaseOrderSearch
         End If
         If SupplierContact.Items.Count < 1 Then
             SupplierContact.Items.Add(" ")
-            oBizObject = Server.CreateObject("BizClass.NET")
+            oBizObject = CreateObject("BizClass.NET")
             If IsNothing(Session("PurchaseOrderSupplierContactSearchCriteria")) Then
                 Session.Add("PurchaseOrderSupplierContactSearchCriteria", "1=1")
             End If
@@ -1016,7 +1016,7 @@ ProcError:
             Version.Items.Clear()
             Version.Items.Add(" ")
             Dim OldVersion As String = ""
-            oBizObject = Server.CreateObject("BizClass.NET")
+            oBizObject = CreateObject("BizClass.NET")
             ' Tier 2 choices are entries for the chosen Tier 1 that either have no company or
             ' whose company is a group the login belongs to.
             oDS = oBizObject.EAGet("Categorizations", "Version", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '')  or ( Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Version Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -1057,7 +1057,7 @@ ProcError:
         Database.Items.Add(" ")
         If IsNothing(Product.SelectedItem) = False And IsNothing(Version.SelectedItem) = False Then
             Dim OldPlatform As String = ""
-            oBizObject = Server.CreateObject("BizClass.NET")
+            oBizObject = CreateObject("BizClass.NET")
             oDS = oBizObject.EAGet("Categorizations", "Platform", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each oDR In oDS.Tables(0).Rows
                 If IsDBNull(oDR("Platform").ToString) = False Then
@@ -1092,7 +1092,7 @@ ProcError:
         '11/16/05
         If IsNothing(Product.SelectedItem) = False And IsNothing(Version.SelectedItem) = False And IsNothing(Platform.SelectedItem) = False Then
             Dim OldDB As String = ""
-            oBizObject = Server.CreateObject("BizClass.NET")
+            oBizObject = CreateObject("BizClass.NET")
             ' Tier 4 choices are limited to the chosen Tier 1, Tier 2 and Tier 3. They include
             ' entries with no company and entries for companies that are groups the login belongs
             ' to.
@@ -1142,7 +1142,7 @@ ProcError:
             ' by company name.
             SupplierContact.Items.Add(ContactID) '12/28/05 - Add which is not default to first value so that there is something here.
             SupplierContact.Items.Add("")
-            oBizObject = Server.CreateObject("BizClass.NET")
+            oBizObject = CreateObject("BizClass.NET")
             oContactDS = oBizObject.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Supplier.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each oDRC In oContactDS.Tables(0).Rows
                 If IsDBNull(oDRC("ContactID").ToString) = False Then

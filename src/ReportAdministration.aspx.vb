@@ -134,7 +134,7 @@ Public Class ReportAdministration
 
         If EAModule.Items.Count < 1 Then
             EAModule.Items.Add(" ")
-            obj_eaobj = Server.CreateObject("EasyAccess.biz")
+            obj_eaobj = CreateObject("EasyAccess.biz")
             obj_rs = obj_eaobj.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", _
                                     Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not obj_rs.EOF Then obj_rs.MoveFirst()

@@ -92,7 +92,7 @@ Partial Public Class ReportSelection
         If ReportContactID.Items.Count < 1 Then
             ReportContactID.Items.Add(" ")
 
-            myResult = Server.CreateObject("EasyAccess.biz")
+            myResult = CreateObject("EasyAccess.biz")
 
             ' The condition 1=1 matches every row, so every contact is listed, subject to the
             ' login details passed along.
@@ -124,7 +124,7 @@ Partial Public Class ReportSelection
         If ReportAssetID.Items.Count < 1 Then
             ReportAssetID.Items.Add(" ")
 
-            myResult = Server.CreateObject("EasyAccess.biz")
+            myResult = CreateObject("EasyAccess.biz")
 
             myRecordset = myResult.EAGet("Asset", _
             "Asset", _
@@ -152,7 +152,7 @@ Partial Public Class ReportSelection
         If ReportComponentID.Items.Count < 1 Then
             ReportComponentID.Items.Add(" ")
 
-            myResult = Server.CreateObject("EasyAccess.biz")
+            myResult = CreateObject("EasyAccess.biz")
 
             myRecordset = myResult.EAGet("Component", _
             "Component", _
@@ -181,7 +181,7 @@ Partial Public Class ReportSelection
         If ReportCompanyID.Items.Count < 1 Then
             ReportCompanyID.Items.Add(" ")
 
-            myResult = Server.CreateObject("EasyAccess.biz")
+            myResult = CreateObject("EasyAccess.biz")
 
             myRecordset = myResult.EAGet("Company", _
             "CompanyName", _
@@ -209,7 +209,7 @@ Partial Public Class ReportSelection
         If ReportAgentID.Items.Count < 1 Then
             ReportAgentID.Items.Add(" ")
 
-            myResult = Server.CreateObject("EasyAccess.biz")
+            myResult = CreateObject("EasyAccess.biz")
 
             myRecordset = myResult.EAGet("Agents", _
             "AgentID", _
@@ -237,7 +237,7 @@ Partial Public Class ReportSelection
         If ReportGroupID.Items.Count < 1 Then
             ReportGroupID.Items.Add(" ")
 
-            myResult = Server.CreateObject("EasyAccess.biz")
+            myResult = CreateObject("EasyAccess.biz")
 
             ' Groups are loaded twice, once for the group filter and once for the implementor
             ' group filter. Each list keeps its own items.
@@ -267,7 +267,7 @@ Partial Public Class ReportSelection
         If ReportImplementorGroup.Items.Count < 1 Then
             ReportImplementorGroup.Items.Add(" ")
 
-            myResult = Server.CreateObject("EasyAccess.biz")
+            myResult = CreateObject("EasyAccess.biz")
 
             myRecordset = myResult.EAGet("Groups", _
             "GroupName", _
@@ -295,7 +295,7 @@ Partial Public Class ReportSelection
         If ReportProjectName.Items.Count < 1 Then
             ReportProjectName.Items.Add(" ")
 
-            myResult = Server.CreateObject("EasyAccess.biz")
+            myResult = CreateObject("EasyAccess.biz")
 
             myRecordset = myResult.EAGet("Project", _
             "ProjectName", _
@@ -323,7 +323,7 @@ Partial Public Class ReportSelection
         If ReportImplementor.Items.Count < 1 Then
             ReportImplementor.Items.Add(" ")
 
-            myResult = Server.CreateObject("EasyAccess.biz")
+            myResult = CreateObject("EasyAccess.biz")
 
             myRecordset = myResult.EAGet("Agents", _
             "AgentID", _
@@ -351,7 +351,7 @@ Partial Public Class ReportSelection
         If ReportProjectOwner.Items.Count < 1 Then
             ReportProjectOwner.Items.Add(" ")
 
-            myResult = Server.CreateObject("EasyAccess.biz")
+            myResult = CreateObject("EasyAccess.biz")
 
             ' The condition carries a Group by, so each owner appears once even when they own
             ' several projects.
@@ -381,7 +381,7 @@ Partial Public Class ReportSelection
         If ReportStatus.Items.Count < 1 Then
             ReportStatus.Items.Add(" ")
 
-            myResult = Server.CreateObject("EasyAccess.biz")
+            myResult = CreateObject("EasyAccess.biz")
 
             ' Before a report is chosen, status and priority come from the Incident module. A
             ' chosen report rebuilds both lists for its own module further down.
@@ -407,7 +407,7 @@ Partial Public Class ReportSelection
         If ReportPriority.Items.Count < 1 Then
             ReportPriority.Items.Add(" ")
 
-            myResult = Server.CreateObject("EasyAccess.biz")
+            myResult = CreateObject("EasyAccess.biz")
 
             myRecordset = myResult.getPriorityList("Incident", _
             Session("LoginType"), _
@@ -494,7 +494,7 @@ Partial Public Class ReportSelection
                 ReportStatus.Items.Clear()
                 ReportStatus.Items.Add(" ")
 
-                myResult = Server.CreateObject("EasyAccess.biz")
+                myResult = CreateObject("EasyAccess.biz")
 
                 myRecordset2 = myResult.getStatusList(myRecordset.Fields("EAModule").Value, _
                 Session("LoginType"), _
@@ -517,7 +517,7 @@ Partial Public Class ReportSelection
                 ReportPriority.Items.Clear()
                 ReportPriority.Items.Add(" ")
 
-                myResult = Server.CreateObject("EasyAccess.biz")
+                myResult = CreateObject("EasyAccess.biz")
 
                 myRecordset2 = myResult.getPriorityList(myRecordset.Fields("EAModule").Value, _
                 Session("LoginType"), _
@@ -701,7 +701,7 @@ Partial Public Class ReportSelection
                             Dim myRecordset3 As New Recordset
                             Dim myResult2 As Object
 
-                            myResult2 = Server.CreateObject("EasyAccess.biz")
+                            myResult2 = CreateObject("EasyAccess.biz")
 
                             ' This lists products for the report's module plus those with no
                             ' module. Group by makes each product appear once.

@@ -84,7 +84,7 @@ errorhandler:
 
         EAModule.Items.Clear()
         EAModule.Items.Add(" ")
-        x = Server.CreateObject("EasyAccess.biz")
+        x = CreateObject("EasyAccess.biz")
         ' Only modules whose Status is Licensed are listed, up to 100. The loop below simply does
         ' nothing when none are found.
         adoServiceTargetRS = x.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)

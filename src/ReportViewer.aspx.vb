@@ -80,7 +80,7 @@ Public Class _ReportViewer
             Dim XModuleDS As New DataSet
 
             ' Populate the Module Drop Down Menu if it hasn't been populated so far
-            Dim oBizAddin1 = Server.CreateObject("BizClass.NET")
+            Dim oBizAddin1 = CreateObject("BizClass.NET")
             XModuleDS = oBizAddin1.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each oRow2 In XModuleDS.Tables(0).Rows
                 EAModule.Items.Add(oRow2("EAModule").ToString)

@@ -42,7 +42,7 @@ Partial Public Class Requisition
         BusinessUnit.Items(0).Value = 0
 
         j = 0 'nItemIndex
-        oBiz = Server.CreateObject("BizClass.NET")
+        oBiz = CreateObject("BizClass.NET")
         ' At most 9999 rows are returned, sorted by name.
         oData = oBiz.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", sCriteria, 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If oData.Tables(0).Rows.Count >= 1 Then
@@ -75,7 +75,7 @@ Partial Public Class Requisition
 
         ' j is reset so Items(j) again lines up with the blank item at index 0.
         j = 0 'nItemIndex
-        oBiz = Server.CreateObject("BizClass.NET")
+        oBiz = CreateObject("BizClass.NET")
         oData = oBiz.EAGet("Site", "SiteID, SiteName", sCriteria, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If oData.Tables(0).Rows.Count > 0 Then
             For Each oRow In oData.Tables(0).Rows
@@ -104,7 +104,7 @@ Partial Public Class Requisition
         Organization.Items(0).Value = 0
 
         j = 0 'nItemIndex
-        oBiz = Server.CreateObject("BizClass.NET")
+        oBiz = CreateObject("BizClass.NET")
         oData = oBiz.EAGet("Organization", "OrganizationID, OrganizationName", sCriteria, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If oData.Tables(0).Rows.Count > 0 Then
             For Each oRow In oData.Tables(0).Rows
@@ -133,7 +133,7 @@ Partial Public Class Requisition
         Department.Items(0).Value = 0
 
         j = 0 'nItemIndex
-        oBiz = Server.CreateObject("BizClass.NET")
+        oBiz = CreateObject("BizClass.NET")
         oData = oBiz.EAGet("Department", "DepartmentID, DepartmentName", sCriteria, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If oData.Tables(0).Rows.Count > 0 Then
             For Each oRow In oData.Tables(0).Rows
@@ -161,7 +161,7 @@ Partial Public Class Requisition
         ' sValue2 holds the last product added, used to skip repeats.
         sValue2 = ""
         If Not IsNothing(CompanyDropDownList.SelectedItem) Then 'This is not necessary, because Me.AllowCompany = False for all Requesters (7010)
-            oBiz = Server.CreateObject("BizClass.NET")
+            oBiz = CreateObject("BizClass.NET")
             ' Products are those for this company, for no company, or for a company named after a
             ' group the login belongs to. "Group by Product" is appended to the filter so each
             ' product comes back once.
@@ -196,7 +196,7 @@ Partial Public Class Requisition
             ContactID.Items.Add(sSelectedValue3) 'Add it back in case it's not on the list
             ContactID.Items.Add("")
 
-            oBiz = Server.CreateObject("BizClass.NET")
+            oBiz = CreateObject("BizClass.NET")
             ' Contacts are matched by company name, with quotes doubled as above.
             oData = oBiz.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each oRow In oData.Tables(0).Rows

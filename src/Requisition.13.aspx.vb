@@ -46,7 +46,7 @@ ErrorHandler:
         ' get each object defined in the data dictionary
         If Not IsNothing(Status.SelectedItem) And Trim(StatusValue) <> "" Then
             countItem = 0
-            objEasyAccess = Server.CreateObject("EasyAccess.biz")
+            objEasyAccess = CreateObject("EasyAccess.biz")
             ' Doubling single quotes keeps a status such as O'Neil inside the SQL string literal.
             ' Reasons come back sorted by Reason ascending.
             mrs = objEasyAccess.EAGet("StatusReason", "Reason", "Status = '" & Replace(StatusValue, "'", "''") & "' AND EAModule = 'Requisition'", 9999, "Reason Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)

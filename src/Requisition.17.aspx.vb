@@ -297,7 +297,7 @@ ErrorHandler:
 
         '  Load Site Drop Down
         cnt = 0
-        BizObject = Server.CreateObject("BizClass.NET")
+        BizObject = CreateObject("BizClass.NET")
         ' At most 9999 rows are loaded into each list.
         ds = BizObject.EAGet("Site", "SiteName", sCriteria, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each dr In ds.Tables(0).Rows
@@ -314,7 +314,7 @@ ErrorHandler:
 
         '  Load Organization Drop Down
         cnt = 0
-        BizObject = Server.CreateObject("BizClass.NET")
+        BizObject = CreateObject("BizClass.NET")
         ds = BizObject.EAGet("Organization", "OrganizationID, OrganizationName", sCriteria, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each dr In ds.Tables(0).Rows
             If Not IsDBNull(dr("OrganizationName").ToString) Then
@@ -331,7 +331,7 @@ ErrorHandler:
 
         '  Load Department Drop Down
         cnt = 0
-        BizObject = Server.CreateObject("BizClass.NET")
+        BizObject = CreateObject("BizClass.NET")
         ds = BizObject.EAGet("Department", "DepartmentID, DepartmentName", sCriteria, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each dr In ds.Tables(0).Rows
             If Not IsDBNull(dr("DepartmentName").ToString) Then

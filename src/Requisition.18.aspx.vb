@@ -52,7 +52,7 @@ Partial Public Class Requisition
         Organization.Items(0).Text = " "
         Organization.Items(0).Value = 0
         X = 0
-        MyComp = Server.CreateObject("BizClass.NET")
+        MyComp = CreateObject("BizClass.NET")
         DS = MyComp.EAGet("Organization", "OrganizationID, OrganizationName", criteria, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each DR In DS.Tables(0).Rows
             ' Rows with a null name are skipped without advancing X, which keeps X equal to the
@@ -73,7 +73,7 @@ Partial Public Class Requisition
         ' organization handler.
         Department.Items.Add(New ListItem("", ""))
         X = 0
-        MyComp = Server.CreateObject("BizClass.NET")
+        MyComp = CreateObject("BizClass.NET")
         DS = MyComp.EAGet("Department", "DepartmentID, DepartmentName", criteria, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each DR In DS.Tables(0).Rows
             If Not IsDBNull(DR("DepartmentName")) Then
@@ -131,7 +131,7 @@ Err_Page_Load:
         Department.Items(0).Text = " "
         Department.Items(0).Value = 0
         X = 0
-        MyComp = Server.CreateObject("BizClass.NET")
+        MyComp = CreateObject("BizClass.NET")
         DS = MyComp.EAGet("Department", "DepartmentID, DepartmentName", criteria, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each DR In DS.Tables(0).Rows
             If Not IsDBNull(DR("DepartmentName")) Then

@@ -125,7 +125,7 @@ Partial Public Class Requisition
         ds = New DataSet
         If State.Items.Count < 1 Then
             State.Items.Add(" ")
-            objBizLogicVB = Server.CreateObject("BeldaLia.biz")
+            objBizLogicVB = CreateObject("BeldaLia.biz")
             StatesADORecordset = objBizLogicVB.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not StatesADORecordset.EOF Then
                 StatesADORecordset.MoveFirst()
@@ -139,7 +139,7 @@ Partial Public Class Requisition
         End If
         If Status.Items.Count < 1 Then
             Status.Items.Add(" ")
-            objBizLogicVB = Server.CreateObject("BeldaLia.biz")
+            objBizLogicVB = CreateObject("BeldaLia.biz")
             PriorityADORecordset = objBizLogicVB.getStatusList("Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not PriorityADORecordset.EOF Then
                 PriorityADORecordset.MoveFirst()
@@ -161,7 +161,7 @@ Partial Public Class Requisition
         End If
         If Priority.Items.Count < 1 Then
             Priority.Items.Add(" ")
-            objBizLogicVB = Server.CreateObject("BeldaLia.biz")
+            objBizLogicVB = CreateObject("BeldaLia.biz")
             PriorityADORecordset = objBizLogicVB.getPriorityList("Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             PriorityADORecordset.Sort = "PriorityID Asc"
@@ -179,7 +179,7 @@ Partial Public Class Requisition
         End If
         If Product.Items.Count < 1 Then
             Product.Items.Add(" ")
-            objBizLogicVB = Server.CreateObject("BizClass.NET")
+            objBizLogicVB = CreateObject("BizClass.NET")
             ds = objBizLogicVB.EAGet("Categorizations", "Product", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each DR In ds.Tables(0).Rows
                 Product.Items.Add(DR("Product").ToString)
@@ -191,7 +191,7 @@ Partial Public Class Requisition
         Database.Items.Add(" ")
         If SLA.Items.Count < 1 Then
             SLA.Items.Add(" ")
-            objBizLogicVB = Server.CreateObject("BeldaLia.biz")
+            objBizLogicVB = CreateObject("BeldaLia.biz")
             SLAADORecordset = objBizLogicVB.getSLAShortList("Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not SLAADORecordset.EOF Then
                 SLAADORecordset.MoveFirst()
@@ -207,7 +207,7 @@ Partial Public Class Requisition
             If CompanyDropDownList.Items.Count < 1 Then
                 Count = 1
                 CompanyDropDownList.Items.Add(" ")
-                objBizLogicVB = Server.CreateObject("BeldaLia.biz")
+                objBizLogicVB = CreateObject("BeldaLia.biz")
                 CompanyADORecordset = objBizLogicVB.EAGet("Company", "CompanyName", "1=1", 99999, "CompanyName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not CompanyADORecordset.EOF Then
                     CompanyADORecordset.MoveFirst()
@@ -231,7 +231,7 @@ Partial Public Class Requisition
             If BusinessUnit.Items.Count < 1 Then
                 Count = 1
                 BusinessUnit.Items.Add(" ")
-                objBizLogicVB = Server.CreateObject("BeldaLia.biz")
+                objBizLogicVB = CreateObject("BeldaLia.biz")
                 BusinessUnitADORecordset = objBizLogicVB.EAget("BusinessUnit", "BusinessUnitName", "1=1", 99999, "BusinessUnitID", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not BusinessUnitADORecordset.EOF Then
                     BusinessUnitADORecordset.MoveFirst()
@@ -253,7 +253,7 @@ Partial Public Class Requisition
             If SiteDropDownList.Items.Count < 1 Then
                 Count = 1
                 SiteDropDownList.Items.Add(" ")
-                objBizLogicVB = Server.CreateObject("BeldaLia.biz")
+                objBizLogicVB = CreateObject("BeldaLia.biz")
                 SiteADORecordset = objBizLogicVB.EAGet("Site", "SiteName", "1=1", 99999, "SiteID", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not SiteADORecordset.EOF Then
                     SiteADORecordset.MoveFirst()
@@ -275,7 +275,7 @@ Partial Public Class Requisition
             If Organization.Items.Count < 1 Then
                 Count = 1
                 Organization.Items.Add(" ")
-                objBizLogicVB = Server.CreateObject("BeldaLia.biz")
+                objBizLogicVB = CreateObject("BeldaLia.biz")
                 OrganizationADORecordset = objBizLogicVB.EAGet("Organization", "OrganizationName", "1=1", 99999, "OrganizationID", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not OrganizationADORecordset.EOF Then
                     OrganizationADORecordset.MoveFirst()
@@ -297,7 +297,7 @@ Partial Public Class Requisition
             If Department.Items.Count < 1 Then
                 Count = 1
                 Department.Items.Add(" ")
-                objBizLogicVB = Server.CreateObject("BeldaLia.biz")
+                objBizLogicVB = CreateObject("BeldaLia.biz")
                 DepartmentADORecordset = objBizLogicVB.EAget("Department", "DepartmentName", "1=1", 99999, "DepartmentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not DepartmentADORecordset.EOF Then
                     DepartmentADORecordset.MoveFirst()
@@ -317,7 +317,7 @@ Partial Public Class Requisition
         End If
         If ContactID.Items.Count < 1 Then
             ContactID.Items.Add(" ")
-            objBizLogicVB = Server.CreateObject("BeldaLia.biz")
+            objBizLogicVB = CreateObject("BeldaLia.biz")
             If Session("LoginType") = "Contact" Or Session("LoginType") = "LDAP-Contact" Then
                 ContactsADORecordset = objBizLogicVB.getContactList("ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
@@ -339,7 +339,7 @@ Partial Public Class Requisition
         If AssignedToGroup.Items.Count < 2 Then
             AssignedToGroup.Items.Clear()
             AssignedToGroup.Items.Add(" ")
-            objBizLogicVB = Server.CreateObject("BeldaLia.biz")
+            objBizLogicVB = CreateObject("BeldaLia.biz")
             GroupADORecordset = objBizLogicVB.EAGet("Groups", "GroupName", "GroupStatus <> 'Inactive' and GroupName <> 'Contacts'", 99999, "GroupName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not GroupADORecordset.EOF Then
                 GroupADORecordset.MoveFirst()
@@ -391,7 +391,7 @@ Partial Public Class Requisition
         End If
         If Impact.Items.Count < 1 Then
             Impact.Items.Add(" ")
-            objBizLogicVB = Server.CreateObject("BeldaLia.biz")
+            objBizLogicVB = CreateObject("BeldaLia.biz")
             ImpactADORecordset = objBizLogicVB.EAGet("Impact", "Impact", "EAModule='Requisition'", 99999, "Impact Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not ImpactADORecordset.EOF Then
                 ImpactADORecordset.MoveFirst()
@@ -407,7 +407,7 @@ Partial Public Class Requisition
         End If
         If Urgency.Items.Count < 1 Then
             Urgency.Items.Add(" ")
-            objBizLogicVB = Server.CreateObject("BeldaLia.biz")
+            objBizLogicVB = CreateObject("BeldaLia.biz")
             UrgencyADORecordset = objBizLogicVB.EAGet("Urgency", "Urgency", "EAModule='Requisition'", 99999, "Urgency Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not UrgencyADORecordset.EOF Then
                 UrgencyADORecordset.MoveFirst()
@@ -423,7 +423,7 @@ Partial Public Class Requisition
         End If
         If ServiceType.Items.Count < 1 Then
             ServiceType.Items.Add(" ")
-            objBizLogicVB = Server.CreateObject("BeldaLia.biz")
+            objBizLogicVB = CreateObject("BeldaLia.biz")
             ServiceTypeADORecordset = objBizLogicVB.EAGet("ServiceType", "ServiceType", "EAModule='Requisition'", 99999, "ServiceType Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not ServiceTypeADORecordset.EOF Then
                 ServiceTypeADORecordset.MoveFirst()
@@ -513,7 +513,7 @@ Partial Public Class Requisition
                     Response.Redirect("RequisitionApprovals.aspx")
                 End If
             End If
-            objBizLogicVB = Server.CreateObject("BeldaLia.biz")
+            objBizLogicVB = CreateObject("BeldaLia.biz")
             ADORecordset = objBizLogicVB.EAGet("Requisition", "*", "RequisitionID = " & vntIncidentID, 1, "RequisitionID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             IncidentID.Text = vntIncidentID
             IncidentLabel.Text = "Requisition " & vntIncidentID
@@ -562,7 +562,7 @@ Partial Public Class Requisition
                 Product.Items.Clear()
                 Product.Items.Add(ADORecordset.Fields("Product").Value)
                 Product.Items.Add(" ")
-                objBizLogicVB = Server.CreateObject("BeldaLia.biz")
+                objBizLogicVB = CreateObject("BeldaLia.biz")
                 ProductsADORecordset = objBizLogicVB.EAGet("Categorizations", "Product", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not ProductsADORecordset.EOF Then
                     ProductsADORecordset.MoveFirst()
@@ -791,7 +791,7 @@ Partial Public Class Requisition
             Product.Items.Add(" ")
             Dim Category As String
             Category = ""
-            objBizLogicVB = Server.CreateObject("BeldaLia.biz")
+            objBizLogicVB = CreateObject("BeldaLia.biz")
             If Not AssignedToGroup.SelectedItem.Value = "" Then
                 If Not IsDBNull(ADORecordset.Fields("AssignedTo").Value) Then AssignedTo.Items(0).Text = ADORecordset.Fields("AssignedTo").Value Else AssignedTo.Items(0).Text = " "
                 objBizLogicVB = CreateObject("BeldaLia.biz")

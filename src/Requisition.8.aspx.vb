@@ -54,7 +54,7 @@ Partial Public Class Requisition
             Version.Items.Add(" ")
             'get version list based on product
             theListValue = ""
-            theObject = Server.CreateObject("BizClass.NET")
+            theObject = CreateObject("BizClass.NET")
 
             If Not (IsNothing(CompanyDropDownList.SelectedItem)) Then
                 ' Versions come from Requisition or module-less categorizations for this product.
@@ -212,7 +212,7 @@ ErrorHandler:
         If Not IsNothing(Product.SelectedItem) And Not IsNothing(Version.SelectedItem) Then
             'get platform list based on product and version
             theListValue = ""
-            theObject = Server.CreateObject("BizClass.NET")
+            theObject = CreateObject("BizClass.NET")
             If Not (IsNothing(CompanyDropDownList.SelectedItem)) Then
                 ' This is the same filter as the version list, narrowed by the chosen version as
                 ' well.

@@ -28,7 +28,7 @@ Partial Public Class RequisitionAssociations
             If EAModule.SelectedItem.Text = "TaskWorklog" Then
                 sEAModule = "TaskWorkLog"
             End If
-            sErrorInfo = Server.CreateObject("EasyAccess.biz")
+            sErrorInfo = CreateObject("EasyAccess.biz")
             If Not sErrorInfo.CheckCriteria(sEAModule, sSearch, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Advanced Search Criteria is invalid. Please use Valid SQL Where Clause Syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
                 Exit Sub
@@ -36,7 +36,7 @@ Partial Public Class RequisitionAssociations
         End If
 
         rstCriteria = New ADODB.Recordset
-        sErrorInfo = Server.CreateObject("EasyAccess.biz")
+        sErrorInfo = CreateObject("EasyAccess.biz")
         rstCriteria = sErrorInfo.EAGet("SearchCriteria", "CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') and  EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Replace(SearchCriteria.Text, "'", "''") & "'", 1, "CriteriaID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rstCriteria.EOF = False Then
             'criteria exists

@@ -39,7 +39,7 @@ Partial Public Class RequisitionAssociations
             ' The blank first entry keeps index 0 as "nothing chosen" in both module lists.
             EAModule.Items.Add(" ")
             AssociatedEAModule.Items.Add(" ")
-            Temp = Server.CreateObject("EasyAccess.biz")
+            Temp = CreateObject("EasyAccess.biz")
             rsTemp = Temp.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' MoveFirst is called only when a row exists, because it fails on an empty recordset.
             If Not rsTemp.EOF Then rsTemp.MoveFirst()
@@ -74,7 +74,7 @@ Partial Public Class RequisitionAssociations
 
         If Status.Items.Count < 1 Then
             Status.Items.Add(" ")
-            Temp = Server.CreateObject("EasyAccess.biz")
+            Temp = CreateObject("EasyAccess.biz")
             rsTemp = Temp.getStatusList("Association", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rsTemp.EOF Then rsTemp.MoveFirst()
             Do While Not rsTemp.EOF
@@ -101,7 +101,7 @@ Partial Public Class RequisitionAssociations
         ' The association is loaded into the form only on the first request, so edits posted back
         ' are not overwritten.
         If Not IsNothing(Session("RecordLockRequisitionAssociationID")) And Not Page.IsPostBack Then
-            Temp = Server.CreateObject("EasyAccess.biz")
+            Temp = CreateObject("EasyAccess.biz")
             rsTemp = Temp.EAGet("Association", "*", "AssociationID =" & Val(Session("RecordLockRequisitionAssociationID")), 1, "AssociationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rsTemp.EOF Then rsTemp.MoveFirst()
             If Not rsTemp.EOF Then

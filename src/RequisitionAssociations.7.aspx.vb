@@ -53,7 +53,7 @@ Partial Public Class RequisitionAssociations
             Session.Add("RequisitionAssociationSearchCriteria", "1=1")
             Checked = True
         Else
-            Bizobject = Server.CreateObject("EasyAccess.biz")
+            Bizobject = CreateObject("EasyAccess.biz")
             Checked = Bizobject.CheckCriteria(ModuleType, UserCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
             Bizobject = Nothing
             If Checked = False Then

@@ -7,7 +7,6 @@ Imports System.Web.UI.WebControls
 Imports System.Drawing
 Imports System.Drawing.Color
 Imports System.Web
-Imports System.Web.HttpServerUtility
 Imports System.Web.UI.HtmlControls.HtmlGenericControl
 Imports Microsoft.VisualBasic
 Imports System.Web.HttpApplication

@@ -39,7 +39,7 @@ Partial Public Class RequisitionSearch
             'ErrMsg Handling (2) (In response to invalid criteria input by user)
             Dim strCpy As String
             strCpy = AdvancedSearchCriteria.Text + " and 1=2"
-            Dim oBiz As Object = Server.CreateObject("EasyAccess.biz")
+            Dim oBiz As Object = CreateObject("EasyAccess.biz")
 
             If Not CBool(oBiz.CheckCriteria("Requisition", strCpy, Session("LoginType"), Session("LoginID"), Session.SessionID)) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & _

@@ -49,7 +49,7 @@ Partial Class sla
             myCounter = 0
             ' A fresh component instance is made per query and released once its recordset is
             ' closed.
-            myKey = Server.CreateObject("EasyAccess.biz")
+            myKey = CreateObject("EasyAccess.biz")
             ' Quotes are doubled to keep the name inside its SQL literal: O'Neil becomes O''Neil.
             ' At most 9999 rows come back, sorted by name.
             rsList = myKey.EAGet("Site", "SiteName", "BusinessUnitName = '" & Replace(myBusinessUnit, "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -72,7 +72,7 @@ Partial Class sla
 
         If Not IsNothing(ProviderBusinessUnit.SelectedItem) And Trim(myBusinessUnit) <> "" Then
             myCounter = 0
-            myKey = Server.CreateObject("EasyAccess.biz")
+            myKey = CreateObject("EasyAccess.biz")
             ' SiteID=0 keeps only organizations directly under the business unit, not those under
             ' a site. The item value carries the ID.
             rsList = myKey.EAGet("Organization", "OrganizationID, OrganizationName", "BusinessUnitName = '" & Replace(Trim(myBusinessUnit), "'", "''") & "' AND  SiteID=0", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -92,7 +92,7 @@ Partial Class sla
             myKey = Nothing
 
             myCounter = 0
-            myKey = Server.CreateObject("EasyAccess.biz")
+            myKey = CreateObject("EasyAccess.biz")
             ' Only departments tied to neither an organization nor a site are listed for the
             ' business unit.
             rsList = myKey.EAGet("Department", "DepartmentID, DepartmentName", "BusinessUnitName = '" & Replace(Trim(myBusinessUnit), "'", "''") & "' AND OrganizationID = 0 AND SiteID = 0", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -152,7 +152,7 @@ PROC_ERR:
 
         If Not IsNothing(ProviderSite.SelectedItem) And Trim(mySite) <> "" Then
             myCounter = 0
-            myKey = Server.CreateObject("EasyAccess.biz")
+            myKey = CreateObject("EasyAccess.biz")
             ' In SQL, AND binds tighter than OR. Rows therefore match on the site name alone, or
             ' on company plus the business unit and site conditions. No Value is set, so each
             ' item's value falls back to its name.
@@ -172,7 +172,7 @@ PROC_ERR:
             myKey = Nothing
 
             myCounter = 0
-            myKey = Server.CreateObject("EasyAccess.biz")
+            myKey = CreateObject("EasyAccess.biz")
             ' Only departments at the site that belong to no organization are listed.
             rsList = myKey.EAGet("Department", "DepartmentID, DepartmentName", "SiteName = '" & Replace(Trim(mySite), "'", "''") & "' AND OrganizationID = 0", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rsList.EOF Then
@@ -227,7 +227,7 @@ PROC_ERR:
 
         If Not IsNothing(ProviderOrganization.SelectedItem) And Trim(myOrganization) <> "" Then
             myCounter = 0
-            myKey = Server.CreateObject("EasyAccess.biz")
+            myKey = CreateObject("EasyAccess.biz")
             ' Departments are matched by organization name only, so the value of each item is its
             ' name rather than an ID.
             rsList = myKey.EAGet("Department", "DepartmentName", "OrganizationName = '" & Replace(Trim(myOrganization), "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)

@@ -62,7 +62,7 @@ Partial Public Class SLAAssociations
             CriteriaIsValid = True
         Else
 
-            bizObject = Server.CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             CriteriaIsValid = bizObject.CheckCriteria(ModuleIsSelected, WhereClause, Session("LoginType"), Session("LoginID"), Session.SessionID)
             bizObject = Nothing
             If Not CriteriaIsValid Then

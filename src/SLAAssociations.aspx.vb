@@ -72,7 +72,7 @@ Partial Public Class SLAAssociations
             AssociatedEAModule.Items.Add(" ")
 
             '*** GET THE LIST OF MODULES (only licensed modules are presented)
-            o = Server.CreateObject("EasyAccess.biz")
+            o = CreateObject("EasyAccess.biz")
             rs = o.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, _
                 "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' On an empty result the loop does not run and only the blank entry is offered.
@@ -136,7 +136,7 @@ Partial Public Class SLAAssociations
 
 
             '*** GET LIST OF STATUS ***
-            o = Server.CreateObject("EasyAccess.biz")
+            o = CreateObject("EasyAccess.biz")
             rs = o.getStatusList("Association", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not (rs.EOF) Then rs.MoveFirst()
 
@@ -181,7 +181,7 @@ Partial Public Class SLAAssociations
         If Not IsNothing(Session("RecordLockSLAAssociationID")) And Page.IsPostBack = False Then
 
             '*** NOW PERFORM THE LOOKUP ON THE RECORDS FOR MODIFICATION ***
-            o = Server.CreateObject("EasyAccess.biz")
+            o = CreateObject("EasyAccess.biz")
             ' This runs only on the first request, so edits the user posts back are not
             ' overwritten by the stored row. At most one row is asked for, by primary key.
             rs = o.EAGet("Association", "*", "AssociationID =" & Session("RecordLockSLAAssociationID"), 1, "AssociationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)

@@ -40,7 +40,7 @@ If Not IsNothing(SearchCriteria.Text) And Trim(SearchCriteria.Text) <> "" Then
 		newEAModule = "TaskWorkLog"
 	End IF
 	Dim MyObject
-	MyObject = Server.CreateObject("EasyAccess.biz")
+	MyObject = CreateObject("EasyAccess.biz")
 	'call the method here that will check that our criteria matches the correct syntax
     If Not MyObject.CheckCriteria(newEAModule, newsearchcriteria, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
         ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Advanced Search Criteria is invalid. Please use valid SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
@@ -52,7 +52,7 @@ End if
 
 Recordset = New ADODB.Recordset
 Dim Biz
-Biz = Server.CreateObject("EasyAccess.biz")
+Biz = CreateObject("EasyAccess.biz")
 Recordset = Biz.EAGet("SearchCriteria", "CriteriaID", "(AgentID = 'Global' or AgentID = '" + Replace(Session("LoginID"),"'","''") + "') and  EAModule = '" + Replace(EAModule.SelectedItem.Text,"'","''") + "' And Criteria = '" + Replace(SearchCriteria.Text,"'","''") + "'", 1, "CriteriaID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
 If Not Recordset.EOF Then

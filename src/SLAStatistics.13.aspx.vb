@@ -19,7 +19,7 @@ Partial Public Class SLAStatistics
             ' recordset it is the only item.
             SLA.Items.Add(" ")
             Dim obj As Object
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
 
             rs = obj.getSLAShortList(strADWField, Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then rs.MoveFirst()

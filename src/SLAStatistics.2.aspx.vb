@@ -57,7 +57,7 @@ Partial Public Class SLAStatistics
         If EAModule.Items.Count < 1 Then
             EAModule.Items.Add(" ")
 
-            ea = Server.CreateObject("EasyAccess.biz")
+            ea = CreateObject("EasyAccess.biz")
             ' At most 100 licensed modules are loaded, in ascending name order.
             rsca = ea.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -86,7 +86,7 @@ Partial Public Class SLAStatistics
         If SLA.Items.Count < 1 Then
             SLA.Items.Add(" ")
 
-            ea = Server.CreateObject("EasyAccess.biz")
+            ea = CreateObject("EasyAccess.biz")
             ' The SLA list allows up to 9999 enabled agreements, sorted by name.
             rsca = ea.EAGet("SLA", "SLAName", "Enabled = 'True'", 9999, "SLAName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 

@@ -17,7 +17,7 @@ Partial Public Class SLAStatistics : Inherits System.Web.UI.Page
 
         EAModule.Items.Clear()
         EAModule.Items.Add(" ")
-        oBiz = Server.CreateObject("EasyAccess.biz")
+        oBiz = CreateObject("EasyAccess.biz")
         oResultSet = oBiz.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         ' MoveFirst is called only when the recordset has rows; an empty result leaves only the
         ' blank entry in the list.

@@ -108,7 +108,7 @@ ErrorHandler:
             Version.Items.Add(" ")
 
             'Create the business object
-            objGeneral = Server.CreateObject("BizClass.NET")
+            objGeneral = CreateObject("BizClass.NET")
             'get the data
             dsGeneral = objGeneral.EAGet("Categorizations", "Version", "(EAModule='Incident' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "')", 9999, "Version Asc", Session("LoginType"), Session("LoginID"), Session.SessionID, False)
 
@@ -160,7 +160,7 @@ ErrorHandler:
         If Not IsNothing(Product.SelectedItem) And Not IsNothing(Version.SelectedItem) Then
 
             'Create the business object
-            objGeneral = Server.CreateObject("BizClass.NET")
+            objGeneral = CreateObject("BizClass.NET")
             'get the data
             dsGeneral = objGeneral.EAGet("Categorizations", "Platform", "(EAModule='Incident' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "')", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID, False)
 
@@ -210,7 +210,7 @@ ErrorHandler:
         If Not IsNothing(Product.SelectedItem) And Not IsNothing(Version.SelectedItem) And Not IsNothing(Platform.SelectedItem) Then
 
             'Create the business object
-            objGeneral = Server.CreateObject("BizClass.NET")
+            objGeneral = CreateObject("BizClass.NET")
             'get the data
             dsGeneral = objGeneral.EAGet("Categorizations", "DB", "(EAModule='Incident' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'  And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "')", 9999, "DB Asc", Session("LoginType"), Session("LoginID"), Session.SessionID, False)
 

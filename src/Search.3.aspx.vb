@@ -154,7 +154,7 @@ Partial Public Class Search
                 Dim IDValue As String
                 IDValue = Replace(Session("LoginID"), "'", "''")
                 Dim TempObj As Object
-                TempObj = Server.CreateObject("EasyAccess.biz")
+                TempObj = CreateObject("EasyAccess.biz")
                 RS = TempObj.getAgentGroupList(IDValue, Session("LoginType"), Session("LoginID"), Session.SessionID)
                 ' MoveFirst is only reached when the recordset has at least one row.
                 If Not RS.EOF Then

@@ -165,7 +165,7 @@ errorhandler:
         Dim oDataSet As DataSet
         Dim oDataRow As DataRow
         Dim oCommand As Object
-        oCommand = Server.CreateObject("BizClass.NET")
+        oCommand = CreateObject("BizClass.NET")
 
         oCommand = CreateObject("BizClass.NET")
 

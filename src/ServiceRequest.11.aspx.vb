@@ -1,4 +1,3 @@
-Imports System.Web.HttpServerUtility
 Imports System.Web.UI.WebControls
 Imports System.Web.UI
 Imports System.Web

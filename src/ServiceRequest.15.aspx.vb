@@ -1,7 +1,6 @@
 Imports System.Web.UI
 Imports System.Web.Mail
 Imports System.Web.UI.WebControls
-Imports System.Web.HttpServerUtility
 Imports System.Web.Caching
 Imports System.Web
 Imports System.Security.Cryptography
@@ -167,7 +166,7 @@ L0:
             Status.Items.Clear()
             ' A blank first item means no real status is preselected after the reload.
             Status.Items.Add(" ")
-            EasyAccessObject = Server.CreateObject("EasyAccess.biz")
+            EasyAccessObject = CreateObject("EasyAccess.biz")
             StatusRecordSet = EasyAccessObject.getStatusList("Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' MoveFirst is called only on a non-empty recordset. An empty list leaves just the
             ' blank item.
@@ -200,7 +199,7 @@ L0:
             Session.Add("RecordLockPreDefinedServiceRequestType", "Requisition Request")
             Status.Items.Clear()
             Status.Items.Add(" ")
-            EasyAccessObject = Server.CreateObject("EasyAccess.biz")
+            EasyAccessObject = CreateObject("EasyAccess.biz")
             StatusRecordSet = EasyAccessObject.getStatusList("Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not StatusRecordSet.EOF Then
                 StatusRecordSet.MoveFirst()

@@ -53,7 +53,7 @@ Partial Public Class ServiceRequest
             Version.Items.Add(" ")
             Dim PreviousVal As String
             PreviousVal = ""
-            MyBizCommand = Server.CreateObject("BizClass.NET")
+            MyBizCommand = CreateObject("BizClass.NET")
             ' The request type only switches the module filter between Incident and Change.
             ' The product and company conditions are the same in both branches.
             If Session("RecordLockPreDefinedServiceRequestType") = "Incident Request" Then

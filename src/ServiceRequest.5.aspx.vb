@@ -44,7 +44,7 @@ Partial Public Class ServiceRequest
 
             drPlatform = ""
 
-            oClass = Server.CreateObject("BizClass.NET")
+            oClass = CreateObject("BizClass.NET")
 
             If Session("RecordLockPreDefinedServiceRequestType") = "Incident Request" Then
 

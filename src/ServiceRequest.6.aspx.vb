@@ -42,7 +42,7 @@ Partial Public Class ServiceRequest
             '----------------------------------------------------'---------------------------------------
             'Get the Recordset for the Database pulldown
 
-            objAL = Server.CreateObject("BizClass.NET")
+            objAL = CreateObject("BizClass.NET")
 
             If Session("RecordLockPreDefinedServiceRequestType") = "Incident Request" Then
 

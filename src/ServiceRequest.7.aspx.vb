@@ -106,7 +106,7 @@ ErrorExit:
         Product.Items.Add(" ")
         sTemp = ""
         If Not IsNothing(CompanyDropDownList.SelectedItem) Then
-            obj = Server.CreateObject("BizClass.NET")
+            obj = CreateObject("BizClass.NET")
             ' Only these three request types run a query. Each one limits products to its own
             ' module or a blank module. It also limits them to this company, no company, or a
             ' company named like a group the logged-in agent belongs to.

@@ -110,7 +110,7 @@ Partial Class ServiceRequest
 
 
         oRs1 = New Recordset
-        vTemp = Server.CreateObject("EasyAccess.biz")
+        vTemp = CreateObject("EasyAccess.biz")
 
         oRs1 = vTemp.getStatusList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -182,7 +182,7 @@ Partial Class ServiceRequest
             intNoOfCompanies = 1
 
             CompanyDropDownList.Items.Add(" ")
-            vTemp = Server.CreateObject("EasyAccess.biz")
+            vTemp = CreateObject("EasyAccess.biz")
             ' All companies are read, ordered by CompanyID, capped at 99999 rows.
             oRs = vTemp.EAget("Company", "CompanyName, CompanyID", "1=1", 99999, "CompanyID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -388,7 +388,7 @@ Partial Class ServiceRequest
 
         Product.Items.Clear()
         Product.Items.Add(" ")
-        vTemp = Server.CreateObject("EasyAccess.biz")
+        vTemp = CreateObject("EasyAccess.biz")
         ' The product list is filtered by the selected company's text. It also takes products with
         ' no company and products whose company is named after a group the login belongs to.
         ' "Group by Product" rides at the end of the criteria so each product is listed once.

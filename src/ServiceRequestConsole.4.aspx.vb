@@ -128,7 +128,7 @@ Partial Public Class ServiceRequestConsole
             objData = Nothing
             ' The status starts as Approved and the two passes below can only lower it.
             sStatus = "Approved"
-            objData = Server.CreateObject("EasyAccess.biz")
+            objData = CreateObject("EasyAccess.biz")
             ' The Cells(0) text chooses the EAModule value. If it matches none of the three types,
             ' no EAGet call is made.
             If e.Item.Cells(0).Text = "Incident Request" Then
@@ -250,7 +250,7 @@ Partial Public Class ServiceRequestConsole
             ' lower it to Pending Approval or Rejected.
             sStatus = "Approved"
             Dim nEAModuleID As Integer = e.Item.Cells(1).Text
-            objData = Server.CreateObject("EasyAccess.biz")
+            objData = CreateObject("EasyAccess.biz")
             If e.Item.Cells(0).Text = "Incident Request" Then
                 rsApprovals = objData.EAGet("Approval", "ApprovalID, Status", "EAModule = 'Incident' and EAModuleID = " & nEAModuleID, 99999, "ApprovalID", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             End If

@@ -30,7 +30,7 @@ Partial Public Class ServiceRequestPurchaseOrder
             Version.Items.Add(" ")
             Dim row As DataRow
             Dim lastValue As String = ""
-            bizObject = Server.CreateObject("BizClass.NET")
+            bizObject = CreateObject("BizClass.NET")
             ' Rows must belong to the Requisition module or to no module. They must also either
             ' have no Company (shared) or a Company named after one of the login's groups. Quotes
             ' are doubled inside each literal. At most 9999 rows come back, sorted by Version.
@@ -72,7 +72,7 @@ L0:
         If Not IsNothing(Product.SelectedItem) And Not IsNothing(Version.SelectedItem) Then
             Dim row As DataRow
             Dim lastValue As String = ""
-            bizObject = Server.CreateObject("BizClass.NET")
+            bizObject = CreateObject("BizClass.NET")
             ' This is the same shared-or-own-group filter as the version list, narrowed to the
             ' chosen version.
             ds = bizObject.EAGet("Categorizations", "Platform", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'))))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -105,7 +105,7 @@ L0:
         If Not IsNothing(Product.SelectedItem) And Not IsNothing(Version.SelectedItem) And Not IsNothing(Platform.SelectedItem) Then
             Dim row As DataRow
             Dim lastValue As String = ""
-            bizObject = Server.CreateObject("BizClass.NET")
+            bizObject = CreateObject("BizClass.NET")
             ' The column is DB, while the list is named Database.
             ds = bizObject.EAGet("Categorizations", "DB", "(EAModule='Requisition' or EAModule = '' or EAModule Is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'  And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'))))", 9999, "DB Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each row In ds.Tables(0).Rows

@@ -93,7 +93,7 @@ ErrorHandler:
             BillingAttentionTo.Items.Add(strSelected)
             BillingAttentionTo.Items.Add("")
 
-            objADO = Server.CreateObject("BizClass.NET")
+            objADO = CreateObject("BizClass.NET")
 
             objXMLDoc = objADO.EAGet("Contact", "ContactID",
                                      "CompanyName = '" & Replace(BillingCompany.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc",

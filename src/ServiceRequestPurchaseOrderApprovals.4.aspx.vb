@@ -173,7 +173,7 @@ Partial Public Class ServiceRequestPurchaseOrderApprovals
             ApprovalStatusVar = "Approved"
             Dim EAObject As Object
             Dim PurchaseOrder As ADODB.Recordset = New ADODB.Recordset
-            EAObject = Server.CreateObject("EasyAccess.biz")
+            EAObject = CreateObject("EasyAccess.biz")
             PurchaseOrder = EAObject.EAGet("Approval", "ApprovalID, Status", "EAModule = 'PurchaseOrder' and EAModuleID = " & Session("RecordLockPurchaseOrderID"), 99999, "ApprovalID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not (PurchaseOrder.EOF) Then PurchaseOrder.MoveFirst()

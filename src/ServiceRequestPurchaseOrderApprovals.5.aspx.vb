@@ -1,5 +1,4 @@
 Imports System.Web
-Imports System.Web.HttpServerUtility
 Imports System.Web.UI
 Imports System.Web.UI.Page
 

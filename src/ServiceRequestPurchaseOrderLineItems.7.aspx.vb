@@ -142,7 +142,7 @@ ErrorTrap:
         ' AgentInt stays 0.
         If (Session("LoginType") = "Agent") Or (Session("LoginType") = "LDAP-Agent") Then 'User is an recognized ID in our Agents table
             'Get the current user's AgentIDInt
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rs = objBiz.EAGet("Agents", "AgentIDInt", "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'", 1, "AgentIDInt Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rs.EOF = False Then
                 rs.MoveFirst()
@@ -153,7 +153,7 @@ ErrorTrap:
             rs.Close()
             objBiz = Nothing
         Else
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rs = objBiz.EAGet("Contact", "Contact_ID", "ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", 1, "ContactID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rs.EOF = False Then
                 rs.MoveFirst()

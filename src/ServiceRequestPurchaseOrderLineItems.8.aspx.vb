@@ -33,7 +33,7 @@ Partial Class ServiceRequestPurchaseOrderLineItems
             Or Session.Item("LoginType") = "LDAP-Agent" Then
 
 
-            objData = Server.CreateObject("EasyAccess.biz")
+            objData = CreateObject("EasyAccess.biz")
             ' Single quotes are doubled because LoginID is embedded in a quoted SQL literal.
             objRS = objData.EAGet("Agents", _
                 "AgentIDInt", "AgentID = '" & Replace(Session.Item("LoginID"), "'", "''") & "'", 1, _
@@ -51,7 +51,7 @@ Partial Class ServiceRequestPurchaseOrderLineItems
 
             objData = Nothing
         Else
-            objData = Server.CreateObject("EasyAccess.biz")
+            objData = CreateObject("EasyAccess.biz")
             objRS = objData.EAGet("Contact", _
                 "Contact_ID", "ContactID = '" & Replace(Session.Item("LoginID"), "'", "''") & "'", 1, _
                 "ContactID Desc", _

@@ -97,7 +97,7 @@ Partial Public Class ServiceRequestPurchaseOrderLineItems
         ' postbacks.
         If Not SelectedLineItem Is Nothing And Not Page.IsPostBack Then
             Dim EANotMemo1 As Object
-            EANotMemo1 = Server.CreateObject("BeldaLia.biz")
+            EANotMemo1 = CreateObject("BeldaLia.biz")
             rs = EANotMemo1.EAGet("LineItem", "*", "LineItemID = " & SelectedLineItem, 1, "LineItemID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' DBID is filled only for IDs above zero. The relabel to "Modify Line Item" depends on
             ' DBID being non-empty, so other IDs leave the button reading as an add.

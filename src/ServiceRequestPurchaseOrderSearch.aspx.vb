@@ -72,7 +72,7 @@ Public Class ServiceRequestPurchaseOrderSearch
             ' trimmed value is empty.
             Product.Items.Add(" ")
             Dim objBF As Object
-            objBF = Server.CreateObject("BizClass.NET")
+            objBF = CreateObject("BizClass.NET")
             ' Only Requisition or unassigned categorizations are offered, limited to those with no
             ' company or a company named by one of the login's groups. Group by removes duplicate
             ' products.
@@ -115,7 +115,7 @@ Public Class ServiceRequestPurchaseOrderSearch
             ' Each supplier item holds the name as text and the CompanyID as value.
             Supplier.Items.Add(New ListItem("", ""))
             Dim objBF As Object
-            objBF = Server.CreateObject("BizClass.NET")
+            objBF = CreateObject("BizClass.NET")
             ds = objBF.EAGet("Company", "CompanyName, CompanyID", "1=1", 9999, "CompanyName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each dr In ds.Tables(0).Rows
                 Supplier.Items.Add(New ListItem(dr("CompanyName").ToString, dr("CompanyID").ToString))
@@ -126,7 +126,7 @@ Public Class ServiceRequestPurchaseOrderSearch
         If AttentionTo.Items.Count < 1 Then
             AttentionTo.Items.Add(" ")
             Dim objBF As Object
-            objBF = Server.CreateObject("BizClass.NET")
+            objBF = CreateObject("BizClass.NET")
 
             If IsNothing(Session("PurchaseOrderAttentionToSearchCriteria")) Then
                 Session.Add("PurchaseOrderAttentionToSearchCriteria", "1=1")
@@ -154,7 +154,7 @@ Public Class ServiceRequestPurchaseOrderSearch
             SupplierContact.Items.Add(" ")
 
             Dim objBF As Object
-            objBF = Server.CreateObject("BizClass.NET")
+            objBF = CreateObject("BizClass.NET")
 
             If IsNothing(Session("PurchaseOrderSupplierContactSearchCriteria")) Then
                 Session.Add("PurchaseOrderSupplierContactSearchCriteria", "1=1")
@@ -1237,7 +1237,7 @@ PageError:
             Dim tmp2 As String = ""
 
             Dim objBF As Object
-            objBF = Server.CreateObject("BizClass.NET")
+            objBF = CreateObject("BizClass.NET")
 
             ' The module filter applies to both branches: no-company rows and rows for the login's
             ' group companies.
@@ -1285,7 +1285,7 @@ PageError:
             Dim tmp2 As String = ""
 
             Dim objBF As Object
-            objBF = Server.CreateObject("BizClass.NET")
+            objBF = CreateObject("BizClass.NET")
 
             ' Platforms must match both the selected Product and the selected Version, within the
             ' same company rules as Tier 2.
@@ -1326,7 +1326,7 @@ PageError:
             Dim tmp2 As String = ""
 
             Dim objBF As Object
-            objBF = Server.CreateObject("BizClass.NET")
+            objBF = CreateObject("BizClass.NET")
 
             ' The DB column fills the Tier 4 list.
             objDS2 = objBF.EAGet("Categorizations", "DB", "(EAModule='Requisition' or EAModule = '' or EAModule Is Null) and (Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Me.Version.SelectedItem.Text, "'", "''") & "'  And Platform = '" & Replace(Me.Platform.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Me.Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Me.Platform.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "DB Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -1378,7 +1378,7 @@ PageError:
             Me.SupplierContact.Items.Add("")
 
 
-            objBF = Server.CreateObject("BizClass.NET")
+            objBF = CreateObject("BizClass.NET")
             objDS = objBF.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Me.Supplier.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objDR2 In objDS.Tables(0).Rows
                 If IsDBNull(objDR2("ContactID").ToString) = False Then

@@ -8,7 +8,6 @@ Imports System.Data.sqlclient
 Imports System.Data.OleDb
 Imports System.Drawing
 Imports ADODB
-Imports System.Web.HttpServerUtility
 Imports FreeTextBoxControls
 
 Public Class ServiceRequestWorklog

@@ -42,7 +42,7 @@ Partial Public Class Software
             BusinessUnit.Items(0).Text = " "
             BusinessUnit.Items(0).Value = 0
             I = 0
-            X = Server.CreateObject("EasyAccess.biz")
+            X = CreateObject("EasyAccess.biz")
             Ws = X.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not Ws.EOF Then
                 Ws.MoveFirst()
@@ -63,7 +63,7 @@ Partial Public Class Software
             SoftwareSite.Items(0).Text = " "
             SoftwareSite.Items(0).Value = 0
             I = 0
-            X = Server.CreateObject("EasyAccess.biz")
+            X = CreateObject("EasyAccess.biz")
             Ws = X.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not Ws.EOF Then
                 Ws.MoveFirst()
@@ -87,7 +87,7 @@ Partial Public Class Software
             Organization.Items(0).Text = " "
             Organization.Items(0).Value = 0
             I = 0
-            X = Server.CreateObject("EasyAccess.biz")
+            X = CreateObject("EasyAccess.biz")
             Ws = X.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not Ws.EOF Then
                 Ws.MoveFirst()
@@ -111,7 +111,7 @@ Partial Public Class Software
             Department.Items(0).Text = " "
             Department.Items(0).Value = 0
             I = 0
-            X = Server.CreateObject("EasyAccess.biz")
+            X = CreateObject("EasyAccess.biz")
             Ws = X.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not Ws.EOF Then
                 Ws.MoveFirst()
@@ -139,7 +139,7 @@ Partial Public Class Software
             BusinessUnit.Items(0).Text = " "
             BusinessUnit.Items(0).Value = 0
             I = 0
-            X = Server.CreateObject("EasyAccess.biz")
+            X = CreateObject("EasyAccess.biz")
             ' Matching is on the company name, not its ID. Doubling single quotes keeps a name
             ' such as O'Brien inside the SQL literal.
             Ws = X.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyName = '" & Replace(Trim(Company.SelectedItem.Text), "'", "''") & "'", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -194,7 +194,7 @@ Partial Public Class Software
         Tier1.Items.Add(" ")
         OpenValue = ""
         If Not IsNothing(Company.SelectedItem) Then
-            X = Server.CreateObject("EasyAccess.biz")
+            X = CreateObject("EasyAccess.biz")
             ' The lookup keeps products for the Asset module or no module, and for the chosen
             ' company, no company, or a group the logged-in agent belongs to. Group by returns
             ' each product once.
@@ -220,7 +220,7 @@ Partial Public Class Software
             AssignedTo.Items.Clear()
             AssignedTo.Items.Add(AssignedToCurrentValue)
             AssignedTo.Items.Add(" ")
-            X = Server.CreateObject("EasyAccess.biz")
+            X = CreateObject("EasyAccess.biz")
             Ws = X.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Company.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not Ws.EOF Then Ws.MoveFirst()
             Do While Not Ws.EOF

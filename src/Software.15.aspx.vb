@@ -50,7 +50,7 @@ Partial Public Class Software
             SoftwareSite.Items(0).Value = 0
 
             I = 0
-            ObjBiz = Server.CreateObject("EasyAccess.biz")
+            ObjBiz = CreateObject("EasyAccess.biz")
             ' Doubling single quotes keeps a name such as O'Neil inside the quoted SQL literal.
             RS = ObjBiz.EAGet("Site", "SiteID, SiteName", _
                                   "BusinessUnitName = '" & Replace(Trim(strBusinessUnitName), "'", "''") & "'", _
@@ -119,7 +119,7 @@ PageError:
             Organization.Items(0).Value = 0
 
             I = 0
-            ObjBiz = Server.CreateObject("EasyAccess.biz")
+            ObjBiz = CreateObject("EasyAccess.biz")
             RS = ObjBiz.EAGet("Organization", "OrganizationID, OrganizationName", _
                              "SiteName = '" & Replace(Trim(strSiteName), "'", "''") & "'", _
                              9999, "OrganizationName Asc", _
@@ -187,7 +187,7 @@ PageError:
             Department.Items(0).Value = 0
 
             I = 0
-            ObjBiz = Server.CreateObject("EasyAccess.biz")
+            ObjBiz = CreateObject("EasyAccess.biz")
             RS = ObjBiz.EAGet("Department", "DepartmentID, DepartmentName", _
                                   "OrganizationName = '" & Replace(Trim(strOrganizationName), "'", "''") & "'", _
                                   9999, "DepartmentName Asc", _
@@ -258,7 +258,7 @@ PageError:
         If Not IsNothing(Department.SelectedItem) And Trim(strDepartmentName) <> "" Then
 
             I = 0
-            ObjBiz = Server.CreateObject("EasyAccess.biz")
+            ObjBiz = CreateObject("EasyAccess.biz")
             ' Each level matches the chosen name or NULL, so a contact filed only at company or
             ' business-unit level still appears for any site, organization or department beneath
             ' it.
@@ -384,7 +384,7 @@ PageError:
         If Not IsNothing(Status.SelectedItem) And Trim(StrStatus) <> "" Then
 
             I = 0
-            ObjBiz = Server.CreateObject("EasyAccess.biz")
+            ObjBiz = CreateObject("EasyAccess.biz")
             ' EAModule = 'Software' limits the list to software reasons when a status name is
             ' shared with other modules.
             RS = ObjBiz.EAGet("StatusReason", "Reason", _

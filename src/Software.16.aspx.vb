@@ -466,7 +466,7 @@ Handler:
             ' contact and skip the lookup.
             PublisherContact.Items.Add(" ")
             'Create the temp PublisherContact.DBConfiguration
-            EAccess = Server.CreateObject("EasyAccess.biz")
+            EAccess = CreateObject("EasyAccess.biz")
 
             '************************************************************
             'Event Mapping

@@ -33,7 +33,7 @@ Partial Public Class Software
 
             ' The filter puts the company name inside single quotes, so quotes within the name are
             ' doubled first.
-            vBiz = Server.CreateObject("EasyAccess.biz")
+            vBiz = CreateObject("EasyAccess.biz")
 
             'get all contacts from the selected client
             rsTemp = vBiz.EAGet("Contact", _
@@ -107,7 +107,7 @@ L0:
             'add a blank Item
             SupportContact.Items.Add(" ")
 
-            vBiz = Server.CreateObject("EasyAccess.biz")
+            vBiz = CreateObject("EasyAccess.biz")
 
             'get all contacts from the selected client
             rsTemp = vBiz.EAGet("Contact", _

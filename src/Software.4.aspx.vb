@@ -5,7 +5,6 @@ Imports System.Web.UI.WebControls
 Imports System.Web.UI.WebControls.WebControl
 Imports System.Web.UI.HtmlControls
 Imports Metal
-Imports System.Web.HttpServerUtility
 Imports System.Web.UI.Page
 Imports System.Web.UI.Control
 Imports System.DateTime

@@ -206,7 +206,7 @@ Partial Public Class Software
         BusinessUnit.Items(0).Text = " "
         BusinessUnit.Items(0).Value = 0
         counter = 0
-        objBiz2 = Server.CreateObject("EasyAccess.biz")
+        objBiz2 = CreateObject("EasyAccess.biz")
         ' Lists only business units with CompanyID 0 or Null, matching the blank Company entry.
         Recordset = objBiz2.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -241,7 +241,7 @@ Partial Public Class Software
         SoftwareSite.Items(0).Text = " "
         SoftwareSite.Items(0).Value = 0
         counter = 0
-        objBiz2 = Server.CreateObject("EasyAccess.biz")
+        objBiz2 = CreateObject("EasyAccess.biz")
         ' Lists only sites tied to neither a business unit nor a company.
         Recordset = objBiz2.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -273,7 +273,7 @@ Partial Public Class Software
         Organization.Items(0).Text = " "
         Organization.Items(0).Value = 0
         counter = 0
-        objBiz2 = Server.CreateObject("EasyAccess.biz")
+        objBiz2 = CreateObject("EasyAccess.biz")
         ' Lists only organizations tied to no site, business unit or company.
         Recordset = objBiz2.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -305,7 +305,7 @@ Partial Public Class Software
         Department.Items(0).Text = " "
         Department.Items(0).Value = 0
         counter = 0
-        objBiz2 = Server.CreateObject("EasyAccess.biz")
+        objBiz2 = CreateObject("EasyAccess.biz")
         ' Lists only departments tied to no company, business unit, site or organization.
         Recordset = objBiz2.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -334,7 +334,7 @@ Partial Public Class Software
 
         AssignedTo.Items.Clear()
         AssignedTo.Items.Add(" ")
-        objBiz2 = Server.CreateObject("EasyAccess.biz")
+        objBiz2 = CreateObject("EasyAccess.biz")
         ' A Contact login can assign only to itself; every other login type gets all contacts.
         If Session("LoginType") = "Contact" Then
             Recordset = objBiz2.getContactList("ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)

@@ -50,7 +50,7 @@ Partial Public Class Software
             Tier1.SelectedIndex = Tier1.Items.IndexOf(Tier1.Items.FindByValue(Session("SoftwareTier1Value")))
             If Not IsNothing(Tier1.SelectedItem) Then
                 If Trim(Tier1.SelectedItem.Text) <> "" Then
-                    EA = Server.CreateObject("EasyAccess.biz")
+                    EA = CreateObject("EasyAccess.biz")
                     ' Single quotes are doubled so the product name stays inside the SQL
                     ' literal, for example O'Brien becomes O''Brien. Rows flagged for the
                     ' Asset module or with no module are included, capped at 9999 rows.
@@ -86,7 +86,7 @@ Partial Public Class Software
             Tier2.SelectedIndex = Tier2.Items.IndexOf(Tier2.Items.FindByValue(Session("SoftwareTier2Value")))
             If Not IsNothing(Tier2.SelectedItem) Then
                 If Trim(Tier2.SelectedItem.Text) <> "" Then
-                    EA = Server.CreateObject("EasyAccess.biz")
+                    EA = CreateObject("EasyAccess.biz")
                     ' Tier1 must still have a selection here, because both parent values go
                     ' into the filter.
                     objIncident = EA.EAGet("Categorizations", "Platform", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) AND Product = '" & Replace(Tier1.SelectedItem.Value, "'", "''") & "' AND Version = '" & Replace(Tier2.SelectedItem.Value, "'", "''") & "'", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -115,7 +115,7 @@ Partial Public Class Software
             Tier3.SelectedIndex = Tier3.Items.IndexOf(Tier3.Items.FindByValue(Session("SoftwareTier3Value")))
             If Not IsNothing(Tier3.SelectedItem) Then
                 If Trim(Tier3.SelectedItem.Text) <> "" Then
-                    EA = Server.CreateObject("EasyAccess.biz")
+                    EA = CreateObject("EasyAccess.biz")
                     objIncident = EA.EAGet("Categorizations", "DB", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) AND Product = '" & Replace(Tier1.SelectedItem.Value, "'", "''") & "' AND Version = '" & Replace(Tier2.SelectedItem.Value, "'", "''") & "'AND Platform = '" & Replace(Tier3.SelectedItem.Value, "'", "''") & "'", 9999, "DB Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     Count = 1
                     Tier4.Items.Clear()

@@ -58,7 +58,7 @@ Partial Public Class SoftwareAssociations
             EAModule.Items.Add(" ")
             ' A blank first entry lets both module lists start with no module chosen.
             AssociatedEAModule.Items.Add(" ")
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rs = objBiz.EAGet("EAModule",
             "EAModule",
             "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -101,7 +101,7 @@ Partial Public Class SoftwareAssociations
         If Status.Items.Count < 1 Then
             'populate Status drop down box
             Status.Items.Add(" ")
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rs = objBiz.getStatusList( _
             "Association", _
             Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -134,7 +134,7 @@ Partial Public Class SoftwareAssociations
         ' The locked record is read only on the first request, so postbacks keep whatever the user
         ' has typed.
         If Not IsNothing(Session("RecordLockSoftwareAssociationID")) And Not Page.IsPostBack Then
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rs = objBiz.EAGet("Association", _
               "*", _
               "AssociationID =" & Session("RecordLockSoftwareAssociationID"), _

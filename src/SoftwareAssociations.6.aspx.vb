@@ -67,7 +67,7 @@ Partial Public Class SoftwareAssociations
             alpha_flag = True
         Else
 
-            bizObject = Server.CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             'Check if the criteria is well formed and has the correct syntax.
             alpha_flag = bizObject.CheckCriteria(ModuleName, Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
             bizObject = Nothing

@@ -40,7 +40,7 @@ Partial Public Class SoftwareAssociations
 
                 End If
 
-                EAObject = Server.CreateObject("EasyAccess.biz")
+                EAObject = CreateObject("EasyAccess.biz")
                 If Not EAObject.CheckCriteria(EAModuleText, WhereClause, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                     ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " The Advanced Search Criteria is invalid. Please use valid SQL Where clause syntax.") & """, vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
                     Exit Sub
@@ -49,7 +49,7 @@ Partial Public Class SoftwareAssociations
 
 
             rsCheckCriteria = New ADODB.Recordset
-            EAObject = Server.CreateObject("EasyAccess.biz")
+            EAObject = CreateObject("EasyAccess.biz")
             rsCheckCriteria = EAObject.EAGet("SearchCriteria", "CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') and  EAModule = '" & EAModule.SelectedItem.Text & "' And Criteria = '" & Replace(SearchCriteria.Text, "'", "''") & "'", 1, "CriteriaID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rsCheckCriteria.EOF Then
                 rsCheckCriteria.Close()

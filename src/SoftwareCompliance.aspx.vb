@@ -66,7 +66,7 @@ Partial Public Class SoftwareCompliance
             ' ViewState keeps the list items across postbacks, so the list is filled from the
             ' database only on the first load. The blank item stays at index 0.
             EAModule.Items.Add(" ")
-            Biz = Server.CreateObject("EasyAccess.biz")
+            Biz = CreateObject("EasyAccess.biz")
             MyRecordset = Biz.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' MoveFirst on an empty recordset raises an error, hence the EOF check.
             If Not MyRecordset.EOF Then
@@ -97,7 +97,7 @@ Partial Public Class SoftwareCompliance
 
         If SLA.Items.Count < 1 Then
             SLA.Items.Add(" ")
-            Biz = Server.CreateObject("EasyAccess.biz")
+            Biz = CreateObject("EasyAccess.biz")
             MyRecordset = Biz.getSLAShortList(Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not MyRecordset.EOF Then
                 MyRecordset.MoveFirst()

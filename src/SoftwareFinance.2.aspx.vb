@@ -82,7 +82,7 @@ Partial Public Class SoftwareFinance
             ' value.
             CostCategory.Items.Add("")
             Dim objBiz As Object
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rs = objBiz.EASelect("Select Distinct Category FROM CostCategorization where EAModule='Software' ORDER BY Category ASC", _
                 Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
@@ -101,7 +101,7 @@ Partial Public Class SoftwareFinance
         If CostType.Items.Count < 1 Then
             CostType.Items.Add("")
             Dim objBiz As Object
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rs = objBiz.EASelect("Select Distinct Type FROM CostCategorization where EAModule='Software' ORDER BY Type ASC", _
                 Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
@@ -118,7 +118,7 @@ Partial Public Class SoftwareFinance
         If CostCenterCode.Items.Count < 1 Then
             CostCenterCode.Items.Add("")
             Dim objBiz As Object
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rs = objBiz.EASelect("Select Distinct CostCenterCode FROM CostCenter where EAModule='Software' ORDER BY CostCenterCode ASC", _
                 Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
@@ -140,7 +140,7 @@ Partial Public Class SoftwareFinance
         If CostCenterName.Items.Count < 1 Then
             CostCenterName.Items.Add("")
             Dim objBiz As Object
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rs = objBiz.EASelect("Select Distinct CostCenterName FROM CostCenter where EAModule='Software' ORDER BY CostCenterName ASC", _
                 Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
@@ -160,7 +160,7 @@ Partial Public Class SoftwareFinance
         If BudgetCode.Items.Count < 1 Then
             BudgetCode.Items.Add("")
             Dim objBiz As Object
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rs = objBiz.EASelect("Select Distinct BudgetCode FROM BudgetCode where EAModule='Software' ORDER BY BudgetCode ASC", _
                 Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
@@ -180,7 +180,7 @@ Partial Public Class SoftwareFinance
         If AccountingCode.Items.Count < 1 Then
             AccountingCode.Items.Add("")
             Dim objBiz As Object
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rs = objBiz.EASelect("Select Distinct AccountingCode FROM AccountingCode where EAModule='Software' ORDER BY AccountingCode  ASC", _
                 Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
@@ -200,7 +200,7 @@ Partial Public Class SoftwareFinance
         If CostTerm.Items.Count < 1 Then
             CostTerm.Items.Add("")
             Dim objBiz As Object
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             ' Unlike the other lists, this query has no DISTINCT or ORDER BY, so terms appear in
             ' returned order and repeats are listed.
             rs = objBiz.EASelect("Select CostTerm FROM CostTerm where EAModule='Software'", _

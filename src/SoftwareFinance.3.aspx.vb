@@ -1,6 +1,5 @@
 Imports System.Data.OleDb
 Imports System.Web
-Imports System.Web.HttpServerUtility
 Imports CrystalDecisions.CrystalReports.Engine
 Imports CrystalDecisions.ReportSource
 Imports CrystalDecisions.Web

@@ -36,7 +36,7 @@ Partial Class SoftwareSchedule
                 ' RecCount must restart at 0 for each list, because Items(RecCount) has to address
                 ' the item just added.
                 RecCount = 0
-                EasyAccess = Server.CreateObject("EasyAccess.biz")
+                EasyAccess = CreateObject("EasyAccess.biz")
 
                 RecList = EasyAccess.EAGet("BusinessUnit",
                                            "BusinessUnitID, BusinessUnitName",
@@ -70,7 +70,7 @@ Partial Class SoftwareSchedule
                 ScheduleSite.Items.Item(0).Text = " "
                 ScheduleSite.Items.Item(0).Value = 0
                 RecCount = 0
-                EasyAccess = Server.CreateObject("EasyAccess.biz")
+                EasyAccess = CreateObject("EasyAccess.biz")
 
                 ' Unassigned sites must also have no business unit, matching the cascade of
                 ' company, business unit, site.
@@ -108,7 +108,7 @@ Partial Class SoftwareSchedule
                 Organization.Items.Item(0).Text = " "
                 Organization.Items.Item(0).Value = 0
                 RecCount = 0
-                EasyAccess = Server.CreateObject("EasyAccess.biz")
+                EasyAccess = CreateObject("EasyAccess.biz")
 
                 ' An unassigned organization must have no site, business unit or company.
                 RecList = EasyAccess.EAGet("Organization",
@@ -145,7 +145,7 @@ Partial Class SoftwareSchedule
                 Department.Items.Item(0).Text = " "
                 Department.Items.Item(0).Value = 0
                 RecCount = 0
-                EasyAccess = Server.CreateObject("EasyAccess.biz")
+                EasyAccess = CreateObject("EasyAccess.biz")
 
                 ' An unassigned department must have no company, business unit, site or
                 ' organization.
@@ -192,7 +192,7 @@ Partial Class SoftwareSchedule
                     BusinessUnit.Items.Item(0).Text = " "
                     BusinessUnit.Items.Item(0).Value = 0
                     RecCount = 0
-                    EasyAccess = Server.CreateObject("EasyAccess.biz")
+                    EasyAccess = CreateObject("EasyAccess.biz")
 
                     RecList = EasyAccess.EAGet("BusinessUnit",
                                                 "BusinessUnitID, BusinessUnitName",
@@ -284,7 +284,7 @@ Partial Class SoftwareSchedule
         LastTextT = ""
 
         If IsNothing(Company.SelectedItem) = False Then
-            EasyAccess = Server.CreateObject("EasyAccess.biz")
+            EasyAccess = CreateObject("EasyAccess.biz")
 
             ' A product is visible when its module is Asset, empty or null, and its Company is the
             ' selected company, is empty or null, or names a group the logged-in agent belongs to.
@@ -330,7 +330,7 @@ Partial Class SoftwareSchedule
             AssignedTo.Items.Add(AssignedText)
             AssignedTo.Items.Add(" ")
 
-            EasyAccess = Server.CreateObject("EasyAccess.biz")
+            EasyAccess = CreateObject("EasyAccess.biz")
 
             ' Contacts are matched by company name and listed by ContactID in ascending order.
             RecList = EasyAccess.EAGet("Contact",

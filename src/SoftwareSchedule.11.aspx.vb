@@ -38,7 +38,7 @@ Partial Class SoftwareSchedule
 
             ctr = 0
 
-            EAConnection = Server.CreateObject("EasyAccess.biz")
+            EAConnection = CreateObject("EasyAccess.biz")
 
             'changed from Organization to Site
             rs = EAConnection.EAGet("Site", "SiteID, SiteName", "BusinessUnitName = '" & Replace(Trim(pBusinessUnit), "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -100,7 +100,7 @@ errorhandler:
 
             ctr = 0
 
-            EAConnection = Server.CreateObject("EasyAccess.biz")
+            EAConnection = CreateObject("EasyAccess.biz")
 
             rs = EAConnection.EAGet("Organization", "OrganizationID, OrganizationName", "SiteName = '" & Replace(Trim(pSite), "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -154,7 +154,7 @@ errorhandler:
 
             ctr = 0
 
-            EAConnection = Server.CreateObject("EasyAccess.biz")
+            EAConnection = CreateObject("EasyAccess.biz")
 
             rs = EAConnection.EAGet("Department", "DepartmentID, DepartmentName", "OrganizationName = '" & Replace(Trim(pOrganization), "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -210,7 +210,7 @@ errorhandler:
         If Not IsNothing(Me.Department.SelectedItem) And Not Trim(pDepartment) = "" Then
 
             ctr = 0
-            EAConnection = Server.CreateObject("EasyAccess.biz")
+            EAConnection = CreateObject("EasyAccess.biz")
             ' Company must match exactly, but at each lower level a contact whose value is
             ' NULL matches any choice. A contact with no department, for example, is offered
             ' for every department of its organization.

@@ -187,7 +187,7 @@ Partial Public Class SoftwareSchedule
             Dim BusinessUnitNumberItems As Integer
             BusinessUnitNumberItems = 0
 
-            eaObj = Server.CreateObject("BeldaLia.biz")
+            eaObj = CreateObject("BeldaLia.biz")
 
             rsCustom = eaObj.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -225,7 +225,7 @@ Partial Public Class SoftwareSchedule
             Dim ScheduleSiteNumberItems As Integer
             ScheduleSiteNumberItems = 0
 
-            eaObj = Server.CreateObject("BeldaLia.biz")
+            eaObj = CreateObject("BeldaLia.biz")
 
             ' Only sites with no unit and no company are offered at first.
             rsCustom = eaObj.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -259,7 +259,7 @@ Partial Public Class SoftwareSchedule
             Dim OrganizationNumberItems As Integer
             OrganizationNumberItems = 0
 
-            eaObj = Server.CreateObject("BeldaLia.biz")
+            eaObj = CreateObject("BeldaLia.biz")
 
             ' Only organizations with no site, unit or company are offered at first.
             rsCustom = eaObj.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -293,7 +293,7 @@ Partial Public Class SoftwareSchedule
             Dim DepartmentNumberItems As Integer
             DepartmentNumberItems = 0
 
-            eaObj = Server.CreateObject("BeldaLia.biz")
+            eaObj = CreateObject("BeldaLia.biz")
 
             ' Only departments with no company, unit, site or organization are offered at first.
             rsCustom = eaObj.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -321,7 +321,7 @@ Partial Public Class SoftwareSchedule
         If AssignedTo.Items.Count < 1 Then
             AssignedTo.Items.Add(" ")
 
-            eaObj = Server.CreateObject("BeldaLia.biz")
+            eaObj = CreateObject("BeldaLia.biz")
             If Session("LoginType") = "Contact" Then
                 rsCustom = eaObj.getContactList("ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else

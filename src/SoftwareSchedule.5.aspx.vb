@@ -11,7 +11,6 @@ Imports System.Xml.XPath
 Imports System.Xml.Xsl
 Imports System.Web.Mail
 Imports System.DateTime
-Imports System.Web.HttpServerUtility
 Imports Microsoft.ReportingServices.RdlExpressions.ExpressionHostObjectModel
 Imports Microsoft.ReportingServices.RdlExpressions
 Imports Microsoft.VisualBasic.DateAndTime

@@ -113,7 +113,7 @@ Partial Class SoftwareSchedule
         ' for no parent.
         BusinessUnit.Items(0).Value = 0
         Dim nBusinessUnitCount As Integer = 0
-        objBizTemplate = Server.CreateObject("EasyAccess.biz")
+        objBizTemplate = CreateObject("EasyAccess.biz")
         rs = objBizTemplate.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then
             rs.MoveFirst()
@@ -145,7 +145,7 @@ Partial Class SoftwareSchedule
         ScheduleSite.Items(0).Value = 0
 
         Dim nSiteCount As Integer = 0
-        objBizTemplate = Server.CreateObject("EasyAccess.biz")
+        objBizTemplate = CreateObject("EasyAccess.biz")
         rs = objBizTemplate.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then
             rs.MoveFirst()
@@ -174,7 +174,7 @@ Partial Class SoftwareSchedule
         Organization.Items(0).Value = 0
 
         Dim norgCount As Integer = 0
-        objBizTemplate = Server.CreateObject("EasyAccess.biz")
+        objBizTemplate = CreateObject("EasyAccess.biz")
         rs = objBizTemplate.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then
             rs.MoveFirst()
@@ -203,7 +203,7 @@ Partial Class SoftwareSchedule
         Department.Items(0).Value = 0
         Dim ndeptCount As Integer = 0
 
-        objBizTemplate = Server.CreateObject("EasyAccess.biz")
+        objBizTemplate = CreateObject("EasyAccess.biz")
         rs = objBizTemplate.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then
             rs.MoveFirst()
@@ -227,7 +227,7 @@ Partial Class SoftwareSchedule
         AssignedTo.Items.Clear()
         AssignedTo.Items.Add(" ")
 
-        objBizTemplate = Server.CreateObject("EasyAccess.biz")
+        objBizTemplate = CreateObject("EasyAccess.biz")
         '  If logged as contact	then only load contact into AssignedTo list
         If Session("LoginType") = "Contact" Then
             ' Apostrophes in the login ID are doubled so the ID stays inside the quoted literal of

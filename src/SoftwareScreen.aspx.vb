@@ -122,7 +122,7 @@ Partial Public Class Software
         If AssignedTo.Items.Count < 1 Then
             AssignedTo.Items.Add("")
             Dim ObjectAssignedList As Object
-            ObjectAssignedList = Server.CreateObject("BeldaLia.biz")
+            ObjectAssignedList = CreateObject("BeldaLia.biz")
             ' Contacts missing either name part are skipped. Each item's value is the ContactID.
             Recordset = ObjectAssignedList.EAGet("Contact", "ContactID, FirstName, LastName", "1=1", 9999, "LastName, FirstName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Recordset.EOF = False Then
@@ -164,7 +164,7 @@ Partial Public Class Software
             BusinessUnit.Items(0).Value = 0
             count = 0
             Dim PopulateBusinessUnit As Object
-            PopulateBusinessUnit = Server.CreateObject("BeldaLia.biz")
+            PopulateBusinessUnit = CreateObject("BeldaLia.biz")
             ' Only units with no company are offered until a record supplies its company.
             Recordset = PopulateBusinessUnit.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Recordset.EOF = False Then
@@ -195,7 +195,7 @@ Partial Public Class Software
             SoftwareSite.Items(0).Value = 0
             count = 0
             Dim PopulateSite As Object
-            PopulateSite = Server.CreateObject("BeldaLia.biz")
+            PopulateSite = CreateObject("BeldaLia.biz")
             Recordset = PopulateSite.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Recordset.EOF = False Then
                 Recordset.MoveFirst()
@@ -222,7 +222,7 @@ Partial Public Class Software
             Organization.Items(0).Value = 0
             count = 0
             Dim PopulateOrganization As Object
-            PopulateOrganization = Server.CreateObject("BeldaLia.biz")
+            PopulateOrganization = CreateObject("BeldaLia.biz")
             Recordset = PopulateOrganization.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Recordset.EOF = False Then
                 Recordset.MoveFirst()
@@ -250,7 +250,7 @@ Partial Public Class Software
             Department.Items(0).Value = 0
             count = 0
             Dim PopulateDepartment As Object
-            PopulateDepartment = Server.CreateObject("BeldaLia.biz")
+            PopulateDepartment = CreateObject("BeldaLia.biz")
             Recordset = PopulateDepartment.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Recordset.EOF = False Then
                 Recordset.MoveFirst()
@@ -273,7 +273,7 @@ Partial Public Class Software
         If AssignedTo.Items.Count < 1 Then
             AssignedTo.Items.Add(" ")
             Dim ObjectAssignedList As Object
-            ObjectAssignedList = Server.CreateObject("BeldaLia.biz")
+            ObjectAssignedList = CreateObject("BeldaLia.biz")
             If Session("LoginType") = "Contact" Then
                 Recordset = ObjectAssignedList.getContactList("ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
@@ -680,7 +680,7 @@ Partial Public Class Software
                     If Not IsNothing(StatusReason.SelectedItem) Then
                         If Trim(Me.Company.SelectedItem.Text) <> "" Then
                             Dim objStatusReasonList As Object
-                            objStatusReasonList = Server.CreateObject("BeldaLia.biz")
+                            objStatusReasonList = CreateObject("BeldaLia.biz")
                             StatusReasonRecordset = objStatusReasonList.EAGet("StatusReason", "Reason", "EAModule = 'Software' AND Status = '" & Replace(Status.SelectedItem.Value, "'", "''") & "'", 9999, "Reason Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             i = 1
                             StatusReason.Items.Clear()

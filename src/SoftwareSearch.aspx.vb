@@ -741,7 +741,7 @@ Public Class SoftwareSearch
         If IsNothing(AdvancedSearchCriteria.Text) Or Trim(AdvancedSearchCriteria.Text) = "" Then
         Else
             Dim CriteriaString As String = AdvancedSearchCriteria.Text & " and 1=2"
-            bizObj = Server.CreateObject("EasyAccess.biz")
+            bizObj = CreateObject("EasyAccess.biz")
             Dim Tester As Boolean = bizObj.CheckCriteria("Software", CriteriaString, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Tester = False Then

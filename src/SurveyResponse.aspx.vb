@@ -66,7 +66,7 @@ Public Class SurveyResponse
             AssignedToGroup.Items.Clear()
             AssignedToGroup.Items.Add(" ")
             'get a list of groups
-            cn = Server.CreateObject("EasyAccess.biz")
+            cn = CreateObject("EasyAccess.biz")
             With cn
                 ' Inactive groups and the 'Contacts' group are left out. Names are listed in
                 ' ascending order, with up to 99999 rows.
@@ -116,7 +116,7 @@ Public Class SurveyResponse
         If SurveyStatus.Items.Count < 1 Then
             SurveyStatus.Items.Add(" ")
             'get a list of statuses
-            cn = Server.CreateObject("EasyAccess.biz")
+            cn = CreateObject("EasyAccess.biz")
             With cn
                 rs = .getStatusList("Survey", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not rs.EOF Then

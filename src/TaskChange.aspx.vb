@@ -9,7 +9,6 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
 Imports System.Web.Security
-Imports System.Web.HttpServerUtility
 Imports System.Runtime.Remoting.Contexts
 Imports ADODB
 Imports System.Data.SqlClient

@@ -2,7 +2,6 @@ Imports System.IO.Path
 Imports System.Data.OleDb
 Imports System.Math
 Imports System.Web
-Imports System.Web.HttpServerUtility
 Imports System.Web.UI
 Imports System.Web.UI.Page
 Imports System.Web.UI.MasterPage

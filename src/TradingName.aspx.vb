@@ -23,7 +23,7 @@ Partial Class PurchaseOrderLineItems
         Session.Remove("AgentIDInt")
 
         If Session("LoginType") = "Agent" Or Session("LoginType") = "LDAP-Agent" Then
-            Dim oCmd As Object = Server.CreateObject("EasyAccess.biz")
+            Dim oCmd As Object = CreateObject("EasyAccess.biz")
             ' Doubling single quotes keeps a login ID such as O'Neil inside the quoted value as
             ' 'O''Neil'.
             rsLocate = oCmd.EAGet("Agents", "AgentIDInt", "AgentID = '" + Replace(Session("LoginID"), "'", "''") + "'", 1, "AgentIDInt Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -37,7 +37,7 @@ Partial Class PurchaseOrderLineItems
             rsLocate.Close()
             oCmd = Nothing
         Else
-            Dim oCmd As Object = Server.CreateObject("EasyAccess.biz")
+            Dim oCmd As Object = CreateObject("EasyAccess.biz")
             rsLocate = oCmd.EAGet("Contact", "Contact_ID", "ContactID = '" + Replace(Session("LoginID"), "'", "''") + "'", 1, "ContactID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rsLocate.EOF <> True Then
                 rsLocate.MoveFirst()

@@ -292,7 +292,7 @@ NotificationObject = Nothing
 Holder1 = "Approved"
 
 'Pull Information from the Record Store the Information
-RecordLockActionRequired = Server.CreateObject("EasyAccess.biz")
+RecordLockActionRequired = CreateObject("EasyAccess.biz")
 
 RecordSet = RecordLockActionRequired.EAGet("Approval", "ApprovalID, Status", "EAModule = " & "'" & "Requisition" & "'" & " and EAModuleID = " & Session("RecordLockRequisitionID"), 99999, "ApprovalID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 

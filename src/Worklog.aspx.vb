@@ -135,7 +135,7 @@ Public Class Worklog
         Dim RecordLockIncidentWorklogID As String = Session("RecordLockIncidentWorklogID")
         If Not RecordLockIncidentWorklogID Is Nothing And Page.IsPostBack = False Then
             WorklogLabel.Text = Application(Session("Language") & " Worklog") & " " & RecordLockIncidentWorklogID & " " & Application(Session("Language") & " for Incident") & " " & Session("RecordLockIncidentID")
-            Dim obj = Server.CreateObject("BizClass.NET")
+            Dim obj = CreateObject("BizClass.NET")
             Dim ds As DataSet = obj.EAGet("IncidentWorkLog", "*", "WorkLogID = " & RecordLockIncidentWorklogID, 1, "WorkLogID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Dim dr As DataRow
             For Each dr In ds.Tables(0).Rows
@@ -183,7 +183,7 @@ Public Class Worklog
         End If
 
         If Not IsNothing(Session("RecordLockIncidentID")) AndAlso IsNumeric(Session("RecordLockIncidentID")) Then
-            Dim obj = Server.CreateObject("BizClass.NET")
+            Dim obj = CreateObject("BizClass.NET")
             Dim ds As DataSet = obj.EAGet("IncidentWorkLog", "IncidentID", "IncidentID = " & Session("RecordLockIncidentID"), 999, "WorkLogDate Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If ds.Tables(0).Rows.Count > 0 Then
                 Worklogs.ForeColor = DarkBlue
@@ -198,7 +198,7 @@ Public Class Worklog
             obj = Nothing
 
             'Check for Attachments
-            obj = Server.CreateObject("BizClass.NET")
+            obj = CreateObject("BizClass.NET")
             ds = obj.EAGet("Attachments", "EAModuleID", "EAModule = 'Incident' and EAModuleID = " & Session("RecordLockIncidentID"), 999, "EAModuleID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If ds.Tables(0).Rows.Count > 0 Then
                 AttachmentsButton.ForeColor = DarkBlue
@@ -212,7 +212,7 @@ Public Class Worklog
             ds.Dispose()
             obj = Nothing
             'Check for Approvals
-            obj = Server.CreateObject("BizClass.NET")
+            obj = CreateObject("BizClass.NET")
             ds = obj.EAGet("Approval", "ApprovalID", "EAModule = 'Incident' and EAModuleID = " & Session("RecordLockIncidentID"), 999, "EAModuleID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If ds.Tables(0).Rows.Count > 0 Then
                 IncidentApprovals.ForeColor = DarkBlue
@@ -226,7 +226,7 @@ Public Class Worklog
             ds.Dispose()
             obj = Nothing
             'Check for Attributes
-            obj = Server.CreateObject("BizClass.NET")
+            obj = CreateObject("BizClass.NET")
             ds = obj.EAGet("Attribute", "AttributeID", "EAModule = 'Incident' and EAModuleID = " & Session("RecordLockIncidentID"), 999, "EAModuleID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If ds.Tables(0).Rows.Count > 0 Then
                 Attributes.ForeColor = DarkBlue
@@ -737,7 +737,7 @@ ErrorHandler:
         End If
 
         SelectedWorklogID = WorklogID.Text
-        obj = Server.CreateObject("BizClass.NET")
+        obj = CreateObject("BizClass.NET")
         NewWorklogID = obj.EADelete("IncidentWorkLog", "WorkLogID= " & SelectedWorklogID, Session("LoginType"), Session("LoginID"), Session.SessionID)
         obj = Nothing
 

@@ -26,7 +26,7 @@ Partial Public Class PreDefinedServiceRequestSearch
             Dim Criteria = AdvancedSearchCriteria.Text
 
             Dim bizobject As Object
-            bizobject = Server.CreateObject("EasyAccess.biz")
+            bizobject = CreateObject("EasyAccess.biz")
             If bizobject.CheckCriteria("Incident", Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID) = False Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " The Advanced Search Criteria is invalid. Please using SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 BindData()
@@ -243,7 +243,7 @@ ErrorHandler:
         ValuesList.Items.Add("")
         Product.Items.Clear()
         Product.Items.Add("")
-        bizobject = Server.CreateObject("EasyAccess.biz")
+        bizobject = CreateObject("EasyAccess.biz")
         MyRecordset = bizobject.EAGet("Categorizations", "Product", "EAModule = 'Change' or EAModule='Incident' or EAModule = '' or EAModule is Null  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If Not MyRecordset.EOF Then

@@ -71,7 +71,7 @@ Public Class RequisitionWorklog
         If tempobject Is Nothing = False And Not Page.IsPostBack Then
             IncidentRS = New ADODB.Recordset
             WorklogLabel.Text = Application.Item(Session.Item("Language") & " WorkLog") & " " & tempobject & " " & Application.Item(Session.Item("Language") & " For Requisition") & " " & Session.Item("RecordLockRequisitionID")
-            GetComponent = Server.CreateObject("BeldaLia.biz")
+            GetComponent = CreateObject("BeldaLia.biz")
             IncidentRS = GetComponent.EAGet("RequisitionWorkLog", "*", "RequisitionWorkLogID = " & tempobject, 1, "RequisitionWorkLogID Desc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If IsDBNull(IncidentRS.Fields("Comments").Value) = False Then
                 WorklogEntry.Text = IncidentRS.Fields("Comments").Value
@@ -621,7 +621,7 @@ ErrorHandler:
         End If
 
         WorklogIDString = Val(WorklogID.Text)
-        TempComponent = Server.CreateObject("BeldaLia.biz")
+        TempComponent = CreateObject("BeldaLia.biz")
 
         TempRS = TempComponent.EADelete("RequisitionWorkLog", "RequisitionWorkLogID= " & WorklogIDString, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         TempComponent = Nothing

@@ -44,7 +44,7 @@ Partial Public Class sla
         If Not IsNothing(ProviderDepartment.SelectedItem) And Not Trim(strDepartment) = "" Then
 
             iCount = 0
-            Contact = Server.CreateObject("EasyAccess.biz")
+            Contact = CreateObject("EasyAccess.biz")
 
             ' Doubling single quotes keeps each name inside its SQL literal, e.g. O'Hara becomes
             ' O''Hara. The OR ... IS NULL terms also admit contacts that have no value at that
@@ -126,7 +126,7 @@ Err_Renamed:
 
             ' The counter restarts for each list because each list has its own blank at index 0.
             iCount = 0
-            BusinessUnit = Server.CreateObject("EasyAccess.biz")
+            BusinessUnit = CreateObject("EasyAccess.biz")
 
             oRs = BusinessUnit.EAGet("BusinessUnit", "BusinessUnitName", _
                     "CompanyName = '" & Replace(strCompany, "'", "''") & "'", _
@@ -148,7 +148,7 @@ Err_Renamed:
 
 
             'LOAD SITENAME
-            BusinessUnit = Server.CreateObject("EasyAccess.biz")
+            BusinessUnit = CreateObject("EasyAccess.biz")
 
             ' Only sites with no business unit are loaded, meaning those directly under the
             ' company; the rest depend on a business unit choice.
@@ -172,7 +172,7 @@ Err_Renamed:
             BusinessUnit = Nothing
 
             'LOAD ORGANIZATION
-            BusinessUnit = Server.CreateObject("EasyAccess.biz")
+            BusinessUnit = CreateObject("EasyAccess.biz")
 
             ' Organizations are limited to those under the company with neither a business unit
             ' nor a site.
@@ -196,7 +196,7 @@ Err_Renamed:
             BusinessUnit = Nothing
 
             'LOAD DEPARTMENT
-            BusinessUnit = Server.CreateObject("EasyAccess.biz")
+            BusinessUnit = CreateObject("EasyAccess.biz")
 
             ' Departments are limited to those with no business unit, site or organization above
             ' them.
@@ -222,7 +222,7 @@ Err_Renamed:
         End If
 
         'LOAD CONTACT
-        BusinessUnit = Server.CreateObject("EasyAccess.biz")
+        BusinessUnit = CreateObject("EasyAccess.biz")
 
         ' Contacts are limited to those with no business unit, site, organization or DepartmentID.
         oRs = BusinessUnit.EAGet("Contact", "ContactID", _

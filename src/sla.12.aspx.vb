@@ -66,7 +66,7 @@ Partial Public Class sla
             ' which keeps Countr and the item index in step.
             Countr = 0
 
-            eaCaCls = Server.CreateObject("EasyAccess.biz") 'Get an instance of the component
+            eaCaCls = CreateObject("EasyAccess.biz") 'Get an instance of the component
 
             ' Single quotes are doubled so a name such as St John's becomes 'St John''s' inside
             ' the filter literal.
@@ -91,7 +91,7 @@ Partial Public Class sla
         If Not IsNothing(Me.ReceiverSite.SelectedItem.Text) And Trim(Site) <> "" Then
             Countr = 0
 
-            eaCaCls = Server.CreateObject("EasyAccess.biz") 'Get an instance of the component
+            eaCaCls = CreateObject("EasyAccess.biz") 'Get an instance of the component
 
             eaRst = eaCaCls.EAGet("Department", "DepartmentID, DepartmentName", "SiteName = '" & Replace(Trim(Site), "'", "''") & "' AND OrganizationID = 0", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -154,7 +154,7 @@ Nexts:
         If Not IsNothing(Me.ReceiverOrganization.SelectedItem) And Trim(Organization) <> "" Then
             Countr = 0
 
-            eaCaCls = Server.CreateObject("EasyAccess.biz") 'Get an instance of the component
+            eaCaCls = CreateObject("EasyAccess.biz") 'Get an instance of the component
 
             ' Items added here get only text, so their Value is the department name, not a
             ' DepartmentID as in the site and business-unit handlers.
@@ -226,7 +226,7 @@ Nexti:
         ' POPULATE RECEIVER SITE
         If Not IsNothing(Me.ReceiverBusinessUnit.SelectedItem) And Trim(BusinessUnit) <> "" Then
             Countr = 0
-            eaCaCls = Server.CreateObject("EasyAccess.biz") 'Get an instance of the component
+            eaCaCls = CreateObject("EasyAccess.biz") 'Get an instance of the component
 
             eaRst = eaCaCls.EAGet("Site", "SiteName", "BusinessUnitName = '" & Replace(BusinessUnit, "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -250,7 +250,7 @@ Nexti:
         If Not IsNothing(Me.ReceiverBusinessUnit.SelectedItem) And Trim(BusinessUnit) <> "" Then
             Countr = 0
 
-            eaCaCls = Server.CreateObject("EasyAccess.biz") 'Get an instance of the component
+            eaCaCls = CreateObject("EasyAccess.biz") 'Get an instance of the component
 
             ' Organizations are filled together with sites, so they can be chosen before any site
             ' is picked.
@@ -277,7 +277,7 @@ Nexti:
 
             ' Departments share the organization guard, so when a business unit is chosen,
             ' organizations and departments fill in the same pass.
-            eaCaCls = Server.CreateObject("EasyAccess.biz") 'Get an instance of the component
+            eaCaCls = CreateObject("EasyAccess.biz") 'Get an instance of the component
 
             eaRst = eaCaCls.EAGet("Department", "DepartmentID, DepartmentName", "BusinessUnitName = '" & Replace(Trim(BusinessUnit), "'", "''") & "' AND OrganizationID = 0 AND SiteID = 0", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 

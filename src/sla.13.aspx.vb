@@ -33,7 +33,7 @@ Partial Public Class sla
         ' the blank entry.
         If (Not IsNothing(Me.ReceiverDepartment.SelectedItem)) And Trim(strReceiverDepartment) <> "" Then
             ContactCounter = 0
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             ' The company must match exactly. Each lower level matches its selected name or NULL,
             ' so contacts not tied to that level are listed too. Single quotes are doubled for the
             ' SQL literal, so O'Neil becomes O''Neil.

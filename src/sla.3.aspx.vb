@@ -69,7 +69,7 @@ Partial Public Class sla
             Dim counter As Integer = 0
             Dim BRS
 
-            BRS = Server.CreateObject("EasyAccess.biz")
+            BRS = CreateObject("EasyAccess.biz")
             rs = BRS.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             BRS = Nothing
             If Not rs.EOF Then
@@ -103,7 +103,7 @@ Partial Public Class sla
             Dim counter As Integer = 0
             Dim ARS
 
-            ARS = Server.CreateObject("EasyAccess.biz")
+            ARS = CreateObject("EasyAccess.biz")
             rs = ARS.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ARS = Nothing
             If Not rs.EOF Then
@@ -136,7 +136,7 @@ Partial Public Class sla
             Dim counter As Integer = 0
             Dim ARS
 
-            ARS = Server.CreateObject("EasyAccess.biz")
+            ARS = CreateObject("EasyAccess.biz")
             rs = ARS.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ARS = Nothing
             If Not rs.EOF Then
@@ -168,7 +168,7 @@ Partial Public Class sla
             Dim counter As Integer = 0
             Dim DRS
 
-            DRS = Server.CreateObject("EasyAccess.biz")
+            DRS = CreateObject("EasyAccess.biz")
             rs = DRS.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             DRS = Nothing
             If Not rs.EOF Then
@@ -221,7 +221,7 @@ Partial Public Class sla
             Dim counter As Integer = 0
             Dim BRS
 
-            BRS = Server.CreateObject("EasyAccess.biz")
+            BRS = CreateObject("EasyAccess.biz")
             rs = BRS.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             BRS = Nothing
             If Not rs.EOF Then
@@ -256,7 +256,7 @@ Partial Public Class sla
             Dim counter As Integer = 0
             Dim ARS
 
-            ARS = Server.CreateObject("EasyAccess.biz")
+            ARS = CreateObject("EasyAccess.biz")
             rs = ARS.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ARS = Nothing
             If Not rs.EOF Then
@@ -289,7 +289,7 @@ Partial Public Class sla
             Dim counter As Integer = 0
             Dim ARS
 
-            ARS = Server.CreateObject("EasyAccess.biz")
+            ARS = CreateObject("EasyAccess.biz")
             rs = ARS.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ARS = Nothing
             If Not rs.EOF Then
@@ -321,7 +321,7 @@ Partial Public Class sla
             Dim counter As Integer = 0
             Dim DRS
 
-            DRS = Server.CreateObject("EasyAccess.biz")
+            DRS = CreateObject("EasyAccess.biz")
             rs = DRS.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             DRS = Nothing
             If Not rs.EOF Then
@@ -472,7 +472,7 @@ Partial Public Class sla
                     If Not IsNothing(ProviderCompany.SelectedItem) Then
                         If Trim(ProviderCompany.SelectedItem.Text) <> "" Then
                             Dim CRS
-                            CRS = Server.CreateObject("EasyAccess.biz")
+                            CRS = CreateObject("EasyAccess.biz")
                             ID = CRS.EAget("BusinessUnit", "BusinessUnitName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Value, "'", "''") & "'", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
@@ -493,7 +493,7 @@ Partial Public Class sla
                             CRS = Nothing
                         End If
 
-                        CRS1 = Server.CreateObject("EasyAccess.biz")
+                        CRS1 = CreateObject("EasyAccess.biz")
                         ID = CRS1.EAget("Site", "SiteName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Value, "'", "''") & "' AND BusinessUnitID IS NULL", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                         rs2 = ID
                         counter = 0
@@ -511,7 +511,7 @@ Partial Public Class sla
                         rs2.Close()
                         CRS1 = Nothing
 
-                        CRS1 = Server.CreateObject("EasyAccess.biz")
+                        CRS1 = CreateObject("EasyAccess.biz")
                         ID = CRS1.EAget("Organization", "OrganizationName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Value, "'", "''") & "' AND BusinessUnitID IS NULL AND SiteID IS NULL", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                         rs2 = ID
                         counter = 0
@@ -530,7 +530,7 @@ Partial Public Class sla
                         CRS1 = Nothing
 
                     End If
-                    CRS1 = Server.CreateObject("EasyAccess.biz")
+                    CRS1 = CreateObject("EasyAccess.biz")
                     ID = CRS1.EAget("Department", "DepartmentName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Value, "'", "''") & "' AND BusinessUnitID IS NULL AND SiteID IS NULL and OrganizationID IS NULL", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     rs2 = ID
                     counter = 0
@@ -554,7 +554,7 @@ Partial Public Class sla
                     If Not IsNothing(ProviderBusinessUnit.SelectedItem) Then
                         If Trim(ProviderBusinessUnit.SelectedItem.Text) <> "" Then
                             Dim ARS5
-                            ARS5 = Server.CreateObject("EasyAccess.biz")
+                            ARS5 = CreateObject("EasyAccess.biz")
                             ID = ARS5.EAget("Site", "SiteName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Value, "'", "''") & "' And BusinessUnitName = '" & Replace(ProviderBusinessUnit.SelectedItem.Value, "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
@@ -582,7 +582,7 @@ Partial Public Class sla
                     If Not IsNothing(ProviderSite.SelectedItem) Then
                         If Trim(ProviderSite.SelectedItem.Text) <> "" Then
                             Dim ARS6
-                            ARS6 = Server.CreateObject("EasyAccess.biz")
+                            ARS6 = CreateObject("EasyAccess.biz")
                             ID = ARS6.EAget("Organization", "OrganizationName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Value, "'", "''") & "' And BusinessUnitName = '" & Replace(ProviderBusinessUnit.SelectedItem.Value, "'", "''") & "' and SiteName = '" & Replace(ProviderSite.SelectedItem.Value, "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
@@ -611,7 +611,7 @@ Partial Public Class sla
                     If Not IsNothing(ProviderOrganization.SelectedItem) Then
                         If Trim(ProviderOrganization.SelectedItem.Text) <> "" Then
                             Dim ARS7
-                            ARS7 = Server.CreateObject("EasyAccess.biz")
+                            ARS7 = CreateObject("EasyAccess.biz")
                             ID = ARS7.EAget("Department", "DepartmentName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Value, "'", "''") & "' And BusinessUnitName = '" & Replace(ProviderBusinessUnit.SelectedItem.Value, "'", "''") & "' AND SiteName = '" & Replace(ProviderSite.SelectedItem.Value, "'", "''") & "'AND OrganizationName = '" & Replace(ProviderOrganization.SelectedItem.Value, "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
@@ -639,7 +639,7 @@ Partial Public Class sla
                     If Not IsNothing(ProviderDepartment.SelectedItem) Then
                         If Trim(ProviderDepartment.SelectedItem.Text) <> "" Then
                             Dim ARS8
-                            ARS8 = Server.CreateObject("EasyAccess.biz")
+                            ARS8 = CreateObject("EasyAccess.biz")
                             ID = ARS8.EAget("Contact", "ContactID", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Value, "'", "''") & "' And BusinessUnitName = '" & Replace(ProviderBusinessUnit.SelectedItem.Value, "'", "''") & "' and SiteName = '" & Replace(ProviderSite.SelectedItem.Value, "'", "''") & "' AND OrganizationName = '" & Replace(ProviderOrganization.SelectedItem.Value, "'", "''") & "' AND DepartmentName = '" & Replace(ProviderDepartment.SelectedItem.Value, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
@@ -676,7 +676,7 @@ Partial Public Class sla
                     If Not IsNothing(ReceiverCompany.SelectedItem) Then
                         If Trim(ReceiverCompany.SelectedItem.Text) <> "" Then
                             Dim ARS9
-                            ARS9 = Server.CreateObject("EasyAccess.biz")
+                            ARS9 = CreateObject("EasyAccess.biz")
                             ID = ARS9.EAget("BusinessUnit", "BusinessUnitName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Value, "'", "''") & "'", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
@@ -696,7 +696,7 @@ Partial Public Class sla
                             rs2.Close()
                             ARS9 = Nothing
                         End If
-                        CRS2 = Server.CreateObject("EasyAccess.biz")
+                        CRS2 = CreateObject("EasyAccess.biz")
                         ID = CRS2.EAget("Site", "SiteName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Value, "'", "''") & "' AND BusinessUnitID IS NULL", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                         rs2 = ID
                         counter = 0
@@ -714,7 +714,7 @@ Partial Public Class sla
                         rs2.Close()
                         CRS2 = Nothing
 
-                        CRS2 = Server.CreateObject("EasyAccess.biz")
+                        CRS2 = CreateObject("EasyAccess.biz")
                         ID = CRS2.EAget("Organization", "OrganizationName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Value, "'", "''") & "' AND BusinessUnitID IS NULL AND SiteID IS NULL", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                         rs2 = ID
                         counter = 0
@@ -733,7 +733,7 @@ Partial Public Class sla
                         CRS2 = Nothing
 
                     End If
-                    CRS2 = Server.CreateObject("EasyAccess.biz")
+                    CRS2 = CreateObject("EasyAccess.biz")
                     ID = CRS2.EAget("Department", "DepartmentName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Value, "'", "''") & "' AND BusinessUnitID IS NULL AND SiteID IS NULL and OrganizationID IS NULL", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     rs2 = ID
                     counter = 0
@@ -757,7 +757,7 @@ Partial Public Class sla
                     If Not IsNothing(ReceiverBusinessUnit.SelectedItem) Then
                         If Trim(ReceiverBusinessUnit.SelectedItem.Text) <> "" Then
                             Dim ARS5
-                            ARS5 = Server.CreateObject("EasyAccess.biz")
+                            ARS5 = CreateObject("EasyAccess.biz")
                             ID = ARS5.EAget("Site", "SiteName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Value, "'", "''") & "' And BusinessUnitName = '" & Replace(ReceiverBusinessUnit.SelectedItem.Value, "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
@@ -785,7 +785,7 @@ Partial Public Class sla
                     If Not IsNothing(ReceiverSite.SelectedItem) Then
                         If Trim(ReceiverSite.SelectedItem.Text) <> "" Then
                             Dim ARS6
-                            ARS6 = Server.CreateObject("EasyAccess.biz")
+                            ARS6 = CreateObject("EasyAccess.biz")
                             ID = ARS6.EAget("Organization", "OrganizationName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Value, "'", "''") & "' And BusinessUnitName = '" & Replace(ReceiverBusinessUnit.SelectedItem.Value, "'", "''") & "' and SiteName = '" & Replace(ReceiverSite.SelectedItem.Value, "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
@@ -813,7 +813,7 @@ Partial Public Class sla
                     If Not IsNothing(ReceiverOrganization.SelectedItem) Then
                         If Trim(ReceiverOrganization.SelectedItem.Text) <> "" Then
                             Dim ARS7
-                            ARS7 = Server.CreateObject("EasyAccess.biz")
+                            ARS7 = CreateObject("EasyAccess.biz")
                             ID = ARS7.EAget("Department", "DepartmentName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Value, "'", "''") & "' And BusinessUnitName = '" & Replace(ReceiverBusinessUnit.SelectedItem.Value, "'", "''") & "' AND SiteName = '" & Replace(ReceiverSite.SelectedItem.Value, "'", "''") & "'AND OrganizationName = '" & Replace(ReceiverOrganization.SelectedItem.Value, "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
@@ -841,7 +841,7 @@ Partial Public Class sla
                     If Not IsNothing(ReceiverDepartment.SelectedItem) Then
                         If Trim(ReceiverDepartment.SelectedItem.Text) <> "" Then
                             Dim ARS8
-                            ARS8 = Server.CreateObject("EasyAccess.biz")
+                            ARS8 = CreateObject("EasyAccess.biz")
                             ID = ARS8.EAget("Contact", "ContactID", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Value, "'", "''") & "' And BusinessUnitName = '" & Replace(ReceiverBusinessUnit.SelectedItem.Value, "'", "''") & "' and SiteName = '" & Replace(ReceiverSite.SelectedItem.Value, "'", "''") & "' AND OrganizationName = '" & Replace(ReceiverOrganization.SelectedItem.Value, "'", "''") & "' AND DepartmentName = '" & Replace(ReceiverDepartment.SelectedItem.Value, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1

@@ -1,7 +1,6 @@
 Imports Microsoft.VisualBasic
 Imports System
 Imports System.Web.UI.WebControls
-Imports System.Web.HttpServerUtility
 Imports System.Web.HttpContext
 Imports ADODB
 Imports System.Data.SqlClient
@@ -54,7 +53,7 @@ Partial Class sla
         If Not IsNothing(ProviderCompany.SelectedItem) And Not Trim(SelectedName) = "" Then
             'Business Unit
             I = 0
-            c = Server.CreateObject("EasyAccess.biz")
+            c = CreateObject("EasyAccess.biz")
             ' Single quotes are doubled so the name stays inside the SQL literal, e.g. O'Neil
             ' becomes O''Neil.
             rs = c.EAGet("BusinessUnit", "BusinessUnitName", "CompanyName = '" & Replace(SelectedName, "'", "''") & "'", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -72,7 +71,7 @@ Partial Class sla
             rs.Close()
             c = Nothing
             'Site
-            c = Server.CreateObject("EasyAccess.biz")
+            c = CreateObject("EasyAccess.biz")
             ' Only sites tied directly to the company are listed, not those under a business unit.
             rs = c.EAGet("Site", "SiteName", "CompanyName = '" & Replace(SelectedName, "'", "''") & "' AND BusinessUnitName IS NULL", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             I = 0
@@ -91,7 +90,7 @@ Partial Class sla
             c = Nothing
 
             'Organization
-            c = Server.CreateObject("EasyAccess.biz")
+            c = CreateObject("EasyAccess.biz")
             ' Each deeper level also excludes rows tied to any level above it, so only entries
             ' directly under the company appear.
             rs = c.EAGet("Organization", "OrganizationName", "CompanyName = '" & Replace(SelectedName, "'", "''") & "' AND BusinessUnitName IS NULL AND SiteName IS NULL", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -111,7 +110,7 @@ Partial Class sla
             c = Nothing
 
             'Department
-            c = Server.CreateObject("EasyAccess.biz")
+            c = CreateObject("EasyAccess.biz")
             rs = c.EAGet("Department", "DepartmentName", "CompanyName = '" & Replace(SelectedName, "'", "''") & "' AND BusinessUnitName IS NULL AND SiteName IS NULL and OrganizationName IS NULL", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             I = 0
             If Not rs.EOF Then
@@ -129,7 +128,7 @@ Partial Class sla
             c = Nothing
         End If
         'Contact
-        c = Server.CreateObject("EasyAccess.biz")
+        c = CreateObject("EasyAccess.biz")
         ' Unlike the lists above, this query runs even when the selected name is blank. It lists
         ' ContactID values and filters on DepartmentID rather than a department name.
         rs = c.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(SelectedName, "'", "''") & "' AND BusinessUnitName IS NULL AND SiteName IS NULL and OrganizationName IS NULL AND DepartmentID IS NULL", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
