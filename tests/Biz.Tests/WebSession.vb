@@ -3,6 +3,9 @@ Imports System.Net.Http
 Imports System.Text.RegularExpressions
 Imports Npgsql
 
+' The tests share one program and one database, so they run one at a time.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>A browser for the tests: one session cookie against BIZ_URL, and WebForms postbacks.</summary>
 Public Class WebSession
     Public Shared ReadOnly BaseUrl As String = If(Environment.GetEnvironmentVariable("BIZ_URL"), "http://127.0.0.1:8080/")
@@ -83,6 +86,11 @@ Public Class WebSession
         Last(path.TrimStart("/"c)) = html
         Last(Url.PathAndQuery.TrimStart("/"c)) = html
         Return html
+    End Function
+
+    ''' <summary>The __doPostBack target of the link (a grid's button column, a LinkButton) showing text.</summary>
+    Public Shared Function LinkTarget(html As String, text As String) As String
+        Return Regex.Match(html, "__doPostBack\(&#39;([^&]+)&#39;,&#39;&#39;\)""[^>]*>\s*" & Regex.Escape(text) & "\s*<").Groups(1).Value
     End Function
 
     Public Shared Function Db() As NpgsqlConnection
