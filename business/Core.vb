@@ -65,8 +65,7 @@ Partial Public Class EasyAccessBiz
     End Function
 
     ''' <summary>
-    ''' Runs an INSERT, UPDATE or DELETE. Returns the rows affected, or -1 when the trial has run out
-    ''' and no licence is recorded.
+    ''' Runs an INSERT, UPDATE or DELETE. Returns the rows affected, or -1 when the trial has run out.
     ''' </summary>
     Public Function EASQL(ByVal Sql As Object, ByVal ParamArray Context() As Object) As Object
         If LicenceExpired() Then Return -1
@@ -76,7 +75,7 @@ Partial Public Class EasyAccessBiz
     ''' <summary>
     ''' Inserts one row built from the value slots ("Col = 'text'", "Col = 12", "Col = NULL"; Nothing
     ''' or "" is an unused slot) and returns the new IDColumn value as a Long, or -1 when the trial
-    ''' has run out and no licence is recorded.
+    ''' has run out.
     ''' </summary>
     Public Function EASave(ByVal Table As Object, ByVal IDColumn As Object, ByVal Values As Object, ByVal ParamArray Context() As Object) As Object
         If LicenceExpired() Then Return -1
@@ -104,13 +103,11 @@ Partial Public Class EasyAccessBiz
 
     ''' <summary>
     ''' UPDATE Table SET value slots WHERE Where. Returns the ID it was given, or -1 when the trial has
-    ''' run out and no licence is recorded; the licence tables (EAConfiguration, License) stay open so
-    ''' that the Licensing page can record one. ModifiedBy is not written here: the pages put
+    ''' run out. ModifiedBy is not written here: the pages put
     ''' LastModifiedBy into the slots themselves.
     ''' </summary>
     Public Function EAUpdate(ByVal ID As Object, ByVal Table As Object, ByVal Where As Object, ByVal ModifiedBy As Object, ByVal Values As Object, ByVal ParamArray Context() As Object) As Object
-        Dim name As String = Trim(AsText(Table)).ToLowerInvariant()
-        If name <> "eaconfiguration" AndAlso name <> "license" AndAlso LicenceExpired() Then Return -1
+        If LicenceExpired() Then Return -1
         Dim sets As New List(Of String)
         For Each s As String() In ReadSlots(Values)
             sets.Add(s(0) & " = " & s(1))
@@ -181,12 +178,11 @@ Partial Public Class EasyAccessBiz
 
     ''' <summary>
     ''' True once the 90-day trial that starts at EAConfiguration.InstallTime (the moment the database
-    ''' was created) has passed and no licence is recorded in EAConfiguration.License, where the
-    ''' Licensing page writes it ("0" or blank is no licence). A missing configuration row or install
-    ''' time counts as run out.
+    ''' was created) has passed. A key typed on the Licensing page is stored but cannot be verified
+    ''' here, so it does not end the trial. A missing configuration row or install time counts as run out.
     ''' </summary>
     Protected Function LicenceExpired() As Boolean
-        Dim v As Object = SqlServer.Scalar("SELECT CASE WHEN License IS NOT NULL AND btrim(CAST(License AS varchar)) NOT IN ('', '0') THEN 0 " & _
+        Dim v As Object = SqlServer.Scalar("SELECT CASE " & _
             "WHEN InstallTime IS NOT NULL AND localtimestamp < InstallTime + CAST(@p0 AS integer) * interval '1 day' THEN 0 ELSE 1 END " & _
             "FROM EAConfiguration WHERE ConfigurationID = 1", TrialDays)
         If v Is Nothing OrElse IsDBNull(v) Then Return True
