@@ -1,0 +1,89 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Biz.Group" %>
+<%@ Register TagPrefix="CR" Namespace="CrystalDecisions.Web" Assembly="Biz" %>
+<html>
+<head>
+  <title>Groups</title>
+  <style type="text/css">div { margin: 2px 0; } .cap { font-size: smaller; color: #555; }</style>
+</head>
+<body>
+  <form id="Form1" method="post" runat="server">
+    <div><asp:TextBox ID="dbid" runat="server" /></div>
+    <div><asp:Label ID="SelectAgentLabel" runat="server" Text="Select Agent" /></div>
+    <div><asp:DropDownList ID="SelectAgent" runat="server" /></div>
+    <div><asp:Label ID="GroupNameLabel" runat="server" Text="Group Name" /></div>
+    <div><asp:TextBox ID="GroupName" runat="server" /></div>
+    <div><asp:Label ID="GroupStatusLabel" runat="server" Text="Group Status" /></div>
+    <div><asp:DropDownList ID="GroupStatus" runat="server" /></div>
+    <div><asp:Label ID="GroupCommentsLabel" runat="server" Text="Group Comments" /></div>
+    <div><asp:Label ID="GroupPermissionsLabel" runat="server" Text="Group Permissions" /></div>
+    <div><asp:DropDownList ID="GroupPermissions" runat="server" /></div>
+    <div><asp:Label ID="GroupMembersLabel" runat="server" Text="Group Members" /></div>
+    <div><asp:DropDownList ID="GroupMembers" runat="server" /></div>
+    <div><asp:Button ID="AddAgenttoGroup" runat="server" Text="AddAgenttoGroup" /></div>
+    <div><asp:Button ID="DeleteAgentFromGroup" runat="server" Text="DeleteAgentFromGroup" /></div>
+    <div><asp:Label ID="SelectModuleLabel" runat="server" Text="Select Module" /></div>
+    <div><asp:DropDownList ID="SelectModule" runat="server" /></div>
+    <div><span class="cap">SelectPermission</span> <asp:DropDownList ID="SelectPermission" runat="server" /></div>
+    <div><asp:Button ID="AddPermissiontoGroup" runat="server" Text="AddPermissiontoGroup" /></div>
+    <div><asp:Button ID="DeletePermissionfromGroup" runat="server" Text="DeletePermissionfromGroup" /></div>
+    <div><asp:Button ID="ClearGroupInfo" runat="server" Text="ClearGroupInfo" /></div>
+    <div><asp:Button ID="SaveGroup" runat="server" Text="SaveGroup" /></div>
+    <div><asp:Button ID="DeleteGroup" runat="server" Text="DeleteGroup" /></div>
+    <div><asp:TextBox ID="GroupComments" runat="server" /></div>
+    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="No" runat="server" Text="No" /></div>
+    <div><asp:Button ID="Yesdeleteagent" runat="server" Text="Yesdeleteagent" /></div>
+    <div><asp:Button ID="Nodeleteagent" runat="server" Text="Nodeleteagent" /></div>
+    <div><asp:Button ID="YesDeletePermission" runat="server" Text="YesDeletePermission" /></div>
+    <div><asp:Button ID="NoDeletePermission" runat="server" Text="NoDeletePermission" /></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="GroupName" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
+    <div><asp:Label ID="PageLabel1" runat="server" /></div>
+    <div><asp:Label ID="HelpLabel" runat="server" Text="Help" /></div>
+    <div><asp:Label ID="Label1" runat="server" /></div>
+    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
+    <div><asp:Label ID="GroupMemberLabel" runat="server" Text="Group Member" /></div>
+    <div><asp:Label ID="GroupPermLabel" runat="server" Text="Group Perm" /></div>
+    <div><asp:Label ID="GroupInformationLabel" runat="server" Text="Group Information" /></div>
+    <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
+    <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
+    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
+    <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
+    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
+    <div><asp:Button ID="Auditing" runat="server" Text="Auditing" /></div>
+    <div><asp:Button ID="Escalations" runat="server" Text="Escalations" /></div>
+    <div><asp:Button ID="Notifications" runat="server" Text="Notifications" /></div>
+    <div><asp:Button ID="AgentAssignments" runat="server" Text="AgentAssignments" /></div>
+    <div><asp:Button ID="GroupAssignments" runat="server" Text="GroupAssignments" /></div>
+    <div><asp:Button ID="Categorizations" runat="server" Text="Categorizations" /></div>
+    <div><asp:Button ID="Groups" runat="server" Text="Groups" /></div>
+    <div><asp:Button ID="Agent" runat="server" Text="Agent" /></div>
+    <div><asp:Button ID="PrintGroupInfo" runat="server" Text="PrintGroupInfo" /></div>
+    <div><CR:CrystalReportViewer ID="CrystalReportViewer1" runat="server" /></div>
+    <div><asp:Label ID="Label2" runat="server" /></div>
+    <div><asp:DropDownList ID="GroupManager" runat="server" /></div>
+    <div><asp:Label ID="GroupManagerLabel" runat="server" Text="Group Manager" /></div>
+    <div><asp:Label ID="GroupLeadLabel" runat="server" Text="Group Lead" /></div>
+    <div><asp:DropDownList ID="GroupLead" runat="server" /></div>
+    <div><asp:Label ID="Label3" runat="server" /></div>
+    <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
+    <div><asp:Label ID="SystemInformationLabel" runat="server" Text="System Information" /></div>
+    <div><asp:Label ID="CreateDateLabel" runat="server" Text="Create Date" /></div>
+    <div><asp:TextBox ID="CreateDate" runat="server" /></div>
+    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /></div>
+    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /></div>
+    <div><asp:TextBox ID="Submitter" runat="server" /></div>
+    <div><asp:TextBox ID="LastModifiedDate" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /></div>
+    <div><asp:TextBox ID="LastModifiedBy" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+  </form>
+</body>
+</html>

@@ -1,0 +1,61 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Biz.Notification" %>
+<%@ Register TagPrefix="FTB" Namespace="FreeTextBoxControls" Assembly="Biz" %>
+<html>
+<head>
+  <title>Notifications</title>
+  <style type="text/css">div { margin: 2px 0; } .cap { font-size: smaller; color: #555; }</style>
+</head>
+<body>
+  <form id="Form1" method="post" runat="server">
+    <div><span class="cap">dbid</span> <asp:TextBox ID="dbid" runat="server" /></div>
+    <div><asp:Label ID="NotificationCriteriaLabel" runat="server" Text="Notification Criteria" /></div>
+    <div><asp:Label ID="NotifyWhomLabel" runat="server" Text="Notify Whom" /></div>
+    <div><asp:TextBox ID="NotifyWhom" runat="server" /></div>
+    <div><asp:Label ID="EmailSubjectLabel" runat="server" Text="Email Subject" /></div>
+    <div><asp:TextBox ID="EmailSubject" runat="server" /></div>
+    <div><asp:Label ID="EmailBodyLabel" runat="server" Text="Email Body" /></div>
+    <div><asp:TextBox ID="EmailBody" runat="server" /></div>
+    <div><asp:Label ID="CommentLabel" runat="server" Text="Comment" /></div>
+    <div><asp:TextBox ID="Comment" runat="server" /></div>
+    <div><asp:Label ID="ModuleLabel" runat="server" Text="Module" /></div>
+    <div><span class="cap">Modules</span> <asp:DropDownList ID="Modules" runat="server" /></div>
+    <div><asp:Label ID="EnabledLabel" runat="server" Text="Enabled" /></div>
+    <div><asp:RadioButtonList ID="Enabled" runat="server" /></div>
+    <div><asp:Label ID="NotificationsHelp" runat="server" /></div>
+    <div><asp:Button ID="ClearNotificationInfo" runat="server" Text="ClearNotificationInfo" /></div>
+    <div><asp:Button ID="SaveNotification" runat="server" Text="SaveNotification" /></div>
+    <div><asp:Button ID="DeleteNotification" runat="server" Text="DeleteNotification" /></div>
+    <div><asp:Label ID="Label1" runat="server" /></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="NotificationID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
+    <div><asp:Label ID="PageLabel1" runat="server" /></div>
+    <div><asp:Button ID="No" runat="server" Text="No" /></div>
+    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
+    <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
+    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
+    <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:Button ID="Auditing" runat="server" Text="Auditing" /></div>
+    <div><asp:Button ID="Escalations" runat="server" Text="Escalations" /></div>
+    <div><asp:Button ID="Notifications" runat="server" Text="Notifications" /></div>
+    <div><asp:Button ID="AgentAssignments" runat="server" Text="AgentAssignments" /></div>
+    <div><asp:Button ID="GroupAssignments" runat="server" Text="GroupAssignments" /></div>
+    <div><asp:Button ID="Categorizations" runat="server" Text="Categorizations" /></div>
+    <div><asp:Button ID="Groups" runat="server" Text="Groups" /></div>
+    <div><asp:Button ID="Agent" runat="server" Text="Agent" /></div>
+    <div><span class="cap">Keywords</span> <asp:DropDownList ID="Keywords" runat="server" /></div>
+    <div><asp:Label ID="Label2" runat="server" /></div>
+    <div><asp:Button ID="AddKeyword" runat="server" Text="AddKeyword" /></div>
+    <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:TextBox ID="NotificationCriteria" runat="server" /></div>
+    <div><span class="cap">FreeTextBox1</span> <FTB:FreeTextBox ID="FreeTextBox1" runat="server" /></div>
+  </form>
+</body>
+</html>
