@@ -47,7 +47,7 @@ Partial Class AssociationTypes
         Dim strSearchCriteria As String
         If EAModule.Items.Count < 1 Then
             EAModule.Items.Add(" ")
-            Dim obiBiz As Object = Server.CreateObject("EasyAccess.biz")
+            Dim obiBiz As Object = CreateObject("EasyAccess.biz")
             objRec = obiBiz.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If objRec.EOF = False Then objRec.MoveFirst()
 
@@ -61,7 +61,7 @@ Partial Class AssociationTypes
 
         If Status.Items.Count < 1 Then
             Status.Items.Add(" ")
-            Dim obiBiz As Object = Server.CreateObject("EasyAccess.biz")
+            Dim obiBiz As Object = CreateObject("EasyAccess.biz")
             objRec = obiBiz.getStatusList("AssociationType", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If objRec.EOF = False Then objRec.MoveFirst()
 

@@ -117,7 +117,7 @@ Public Class Audit
             BindData()
 
             Dim x As Object
-            x = Server.CreateObject("BizClass.NET")
+            x = CreateObject("BizClass.NET")
 
             Dim IncidentWorklogDS As DataSet
             IncidentWorklogDS = x.EAGet("IncidentWorkLog", _
@@ -145,7 +145,7 @@ Public Class Audit
             IncidentWorklogDS.Dispose()
 
             x = Nothing
-            x = Server.CreateObject("BizClass.NET")
+            x = CreateObject("BizClass.NET")
             Dim AttachmentsDS As DataSet
             AttachmentsDS = x.EAGet("Attachments", _
                 "EAModuleID", _
@@ -167,7 +167,7 @@ Public Class Audit
             AttachmentsDS.Dispose()
 
             x = Nothing
-            x = Server.CreateObject("BizClass.NET")
+            x = CreateObject("BizClass.NET")
             Dim ApprovalDS As DataSet
             ApprovalDS = x.EAGet("Approval", _
                 "ApprovalID", _
@@ -189,7 +189,7 @@ Public Class Audit
             ApprovalDS.Dispose()
 
             x = Nothing
-            x = Server.CreateObject("BizClass.NET")
+            x = CreateObject("BizClass.NET")
             Dim AttributesDS As DataSet
             AttributesDS = x.EAGet("Attribute", _
                 "AttributeID", _

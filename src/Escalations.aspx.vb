@@ -130,7 +130,7 @@ Public Class escalations
             Modules.Items.Add(" ")
             ' Each use creates a new late-bound EasyAccess.biz object and releases it by setting
             ' the variable to Nothing.
-            Dim biz As Object = Server.CreateObject("EasyAccess.biz")
+            Dim biz As Object = CreateObject("EasyAccess.biz")
             ' Only licensed modules are listed, at most 100, in ascending order. The fixed
             ' composite names follow, and several of them get extra join conditions in
             ' CheckCriteria.

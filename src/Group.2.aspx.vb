@@ -100,7 +100,7 @@ Partial Public Class Group
             If rcdSet.EOF Then
                 rcdSet.Close()
                 obj = Nothing
-                Exit Sub
+                GoTo NoContacts ' no contacts yet: go on filling the form
             End If
             rcdSet.MoveFirst()
             While Not rcdSet.EOF
@@ -109,6 +109,7 @@ Partial Public Class Group
             End While
             rcdSet.Close()
             obj = Nothing
+NoContacts:
         End If
 
         If GroupStatus.Items.Count < 1 Then
@@ -152,7 +153,7 @@ Partial Public Class Group
 
         If GroupManager.Items.Count < 1 Then
             GroupManager.Items.Add(" ")
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
             rcdSet = obj.getGroupMembers(2, Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rcdSet.EOF Then
                 rcdSet.MoveFirst()
@@ -232,7 +233,7 @@ Partial Public Class Group
             impCats = dbid.Text
             If GroupPermissions.Items.Count < 1 Then
                 GroupPermissions.Items.Add(" ")
-                obj = Server.CreateObject("EasyAccess.biz")
+                obj = CreateObject("EasyAccess.biz")
                 rcdSet = obj.getGroupPermissions(impCats, Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not rcdSet.EOF Then
                     rcdSet.MoveFirst()
@@ -247,7 +248,7 @@ Partial Public Class Group
 
             If GroupMembers.Items.Count < 1 Then
                 GroupMembers.Items.Add(" ")
-                obj = Server.CreateObject("EasyAccess.biz")
+                obj = CreateObject("EasyAccess.biz")
                 rcdSet = obj.getGroupMembers(impCats, Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not rcdSet.EOF Then
                     rcdSet.MoveFirst()
@@ -295,7 +296,7 @@ Partial Public Class Group
 
             If GroupName.Text = "Contacts" Then
                 If SelectAgent.Items.Count < 1 Then
-                    obj = Server.CreateObject("EasyAccess.biz")
+                    obj = CreateObject("EasyAccess.biz")
                     rcdSet = obj.getGroupMembers(impCats, Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If Not rcdSet.EOF Then
                         rcdSet.MoveFirst()

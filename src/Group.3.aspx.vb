@@ -91,7 +91,7 @@ Partial Public Class Group
             ' A blank first entry leaves no module preselected.
             SelectModule.Items.Add(" ")
             Dim ob
-            ob = Server.CreateObject("EasyAccess.biz")
+            ob = CreateObject("EasyAccess.biz")
             ' Only modules whose Status is 'Licensed' are requested, ordered by EAModule
             ' ascending. The caller's login type, login ID and session ID are passed along with
             ' the query.

@@ -403,7 +403,7 @@ Partial Public Class Group
         If GroupPermissions.Items.Count < 1 Then
             GroupPermissions.Items.Add(" ")
 
-            Save = Server.CreateObject("EasyAccess.biz")
+            Save = CreateObject("EasyAccess.biz")
             rs = Save.getGroupPermissions(GroupID, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
 
@@ -424,7 +424,7 @@ Partial Public Class Group
         ' first item.
         If GroupMembers.Items.Count < 1 Then
             GroupMembers.Items.Add(" ")
-            Save = Server.CreateObject("EasyAccess.biz")
+            Save = CreateObject("EasyAccess.biz")
             rs = Save.getGroupMembers(GroupID, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
 

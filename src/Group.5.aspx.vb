@@ -71,7 +71,7 @@ Partial Class Group
             SelectModule.Items.Add(" ")
 
             Dim as2 As Object
-            as2 = Server.CreateObject("EasyAccess.biz")
+            as2 = CreateObject("EasyAccess.biz")
             recordset1 = as2.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not recordset1.EOF Then
@@ -163,7 +163,7 @@ ErrorHandler:
             GroupMembers.Items.Add(" ")
 
             Dim as2 As Object
-            as2 = Server.CreateObject("EasyAccess.biz")
+            as2 = CreateObject("EasyAccess.biz")
             recordset1 = as2.getGroupMembers(groupID, Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not recordset1.EOF Then
                 recordset1.MoveFirst()
@@ -245,7 +245,7 @@ ErrorHandler:
         anAgentID = Replace(GroupMembers.SelectedItem.Value, "'", "''")
 
         Dim checkAgentMemberExists As Object
-        checkAgentMemberExists = Server.CreateObject("EasyAccess.biz")
+        checkAgentMemberExists = CreateObject("EasyAccess.biz")
         m_exists = checkAgentMemberExists.checkAgentMemberExists(anAgentID, aGroupID, Session("LoginType"), Session("LoginID"), Session.SessionID)
         checkAgentMemberExists = Nothing 'release the memory
 

@@ -45,7 +45,7 @@ Partial Public Class Group
         ' The list was just cleared, so this block always runs.
         If GroupMembers.Items.Count < 1 Then
             GroupMembers.Items.Add(" ")
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
             RS = obj.getGroupMembers(gid, Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not RS.EOF Then RS.MoveFirst()
             Do Until RS.EOF
@@ -62,7 +62,7 @@ Partial Public Class Group
         If GroupName.Text = "Contacts" Then
             If SelectAgent.Items.Count < 1 Then
                 SelectAgent.Items.Add(" ")
-                obj = Server.CreateObject("EasyAccess.biz")
+                obj = CreateObject("EasyAccess.biz")
                 RS = obj.getGroupMembers(gid, Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not RS.EOF Then RS.MoveFirst()
                 Do Until RS.EOF
@@ -232,7 +232,7 @@ ErrorHandler:
         ' The list was just cleared, so this block always runs.
         If GroupPermissions.Items.Count < 1 Then
             GroupPermissions.Items.Add(" ")
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
             RS = obj.getGroupPermissions(gid, Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not RS.EOF Then RS.MoveFirst()
             Do Until RS.EOF

@@ -119,7 +119,7 @@ ErrorHandlerWithoutTrace:
             ' The placeholder goes first so the list starts unselected and the empty-selection
             ' check can detect it.
             Me.GroupPermissions.Items.Add(" ")  'have to add blank space
-            objbiz = Server.CreateObject("EasyAccess.biz")
+            objbiz = CreateObject("EasyAccess.biz")
             rs = objbiz.getGroupPermissions(dbidx, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not rs.EOF Then

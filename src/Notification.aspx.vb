@@ -105,7 +105,7 @@ Public Class Notification
             Modules.Items.Add(" ")
 
             Modules.Items.Add("Approval")
-            model = Server.CreateObject("EasyAccess.biz")
+            model = CreateObject("EasyAccess.biz")
             oRs = model.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If not oRs.EOF Then
                 oRs.MoveFirst()

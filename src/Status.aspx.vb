@@ -57,7 +57,7 @@ Public Class Status
             ' filled only while empty, so it is built once rather than on every postback.
             EAModule.Items.Add("")
 
-            EAObj = Server.CreateObject("EasyAccess.biz")
+            EAObj = CreateObject("EasyAccess.biz")
 
             ' Only licensed modules, at most 1000, sorted ascending.
             EARecordSet = EAObj.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 1000, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)

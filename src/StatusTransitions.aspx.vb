@@ -454,7 +454,7 @@ NoTrace:
             ' The single-space first item is a placeholder that trims to blank, so Save rejects
             ' it.
             ToStatus.Items.Add(" ")
-            eaConnector = Server.CreateObject("EasyAccess.biz")
+            eaConnector = CreateObject("EasyAccess.biz")
             oRs = eaConnector.getStatusList(EAModule.SelectedItem.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
             eaConnector = Nothing
             If Not oRs.EOF Then
@@ -473,7 +473,7 @@ NoTrace:
             ' "Initial Create" is offered only as a From status, for transitions out of record
             ' creation.
             FromStatus.Items.Add("Initial Create")
-            eaConnector = Server.CreateObject("EasyAccess.biz")
+            eaConnector = CreateObject("EasyAccess.biz")
             oRs = eaConnector.getStatusList(EAModule.SelectedItem.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
             eaConnector = Nothing
             If Not oRs.EOF Then
@@ -488,7 +488,7 @@ NoTrace:
         End If
 
         If Not Trim(EAModule.SelectedItem.Text) = "" Then
-            eaConnector = Server.CreateObject("EasyAccess.biz")
+            eaConnector = CreateObject("EasyAccess.biz")
             ' This reads the module's StatusTransition flag from the EAModule table.
             oRs = eaConnector.eaget("EAModule", "StatusTransition", "EAModule='" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 9999, "StatusTransition Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             eaConnector = Nothing

@@ -83,7 +83,7 @@ Public Class auditing
 			'add blank entry before date entered
 			EAModule.Items.Add(" ")
 
-			oConn = Server.CreateObject("EasyAccess.biz")
+			oConn = CreateObject("EasyAccess.biz")
 			oRst = oConn.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 			If Not oRst.EOF Then
 				oRst.MoveFirst()

@@ -1,0 +1,85 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+''' <summary>Issue 3: the administration pages (groups, assignments, categorizations, statuses, notifications,
+''' escalations, auditing), each job from the login page as the administrator.</summary>
+Public Class AdministrationTests
+
+    ' A logged-in administrator on page Path.
+    Private Shared Function Admin(path As String) As WebSession
+        Dim s As New WebSession()
+        s.Login("admin", "admin")
+        s.GetPage(path)
+        Assert.Equal(Net.HttpStatusCode.OK, s.Status)
+        Return s
+    End Function
+
+    ' Clicks the grid link (ButtonColumn) whose text is Text on the page last fetched.
+    Private Shared Function Pick(s As WebSession, path As String, html As String, text As String, Optional grid As String = "DataGrid1") As String
+        For Each m As Match In Regex.Matches(html, "__doPostBack\(&#39;(" & grid & "[^&]*)&#39;,&#39;(.*?)&#39;\)""[^>]*>(.*?)</a>", RegexOptions.IgnoreCase)
+            If Net.WebUtility.HtmlDecode(m.Groups(3).Value) = text Then Return s.PostBack(path, Nothing, Nothing, m.Groups(1).Value, Net.WebUtility.HtmlDecode(m.Groups(2).Value))
+        Next
+        Throw New Xunit.Sdk.XunitException("no grid link " & text)
+    End Function
+
+    Private Shared Function Fields(ParamArray pairs() As String) As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For i = 0 To pairs.Length - 2 Step 2 : d(pairs(i)) = pairs(i + 1) : Next
+        Return d
+    End Function
+
+    ' The texts of a drop-down list's options.
+    Private Shared Function Options(html As String, name As String) As List(Of String)
+        Dim m = Regex.Match(html, "<select\b[^>]*name=""" & Regex.Escape(name) & """[^>]*>(.*?)</select>", RegexOptions.Singleline)
+        Return Regex.Matches(m.Groups(1).Value, "<option[^>]*>(.*?)</option>").Cast(Of Match)().Select(Function(o) Net.WebUtility.HtmlDecode(o.Groups(1).Value)).ToList()
+    End Function
+
+    ' The first value of a query as text, and as a count.
+    Private Shared Function Q(sql As String, ParamArray args() As Object) As String
+        Return Convert.ToString(WebSession.DbScalar(sql, args))
+    End Function
+
+    Private Shared Function N(sql As String, ParamArray args() As Object) As Long
+        Return Convert.ToInt64(WebSession.DbScalar(sql, args))
+    End Function
+
+    Private Shared Function Unique(prefix As String) As String
+        Return prefix & " " & DateTime.Now.Ticks.ToString().Substring(8)
+    End Function
+
+    <Fact> Public Sub GroupIsCreatedFoundChangedPrintedAndDeleted()
+        Const P = "Groups.aspx"
+        Dim s = Admin(P)
+        Dim name = Unique("T3 Group")
+        Assert.Contains("Please enter a Group Name", s.PostBack(P, Fields("GroupName", ""), "SaveGroup"))
+        s.PostBack(P, Fields("GroupName", name, "GroupStatus", "Active", "GroupComments", "first"), "SaveGroup")
+        Dim id = WebSession.DbScalar("SELECT GroupID FROM Groups WHERE GroupName = @p0", name)
+        Assert.NotNull(id)
+        ' Found by the search, then changed.
+        Dim html = s.PostBack(P, Fields("GroupName", name, "GroupStatus", " "), "Search")
+        Assert.Contains("1 of 1 Groups Found", html)
+        html = Pick(s, P, html, name)
+        Assert.Contains("value=""" & name & """", html)
+        s.PostBack(P, Fields("GroupComments", "changed"), "SaveGroup")
+        Assert.Equal("changed", Q("SELECT GroupComment FROM Groups WHERE GroupID = @p0", id))
+        ' A member added and removed.
+        Assert.Contains("admin", Options(s.PostBack(P, Fields("SelectAgent", "admin"), "AddAgenttoGroup"), "GroupMembers"))
+        s.PostBack(P, Fields("GroupMembers", "admin"), "DeleteAgentFromGroup")
+        Assert.DoesNotContain("admin", Options(s.PostBack(P, Fields("GroupMembers", "admin"), "Yesdeleteagent"), "GroupMembers"))
+        Assert.Equal(0L, N("SELECT count(*) FROM GroupMembers WHERE GroupID = @p0", id))
+        ' A permission added (twice: the second is refused) and removed.
+        Assert.Contains("Delete - Administration", Options(s.PostBack(P, Fields("SelectModule", "Administration", "SelectPermission", "Delete"), "AddPermissiontoGroup"), "GroupPermissions"))
+        Assert.Contains("already exists", s.PostBack(P, Fields("SelectModule", "Administration", "SelectPermission", "Delete"), "AddPermissiontoGroup"))
+        s.PostBack(P, Fields("GroupPermissions", "Delete - Administration"), "DeletePermissionfromGroup")
+        Assert.DoesNotContain("Delete - Administration", Options(s.PostBack(P, Fields("GroupPermissions", "Delete - Administration"), "YesDeletePermission"), "GroupPermissions"))
+        ' The print gives the report stand-in's PDF.
+        Assert.StartsWith("%PDF", s.PostBack(P, Nothing, "PrintGroupInfo"))
+        ' Deleted after the confirmation.
+        s.GetPage(P)
+        html = Pick(s, P, s.PostBack(P, Fields("GroupName", name, "GroupStatus", " "), "Search"), name)
+        s.PostBack(P, Nothing, "DeleteGroup")
+        s.PostBack(P, Nothing, "Yes")
+        Assert.Equal(0L, N("SELECT count(*) FROM Groups WHERE GroupID = @p0", id))
+    End Sub
+
+End Class
