@@ -66,7 +66,7 @@ Public Class AdministrationTests
         Assert.Contains("admin", Options(s.PostBack(P, Fields("SelectAgent", "admin"), "AddAgenttoGroup"), "GroupMembers"))
         s.PostBack(P, Fields("GroupMembers", "admin"), "DeleteAgentFromGroup")
         Assert.DoesNotContain("admin", Options(s.PostBack(P, Fields("GroupMembers", "admin"), "Yesdeleteagent"), "GroupMembers"))
-        Assert.Equal(0L, N("SELECT count(*) FROM GroupMembers WHERE GroupID = @p0", id))
+        Assert.True(N("SELECT count(*) FROM GroupMembers WHERE GroupID = @p0", id) = 0, "member removed")
         ' A permission added (twice: the second is refused) and removed.
         Assert.Contains("Delete - Administration", Options(s.PostBack(P, Fields("SelectModule", "Administration", "SelectPermission", "Delete"), "AddPermissiontoGroup"), "GroupPermissions"))
         Assert.Contains("already exists", s.PostBack(P, Fields("SelectModule", "Administration", "SelectPermission", "Delete"), "AddPermissiontoGroup"))
@@ -79,7 +79,34 @@ Public Class AdministrationTests
         html = Pick(s, P, s.PostBack(P, Fields("GroupName", name, "GroupStatus", " "), "Search"), name)
         s.PostBack(P, Nothing, "DeleteGroup")
         s.PostBack(P, Nothing, "Yes")
-        Assert.Equal(0L, N("SELECT count(*) FROM Groups WHERE GroupID = @p0", id))
+        Assert.True(N("SELECT count(*) FROM Groups WHERE GroupID = @p0", id) = 0, "group deleted")
+    End Sub
+
+    <Fact> Public Sub GroupAssignmentIsSavedChangedAndDeleted()
+        Const P = "GroupAssignments.aspx"
+        Dim product = Unique("T3Prod")
+        WebSession.DbScalar("INSERT INTO Categorizations (Product, Version, Platform, DB, Company, EAModule) VALUES (@p0, '1.0', 'Linux', 'PG', '', 'Incident')", product)
+        Try
+            Dim s = Admin(P)
+            ' The tier lists cascade from the module down.
+            Assert.Contains(product, Options(s.PostBack(P, Fields("EAModule", "Incident"), Nothing, "EAModule"), "Product"))
+            Assert.Contains("1.0", Options(s.PostBack(P, Fields("Product", product), Nothing, "Product"), "Version"))
+            Assert.Contains("Linux", Options(s.PostBack(P, Fields("Version", "1.0"), Nothing, "Version"), "Platform"))
+            Assert.Contains("PG", Options(s.PostBack(P, Fields("Platform", "Linux"), Nothing, "Platform"), "Database"))
+            Assert.Contains("Please select the Group to Assign", s.PostBack(P, Fields("AssignToGroup", " "), "SaveGroupAssignment"))
+            s.PostBack(P, Fields("AssignToGroup", "Management", "Database", "PG"), "SaveGroupAssignment")
+            Dim id = Q("SELECT GroupAssignmentID FROM GroupAssignments WHERE AssignProduct = @p0 AND GroupName = 'Management' AND AssignDatabase = 'PG'", product)
+            Assert.NotEqual("", id)
+            ' Picked from the grid, changed, then deleted after the confirmation.
+            Pick(s, P, s.GetPage(P), id)
+            s.PostBack(P, Fields("AssignToGroup", "Administrators"), "SaveGroupAssignment")
+            Assert.Equal("Administrators", Q("SELECT GroupName FROM GroupAssignments WHERE GroupAssignmentID = @p0", CInt(id)))
+            s.PostBack(P, Nothing, "DeleteGroupAssignment")
+            s.PostBack(P, Nothing, "Yes")
+            Assert.True(N("SELECT count(*) FROM GroupAssignments WHERE GroupAssignmentID = @p0", CInt(id)) = 0, "assignment deleted")
+        Finally
+            WebSession.DbScalar("DELETE FROM Categorizations WHERE Product = @p0", product)
+        End Try
     End Sub
 
 End Class
