@@ -20,7 +20,7 @@
     <div><asp:Label ID="AssignmentIDLabel" runat="server" Text="Assignment ID" /></div>
     <div><asp:TextBox ID="AssignmentID" runat="server" /></div>
     <div><asp:Label ID="EnabledLabel" runat="server" Text="Enabled" /></div>
-    <div><asp:RadioButtonList ID="Enabled" runat="server" /></div>
+    <div><asp:RadioButtonList ID="Enabled" runat="server" RepeatDirection="Horizontal"><asp:ListItem>TRUE</asp:ListItem><asp:ListItem>FALSE</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Button ID="ClearAgentAssignmentInfo" runat="server" Text="ClearAgentAssignmentInfo" /></div>
     <div><asp:Button ID="SaveAgentAssignment" runat="server" Text="SaveAgentAssignment" /></div>
     <div><asp:Button ID="DeleteAgentAssignment" runat="server" Text="DeleteAgentAssignment" /></div>

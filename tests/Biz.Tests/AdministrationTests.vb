@@ -109,4 +109,23 @@ Public Class AdministrationTests
         End Try
     End Sub
 
+    <Fact> Public Sub AgentAssignmentIsSavedChangedAndDeleted()
+        Const P = "AgentAssignments.aspx"
+        Dim criteria = "Priority = " & DateTime.Now.Ticks.ToString().Substring(10)
+        Dim s = Admin(P)
+        Assert.Contains("Please enter the Assignment Criteria", s.PostBack(P, Fields("EAModule", "Incident", "AssignmentCriteria", ""), "SaveAgentAssignment"))
+        Assert.Contains("Assignment Criteria is invalid", s.PostBack(P, Fields("EAModule", "Incident", "AssignmentCriteria", "Priority = (", "AssignToGroup", "Management"), "SaveAgentAssignment"))
+        s.PostBack(P, Fields("EAModule", "Incident", "AssignmentCriteria", criteria, "AssignToGroup", "Management"), "SaveAgentAssignment")
+        Dim id = Q("SELECT AssignmentID FROM AgentAssignments WHERE AssignmentCriteria = @p0 AND AssignmentGroup = 'Management' AND AssignmentType = 'Round Robin' AND Enabled = 'TRUE'", criteria)
+        Assert.NotEqual("", id)
+        ' Picked, made an individual assignment to admin, then deleted.
+        Pick(s, P, s.GetPage(P), id)
+        Assert.Contains("admin", Options(s.PostBack(P, Fields("AssignmentType", "Individual"), Nothing, "AssignmentType"), "AssignToGroup"))
+        s.PostBack(P, Fields("AssignToGroup", "admin"), "SaveAgentAssignment")
+        Assert.Equal("Individual admin", Q("SELECT AssignmentType || ' ' || AssignmentGroup FROM AgentAssignments WHERE AssignmentID = @p0", CInt(id)))
+        s.PostBack(P, Nothing, "DeleteAgentAssignment")
+        s.PostBack(P, Nothing, "Yes")
+        Assert.True(N("SELECT count(*) FROM AgentAssignments WHERE AssignmentID = @p0", CInt(id)) = 0, "assignment deleted")
+    End Sub
+
 End Class
