@@ -128,4 +128,21 @@ Public Class AdministrationTests
         Assert.True(N("SELECT count(*) FROM AgentAssignments WHERE AssignmentID = @p0", CInt(id)) = 0, "assignment deleted")
     End Sub
 
+    <Fact> Public Sub AgentLoginSessionIsListedAndForcedOut()
+        Const P = "AgentLogins.aspx"
+        WebSession.DbScalar("INSERT INTO Agents (AgentID, Name, AgentPassword, AgentStatus, Status, EMailAddress) VALUES ('t3agent', 'T3 Agent', 'pw', 'Available', 'Logged Out', 't3agent@localhost') ON CONFLICT DO NOTHING")
+        Dim agent As New WebSession()
+        agent.Login("t3agent", "pw")
+        Assert.Equal("Logged In", Q("SELECT Status FROM Agents WHERE AgentID = 't3agent'"))
+        Dim s = Admin(P)
+        Assert.Contains("Please select an Agent to Log Out", s.PostBack(P, Nothing, "LogAgentOut"))
+        Dim html = Pick(s, P, s.GetPage(P), "t3agent")
+        Assert.Contains("Logged In", html)
+        s.PostBack(s.Url.PathAndQuery, Nothing, "LogAgentOut")
+        Assert.Equal("Logged Out", Q("SELECT Status FROM Agents WHERE AgentID = 't3agent'"))
+        ' The forced-out agent's next page sends it to the login page.
+        agent.GetPage("AgentConsole.aspx")
+        Assert.Contains("Login.aspx", agent.Url.ToString())
+    End Sub
+
 End Class
