@@ -278,7 +278,7 @@ ErrorTrap:
         If e.CommandName = "AgentID_Click" Then
             Dim SelectedAgentName As String = Datagrid2.DataKeys(e.Item.ItemIndex)
             Session.Remove("HighlightedAgentID") 'These two lines of code keep track of the agent the user selects from the Datagrid and highlights it.
-            Session.Add("HighlightedAgentID", SelectedAgentName)
+            Session.Add("HighlightedAgentID", e.Item.ItemIndex) ' the row, as Page_Load reads it
             Session.Remove("RecordLockAgentID") 'These lines of code are used to place a record lock on the agent that has been currently selected to be viewed.
             Session.Add("RecordLockAgentID", SelectedAgentName)
             Session.Remove("AgentLookupDatagrid2PageIndex") 'This code keeps track of the Datagrid 2 page number before reloading the page.

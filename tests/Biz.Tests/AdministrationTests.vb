@@ -145,4 +145,17 @@ Public Class AdministrationTests
         Assert.Contains("Login.aspx", agent.Url.ToString())
     End Sub
 
+    <Fact> Public Sub AgentLookupHandsTheChosenGroupsAgentToTheIncident()
+        Const P = "AgentLookup.aspx"
+        WebSession.DbScalar("INSERT INTO Agents (AgentID, Name, AgentPassword, AgentStatus, Status) VALUES ('t3agent', 'T3 Agent', 'pw', 'Available', 'Logged Out') ON CONFLICT DO NOTHING")
+        WebSession.DbScalar("INSERT INTO GroupMembers (GroupID, AgentID) VALUES (2, 't3agent') ON CONFLICT DO NOTHING")
+        Dim s = Admin(P)
+        Dim html = Pick(s, P, s.GetPage(P), "Management")
+        Assert.Contains("Displaying Management Members.", html)
+        Pick(s, P, html, "t3agent", "Datagrid2")
+        ' The incident page takes the agent and group from the session (IncidentAssignedTo, IncidentAssignedToGroup).
+        s.PostBack(P, Nothing, "AssignAnalyst")
+        Assert.EndsWith("/Incident.aspx", s.Url.AbsolutePath)
+    End Sub
+
 End Class
