@@ -158,4 +158,32 @@ Public Class AdministrationTests
         Assert.EndsWith("/Incident.aspx", s.Url.AbsolutePath)
     End Sub
 
+    <Fact> Public Sub CategorizationIsSavedCopiedCascadedAndDeleted()
+        Const P = "Categorization.aspx"
+        Dim product = Unique("T3Cat")
+        Dim s = Admin(P)
+        Assert.Contains("Please enter the Tier1.", s.PostBack(P, Fields("Product", ""), "SaveCategorization"))
+        s.PostBack(P, Fields("Product", product, "Version", "v1", "Platform", "Lin", "Database", "PG", "EAModule", "Incident"), "SaveCategorization")
+        Dim first = Q("SELECT CategorizationID FROM Categorizations WHERE Product = @p0 AND Version = 'v1' AND Platform = 'Lin' AND DB = 'PG' AND EAModule = 'Incident'", product)
+        Assert.NotEqual("", first)
+        s.PostBack(P, Fields("Version", "v2"), "SaveCopyToNew")
+        Dim copy = Q("SELECT CategorizationID FROM Categorizations WHERE Product = @p0 AND Version = 'v2' AND DB = 'PG'", product)
+        Assert.NotEqual("", copy)
+        Assert.Equal("v1", Q("SELECT Version FROM Categorizations WHERE CategorizationID = @p0", CInt(first)))
+        ' The cascade: the module fills the products, a product its versions, and so on down.
+        s.GetPage(P)
+        Assert.Contains(product, Options(s.PostBack(P, Fields("EAModule", "Incident"), Nothing, "EAModule"), "ProductDropDown"))
+        Assert.Equal({"", "v1", "v2"}, Options(s.PostBack(P, Fields("ProductDropDown", product), Nothing, "ProductDropDown"), "VersionDropDown").ToArray())
+        Assert.Contains("Lin", Options(s.PostBack(P, Fields("VersionDropDown", "v1"), Nothing, "VersionDropDown"), "PlatformDropDown"))
+        Assert.Contains("PG", Options(s.PostBack(P, Fields("PlatformDropDown", "Lin"), Nothing, "PlatformDropDown"), "DatabaseDropDown"))
+        ' The copy is deleted after the confirmation; the first stays.
+        s.GetPage(P)
+        Pick(s, P, s.PostBack(P, Fields("Product", product, "Version", "v2", "Platform", "", "Database", "", "Company", ""), "Search"), copy)
+        s.PostBack(P, Nothing, "DeleteCategorization")
+        s.PostBack(P, Nothing, "Yes")
+        Assert.True(N("SELECT count(*) FROM Categorizations WHERE CategorizationID = @p0", CInt(copy)) = 0, "copy deleted")
+        Assert.True(N("SELECT count(*) FROM Categorizations WHERE CategorizationID = @p0", CInt(first)) = 1, "first kept")
+        WebSession.DbScalar("DELETE FROM Categorizations WHERE Product = @p0", product)
+    End Sub
+
 End Class
