@@ -390,7 +390,7 @@ ErrorHandler:
         ' DBID makes the next Save take the update branch.
         If Trim(DBID.Text) = "" Then
             FieldsArray(6) = "Status = 'Non-Licensed'"
-            theresult = bizEasyAccess.EASave("EAModule", "AssociationTypeID", FieldsArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            theresult = bizEasyAccess.EASave("EAModule", "EAModuleID", FieldsArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
             DBID.Text = theresult
         Else
             Dim RecordIDValue As Object

@@ -43,7 +43,7 @@ Public Class Status
             Session.Remove("LastPage")
             ' Stored only on the first load, so postbacks do not overwrite it; GoBack returns to
             ' this address.
-            Session.Add("LastPage", Request.UrlReferrer.ToString)
+            If Not IsNothing(Request.UrlReferrer) Then Session.Add("LastPage", Request.UrlReferrer.ToString)
         End If
 
         Dim EAObj

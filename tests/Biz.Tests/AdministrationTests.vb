@@ -186,4 +186,79 @@ Public Class AdministrationTests
         WebSession.DbScalar("DELETE FROM Categorizations WHERE Product = @p0", product)
     End Sub
 
+    <Fact> Public Sub StatusIsSavedChangedAndDeleted()
+        Const P = "Status.aspx"
+        Dim name = Unique("T3Stat")
+        Dim s = Admin(P)
+        Assert.Contains("Please enter the Status.", s.PostBack(P, Fields("StatusField", ""), "Save"))
+        ' Module Administration has no statuses of its own, so the new one is listed on the grid's first page.
+        s.PostBack(P, Fields("StatusField", name, "StatusValue", "9", "EAModule", "Administration"), "Save")
+        Dim id = Q("SELECT StatusID FROM Status WHERE Status = @p0 AND StatusValue = '9' AND EAModule = 'Administration'", name)
+        Assert.NotEqual("", id)
+        Pick(s, P, s.GetPage(P), id)
+        s.PostBack(P, Fields("StatusValue", "10"), "Save")
+        Assert.Equal("10", Q("SELECT StatusValue FROM Status WHERE StatusID = @p0", CInt(id)))
+        s.PostBack(P, Nothing, "Delete")
+        s.PostBack(P, Nothing, "Yes")
+        Assert.True(N("SELECT count(*) FROM Status WHERE StatusID = @p0", CInt(id)) = 0, "status deleted")
+    End Sub
+
+    <Fact> Public Sub StatusTransitionIsSavedEnforcedAndDeleted()
+        Const P = "StatusTransitions.aspx"
+        WebSession.DbScalar("DELETE FROM StatusTransition WHERE EAModule = 'Change' AND FromStatus = 'Rejected' AND ToStatus = 'Cancelled'")
+        Dim s = Admin(P)
+        Dim html = s.PostBack(P, Fields("EAModule", "Change"), Nothing, "EAModule")
+        Assert.Contains("Initial Create", Options(html, "FromStatus"))
+        Assert.Contains("Please enter the From Status.", s.PostBack(P, Fields("FromStatus", " "), "SaveAssociationType"))
+        s.PostBack(P, Fields("FromStatus", "Rejected", "ToStatus", "Cancelled"), "SaveAssociationType")
+        Dim id = Q("SELECT StatusTransitionID FROM StatusTransition WHERE EAModule = 'Change' AND FromStatus = 'Rejected' AND ToStatus = 'Cancelled'")
+        Assert.NotEqual("", id)
+        ' Enforcement of the module's transitions on, then off again.
+        s.PostBack(P, Fields("EAModule", "Change"), Nothing, "EAModule")
+        Try
+            Assert.Contains("Disable Change Status Transitions", s.PostBack(P, Nothing, "EnableTransitions"))
+            Assert.Equal("Enabled", Q("SELECT StatusTransition FROM EAModule WHERE EAModule = 'Change'"))
+            Assert.Contains("Enable Change Status Transitions", s.PostBack(P, Nothing, "EnableTransitions"))
+        Finally
+            WebSession.DbScalar("UPDATE EAModule SET StatusTransition = 'Disabled' WHERE EAModule = 'Change'")
+        End Try
+        Pick(s, P, s.GetPage(P), id)
+        s.PostBack(P, Nothing, "DeleteAssociationType")
+        s.PostBack(P, Nothing, "Yes")
+        Assert.True(N("SELECT count(*) FROM StatusTransition WHERE StatusTransitionID = @p0", CInt(id)) = 0, "transition deleted")
+    End Sub
+
+    <Fact> Public Sub AssociationTypeIsSavedChangedAndDeleted()
+        Const P = "AssociationTypes.aspx"
+        Dim name = Unique("AAT3")
+        Dim s = Admin(P)
+        Assert.Contains("Please enter the Primary Association Type.", s.PostBack(P, Fields("PrimaryAssociation", ""), "SaveAssociationType"))
+        s.PostBack(P, Fields("PrimaryAssociation", name, "SecondaryAssociationType", "Child", "EAModule", "Incident", "Status", "Valid"), "SaveAssociationType")
+        Dim id = Q("SELECT AssociationTypeID FROM AssociationType WHERE PrimaryAssociationType = @p0 AND SecondaryAssociationType = 'Child' AND EAModule = 'Incident' AND Status = 'Valid'", name)
+        Assert.NotEqual("", id)
+        Pick(s, P, s.GetPage(P), id)
+        s.PostBack(P, Fields("SecondaryAssociationType", "Kid"), "SaveAssociationType")
+        Assert.Equal("Kid", Q("SELECT SecondaryAssociationType FROM AssociationType WHERE AssociationTypeID = @p0", CInt(id)))
+        s.PostBack(P, Nothing, "DeleteAssociationType")
+        s.PostBack(P, Nothing, "Yes")
+        Assert.True(N("SELECT count(*) FROM AssociationType WHERE AssociationTypeID = @p0", CInt(id)) = 0, "association type deleted")
+    End Sub
+
+    <Fact> Public Sub ModuleIsSavedChangedAndDeleted()
+        Const P = "EAModules.aspx"
+        Dim name = "AAT3Mod" & DateTime.Now.Ticks.ToString().Substring(10)
+        Dim s = Admin(P)
+        Assert.Contains("Please enter the Module Name.", s.PostBack(P, Fields("ModuleName", ""), "SaveAssociationType"))
+        s.PostBack(P, Fields("ModuleName", name, "Description", "T3 module", "EAModuleIDColumn", "AAT3ModID", "Status", "Disabled", "RecordLocking", "Disabled", "RecordLockErrorMessage", "locked"), "SaveAssociationType")
+        ' A new module is saved unlicensed.
+        Dim id = Q("SELECT EAModuleID FROM EAModule WHERE EAModule = @p0 AND Status = 'Non-Licensed' AND EAModuleIDColumn = 'AAT3ModID'", name)
+        Assert.NotEqual("", id)
+        Pick(s, P, s.GetPage(P), id)
+        s.PostBack(P, Fields("Description", "changed"), "SaveAssociationType")
+        Assert.Equal("changed", Q("SELECT EAModuleDescription FROM EAModule WHERE EAModuleID = @p0", CInt(id)))
+        s.PostBack(P, Nothing, "DeleteAssociationType")
+        s.PostBack(P, Nothing, "Yes")
+        Assert.True(N("SELECT count(*) FROM EAModule WHERE EAModuleID = @p0", CInt(id)) = 0, "module deleted")
+    End Sub
+
 End Class
