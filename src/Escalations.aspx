@@ -21,7 +21,7 @@
     <div><asp:Label ID="CommentLabel" runat="server" Text="Comment" /></div>
     <div><asp:TextBox ID="Comment" runat="server" /></div>
     <div><asp:Label ID="EnabledLabel" runat="server" Text="Enabled" /></div>
-    <div><asp:RadioButtonList ID="Enabled" runat="server" /></div>
+    <div><asp:RadioButtonList ID="Enabled" runat="server" RepeatDirection="Horizontal"><asp:ListItem>TRUE</asp:ListItem><asp:ListItem>FALSE</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Label ID="EscalationIDLabel" runat="server" Text="Escalation ID" /></div>
     <div><asp:TextBox ID="EscalationID" runat="server" /></div>
     <div><asp:Label ID="EmailInformationLabel" runat="server" Text="Email Information" /></div>

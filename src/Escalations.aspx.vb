@@ -535,7 +535,7 @@ ErrHandler:
         If IsNothing(EscalationStopCriteria.Text) = False And EscalationStopCriteria.Text <> "" Then
             Fields(1) = "StopEscalationCriteria = '" & Replace(EscalationStopCriteria.Text, "'", "''") & "'"
         Else
-            Fields(1) = "StopEscalation = ''"
+            Fields(1) = "StopEscalationCriteria = ''"
         End If
         If IsNothing(Modules.SelectedItem) = False And Modules.SelectedItem.Text <> " " Then
             Fields(2) = "EAModule = '" & Replace(Modules.SelectedItem.Text, "'", "''") & "'"

@@ -20,7 +20,7 @@
     <div><asp:Label ID="ModuleLabel" runat="server" Text="Module" /></div>
     <div><span class="cap">Modules</span> <asp:DropDownList ID="Modules" runat="server" /></div>
     <div><asp:Label ID="EnabledLabel" runat="server" Text="Enabled" /></div>
-    <div><asp:RadioButtonList ID="Enabled" runat="server" /></div>
+    <div><asp:RadioButtonList ID="Enabled" runat="server" RepeatDirection="Horizontal"><asp:ListItem>TRUE</asp:ListItem><asp:ListItem>FALSE</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Label ID="NotificationsHelp" runat="server" /></div>
     <div><asp:Button ID="ClearNotificationInfo" runat="server" Text="ClearNotificationInfo" /></div>
     <div><asp:Button ID="SaveNotification" runat="server" Text="SaveNotification" /></div>

@@ -261,4 +261,46 @@ Public Class AdministrationTests
         Assert.True(N("SELECT count(*) FROM EAModule WHERE EAModuleID = @p0", CInt(id)) = 0, "module deleted")
     End Sub
 
+    <Fact> Public Sub NotificationRuleWithKeywordIsSavedChangedAndDeleted()
+        Const P = "Notifications.aspx"
+        Dim subject = Unique("T3 Notice")
+        Dim s = Admin(P)
+        Assert.Contains("Please enter the Notification Criteria.", s.PostBack(P, Fields("NotificationCriteria", ""), "SaveNotification"))
+        ' The keyword is added to Notify Whom.
+        Assert.Contains("value=""$AssignedTo$""", s.PostBack(P, Fields("Keywords", "$AssignedTo$", "NotifyWhom", ""), "AddKeyword"))
+        s.PostBack(P, Fields("NotificationCriteria", "Summary like 'T3N%'", "EmailSubject", subject, "FreeTextBox1", "Body $Summary$", "Modules", "Incident"), "SaveNotification")
+        Dim id = Q("SELECT NotificationID FROM Notifications WHERE EMailSubject = @p0 AND NotifyWho = '$AssignedTo$' AND EAModule = 'Incident' AND Enabled = 'TRUE'", subject)
+        Assert.NotEqual("", id)
+        Assert.Equal("<html><body>Body $Summary$</body></html>", Q("SELECT EMailBody FROM Notifications WHERE NotificationID = @p0", CInt(id)))
+        Pick(s, P, s.GetPage(P), id)
+        s.PostBack(P, Fields("NotifyWhom", "$AssignedTo$;t3@localhost"), "SaveNotification")
+        Assert.Equal("$AssignedTo$;t3@localhost", Q("SELECT NotifyWho FROM Notifications WHERE NotificationID = @p0", CInt(id)))
+        s.PostBack(P, Nothing, "DeleteNotification")
+        s.PostBack(P, Nothing, "Yes")
+        Assert.True(N("SELECT count(*) FROM Notifications WHERE NotificationID = @p0", CInt(id)) = 0, "notification deleted")
+    End Sub
+
+    <Fact> Public Sub EscalationRuleContinuousAndOneTimeIsSavedAndDeleted()
+        Const P = "Escalations.aspx"
+        Dim subject = Unique("T3 Escalation")
+        Dim s = Admin(P)
+        Assert.Contains("Please enter the Escalation Start Criteria.", s.PostBack(P, Fields("EscalationStartCriteria", ""), "SaveEscalation"))
+        s.PostBack(P, Fields("Continuous", "on"), Nothing, "Continuous")
+        s.PostBack(P, Fields("EscalationStartCriteria", "Status = 'Open'", "EscalationStopCriteria", "Status = 'Closed'", "EscalateAfter", "2", "EscalateAfterType", "Hours",
+                             "Modules", "Incident", "SendEMailAction", "on", "NotifyWhom", "$AssignedTo$", "EmailSubject", subject, "FreeTextBox2", "late"), "SaveEscalation")
+        ' The stop criteria is kept in StopEscalationCriteria, the column the page reads back.
+        Dim id = Q("SELECT EscalationID FROM Escalations WHERE EMailSubject = @p0 AND StopEscalationCriteria = 'Status = ''Closed''' AND Continuous = 'TRUE' AND OneTime = 'FALSE' AND NotifyAfter = 2", subject)
+        Assert.NotEqual("", id)
+        ' Made one-time: the two choices exclude each other.
+        Dim html = Pick(s, P, s.GetPage(P), id)
+        Assert.Contains("Status = &#39;Closed&#39;", html)
+        html = s.PostBack(P, Fields("OneTime", "on"), Nothing, "OneTime")
+        Assert.DoesNotMatch("name=""Continuous""[^>]*checked", html)
+        s.PostBack(P, Nothing, "SaveEscalation")
+        Assert.Equal("FALSE TRUE", Q("SELECT Continuous || ' ' || OneTime FROM Escalations WHERE EscalationID = @p0", CInt(id)))
+        s.PostBack(P, Nothing, "DeleteEscalation")
+        s.PostBack(P, Nothing, "Yes")
+        Assert.True(N("SELECT count(*) FROM Escalations WHERE EscalationID = @p0", CInt(id)) = 0, "escalation deleted")
+    End Sub
+
 End Class
