@@ -303,4 +303,20 @@ Public Class AdministrationTests
         Assert.True(N("SELECT count(*) FROM Escalations WHERE EscalationID = @p0", CInt(id)) = 0, "escalation deleted")
     End Sub
 
+    <Fact> Public Sub AuditedFieldIsAddedAndDeleted()
+        Const P = "Auditing.aspx"
+        WebSession.DbScalar("DELETE FROM AuditFields WHERE EAModule = 'Incident' AND AuditField = 'summary'")
+        Dim s = Admin(P)
+        Assert.Contains("Please select a Field to add to the Audit list.", s.PostBack(P, Fields("EAModule", " "), "SelectFieldToAuditButton"))
+        ' The module's columns come from sp_columns (answered from PostgreSQL's catalogue).
+        Assert.Contains("summary", Options(s.PostBack(P, Fields("EAModule", "Incident"), Nothing, "EAModule"), "SelectFieldtoAudit"))
+        s.PostBack(P, Fields("SelectFieldtoAudit", "summary"), "SelectFieldToAuditButton")
+        Dim id = Q("SELECT FieldAuditID FROM AuditFields WHERE EAModule = 'Incident' AND AuditField = 'summary'")
+        Assert.NotEqual("", id)
+        Assert.Contains("already being Audited", s.PostBack(P, Fields("SelectFieldtoAudit", "summary"), "SelectFieldToAuditButton"))
+        Pick(s, P, s.GetPage(P), id)
+        s.PostBack(P, Nothing, "DeleteAuditField")
+        Assert.True(N("SELECT count(*) FROM AuditFields WHERE FieldAuditID = @p0", CInt(id)) = 0, "audited field deleted")
+    End Sub
+
 End Class
