@@ -319,4 +319,30 @@ Public Class AdministrationTests
         Assert.True(N("SELECT count(*) FROM AuditFields WHERE FieldAuditID = @p0", CInt(id)) = 0, "audited field deleted")
     End Sub
 
+    <Theory>
+    <InlineData("Groups", "/Groups.aspx")>
+    <InlineData("GroupAssignments", "/GroupAssignments.aspx")>
+    <InlineData("AgentAssignments", "/AgentAssignments.aspx")>
+    <InlineData("Notifications", "/Notifications.aspx")>
+    <InlineData("Escalations", "/Escalations.aspx")>
+    <InlineData("Auditing", "/Auditing.aspx")>
+    <InlineData("Categorizations", "/Categorization.aspx")>
+    <InlineData("AssociationTypes", "/AssociationTypes.aspx")>
+    <InlineData("StatusTransitions", "/StatusTransitions.aspx")>
+    <InlineData("AgentLogins", "/AgentLogins.aspx")>
+    <InlineData("BizModules", "/EAModules.aspx")>
+    Public Sub AdministratorConsoleReachesThePage(link As String, page As String)
+        Dim s = Admin("AdministratorConsole.aspx")
+        Dim html = s.PostBack("AdministratorConsole.aspx", Nothing, Nothing, link)
+        Assert.Equal(page, s.Url.AbsolutePath, StringComparer.OrdinalIgnoreCase)
+        Assert.Equal(Net.HttpStatusCode.OK, s.Status)
+        Assert.Contains("<form", html)
+    End Sub
+
+    <Fact> Public Sub StatusIsReachedFromAssociationTypes()
+        Dim s = Admin("AssociationTypes.aspx")
+        Assert.Contains("Administration", Options(s.PostBack("AssociationTypes.aspx", Nothing, "StatusButton"), "EAModule"))
+        Assert.Equal("/Status.aspx", s.Url.AbsolutePath)
+    End Sub
+
 End Class
