@@ -168,7 +168,7 @@ Partial Class AlternateManagementConsole
             Dim GroupCounter
             GroupCounter = 0
             Dim testval As String
-            EAObj = Server.CreateObject("EasyAccess.biz")
+            EAObj = CreateObject("EasyAccess.biz")
             Rst = EAObj.EAGet("Groups", "GroupName", "1=1", 999, "GroupName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             'This section of code will get the list of workgroupIDs and put them into an array.
             If Rst.RecordCount < 1 Then

@@ -15,8 +15,8 @@
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
     <div><asp:Label ID="HeaderLabel" runat="server" /></div>
     <div><asp:Button ID="UpgradeDatabase" runat="server" Text="UpgradeDatabase" /></div>
-    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
-    <div><asp:Button ID="No" runat="server" Text="No" /></div>
+    <div><asp:Button ID="Yes" runat="server" Enabled="false" Text="Yes" /></div>
+    <div><asp:Button ID="No" runat="server" Enabled="false" Text="No" /></div>
   </form>
 </body>
 </html>

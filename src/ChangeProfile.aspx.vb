@@ -157,7 +157,7 @@ Public Class ChangeProfile
                 If AgentGroupList.Items.Count < 1 Then
                     AgentGroupList.Items.Add(" ")
                     '       Create a Biz Object
-                    LoginObject = Server.CreateObject("EasyAccess.biz")
+                    LoginObject = CreateObject("EasyAccess.biz")
                     '       Get a recordset object using the getAgentGroupList method
                     Results = LoginObject.getAgentGroupList(SearchTextPerms, Session("LoginType"), Session("LoginID"), Session.SessionID)
                     '       Check for incoming recordset
@@ -178,7 +178,7 @@ Public Class ChangeProfile
                 If AgentPermissions.Items.Count < 1 Then
                     AgentPermissions.Items.Add(" ")
                     '       Create a Biz Object
-                    LoginObject = Server.CreateObject("EasyAccess.biz")
+                    LoginObject = CreateObject("EasyAccess.biz")
                     '       Get a recordset object using the getAgentPermissionList method
                     Results = LoginObject.getAgentPermissionList(SearchTextPerms, Session("LoginType"), Session("LoginID"), Session.SessionID)
                     '       Check for incoming recordset

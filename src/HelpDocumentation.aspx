@@ -9,9 +9,9 @@
     <div><asp:Button ID="AddAttachment" runat="server" Text="AddAttachment" /></div>
     <div><asp:Button ID="ShowAttachment" runat="server" Text="ShowAttachment" /></div>
     <div><asp:Button ID="DeleteAttachment" runat="server" Text="DeleteAttachment" /></div>
-    <div><asp:Button ID="DeleteYes" runat="server" Text="DeleteYes" /></div>
+    <div><asp:Button ID="DeleteYes" runat="server" Enabled="false" Text="DeleteYes" /></div>
     <div><span class="cap">FileInput</span> <input type="file" id="FileInput" runat="server" /></div>
-    <div><asp:Button ID="DeleteNo" runat="server" Text="DeleteNo" /></div>
+    <div><asp:Button ID="DeleteNo" runat="server" Enabled="false" Text="DeleteNo" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
     <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>

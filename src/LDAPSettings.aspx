@@ -39,8 +39,8 @@
     <div><span class="cap">Description</span> <asp:TextBox ID="Description" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:Label ID="Label4" runat="server" /></div>
-    <div><asp:Button ID="No" runat="server" Text="No" /></div>
-    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="No" runat="server" Enabled="false" Text="No" /></div>
+    <div><asp:Button ID="Yes" runat="server" Enabled="false" Text="Yes" /></div>
     <div><asp:Button ID="DeleteLDAPSetting" runat="server" Text="DeleteLDAPSetting" /></div>
     <div><asp:Label ID="Label6" runat="server" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>

@@ -563,7 +563,7 @@ Error_Handler:
             Exit Sub
         Else
             Dim EA_ObjectDelete, RSetDelete As Object
-            EA_ObjectDelete = Server.CreateObject("EasyAccess.biz")
+            EA_ObjectDelete = CreateObject("EasyAccess.biz")
             RSetDelete = EA_ObjectDelete.EASQL("Delete from LDAPSettings where LDAPTarget = '" & Replace(Session("RecordLockLDAPSettingsID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
             EA_ObjectDelete = Nothing
 

@@ -178,7 +178,7 @@ Public Class ManagementAdminConsole
             AssignedToGroup.Items.Clear()
             AssignedToGroup.Items.Add(" ")
 
-            oBiz = Server.CreateObject("EasyAccess.biz")
+            oBiz = CreateObject("EasyAccess.biz")
 
             rs = oBiz.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
 

@@ -328,7 +328,7 @@ L0:
         NotifyEAID = NewWhiteboardID
         NotifyAgentID = CStr(Session("LoginID"))
 
-        obj = Server.CreateObject("BizClass.NET")
+        obj = CreateObject("BizClass.NET")
         NotificationRequired = obj.CheckNotificationCriteria(NotifyEAID, NotifyAgentID, "WhiteBoard", Session("LoginType"), Session("LoginID"), Session.SessionID)
         obj = Nothing
 

@@ -12,8 +12,8 @@
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="NotepadID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
-    <div><asp:Button ID="No" runat="server" Text="No" /></div>
-    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="No" runat="server" Enabled="false" Text="No" /></div>
+    <div><asp:Button ID="Yes" runat="server" Enabled="false" Text="Yes" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
     <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>

@@ -17,8 +17,8 @@
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="EAModuleID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
-    <div><asp:Button ID="No" runat="server" Text="No" /></div>
-    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="No" runat="server" Enabled="false" Text="No" /></div>
+    <div><asp:Button ID="Yes" runat="server" Enabled="false" Text="Yes" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
     <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
@@ -35,8 +35,8 @@
     <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
     <div><asp:Button ID="SystemMessages" runat="server" Text="SystemMessages" /></div>
     <div><asp:RadioButtonList ID="RecordLockingEnabled" runat="server" /></div>
-    <div><asp:Button ID="AllYes" runat="server" Text="AllYes" /></div>
-    <div><asp:Button ID="AllNo" runat="server" Text="AllNo" /></div>
+    <div><asp:Button ID="AllYes" runat="server" Enabled="false" Text="AllYes" /></div>
+    <div><asp:Button ID="AllNo" runat="server" Enabled="false" Text="AllNo" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><span class="cap">dbid</span> <asp:TextBox ID="dbid" runat="server" /></div>

@@ -71,7 +71,7 @@
     <div><asp:Label ID="Label12" runat="server" /></div>
     <div><asp:Label ID="Label13" runat="server" /></div>
     <div><asp:Label ID="Label14" runat="server" /></div>
-    <div><span class="cap">Tracing</span> <asp:DropDownList ID="Tracing" runat="server" /></div>
+    <div><span class="cap">Tracing</span> <asp:DropDownList ID="Tracing" runat="server"><asp:ListItem>True</asp:ListItem><asp:ListItem>False</asp:ListItem></asp:DropDownList></div>
     <div><asp:Label ID="Label15" runat="server" /></div>
     <div><span class="cap">LDAPContact</span> <asp:DropDownList ID="LDAPContact" runat="server" /></div>
     <div><asp:Label ID="Label16" runat="server" /></div>

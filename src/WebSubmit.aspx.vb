@@ -4,7 +4,6 @@ Option Explicit On
 Imports System.Web.UI.Page
 Imports System.Web.UI.Control
 Imports System.Web.UI.WebControls
-Imports System.Web.HttpServerUtility
 Imports System.Web.HttpBrowserCapabilities
 Imports System.Web
 Imports System.Web.UI.HTMLControls
@@ -104,7 +103,7 @@ Public Class WebSubmit
 
         'This section ensures that the Tool is properly payed for as set in EasyAccess.biz
         Dim myData2 As Recordset = New Recordset
-        myData = Server.CreateObject("EasyAccess.biz")
+        myData = CreateObject("EasyAccess.biz")
         myData2 = myData.EAGet("EAConfiguration", "ReservedField1, Version", "ConfigurationID = 1", 1, "ConfigurationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not myData2.EOF Then
             myData2.MoveFirst()
@@ -137,7 +136,7 @@ Public Class WebSubmit
         'Determine what States have been listed in EasyAccess.biz
         If State.Items.Count < 1 Then
             State.Items.Add(" ")
-            myData = Server.CreateObject("EasyAccess.biz")
+            myData = CreateObject("EasyAccess.biz")
             myData2 = myData.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not myData2.EOF Then myData2.MoveFirst()
             Do While Not myData2.EOF
@@ -151,7 +150,7 @@ Public Class WebSubmit
         'Determine what Priorities have been listed in EasyAccess.biz
         If Priority.Items.Count < 1 Then
             Priority.Items.Add(" ")
-            myData = Server.CreateObject("EasyAccess.biz")
+            myData = CreateObject("EasyAccess.biz")
             myData2 = myData.getPriorityList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
             myData2.Sort = "PriorityID Asc"
             If Not myData2.EOF Then myData2.MoveFirst()
@@ -166,7 +165,7 @@ Public Class WebSubmit
         'Get Products from EasyAccess.biz
         If Product.Items.Count < 1 Then
             Product.Items.Add(" ")
-            myData = Server.CreateObject("EasyAccess.biz")
+            myData = CreateObject("EasyAccess.biz")
             myData2 = myData.getProductlist("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not myData2.EOF Then myData2.MoveFirst()
             Do While Not myData2.EOF
@@ -508,7 +507,7 @@ ErrorHandler:
             Version.Items.Clear()
             Version.Items.Add(" ")
             Dim strTempVersion As String = ""
-            myData = Server.CreateObject("EasyAccess.biz")
+            myData = CreateObject("EasyAccess.biz")
             myData2 = myData.EAGet("Categorizations", "Version", "Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '')  or ( Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))", 9999, "Version Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not myData2.EOF Then myData2.MoveFirst()
             Do While Not myData2.EOF
@@ -631,7 +630,7 @@ ErrorHandler:
         Database.Items.Add(" ")
         If Not IsNothing(Product.SelectedItem) And Not IsNothing(Version.SelectedItem) Then
             Dim strTempPlatform As String = ""
-            myData = Server.CreateObject("EasyAccess.biz")
+            myData = CreateObject("EasyAccess.biz")
             myData2 = myData.EAGet("Categorizations", "Platform", "Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not myData2.EOF Then myData2.MoveFirst()
             Do While Not myData2.EOF
@@ -728,7 +727,7 @@ ErrorHandler:
         myData2 = New Recordset
         If Not IsNothing(Product.SelectedItem) And Not IsNothing(Version.SelectedItem) And Not IsNothing(Platform.SelectedItem) Then
             Dim strTempDatabase As String = ""
-            myData = Server.CreateObject("EasyAccess.biz")
+            myData = CreateObject("EasyAccess.biz")
             myData2 = myData.EAGet("Categorizations", "DB", "Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And (Company = '" & Trim(Replace(CompanyName.Text, "'", "''")) & "' or Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))", 9999, "DB Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not myData2.EOF Then myData2.MoveFirst()
             Do While Not myData2.EOF
@@ -797,7 +796,7 @@ ErrorHandler:
     Public Function GetServerTime() As DateTime
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         Dim myBiz As Object
-        myBiz = Server.CreateObject("EasyAccess.biz")
+        myBiz = CreateObject("EasyAccess.biz")
         Dim ServerTime As DateTime
         ServerTime = myBiz.GetServerTime
         myBiz = Nothing
@@ -911,7 +910,7 @@ ErrorHandler:
 
         Product.Items.Clear()
         Product.Items.Add(" ")
-        Dim myData As Object = Server.CreateObject("EasyAccess.biz")
+        Dim myData As Object = CreateObject("EasyAccess.biz")
         Dim myData2 As Recordset = myData.getProductList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not myData2.EOF Then myData2.MoveFirst()
         Do While Not myData2.EOF

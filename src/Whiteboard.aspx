@@ -15,7 +15,7 @@
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><asp:TextBox ID="WhiteboardID" runat="server" /></div>
     <div><asp:Label ID="WhiteboardIDLabel" runat="server" /></div>
-    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="Yes" runat="server" Enabled="false" Text="Yes" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
@@ -29,14 +29,14 @@
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
     <div><asp:Button ID="ClearMessageBoard" runat="server" Text="ClearMessageBoard" /></div>
-    <div><asp:Button ID="ClearYes" runat="server" Text="ClearYes" /></div>
-    <div><asp:Button ID="ClearNo" runat="server" Text="ClearNo" /></div>
+    <div><asp:Button ID="ClearYes" runat="server" Enabled="false" Text="ClearYes" /></div>
+    <div><asp:Button ID="ClearNo" runat="server" Enabled="false" Text="ClearNo" /></div>
     <div><asp:Button ID="ShowAgents" runat="server" Text="ShowAgents" /></div>
     <div><asp:Button ID="ShowContacts" runat="server" Text="ShowContacts" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Literal ID="Literal1" runat="server" /></div>
-    <div><asp:Button ID="DeleteNo" runat="server" Text="DeleteNo" /></div>
+    <div><asp:Button ID="DeleteNo" runat="server" Enabled="false" Text="DeleteNo" /></div>
   </form>
 </body>
 </html>

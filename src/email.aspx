@@ -49,8 +49,8 @@
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="EMailSettingsID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Button ID="SaveSettings" runat="server" Text="SaveSettings" /></div>
-    <div><asp:Button ID="No" runat="server" Text="No" /></div>
-    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="No" runat="server" Enabled="false" Text="No" /></div>
+    <div><asp:Button ID="Yes" runat="server" Enabled="false" Text="Yes" /></div>
     <div><asp:Button ID="Clear" runat="server" Text="Clear" /></div>
     <div><asp:Button ID="DeleteEMailSetting" runat="server" Text="DeleteEMailSetting" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>

@@ -383,7 +383,7 @@ L0:
             Exit Sub
         Else
             Dim dbAction As Object
-            Dim EVSQLc As Object = Server.CreateObject("EasyAccess.biz")
+            Dim EVSQLc As Object = CreateObject("EasyAccess.biz")
             dbAction = EVSQLc.EASQL("Delete from EMailSettings where EMailSettingsID = " & Session("RecordLockEMailSettingsID"), Session("LoginType"), Session("LoginID"), Session.SessionID)
             EVSQLc = Nothing
         End If
