@@ -7,11 +7,11 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><asp:Label ID="InstallTimeLabel" runat="server" Text="Install Time" /></div>
-    <div><asp:TextBox ID="InstallTime" runat="server" /></div>
+    <div><asp:TextBox ID="InstallTime" runat="server" ReadOnly="true" /></div>
     <div><asp:Label ID="ComputerNameLabel" runat="server" Text="Computer Name" /></div>
-    <div><asp:TextBox ID="ComputerName" runat="server" /></div>
+    <div><asp:TextBox ID="ComputerName" runat="server" ReadOnly="true" /></div>
     <div><asp:Label ID="EAKeyLabel" runat="server" Text="EA Key" /></div>
-    <div><asp:TextBox ID="EAKey" runat="server" /></div>
+    <div><asp:TextBox ID="EAKey" runat="server" ReadOnly="true" /></div>
     <div><asp:Label ID="LicenseLabel" runat="server" Text="License" /></div>
     <div><asp:TextBox ID="License" runat="server" /></div>
     <div><asp:Button ID="SaveLicense" runat="server" Text="SaveLicense" /></div>
@@ -34,7 +34,7 @@
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="C1" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
-    <div><span class="cap">EAModule</span> <asp:TextBox ID="EAModule" runat="server" /></div>
+    <div><span class="cap">EAModule</span> <asp:TextBox ID="EAModule" runat="server" ReadOnly="true" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
     <div><span class="cap">LicenseCount</span> <asp:TextBox ID="LicenseCount" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>

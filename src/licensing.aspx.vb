@@ -150,6 +150,22 @@ ErrorHandler:
             Response.Redirect("Login.aspx")
         End If
 
+        ' Install time, computer name (module key) and EAKey are the licence utility's values: they are
+        ' read from the stored row, not taken from the form (Mono keeps what is posted into a ReadOnly box).
+        Dim objStored As ADODB.Recordset
+        If Session("RecordLockLicenseID") = 1 Then
+            objStored = CreateObject("BeldaLia.biz").EAGet("EAConfiguration", "InstallTime, ComputerName as C3, EAKey", "ConfigurationID = 1", 1, "ConfigurationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Else
+            objStored = CreateObject("BeldaLia.biz").EAGet("License", "InstallTime, ModuleKey as C3, EAKey", "LicenseID = " & CLng(Val(Session("RecordLockLicenseID") & "")), 1, "LicenseID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        End If
+        InstallTime.Text = "" : ComputerName.Text = "" : EAKey.Text = ""
+        If objStored.EOF = False Then
+            InstallTime.Text = objStored.Fields("InstallTime").Value & ""
+            ComputerName.Text = objStored.Fields("C3").Value & ""
+            EAKey.Text = objStored.Fields("EAKey").Value & ""
+        End If
+        objStored.Close()
+
         If InstallTime.Text Is Nothing Or Trim(InstallTime.Text) = "" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Install Time is Missing. Please contact .Biz support. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
@@ -173,7 +189,7 @@ ErrorHandler:
                 strCriteria = "ConfigurationID = " & Session("RecordLockLicenseID")
                 vFieldID = Session("RecordLockLicenseID")
                 strLoginID = Session("LoginID")
-                vFieldValues(0) = "License = " & License.Text
+                vFieldValues(0) = "License = '" & Replace(License.Text, "'", "''") & "'"
                 vFieldValues(1) = "LicenseCount = " & LicenseCount.Text
                 Dim objRecordset As Object = CreateObject("BeldaLia.biz")
                 vResult = objRecordset.EAUpdate(vFieldID, "EAConfiguration", strCriteria, strLoginID, vFieldValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -183,7 +199,7 @@ ErrorHandler:
                 strCriteria = "LicenseID = " & Session("RecordLockLicenseID")
                 vFieldID = Session("RecordLockLicenseID")
                 strLoginID = Session("LoginID")
-                vFieldValues(0) = "License = " & License.Text
+                vFieldValues(0) = "License = '" & Replace(License.Text, "'", "''") & "'"
                 If Not License.Text = "0" Then
                     vFieldValues(1) = "LicenseExpiry = NULL"
                 End If

@@ -27,6 +27,12 @@ Public Class SettingsTests
         Return d
     End Function
 
+    ' A query's first value as text ("" for none or NULL).
+    Private Shared Function DbText(sql As String, ParamArray args() As Object) As String
+        Dim v = WebSession.DbScalar(sql, args)
+        Return If(v Is Nothing OrElse IsDBNull(v), "", v.ToString())
+    End Function
+
     Private Shared Function Admin() As WebSession
         Dim s As New WebSession()
         s.Login("admin", "admin")
@@ -73,6 +79,51 @@ Public Class SettingsTests
         s.PostBack("EMail.aspx", Nothing, "Yes")
         Assert.Null(WebSession.DbScalar("SELECT EMailSettingsID FROM EMailSettings WHERE SMTPServer = '127.0.0.77'"))
         Assert.NotNull(WebSession.DbScalar("SELECT EMailSettingsID FROM EMailSettings WHERE EMailSettingsID = 1"))
+    End Sub
+
+    ' ---- LDAP connection rows ----
+
+    <Fact> Public Sub LdapConnectionRowIsSavedAndDeleted()
+        Dim s = Admin()
+        s.GetPage("LDAPSettings.aspx")
+        Dim html = s.PostBack("LDAPSettings.aspx", Fields("LDAPServer", "ldap.test4", "LDAPUser", "cn=t4", "LDAPUserPassword", "a", "ConfirmationPassword", "b", "Description", "Test4 LDAP"), "SaveSettings")
+        Assert.Contains("different than the Confirmation Password", Messages(html))
+        html = s.PostBack("LDAPSettings.aspx", Fields("LDAPServer", "ldap.test4", "LDAPUser", "cn=t4", "LDAPUserPassword", "a", "ConfirmationPassword", "a", "Description", "Test4 LDAP"), "SaveSettings")
+        Assert.Equal("ldap.test4", DbText("SELECT LDAPServer FROM LDAPSettings WHERE LDAPTarget = 'Test4 LDAP'"))
+        s.PostBack("LDAPSettings.aspx", Nothing, Nothing, LinkTarget(html, "Test4 LDAP"))
+        s.PostBack("LDAPSettings.aspx", Nothing, "DeleteLDAPSetting")
+        s.PostBack("LDAPSettings.aspx", Nothing, "Yes")
+        Assert.Null(WebSession.DbScalar("SELECT LDAPServer FROM LDAPSettings WHERE LDAPTarget = 'Test4 LDAP'"))
+    End Sub
+
+    ' ---- Licensing ----
+
+    <Fact> Public Sub LicencePageListsTheRowsAndSavesAKey()
+        Try
+            Dim s = Admin()
+            Dim html = s.GetPage("Licensing.aspx")
+            Assert.Contains("User Licenses", html)
+            Assert.Contains("Incident", html)
+            html = s.PostBack("Licensing.aspx", Nothing, Nothing, LinkTarget(html, "2"))
+            Assert.Equal("Incident", WebSession.FormValues(html)("EAModule"))
+            html = s.PostBack("Licensing.aspx", Fields("License", ""), "SaveLicense")
+            Assert.Contains("Please enter the License Key", Messages(html))
+            s.PostBack("Licensing.aspx", Fields("License", "KEY-4-TEST"), "SaveLicense")
+            Assert.Equal("KEY-4-TEST", DbText("SELECT License FROM License WHERE LicenseID = 2"))
+        Finally
+            Exec("UPDATE License SET License = '0' WHERE LicenseID = 2")
+        End Try
+    End Sub
+
+    <Fact> Public Sub LicencePageTakesNoServerKeyWithoutTheUtilitysValues()
+        ' The server row's computer name and EAKey come from the licence utility, which is absent: a key
+        ' typed with made-up values is refused and the trial stays in force.
+        Dim s = Admin()
+        Dim html = s.GetPage("Licensing.aspx")
+        s.PostBack("Licensing.aspx", Nothing, Nothing, LinkTarget(html, "1"))
+        html = s.PostBack("Licensing.aspx", Fields("License", "ANY", "ComputerName", "me", "EAKey", "mine"), "SaveLicense")
+        Assert.Contains("Computer name is missing", Messages(html))
+        Assert.True(IsDBNull(WebSession.DbScalar("SELECT License FROM EAConfiguration WHERE ConfigurationID = 1")))
     End Sub
 
 End Class
