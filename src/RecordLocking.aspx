@@ -34,7 +34,7 @@
     <div><asp:Button ID="Licensing" runat="server" Text="Licensing" /></div>
     <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
     <div><asp:Button ID="SystemMessages" runat="server" Text="SystemMessages" /></div>
-    <div><asp:RadioButtonList ID="RecordLockingEnabled" runat="server" /></div>
+    <div><asp:RadioButtonList ID="RecordLockingEnabled" runat="server"><asp:ListItem>Yes</asp:ListItem><asp:ListItem>No</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Button ID="AllYes" runat="server" Enabled="false" Text="AllYes" /></div>
     <div><asp:Button ID="AllNo" runat="server" Enabled="false" Text="AllNo" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>

@@ -126,4 +126,34 @@ Public Class SettingsTests
         Assert.True(IsDBNull(WebSession.DbScalar("SELECT License FROM EAConfiguration WHERE ConfigurationID = 1")))
     End Sub
 
+    ' ---- Record locks ----
+
+    <Fact> Public Sub RecordLockIsReleasedAllLocksReleasedAndPolicySaved()
+        Dim before = DbText("SELECT LockTimeout FROM RecordLockConfiguration WHERE RecordLockConfigurationID = 1")
+        Exec("INSERT INTO RecordLock (EAModule, EAModuleID, LockOwner) VALUES ('Incident', 914001, 'admin'), ('Change', 914002, 'admin')")
+        Try
+            Dim s = Admin()
+            Dim html = s.GetPage("RecordLocking.aspx")
+            html = s.PostBack("RecordLocking.aspx", Nothing, "DeleteRecordLock")
+            Assert.Contains("Please select a Record Lock", Messages(html))
+            s.PostBack("RecordLocking.aspx", Nothing, Nothing, LinkTarget(html, "914001"))
+            Dim page = s.Url.PathAndQuery
+            s.PostBack(page, Nothing, "DeleteRecordLock")
+            s.PostBack(page, Nothing, "Yes")
+            Assert.Equal("0", DbText("SELECT count(*) FROM RecordLock WHERE EAModuleID = 914001"))
+            Assert.Equal("1", DbText("SELECT count(*) FROM RecordLock WHERE EAModuleID = 914002"))
+            html = s.PostBack(page, Fields("RecordLockTimeoutInterval", "soon"), "SaveRecordLockConfig")
+            Assert.Contains("whole number in Minutes", Messages(html))
+            s.PostBack(page, Fields("RecordLockTimeoutInterval", "41", "RecordLockingEnabled", "Yes"), "SaveRecordLockConfig")
+            Assert.Equal("41", DbText("SELECT LockTimeout FROM RecordLockConfiguration WHERE RecordLockConfigurationID = 1"))
+            Assert.Equal("41", WebSession.FormValues(Admin().GetPage("RecordLocking.aspx"))("RecordLockTimeoutInterval"))
+            s.PostBack(page, Nothing, "DeleteAllRecordLocks")
+            s.PostBack(page, Nothing, "AllYes")
+            Assert.Equal("0", DbText("SELECT count(*) FROM RecordLock WHERE EAModuleID IN (914001, 914002)"))
+        Finally
+            Exec("DELETE FROM RecordLock WHERE EAModuleID IN (914001, 914002)")
+            Exec("UPDATE RecordLockConfiguration SET LockTimeout = @p0 WHERE RecordLockConfigurationID = 1", before)
+        End Try
+    End Sub
+
 End Class
