@@ -39,6 +39,15 @@ Public Class SettingsTests
         Return s
     End Function
 
+    ' A plain agent (no groups, so no administrator) that can log in with Password.
+    Private Shared Function NewAgent(id As String, password As String) As WebSession
+        Exec("DELETE FROM Agents WHERE AgentID = @p0", id)
+        Exec("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress) VALUES (@p0, @p0, @p1, 'Logged Out', 'English', @p0 || '@localhost')", id, password)
+        Dim s As New WebSession()
+        s.Login(id, password)
+        Return s
+    End Function
+
     Private Shared Sub Exec(sql As String, ParamArray args() As Object)
         Using c = WebSession.Db(), cmd As New Npgsql.NpgsqlCommand(sql, c)
             For i = 0 To args.Length - 1 : cmd.Parameters.AddWithValue("p" & i, args(i)) : Next
@@ -130,18 +139,18 @@ Public Class SettingsTests
 
     <Fact> Public Sub RecordLockIsReleasedAllLocksReleasedAndPolicySaved()
         Dim before = DbText("SELECT LockTimeout FROM RecordLockConfiguration WHERE RecordLockConfigurationID = 1")
-        Exec("INSERT INTO RecordLock (EAModule, EAModuleID, LockOwner) VALUES ('Incident', 914001, 'admin'), ('Change', 914002, 'admin')")
+        Exec("INSERT INTO RecordLock (EAModule, EAModuleID, LockOwner) VALUES ('Incident', -4101, 'admin'), ('Change', -4102, 'admin')")
         Try
             Dim s = Admin()
             Dim html = s.GetPage("RecordLocking.aspx")
             html = s.PostBack("RecordLocking.aspx", Nothing, "DeleteRecordLock")
             Assert.Contains("Please select a Record Lock", Messages(html))
-            s.PostBack("RecordLocking.aspx", Nothing, Nothing, LinkTarget(html, "914001"))
+            s.PostBack("RecordLocking.aspx", Nothing, Nothing, LinkTarget(html, "-4101"))
             Dim page = s.Url.PathAndQuery
             s.PostBack(page, Nothing, "DeleteRecordLock")
             s.PostBack(page, Nothing, "Yes")
-            Assert.Equal("0", DbText("SELECT count(*) FROM RecordLock WHERE EAModuleID = 914001"))
-            Assert.Equal("1", DbText("SELECT count(*) FROM RecordLock WHERE EAModuleID = 914002"))
+            Assert.Equal("0", DbText("SELECT count(*) FROM RecordLock WHERE EAModuleID = -4101"))
+            Assert.Equal("1", DbText("SELECT count(*) FROM RecordLock WHERE EAModuleID = -4102"))
             html = s.PostBack(page, Fields("RecordLockTimeoutInterval", "soon"), "SaveRecordLockConfig")
             Assert.Contains("whole number in Minutes", Messages(html))
             s.PostBack(page, Fields("RecordLockTimeoutInterval", "41", "RecordLockingEnabled", "Yes"), "SaveRecordLockConfig")
@@ -149,10 +158,85 @@ Public Class SettingsTests
             Assert.Equal("41", WebSession.FormValues(Admin().GetPage("RecordLocking.aspx"))("RecordLockTimeoutInterval"))
             s.PostBack(page, Nothing, "DeleteAllRecordLocks")
             s.PostBack(page, Nothing, "AllYes")
-            Assert.Equal("0", DbText("SELECT count(*) FROM RecordLock WHERE EAModuleID IN (914001, 914002)"))
+            Assert.Equal("0", DbText("SELECT count(*) FROM RecordLock WHERE EAModuleID IN (-4101, -4102)"))
         Finally
-            Exec("DELETE FROM RecordLock WHERE EAModuleID IN (914001, 914002)")
+            Exec("DELETE FROM RecordLock WHERE EAModuleID IN (-4101, -4102)")
             Exec("UPDATE RecordLockConfiguration SET LockTimeout = @p0 WHERE RecordLockConfigurationID = 1", before)
+        End Try
+    End Sub
+
+    ' ---- System messages, upgrade, about ----
+
+    <Fact> Public Sub SystemMessageIsSavedAndShown()
+        Dim s = Admin()
+        Dim html = s.GetPage("SystemMessages.aspx")
+        Dim old = WebSession.FormValues(html)
+        Try
+            html = s.PostBack("SystemMessages.aspx", Fields("TopFlashMessage", "Maintenance tonight", "BottomFlashMessage", "From 22:00"), "SaveFlashMessage")
+            Assert.Equal("Maintenance tonight", WebSession.FormValues(Admin().GetPage("SystemMessages.aspx"))("TopFlashMessage"))
+            Assert.Equal("From 22:00", WebSession.FormValues(html)("BottomFlashMessage"))
+            Assert.Contains("must be an Administrator", Messages(NewAgent("t4sysmsg", "pw").GetPage("SystemMessages.aspx")))
+        Finally
+            s.PostBack("SystemMessages.aspx", Fields("TopFlashMessage", old("TopFlashMessage"), "BottomFlashMessage", old("BottomFlashMessage")), "SaveFlashMessage")
+            Exec("DELETE FROM Agents WHERE AgentID = 't4sysmsg'")
+        End Try
+    End Sub
+
+    <Fact> Public Sub UpgradeRunsItsScriptAfterYes()
+        Dim version = DbText("SELECT Version FROM EAConfiguration WHERE ConfigurationID = 1")
+        Try
+            Dim s = Admin()
+            Exec("UPDATE EAConfiguration SET Version = '2.0' WHERE ConfigurationID = 1")
+            Dim html = s.GetPage("BizUpgrade.aspx")
+            Assert.Contains("UPDATE EAConfiguration SET Version", html)
+            html = s.PostBack("BizUpgrade.aspx", Nothing, "UpgradeDatabase")
+            Assert.Contains("is not v1.0", Messages(html))
+            Exec("UPDATE EAConfiguration SET Version = '1.0' WHERE ConfigurationID = 1")
+            html = s.PostBack("BizUpgrade.aspx", Nothing, "UpgradeDatabase")
+            Assert.Contains("Are you sure?", html)
+            html = s.PostBack("BizUpgrade.aspx", Nothing, "Yes")
+            Assert.Contains("upgrade has been completed", Messages(html))
+            Assert.Equal("1.1", DbText("SELECT Version FROM EAConfiguration WHERE ConfigurationID = 1"))
+        Finally
+            Exec("UPDATE EAConfiguration SET Version = @p0 WHERE ConfigurationID = 1", version)
+        End Try
+    End Sub
+
+    <Fact> Public Sub AboutAndBrowserShow()
+        Dim s = Admin()
+        Assert.Contains(".Biz - a .NET help desk", s.GetPage("About.aspx"))
+        Assert.Equal(HttpStatusCode.OK, s.Status)
+        s.GetPage("Browser.aspx")
+        Assert.Equal(HttpStatusCode.OK, s.Status)
+    End Sub
+
+    ' ---- The user's own pages ----
+
+    <Fact> Public Sub PasswordIsChangedAndTheNewOneSignsIn()
+        Try
+            Dim s = NewAgent("t4pw", "old1")
+            s.GetPage("ChangePassword.aspx")
+            Dim html = s.PostBack("ChangePassword.aspx", Fields("OldPassword", "wrong", "NewPassword", "new1", "ConfirmPassword", "new1"), "ChangePasswordButton")
+            Assert.Contains("Old Password is not correct", Messages(html))
+            html = s.PostBack("ChangePassword.aspx", Fields("OldPassword", "old1", "NewPassword", "new1", "ConfirmPassword", "new1"), "ChangePasswordButton")
+            Assert.Contains("Password was changed", Messages(html))
+            Dim again As New WebSession()
+            again.Login("t4pw", "new1")
+            Assert.EndsWith("AgentConsole.aspx", again.Url.AbsolutePath)
+        Finally
+            Exec("DELETE FROM Agents WHERE AgentID = 't4pw'")
+        End Try
+    End Sub
+
+    <Fact> Public Sub ProfileIsSaved()
+        Try
+            Dim s = NewAgent("t4profile", "pw")
+            s.GetPage("ChangeProfile.aspx")
+            s.PostBack("ChangeProfile.aspx", Fields("AgentName", "T4 Profile", "Phone", "555-0144", "Availability", "Absent", "Language", "English"), "SaveSettings")
+            Assert.Equal("T4 Profile|555-0144|Absent", DbText("SELECT Name || '|' || PhoneNumber || '|' || AgentStatus FROM Agents WHERE AgentID = 't4profile'"))
+            Assert.Equal("T4 Profile", WebSession.FormValues(s.GetPage("ChangeProfile.aspx"))("AgentName"))
+        Finally
+            Exec("DELETE FROM Agents WHERE AgentID = 't4profile'")
         End Try
     End Sub
 
