@@ -16,7 +16,7 @@
     <div><asp:TextBox ID="WhiteboardID" runat="server" /></div>
     <div><asp:Label ID="WhiteboardIDLabel" runat="server" /></div>
     <div><asp:Button ID="Yes" runat="server" Enabled="false" Text="Yes" /></div>
-    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="WhiteBoardID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>

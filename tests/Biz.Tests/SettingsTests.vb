@@ -240,4 +240,55 @@ Public Class SettingsTests
         End Try
     End Sub
 
+    <Fact> Public Sub FeedbackReachesTheLoopbackSmtpServer()
+        Dim mailbox = IO.Path.Combine(If(Environment.GetEnvironmentVariable("BIZ_MAIL"), "/work/main/var/mail"), "new")
+        Dim marker = "Feedback " & Guid.NewGuid().ToString("N")
+        Dim s = Admin()
+        s.GetPage("Feedback.aspx")
+        Dim html = s.PostBack("Feedback.aspx", Fields("Name", "", "EMailAddress", "", "Comments", marker), "SendFeedback")
+        Assert.Contains("Thank you for submitting your feedback", Messages(html))
+        Dim found As String = Nothing
+        For i = 1 To 20
+            found = IO.Directory.GetFiles(mailbox).FirstOrDefault(Function(f) IO.File.ReadAllText(f).Contains(marker))
+            If found IsNot Nothing Then Exit For
+            Threading.Thread.Sleep(250)
+        Next
+        Assert.NotNull(found)
+        ' The blank name goes out as Anonymous, to the administrator's address of the mail settings.
+        Assert.Contains("Feedback from .Biz from Anonymous", IO.File.ReadAllText(found))
+        Assert.Contains(DbText("SELECT AdminEMailAddress FROM EMailSettings WHERE EMailSettingsID = 1"), IO.File.ReadAllText(found))
+    End Sub
+
+    <Fact> Public Sub WhiteboardMessageIsPostedShownOnTheRecipientsMarqueeAndDeleted()
+        Dim group As Integer
+        Try
+            Exec("DELETE FROM Agents WHERE AgentID = 't4wb'")
+            Exec("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language) VALUES ('t4wb', 'T4 WB', 'pw', 'Logged Out', 'English')")
+            group = CInt(WebSession.DbScalar("INSERT INTO Groups (GroupName, GroupStatus) VALUES ('T4 Whiteboard', 'Active') RETURNING GroupID"))
+            Exec("INSERT INTO GroupPermissions (GroupID, PermissionType, EAModule) SELECT @p0, p, 'Whiteboard' FROM unnest(array['Read','Create','Modify','Delete']) p", group)
+            Exec("INSERT INTO GroupMembers (GroupID, AgentID) VALUES (@p0, 't4wb')", group)
+            Dim marker = "Whiteboard " & Guid.NewGuid().ToString("N").Substring(0, 12)
+            Dim s = Admin()
+            s.GetPage("Whiteboard.aspx")
+            Dim html = s.PostBack("Whiteboard.aspx", Fields("AddMessage", "", "Status", "t4wb"), "SaveWhiteboard")
+            Assert.Contains("Please enter the Message", Messages(html))
+            s.PostBack("Whiteboard.aspx", Fields("AddMessage", marker, "Status", "t4wb"), "SaveWhiteboard")
+            Dim id = DbText("SELECT WhiteBoardID FROM WhiteBoard WHERE Message = @p0 AND Status = 't4wb'", marker)
+            Assert.NotEqual("", id)
+            Dim r As New WebSession()
+            Assert.Contains(marker, r.Login("t4wb", "pw"))
+            Assert.EndsWith("AgentConsole.aspx", r.Url.AbsolutePath)
+            html = r.GetPage("Whiteboard.aspx")
+            r.PostBack("Whiteboard.aspx", Nothing, Nothing, LinkTarget(html, id))
+            r.PostBack("Whiteboard.aspx", Nothing, "DeleteWhiteBoard")
+            r.PostBack("Whiteboard.aspx", Nothing, "Yes")
+            Assert.Equal("0", DbText("SELECT count(*) FROM WhiteBoard WHERE Message = @p0", marker))
+        Finally
+            Exec("DELETE FROM GroupMembers WHERE AgentID = 't4wb'")
+            Exec("DELETE FROM GroupPermissions WHERE GroupID = @p0", group)
+            Exec("DELETE FROM Groups WHERE GroupID = @p0", group)
+            Exec("DELETE FROM Agents WHERE AgentID = 't4wb'")
+        End Try
+    End Sub
+
 End Class
