@@ -99,7 +99,7 @@ Public Class Notepad
         End If
 
 L0:
-        If Err.Number <> 0 Then
+        If Err.Number <> 0 And Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             Response.Redirect("Exceptions.aspx?Code=" & Server.UrlEncode(Err.Number) & "&Source=" & Server.UrlEncode(Err.Source) & "&Msg=" & Server.UrlEncode(Err.Description) & "&Page=Notepad")
         End If
 
@@ -190,7 +190,7 @@ L0:
         IncidentView = Nothing
 
 L0:
-        If Err.Number <> 0 Then
+        If Err.Number <> 0 And Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             Response.Redirect("Exceptions.aspx?Code=" & Server.UrlEncode(Err.Number) & "&Source=" & Server.UrlEncode(Err.Source) & "&Msg=" & Server.UrlEncode(Err.Description) & "&Page=Notepad")
         End If
 
@@ -257,7 +257,7 @@ L0:
         Yes.Enabled = False
         Response.Redirect("Notepad.aspx")
 L0:
-        If Err.Number <> 0 Then
+        If Err.Number <> 0 And Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             Response.Redirect("Exceptions.aspx?Code=" & Server.UrlEncode(Err.Number) & "&Source=" & Server.UrlEncode(Err.Source) & "&Msg=" & Server.UrlEncode(Err.Description) & "&Page=Notepad")
         End If
 
@@ -283,7 +283,7 @@ L0:
         DeleteNote.Enabled = False
 
 L0:
-        If Err.Number <> 0 Then
+        If Err.Number <> 0 And Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             Response.Redirect("Exceptions.aspx?Code=" & Server.UrlEncode(Err.Number) & "&Source=" & Server.UrlEncode(Err.Source) & "&Msg=" & Server.UrlEncode(Err.Description) & "&Page=Notepad")
         End If
 
@@ -312,7 +312,7 @@ L0:
         ModRec = Nothing
 
 L0:
-        If Err.Number <> 0 Then
+        If Err.Number <> 0 And Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             Response.Redirect("Exceptions.aspx?Code=" & Server.UrlEncode(Err.Number) & "&Source=" & Server.UrlEncode(Err.Source) & "&Msg=" & Server.UrlEncode(Err.Description) & "&Page=Notepad")
         End If
 
@@ -335,7 +335,7 @@ L0:
         ModRec = Nothing
 
 L0:
-        If Err.Number <> 0 Then
+        If Err.Number <> 0 And Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             Response.Redirect("Exceptions.aspx?Code=" & Server.UrlEncode(Err.Number) & "&Source=" & Server.UrlEncode(Err.Source) & "&Msg=" & Server.UrlEncode(Err.Description) & "&Page=Notepad")
         End If
 
@@ -348,7 +348,7 @@ L0:
         DeleteNote.Enabled = True
 
 L0:
-        If Err.Number <> 0 Then
+        If Err.Number <> 0 And Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             Response.Redirect("Exceptions.aspx?Code=" & Server.UrlEncode(Err.Number) & "&Source=" & Server.UrlEncode(Err.Source) & "&Msg=" & Server.UrlEncode(Err.Description) & "&Page=Notepad")
         End If
 
@@ -361,7 +361,7 @@ L0:
         Response.Redirect("Login.aspx")
 
 L0:
-        If Err.Number <> 0 Then
+        If Err.Number <> 0 And Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             Response.Redirect("Exceptions.aspx?Code=" & Server.UrlEncode(Err.Number) & "&Source=" & Server.UrlEncode(Err.Source) & "&Msg=" & Server.UrlEncode(Err.Description) & "&Page=Notepad")
         End If
 
@@ -403,7 +403,7 @@ L0:
         ModRec = Nothing
 
 L0:
-        If Err.Number <> 0 Then
+        If Err.Number <> 0 And Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             Response.Redirect("Exceptions.aspx?Code=" & Server.UrlEncode(Err.Number) & "&Source=" & Server.UrlEncode(Err.Source) & "&Msg=" & Server.UrlEncode(Err.Description) & "&Page=Notepad")
         End If
 
@@ -420,7 +420,7 @@ L0:
         Response.Redirect("ChangePassword.aspx")
 
 L0:
-        If Err.Number <> 0 Then
+        If Err.Number <> 0 And Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             Response.Redirect("Exceptions.aspx?Code=" & Server.UrlEncode(Err.Number) & "&Source=" & Server.UrlEncode(Err.Source) & "&Msg=" & Server.UrlEncode(Err.Description) & "&Page=Notepad")
         End If
 
@@ -436,7 +436,7 @@ L0:
         Response.Redirect("Search.aspx")
 
 L0:
-        If Err.Number <> 0 Then
+        If Err.Number <> 0 And Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             Response.Redirect("Exceptions.aspx?Code=" & Server.UrlEncode(Err.Number) & "&Source=" & Server.UrlEncode(Err.Source) & "&Msg=" & Server.UrlEncode(Err.Description) & "&Page=Notepad")
         End If
 
@@ -452,7 +452,7 @@ L0:
         Response.Redirect("Search.aspx")
 
 L0:
-        If Err.Number <> 0 Then
+        If Err.Number <> 0 And Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             Response.Redirect("Exceptions.aspx?Code=" & Server.UrlEncode(Err.Number) & "&Source=" & Server.UrlEncode(Err.Source) & "&Msg=" & Server.UrlEncode(Err.Description) & "&Page=Notepad")
         End If
 
@@ -548,7 +548,7 @@ L0:
             Response.Redirect("NotePad.aspx")
         End If
 L0:
-        If Err.Number <> 0 Then
+        If Err.Number <> 0 And Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             Response.Redirect("Exceptions.aspx?Code=" & Server.UrlEncode(Err.Number) & "&Source=" & Server.UrlEncode(Err.Source) & "&Msg=" & Server.UrlEncode(Err.Description) & "&Page=Notepad")
         End If
 
@@ -582,7 +582,7 @@ L0:
         BindData()
 
 L0:
-        If Err.Number <> 0 Then
+        If Err.Number <> 0 And Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             Response.Redirect("Exceptions.aspx?Code=" & Server.UrlEncode(Err.Number) & "&Source=" & Server.UrlEncode(Err.Source) & "&Msg=" & Server.UrlEncode(Err.Description) & "&Page=Notepad")
         End If
 
@@ -649,7 +649,7 @@ L0:
         Session.Add("NotepadSearchCriteria", Criteria)
         BindData()
 L0:
-        If Err.Number <> 0 Then
+        If Err.Number <> 0 And Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             Response.Redirect("Exceptions.aspx?Code=" & Server.UrlEncode(Err.Number) & "&Source=" & Server.UrlEncode(Err.Source) & "&Msg=" & Server.UrlEncode(Err.Description) & "&Page=Notepad")
         End If
 

@@ -7,7 +7,7 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><asp:Label ID="EnabledLabel" runat="server" Text="Enabled" /></div>
-    <div><asp:RadioButtonList ID="Enabled" runat="server" /></div>
+    <div><asp:RadioButtonList ID="Enabled" runat="server"><asp:ListItem Value="Y">Yes</asp:ListItem><asp:ListItem Value="N">No</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="NotepadID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>

@@ -291,4 +291,28 @@ Public Class SettingsTests
         End Try
     End Sub
 
+    <Fact> Public Sub NotepadEntryIsSavedFoundAndDeleted()
+        Dim marker = "Note " & Guid.NewGuid().ToString("N").Substring(0, 10)
+        Try
+            Dim s = Admin()
+            s.GetPage("Notepad.aspx")
+            Dim html = s.PostBack("Notepad.aspx", Fields("Description", ""), "SaveNotepad")
+            Assert.Contains("Please enter the a Description", Messages(html))
+            s.PostBack("Notepad.aspx", Fields("Description", marker, "NoteValue", "value 42", "NoteAgent", "admin", "NoteDate", "12/14/2026 10:00:00"), "SaveNotepad")
+            Dim id = DbText("SELECT NotepadID FROM Notepad WHERE NoteDescription = @p0", marker)
+            Assert.NotEqual("", id)
+            s.PostBack("Notepad.aspx", Nothing, "ClearNote")
+            Assert.DoesNotContain(marker, s.PostBack("Notepad.aspx", Fields("Description", "no such note", "NoteAgent", "admin"), "Search"))
+            html = s.PostBack("Notepad.aspx", Fields("Description", marker.Substring(0, 8), "NoteAgent", "admin"), "Search")
+            Assert.Contains(marker, html)
+            html = s.PostBack("Notepad.aspx", Nothing, Nothing, LinkTarget(html, id))
+            Assert.Equal(id, WebSession.FormValues(html)("DBID"))
+            s.PostBack("Notepad.aspx", Nothing, "DeleteNote")
+            s.PostBack("Notepad.aspx", Nothing, "Yes")
+            Assert.Equal("0", DbText("SELECT count(*) FROM Notepad WHERE NoteDescription = @p0", marker))
+        Finally
+            Exec("DELETE FROM Notepad WHERE NoteDescription = @p0", marker)
+        End Try
+    End Sub
+
 End Class
