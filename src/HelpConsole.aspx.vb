@@ -274,6 +274,8 @@ ErrorHandler:
         Response.AddHeader("Content-Disposition", "attachment; filename=""UserGuide.pdf""")
         Response.Flush()
         Response.WriteFile("UserGuide.pdf")
+        Response.Flush()
+        Response.SuppressContent = True
         Response.End()
 ErrorHandler:
         Exit Sub
@@ -288,6 +290,8 @@ ErrorHandler:
         Response.AddHeader("Content-Disposition", "attachment; filename=""UserGuide.pdf""")
         Response.Flush()
         Response.WriteFile("UserGuide.pdf")
+        Response.Flush()
+        Response.SuppressContent = True
         Response.End()
 ErrorHandler:
         Exit Sub
@@ -302,6 +306,8 @@ ErrorHandler:
         Response.AddHeader("Content-Disposition", "attachment; filename=""AdminGuide.pdf""")
         Response.Flush()
         Response.WriteFile("AdminGuide.pdf")
+        Response.Flush()
+        Response.SuppressContent = True
         Response.End()
 ErrorHandler:
         Exit Sub
@@ -316,6 +322,8 @@ ErrorHandler:
         Response.AddHeader("Content-Disposition", "attachment; filename=""AdminGuide.pdf""")
         Response.Flush()
         Response.WriteFile("AdminGuide.pdf")
+        Response.Flush()
+        Response.SuppressContent = True
         Response.End()
 ErrorHandler:
         Exit Sub
@@ -334,6 +342,8 @@ ErrorHandler:
         Response.AddHeader("Content-Disposition", "attachment; filename=""AgentGuide.pdf""")
         Response.Flush()
         Response.WriteFile("AgentGuide.pdf")
+        Response.Flush()
+        Response.SuppressContent = True
         Response.End()
 ErrorHandler:
         Exit Sub
@@ -348,6 +358,8 @@ ErrorHandler:
         Response.AddHeader("Content-Disposition", "attachment; filename=""AgentGuide.pdf""")
         Response.Flush()
         Response.WriteFile("AgentGuide.pdf")
+        Response.Flush()
+        Response.SuppressContent = True
         Response.End()
 ErrorHandler:
         Exit Sub

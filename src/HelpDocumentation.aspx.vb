@@ -104,6 +104,10 @@ PROC_EXIT:
             gstrSourceFileNoPath = Mid(gstrSourceFileNoPath, gintFileNameFirstPos + 1)
         Loop
 
+        ' Without a help library folder in the settings, the library is the "help" folder of the
+        ' attachment folder, which ShowAttachment serves as AttachmentURL/help.
+        If Session("HelpDocumentationUNC") & "" = "" Then Session("HelpDocumentationUNC") = Session("AttachmentUNC") & "\help"
+        System.IO.Directory.CreateDirectory(Session("HelpDocumentationUNC"))
         If Right(Session("HelpDocumenationUNC"), 1) <> "\" Then
             gstrHelpDocNameFull = Session("HelpDocumentationUNC") & "\" & gstrSourceFileNoPath
         Else
@@ -195,6 +199,9 @@ PROC_EXIT:
 
         gvntIncidentID = Session("RecordLockIncidentID")
 
+        ' The selected help document's row, and its file.
+        gstrAttachmentPath = "EAModule = 'Help' And AttachmentID = " & CLng(Val(Session("RecordLockHelpDocumentID") & ""))
+        If Session("RecordLockHelpDocumentFileName") & "" <> "" Then System.IO.File.Delete(Session("RecordLockHelpDocumentFileName"))
         gobjEasyAccess = CreateObject("EasyAccess.biz")
         gstrReturnValue = gobjEasyAccess.EADelete("Attachments", gstrAttachmentPath, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -426,6 +433,7 @@ PROC_EXIT:
         Dim gstrAttachmentPath As String
 
         gstrAttachmentName = Session("RecordLockHelpDocumentFileName")
+        gstrAttachmentName = Mid(gstrAttachmentName, InStrRev(Replace(gstrAttachmentName, "\", "/"), "/") + 1)
 
         gstrAttachmentPath = Session("AttachmentURL") & "/help/" & gstrAttachmentName
 
@@ -455,11 +463,17 @@ PROC_EXIT:
 
         Response.ContentType = "application/octet-stream"
 
-        fileName = System.IO.Path.GetFileName(filePath)
+        filePath = Session("RecordLockHelpDocumentFileName")
+        fileName = Mid(filePath, InStrRev(Replace(filePath, "\", "/"), "/") + 1)
         Response.Clear()
         Response.ContentType = "application/octet-stream"
+        Response.AddHeader("Content-Disposition", "attachment; filename=""" & fileName & """")
+        Response.WriteFile(filePath)
 
         Response.Flush()
+        ' On Error takes End's abort under Mono, so the page would render after the file: nothing more is sent.
+        Response.SuppressContent = True
+        Response.End()
 
 PROC_EXIT:
 

@@ -39,6 +39,28 @@ Public Class SettingsTests
         Return s
     End Function
 
+    ' Posts html's form as multipart (as a browser does for a form with a file input), with fields
+    ' overriding it, the clicked button and one file (an empty file part when content is Nothing).
+    ' WebSession keeps its HttpClient private; the test takes it to keep the same session cookie.
+    Private Shared Function PostFile(s As WebSession, path As String, html As String, fields As Dictionary(Of String, String), button As String,
+                                     fileField As String, fileName As String, content As Byte()) As String
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        Dim form = WebSession.FormValues(html)
+        form("__EVENTTARGET") = "" : form("__EVENTARGUMENT") = "" : form(button) = button
+        If fields IsNot Nothing Then
+            For Each f In fields : form(f.Key) = f.Value : Next
+        End If
+        Using body As New Net.Http.MultipartFormDataContent()
+            For Each f In form : body.Add(New Net.Http.StringContent(f.Value), f.Key) : Next
+            Dim file As New Net.Http.ByteArrayContent(If(content, New Byte() {}))
+            file.Headers.ContentType = New Net.Http.Headers.MediaTypeHeaderValue("application/octet-stream")
+            file.Headers.ContentDisposition = New Net.Http.Headers.ContentDispositionHeaderValue("form-data") With {
+                .Name = """" & fileField & """", .FileName = """" & If(content Is Nothing, "", fileName) & """"}
+            body.Add(file)
+            Return client.PostAsync(path, body).Result.Content.ReadAsStringAsync().Result
+        End Using
+    End Function
+
     ' A plain agent (no groups, so no administrator) that can log in with Password.
     Private Shared Function NewAgent(id As String, password As String) As WebSession
         Exec("DELETE FROM Agents WHERE AgentID = @p0", id)
@@ -313,6 +335,42 @@ Public Class SettingsTests
         Finally
             Exec("DELETE FROM Notepad WHERE NoteDescription = @p0", marker)
         End Try
+    End Sub
+
+    ' ---- Help ----
+
+    <Fact> Public Sub HelpDocumentIsUploadedViewedSavedToDiskAndDeleted()
+        Dim name = "t4help" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".txt"
+        Dim s = Admin()
+        Dim html = s.GetPage("HelpDocumentation.aspx")
+        html = PostFile(s, "HelpDocumentation.aspx", html, Fields("Description", "T4 guide"), "AddAttachment", "FileInput", name, Nothing)
+        Assert.Contains("Please select a file to attach", Messages(html))
+        html = PostFile(s, "HelpDocumentation.aspx", html, Fields("Description", "T4 guide"), "AddAttachment", "FileInput", name, Text.Encoding.UTF8.GetBytes("hello help doc"))
+        Dim id = DbText("SELECT AttachmentID FROM Attachments WHERE EAModule = 'Help' AND FileName LIKE @p0", "%" & name)
+        Assert.NotEqual("", id)
+        Dim stored = DbText("SELECT FileName FROM Attachments WHERE AttachmentID = " & id)
+        Assert.Equal("hello help doc", IO.File.ReadAllText(stored.Replace("\", "/")))
+        html = s.GetPage("HelpDocumentation.aspx")
+        html = s.PostBack("HelpDocumentation.aspx", Nothing, Nothing, LinkTarget(html, id))
+        html = s.PostBack("HelpDocumentation.aspx", Nothing, "ShowAttachment")
+        Assert.Contains("window.open('" & DbText("SELECT PurgeCriteria FROM EAConfiguration WHERE ConfigurationID = 1") & "/help/" & name & "')", html)
+        Assert.Equal("hello help doc", s.PostBack("HelpDocumentation.aspx", Nothing, "SaveToDisk"))
+        s.GetPage("HelpDocumentation.aspx")
+        s.PostBack("HelpDocumentation.aspx", Nothing, "DeleteAttachment")
+        s.PostBack("HelpDocumentation.aspx", Nothing, "DeleteYes")
+        Assert.Equal("0", DbText("SELECT count(*) FROM Attachments WHERE AttachmentID = " & id))
+        Assert.False(IO.File.Exists(stored.Replace("\", "/")))
+    End Sub
+
+    <Fact> Public Sub HelpConsoleSendsTheThreeGuides()
+        Dim s = Admin()
+        For Each pair In {({"HelpDesk", "Biz User Guide"}), ({"AdminGuide", "Biz Administrator Guide"}), ({"AgentGuideButton", "Biz Agent Guide"})}
+            s.GetPage("HelpConsole.aspx")
+            Dim body = s.PostBack("HelpConsole.aspx", Nothing, pair(0))
+            Assert.StartsWith("%PDF-", body)
+            Assert.Contains(pair(1), body)
+            Assert.EndsWith("%%EOF" & vbLf, body)
+        Next
     End Sub
 
 End Class
