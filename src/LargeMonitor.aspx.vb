@@ -501,7 +501,7 @@ Err_Handler:
         MyConnectionInfo = New CrystalDecisions.Shared.ConnectionInfo
         MyReportDocument = New CrystalDecisions.CrystalReports.Engine.ReportDocument
 
-        If IsNothing(Session("ReportName")) = True Then
+        If IsNothing(Session("LargeMonitorReportFileName")) = True Then
             Exit Sub
         End If
 
@@ -517,7 +517,7 @@ Err_Handler:
             ReportURL = Session("ReportsURL")
         End If
 
-        MyReportDocument.Load(ReportURL & Session("ReportFileName"))
+        MyReportDocument.Load(ReportURL & Session("LargeMonitorReportFileName"))
 
         'Add Server Name and DB Name to Report Connection Properties
         If Session("Version") = "MSSQL" Then

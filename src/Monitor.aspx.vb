@@ -542,6 +542,14 @@ GoHome:
             MyURLTemp = Session("ReportsURL")
         End If
 
+        ' The agents' report (the one LargeMonitor shows by agent) is loaded into the viewer.
+        Session.Remove("ReportFileName")
+        Session.Add("ReportFileName", "AgentIncidentCount.rpt")
+        If Not System.IO.File.Exists(MyURLTemp & Session("ReportFileName")) Then
+            MyURLTemp = Server.MapPath(".") & "\" & Session("Version") & "\"
+        End If
+        myReportDocument.Load(MyURLTemp & Session("ReportFileName"))
+
         CrystalReportViewer1.Visible = True
 
         MyConnectionInfo.Password = Session("ReportDBLoginIDPassword")
@@ -596,7 +604,7 @@ GoHome:
         Dim MyParameterField10 As New CrystalDecisions.Shared.ParameterField
         Dim MyDiscreteValue10 As New CrystalDecisions.Shared.ParameterDiscreteValue
 
-        If IsNothing(Session("ReportName")) Then
+        If IsNothing(Session("ReportFileName")) Then
             Exit Sub
         End If
 

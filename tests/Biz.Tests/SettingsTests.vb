@@ -373,4 +373,32 @@ Public Class SettingsTests
         Next
     End Sub
 
+    ' ---- Monitors ----
+
+    <Fact> Public Sub MonitorSwitchesToTheAgentReportAndExports()
+        Dim s = Admin()
+        Dim html = s.GetPage("Monitor.aspx")
+        Assert.Contains("Report: Monitor.rpt", html)
+        html = s.PostBack("Monitor.aspx", Nothing, "AgentReport")
+        Assert.Contains("Report: AgentIncidentCount.rpt", html)
+        Dim pdf = s.PostBack("Monitor.aspx", Fields("ExportToApplication", "Adobe Acrobat (v5+)"), "PrintReport")
+        Assert.StartsWith("%PDF-", pdf)
+        Assert.Contains("Report: Monitor.rpt", pdf)
+        Assert.EndsWith("%%EOF" & vbLf, pdf)
+    End Sub
+
+    <Fact> Public Sub LargeMonitorSwitchesReportsAndExports()
+        Dim s = Admin()
+        Dim html = s.GetPage("LargeMonitor.aspx")
+        html = s.PostBack("LargeMonitor.aspx", Nothing, "IncidentsByAgent")
+        Assert.Contains("Report: AgentIncidentCount.rpt", html)
+        Assert.Equal("Report: AgentIncidentCount.rpt" & vbCrLf, s.PostBack("LargeMonitor.aspx", Fields("ExportToApplication", "Microsoft Word"), "PrintReport"))
+        s.GetPage("LargeMonitor.aspx")
+        html = s.PostBack("LargeMonitor.aspx", Nothing, "IncidentsbyGroup")
+        Assert.Contains("Report: LargeMonitor.rpt", html)
+        Dim pdf = s.PostBack("LargeMonitor.aspx", Fields("ExportToApplication", "Adobe Acrobat (v5+)"), "PrintReport")
+        Assert.StartsWith("%PDF-", pdf)
+        Assert.Contains("Report: LargeMonitor.rpt", pdf)
+    End Sub
+
 End Class
