@@ -17,8 +17,8 @@
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
-    <div><asp:DataGrid ID="Datagrid2" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="IncidentID" OnItemCommand="datagrid2_Click"></asp:DataGrid></div>
-    <div><span class="cap">IncidentRadioButton</span> <asp:RadioButtonList ID="IncidentRadioButton" runat="server" AutoPostBack="True" /></div>
+    <div><asp:DataGrid ID="Datagrid2" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="IncidentID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><span class="cap">IncidentRadioButton</span> <asp:RadioButtonList ID="IncidentRadioButton" runat="server" AutoPostBack="True"><asp:ListItem Selected="True">Show All Open Incidents</asp:ListItem><asp:ListItem>Show Open Incidents for Group</asp:ListItem><asp:ListItem>Show Open Incidents for Agent</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Label ID="NumFoundLabel2" runat="server" /></div>
     <div><span class="cap">ChangeRadioButton</span> <asp:RadioButtonList ID="ChangeRadioButton" runat="server" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
@@ -39,12 +39,12 @@
     <div><asp:Button ID="TimeTracking" runat="server" Text="TimeTracking" /></div>
     <div><asp:LinkButton ID="Monitoring" runat="server" Text="Monitoring" /></div>
     <div><CR:CrystalReportViewer ID="CrystalReportViewer1" runat="server" /></div>
-    <div><asp:DataGrid ID="Datagrid3" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="AgentID" OnItemCommand="datagrid3_Click"></asp:DataGrid></div>
+    <div><asp:DataGrid ID="Datagrid3" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="AgentID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:LinkButton ID="AnalystLookup" runat="server" Text="AnalystLookup" /></div>
     <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
     <div><asp:Label ID="TotalNewIncidents" runat="server" /></div>
     <div><asp:Label ID="TotalClosedIncidents" runat="server" /></div>
-    <div><asp:Button ID="ChangAvailability" runat="server" Text="ChangAvailability" /></div>
+    <div><asp:Button ID="ChangAvailability" runat="server" Enabled="false" Text="Change Availability" /></div>
     <div><asp:LinkButton ID="LinkButton4" runat="server" Text="LinkButton4" /></div>
     <div><asp:LinkButton ID="QuickTicket" runat="server" Text="QuickTicket" /></div>
     <div><asp:LinkButton ID="LinkButton5" runat="server" Text="LinkButton5" /></div>

@@ -497,7 +497,7 @@ ErrHandler: '   User pressed Cancel button
             Else
                 Dim IncidentIDListString As String
                 IncidentIDListString = DataGrid1.DataKeys(e.Item.ItemIndex)
-                If Session("ConsoleSearchCriteria") = "Incidents" Then
+                If Left(Session("ConsoleSearchCriteria"), 9) = "Incidents" Then
                     Session.Remove("RecordLockIncidentIDTryAndGetLock")
                     Session.Add("RecordLockIncidentIDTryAndGetLock", IncidentIDListString)
                     Session.Remove("RecordLockIncidentIDTryAndGetLock")

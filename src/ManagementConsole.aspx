@@ -18,7 +18,7 @@
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
     <div><asp:DataGrid ID="Datagrid2" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="True"></asp:DataGrid></div>
-    <div><span class="cap">IncidentRadioButton</span> <asp:RadioButtonList ID="IncidentRadioButton" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">IncidentRadioButton</span> <asp:RadioButtonList ID="IncidentRadioButton" runat="server" AutoPostBack="True"><asp:ListItem Selected="True">Show All Open Incidents</asp:ListItem><asp:ListItem>Show Open Incidents for Group</asp:ListItem><asp:ListItem>Show Open Incidents for Agent</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Label ID="NumFoundLabel2" runat="server" /></div>
     <div><asp:Label ID="PageLabel2" runat="server" /></div>
     <div><span class="cap">ChangeRadioButton</span> <asp:RadioButtonList ID="ChangeRadioButton" runat="server" /></div>

@@ -428,7 +428,7 @@ ErrorHandler:
 
                     Dim IncidentID As String = DataGrid1.DataKeys(E.Item.ItemIndex)
 
-                    If Session("ConsoleSearchCriteria") = "Incidents" Then
+                    If Left(Session("ConsoleSearchCriteria"), 9) = "Incidents" Then
 
                         Session.Remove("RecordLockIncidentIDTryAndGetLock")
                         Session.Add("RecordLockIncidentIDTryAndGetLock", IncidentID)

@@ -401,4 +401,57 @@ Public Class SettingsTests
         Assert.Contains("Report: LargeMonitor.rpt", pdf)
     End Sub
 
+    ' ---- Management consoles ----
+
+    ' The part of a page holding the grid with this ID.
+    Private Shared Function Grid(html As String, id As String) As String
+        Return Regex.Match(html, "<table[^>]*id=""" & id & """.*?</table>", RegexOptions.Singleline).Value
+    End Function
+
+    Private Shared Function NewIncident() As String
+        Return WebSession.DbScalar("INSERT INTO Incident (Summary, Status, Priority, ContactID, FirstName, LastName, AssignedTo, AssignedToGroup, StartDate) " &
+            "VALUES ('T4 console incident', 'Open', 2, 'c1', 'Ann', 'Lee', 'admin', 'Administrators', localtimestamp) RETURNING IncidentID").ToString()
+    End Function
+
+    <Fact> Public Sub ManagementConsoleFiltersByGroupAndAgentAndOpensAnIncident()
+        Dim id = NewIncident()
+        Try
+            For Each page In {"ManagementConsole.aspx", "AlternateManagementConsole.aspx"}
+                Dim s = Admin()
+                Dim html = s.GetPage(page)
+                Assert.Contains(">" & id & "<", Grid(html, "DataGrid1"))
+                s.PostBack(page, Fields("IncidentRadioButton", "Show Open Incidents for Group"), Nothing, "IncidentRadioButton$1")
+                Assert.DoesNotContain(">" & id & "<", Grid(s.PostBack(page, Fields("AssignedToGroup", "Management"), Nothing, "AssignedToGroup"), "DataGrid1"))
+                Assert.Contains(">" & id & "<", Grid(s.PostBack(page, Fields("AssignedToGroup", "Administrators"), Nothing, "AssignedToGroup"), "DataGrid1"))
+                s.PostBack(page, Fields("IncidentRadioButton", "Show Open Incidents for Agent"), Nothing, "IncidentRadioButton$2")
+                Assert.DoesNotContain(">" & id & "<", Grid(s.PostBack(page, Fields("AssignedTo", " "), Nothing, "AssignedTo"), "DataGrid1"))
+                html = s.PostBack(page, Fields("AssignedTo", "admin"), Nothing, "AssignedTo")
+                Assert.Contains(">" & id & "<", Grid(html, "DataGrid1"))
+                s.PostBack(page, Nothing, Nothing, LinkTarget(Grid(html, "DataGrid1"), id))
+                Assert.EndsWith("/Incident.aspx", s.Url.AbsolutePath)
+            Next
+        Finally
+            Exec("DELETE FROM Incident WHERE IncidentID = " & id)
+        End Try
+    End Sub
+
+    <Fact> Public Sub AlternateManagementConsoleTogglesAnAgentsAvailability()
+        Try
+            Exec("DELETE FROM Agents WHERE AgentID = 't4avail'")
+            Exec("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, AgentStatus) VALUES ('t4avail', 'T4 Avail', 'pw', 'Logged Out', 'Available')")
+            Dim s = Admin()
+            Dim html = s.GetPage("AlternateManagementConsole.aspx")
+            Assert.Matches("<input[^>]*name=""ChangAvailability""[^>]*disabled", html)
+            s.PostBack("AlternateManagementConsole.aspx", Nothing, Nothing, LinkTarget(Grid(html, "Datagrid3"), "t4avail"))
+            s.PostBack("AlternateManagementConsole.aspx", Nothing, "ChangAvailability")
+            Assert.Equal("Absent", DbText("SELECT AgentStatus FROM Agents WHERE AgentID = 't4avail'"))
+            html = s.GetPage("AlternateManagementConsole.aspx")
+            s.PostBack("AlternateManagementConsole.aspx", Nothing, Nothing, LinkTarget(Grid(html, "Datagrid3"), "t4avail"))
+            s.PostBack("AlternateManagementConsole.aspx", Nothing, "ChangAvailability")
+            Assert.Equal("Available", DbText("SELECT AgentStatus FROM Agents WHERE AgentID = 't4avail'"))
+        Finally
+            Exec("DELETE FROM Agents WHERE AgentID = 't4avail'")
+        End Try
+    End Sub
+
 End Class
