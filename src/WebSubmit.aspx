@@ -37,7 +37,7 @@
     <div><asp:TextBox ID="Resolution" runat="server" /></div>
     <div><asp:DropDownList ID="AssignedTo" runat="server" /></div>
     <div><asp:Label ID="AssignedToLabel" runat="server" Text="Assigned To" /></div>
-    <div><span class="cap">AssignedToGroup</span> <asp:DropDownList ID="AssignedToGroup" runat="server" /></div>
+    <div><span class="cap">AssignedToGroup</span> <asp:DropDownList ID="AssignedToGroup" runat="server"><asp:ListItem Text=" " Value=" " /></asp:DropDownList></div>
     <div><asp:TextBox ID="Submitter" runat="server" /></div>
     <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /></div>
     <div><asp:Button ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
@@ -77,7 +77,7 @@
     <div><asp:Label ID="Label2" runat="server" /></div>
     <div><span class="cap">CompanyName</span> <asp:TextBox ID="CompanyName" runat="server" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
-    <div><span class="cap">RequestType</span> <asp:RadioButtonList ID="RequestType" runat="server" /></div>
+    <div><span class="cap">RequestType</span> <asp:RadioButtonList ID="RequestType" runat="server"><asp:ListItem Selected="True">Incident Request</asp:ListItem><asp:ListItem>Change Request</asp:ListItem></asp:RadioButtonList></div>
     <div><span class="cap">FileInput</span> <input type="file" id="FileInput" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>

@@ -91,6 +91,8 @@ Public Class WebSubmit
         myData = Microsoft.VisualBasic.Interaction.CreateObject("EasyAccess.biz")
         myRecordset = myData.getSettings(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not IsDBNull(myRecordset.Fields("ForceCategorizations").Value) Then Session.Add("ForceCategorizations", myRecordset.Fields("ForceCategorizations").Value)
+        ' The anonymous submitter has no login settings: the attachment folder comes from the same row.
+        If IsNothing(Session("AttachmentUNC")) And Not IsDBNull(myRecordset.Fields("AttachmentUNC").Value) Then Session("AttachmentUNC") = myRecordset.Fields("AttachmentUNC").Value
         myRecordset.Close()
         myData = Nothing
         If Session("ForceCategorizations") = "Enabled" Then

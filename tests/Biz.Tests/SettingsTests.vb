@@ -454,4 +454,58 @@ Public Class SettingsTests
         End Try
     End Sub
 
+    ' ---- Public web submission ----
+
+    ' Web submission on or off through the Settings page, as the administrator would.
+    Private Shared Sub SetWebSubmission(value As String)
+        Dim s = Admin()
+        s.GetPage("Settings.aspx")
+        s.PostBack("Settings.aspx", Fields("WebSubmission", value, "Tracing", "False"), "ModifySettings")
+        Assert.Equal(value, DbText("SELECT ReservedField1 FROM EAConfiguration WHERE ConfigurationID = 1"))
+    End Sub
+
+    ' An anonymous visitor with the browser the form asks for (Internet Explorer).
+    Private Shared Function Visitor() As WebSession
+        Dim s As New WebSession()
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        client.DefaultRequestHeaders.TryAddWithoutValidation("User-Agent", "Mozilla/4.0 (compatible; MSIE 6.0; Windows NT 5.1)")
+        Return s
+    End Function
+
+    <Fact> Public Sub WebSubmitTakesAnAnonymousIncidentWithAnAttachmentAndRefusesWhenDisabled()
+        Dim before = DbText("SELECT ReservedField1 FROM EAConfiguration WHERE ConfigurationID = 1")
+        Dim tracing = WebSession.DbScalar("SELECT PurgeTime FROM EAConfiguration WHERE ConfigurationID = 1")
+        Dim marker = "Web incident " & Guid.NewGuid().ToString("N").Substring(0, 10)
+        Dim id = ""
+        Try
+            SetWebSubmission("Enabled")
+            Dim v = Visitor()
+            Dim html = v.GetPage("WebSubmit.aspx")
+            Assert.EndsWith("/WebSubmit.aspx", v.Url.AbsolutePath)
+            Dim form = Fields("FirstName", "Web", "LastName", "Visitor", "Phone", "555-0104", "EMail", "web@localhost", "Summary", "", "Priority", "2")
+            html = PostFile(v, "WebSubmit.aspx", html, form, "SaveIncident", "FileInput", "", Nothing)
+            Assert.Contains("Please enter a Summary", Messages(html))
+            form("Summary") = marker
+            html = PostFile(v, "WebSubmit.aspx", html, form, "SaveIncident", "FileInput", "t4web.txt", Text.Encoding.UTF8.GetBytes("attached by a visitor"))
+            Assert.Contains("has been submitted for processing", Messages(html))
+            id = DbText("SELECT IncidentID FROM Incident WHERE Summary = @p0 AND Submitter = 'WebSubmission'", marker)
+            Assert.NotEqual("", id)
+            Dim file = DbText("SELECT FileName FROM Attachments WHERE EAModule = 'Incident' AND EAModuleID = " & id)
+            Assert.EndsWith("t4web.txt", file)
+            Assert.Equal("attached by a visitor", IO.File.ReadAllText(file.Replace("\", "/")))
+            SetWebSubmission("Disabled")
+            Dim late = Visitor()
+            late.GetPage("WebSubmit.aspx")
+            Assert.EndsWith("/Login.aspx", late.Url.AbsolutePath)
+        Finally
+            If id <> "" Then
+                Dim file = DbText("SELECT FileName FROM Attachments WHERE EAModule = 'Incident' AND EAModuleID = " & id).Replace("\", "/")
+                If file <> "" AndAlso IO.File.Exists(file) Then IO.Directory.Delete(IO.Path.GetDirectoryName(file), True)
+                Exec("DELETE FROM Attachments WHERE EAModule = 'Incident' AND EAModuleID = " & id)
+                Exec("DELETE FROM Incident WHERE IncidentID = " & id)
+            End If
+            Exec("UPDATE EAConfiguration SET ReservedField1 = @p0, PurgeTime = @p1 WHERE ConfigurationID = 1", before, tracing)
+        End Try
+    End Sub
+
 End Class
