@@ -16,8 +16,14 @@ Public Class AdministrationTests
 
     ' Clicks the grid link (ButtonColumn) whose text is Text on the page last fetched.
     Private Shared Function Pick(s As WebSession, path As String, html As String, text As String, Optional grid As String = "DataGrid1") As String
-        For Each m As Match In Regex.Matches(html, "__doPostBack\(&#39;(" & grid & "[^&]*)&#39;,&#39;(.*?)&#39;\)""[^>]*>(.*?)</a>", RegexOptions.IgnoreCase)
-            If Net.WebUtility.HtmlDecode(m.Groups(3).Value) = text Then Return s.PostBack(path, Nothing, Nothing, m.Groups(1).Value, Net.WebUtility.HtmlDecode(m.Groups(2).Value))
+        For page = 1 To 10
+            Dim nextPage As String = Nothing
+            For Each m As Match In Regex.Matches(html, "__doPostBack\(&#39;(" & grid & "[^&]*)&#39;,&#39;(.*?)&#39;\)""[^>]*>(.*?)</a>", RegexOptions.IgnoreCase)
+                If Net.WebUtility.HtmlDecode(m.Groups(3).Value) = text Then Return s.PostBack(path, Nothing, Nothing, m.Groups(1).Value, Net.WebUtility.HtmlDecode(m.Groups(2).Value))
+                If m.Groups(3).Value = "&gt;" Then nextPage = m.Groups(1).Value
+            Next
+            If nextPage Is Nothing Then Exit For
+            html = s.PostBack(path, Nothing, Nothing, nextPage)
         Next
         Throw New Xunit.Sdk.XunitException("no grid link " & text)
     End Function

@@ -83,6 +83,7 @@ Public Class FoundationTests
             Assert.Equal(1L, CLng(WebSession.DbScalar("select count(*) from Agents where AgentID = 'trial2'")))
         Finally
             WebSession.DbScalar("update EAConfiguration set InstallTime = @p0 where ConfigurationID = 1", installed)
+            WebSession.DbScalar("delete from Agents where AgentID like 'trial_'")
         End Try
     End Sub
 
@@ -99,5 +100,6 @@ Public Class FoundationTests
         ' The session is over: a console asks for the login again.
         s.GetPage("AgentConsole.aspx")
         Assert.EndsWith("/Login.aspx", s.Url.AbsolutePath)
+        WebSession.DbScalar("delete from Agents where AgentID = 'newagent1'")
     End Sub
 End Class
