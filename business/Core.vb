@@ -115,10 +115,38 @@ Partial Public Class EasyAccessBiz
         If sets.Count > 0 Then
             Dim sql As String = "UPDATE " & CStr(Table) & " SET " & String.Join(", ", sets)
             If Trim(AsText(Where)) <> "" Then sql &= " WHERE " & CStr(Where)
+            Dim audited As DataTable = AuditedValues(Table, Where)
             SqlServer.Execute(sql)
+            If audited IsNot Nothing Then WriteAudit(ID, Table, Where, ModifiedBy, audited)
         End If
         Return ID
     End Function
+
+    ''' <summary>
+    ''' With Auditing enabled, the record's values of the fields the Auditing page lists for this
+    ''' module (AuditFields), read before an EAUpdate; Nothing when there is nothing to audit.
+    ''' </summary>
+    Private Function AuditedValues(ByVal Table As Object, ByVal Where As Object) As DataTable
+        If Trim(AsText(Where)) = "" OrElse AsText(SqlServer.Scalar("SELECT Auditing FROM EAConfiguration WHERE ConfigurationID = 1")) <> "Enabled" Then Return Nothing
+        Dim fields As New List(Of String)
+        For Each r As DataRow In SqlServer.Query("SELECT AuditField FROM AuditFields WHERE EAModule = @p0", Trim(AsText(Table))).Rows
+            fields.Add(CStr(r(0)))
+        Next
+        If fields.Count = 0 Then Return Nothing
+        Return SqlServer.Query("SELECT " & String.Join(", ", fields) & " FROM " & CStr(Table) & " WHERE " & CStr(Where))
+    End Function
+
+    ''' <summary>One Audit row (Action 'Modify') for each audited field whose value the update changed.</summary>
+    Private Sub WriteAudit(ByVal ID As Object, ByVal Table As Object, ByVal Where As Object, ByVal ModifiedBy As Object, ByVal Before As DataTable)
+        If Before.Rows.Count = 0 Then Exit Sub
+        Dim After As DataTable = SqlServer.Query("SELECT * FROM " & CStr(Table) & " WHERE " & CStr(Where))
+        If After.Rows.Count = 0 Then Exit Sub
+        For Each c As DataColumn In Before.Columns
+            Dim Was As String = FieldText(Before.Rows(0), c.ColumnName), Now As String = FieldText(After.Rows(0), c.ColumnName)
+            If Was <> Now Then SqlServer.Execute("INSERT INTO Audit (ID, AuditField, AgentID, Action, EAModule, AuditDate, BeforeValue, AfterValue) VALUES (@p0, @p1, @p2, 'Modify', @p3, localtimestamp, @p4, @p5)", _
+                AsText(ID), c.ColumnName, Unquote(ModifiedBy), Trim(AsText(Table)), Was, Now)
+        Next
+    End Sub
 
     ''' <summary>DELETE FROM Table WHERE Where; returns the rows deleted.</summary>
     Public Function EADelete(ByVal Table As Object, ByVal Where As Object, ByVal ParamArray Context() As Object) As Object
