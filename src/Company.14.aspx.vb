@@ -4,7 +4,7 @@ Imports System.Web.UI.WebControls
 Imports System.Drawing
 Imports System.ComponentModel
 
-Partial Public Class Company : Inherits System.Web.UI.Page
+Partial Public Class f : Inherits System.Web.UI.Page
 
     ''' <summary>
     ''' Fills the lookup lists, loads the locked organisation on first request, and sets which

@@ -47,6 +47,7 @@ ErrorHandler:
 ' mailed only when SendTraceError is "True".
 If Err.Number = 457 Then
 Else
+Dim ErrorMessage As String
 ErrorMessage = "Page: Company" & "    " _
 & "Function: SetLoginView" & vbCrLf _
 & "Error Number: " & Err.Number & vbCrLf _
@@ -109,6 +110,7 @@ Exit Sub
 ErrorHandler:
 If Err.Number = 457 Then
 Else
+Dim ErrorMessage As String
 ErrorMessage = "Page: Company" & "    " _
 & "Function: SortResults" & vbCrLf _
 & "Error Number: " & Err.Number & vbCrLf _
@@ -150,6 +152,7 @@ Exit Sub
 ErrorHandler:
 If Err.Number = 457 Then
 Else
+Dim ErrorMessage As String
 ErrorMessage = "Page: Company" & "    " _
 & "Function: DataGrid1_Paged" & vbCrLf _
 & "Error Number: " & Err.Number & vbCrLf _
@@ -357,6 +360,7 @@ Exit Sub
 ErrorHandler:
 If Err.Number = 457 Then
 Else
+Dim ErrorMessage As String
 ErrorMessage = "Page: Company" & "    " _
 & "Function: DataGrid1_Click" & vbCrLf _
 & "Error Number: " & Err.Number & vbCrLf _

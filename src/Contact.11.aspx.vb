@@ -9,7 +9,6 @@ Imports System.Web.UI.HtmlControls
 Imports System.IO
 Imports System.Data.OleDb
 Imports System.Web.mail
-Imports System.String
 Imports System.Security.Cryptography
 Imports System.Net.Dns
 Imports System.Runtime.InteropServices.Marshal

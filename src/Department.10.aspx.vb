@@ -2,7 +2,6 @@ Imports System.ComponentModel
 Imports System.Data.SqlClient
 Imports System.Web
 Imports System.Web.UI.WebControls
-Imports System.Web.HttpServerUtility
 Imports System.Web.UI.HtmlControls
 Imports ADODB
 

@@ -328,7 +328,7 @@ ErrorHandler:
     ''' value, a decimal point, a thousands separator, or anything outside the Long range throws.
     ''' </summary>
     Private Function IdLiteral(ByVal value As Object) As String
-        Return Long.Parse(Trim(CStr(value)), Globalization.NumberStyles.AllowLeadingSign, Globalization.CultureInfo.InvariantCulture).ToString(Globalization.CultureInfo.InvariantCulture)
+        Return Long.Parse(Trim(CStr(value)), System.Globalization.NumberStyles.AllowLeadingSign, System.Globalization.CultureInfo.InvariantCulture).ToString(System.Globalization.CultureInfo.InvariantCulture)
     End Function
 
     ''' <summary>

@@ -10,7 +10,7 @@ Imports System.Math
 Imports Microsoft.Web.UI.WebControls
 Imports ADODB
 
-Partial Class Organizations_Details
+Partial Class f
     Inherits System.Web.UI.Page
 
     ''' <summary>

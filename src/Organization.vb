@@ -1,6 +1,6 @@
 Imports System.Web.UI
 
-Partial Public Class Organization
+Partial Public Class f
     Inherits System.Web.UI.Page
 
     Sub BindData(ByVal OrganizationDatagridType)

@@ -4,7 +4,6 @@ Imports System.Web.UI.HTMLControls
 Imports System.EventArgs
 Imports ADODB
 Imports System.Object
-Imports System.Web.HttpServerUtility
 Imports System.Web
 
 Partial Class Site

@@ -14,6 +14,7 @@ Partial Public Class f
     ''' </summary>
     Protected WithEvents Name As System.Web.UI.WebControls.TextBox
     Protected WithEvents Address As System.Web.UI.WebControls.TextBox
+    Protected WithEvents ErrorMessageLabel As System.Web.UI.WebControls.Label
     Protected WithEvents City As System.Web.UI.WebControls.TextBox
     Protected WithEvents Phone As System.Web.UI.WebControls.TextBox
     Protected WithEvents Status As System.Web.UI.WebControls.DropDownList
