@@ -353,7 +353,7 @@ Partial Public Class ChangeContactProfile
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents Title As Global.System.Web.UI.WebControls.TextBox
+    Protected Title As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
     '''Role control.

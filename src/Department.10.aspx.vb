@@ -103,7 +103,7 @@ SkipCompanySearchCriteria:
         Response.Redirect("Company.aspx")
 Err_Handler:
     End Sub
-    Private Sub BusinessUnitLookUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BusinessUnitLookUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BusinessUnitLookUp.Click
         If Session.Item("Tracing") = "False" Then On Error GoTo Err_Handler
         SaveDirtyData()
         Dim lngBusinessUnitID As Long
@@ -122,7 +122,7 @@ SkipBusinessUnitSearchCriteria:
         Response.Redirect("BusinessUnit.aspx")
 Err_Handler:
     End Sub
-    Private Sub SiteLookUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SiteLookUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SiteLookUp.Click
         If Session.Item("Tracing") = "False" Then On Error GoTo Err_Handler
         SaveDirtyData()
         Dim lngSiteID As Long

@@ -9,7 +9,7 @@ Imports ADODB
 Partial Class Department
     Inherits System.Web.UI.Page
 
-  Private Sub OrganizationDropDown_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub OrganizationDropDown_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles OrganizationDropDown.SelectedIndexChanged
     ' The error trap is set only when tracing is "False". With tracing on, errors are not trapped
     ' here and surface normally.
     If Session("Tracing") = "False" Then

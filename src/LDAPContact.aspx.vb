@@ -23,7 +23,7 @@ Partial Public Class LDAPContact
     Protected WithEvents Workstation As System.Web.UI.WebControls.TextBox
     Protected WithEvents Password As System.Web.UI.WebControls.TextBox
     Protected WithEvents Role As System.Web.UI.WebControls.TextBox
-    Protected WithEvents Title As System.Web.UI.WebControls.TextBox
+    Protected Title As System.Web.UI.WebControls.TextBox
     Protected WithEvents SLA As System.Web.UI.WebControls.DropDownList
     Protected WithEvents SaveContactButton As System.Web.UI.WebControls.Button
     Protected WithEvents DeleteContactButton As System.Web.UI.WebControls.Button
