@@ -64,7 +64,7 @@ Partial Public Class BusinessUnit
         State.Items.Clear()
         ' A blank first item keeps the list from defaulting to the first state returned.
         State.Items.Add(" ")
-        objBusinessUnitData = Server.CreateObject("EasyAccess.biz")
+        objBusinessUnitData = CreateObject("EasyAccess.biz")
         rsBusinessUnitData = objBusinessUnitData.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
         ' An ADO MoveFirst on an empty recordset raises an error, so it is only called when there
         ' are rows. The While loop then adds nothing.
@@ -83,7 +83,7 @@ Partial Public Class BusinessUnit
 
         Status.Items.Clear()
         Status.Items.Add(" ")
-        objBusinessUnitData = Server.CreateObject("EasyAccess.biz")
+        objBusinessUnitData = CreateObject("EasyAccess.biz")
         rsBusinessUnitData = objBusinessUnitData.getCompanyStatusList(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rsBusinessUnitData.EOF = False Then
             rsBusinessUnitData.MoveFirst()
@@ -98,7 +98,7 @@ Partial Public Class BusinessUnit
 
         SLA.Items.Clear()
         SLA.Items.Add(" ")
-        objBusinessUnitData = Server.CreateObject("EasyAccess.biz")
+        objBusinessUnitData = CreateObject("EasyAccess.biz")
         ' "BusinessUnit" is passed so the service-level list is requested for business units.
         rsBusinessUnitData = objBusinessUnitData.getSLAShortList("BusinessUnit", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rsBusinessUnitData.EOF = False Then
@@ -114,7 +114,7 @@ Partial Public Class BusinessUnit
 
         Category.Items.Clear()
         Category.Items.Add(" ")
-        objBusinessUnitData = Server.CreateObject("EasyAccess.biz")
+        objBusinessUnitData = CreateObject("EasyAccess.biz")
         rsBusinessUnitData = objBusinessUnitData.getCompanyCategoryList(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rsBusinessUnitData.EOF = False Then
             rsBusinessUnitData.MoveFirst()
@@ -129,7 +129,7 @@ Partial Public Class BusinessUnit
 
         Connectivity.Items.Clear()
         Connectivity.Items.Add(" ")
-        objBusinessUnitData = Server.CreateObject("EasyAccess.biz")
+        objBusinessUnitData = CreateObject("EasyAccess.biz")
         rsBusinessUnitData = objBusinessUnitData.getConnectivityList(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rsBusinessUnitData.EOF = False Then
             rsBusinessUnitData.MoveFirst()

@@ -59,7 +59,7 @@ Partial Public Class BusinessUnit
         ' so each fetch runs once per page visit. The leading blank item allows no selection.
         If State.Items.Count < 1 Then
             State.Items.Add(" ")
-            objBusiness = Server.CreateObject("EasyAccess.biz")
+            objBusiness = CreateObject("EasyAccess.biz")
 
             RST = objBusiness.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -80,7 +80,7 @@ Partial Public Class BusinessUnit
 
         If Status.Items.Count < 1 Then
             Status.Items.Add(" ")
-            objBusiness = Server.CreateObject("EasyAccess.biz")
+            objBusiness = CreateObject("EasyAccess.biz")
 
             RST = objBusiness.getCompanyStatusList(Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -101,7 +101,7 @@ Partial Public Class BusinessUnit
 
         If SLA.Items.Count < 1 Then
             SLA.Items.Add(" ")
-            objBusiness = Server.CreateObject("EasyAccess.biz")
+            objBusiness = CreateObject("EasyAccess.biz")
 
             RST = objBusiness.getSLAShortList("BusinessUnit", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -122,7 +122,7 @@ Partial Public Class BusinessUnit
 
         If Category.Items.Count < 1 Then
             Category.Items.Add(" ")
-            objBusiness = Server.CreateObject("EasyAccess.biz")
+            objBusiness = CreateObject("EasyAccess.biz")
 
             RST = objBusiness.getCompanyCategoryList(Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -143,7 +143,7 @@ Partial Public Class BusinessUnit
 
         If Connectivity.Items.Count < 1 Then
             Connectivity.Items.Add(" ")
-            objBusiness = Server.CreateObject("EasyAccess.biz")
+            objBusiness = CreateObject("EasyAccess.biz")
 
             RST = objBusiness.getConnectivityList(Session("LoginType"), Session("LoginID"), Session.SessionID)
 

@@ -56,7 +56,7 @@ Public Partial Class ChangeContactProfile
             State.Items.Add(" ") 'suggestion
 
             'First pull in a list of states (1.5)
-            myEasyAccess = Server.CreateObject("EasyAccess.biz")
+            myEasyAccess = CreateObject("EasyAccess.biz")
             recSet = myEasyAccess.getStates(Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID) 'suggestion
             If Not recSet.EOF Then recSet.MoveFirst() 'suggestion
             Do While Not recSet.EOF

@@ -64,7 +64,7 @@ Partial Public Class Company
         State.Items.Add(" ")
         ' A new business component instance is created for each list. Every call passes the
         ' login type, login ID and session ID.
-        objCOMObject = Server.CreateObject("EasyAccess.biz")
+        objCOMObject = CreateObject("EasyAccess.biz")
         RS = objCOMObject.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
         ' MoveFirst is only called on a non-empty recordset. An empty one skips straight to
         ' Close.
@@ -80,7 +80,7 @@ Partial Public Class Company
 
         Status.Items.Clear()
         Status.Items.Add(" ")
-        objCOMObject = Server.CreateObject("EasyAccess.biz")
+        objCOMObject = CreateObject("EasyAccess.biz")
         RS = objCOMObject.getCompanyStatusList(Session("LoginType"), Session("LoginID"), Session.SessionID)
         ' The loop condition alone guards against an empty recordset.
         If RS.EOF = False Then
@@ -95,7 +95,7 @@ Partial Public Class Company
 
         SLA.Items.Clear()
         SLA.Items.Add(" ")
-        objCOMObject = Server.CreateObject("EasyAccess.biz")
+        objCOMObject = CreateObject("EasyAccess.biz")
         RS = objCOMObject.getSLAShortList("Company", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If RS.EOF = False Then
             RS.MoveFirst()
@@ -109,7 +109,7 @@ Partial Public Class Company
 
         Category.Items.Clear()
         Category.Items.Add(" ")
-        objCOMObject = Server.CreateObject("EasyAccess.biz")
+        objCOMObject = CreateObject("EasyAccess.biz")
         RS = objCOMObject.getCompanyCategoryList(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If RS.EOF = False Then
             RS.MoveFirst()
@@ -123,7 +123,7 @@ Partial Public Class Company
 
         Connectivity.Items.Clear()
         Connectivity.Items.Add(" ")
-        objCOMObject = Server.CreateObject("EasyAccess.biz")
+        objCOMObject = CreateObject("EasyAccess.biz")
         RS = objCOMObject.getConnectivityList(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If RS.EOF = False Then
             RS.MoveFirst()

@@ -61,7 +61,7 @@ Partial Public Class f : Inherits System.Web.UI.Page
         ' overwrite.
         If State.Items.Count < 1 Then
             State.Items.Add(" ")
-            Appt = Server.CreateObject("EasyAccess.biz")
+            Appt = CreateObject("EasyAccess.biz")
             oRs = Appt.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not (oRs.EOF) Then
                 oRs.MoveFirst()
@@ -76,7 +76,7 @@ Partial Public Class f : Inherits System.Web.UI.Page
 
         If Status.Items.Count < 1 Then
             Status.Items.Add(" ")
-            Appt = Server.CreateObject("EasyAccess.biz")
+            Appt = CreateObject("EasyAccess.biz")
             oRs = Appt.getCompanyStatusList(Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not (oRs.EOF) Then
                 oRs.MoveFirst()
@@ -91,7 +91,7 @@ Partial Public Class f : Inherits System.Web.UI.Page
 
         If SLA.Items.Count < 1 Then
             SLA.Items.Add(" ")
-            Appt = Server.CreateObject("EasyAccess.biz")
+            Appt = CreateObject("EasyAccess.biz")
             oRs = Appt.getSLAShortList("Organization", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not (oRs.EOF) Then
                 oRs.MoveFirst()
@@ -106,7 +106,7 @@ Partial Public Class f : Inherits System.Web.UI.Page
 
         If Category.Items.Count < 1 Then
             Category.Items.Add(" ")
-            Appt = Server.CreateObject("EasyAccess.biz")
+            Appt = CreateObject("EasyAccess.biz")
             oRs = Appt.getCompanyCategoryList(Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not (oRs.EOF) Then
                 oRs.MoveFirst()
@@ -121,7 +121,7 @@ Partial Public Class f : Inherits System.Web.UI.Page
 
         If Connectivity.Items.Count < 1 Then
             Connectivity.Items.Add(" ")
-            Appt = Server.CreateObject("EasyAccess.biz")
+            Appt = CreateObject("EasyAccess.biz")
             oRs = Appt.getConnectivityList(Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not (oRs.EOF) Then
                 oRs.MoveFirst()
@@ -157,7 +157,7 @@ Partial Public Class f : Inherits System.Web.UI.Page
             BusinessUnitDropDown.Items(0).Text = " "
             BusinessUnitDropDown.Items(0).Value = 0
             RowCounter = 0
-            Appt = Server.CreateObject("EasyAccess.biz")
+            Appt = CreateObject("EasyAccess.biz")
             oRs = Appt.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not (oRs.EOF) Then
                 oRs.MoveFirst()
@@ -187,7 +187,7 @@ Partial Public Class f : Inherits System.Web.UI.Page
             SiteDropDown.Items(0).Text = " "
             SiteDropDown.Items(0).Value = 0
             RowCounter = 0
-            Appt = Server.CreateObject("EasyAccess.biz")
+            Appt = CreateObject("EasyAccess.biz")
             ' Lists only sites that belong to neither a business unit nor a company.
             oRs = Appt.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not (oRs.EOF) Then

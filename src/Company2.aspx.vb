@@ -62,7 +62,7 @@ Partial Public Class Company
         If State.Items.Count < 1 Then
             State.Items.Add(" ")
             Dim lobjStates As Object
-            lobjStates = Server.CreateObject("EasyAccess.biz")
+            lobjStates = CreateObject("EasyAccess.biz")
             lobjRecordset = lobjStates.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
             If lobjRecordset.EOF = False Then
                 lobjRecordset.MoveFirst()
@@ -79,7 +79,7 @@ Partial Public Class Company
         If Status.Items.Count < 1 Then
             Status.Items.Add(" ")
             Dim lobjStatus As Object
-            lobjStatus = Server.CreateObject("EasyAccess.biz")
+            lobjStatus = CreateObject("EasyAccess.biz")
             lobjRecordset = lobjStatus.getCompanyStatusList(Session("LoginType"), Session("LoginID"), Session.SessionID)
             If lobjRecordset.EOF = False Then
                 lobjRecordset.MoveFirst()
@@ -100,7 +100,7 @@ Partial Public Class Company
         If SLA.Items.Count < 1 Then
             SLA.Items.Add(" ")
             Dim lobjSLA As Object
-            lobjSLA = Server.CreateObject("EasyAccess.biz")
+            lobjSLA = CreateObject("EasyAccess.biz")
             lobjRecordset = lobjSLA.getSLAShortList("Company", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If lobjRecordset.EOF = False Then
                 lobjRecordset.MoveFirst()
@@ -117,7 +117,7 @@ Partial Public Class Company
         If Category.Items.Count < 1 Then
             Category.Items.Add(" ")
             Dim lobjCategory As Object
-            lobjCategory = Server.CreateObject("EasyAccess.biz")
+            lobjCategory = CreateObject("EasyAccess.biz")
             lobjRecordset = lobjCategory.getCompanyCategoryList(Session("LoginType"), Session("LoginID"), Session.SessionID)
             If lobjRecordset.EOF = False Then
                 lobjRecordset.MoveFirst()
@@ -134,7 +134,7 @@ Partial Public Class Company
         If Connectivity.Items.Count < 1 Then
             Connectivity.Items.Add(" ")
             Dim lobjConnectivity As Object
-            lobjConnectivity = Server.CreateObject("EasyAccess.biz")
+            lobjConnectivity = CreateObject("EasyAccess.biz")
             lobjRecordset = lobjConnectivity.getConnectivityList(Session("LoginType"), Session("LoginID"), Session.SessionID)
             If lobjRecordset.EOF = False Then
                 lobjRecordset.MoveFirst()

@@ -28,7 +28,7 @@ Partial Class Contact
             BusinessUnitDropdown.Items(0).Text = " "
             BusinessUnitDropdown.Items(0).Value = 0
             itemCount = 0
-            easyAccess = Server.CreateObject("EasyAccess.biz")
+            easyAccess = CreateObject("EasyAccess.biz")
             ' CompanyID of 0 and Null both mean the business unit belongs to no company.
             rs = easyAccess.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
@@ -53,7 +53,7 @@ Partial Class Contact
             SiteDropDown.Items(0).Text = " "
             SiteDropDown.Items(0).Value = 0
             itemCount = 0
-            easyAccess = Server.CreateObject("EasyAccess.biz")
+            easyAccess = CreateObject("EasyAccess.biz")
             ' A site is listed here only if it has neither a business unit nor a company.
             rs = easyAccess.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
@@ -79,7 +79,7 @@ Partial Class Contact
             OrganizationDropDown.Items(0).Text = " "
             OrganizationDropDown.Items(0).Value = 0
             itemCount = 0
-            easyAccess = Server.CreateObject("EasyAccess.biz")
+            easyAccess = CreateObject("EasyAccess.biz")
             rs = easyAccess.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -104,7 +104,7 @@ Partial Class Contact
             DepartmentDropDown.Items(0).Text = " "
             DepartmentDropDown.Items(0).Value = 0
             itemCount = 0
-            easyAccess = Server.CreateObject("EasyAccess.biz")
+            easyAccess = CreateObject("EasyAccess.biz")
             ' A department is listed only if it is tied to no company, business unit, site or
             ' organization.
             rs = easyAccess.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -135,7 +135,7 @@ Partial Class Contact
             BusinessUnitDropdown.Items(0).Text = " "
             BusinessUnitDropdown.Items(0).Value = 0
             itemCount = 0
-            easyAccess = Server.CreateObject("EasyAccess.biz")
+            easyAccess = CreateObject("EasyAccess.biz")
             ' CLng turns the selected value into a number for the filter. A non-numeric value
             ' raises an error here.
             rs = easyAccess.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = " & CLng(CompanyDropDown.SelectedItem.Value), 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)

@@ -49,7 +49,7 @@ Partial Public Class Contact
 
             '''''''' Get list of sites for the selected Business
             counter = 0
-            EasyAccess = Server.CreateObject("EasyAccess.biz")
+            EasyAccess = CreateObject("EasyAccess.biz")
 
             objRs = EasyAccess.EAGet("Site", "SiteID, SiteName", "BusinessUnitID = " & BusinessUnitValue, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -89,7 +89,7 @@ Partial Public Class Contact
 
         ' Get list of Organization for the selected busineess
         counter = 0
-        EasyAccess = Server.CreateObject("EasyAccess.biz")
+        EasyAccess = CreateObject("EasyAccess.biz")
 
         objRs = EasyAccess.EAGet("Organization", "OrganizationID, OrganizationName", "BusinessUnitID = " & BusinessUnitValue & " AND  SiteID=0", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -116,7 +116,7 @@ Partial Public Class Contact
 
         'get list of Dept for the selected Businessunit 
         counter = 0
-        EasyAccess = Server.CreateObject("EasyAccess.biz")
+        EasyAccess = CreateObject("EasyAccess.biz")
 
         objRs = EasyAccess.EAGet("Department", "DepartmentID, DepartmentName", "BusinessUnitID = " & BusinessUnitValue & " AND OrganizationID = 0 AND SiteID = 0", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -170,7 +170,7 @@ ErrorHandler:
 
             ' get the Departments for the selected Organization
             counter = 0
-            EasyAccess = Server.CreateObject("EasyAccess.biz")
+            EasyAccess = CreateObject("EasyAccess.biz")
 
             objRs = EasyAccess.EAGet("Department", "DepartmentID, DepartmentName", "OrganizationID = " & OrganizationValue, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -247,7 +247,7 @@ ErrorHandler:
             OrganizationDropDown.Items(0).Value = 0
 
             counter = 0
-            EasyAccess = Server.CreateObject("EasyAccess.biz")
+            EasyAccess = CreateObject("EasyAccess.biz")
 
             objRs = EasyAccess.EAGet("Organization", "OrganizationID, OrganizationName", "SiteID = " & SiteValue, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -285,7 +285,7 @@ ErrorHandler:
 
         ' Get list of Departments for the selected Facility with data stored in the Department table
         counter = 0
-        EasyAccess = Server.CreateObject("EasyAccess.biz")
+        EasyAccess = CreateObject("EasyAccess.biz")
 
         objRs = EasyAccess.EAGet("Department", "DepartmentID, DepartmentName", strWhere, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 

@@ -53,7 +53,7 @@ Partial Public Class Contact
         'it was the cleanist appraoch to add a new method to the biz object - getStates
         'that will not return any data that has some sort of restricted access. The State
         'data is not restricted at all so everyone will see the same list of values
-        Dim objBiz As Object = Server.CreateObject("EasyAccess.biz")
+        Dim objBiz As Object = CreateObject("EasyAccess.biz")
         rstData = objBiz.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If Not rstData.EOF Then
@@ -84,7 +84,7 @@ Partial Public Class Contact
         vNumRecords = 1
         CompanyDropDown.Items.Clear()
         CompanyDropDown.Items.Add(" ")
-        objBiz = Server.CreateObject("EasyAccess.biz")
+        objBiz = CreateObject("EasyAccess.biz")
         rstData = objBiz.EAGet("Company", "CompanyID, CompanyName", "1=1", 99999, "CompanyName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If Not rstData.EOF Then

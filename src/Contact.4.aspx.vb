@@ -83,7 +83,7 @@ Partial Public Class Contact
         If State.Items.Count < 1 Then
             'Create Blank Row in dropdown
             State.Items.Add(" ")
-            Comp = Server.CreateObject("EasyAccess.biz")
+            Comp = CreateObject("EasyAccess.biz")
             rsState = CType(Comp.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID), ADODB.Recordset) 'open dataset
             ' MoveFirst is called only when the recordset has rows.
             If Not rsState.EOF Then rsState.MoveFirst()
@@ -151,7 +151,7 @@ Partial Public Class Contact
             ' set. It starts at 0 because item 0 is the blank row. Rows with a null name are
             ' skipped and do not advance it.
             i = 0
-            Comp = Server.CreateObject("EasyAccess.biz")
+            Comp = CreateObject("EasyAccess.biz")
             rs2 = CType(Comp.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID), ADODB.Recordset)
             If Not rs2.EOF Then
                 rs2.MoveFirst()
@@ -186,7 +186,7 @@ Partial Public Class Contact
             SiteDropDown.Items(0).Text = " "
             SiteDropDown.Items(0).Value = 0
             i = 0
-            Comp = Server.CreateObject("EasyAccess.biz")
+            Comp = CreateObject("EasyAccess.biz")
             rs2 = CType(Comp.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID), ADODB.Recordset)
             If Not rs2.EOF Then
                 rs2.MoveFirst()
@@ -219,7 +219,7 @@ Partial Public Class Contact
             OrganizationDropDown.Items(0).Text = " "
             OrganizationDropDown.Items(0).Value = 0
             i = 0
-            Comp = Server.CreateObject("EasyAccess.biz")
+            Comp = CreateObject("EasyAccess.biz")
             rs2 = CType(Comp.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID), ADODB.Recordset)
             If Not rs2.EOF Then
                 rs2.MoveFirst()
@@ -252,7 +252,7 @@ Partial Public Class Contact
             DepartmentDropDown.Items(0).Text = " "
             DepartmentDropDown.Items(0).Value = 0
             i = 0
-            Comp = Server.CreateObject("EasyAccess.biz")
+            Comp = CreateObject("EasyAccess.biz")
             rs2 = CType(Comp.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID), ADODB.Recordset)
             If Not rs2.EOF Then
                 rs2.MoveFirst()
@@ -647,7 +647,7 @@ Partial Public Class Contact
             End If
 
             Dim DepartmentRS As ADODB.Recordset
-            Comp = Server.CreateObject("EasyAccess.biz")
+            Comp = CreateObject("EasyAccess.biz")
             ' This query always runs after the OrganizationID query above. A department can match
             ' both and then be listed twice.
             DepartmentRS = CType(Comp.EAGet("Department", "DepartmentID, DepartmentName", p, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID), ADODB.Recordset)

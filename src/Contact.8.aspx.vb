@@ -53,7 +53,7 @@ Partial Class Contact
 
         SaveContactButton.Text = Application(Session("Language") & " Save")
 
-        Result = Server.CreateObject("EasyAccess.biz")
+        Result = CreateObject("EasyAccess.biz")
         daContact = Result.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not daContact.EOF Then
             daContact.MoveFirst()
@@ -83,7 +83,7 @@ Partial Class Contact
         CompanyDropDown.Items.Clear()
         CompanyDropDown.Items.Add(" ")
 
-        Result = Server.CreateObject("EasyAccess.biz")
+        Result = CreateObject("EasyAccess.biz")
         ' The filter "1=1" selects every company, up to 99999 rows, ordered by name.
         daContact = Result.EAGet("Company", "CompanyID, CompanyName", "1=1", 99999, "CompanyName", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not daContact.EOF Then
@@ -111,7 +111,7 @@ Partial Class Contact
         ' non-null name, so it stays in step with the items actually added.
         intloop = 0
 
-        Result = Server.CreateObject("EasyAccess.biz")
+        Result = CreateObject("EasyAccess.biz")
         ' No company is selected after clearing, so only business units not tied to any company
         ' are listed.
         daContact = Result.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -140,7 +140,7 @@ Partial Class Contact
 
         intloop = 0
 
-        Result = Server.CreateObject("EasyAccess.biz")
+        Result = CreateObject("EasyAccess.biz")
         ' Only sites unassigned at both the business unit and company level are listed.
         daContact = Result.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not daContact.EOF Then
@@ -168,7 +168,7 @@ Partial Class Contact
 
         intloop = 0
 
-        Result = Server.CreateObject("EasyAccess.biz")
+        Result = CreateObject("EasyAccess.biz")
         ' Only organizations with no site, business unit or company are listed.
         daContact = Result.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not daContact.EOF Then
@@ -196,7 +196,7 @@ Partial Class Contact
 
         intloop = 0
 
-        Result = Server.CreateObject("EasyAccess.biz")
+        Result = CreateObject("EasyAccess.biz")
         ' Only departments unassigned at every higher level are listed, matching the cleared
         ' selections above.
         daContact = Result.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)

@@ -76,7 +76,7 @@ Partial Class Contact
         RmDir(UrlPath)
         ' The final delete uses the ContactID text box, not DBID.
         ContactID = Me.ContactID.Text
-        AttachmentServer = Server.CreateObject("EasyAccess.biz")
+        AttachmentServer = CreateObject("EasyAccess.biz")
         Response = AttachmentServer.deleteContact(ContactID, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         AttachmentServer = Nothing
         ClearContact()

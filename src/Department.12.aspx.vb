@@ -39,7 +39,7 @@ Partial Public Class Department
                 count = 0
                 ' For each list a new component instance is created, and bizObj is set to Nothing
                 ' once its recordset is back.
-                bizObj = Server.CreateObject("EasyAccess.biz")
+                bizObj = CreateObject("EasyAccess.biz")
                 'made all parameter specific because the defaults in the class end up messing parameters
                 'up with passed objects
                 businessunits = bizObj.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -74,7 +74,7 @@ Partial Public Class Department
                 SiteDropDown.Items(0).Text = " "
                 SiteDropDown.Items(0).Value = 0
                 count = 0
-                bizObj = Server.CreateObject("EasyAccess.biz")
+                bizObj = CreateObject("EasyAccess.biz")
                 'made all parameter specific because the defaults in the class end up messing parameters
                 'up with passed objects
                 sites = bizObj.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -109,7 +109,7 @@ Partial Public Class Department
                 OrganizationDropDown.Items(0).Text = " "
                 OrganizationDropDown.Items(0).Value = 0
                 count = 0
-                bizObj = Server.CreateObject("EasyAccess.biz")
+                bizObj = CreateObject("EasyAccess.biz")
                 'made all parameter specific because the defaults in the class end up messing parameters
                 'up with passed objects
                 organizations = bizObj.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -161,7 +161,7 @@ Partial Public Class Department
                     ' CLng turns the selected value into a whole number before it is joined into
                     ' the filter text. A value that does not convert raises an error, which goes
                     ' to ErrorHandler when Tracing is "False".
-                    bizObj = Server.CreateObject("EasyAccess.biz")
+                    bizObj = CreateObject("EasyAccess.biz")
                     'made all parameter specific because the defaults in the class end up messing parameters
                     'up with passed objects
                     businessunits = bizObj.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = " & CLng(CompanyDropDown.SelectedItem.Value), 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -230,7 +230,7 @@ Partial Public Class Department
                     bizObj = Nothing
 
                     'PROCESS ORGANIZATION
-                    bizObj = Server.CreateObject("EasyAccess.biz")
+                    bizObj = CreateObject("EasyAccess.biz")
                     'made all parameter specific because the defaults in the class end up messing parameters
                     'up with passed objects
                     organizations = bizObj.EAGet("Organization", "OrganizationID, OrganizationName", "((SiteID = 0 or SiteID Is Null) or (BusinessUnitID = 0 or BusinessUnitID Is Null)) and CompanyID = " & CLng(CompanyDropDown.SelectedItem.Value), 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -291,7 +291,7 @@ ErrorHandler:
             OrganizationDropDown.Items(0).Value = 0
             count = 0
 
-            bizObj = Server.CreateObject("EasyAccess.biz")
+            bizObj = CreateObject("EasyAccess.biz")
             'made all parameter specific because the defaults in the class end up messing parameters
             'up with passed objects
             organizations = bizObj.EAGet("Organization", "OrganizationID, OrganizationName", "SiteID = " & CLng(siteID), 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)

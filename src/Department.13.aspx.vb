@@ -35,7 +35,7 @@ Partial Class Department
 
       'Populates the Contacts drop-down
 
-      objBiz = Server.CreateObject("EasyAccess.biz")
+      objBiz = CreateObject("EasyAccess.biz")
 
       ' Long.Parse with the invariant culture lets only a whole number reach the filter text; a
       ' non-numeric value throws here before EAGet is called. At most 9999 contacts come back,
@@ -155,7 +155,7 @@ PageError:
     State.Items.Clear()
     State.Items.Add(" ")
 
-    objBiz = Server.CreateObject("EasyAccess.biz")
+    objBiz = CreateObject("EasyAccess.biz")
 
     objrs = objBiz.getStates(Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
@@ -180,7 +180,7 @@ PageError:
     Status.Items.Clear()
     Status.Items.Add(" ")
 
-    objBiz = Server.CreateObject("EasyAccess.biz")
+    objBiz = CreateObject("EasyAccess.biz")
 
     objrs = objBiz.getCompanyStatusList(Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
@@ -202,7 +202,7 @@ PageError:
     SLA.Items.Clear()
     SLA.Items.Add(" ")
 
-    objBiz = Server.CreateObject("EasyAccess.biz")
+    objBiz = CreateObject("EasyAccess.biz")
 
     objrs = objBiz.getSLAShortList("Department", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
@@ -224,7 +224,7 @@ PageError:
     Category.Items.Clear()
     Category.Items.Add(" ")
 
-    objBiz = Server.CreateObject("EasyAccess.biz")
+    objBiz = CreateObject("EasyAccess.biz")
 
     objrs = objBiz.getCompanyCategoryList(Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
@@ -246,7 +246,7 @@ PageError:
     Connectivity.Items.Clear()
     Connectivity.Items.Add(" ")
 
-    objBiz = Server.CreateObject("EasyAccess.biz")
+    objBiz = CreateObject("EasyAccess.biz")
 
     objrs = objBiz.getConnectivityList(Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 

@@ -269,7 +269,7 @@ ErrorHandler:
             intI = 0
 
             'Create instance of the data access object.
-            objemails = Server.CreateObject("EasyAccess.biz")
+            objemails = CreateObject("EasyAccess.biz")
 
             'Instantiate an instance of the class contained within the object and execute its function.
             objrecordset = objemails.EAGet("Site", "SiteID, SiteName", "BusinessUnitID = " & intBusinessUnit, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -316,7 +316,7 @@ ErrorHandler:
         intI = 0
 
         'Create instance of the data access object.
-        objemails = Server.CreateObject("EasyAccess.biz")
+        objemails = CreateObject("EasyAccess.biz")
 
         'Instantiate an instance of the class contained within the object and execute its function.
         objrecordset = objemails.EAGet("Organization", "OrganizationID, OrganizationName", "BusinessUnitID = " & intBusinessUnit & " and SiteID = 0", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)

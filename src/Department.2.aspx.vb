@@ -63,7 +63,7 @@ Partial Public Class Department
         ' overwrites with the stored value, so it must stay first.
         If State.Items.Count < 1 Then
             State.Items.Add(" ")
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             DepartmentRS = objBiz.getStates(Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
             If Not DepartmentRS.EOF Then
@@ -79,7 +79,7 @@ Partial Public Class Department
 
         If Status.Items.Count < 1 Then
             Status.Items.Add(" ")
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             DepartmentRS = objBiz.getCompanyStatusList(Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
             If Not DepartmentRS.EOF Then
@@ -95,7 +95,7 @@ Partial Public Class Department
 
         If SLA.Items.Count < 1 Then
             SLA.Items.Add(" ")
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             DepartmentRS = objBiz.getSLAShortList("Department", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
             If Not DepartmentRS.EOF Then
@@ -111,7 +111,7 @@ Partial Public Class Department
 
         If Category.Items.Count < 1 Then
             Category.Items.Add(" ")
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             DepartmentRS = objBiz.getCompanyCategoryList(Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
             If Not DepartmentRS.EOF Then
@@ -127,7 +127,7 @@ Partial Public Class Department
 
         If Connectivity.Items.Count < 1 Then
             Connectivity.Items.Add(" ")
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             DepartmentRS = objBiz.getConnectivityList(Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
             If Not DepartmentRS.EOF Then
@@ -165,7 +165,7 @@ Partial Public Class Department
             BusinessUnitDropDown.Items(0).Value = 0
             iCounter = 0
 
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             DepartmentRS = objBiz.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
             If Not DepartmentRS.EOF Then
@@ -200,7 +200,7 @@ Partial Public Class Department
             SiteDropDown.Items(0).Value = 0
             iCounter = 0
 
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             DepartmentRS = objBiz.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
             If Not DepartmentRS.EOF Then
@@ -230,7 +230,7 @@ Partial Public Class Department
             OrganizationDropDown.Items(0).Value = 0
             iCounter = 0
 
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             DepartmentRS = objBiz.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
             If Not DepartmentRS.EOF Then

@@ -248,7 +248,7 @@ Err_Handler:
         EMailMessage.Bcc = BCC.Text
         EMailMessage.BodyFormat = Web.Mail.MailFormat.Html
 
-        EMailComp = Server.CreateObject("BizClass.NET")
+        EMailComp = CreateObject("BizClass.NET")
         WorkLogDataset = EMailComp.EAGet("Attachments", "FileName", "EAModule='Incident' and Comments = 'EMail Contact Attachment' and EAModuleID = " & Session("RecordLockIncidentID"), 9999, "FileName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Dim wRow As DataRow
         For Each wRow In WorkLogDataset.Tables(0).Rows

@@ -103,7 +103,7 @@ Partial Class f
         '** Load the state drop down list.
         State.Items.Clear()
         State.Items.Add(" ")
-        thisData = Server.CreateObject("EasyAccess.biz")
+        thisData = CreateObject("EasyAccess.biz")
         thisReader = thisData.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
         ' MoveFirst is called only when rows exist, because ADO raises an error on MoveFirst over
         ' an empty recordset. When that error is caught, the rest of the reset and the redirect
@@ -122,7 +122,7 @@ Partial Class f
         '** Load the Status drop down list.
         Status.Items.Clear()
         Status.Items.Add(" ")
-        thisData = Server.CreateObject("EasyAccess.biz")
+        thisData = CreateObject("EasyAccess.biz")
         thisReader = thisData.getCompanyStatusList(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not thisReader.EOF Then
             thisReader.MoveFirst()
@@ -139,7 +139,7 @@ Partial Class f
         '** Load the SLA drop down list.
         SLA.Items.Clear()
         SLA.Items.Add(" ")
-        thisData = Server.CreateObject("EasyAccess.biz")
+        thisData = CreateObject("EasyAccess.biz")
         thisReader = thisData.getSLAShortList("Organization", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not thisReader.EOF Then
             thisReader.MoveFirst()
@@ -154,7 +154,7 @@ Partial Class f
         '** Load the Category drop down list.
         Category.Items.Clear()
         Category.Items.Add(" ")
-        thisData = Server.CreateObject("EasyAccess.biz")
+        thisData = CreateObject("EasyAccess.biz")
         thisReader = thisData.getCompanyCategoryList(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not thisReader.EOF Then
             thisReader.MoveFirst()
@@ -169,7 +169,7 @@ Partial Class f
         '** Load the Connectivity Drop down list.
         Connectivity.Items.Clear()
         Connectivity.Items.Add(" ")
-        thisData = Server.CreateObject("EasyAccess.biz")
+        thisData = CreateObject("EasyAccess.biz")
         thisReader = thisData.getConnectivityList(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not thisReader.EOF Then
             thisReader.MoveFirst()

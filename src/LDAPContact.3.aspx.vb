@@ -90,7 +90,7 @@ Partial Public Class LDAPContact
             ' Index 0 is a blank placeholder. A directory lookup later writes the entry's state
             ' into this item instead of matching a list entry.
             State.Items.Add(" ")
-            t = Server.CreateObject("EasyAccess.biz")
+            t = CreateObject("EasyAccess.biz")
             rs = t.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' MoveFirst is guarded because the recordset may be empty.
             If Not rs.EOF Then
@@ -112,7 +112,7 @@ Partial Public Class LDAPContact
         'Load the DataSources DropDownList
         If DataSources.Items.Count < 1 Then
             've komponent prije na ovaj nacin...
-            t = Server.CreateObject("EasyAccess.biz")
+            t = CreateObject("EasyAccess.biz")
             ' The item text is the target name and the value is the server. The server is the key
             ' used on postback to fetch the rest of the settings.
             rs = t.EAGet("LDAPSettings", "LDAPTarget, LDAPServer", "1=1", 1000, "LDAPTarget Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)

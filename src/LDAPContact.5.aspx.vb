@@ -55,7 +55,7 @@ Partial Public Class LDAPContact
         State.Items.Add(" ")
         SaveContactButton.Text = "Save Contact"
 
-        ResponseRS = Server.CreateObject("EasyAccess.biz")
+        ResponseRS = CreateObject("EasyAccess.biz")
         rs = ResponseRS.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rs.EOF Then
         Else
@@ -71,7 +71,7 @@ Partial Public Class LDAPContact
         SLA.Items.Clear()
         SLA.Items.Add(" ")
 
-        ResponseRS = Server.CreateObject("EasyAccess.biz")
+        ResponseRS = CreateObject("EasyAccess.biz")
         rs = ResponseRS.getSLAShortList("Contact", Session("LoginType"), Session("LoginID"), Session.SessionID)
         While Not rs.EOF
             SLA.Items.Add(rs.Fields("SLAName").Value)
@@ -85,7 +85,7 @@ Partial Public Class LDAPContact
         CompanyDropDown.Items.Clear()
         CompanyDropDown.Items.Add(" ")
 
-        ResponseRS = Server.CreateObject("EasyAccess.biz")
+        ResponseRS = CreateObject("EasyAccess.biz")
         rs = ResponseRS.EAGet("Company", "*", "1=1", 99999, "CompanyName", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rs.EOF Then
         Else
@@ -281,7 +281,7 @@ CatchExceptionNow:
         End If
 
         strContactID = ContactID.Text
-        ResponseRS = Server.CreateObject("EasyAccess.biz")
+        ResponseRS = CreateObject("EasyAccess.biz")
         ' The delete uses ContactID.Text, while DeleteContactButton_Click checked DBID.Text.
         s = ResponseRS.deleteContact(strContactID, Session("LoginType"), Session("LoginID"), Session.SessionID)
         ResponseRS = Nothing
@@ -317,7 +317,7 @@ CatchExceptionNow:
 
         State.Items.Clear()
         State.Items.Add(" ")
-        ResponseRS = Server.CreateObject("EasyAccess.biz")
+        ResponseRS = CreateObject("EasyAccess.biz")
         rs = ResponseRS.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rs.EOF Then
         Else
@@ -333,7 +333,7 @@ CatchExceptionNow:
         SLA.Items.Clear()
         SLA.Items.Add(" ")
 
-        ResponseRS = Server.CreateObject("EasyAccess.biz")
+        ResponseRS = CreateObject("EasyAccess.biz")
         ' This list is requested with "Incident", whereas ClearContactButton_Click requests
         ' "Contact".
         rs = ResponseRS.getSLAShortList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -350,7 +350,7 @@ CatchExceptionNow:
         CompanyDropDown.Items.Clear()
         CompanyDropDown.Items.Add(" ")
 
-        ResponseRS = Server.CreateObject("EasyAccess.biz")
+        ResponseRS = CreateObject("EasyAccess.biz")
         rs = ResponseRS.EAGet("Company", "*", "1=1", 99999, "CompanyName", Session("LoginType"), Session("LoginID"), Session.SessionID)
         rs.MoveFirst()
         While Not rs.EOF

@@ -39,7 +39,7 @@ Partial Public Class f
                 BusinessUnitDropDown.Items(0).Value = 0
 
                 ft = 0
-                BizzObj = Server.CreateObject("EasyAccess.biz")
+                BizzObj = CreateObject("EasyAccess.biz")
                 ' A blank company shows only business units with no company assigned.
                 rs = BizzObj.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If rs.EOF = False Then
@@ -64,7 +64,7 @@ Partial Public Class f
                 SiteDropDown.Items(0).Value = 0
 
                 ft = 0
-                BizzObj = Server.CreateObject("EasyAccess.biz")
+                BizzObj = CreateObject("EasyAccess.biz")
                 ' With no company chosen, only sites tied to neither a company nor a business unit
                 ' are offered.
                 rs = BizzObj.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -103,7 +103,7 @@ Partial Public Class f
                 BusinessUnitDropDown.Items(0).Value = 0
 
                 ft = 0
-                BizzObj = Server.CreateObject("EasyAccess.biz")
+                BizzObj = CreateObject("EasyAccess.biz")
                 rs = BizzObj.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = " & IdValue(CompanyDropDown.SelectedItem.Value), 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If rs.EOF = False Then
                     rs.MoveFirst()
@@ -182,7 +182,7 @@ ErrorHandler:
             SiteDropDown.Items(0).Value = 0
 
             ft = 0
-            BizzObj = Server.CreateObject("EasyAccess.biz")
+            BizzObj = CreateObject("EasyAccess.biz")
             ' Only sites of the selected business unit are shown, regardless of company.
             rs = BizzObj.EAGet("Site", "SiteID, SiteName", "BusinessUnitID = " & IdValue(iBusinessUnitID), 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rs.EOF = False Then

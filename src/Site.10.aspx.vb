@@ -165,7 +165,7 @@ Error_Handler:
                 BusinessUnitDropDown.Items(0).Text = " "
                 BusinessUnitDropDown.Items(0).Value = 0
                 iRowcount = 0
-                ilocalObjectEA = Server.CreateObject("EasyAccess.biz")
+                ilocalObjectEA = CreateObject("EasyAccess.biz")
                 objRSTemp = ilocalObjectEA.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If objRSTemp.EOF = False Then
                     objRSTemp.MoveFirst()
@@ -202,7 +202,7 @@ Error_Handler:
                     BusinessUnitDropDown.Items(0).Text = " "
                     BusinessUnitDropDown.Items(0).Value = 0
                     iRowcount = 0
-                    ilocalObjectEA = Server.CreateObject("EasyAccess.biz")
+                    ilocalObjectEA = CreateObject("EasyAccess.biz")
                     ' The ID is built from a number formatted with the invariant culture rather
                     ' than from the raw item value, so only numeric text enters the filter.
                     objRSTemp = ilocalObjectEA.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = " & CDbl(CompanyDropDown.SelectedItem.Value).ToString(System.Globalization.CultureInfo.InvariantCulture), 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)

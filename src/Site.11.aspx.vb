@@ -44,7 +44,7 @@ Partial Class Site
                     Counter = 1
                     CompanyDropDown.Items.Add(" ")
 
-                    myConnection = Server.CreateObject("EasyAccess.biz")
+                    myConnection = CreateObject("EasyAccess.biz")
                     RS = myConnection.EAget("Company","*","1=1",99999,"CompanyID",Session("LoginType"),Session("LoginID"),Session.SessionID)
                     If Not (RS.EOF) Then
                         RS.MoveFirst()
@@ -69,7 +69,7 @@ Partial Class Site
 
             State.Items.Clear()
             State.Items.Add(" ")
-            myConnection = Server.CreateObject("EasyAccess.biz")
+            myConnection = CreateObject("EasyAccess.biz")
             RS = myConnection.getStates(Session("LoginType"),Session("LoginID"),Session.SessionID)
             If Not (RS.EOF) Then
                 RS.MoveFirst()
@@ -84,7 +84,7 @@ Partial Class Site
 
             Status.Items.Clear()
             Status.Items.Add(" ")
-            myConnection = Server.CreateObject("EasyAccess.biz")
+            myConnection = CreateObject("EasyAccess.biz")
             RS = myConnection.getCompanyStatusList(Session("LoginType"),Session("LoginID"),Session.SessionID)
             If Not (RS.EOF) Then
                 RS.MoveFirst()
@@ -100,7 +100,7 @@ Partial Class Site
 
             SLA.Items.Clear()
             SLA.Items.Add(" ")
-            myConnection = Server.CreateObject("EasyAccess.biz")
+            myConnection = CreateObject("EasyAccess.biz")
             RS = myConnection.getSLAShortList("Site",Session("LoginType"),Session("LoginID"),Session.SessionID)
             If Not (RS.EOF) Then
                 RS.MoveFirst()

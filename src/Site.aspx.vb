@@ -41,7 +41,7 @@ Partial Class Site
         ' than on every postback. An empty result leaves only the leading blank item.
         If State.Items.Count < 1 Then
             State.Items.Add(" ")
-            oData = Server.CreateObject("EasyAccess.biz")
+            oData = CreateObject("EasyAccess.biz")
             oRs = oData.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
             If oRs.EOF = False Then
                 oRs.MoveFirst()
@@ -56,7 +56,7 @@ Partial Class Site
 
         If Status.Items.Count < 1 Then
             Status.Items.Add(" ")
-            oData = Server.CreateObject("EasyAccess.biz")
+            oData = CreateObject("EasyAccess.biz")
             oRs = oData.getCompanyStatusList(Session("LoginType"), Session("LoginID"), Session.SessionID)
             If oRs.EOF = False Then
                 oRs.MoveFirst()
@@ -71,7 +71,7 @@ Partial Class Site
 
         If SLA.Items.Count < 1 Then
             SLA.Items.Add(" ")
-            oData = Server.CreateObject("EasyAccess.biz")
+            oData = CreateObject("EasyAccess.biz")
             oRs = oData.getSLAShortList("Site", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If oRs.EOF = False Then
                 oRs.MoveFirst()
@@ -114,7 +114,7 @@ Partial Class Site
             BusinessUnitDropDown.Items(0).Value = 0
             i = 0
 
-            oData = Server.CreateObject("EasyAccess.biz")
+            oData = CreateObject("EasyAccess.biz")
             oRs = oData.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If oRs.EOF = False Then
                 oRs.MoveFirst()

@@ -1,6 +1,5 @@
 Imports System.Web.UI.WebControls
 Imports System.Web.UI
-Imports System.Web.HttpServerUtility
 Imports System.xml
 Imports System.Xml.XPath
 Imports System.Web.UI.HtmlControls
