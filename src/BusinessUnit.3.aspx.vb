@@ -40,7 +40,7 @@ Partial Public Class BusinessUnit
         End If
 
         '20081115
-        If Not Page.IsPostBack And InStr(Request.UrlReferrer.ToString, "BusinessUnit.aspx") < 1 Then
+        If Not Page.IsPostBack AndAlso Request.UrlReferrer IsNot Nothing AndAlso InStr(Request.UrlReferrer.ToString, "BusinessUnit.aspx") < 1 Then
             Session.Remove("LastPage")
             Session.Add("LastPage", Request.UrlReferrer.ToString)
         End If

@@ -36,7 +36,7 @@ Partial Public Class f : Inherits System.Web.UI.Page
 
         ' The referrer is stored only when it is another page. A postback or reload of this page
         ' therefore keeps the earlier return address.
-        If Not (Page.IsPostBack) And (InStr(Request.UrlReferrer.ToString, "Company.aspx") < 1) Then
+        If Not (Page.IsPostBack) AndAlso Request.UrlReferrer IsNot Nothing AndAlso (InStr(Request.UrlReferrer.ToString, "Company.aspx") < 1) Then
             Session.Remove("LastPage")
             Session.Add("LastPage", Request.UrlReferrer.ToString)
         End If

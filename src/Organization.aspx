@@ -139,6 +139,7 @@
     <div><asp:Button ID="Button6" runat="server" Text="Button6" /></div>
     <div><asp:Button ID="Button7" runat="server" Text="Button7" /></div>
     <div><asp:Button ID="DeleteAttribute" runat="server" Text="DeleteAttribute" /></div>
+    <div><span class="cap">Attribute</span> <asp:TextBox ID="Attribute" runat="server" /></div>
   </form>
 </body>
 </html>

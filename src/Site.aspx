@@ -5,7 +5,7 @@
   <style type="text/css">div { margin: 2px 0; } .cap { font-size: smaller; color: #555; }</style>
 </head>
 <body>
-  <form id="Form1" method="post" runat="server">
+  <form id="Form1" method="post" runat="server" enctype="multipart/form-data">
     <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
     <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
@@ -94,6 +94,36 @@
     <div><asp:Panel ID="Panel2" runat="server"></asp:Panel></div>
     <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
     <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
+    <div><asp:Button ID="DeleteJournalEntry" runat="server" Text="DeleteJournalEntry" /></div>
+    <div><asp:Button ID="DeleteJournalEntryNo" runat="server" Text="DeleteJournalEntryNo" /></div>
+    <div><asp:Button ID="DeleteJournalEntryYes" runat="server" Text="DeleteJournalEntryYes" /></div>
+    <div><span class="cap">AttachmentComments</span> <asp:TextBox ID="AttachmentComments" runat="server" /></div>
+    <div><asp:Label ID="AttachmentComment" runat="server" /></div>
+    <div><asp:Button ID="ShowAttachment" runat="server" Text="ShowAttachment" /></div>
+    <div><asp:Button ID="SaveToDisk" runat="server" Text="SaveToDisk" /></div>
+    <div><asp:LinkButton ID="ShowProjects" runat="server" Text="ShowProjects" /></div>
+    <div><asp:LinkButton ID="ShowChangeRequests" runat="server" Text="ShowChangeRequests" /></div>
+    <div><asp:LinkButton ID="ShowOpenIncidents" runat="server" Text="ShowOpenIncidents" /></div>
+    <div><asp:LinkButton ID="ShowAssets" runat="server" Text="ShowAssets" /></div>
+    <div><asp:LinkButton ID="ShowAttributes" runat="server" Text="ShowAttributes" /></div>
+    <div><asp:LinkButton ID="ShowJournalEntries" runat="server" Text="ShowJournalEntries" /></div>
+    <div><asp:LinkButton ID="ShowAudit" runat="server" Text="ShowAudit" /></div>
+    <div><asp:LinkButton ID="ShowAttachments" runat="server" Text="ShowAttachments" /></div>
+    <div><asp:Button ID="DeleteAttributeYes" runat="server" Text="DeleteAttributeYes" /></div>
+    <div><asp:Button ID="DeleteAttributeNo" runat="server" Text="DeleteAttributeNo" /></div>
+    <div><asp:LinkButton ID="ShowAssociations" runat="server" Text="ShowAssociations" /></div>
+    <div><asp:Label ID="OrLabel" runat="server" /></div>
+    <div><asp:Label ID="CreateNewAttributeLabel" runat="server" /></div>
+    <div><asp:Label ID="ValueLabel1" runat="server" /></div>
+    <div><asp:Label ID="ValueLabel2" runat="server" /></div>
+    <div><asp:Button ID="JournalEntriesButton" runat="server" Text="JournalEntriesButton" /></div>
+    <div><asp:Button ID="AttributesButton" runat="server" Text="AttributesButton" /></div>
+    <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
+    <div><asp:LinkButton ID="ContactConsole" runat="server" Text="ContactConsole" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><span class="cap">FileInput</span> <input type="file" id="FileInput" runat="server" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:Button ID="ClearAttribute" runat="server" Text="ClearAttribute" /></div>
   </form>
 </body>
 </html>

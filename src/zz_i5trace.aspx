@@ -1,0 +1,1 @@
+<%@ Page Language="C#" %><% Session["Tracing"] = Request.QueryString["t"] ?? "True"; %>tracing <%= Session["Tracing"] %>
