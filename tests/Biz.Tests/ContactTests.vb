@@ -1,0 +1,237 @@
+Imports System.Net
+Imports System.Net.Http
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+''' <summary>A browser with one cookie session: form postbacks (as WebSession) plus file uploads.</summary>
+Public Class OrgBrowser
+    Private ReadOnly Client As HttpClient
+    Private ReadOnly Pages As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+    Public Property Url As Uri
+    Public Property Status As HttpStatusCode
+
+    Public Sub New()
+        Client = New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer()}) With {.BaseAddress = New Uri(WebSession.BaseUrl), .Timeout = TimeSpan.FromMinutes(5)}
+    End Sub
+
+    Public Function GetPage(path As String) As String
+        Return Keep(path, Client.GetAsync(path).Result)
+    End Function
+
+    Private Function Form(path As String, fields As Dictionary(Of String, String), button As String, target As String) As Dictionary(Of String, String)
+        Dim html As String = Nothing
+        If Not Pages.TryGetValue(path, html) Then html = GetPage(path)
+        Dim f = WebSession.FormValues(html)
+        f("__EVENTTARGET") = target
+        f("__EVENTARGUMENT") = ""
+        If button IsNot Nothing Then f(button) = button
+        If fields IsNot Nothing Then
+            For Each kv In fields : f(kv.Key) = kv.Value : Next
+        End If
+        Return f
+    End Function
+
+    ''' <summary>Clicks a button (or posts for target, a list or link) with fields changed.</summary>
+    Public Function Post(path As String, Optional fields As Dictionary(Of String, String) = Nothing, Optional button As String = Nothing, Optional target As String = "") As String
+        Return Keep(path, Client.PostAsync(path, New FormUrlEncodedContent(Form(path, fields, button, target))).Result)
+    End Function
+
+    ''' <summary>Clicks button with a file chosen in the file field.</summary>
+    Public Function Upload(path As String, fields As Dictionary(Of String, String), button As String, fileField As String, fileName As String, content As String) As String
+        Dim body As New MultipartFormDataContent()
+        For Each kv In Form(path, fields, button, "")
+            body.Add(New StringContent(kv.Value), kv.Key)
+        Next
+        body.Add(New ByteArrayContent(Text.Encoding.UTF8.GetBytes(content)), fileField, fileName)
+        Return Keep(path, Client.PostAsync(path, body).Result)
+    End Function
+
+    ''' <summary>Clicks the first cell's link of a grid row (row 0 = first data row).</summary>
+    Public Function GridClick(path As String, Optional row As Integer = 0) As String
+        Return Post(path, target:=String.Format("DataGrid1$ctl{0:00}$ctl00", row + 2))
+    End Function
+
+    Public Function Login(user As String, password As String) As String
+        GetPage("Login.aspx")
+        Return Post("Login.aspx", New Dictionary(Of String, String) From {{"LoginID", user}, {"Password", password}}, "LoginButton")
+    End Function
+
+    Public Function Field(path As String, name As String) As String
+        Dim v As String = Nothing
+        WebSession.FormValues(Pages(path)).TryGetValue(name, v)
+        Return v
+    End Function
+
+    Private Function Keep(path As String, response As HttpResponseMessage) As String
+        Status = response.StatusCode
+        Url = response.RequestMessage.RequestUri
+        Dim html = response.Content.ReadAsStringAsync().Result
+        Pages(path) = html
+        Pages(Url.PathAndQuery.TrimStart("/"c)) = html
+        Return html
+    End Function
+End Class
+
+''' <summary>The organisation record pages: page, save/search/delete buttons, attribute save button, parent lists.</summary>
+Public Class OrgPage
+    Public Entity, Page, Save, Search, Delete, SaveAttribute As String
+    Public Parents As String()
+    Public Shared ReadOnly All As New Dictionary(Of String, OrgPage) From {
+        {"Company", New OrgPage With {.Entity = "Company", .Page = "Company.aspx", .Save = "SaveCompany", .Search = "SearchCompany", .Delete = "DeleteCompany", .SaveAttribute = "SaveAttribute", .Parents = {}}},
+        {"BusinessUnit", New OrgPage With {.Entity = "BusinessUnit", .Page = "BusinessUnit.aspx", .Save = "SaveBusinessUnit", .Search = "SearchBusinessUnit", .Delete = "DeleteBusinessUnit", .SaveAttribute = "SaveBusinessUnitAttribute", .Parents = {"CompanyDropDown"}}},
+        {"Site", New OrgPage With {.Entity = "Site", .Page = "Site.aspx", .Save = "SaveOffice", .Search = "SearchOffice", .Delete = "DeleteOffice", .SaveAttribute = "SaveAttribute", .Parents = {"CompanyDropDown", "BusinessUnitDropDown"}}},
+        {"Organization", New OrgPage With {.Entity = "Organization", .Page = "Organization.aspx", .Save = "SaveCompany", .Search = "SearchOrganization", .Delete = "DeleteCompany", .SaveAttribute = "SaveAttribute", .Parents = {"CompanyDropDown", "BusinessUnitDropDown", "SiteDropDown"}}},
+        {"Department", New OrgPage With {.Entity = "Department", .Page = "Department.aspx", .Save = "SaveDepartment", .Search = "SearchCompany", .Delete = "DeleteDepartment", .SaveAttribute = "SaveAttribute", .Parents = {"CompanyDropDown", "BusinessUnitDropDown", "SiteDropDown", "OrganizationDropDown"}}}}
+End Class
+
+Public Class ContactTests
+    ' Steps as a user takes them: build a company with a business unit, site, organisation and department under it.
+    Private Shared Function F(ParamArray kv() As String) As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For i = 0 To kv.Length - 2 Step 2 : d(kv(i)) = kv(i + 1) : Next
+        Return d
+    End Function
+
+    Private Shared Function Unique() As String
+        Return Guid.NewGuid().ToString("N").Substring(0, 8)
+    End Function
+
+    ''' <summary>The first value of a query as text (Nothing for NULL); args bind to @p0, @p1, ...</summary>
+    Private Shared Function Db(sql As String, ParamArray args() As Object) As String
+        Dim v = WebSession.DbScalar(sql, args)
+        Return If(v Is Nothing OrElse IsDBNull(v), Nothing, v.ToString())
+    End Function
+
+    ''' <summary>Opens the page, picks each parent in turn (each pick fills the next list), types the name, saves; returns the new ID.</summary>
+    Private Shared Function Create(b As OrgBrowser, entity As String, name As String, parentIds As IList(Of Integer)) As Integer
+        Dim p = OrgPage.All(entity)
+        b.GetPage(p.Page)
+        For i = 0 To p.Parents.Length - 1
+            Dim html = b.Post(p.Page, F(p.Parents(i), parentIds(i).ToString()), target:=p.Parents(i))
+            If i < p.Parents.Length - 1 Then Assert.Matches("name=""" & p.Parents(i + 1) & """[^>]*>.*?<option[^>]*value=""" & parentIds(i + 1) & """", Regex.Replace(html, "\s+", " "))
+        Next
+        b.Post(p.Page, F("Name", name), p.Save)
+        Return CInt(Db("select " & entity & "ID from " & entity & " where " & entity & "Name = @p0", name))
+    End Function
+
+    ''' <summary>Searches by name and opens the first row found.</summary>
+    Private Shared Function FindAndOpen(b As OrgBrowser, entity As String, name As String) As String
+        Dim p = OrgPage.All(entity)
+        b.GetPage(p.Page)
+        Dim html = b.Post(p.Page, F("Name", name), p.Search)
+        Assert.Contains(">" & name & "<", html)
+        html = b.GridClick(p.Page)
+        Assert.Equal(name, b.Field(p.Page, "Name"))
+        Return html
+    End Function
+
+    Private Shared Function Chain(b As OrgBrowser, u As String) As List(Of Integer)
+        Dim ids As New List(Of Integer)
+        For Each e In {"Company", "BusinessUnit", "Site", "Organization", "Department"}
+            ids.Add(Create(b, e, e.Substring(0, 3) & u, ids))
+        Next
+        Return ids
+    End Function
+
+    Private Shared Function Admin() As OrgBrowser
+        Dim b As New OrgBrowser()
+        b.Login("admin", "admin")
+        Return b
+    End Function
+
+    ' Job: a company is created, found, changed (its new name reaching its children) and deleted;
+    ' the harmless mistake: saving without a name.
+    <Fact> Public Sub CompanyIsCreatedFoundRenamedAndDeleted()
+        Dim b = Admin(), u = Unique()
+        b.GetPage("Company.aspx")
+        Assert.Contains("Please enter the Company Name", b.Post("Company.aspx", F("Name", ""), "SaveCompany"))
+        Dim ids = Chain(b, u)
+        FindAndOpen(b, "Company", "Com" & u)
+        b.Post("Company.aspx", F("Name", "ComNew" & u), "SaveCompany")
+        Assert.Equal("ComNew" & u, Db("select CompanyName from Company where CompanyID = @p0", ids(0)))
+        For Each child In {"BusinessUnit", "Site", "Organization", "Department"}
+            Assert.Equal("ComNew" & u, Db("select CompanyName from " & child & " where CompanyID = @p0", ids(0)))
+        Next
+        FindAndOpen(b, "Company", "ComNew" & u)
+        b.Post("Company.aspx", button:="DeleteCompany")
+        b.Post("Company.aspx", button:="Yes")
+        Assert.Equal("0", Db("select count(*) from Company where CompanyID = @p0", ids(0)))
+        Assert.Null(Db("select CompanyName from BusinessUnit where BusinessUnitID = @p0", ids(1)))
+    End Sub
+
+    ' Job: under a company a business unit, a site, an organisation and a department, each with the
+    ' cascades that fill the next list, found, changed and deleted.
+    <Theory>
+    <InlineData("BusinessUnit", 1)>
+    <InlineData("Site", 2)>
+    <InlineData("Organization", 3)>
+    <InlineData("Department", 4)>
+    Public Sub LevelIsCreatedFoundRenamedAndDeleted(entity As String, level As Integer)
+        Dim b = Admin(), u = Unique()
+        Dim ids = Chain(b, u)
+        Dim name = entity.Substring(0, 3) & u, newName = entity.Substring(0, 3) & "New" & u
+        Assert.Equal("Com" & u, Db("select CompanyName from " & entity & " where " & entity & "ID = @p0", ids(level)))
+        FindAndOpen(b, entity, name)
+        b.Post(OrgPage.All(entity).Page, F("Name", newName), OrgPage.All(entity).Save)
+        Assert.Equal(newName, Db("select " & entity & "Name from " & entity & " where " & entity & "ID = @p0", ids(level)))
+        If level < 4 Then Assert.Equal(newName, Db("select " & entity & "Name from Department where DepartmentID = @p0", ids(4)))
+        FindAndOpen(b, entity, newName)
+        b.Post(OrgPage.All(entity).Page, button:=OrgPage.All(entity).Delete)
+        b.Post(OrgPage.All(entity).Page, button:="Yes")
+        Assert.Equal("0", Db("select count(*) from " & entity & " where " & entity & "ID = @p0", ids(level)))
+    End Sub
+
+    ' Job: on each record page an attachment, an attribute and a journal entry are added and deleted.
+    <Theory>
+    <InlineData("Company")>
+    <InlineData("BusinessUnit")>
+    <InlineData("Site")>
+    <InlineData("Organization")>
+    <InlineData("Department")>
+    Public Sub RecordTabsAddAndDelete(entity As String)
+        Dim b = Admin(), u = Unique()
+        Dim ids = Chain(b, u)
+        Dim p = OrgPage.All(entity)
+        Dim id = ids(Array.IndexOf({"Company", "BusinessUnit", "Site", "Organization", "Department"}, entity))
+        FindAndOpen(b, entity, entity.Substring(0, 3) & u)
+        TabsAddAndDelete(b, p.Page, entity, id, p.SaveAttribute, u)
+    End Sub
+
+    Public Shared Sub TabsAddAndDelete(b As OrgBrowser, page As String, entity As String, id As Integer, saveAttribute As String, u As String)
+        b.Post(page, button:="JournalEntriesButton")
+        b.Post(page, F("JournalEntry", "note " & u), "SaveJournal")
+        Assert.Equal("1", Db("select count(*) from JournalEntry where EAModule = @p0 and EAModuleID = @p1 and JournalEntry = @p2", entity, id, "note " & u))
+        b.GridClick(page)
+        b.Post(page, button:="DeleteJournalEntry")
+        b.Post(page, button:="DeleteJournalEntryYes")
+        Assert.Equal("0", Db("select count(*) from JournalEntry where EAModule = @p0 and EAModuleID = @p1", entity, id))
+
+        b.Post(page, button:="AttributesButton")
+        b.Post(page, F("Attribute", "Tier" & u, "AttributeValue", "Gold"), saveAttribute)
+        Assert.Equal("Gold", Db("select AttributeValue from Attribute where EAModule = @p0 and EAModuleID = @p1 and Attribute = @p2", entity, id, "Tier" & u))
+        b.GridClick(page)
+        b.Post(page, button:="DeleteAttribute")
+        b.Post(page, button:="DeleteAttributeYes")
+        Assert.Equal("0", Db("select count(*) from Attribute where EAModule = @p0 and EAModuleID = @p1", entity, id))
+
+        b.Post(page, button:="Attachments")
+        b.Upload(page, F("AttachmentComments", "file " & u), "AddAttachment", "FileInput", "note" & u & ".txt", "hello " & u)
+        Dim file = (Db("select FileName from Attachments where EAModule = @p0 and EAModuleID = @p1", entity, id))
+        Assert.EndsWith("note" & u & ".txt", file)
+        b.GridClick(page)
+        b.Post(page, button:="DeleteAttachment")
+        b.Post(page, button:="DeleteYes")
+        Assert.Equal("0", Db("select count(*) from Attachments where EAModule = @p0 and EAModuleID = @p1", entity, id))
+    End Sub
+
+    ' Rule: each pick in a parent list fills the next list with that parent's children only.
+    <Fact> Public Sub CascadeListsOnlyTheChosenParentsChildren()
+        Dim b = Admin(), u = Unique(), v = Unique()
+        Dim a = Chain(b, u), other = Chain(b, v)
+        b.GetPage("Department.aspx")
+        Dim html = b.Post("Department.aspx", F("CompanyDropDown", a(0).ToString()), target:="CompanyDropDown")
+        Dim list = Regex.Match(html, "<select[^>]*name=""BusinessUnitDropDown""[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
+        Assert.Contains("Bus" & u, list)
+        Assert.DoesNotContain("Bus" & v, list)
+    End Sub
+End Class
