@@ -74,14 +74,14 @@ End Class
 
 ''' <summary>The organisation record pages: page, save/search/delete buttons, attribute save button, parent lists.</summary>
 Public Class OrgPage
-    Public Entity, Page, Save, Search, Delete, SaveAttribute As String
+    Public Entity, Page, Save, Search, Delete, SaveAttribute, Clear As String
     Public Parents As String()
     Public Shared ReadOnly All As New Dictionary(Of String, OrgPage) From {
-        {"Company", New OrgPage With {.Entity = "Company", .Page = "Company.aspx", .Save = "SaveCompany", .Search = "SearchCompany", .Delete = "DeleteCompany", .SaveAttribute = "SaveAttribute", .Parents = {}}},
-        {"BusinessUnit", New OrgPage With {.Entity = "BusinessUnit", .Page = "BusinessUnit.aspx", .Save = "SaveBusinessUnit", .Search = "SearchBusinessUnit", .Delete = "DeleteBusinessUnit", .SaveAttribute = "SaveBusinessUnitAttribute", .Parents = {"CompanyDropDown"}}},
-        {"Site", New OrgPage With {.Entity = "Site", .Page = "Site.aspx", .Save = "SaveOffice", .Search = "SearchOffice", .Delete = "DeleteOffice", .SaveAttribute = "SaveAttribute", .Parents = {"CompanyDropDown", "BusinessUnitDropDown"}}},
-        {"Organization", New OrgPage With {.Entity = "Organization", .Page = "Organization.aspx", .Save = "SaveCompany", .Search = "SearchOrganization", .Delete = "DeleteCompany", .SaveAttribute = "SaveAttribute", .Parents = {"CompanyDropDown", "BusinessUnitDropDown", "SiteDropDown"}}},
-        {"Department", New OrgPage With {.Entity = "Department", .Page = "Department.aspx", .Save = "SaveDepartment", .Search = "SearchCompany", .Delete = "DeleteDepartment", .SaveAttribute = "SaveAttribute", .Parents = {"CompanyDropDown", "BusinessUnitDropDown", "SiteDropDown", "OrganizationDropDown"}}}}
+        {"Company", New OrgPage With {.Entity = "Company", .Clear = "ClearCompanyInfo", .Page = "Company.aspx", .Save = "SaveCompany", .Search = "SearchCompany", .Delete = "DeleteCompany", .SaveAttribute = "SaveAttribute", .Parents = {}}},
+        {"BusinessUnit", New OrgPage With {.Entity = "BusinessUnit", .Clear = "ClearBusinessUnitInfo", .Page = "BusinessUnit.aspx", .Save = "SaveBusinessUnit", .Search = "SearchBusinessUnit", .Delete = "DeleteBusinessUnit", .SaveAttribute = "SaveBusinessUnitAttribute", .Parents = {"CompanyDropDown"}}},
+        {"Site", New OrgPage With {.Entity = "Site", .Clear = "ClearOfficeInfo", .Page = "Site.aspx", .Save = "SaveOffice", .Search = "SearchOffice", .Delete = "DeleteOffice", .SaveAttribute = "SaveAttribute", .Parents = {"CompanyDropDown", "BusinessUnitDropDown"}}},
+        {"Organization", New OrgPage With {.Entity = "Organization", .Clear = "ClearCompanyInfo", .Page = "Organization.aspx", .Save = "SaveCompany", .Search = "SearchOrganization", .Delete = "DeleteCompany", .SaveAttribute = "SaveAttribute", .Parents = {"CompanyDropDown", "BusinessUnitDropDown", "SiteDropDown"}}},
+        {"Department", New OrgPage With {.Entity = "Department", .Clear = "ClearCompanyInfo", .Page = "Department.aspx", .Save = "SaveDepartment", .Search = "SearchCompany", .Delete = "DeleteDepartment", .SaveAttribute = "SaveAttribute", .Parents = {"CompanyDropDown", "BusinessUnitDropDown", "SiteDropDown", "OrganizationDropDown"}}}}
 End Class
 
 Public Class ContactTests
@@ -102,10 +102,11 @@ Public Class ContactTests
         Return If(v Is Nothing OrElse IsDBNull(v), Nothing, v.ToString())
     End Function
 
-    ''' <summary>Opens the page, picks each parent in turn (each pick fills the next list), types the name, saves; returns the new ID.</summary>
+    ''' <summary>Opens the page, clears it, picks each parent in turn (each pick fills the next list), types the name, saves; returns the new ID.</summary>
     Private Shared Function Create(b As OrgBrowser, entity As String, name As String, parentIds As IList(Of Integer)) As Integer
         Dim p = OrgPage.All(entity)
         b.GetPage(p.Page)
+        b.Post(p.Page, button:=p.Clear)
         For i = 0 To p.Parents.Length - 1
             Dim html = b.Post(p.Page, F(p.Parents(i), parentIds(i).ToString()), target:=p.Parents(i))
             If i < p.Parents.Length - 1 Then Assert.Matches("name=""" & p.Parents(i + 1) & """[^>]*>.*?<option[^>]*value=""" & parentIds(i + 1) & """", Regex.Replace(html, "\s+", " "))
