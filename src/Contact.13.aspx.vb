@@ -70,7 +70,7 @@ Partial Public Class Contact
         Session.Add("AddContactToIncident", True) 'Setting to handle IncidentCreationRedirect with Contact ID
         ' The destination is taken from Session("IncidentPage"), so that key must be set before
         ' this button is used.
-        Response.Redirect(Session("IncidentPage"))
+        Response.Redirect(If(Session("IncidentPage"), "Incident.aspx"))
 
 ProcedureError:
 

@@ -1,1 +1,0 @@
-<%@ Page Language="C#" %><% Session["Tracing"] = Request.QueryString["t"] ?? "True"; %>tracing <%= Session["Tracing"] %>
