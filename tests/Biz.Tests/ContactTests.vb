@@ -235,4 +235,87 @@ Public Class ContactTests
         Assert.Contains("Bus" & u, list)
         Assert.DoesNotContain("Bus" & v, list)
     End Sub
+
+    ' Creates a contact in the chain's department (each pick fills the next list); returns its Contact_ID.
+    Private Shared Function CreateContact(b As OrgBrowser, ids As List(Of Integer), contactId As String, lastName As String, Optional phone As String = "555-0100") As String
+        b.GetPage("Contact.aspx")
+        b.Post("Contact.aspx", button:="ClearContactButton")
+        Dim lists = {"CompanyDropDown", "BusinessUnitDropdown", "SiteDropDown", "OrganizationDropDown"}
+        For i = 0 To 3
+            b.Post("Contact.aspx", F(lists(i), ids(i).ToString()), target:=lists(i))
+        Next
+        b.Post("Contact.aspx", F("ContactID", contactId, "FirstName", "Ann", "LastName", lastName, "Email", contactId & "@example.test",
+                                 "Phone", phone, "Password", "pw" & contactId, "DepartmentDropDown", ids(4).ToString()), "SaveContactButton")
+        Return Db("select Contact_ID from Contact where ContactID = @p0", contactId)
+    End Function
+
+    Private Shared Sub OpenContact(b As OrgBrowser, lastName As String)
+        b.GetPage("Contact.aspx")
+        b.Post("Contact.aspx", button:="ClearContactButton")
+        Assert.Contains(lastName, b.Post("Contact.aspx", F("LastName", lastName), "SearchContactButton"))
+        b.GridClick("Contact.aspx")
+        Assert.Equal(lastName, b.Field("Contact.aspx", "LastName"))
+    End Sub
+
+    ' Job: a contact is created in that organisation, found, changed, chosen for an incident and
+    ' deleted; the harmless mistake: saving without a phone number.
+    <Fact> Public Sub ContactIsCreatedFoundChangedChosenAndDeleted()
+        Dim b = Admin(), u = Unique()
+        Dim ids = Chain(b, u)
+        Assert.Null(CreateContact(b, ids, "c" & u, "L" & u, phone:=""))
+        Assert.Contains("Please enter the Phone Number", b.Post("Contact.aspx", button:="SaveContactButton"))
+        Dim id = CreateContact(b, ids, "c" & u, "L" & u)
+        Assert.Equal("Org" & u & "|Dep" & u, Db("select OrganizationName || '|' || DepartmentName from Contact where Contact_ID = @p0", CInt(id)))
+        OpenContact(b, "L" & u)
+        b.Post("Contact.aspx", F("FirstName", "Anne"), "SaveContactButton")
+        Assert.Equal("Anne", Db("select FirstName from Contact where Contact_ID = @p0", CInt(id)))
+        OpenContact(b, "L" & u)
+        b.Post("Contact.aspx", button:="SelectContact")
+        Assert.EndsWith("/Incident.aspx", b.Url.AbsolutePath)
+        OpenContact(b, "L" & u)
+        b.Post("Contact.aspx", button:="DeleteContactButton")
+        b.Post("Contact.aspx", button:="Yes")
+        Assert.Equal("0", Db("select count(*) from Contact where ContactID = @p0", "c" & u))
+    End Sub
+
+    ' Job: on the contact page an attachment, an attribute and a journal entry are added and deleted.
+    <Fact> Public Sub ContactTabsAddAndDelete()
+        Dim b = Admin(), u = Unique()
+        Dim id = CreateContact(b, Chain(b, u), "c" & u, "L" & u)
+        OpenContact(b, "L" & u)
+        TabsAddAndDelete(b, "Contact.aspx", "Contact", CInt(id), "SaveAttribute", u)
+    End Sub
+
+    ' Job: a contact is e-mailed with an attachment from its incident: the mail reaches the loopback
+    ' SMTP server and a work-log entry is written. The way in is the Incident page (issue 6).
+    <Fact> Public Sub ContactIsEMailedWithAnAttachment()
+        Dim b = Admin(), u = Unique()
+        CreateContact(b, Chain(b, u), "c" & u, "L" & u)
+        Dim incident = CInt(Db("insert into Incident (Summary, Status, ContactID, FirstName, LastName) values (@p0, 'Open', @p1, 'Ann', @p2) returning IncidentID", "mail " & u, "c" & u, "L" & u))
+        OpenContact(b, "L" & u)
+        Assert.Contains("mail " & u, b.Post("Contact.aspx", target:="ShowOpenIncidents"))
+        b.GridClick("Contact.aspx")
+        Assert.True(b.Status <> HttpStatusCode.NotFound, "the incident opens on Incident.aspx (issue 6)")
+        b.Post("Incident.aspx", button:="EMailContact")
+        Assert.EndsWith("/EMailContact.aspx", b.Url.AbsolutePath)
+        b.Upload("EMailContact.aspx", Nothing, "AddAttachment", "FileInput", "att" & u & ".txt", "attached " & u)
+        Assert.Equal("1", Db("select count(*) from Attachments where EAModule = 'Incident' and EAModuleID = @p0 and Comments = 'EMail Contact Attachment'", incident))
+        b.Post("EMailContact.aspx", F("EMailAddress", "c" & u & "@example.test", "Subject", "Hello " & u, "FreeTextBox1", "Body " & u), "SendFeedback")
+        Assert.Contains("E-Mail sent to c" & u & "@example.test", Db("select Comments from IncidentWorkLog where IncidentID = @p0", incident))
+        Dim mail = IO.Directory.GetFiles(MailDir()).Select(Function(f) IO.File.ReadAllText(f)).FirstOrDefault(Function(m) m.Contains("Subject: Hello " & u))
+        Assert.NotNull(mail)
+        Assert.Contains("filename=""att" & u & ".txt""", mail)
+    End Sub
+
+    ' The loopback SMTP server's mailbox: BIZ_MAIL, else var/mail/new of the checkout the tests run from, else /work/main's.
+    Private Shared Function MailDir() As String
+        Dim d = Environment.GetEnvironmentVariable("BIZ_MAIL")
+        If Not String.IsNullOrEmpty(d) Then Return d
+        Dim dir = New IO.DirectoryInfo(AppContext.BaseDirectory)
+        While dir IsNot Nothing
+            If IO.Directory.Exists(IO.Path.Combine(dir.FullName, "var", "mail", "new")) Then Return IO.Path.Combine(dir.FullName, "var", "mail", "new")
+            dir = dir.Parent
+        End While
+        Return "/work/main/var/mail/new"
+    End Function
 End Class
