@@ -318,4 +318,23 @@ Public Class ContactTests
         End While
         Return "/work/main/var/mail/new"
     End Function
+
+    ' Job: the contact console opens its pages (buttons and their picture buttons alike).
+    <Theory>
+    <InlineData("Company", "ImageButton2", "Company.aspx")>
+    <InlineData("BusinessUnit", "Imagebutton1", "BusinessUnit.aspx")>
+    <InlineData("Sites", "Imagebutton3", "Site.aspx")>
+    <InlineData("Organizations", "Imagebutton4", "Organization.aspx")>
+    <InlineData("Departments", "Imagebutton5", "Department.aspx")>
+    <InlineData("Contact", "Imagebutton6", "Contact.aspx")>
+    Public Sub ContactConsoleOpensItsPages(button As String, picture As String, page As String)
+        Dim b = Admin()
+        b.GetPage("ContactManagementConsole.aspx")
+        b.Post("ContactManagementConsole.aspx", button:=button)
+        Assert.Equal("/" & page, b.Url.AbsolutePath)
+        Assert.Equal(HttpStatusCode.OK, b.Status)
+        b.GetPage("ContactManagementConsole.aspx")
+        b.Post("ContactManagementConsole.aspx", F(picture & ".x", "3", picture & ".y", "3"))
+        Assert.Equal("/" & page, b.Url.AbsolutePath)
+    End Sub
 End Class
