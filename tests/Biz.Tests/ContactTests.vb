@@ -337,4 +337,34 @@ Public Class ContactTests
         b.Post("ContactManagementConsole.aspx", F(picture & ".x", "3", picture & ".y", "3"))
         Assert.Equal("/" & page, b.Url.AbsolutePath)
     End Sub
+
+    ' Job: a contact signs in and changes their own profile; the harmless mistake: a blank e-mail address.
+    <Fact> Public Sub ContactChangesOwnProfile()
+        Dim a = Admin(), u = Unique()
+        Dim id = CreateContact(a, Chain(a, u), "c" & u, "L" & u)
+        Dim c As New OrgBrowser()
+        c.Login("c" & u, "pwc" & u)
+        c.GetPage("ChangeContactProfile.aspx")
+        Assert.Equal("c" & u, c.Field("ChangeContactProfile.aspx", "ContactID"))
+        Assert.Contains("Please enter the E-Mail Address", c.Post("ChangeContactProfile.aspx", F("Email", ""), "SaveSettings"))
+        c.Post("ChangeContactProfile.aspx", F("Email", "new" & u & "@example.test", "City", "Springfield", "SLA", "Français"), "SaveSettings")
+        Assert.Equal("new" & u & "@example.test|Springfield", Db("select EMail || '|' || City from Contact where Contact_ID = @p0", CInt(id)))
+        Assert.Equal("Springfield", c.Field("ChangeContactProfile.aspx", "City"))
+    End Sub
+
+    ' Job: the contact changes their own password, from their profile page through Change Password (issue 3's page).
+    <Fact> Public Sub ContactChangesOwnPassword()
+        Dim a = Admin(), u = Unique()
+        CreateContact(a, Chain(a, u), "c" & u, "L" & u)
+        Dim c As New OrgBrowser()
+        c.Login("c" & u, "pwc" & u)
+        c.GetPage("ChangeContactProfile.aspx")
+        c.Post("ChangeContactProfile.aspx", target:="ChangePassword")
+        Assert.Equal("/ChangePassword.aspx", c.Url.AbsolutePath)
+        c.Post("ChangePassword.aspx", F("OldPassword", "pwc" & u, "NewPassword", "new" & u, "ConfirmPassword", "new" & u), "ChangePasswordButton")
+        Assert.Equal("new" & u, Db("select ContactPassword from Contact where ContactID = @p0", "c" & u))
+        Dim again As New OrgBrowser()
+        again.Login("c" & u, "new" & u)
+        Assert.NotEqual("/Login.aspx", again.Url.AbsolutePath)
+    End Sub
 End Class
