@@ -141,9 +141,9 @@ Error_Renamed:
         Dim strQL As String
 
         If InStr(Session("LDAPServer"), "GC://") > 0 Then
-            strQL = "<" & Session("LDAPServer") & ">;(&(|(objectCategory=person)(objectClass=contact)(objectClass=User))(!objectClass=computer)(" & Search & "));sAMAccountName,cn,mail,streetAddress,telephoneNumber"
+            strQL = "<" & Session("LDAPServer") & ">;(&(|(objectCategory=person)(objectClass=contact)(objectClass=User))(!(objectClass=computer))" & System.Text.RegularExpressions.Regex.Replace(Search, "\s+(?=[()])|(?<=[(&|!])\s+", "") & ");sAMAccountName,cn,mail,streetAddress,telephoneNumber"
         Else
-            strQL = "<LDAP://" & Session("LDAPServer") & ">;(&(|(objectCategory=person)(objectClass=contact)(objectClass=User))(!objectClass=computer)(" & Search & "));sAMAccountName,cn,mail,streetAddress,telephoneNumber"
+            strQL = "<LDAP://" & Session("LDAPServer") & ">;(&(|(objectCategory=person)(objectClass=contact)(objectClass=User))(!(objectClass=computer))" & System.Text.RegularExpressions.Regex.Replace(Search, "\s+(?=[()])|(?<=[(&|!])\s+", "") & ");sAMAccountName,cn,mail,streetAddress,telephoneNumber"
         End If
 
         '   Execute the search
