@@ -1,3 +1,4 @@
+Imports System.Diagnostics
 Imports System.Net
 Imports System.Net.Http
 Imports System.Text.RegularExpressions
@@ -366,5 +367,104 @@ Public Class ContactTests
         Dim again As New OrgBrowser()
         again.Login("c" & u, "new" & u)
         Assert.NotEqual("/Login.aspx", again.Url.AbsolutePath)
+    End Sub
+
+    ' The directory LDAPContact searches: slapd (Debian packages slapd, ldap-utils) on BIZ_LDAP_PORT (3895) at
+    ' 127.0.0.1, base dc=biz,dc=local, admin cn=admin,dc=biz,dc=local / secret, with the attributes the page's
+    ' queries name. Started here (config under /tmp/biz-slapd-<port>) when nothing answers on the port; an
+    ' LDAPSettings row points the page at it.
+    Private Shared ReadOnly LdapPort As String = If(Environment.GetEnvironmentVariable("BIZ_LDAP_PORT"), "3895")
+    Private Const LdapBase As String = "dc=biz,dc=local"
+    Private Const LdapAdmin As String = "cn=admin,dc=biz,dc=local"
+    Private Const LdapPassword As String = "secret"
+
+    Private Shared Function Run(file As String, args As String, Optional input As String = Nothing) As String
+        Dim psi As New ProcessStartInfo(file, args) With {.RedirectStandardOutput = True, .RedirectStandardError = True, .RedirectStandardInput = input IsNot Nothing, .UseShellExecute = False}
+        Using p = Process.Start(psi)
+            If input IsNot Nothing Then p.StandardInput.Write(input) : p.StandardInput.Close()
+            Dim out = p.StandardOutput.ReadToEnd() & p.StandardError.ReadToEnd()
+            p.WaitForExit()
+            Return out
+        End Using
+    End Function
+
+    Private Shared Function LdapUp() As Boolean
+        Try
+            Using c As New Sockets.TcpClient()
+                Return c.ConnectAsync("127.0.0.1", CInt(LdapPort)).Wait(1000) AndAlso c.Connected
+            End Using
+        Catch
+            Return False
+        End Try
+    End Function
+
+    Private Shared Sub EnsureDirectory()
+        If Not LdapUp() Then
+            Dim dir = "/tmp/biz-slapd-" & LdapPort
+            IO.Directory.CreateDirectory(dir & "/db")
+            IO.File.WriteAllText(dir & "/ad.schema", String.Join(vbLf,
+                "attributetype ( 1.3.6.1.4.1.99999.5.1 NAME 'sAMAccountName' EQUALITY caseIgnoreMatch SUBSTR caseIgnoreSubstringsMatch SYNTAX 1.3.6.1.4.1.1466.115.121.1.15 SINGLE-VALUE )",
+                "attributetype ( 1.3.6.1.4.1.99999.5.2 NAME 'company' EQUALITY caseIgnoreMatch SUBSTR caseIgnoreSubstringsMatch SYNTAX 1.3.6.1.4.1.1466.115.121.1.15 )",
+                "attributetype ( 1.3.6.1.4.1.99999.5.3 NAME 'department' EQUALITY caseIgnoreMatch SUBSTR caseIgnoreSubstringsMatch SYNTAX 1.3.6.1.4.1.1466.115.121.1.15 )",
+                "attributetype ( 1.3.6.1.4.1.99999.5.4 NAME 'objectCategory' EQUALITY caseIgnoreMatch SYNTAX 1.3.6.1.4.1.1466.115.121.1.15 SINGLE-VALUE )",
+                "objectclass ( 1.3.6.1.4.1.99999.5.10 NAME 'user' AUXILIARY MAY ( sAMAccountName $ company $ department $ objectCategory ) )",
+                "objectclass ( 1.3.6.1.4.1.99999.5.11 NAME 'contact' AUXILIARY )",
+                "objectclass ( 1.3.6.1.4.1.99999.5.12 NAME 'computer' AUXILIARY )", ""))
+            IO.File.WriteAllText(dir & "/slapd.conf", String.Join(vbLf,
+                "include /etc/ldap/schema/core.schema", "include /etc/ldap/schema/cosine.schema",
+                "include /etc/ldap/schema/inetorgperson.schema", "include " & dir & "/ad.schema",
+                "pidfile " & dir & "/slapd.pid", "moduleload back_mdb", "database mdb", "suffix """ & LdapBase & """",
+                "rootdn """ & LdapAdmin & """", "rootpw " & LdapPassword, "directory " & dir & "/db", ""))
+            Run("/usr/sbin/slapd", "-f " & dir & "/slapd.conf -h ldap://127.0.0.1:" & LdapPort & "/")
+            For i = 1 To 50
+                If LdapUp() Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            LdapAdd("dn: " & LdapBase & vbLf & "objectClass: dcObject" & vbLf & "objectClass: organization" & vbLf & "o: Biz" & vbLf & "dc: biz" & vbLf & vbLf &
+                    "dn: ou=People," & LdapBase & vbLf & "objectClass: organizationalUnit" & vbLf & "ou: People" & vbLf)
+        End If
+        Db("insert into LDAPSettings (LDAPTarget, LDAPServer, LDAPUser, LDAPPassword) select 'Test directory ' || @p0, @p1, @p2, @p3 where not exists (select 1 from LDAPSettings where LDAPServer = @p1)",
+           LdapPort, "127.0.0.1:" & LdapPort & "/" & LdapBase, LdapAdmin, LdapPassword)
+    End Sub
+
+    Private Shared Sub LdapAdd(ldif As String)
+        Run("/usr/bin/ldapadd", "-x -c -H ldap://127.0.0.1:" & LdapPort & " -D " & LdapAdmin & " -w " & LdapPassword, ldif)
+    End Sub
+
+    ' A person in the directory, with the attributes the LDAPContact page reads.
+    Private Shared Sub AddPerson(account As String, first As String, last As String)
+        LdapAdd(String.Join(vbLf, "dn: cn=" & first & " " & last & ",ou=People," & LdapBase, "objectClass: inetOrgPerson", "objectClass: user",
+            "cn: " & first & " " & last, "sn: " & last, "givenName: " & first, "sAMAccountName: " & account, "mail: " & account & "@example.test",
+            "telephoneNumber: 555-0101", "l: Springfield", "st: Ontario", "postalCode: K1A 0A1", "title: Analyst", "company: Acme", "department: Support",
+            "objectCategory: person", ""))
+    End Sub
+
+    ' Job: LDAPContact searches the directory, lists the people it finds and imports one as a contact
+    ' and one as an agent.
+    <Fact> Public Sub LdapPeopleAreFoundAndImportedAsContactAndAgent()
+        EnsureDirectory()
+        Dim u = Unique()
+        AddPerson("a" & u, "Alice", "Dir" & u)
+        AddPerson("b" & u, "Bob", "Dir" & u)
+        Dim b = Admin()
+        b.GetPage("LDAPContact.aspx")
+        Dim source = "127.0.0.1:" & LdapPort & "/" & LdapBase
+        Dim html = b.Post("LDAPContact.aspx", F("DataSources", source, "LastName", "Dir" & u), "SearchContactButton")
+        Assert.Contains("Alice Dir" & u, html)
+        Assert.Contains("Bob Dir" & u, html)
+        Assert.Contains(">a" & u & "<", html)
+
+        b.GridClick("LDAPContact.aspx", 0)
+        Assert.Equal("a" & u, b.Field("LDAPContact.aspx", "ContactID"))
+        Assert.Equal("a" & u & "@example.test", b.Field("LDAPContact.aspx", "Email"))
+        b.Post("LDAPContact.aspx", button:="SaveContactButton")
+        Assert.Equal("Alice|Dir" & u & "|555-0101", Db("select FirstName || '|' || LastName || '|' || Phone from Contact where ContactID = @p0", "a" & u))
+
+        b.GetPage("LDAPContact.aspx")
+        b.Post("LDAPContact.aspx", F("DataSources", source, "LastName", "Dir" & u), "SearchContactButton")
+        b.GridClick("LDAPContact.aspx", 1)
+        Assert.Equal("b" & u, b.Field("LDAPContact.aspx", "ContactID"))
+        b.Post("LDAPContact.aspx", button:="SaveAgent")
+        Assert.Equal("Bob|Dir" & u & "|b" & u & "@example.test", Db("select FirstName || '|' || LastName || '|' || EMailAddress from Agents where AgentID = @p0", "b" & u))
     End Sub
 End Class
