@@ -174,6 +174,8 @@ Public Class ContactTests
         Dim name = entity.Substring(0, 3) & u, newName = entity.Substring(0, 3) & "New" & u
         Assert.Equal("Com" & u, Db("select CompanyName from " & entity & " where " & entity & "ID = @p0", ids(level)))
         FindAndOpen(b, entity, name)
+        Assert.Matches("Please enter the \w+ ?\w* Name", b.Post(OrgPage.All(entity).Page, F("Name", ""), OrgPage.All(entity).Save))
+        Assert.Equal(name, Db("select " & entity & "Name from " & entity & " where " & entity & "ID = @p0", ids(level)))
         b.Post(OrgPage.All(entity).Page, F("Name", newName), OrgPage.All(entity).Save)
         Assert.Equal(newName, Db("select " & entity & "Name from " & entity & " where " & entity & "ID = @p0", ids(level)))
         If level < 4 Then Assert.Equal(newName, Db("select " & entity & "Name from Department where DepartmentID = @p0", ids(4)))
@@ -462,6 +464,9 @@ Public Class ContactTests
 
         b.GetPage("LDAPContact.aspx")
         b.Post("LDAPContact.aspx", F("DataSources", source, "LastName", "Dir" & u), "SearchContactButton")
+        b.GridClick("LDAPContact.aspx", 1)
+        Assert.Contains("Please enter the Phone Number", b.Post("LDAPContact.aspx", F("Phone", ""), "SaveContactButton"))
+        Assert.Equal("0", Db("select count(*) from Contact where ContactID = @p0", "b" & u))
         b.GridClick("LDAPContact.aspx", 1)
         Assert.Equal("b" & u, b.Field("LDAPContact.aspx", "ContactID"))
         b.Post("LDAPContact.aspx", button:="SaveAgent")
