@@ -174,7 +174,8 @@ Public Class ContactTests
         Dim name = entity.Substring(0, 3) & u, newName = entity.Substring(0, 3) & "New" & u
         Assert.Equal("Com" & u, Db("select CompanyName from " & entity & " where " & entity & "ID = @p0", ids(level)))
         FindAndOpen(b, entity, name)
-        Assert.Matches("Please enter the \w+ ?\w* Name", b.Post(OrgPage.All(entity).Page, F("Name", ""), OrgPage.All(entity).Save))
+        ' The page says so in a message box (its text comes from the translations) and saves nothing.
+        Assert.Contains("<script language=""vbscript"">MsgBox", b.Post(OrgPage.All(entity).Page, F("Name", ""), OrgPage.All(entity).Save))
         Assert.Equal(name, Db("select " & entity & "Name from " & entity & " where " & entity & "ID = @p0", ids(level)))
         b.Post(OrgPage.All(entity).Page, F("Name", newName), OrgPage.All(entity).Save)
         Assert.Equal(newName, Db("select " & entity & "Name from " & entity & " where " & entity & "ID = @p0", ids(level)))
