@@ -299,7 +299,8 @@ Public Class ContactTests
         OpenContact(b, "L" & u)
         Assert.Contains("mail " & u, b.Post("Contact.aspx", target:="ShowOpenIncidents"))
         b.GridClick("Contact.aspx")
-        Assert.True(b.Status <> HttpStatusCode.NotFound, "the incident opens on Incident.aspx (issue 6)")
+        Assert.Equal("/Incident.aspx", b.Url.AbsolutePath)
+        Assert.True(b.Status = HttpStatusCode.OK, "the incident opens on Incident.aspx (issue 6's page)")
         b.Post("Incident.aspx", button:="EMailContact")
         Assert.EndsWith("/EMailContact.aspx", b.Url.AbsolutePath)
         b.Upload("EMailContact.aspx", Nothing, "AddAttachment", "FileInput", "att" & u & ".txt", "attached " & u)
@@ -351,7 +352,7 @@ Public Class ContactTests
         c.GetPage("ChangeContactProfile.aspx")
         Assert.Equal("c" & u, c.Field("ChangeContactProfile.aspx", "ContactID"))
         Assert.Contains("Please enter the E-Mail Address", c.Post("ChangeContactProfile.aspx", F("Email", ""), "SaveSettings"))
-        c.Post("ChangeContactProfile.aspx", F("Email", "new" & u & "@example.test", "City", "Springfield", "SLA", "Français"), "SaveSettings")
+        c.Post("ChangeContactProfile.aspx", F("Email", "new" & u & "@example.test", "City", "Springfield"), "SaveSettings")
         Assert.Equal("new" & u & "@example.test|Springfield", Db("select EMail || '|' || City from Contact where Contact_ID = @p0", CInt(id)))
         Assert.Equal("Springfield", c.Field("ChangeContactProfile.aspx", "City"))
     End Sub
