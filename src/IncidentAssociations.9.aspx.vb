@@ -7,7 +7,6 @@ Imports System.EventArgs
 Imports System.Math
 Imports System.Net.Mail
 Imports System.Web
-Imports System.Web.HttpServerUtility
 Imports System.Web.Mail
 Imports System.Web.UI
 Imports System.Web.UI.Page

@@ -291,4 +291,24 @@ Partial Public Class Search
 AUDITERROR:
     End Sub
 
+    ' Export helpers: the grid renders outside the form, its links and buttons as plain text.
+    Public Overrides Sub VerifyRenderingInServerForm(ByVal control As Control)
+    End Sub
+
+    Private Sub ClearControls(ByVal control As Control)
+        For i As Integer = control.Controls.Count - 1 To 0 Step -1
+            ClearControls(control.Controls(i))
+        Next
+        If Not TypeOf control Is TableCell AndAlso control.Parent IsNot Nothing Then
+            Dim text As String = Nothing
+            If TypeOf control Is LinkButton Then text = CType(control, LinkButton).Text
+            If TypeOf control Is HyperLink Then text = CType(control, HyperLink).Text
+            If TypeOf control Is Button Then text = CType(control, Button).Text
+            If text IsNot Nothing Then
+                control.Parent.Controls.AddAt(control.Parent.Controls.IndexOf(control), New LiteralControl(text))
+                control.Parent.Controls.Remove(control)
+            End If
+        End If
+    End Sub
+
 End Class

@@ -1,7 +1,6 @@
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.HttpUtility
-Imports System.Web.HttpServerUtility
 Imports System.Security.Cryptography
 
 Partial Public Class Search
