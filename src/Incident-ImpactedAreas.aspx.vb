@@ -3,6 +3,17 @@ Partial Class IncidentImpactedAreas
 
 #Region " Web Form Designer Generated Code "
 
+    'This call is required by the Web Form Designer.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
 #End Region
 
 
@@ -51,7 +62,7 @@ Partial Class IncidentImpactedAreas
         Attributes.Text = Application(Session("Language") & " Request Fields")
     End Sub
 
-    Private Sub Attributes_Click(sender As Object, e As EventArgs)
+    Private Sub Attributes_Click(sender As Object, e As EventArgs) Handles Attributes.Click
 
 
         ' No query string is passed, so the target page gets no incident identifier from the URL.
@@ -60,7 +71,7 @@ Partial Class IncidentImpactedAreas
 
     End Sub
 
-    Private Sub Approvals_Click(sender As Object, e As EventArgs)
+    Private Sub Approvals_Click(sender As Object, e As EventArgs) Handles Approvals.Click
 
 
         ' This relative URL resolves against this page's folder, so the target page must sit
@@ -69,7 +80,7 @@ Partial Class IncidentImpactedAreas
 
     End Sub
 
-    Private Sub HelpLink_Click(sender As Object, e As EventArgs)
+    Private Sub HelpLink_Click(sender As Object, e As EventArgs) Handles HelpLink.Click
 
 
         ' The help page receives no context from here, so it opens the same way from every

@@ -45,7 +45,7 @@ Partial Public Class IncidentAttributes
 
     End Sub
 
-    Private Sub GoBack_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub GoBack_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GoBack.Click
         ' When tracing is "False", any runtime error jumps to the label at the end and is silently
         ' dropped. With any other value, errors propagate normally.
         If Session("Tracing") = "False" Then

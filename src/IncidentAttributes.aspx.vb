@@ -72,6 +72,17 @@ Partial Public Class IncidentAttributes
     'Do not delete or move it.
     Private designerPlaceholderDeclaration As System.Object
 
+    'This call is required by the Web Form Designer.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
 #End Region
 
     ''' <summary>

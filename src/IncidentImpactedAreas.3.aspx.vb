@@ -503,7 +503,7 @@ Err_Handler:
         '--------------------------------------------------------
     End Sub
 
-    Private Sub Yes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Yes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Yes.Click
         If Session("Tracing") = "False" Then On Error GoTo Err_Handler
 
 
@@ -538,7 +538,7 @@ Err_Handler:
         '--------------------------------------------------------
     End Sub
 
-    Private Sub No_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub No_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles No.Click
         If Session("Tracing") = "False" Then On Error GoTo Err_Handler
 
         If Session("LoggedIn") Is Nothing Then

@@ -183,7 +183,7 @@ EndPage:
 	''' Reloads Site, Organization and Department for the chosen company and business unit. The
 	''' company list itself is not touched.
 	''' </summary>
-	Private Sub BusinessUnit_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub BusinessUnit_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles BusinessUnit.SelectedIndexChanged
         Dim lcResourceSet As System.Data.DataSet
         Dim lcCount As Integer = 0
         Dim oDataItem As System.Data.DataRow

@@ -102,7 +102,7 @@ Partial Public Class IncidentImpactedAreas
 ErrorHandler: 
 	End Sub 
 
-	Private Sub Organization_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+	Private Sub Organization_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Organization.SelectedIndexChanged
 		' Same error rule as the site handler: when tracing is off, failures end the handler
 		' silently.
 		If Session("Tracing") = "False" Then On Error GoTo ErrorHandler 
@@ -181,14 +181,14 @@ ErrorHandler:
 ErrorHandler:
     End Sub
 
-    Private Sub ResolutionButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ResolutionButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResolutionButton.Click
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         SaveDirtyData()
         Response.Redirect("IncidentResolution.aspx")
 ErrorHandler:
     End Sub
 
-    Private Sub IncidentConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub IncidentConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles IncidentConsole.Click
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         SaveDirtyData()
         Session.Remove("JustLoggedIn")
@@ -213,13 +213,13 @@ ErrorHandler:
         Response.Redirect("Incident.aspx")
 ErrorHandler:
     End Sub
-    Private Sub IncidentButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub IncidentButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles IncidentButton.Click
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         SaveDirtyData()
         Response.Redirect("Incident.aspx")
 ErrorHandler:
     End Sub
-    Private Sub MyOpenIncidents_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MyOpenIncidents_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyOpenIncidents.Click
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         SaveDirtyData()
         Session.Remove("OpenIncidentRedirect")
@@ -231,7 +231,7 @@ ErrorHandler:
         Response.Redirect("Search.aspx")
 ErrorHandler:
     End Sub
-    Private Sub NewIncidentRequests_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub NewIncidentRequests_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NewIncidentRequests.Click
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         ' A new incident clears pending data instead of saving it.
         ClearDirtyData()
