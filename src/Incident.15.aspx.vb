@@ -30,7 +30,6 @@ Partial Class Incident
         'Do not proceed if functionality is disabled or break
 
 
-        If Session("Tracing") = "False" Then Exit Sub
 
     
 
@@ -61,7 +60,6 @@ ErrorHandler:
         'Do not proceed if functionality is disabled or break
 
 
-        If Session("Tracing") = "False" Then Exit Sub
 
     
         'Save data  
@@ -90,7 +88,6 @@ ErrorHandler:
         'Do not proceed if functionality is disabled or break
 
 
-        If Session("Tracing") = "False" Then Exit Sub
 
         ' Unlike the other navigation handlers, this calls ClearDirtyData rather than
         ' SaveDirtyData before leaving the incident.
@@ -122,7 +119,6 @@ ErrorHandler:
         'Do not proceed if functionality is disabled or break
 
 
-        If Session("Tracing") = "False" Then Exit Sub
 
     
         'Save data  
@@ -143,7 +139,6 @@ ErrorHandler:
         'Do not proceed if functionality is disabled or break
 
 
-        If Session("Tracing") = "False" Then Exit Sub
 
    
         'Save data  
@@ -173,7 +168,6 @@ ErrorHandler:
         'Do not proceed if functionality is disabled or break
 
 
-        If Session("Tracing") = "False" Then Exit Sub
 
   
         'Save data  
@@ -193,7 +187,6 @@ ErrorHandler:
         'Do not proceed if functionality is disabled or break
 
 
-        If Session("Tracing") = "False" Then Exit Sub
 
 
         'Save data  
@@ -213,7 +206,6 @@ ErrorHandler:
         'Do not proceed if functionality is disabled or break
 
 
-        If Session("Tracing") = "False" Then Exit Sub
 
 
         'Save data  
@@ -232,7 +224,6 @@ ErrorHandler:
         'Do not proceed if functionality is disabled or break
 
 
-        If Session("Tracing") = "False" Then Exit Sub
 
 
         'Save data  
@@ -252,7 +243,6 @@ ErrorHandler:
         'Do not proceed if functionality is disabled or break
 
 
-        If Session("Tracing") = "False" Then Exit Sub
 
 
         'Save data  
@@ -275,7 +265,6 @@ ErrorHandler:
         'Do not proceed if functionality is disabled or break
 
 
-        If Session("Tracing") = "False" Then Exit Function
 
         ' Set LDAP BO Rights to LDAP
         If Session("LoginType") = "LDAP-Agent" Then AgentID = "LDAP-Agent"
@@ -309,7 +298,6 @@ ErrorHandler:
         'Do not proceed if functionality is disabled or break
 
 
-        If Session("Tracing") = "False" Then Exit Sub
 
         'Check Permissions
         If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") = False Then
@@ -398,7 +386,6 @@ ErrorHandler:
         'Do not proceed if functionality is disabled or break
 
 
-        If Session("Tracing") = "False" Then Exit Sub
 
         'Check Permissions
         If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") = False Then
@@ -458,7 +445,6 @@ ErrorHandler:
         'Do not proceed if functionality is disabled or break
 
 
-        If Session("Tracing") = "False" Then Exit Sub
 
         'Check Permissions
         If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") = False Then
@@ -509,7 +495,6 @@ ErrorHandler:
         'Do not proceed if functionality is disabled or break
 
 
-        If Session("Tracing") = "False" Then Exit Sub
 
         'Check Permissions
         If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") = False Then
@@ -556,7 +541,6 @@ ErrorHandler:
         'Do not proceed if functionality is disabled or break
 
 
-        If Session("Tracing") = "False" Then Exit Sub
 
         'Check Permissions
         If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") = False Then
@@ -606,7 +590,6 @@ ErrorHandler:
         'Do not proceed if functionality is disabled or break
 
 
-        If Session("Tracing") = "False" Then Exit Sub
 
 
         'Check Permissions

@@ -55,7 +55,7 @@
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
-    <div><span class="cap">LogicalOperator</span> <asp:RadioButtonList ID="LogicalOperator" runat="server" /></div>
+    <div><span class="cap">LogicalOperator</span> <asp:RadioButtonList ID="LogicalOperator" runat="server" RepeatDirection="Horizontal"><asp:ListItem Selected="True">And</asp:ListItem><asp:ListItem>Or</asp:ListItem></asp:RadioButtonList></div>
     <div><span class="cap">NotOperator</span> <asp:CheckBox ID="NotOperator" runat="server" /></div>
     <div><asp:LinkButton ID="Knowledgebase" runat="server" Text="Knowledgebase" /></div>
     <div><span class="cap">PreSavedCriteria</span> <asp:DropDownList ID="PreSavedCriteria" runat="server" /></div>
@@ -87,7 +87,7 @@
     <div><asp:Button ID="Approvals" runat="server" Text="Approvals" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:DropDownList ID="AssignedTo" runat="server" /></div>
-    <div><span class="cap">KeywordSearchType</span> <asp:CheckBoxList ID="KeywordSearchType" runat="server" /></div>
+    <div><span class="cap">KeywordSearchType</span> <asp:CheckBoxList ID="KeywordSearchType" runat="server" RepeatDirection="Horizontal"><asp:ListItem Selected="True">Summary</asp:ListItem><asp:ListItem>Resolution</asp:ListItem><asp:ListItem>Worklogs</asp:ListItem></asp:CheckBoxList></div>
     <div><asp:Button ID="ExportToExcel" runat="server" Text="ExportToExcel" /></div>
   </form>
 </body>

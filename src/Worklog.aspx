@@ -61,7 +61,7 @@
     <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
-    <div><span class="cap">WorklogType</span> <asp:RadioButtonList ID="WorklogType" runat="server" /></div>
+    <div><span class="cap">WorklogType</span> <asp:RadioButtonList ID="WorklogType" runat="server" RepeatDirection="Horizontal"><asp:ListItem Selected="True">Agents Only</asp:ListItem><asp:ListItem>Contact and Agents</asp:ListItem></asp:RadioButtonList></div>
     <div><span class="cap">FreeTextBox1</span> <FTB:FreeTextBox ID="FreeTextBox1" runat="server" /></div>
   </form>
 </body>
