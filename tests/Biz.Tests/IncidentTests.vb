@@ -1,0 +1,121 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+''' <summary>Issue 6: the incident record and its tabs, the console, quick tickets and the incident search.</summary>
+Public Class IncidentTests
+
+    Private Shared ReadOnly Rnd As New Random()
+
+    Private Shared Function Tag() As String
+        Return Rnd.Next(100000, 999999).ToString()
+    End Function
+
+    Private Shared Function Db(sql As String, ParamArray args() As Object) As Object
+        Return WebSession.DbScalar(sql, args)
+    End Function
+
+    Private Shared Function Fields(ParamArray pairs() As String) As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For i = 0 To pairs.Length - 2 Step 2 : d(pairs(i)) = pairs(i + 1) : Next
+        Return d
+    End Function
+
+    Private Shared Function MsgBoxes(html As String) As String
+        Return String.Join("|", Regex.Matches(html, "MsgBox\s*\(?\s*""([^""]*)""").Cast(Of Match)().Select(Function(m) m.Groups(1).Value.Trim()))
+    End Function
+
+    Private Shared Function Options(html As String, name As String) As List(Of String)
+        Dim sel = Regex.Match(html, "<select\b[^>]*name=""" & name & """[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
+        Return Regex.Matches(sel, ">([^<]*)</option>").Cast(Of Match)().Select(Function(m) Net.WebUtility.HtmlDecode(m.Groups(1).Value)).ToList()
+    End Function
+
+    Private Shared Function NewContact(t As String) As String
+        Db("INSERT INTO Contact (ContactID, FirstName, LastName, Phone, EMail, CompanyName) VALUES (@p0, 'Ann', @p1, '555-0101', 'ann@example.com', '')", "i6c" & t, "Lee" & t)
+        Return "i6c" & t
+    End Function
+
+    ''' <summary>Logs an incident for a new contact through the page; returns its ID (and opens it in s).</summary>
+    Private Shared Function NewIncident(s As WebSession, t As String) As Integer
+        Dim contact = NewContact(t)
+        s.GetPage("Incident.aspx")
+        s.PostBack("Incident.aspx", Fields("ContactID", contact), eventTarget:="ContactID")
+        s.PostBack("Incident.aspx", Fields("Status", "New", "Priority", "3", "Summary", "Incident " & t), "SaveIncident")
+        Return CInt(Db("SELECT IncidentID FROM Incident WHERE Summary = @p0", "Incident " & t))
+    End Function
+
+    Private Shared Function LoggedIn() As WebSession
+        Dim s As New WebSession()
+        s.Login("admin", "admin")
+        Return s
+    End Function
+
+    ' Job: an incident is logged for a contact, categorised so the rules assign a group and an agent, and saved.
+    <Fact> Public Sub IncidentIsLoggedCategorisedAssignedAndSaved()
+        Dim t = Tag(), product = "I6Prod" & t, group = "I6Group" & t
+        Dim contact = NewContact(t)
+        Db("INSERT INTO Categorizations (Product, Version, Platform, DB, EAModule) VALUES (@p0, '1.0', 'Linux', 'PG', 'Incident')", product)
+        Dim gid = Db("INSERT INTO Groups (GroupName, GroupStatus) VALUES (@p0, 'Active') RETURNING GroupID", group)
+        Db("INSERT INTO GroupMembers (GroupID, AgentID) VALUES (@p0, 'admin')", gid)
+        Db("INSERT INTO GroupAssignments (AssignProduct, GroupName, EAModule) VALUES (@p0, @p1, 'Incident')", product, group)
+        ' The routing settings are read at login: switch them on for this session only.
+        Dim old = CStr(Db("SELECT GroupAssignments || '|' || AgentAssignments FROM EAConfiguration WHERE ConfigurationID = 1")).Split("|"c)
+        Dim s As New WebSession()
+        Try
+            Db("UPDATE EAConfiguration SET GroupAssignments = 'Enabled', AgentAssignments = 'Enabled' WHERE ConfigurationID = 1")
+            s.Login("admin", "admin")
+        Finally
+            Db("UPDATE EAConfiguration SET GroupAssignments = @p0, AgentAssignments = @p1 WHERE ConfigurationID = 1", old(0), old(1))
+        End Try
+        s.GetPage("Incident.aspx")
+        Dim html = s.PostBack("Incident.aspx", Fields("ContactID", contact), eventTarget:="ContactID")
+        Dim form = WebSession.FormValues(html)
+        Assert.Equal("Lee" & t, form("LastName"))
+        Assert.Equal("555-0101", form("Phone"))
+        html = s.PostBack("Incident.aspx", Fields("Product", product), eventTarget:="Product")
+        form = WebSession.FormValues(html)
+        Assert.Equal(group, form("AssignedToGroup"))
+        Assert.Equal("admin", form("AssignedTo"))
+        ' The harmless mistake: no summary.
+        html = s.PostBack("Incident.aspx", Fields("Status", "New", "Priority", "3", "Summary", ""), "SaveIncident")
+        Assert.Contains("Please enter a Summary.", MsgBoxes(html))
+        s.PostBack("Incident.aspx", Fields("Status", "New", "Priority", "3", "Summary", "Printer on fire " & t), "SaveIncident")
+        Assert.Equal(group & "|admin|" & contact, CStr(Db("SELECT AssignedToGroup || '|' || AssignedTo || '|' || ContactID FROM Incident WHERE Summary = @p0", "Printer on fire " & t)))
+    End Sub
+
+    ' Job: the incident is found again by the search, by its ID, and exported.
+    <Fact> Public Sub IncidentIsFoundByTheSearchByIdAndExported()
+        Dim s = LoggedIn(), t = Tag()
+        Dim id = NewIncident(s, t)
+        s.GetPage("Search.aspx")
+        Dim html = s.PostBack("Search.aspx", Fields("IncidentID", "abc"), "QuickSearch")
+        Assert.Contains("The IncidentID must be Numeric.", MsgBoxes(html))
+        html = s.PostBack("Search.aspx", Fields("IncidentID", "", "LastName", "Lee" & t), "QuickSearch")
+        Assert.Matches(">\s*" & id & "\s*<", html)
+        html = s.PostBack("Search.aspx", Fields("LastName", "Lee" & t), "ExportToExcel")
+        Assert.Contains("<table", html)
+        Assert.Matches(">\s*" & id & "\s*<", html)
+        s.GetPage("Search.aspx")
+        html = s.PostBack("Search.aspx", Fields("IncidentID", id.ToString()), "IncidentLookup")
+        Assert.EndsWith("/Incident.aspx", s.Url.AbsolutePath)
+        Assert.Equal(id.ToString(), WebSession.FormValues(html)("IncidentID"))
+    End Sub
+
+    ' Jobs: the incident is changed (its status reasons follow the status), printed through the report stand-in, deleted after Yes.
+    <Fact> Public Sub IncidentIsChangedPrintedAndDeleted()
+        Dim s = LoggedIn(), t = Tag()
+        Dim id = NewIncident(s, t)
+        s.GetPage("Incident.aspx?IncidentID=" & id)
+        Dim html = s.PostBack("Incident.aspx", Fields("Status", "Open"), eventTarget:="Status")
+        Assert.Equal({" ", "Awaiting Customer", "In Progress"}, Options(html, "StatusReason").ToArray())
+        s.PostBack("Incident.aspx", Fields("Status", "Open", "StatusReason", "In Progress", "Summary", "Changed " & t), "SaveIncident")
+        Assert.Equal("Changed " & t & "|Open|In Progress", CStr(Db("SELECT Summary || '|' || Status || '|' || StatusReason FROM Incident WHERE IncidentID = @p0", id)))
+        html = s.PostBack("Incident.aspx", Nothing, "PrintIncident")
+        Assert.StartsWith("%PDF", html)
+        Assert.Contains("ReportIncidentID = " & id, html)
+        html = s.GetPage("Incident.aspx")
+        html = s.PostBack("Incident.aspx", Nothing, "DeleteIncident")
+        Assert.Contains("name=""YesButton""", html)
+        s.PostBack("Incident.aspx", Nothing, "YesButton")
+        Assert.Equal(0L, CLng(Db("SELECT count(*) FROM Incident WHERE IncidentID = @p0", id)))
+    End Sub
+End Class
