@@ -55,6 +55,7 @@ ALTER TABLE Incident
     ADD COLUMN IF NOT EXISTS CallDuration numeric,
     ADD COLUMN IF NOT EXISTS Inbound varchar(50),
     ADD COLUMN IF NOT EXISTS Outbound varchar(50),
+    ADD COLUMN IF NOT EXISTS EAModule varchar(50),
     ADD COLUMN IF NOT EXISTS EAModuleID integer,
     ADD COLUMN IF NOT EXISTS KBID integer,
     ADD COLUMN IF NOT EXISTS ProblemID integer,

@@ -106,7 +106,7 @@
     <div><asp:TextBox ID="Sequence" runat="server" /></div>
     <div><asp:Label ID="SequenceLabel" runat="server" /></div>
     <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
-    <div><asp:Button ID="CreateProblem" runat="server" Text="CreateProblem" /></div>
+    <div><asp:Button ID="CreateProblem" runat="server" Text="Create Problem" /></div>
     <div><asp:Label ID="SiteLabel" runat="server" /></div>
     <div><asp:DropDownList ID="BusinessUnit" runat="server" AutoPostBack="True" /></div>
     <div><span class="cap">SiteDropDownList</span> <asp:DropDownList ID="SiteDropDownList" runat="server" AutoPostBack="True" /></div>
@@ -172,7 +172,7 @@
     <div><asp:Button ID="ImpactedAreas" runat="server" Text="ImpactedAreas" /></div>
     <div><span class="cap">ClientDate</span> <asp:TextBox ID="ClientDate" runat="server" /></div>
     <div><span class="cap">ServerTime</span> <asp:TextBox ID="ServerTime" runat="server" /></div>
-    <div><asp:Button ID="CreateChange" runat="server" Text="CreateChange" /></div>
+    <div><asp:Button ID="CreateChange" runat="server" Text="Create Change" /></div>
   </form>
 </body>
 </html>

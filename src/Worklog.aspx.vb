@@ -293,8 +293,8 @@ Public Class Worklog
             DeleteWorklog.Enabled = False
         End If
 
-        If IsNothing(Session("RecordLockIncidentWorklogID")) = False And Page.IsPostBack = False Then
-            WorklogID.Text = Session("RecordLockIncidentWorklogID")
+        If IsNothing(Session("RecordLockWorklogID")) = False And Page.IsPostBack = False Then
+            WorklogID.Text = Session("RecordLockWorklogID")
             DeleteWorklog.Enabled = True
             DeleteWorklog.Text = Application(Session("Language") & " Delete Worklog")
 
@@ -315,8 +315,8 @@ Public Class Worklog
             End If
         End If
 
-        If Not Page.IsPostBack AndAlso Not IsNothing(Session("RecordLockIncidentWorklogID")) Then
-            If Session("RecordLockIncidentWorklogID") > 0 Then
+        If Not Page.IsPostBack AndAlso Not IsNothing(Session("RecordLockWorklogID")) Then
+            If Session("RecordLockWorklogID") > 0 Then
                 WorklogType.Items(0).Selected = True
                 WorklogType.Items(1).Selected = False
             Else
@@ -371,7 +371,7 @@ ErrorHandler:
         Dim WorklogDateTime As Date
         Dim dateString As String
 
-        If Not IsNumeric(Session("RecordLockIncidentWorklogID")) Then
+        If Not IsNumeric(Session("RecordLockWorklogID")) Then
             updateString(0) = "IncidentID = '" & Session("RecordLockIncidentID") & "'"
 
             updateString(1) = "Comments = '" & Replace(Replace(FreeTextBox1.Text, "'", "''") & "'", ";", ";")
@@ -884,7 +884,7 @@ ErrorHandler:
         If Trim(FreeTextBox1.Text) <> "" Then
             updateString(0) = "IncidentID = " & Session("RecordLockIncidentID")
 
-            SelectedWorklogID = Session("RecordLockIncidentWorklogID")
+            SelectedWorklogID = Session("RecordLockWorklogID")
 
             updateString(1) = "Comments = '" & Replace(FreeTextBox1.Text, "'", "''") & "'"
             updateString(1) = Replace(updateString(1), ";", ";")

@@ -118,4 +118,41 @@ Public Class IncidentTests
         s.PostBack("Incident.aspx", Nothing, "YesButton")
         Assert.Equal(0L, CLng(Db("SELECT count(*) FROM Incident WHERE IncidentID = @p0", id)))
     End Sub
+    ' Job: a KB entry, a problem and a change are created from the incident.
+    <Fact> Public Sub KnowledgeProblemAndChangeAreCreatedFromTheIncident()
+        Dim s = LoggedIn(), t = Tag()
+        Dim id = NewIncident(s, t)
+        For Each button In {"CreateKB", "CreateProblem", "CreateChange"}
+            s.GetPage("Incident.aspx")
+            s.PostBack("Incident.aspx", Nothing, button)
+        Next
+        Assert.Equal("Incident " & t, CStr(Db("SELECT KBSummary FROM KnowledgeBase WHERE KBID = (SELECT KBID FROM Incident WHERE IncidentID = @p0)", id)))
+        Assert.Equal("Incident " & t, CStr(Db("SELECT Summary FROM Problem WHERE ProblemID = (SELECT ProblemID FROM Incident WHERE IncidentID = @p0)", id)))
+        Assert.Equal(1L, CLng(Db("SELECT count(*) FROM Association WHERE EAModule = 'Problem' AND AssociatedEAModule = 'Incident' AND AssociatedEAModuleID = @p0", id)))
+        Dim change = CLng(Db("SELECT EAModuleID FROM Association WHERE EAModule = 'Change' AND AssociatedEAModule = 'Incident' AND AssociatedEAModuleID = @p0", id))
+        Assert.Equal("Incident " & t, CStr(Db("SELECT Summary FROM Change WHERE ChangeID = @p0", change)))
+    End Sub
+    ' Job: a worklog entry is added, changed and deleted (the text is edited in the FreeTextBox).
+    <Fact> Public Sub WorklogEntryIsAddedChangedAndDeleted()
+        Dim s = LoggedIn(), t = Tag()
+        Dim id = NewIncident(s, t)
+        s.GetPage("Incident.aspx")
+        s.PostBack("Incident.aspx", Nothing, "Worklogs")
+        Assert.EndsWith("/Worklog.aspx", s.Url.AbsolutePath)
+        Dim html = s.PostBack("Worklog.aspx", Fields("FreeTextBox1", "", "WorklogDuration", "1"), "AddWorklog")
+        Assert.Contains("Please enter the Worklog Comment.", MsgBoxes(html))
+        html = s.PostBack("Worklog.aspx", Fields("FreeTextBox1", "Rebooted " & t, "WorklogDuration", "1.5"), "AddWorklog")
+        Dim wid = CLng(Db("SELECT WorkLogID FROM IncidentWorkLog WHERE IncidentID = @p0 AND Comments = @p1", id, "Rebooted " & t))
+        Dim link = Regex.Match(html, "__doPostBack\(&#39;(DataGrid1\$[^&]+)&#39;").Groups(1).Value
+        html = s.PostBack("Worklog.aspx", Nothing, eventTarget:=link)
+        Assert.Equal(wid.ToString(), WebSession.FormValues(html)("WorklogID"))
+        html = s.PostBack("Worklog.aspx", Fields("FreeTextBox1", "Rebooted twice " & t, "WorklogDuration", "2"), "AddWorklog")
+        Assert.Equal("Rebooted twice " & t & "|2", CStr(Db("SELECT Comments || '|' || HoursWorked FROM IncidentWorkLog WHERE IncidentID = @p0", id)))
+        link = Regex.Match(html, "__doPostBack\(&#39;(DataGrid1\$[^&]+)&#39;").Groups(1).Value
+        s.PostBack("Worklog.aspx", Nothing, eventTarget:=link)
+        html = s.PostBack("Worklog.aspx", Nothing, "DeleteWorklog")
+        Assert.Contains("name=""Yes""", html)
+        s.PostBack("Worklog.aspx", Nothing, "Yes")
+        Assert.Equal(0L, CLng(Db("SELECT count(*) FROM IncidentWorkLog WHERE IncidentID = @p0", id)))
+    End Sub
 End Class
