@@ -155,4 +155,43 @@ Public Class IncidentTests
         s.PostBack("Worklog.aspx", Nothing, "Yes")
         Assert.Equal(0L, CLng(Db("SELECT count(*) FROM IncidentWorkLog WHERE IncidentID = @p0", id)))
     End Sub
+    ' Posts the page's form with a file in FileInput (WebSession posts url-encoded forms only).
+    Private Shared Function PostFile(s As WebSession, path As String, button As String, fileName As String, content As String) As String
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        Dim form = WebSession.FormValues(s.GetPage(path))
+        Dim body As New Net.Http.MultipartFormDataContent()
+        For Each f In form : body.Add(New Net.Http.StringContent(f.Value), f.Key) : Next
+        body.Add(New Net.Http.StringContent(button), button)
+        Dim part As New Net.Http.ByteArrayContent(Text.Encoding.UTF8.GetBytes(content))
+        part.Headers.ContentDisposition = New Net.Http.Headers.ContentDispositionHeaderValue("form-data") With {.Name = """FileInput""", .FileName = """" & fileName & """"}
+        body.Add(part)
+        Return client.PostAsync(path, body).Result.Content.ReadAsStringAsync().Result
+    End Function
+
+    ' Job: a file is attached, shown, downloaded and deleted (under the folder EAConfiguration.AttachmentUNC names).
+    <Fact> Public Sub FileIsAttachedShownDownloadedAndDeleted()
+        Dim s = LoggedIn(), t = Tag(), name = "notes" & t & ".txt"
+        Dim id = NewIncident(s, t)
+        s.GetPage("Incident.aspx")
+        s.PostBack("Incident.aspx", Nothing, "Attach")
+        Assert.EndsWith("/Attachments.aspx", s.Url.AbsolutePath)
+        Dim html = PostFile(s, "Attachments.aspx", "AddAttachment", "", "")
+        Assert.Contains("MsgBox", html) ' its text is a caption the translation table lacks
+        Assert.Equal(0L, CLng(Db("SELECT count(*) FROM Attachments WHERE EAModule = 'Incident' AND EAModuleID = @p0", id)))
+        html = PostFile(s, "Attachments.aspx", "AddAttachment", name, "hello " & t)
+        Assert.Contains("<option value=""" & name & """", html)
+        Dim stored = CStr(Db("SELECT FileName FROM Attachments WHERE EAModule = 'Incident' AND EAModuleID = @p0", id))
+        Assert.True(IO.File.Exists(stored.Replace("\", "/")), stored)
+        s.GetPage("Attachments.aspx")
+        html = s.PostBack("Attachments.aspx", Fields("AttachmentList", name), "ShowAttachment")
+        Assert.Contains("window.open('", html)
+        Assert.Contains("/i" & id & "/" & name, html)
+        html = s.PostBack("Attachments.aspx", Fields("AttachmentList", name), "SaveToDisk")
+        Assert.Equal("hello " & t, html)
+        s.GetPage("Attachments.aspx")
+        s.PostBack("Attachments.aspx", Fields("AttachmentList", name), "DeleteAttachment")
+        s.PostBack("Attachments.aspx", Fields("AttachmentList", name), "DeleteYes")
+        Assert.Equal(0L, CLng(Db("SELECT count(*) FROM Attachments WHERE EAModule = 'Incident' AND EAModuleID = @p0", id)))
+        Assert.False(IO.File.Exists(stored.Replace("\", "/")))
+    End Sub
 End Class
