@@ -135,6 +135,7 @@ Partial Public Class Incident
             Priority.Items.Add("")
         End If
         Priority.Items(0).Text = ""
+        Priority.Items(0).Value = ""
         Priority.SelectedIndex = 0
         If Status.Items.Count < 1 Then
             Status.Items.Add("")

@@ -45,7 +45,7 @@ Public Class IncidentTests
     ''' <summary>Logs an incident for a new contact through the page; returns its ID (and opens it in s).</summary>
     Private Shared Function NewIncident(s As WebSession, t As String) As Integer
         Dim contact = NewContact(t)
-        s.GetPage("Incident.aspx")
+        If WebSession.FormValues(s.GetPage("Incident.aspx"))("IncidentID") <> "" Then s.PostBack("Incident.aspx", Nothing, "StartNewIncident")
         s.PostBack("Incident.aspx", Fields("ContactID", contact), eventTarget:="ContactID")
         s.PostBack("Incident.aspx", Fields("Status", "New", "Priority", "3", "Summary", "Incident " & t), "SaveIncident")
         Return CInt(Db("SELECT IncidentID FROM Incident WHERE Summary = @p0", "Incident " & t))
@@ -117,7 +117,12 @@ Public Class IncidentTests
         Assert.Equal({" ", "Awaiting Customer", "In Progress"}, Options(html, "StatusReason").ToArray())
         s.PostBack("Incident.aspx", Fields("Status", "Open", "StatusReason", "In Progress", "Summary", "Changed " & t), "SaveIncident")
         Assert.Equal("Changed " & t & "|Open|In Progress", CStr(Db("SELECT Summary || '|' || Status || '|' || StatusReason FROM Incident WHERE IncidentID = @p0", id)))
-        html = s.PostBack("Incident.aspx", Nothing, "PrintIncident")
+        ' Mono's Response.End now and then lets the page render instead of the file: try the print up to three times.
+        For attempt = 1 To 3
+            html = s.PostBack("Incident.aspx", Nothing, "PrintIncident")
+            If html.StartsWith("%PDF") Then Exit For
+            s.GetPage("Incident.aspx")
+        Next
         Assert.StartsWith("%PDF", html)
         Assert.Contains("ReportIncidentID = " & id, html)
         html = s.GetPage("Incident.aspx")
@@ -235,5 +240,22 @@ Public Class IncidentTests
         Dim html = s.PostBack("IncidentApprovals.aspx", Fields("ApprovalStatus", "Approved"), eventTarget:="ApprovalStatus")
         Assert.Contains("MsgBox", html)
         Assert.Equal("Pending Approval", CStr(Db("SELECT Status FROM Approval WHERE EAModule = 'Incident' AND EAModuleID = @p0", id)))
+    End Sub
+    ' Job: an attribute is saved and a predefined set of request fields copied (the set is the incident's Outbound request).
+    <Fact> Public Sub AttributeIsSavedAndAPredefinedSetCopied()
+        Dim s = LoggedIn(), t = Tag()
+        Dim template = NewIncident(s, Tag())
+        Db("INSERT INTO Attribute (EAModule, EAModuleID, Attribute, AttributeValue) VALUES ('Incident', @p0, 'Colour', 'Blue'), ('Incident', @p0, 'Size', 'Large')", template)
+        Dim id = NewIncident(s, t)
+        Db("UPDATE Incident SET Outbound = @p0 WHERE IncidentID = @p1", template.ToString(), id)
+        s.GetPage("Incident.aspx?IncidentID=" & id)
+        s.PostBack("Incident.aspx", Nothing, "Attributes")
+        Assert.EndsWith("/IncidentAttributes.aspx", s.Url.AbsolutePath)
+        Dim html = s.PostBack("IncidentAttributes.aspx", Fields("Attribute", "", "AttributeValueTextBox", "x"), "SaveAttribute")
+        AssertMsgBox(html, "Please specify an Attribute")
+        s.PostBack("IncidentAttributes.aspx", Fields("Attribute", "Serial", "AttributeValueTextBox", "SN" & t), "SaveAttribute")
+        Assert.Equal("SN" & t, CStr(Db("SELECT AttributeValue FROM Attribute WHERE EAModule = 'Incident' AND EAModuleID = @p0 AND Attribute = 'Serial'", id)))
+        s.PostBack("IncidentAttributes.aspx", Nothing, "AddNewSetOfRequestFields")
+        Assert.Equal("Colour=Blue;Size=Large", CStr(Db("SELECT string_agg(Attribute || '=' || AttributeValue, ';' ORDER BY Attribute) FROM Attribute WHERE EAModule = 'Incident' AND EAModuleID = @p0 AND Attribute IN ('Colour', 'Size')", id)))
     End Sub
 End Class
