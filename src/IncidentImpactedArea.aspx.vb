@@ -32,7 +32,7 @@ Partial Public Class IncidentImpactedAreas
             ' a session that is not logged in.
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
-        If Page.IsPostBack = False Then
+        If Page.IsPostBack = False And Not Request.UrlReferrer Is Nothing Then
             Session.Remove("LastPage")
             ' The referring page is stored only on the first load, so postbacks to this page do
             ' not overwrite it.

@@ -530,7 +530,7 @@ Err_Handler:
 
         Session.Remove("RecordLockIncidentImpactedAreaID")
 
-        Response.Redirect("IncidentImpactedArea.aspx")
+        Response.Redirect("IncidentImpactedAreas.aspx")
         '--------------------------------------------------------
         Exit Sub
 

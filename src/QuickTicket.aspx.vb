@@ -78,7 +78,7 @@ Public Class QuickTicket
         PopulateTable()
         SetLoginView()
 
-        If Me.Page.IsPostBack = False Then
+        If Me.Page.IsPostBack = False And Not Request.UrlReferrer Is Nothing Then
             Session.Remove("LastPage")
             Session.Add("LastPage", Request.UrlReferrer.ToString)
         End If

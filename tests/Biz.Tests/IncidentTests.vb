@@ -258,4 +258,25 @@ Public Class IncidentTests
         s.PostBack("IncidentAttributes.aspx", Nothing, "AddNewSetOfRequestFields")
         Assert.Equal("Colour=Blue;Size=Large", CStr(Db("SELECT string_agg(Attribute || '=' || AttributeValue, ';' ORDER BY Attribute) FROM Attribute WHERE EAModule = 'Incident' AND EAModuleID = @p0 AND Attribute IN ('Colour', 'Size')", id)))
     End Sub
+    ' Job: an impacted area is saved and deleted (Yes now has its Handles clause and returns to the page).
+    <Fact> Public Sub ImpactedAreaIsSavedAndDeleted()
+        Dim s = LoggedIn(), t = Tag()
+        Dim id = NewIncident(s, t)
+        Dim company = CStr(Db("INSERT INTO Company (CompanyName, Status) VALUES (@p0, 'Active') RETURNING CompanyID", "I6Co" & t))
+        s.GetPage("Incident.aspx")
+        Dim html = s.PostBack("Incident.aspx", Nothing, "ImpactedAreas")
+        Assert.EndsWith("/IncidentImpactedAreas.aspx", s.Url.AbsolutePath)
+        html = s.PostBack("IncidentImpactedAreas.aspx", Fields("Description", "x"), "SaveImpactedArea")
+        AssertMsgBox(html, "Please select at least one item in the Identification.")
+        s.PostBack("IncidentImpactedAreas.aspx", Fields("Company", company), eventTarget:="Company")
+        html = s.PostBack("IncidentImpactedAreas.aspx", Fields("Company", company, "Description", "Area " & t), "SaveImpactedArea")
+        Assert.Equal("I6Co" & t & "|Area " & t, CStr(Db("SELECT Company || '|' || Description FROM ImpactedArea WHERE EAModule = 'Incident' AND EAModuleID = @p0", id)))
+        Dim link = Regex.Match(html, "__doPostBack\(&#39;(DataGrid1\$[^&]+)&#39;").Groups(1).Value
+        s.PostBack("IncidentImpactedAreas.aspx", Nothing, eventTarget:=link)
+        s.PostBack("IncidentImpactedAreas.aspx", Nothing, "DeleteImpactedArea")
+        s.PostBack("IncidentImpactedAreas.aspx", Nothing, "Yes")
+        Assert.Equal(Net.HttpStatusCode.OK, s.Status)
+        Assert.EndsWith("/IncidentImpactedAreas.aspx", s.Url.AbsolutePath)
+        Assert.Equal(0L, CLng(Db("SELECT count(*) FROM ImpactedArea WHERE EAModule = 'Incident' AND EAModuleID = @p0", id)))
+    End Sub
 End Class
