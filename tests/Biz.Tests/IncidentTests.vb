@@ -279,4 +279,39 @@ Public Class IncidentTests
         Assert.EndsWith("/IncidentImpactedAreas.aspx", s.Url.AbsolutePath)
         Assert.Equal(0L, CLng(Db("SELECT count(*) FROM ImpactedArea WHERE EAModule = 'Incident' AND EAModuleID = @p0", id)))
     End Sub
+    Private Shared Function GridLink(html As String, grid As String) As String
+        Return Regex.Match(html, "__doPostBack\(&#39;(" & grid & "\$[^&]+)&#39;").Groups(1).Value
+    End Function
+
+    ' Job: an association to another module's record is added (found through a saved search criterion), opened and deleted.
+    <Fact> Public Sub AssociationIsAddedOpenedAndDeletedWithASavedCriterion()
+        Dim s = LoggedIn(), t = Tag()
+        Dim id = NewIncident(s, t)
+        Dim problem = CLng(Db("INSERT INTO Problem (Summary, Status) VALUES (@p0, 'Open') RETURNING ProblemID", "Prob " & t))
+        s.GetPage("Incident.aspx")
+        s.PostBack("Incident.aspx", Nothing, "IncidentAssociations")
+        Assert.EndsWith("/IncidentAssociations.aspx", s.Url.AbsolutePath)
+        ' Save a criterion, then reuse it from the saved list.
+        s.PostBack("IncidentAssociations.aspx", Fields("EAModule", "Problem"), eventTarget:="EAModule")
+        s.PostBack("IncidentAssociations.aspx", Fields("EAModule", "Problem", "SearchCriteria", "ProblemID = " & problem), "SaveCriteria")
+        Dim criterion = CStr(Db("SELECT CriteriaID FROM SearchCriteria WHERE EAModule = 'Problem' AND AgentID = 'admin' AND Criteria = @p0", "ProblemID = " & problem))
+        s.GetPage("IncidentAssociations.aspx")
+        s.PostBack("IncidentAssociations.aspx", Fields("EAModule", "Problem"), eventTarget:="EAModule")
+        Dim html = s.PostBack("IncidentAssociations.aspx", Fields("EAModule", "Problem", "PreSavedCriteria", criterion, "SearchCriteria", ""), "Search")
+        Assert.Matches(">\s*" & problem & "\s*<", html)
+        html = s.PostBack("IncidentAssociations.aspx", Nothing, eventTarget:=GridLink(html, "Datagrid2"))
+        html = s.PostBack("IncidentAssociations.aspx", Fields("AssociationType", " ", "Status", "Valid"), "AddAssociation")
+        AssertMsgBox(html, "Please select the Association type.")
+        html = s.PostBack("IncidentAssociations.aspx", Fields("AssociationType", "Related To", "Status", "Valid", "Description", "Rel " & t), "AddAssociation")
+        Assert.Equal(1L, CLng(Db("SELECT count(*) FROM Association WHERE EAModule = 'Incident' AND EAModuleID = @p0 AND AssociatedEAModule = 'Problem' AND AssociatedEAModuleID = @p1", id, problem)))
+        ' Open: the item's link goes to the other module's page.
+        s.PostBack("IncidentAssociations.aspx", Nothing, eventTarget:="DataGrid1$ctl02$ctl00")
+        Assert.EndsWith("/Problem.aspx", s.Url.AbsolutePath)
+        ' Delete: pick the row (Modify), Delete, Yes.
+        html = s.GetPage("IncidentAssociations.aspx")
+        s.PostBack("IncidentAssociations.aspx", Nothing, eventTarget:="DataGrid1$ctl02$ctl01")
+        s.PostBack("IncidentAssociations.aspx", Nothing, "DeleteAssociation")
+        s.PostBack("IncidentAssociations.aspx", Nothing, "Yes")
+        Assert.Equal(0L, CLng(Db("SELECT count(*) FROM Association WHERE EAModule = 'Incident' AND EAModuleID = @p0", id)))
+    End Sub
 End Class
