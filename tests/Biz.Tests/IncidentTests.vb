@@ -314,4 +314,24 @@ Public Class IncidentTests
         s.PostBack("IncidentAssociations.aspx", Nothing, "Yes")
         Assert.Equal(0L, CLng(Db("SELECT count(*) FROM Association WHERE EAModule = 'Incident' AND EAModuleID = @p0", id)))
     End Sub
+    ' Job: a resolution is saved, and save-and-resolve and save-and-close set the status.
+    <Fact> Public Sub ResolutionIsSavedResolvedAndClosed()
+        Dim s = LoggedIn(), t = Tag()
+        Dim id = NewIncident(s, t)
+        s.GetPage("Incident.aspx")
+        s.PostBack("Incident.aspx", Nothing, "Resolution")
+        Assert.EndsWith("/IncidentResolution.aspx", s.Url.AbsolutePath)
+        Dim html = s.PostBack("IncidentResolution.aspx", Fields("ResolutionDescription", "Replaced toner " & t, "ProblemDuration", "abc"), "AddResolution")
+        AssertMsgBox(html, "The Duration is not the correct format.")
+        Dim incident = Function() CStr(Db("SELECT Status || '|' || coalesce(ResolutionSummary, '') || '|' || coalesce(RootCause, '') FROM Incident WHERE IncidentID = @p0", id))
+        Assert.Equal("New||", incident())
+        s.PostBack("IncidentResolution.aspx", Fields("ResolutionDescription", "Replaced toner " & t, "ProblemDuration", "", "RootCause", "User Error"), "AddResolution")
+        Assert.Equal("New|Replaced toner " & t & "|User Error", incident())
+        s.PostBack("IncidentResolution.aspx", Fields("ResolutionDescription", "Replaced toner " & t), "SaveAndResolveIncident")
+        Assert.StartsWith("Resolved|", incident())
+        Assert.NotNull(Db("SELECT ResolutionDate FROM Incident WHERE IncidentID = @p0", id))
+        s.GetPage("IncidentResolution.aspx")
+        s.PostBack("IncidentResolution.aspx", Fields("ResolutionDescription", "Replaced toner " & t), "SaveAndCloseIncident")
+        Assert.StartsWith("Closed|", incident())
+    End Sub
 End Class
