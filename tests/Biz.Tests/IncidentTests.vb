@@ -334,4 +334,24 @@ Public Class IncidentTests
         s.PostBack("IncidentResolution.aspx", Fields("ResolutionDescription", "Replaced toner " & t), "SaveAndCloseIncident")
         Assert.StartsWith("Closed|", incident())
     End Sub
+    ' Job: a quick ticket is saved from an incident and opened as a new incident.
+    <Fact> Public Sub QuickTicketIsSavedAndOpenedAsANewIncident()
+        Dim s = LoggedIn(), t = Tag()
+        NewIncident(s, t)
+        s.GetPage("Incident.aspx")
+        Dim html = s.PostBack("Incident.aspx", Fields("Summary", "Quick " & t, "Duration", "abc"), "QuickTicket")
+        AssertMsgBox(html, "The Duration is not the correct format.")
+        s.PostBack("Incident.aspx", Fields("Summary", "Quick " & t, "Duration", ""), "QuickTicket")
+        Dim template = CLng(Db("SELECT IncidentID FROM Incident WHERE Summary = @p0", "Quick " & t))
+        Assert.True(template < 0, "a quick ticket is kept under a negative ID")
+        html = s.GetPage("QuickTicket.aspx")
+        Dim link = Regex.Match(html, "__doPostBack\(&#39;(DataGrid1\$ctl\d+\$ctl00)&#39;,&#39;&#39;\)""[^>]*>Quick " & t).Groups(1).Value
+        html = s.PostBack("QuickTicket.aspx", Nothing, eventTarget:=link)
+        Assert.EndsWith("/Incident.aspx", s.Url.AbsolutePath)
+        Dim form = WebSession.FormValues(html)
+        Assert.Equal("", form("IncidentID"))
+        Assert.Equal("Quick " & t, form("Summary"))
+        s.PostBack("Incident.aspx", Fields("Status", "New", "Priority", "3"), "SaveIncident")
+        Assert.Equal(1L, CLng(Db("SELECT count(*) FROM Incident WHERE Summary = @p0 AND IncidentID > 0", "Quick " & t)))
+    End Sub
 End Class
