@@ -354,4 +354,21 @@ Public Class IncidentTests
         s.PostBack("Incident.aspx", Fields("Status", "New", "Priority", "3"), "SaveIncident")
         Assert.Equal(1L, CLng(Db("SELECT count(*) FROM Incident WHERE Summary = @p0 AND IncidentID > 0", "Quick " & t)))
     End Sub
+    ' Job: the incident console shows the whiteboard messages and its shortcuts open their pages.
+    <Fact> Public Sub ConsoleShowsWhiteboardAndItsShortcutsOpenTheirPages()
+        Dim t = Tag()
+        Db("INSERT INTO WhiteBoard (AgentID, Message, Status, PostingDate) VALUES ('admin', @p0, 'Broadcast Message', localtimestamp)", "Server maintenance " & t)
+        Dim s = LoggedIn()
+        Dim html = s.GetPage("IncidentConsole.aspx")
+        Assert.Contains("Server maintenance " & t, html)
+        For Each shortcut In {"StartNewIncident:/Incident.aspx", "LinkButton1:/Search.aspx", "QuickTicket:/QuickTicket.aspx", "Problems:/ProblemSearch.aspx", "Knowledge:/KnowledgebaseSearch.aspx"}
+            Dim parts = shortcut.Split(":"c)
+            s.GetPage("IncidentConsole.aspx")
+            s.PostBack("IncidentConsole.aspx", Nothing, eventTarget:=parts(0))
+            Assert.Equal(parts(1), s.Url.AbsolutePath)
+        Next
+        s.GetPage("IncidentConsole.aspx")
+        s.PostBack("IncidentConsole.aspx", Nothing, "Button3")
+        Assert.Equal("/QuickTicket.aspx", s.Url.AbsolutePath)
+    End Sub
 End Class
