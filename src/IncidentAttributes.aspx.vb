@@ -1,5 +1,11 @@
 Partial Public Class IncidentAttributes
     Inherits System.Web.UI.Page
+    ' Server.CreateObject through the business layer (Mono's throws "COM is not supported").
+    Protected Shadows ReadOnly Property Server() As PageServer
+        Get
+            Return New PageServer(MyBase.Server)
+        End Get
+    End Property
 
 #Region " Web Form Designer Generated Code "
 
@@ -65,6 +71,17 @@ Partial Public Class IncidentAttributes
     'NOTE: The following placeholder declaration is required by the Web Form Designer.
     'Do not delete or move it.
     Private designerPlaceholderDeclaration As System.Object
+
+    'This call is required by the Web Form Designer.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
 
 #End Region
 
