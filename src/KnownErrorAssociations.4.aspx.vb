@@ -2,7 +2,6 @@ Imports System.Data.SqlClient
 Imports System.Web.Mail
 Imports System.Drawing.Color
 Imports Microsoft.Reporting.WebForms
-Imports System.Web.HttpServerUtility
 
 Partial Public Class KnownErrorAssociations
     Inherits System.Web.UI.Page

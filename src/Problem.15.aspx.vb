@@ -429,20 +429,4 @@ PROC_EXIT:
 PROC_ERR:
         Exit Sub
     End Sub
-
-    Private Function EscapeLdapFilterValue(ByVal value As String) As String
-        Dim sb As New System.Text.StringBuilder
-        If value Is Nothing Then Return ""
-        For Each c As Char In value
-            Select Case c
-                Case "\"c : sb.Append("\5c")
-                Case "*"c : sb.Append("\2a")
-                Case "("c : sb.Append("\28")
-                Case ")"c : sb.Append("\29")
-                Case Microsoft.VisualBasic.ControlChars.NullChar : sb.Append("\00")
-                Case Else : sb.Append(c)
-            End Select
-        Next
-        Return sb.ToString()
-    End Function
 End Class

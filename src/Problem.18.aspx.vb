@@ -6,7 +6,6 @@ Imports CrystalDecisions.Shared
 Imports Microsoft.Reporting.WebForms
 Imports System.Web.UI.HtmlControls
 Imports System.Math
-Imports System.Web.HttpServerUtility
 Imports System.DBNull
 Imports System.Threading
 Imports System.Web

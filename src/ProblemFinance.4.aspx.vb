@@ -51,10 +51,8 @@ ErrorHandler:
               "Source: " & Err.Source
             ' Writing to the event log can fail on its own. The Try keeps that failure from
             ' escaping the error handler.
-            Try
+            On Error GoTo -1 : On Error Resume Next
                 EventLog.WriteEntry(Application("ApplicationPath"), Request.ServerVariables("URL") & " - " & strProcedureName & " - " & strError, EventLogEntryType.Error)
-            Catch
-            End Try
             Err.Clear()
         End If
     End Function
@@ -125,10 +123,8 @@ ErrorHandler:
             strError = "Error Number: " & Err.Number & "<br>" & _
               "Description: " & Err.Description & "<br>" & _
               "Source: " & Err.Source
-            Try
+            On Error GoTo -1 : On Error Resume Next
                 EventLog.WriteEntry(Application("ApplicationPath"), Request.ServerVariables("URL") & " - " & strProcedureName & " - " & strError, EventLogEntryType.Error)
-            Catch
-            End Try
             Err.Clear()
         End If
     End Function
@@ -160,10 +156,8 @@ ErrorHandler:
             strError = "Error Number: " & Err.Number & "<br>" & _
               "Description: " & Err.Description & "<br>" & _
               "Source: " & Err.Source
-            Try
+            On Error GoTo -1 : On Error Resume Next
                 EventLog.WriteEntry(Application("ApplicationPath"), Request.ServerVariables("URL") & " - " & strProcedureName & " - " & strError, EventLogEntryType.Error)
-            Catch
-            End Try
             Err.Clear()
         End If
     End Function
@@ -295,10 +289,8 @@ ErrorHandler:
             strError = "Error Number: " & Err.Number & "<br>" & _
             "Description: " & Err.Description & "<br>" & _
             "Source: " & Err.Source
-            Try
+            On Error GoTo -1 : On Error Resume Next
                 EventLog.WriteEntry(Application("ApplicationPath"), Request.ServerVariables("URL") & " - " & strProcedureName & " - " & strError, EventLogEntryType.Error)
-            Catch
-            End Try
             Err.Clear()
         End If
 
@@ -456,10 +448,8 @@ ErrorHandler:
             strError = "Error Number: " & Err.Number & "<br>" & _
             "Description: " & Err.Description & "<br>" & _
             "Source: " & Err.Source
-            Try
+            On Error GoTo -1 : On Error Resume Next
                 EventLog.WriteEntry(Application("ApplicationPath"), Request.ServerVariables("URL") & " - " & strProcedureName & " - " & strError, EventLogEntryType.Error)
-            Catch
-            End Try
             Err.Clear()
         End If
 

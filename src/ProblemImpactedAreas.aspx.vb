@@ -9,6 +9,8 @@ Partial Class ProblemImpactedAreas
     ''' field stays Nothing. WithEvents lets methods attach to the control events through Handles
     ''' clauses.
     ''' </summary>
+    Protected WithEvents NewProblemRequest As System.Web.UI.WebControls.LinkButton
+    Protected WithEvents MyProblemRequests As System.Web.UI.WebControls.LinkButton
     Protected WithEvents YesDeleteIncidentButton As System.Web.UI.WebControls.Button
     Protected WithEvents NoDeleteIncidentButton As System.Web.UI.WebControls.Button
     Protected WithEvents SearchButton As System.Web.UI.WebControls.Button
@@ -50,6 +52,14 @@ Partial Class ProblemImpactedAreas
     Protected WithEvents SaveImpactedArea As System.Web.UI.WebControls.Button
     Protected WithEvents ClearImpactedArea As System.Web.UI.WebControls.Button
     Protected WithEvents DeleteImpactedArea As System.Web.UI.WebControls.Button
+
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Init
+        InitializeComponent()
+    End Sub
 
 #End Region
 
