@@ -1,0 +1,37 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Biz.KnownErrorAudit" %>
+<html>
+<head>
+  <title>KnownErrorAudit</title>
+  <style type="text/css">div { margin: 2px 0; } .cap { font-size: smaller; color: #555; }</style>
+</head>
+<body>
+  <form id="Form1" method="post" runat="server">
+    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Label ID="AuditLabel" runat="server" /></div>
+    <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
+    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
+    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:Button ID="Worklog" runat="server" Text="Worklog" /></div>
+    <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
+    <div><asp:Button ID="AuditButton" runat="server" Text="AuditButton" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="C1" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
+    <div><asp:Label ID="PageLabel1" runat="server" /></div>
+    <div><asp:LinkButton ID="Knowledgebase" runat="server" Text="Knowledgebase" /></div>
+    <div><asp:Panel ID="Panel9" runat="server"></asp:Panel></div>
+    <div><asp:Button ID="ShowFieldAudit" runat="server" Text="ShowFieldAudit" /></div>
+    <div><asp:Button ID="ShowNotificationAudit" runat="server" Text="ShowNotificationAudit" /></div>
+    <div><asp:Button ID="ShowEscalationAudit" runat="server" Text="ShowEscalationAudit" /></div>
+    <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
+    <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
+    <div><asp:Button ID="KnownErrorButton" runat="server" Text="KnownErrorButton" /></div>
+    <div><asp:Button ID="Resolution" runat="server" Text="Resolution" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+  </form>
+</body>
+</html>
