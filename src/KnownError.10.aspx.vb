@@ -202,7 +202,7 @@ errorHandler:
             CompanyDropDownList.Items.Add(" ")
             Dim obj As Object
             Dim rs As ADODB.Recordset
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
             ' "1=1" applies no filter; the row cap is 99999.
             rs = obj.EAGet("Company", "*", "1=1", 99999, "CompanyName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
@@ -225,7 +225,7 @@ errorHandler:
 
         Dim objProduct As Object
         Dim rsProduct As ADODB.Recordset
-        objProduct = Server.CreateObject("EasyAccess.biz")
+        objProduct = CreateObject("EasyAccess.biz")
         ' Products come from categorizations for the Incident module or with no module. The
         ' company must be blank or be a group the login belongs to. "Group by Product" is appended
         ' so each product appears once.
@@ -252,7 +252,7 @@ errorHandler:
         SLA.Items.Add(" ")
         Dim objSLA As Object
         Dim rsSLA As ADODB.Recordset
-        objSLA = Server.CreateObject("EasyAccess.biz")
+        objSLA = CreateObject("EasyAccess.biz")
         rsSLA = objSLA.getSLAShortList("KnownError", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rsSLA.EOF Then
             rsSLA.MoveFirst()
@@ -268,7 +268,7 @@ errorHandler:
         AssignedToGroup.Items.Add(" ")
         Dim objG As Object
         Dim rsG As ADODB.Recordset
-        objG = Server.CreateObject("EasyAccess.biz")
+        objG = CreateObject("EasyAccess.biz")
         ' Inactive groups and the group named "Contacts" are excluded.
         rsG = objG.EAGet("Groups", "*", "GroupStatus <> 'Inactive' and GroupName <> 'Contacts'", 9999, "GroupName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rsG.EOF Then

@@ -37,7 +37,7 @@ Partial Class KnownError
             Version.Items.Add(" ")
             currentVersion = ""
 
-            rs2 = Server.CreateObject("EasyAccess.biz")
+            rs2 = CreateObject("EasyAccess.biz")
             If Not IsNothing(CompanyDropDownList.SelectedItem) Then
                 ' A version is listed if it is for Incident or has no module, and its company is
                 ' the selected one, is unset, or is one of the user's groups. Quotes are doubled

@@ -28,7 +28,7 @@ Partial Class KnownError
         Database.Items.Add(" ")
         If IsNothing(Product.SelectedItem) = False And IsNothing(Version.SelectedItem) = False Then
             LastValue = ""
-            c = Server.CreateObject("EasyAccess.biz")
+            c = CreateObject("EasyAccess.biz")
             If IsNothing(CompanyDropDownList.SelectedItem) = False Then
                 ' Matches Incident or unset-module rows that are either unscoped or for the chosen
                 ' company, plus rows whose Company is one of the agent's group names.

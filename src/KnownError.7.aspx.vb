@@ -38,7 +38,7 @@ Partial Public Class KnownError
         If Not IsNothing(Product.SelectedItem) And Not IsNothing(Version.SelectedItem) And Not IsNothing(Platform.SelectedItem) Then
 
             Dim TempDB As String = ""
-            BizSession = Server.CreateObject("EasyAccess.biz")
+            BizSession = CreateObject("EasyAccess.biz")
             If Not IsNothing(CompanyDropDownList.SelectedItem) Then
                 ' Matches Incident rows (or rows with no module) for this product, version and
                 ' platform whose company is the chosen one, blank, or a group the login belongs

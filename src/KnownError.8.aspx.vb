@@ -39,7 +39,7 @@ Partial Class KnownError
 
         strProduct = ""
         If Not IsNothing(CompanyDropDownList.SelectedItem) Then
-            objData = Server.CreateObject("EasyAccess.biz")
+            objData = CreateObject("EasyAccess.biz")
             ' Products come from rows for this company, rows with no company, and rows whose
             ' company is a group the logged-in agent belongs to.
             m_rdoTable = objData.EAGet("Categorizations", "Product", "(EAModule = 'Incident' or EAModule = '' or EAModule is Null) And ((Company = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "' or (Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))))" & " Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)

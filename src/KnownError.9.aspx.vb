@@ -178,7 +178,7 @@ RP_Err:
 
 			i = 0
 
-			TmpBiz = Server.CreateObject("EasyAccess.biz")
+			TmpBiz = CreateObject("EasyAccess.biz")
 
 			rsStatusReason = TmpBiz.EAGet("StatusReason", "Reason", "Status = '" & Replace(EAStatus, "'", "''") & "' AND EAModule = 'KnownError'", 9999, "Reason Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 

@@ -61,7 +61,7 @@ Partial Class KnownError
         '*******************Load Status Drop Down**********************
         If Status.Items.Count < 1 Then
             Status.Items.Add(" ")
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             Rst = Obj.getStatusList("KnownError", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not Rst.EOF Then
                 Rst.MoveFirst()
@@ -83,7 +83,7 @@ Partial Class KnownError
         '*******************Load Priority Dropdown*********************
         If Priority.Items.Count < 1 Then
             Priority.Items.Add(" ")
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             Rst = Obj.getPriorityList("KnownError", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' The priority list is sorted in the recordset by ID, whatever order getPriorityList
             ' returned.
@@ -103,7 +103,7 @@ Partial Class KnownError
         '*******************Load Impact Dropdown*********************
         If Impact.Items.Count < 1 Then
             Impact.Items.Add(" ")
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
 
             Rst = Obj.EAGet("Impact", "Impact", "EAModule='KnownError'", 9999, "Impact Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not Rst.EOF Then
@@ -121,7 +121,7 @@ Partial Class KnownError
         '*******************Load Category Dropdown*********************
         If Category.Items.Count < 1 Then
             Category.Items.Add(" ")
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             Rst = Obj.EAGet("Category", "Category", "EAModule='KnownError'", 9999, "Category Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not Rst.EOF Then
                 Rst.MoveFirst()
@@ -138,7 +138,7 @@ Partial Class KnownError
 
         If Urgency.Items.Count < 1 Then
             Urgency.Items.Add(" ")
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             Rst = Obj.eaget("Urgency", "Urgency", "EAModule='KnownError'", 9999, "UrgencyID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not Rst.EOF Then
                 Rst.MoveFirst()
@@ -154,7 +154,7 @@ Partial Class KnownError
         '******************Load View Access Dropdown*****************
         If ViewAccess.Items.Count < 1 Then
             ViewAccess.Items.Add(" ")
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             Rst = Obj.eaget("ViewAccess", "ViewAccess", "EAModule='KnownError'", 9999, "ViewAccessID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not Rst.EOF Then
                 Rst.MoveFirst()
@@ -189,7 +189,7 @@ Partial Class KnownError
         'When loading the initial page load the product drop down from the database.
         If Product.Items.Count < 1 Then
             Product.Items.Add(" ")
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             ' This offers products tagged for Incident or for no module. A product qualifies when
             ' it has no company, or its company names a group the agent belongs to. The GROUP BY
             ' inside the where text removes duplicate product names. The login ID is quote-doubled
@@ -215,7 +215,7 @@ Partial Class KnownError
         '********************Load Vendor SLA Combo Box*********************************
         If VendorSLA.Items.Count < 1 Then
             VendorSLA.Items.Add(" ")
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             Rst = Obj.getSLAShortList("KnownError", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not Rst.EOF Then
                 Rst.MoveFirst()
@@ -232,7 +232,7 @@ Partial Class KnownError
         '********************Load the SLA Drop Down************************************
         If SLA.Items.Count < 1 Then
             SLA.Items.Add(" ")
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             Rst = Obj.getSLAShortList("KnownError", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not Rst.EOF Then
                 Rst.MoveFirst()
@@ -256,7 +256,7 @@ Partial Class KnownError
                 Index = 1
                 CompanyDropDownList.Items.Add(" ")
 
-                Obj = Server.CreateObject("EasyAccess.biz")
+                Obj = CreateObject("EasyAccess.biz")
                 Rst = Obj.EAget("Company", "*", "1=1", 99999, "CompanyName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not Rst.EOF Then
                     Rst.MoveFirst()
@@ -282,7 +282,7 @@ Partial Class KnownError
         If AssignedToGroup.Items.Count < 2 Then
             AssignedToGroup.Items.Clear()
             AssignedToGroup.Items.Add(" ")
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             Rst = Obj.EAGet("Groups", "*", "GroupStatus <> 'Inactive' and GroupName <> 'Contacts'", 99999, "GroupName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not Rst.EOF Then
                 Rst.MoveFirst()
@@ -454,7 +454,7 @@ Partial Class KnownError
             End If
 
             '*******************Load Known Error Information*********************
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             ' The ID is concatenated without quotes, so it has to be numeric. If no row matches,
             ' the first Fields read raises an error, which ends the load when tracing is off.
             Rst = Obj.EAGet("KnownError", "*", "KnownErrorID = " & CurrentKnownErrorID, 999, "KnownErrorID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -644,7 +644,7 @@ Partial Class KnownError
                 Product.Items.Add(" ")
 
                 'Fill in the dropdown for the rest of the products
-                Obj = Server.CreateObject("EasyAccess.biz")
+                Obj = CreateObject("EasyAccess.biz")
                 Rst2 = Obj.EAGet("Categorizations", "Product", "(EAModule='Incident' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                 If Not Rst2.EOF Then
@@ -816,7 +816,7 @@ Partial Class KnownError
 
 
             Temp = ""
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
 
             'V1.3.2 #248 - Only display the Products marked for Incident Modules for Agents
             If Not IsNothing(CompanyDropDownList.SelectedItem) Then

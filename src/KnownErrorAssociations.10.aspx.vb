@@ -29,7 +29,7 @@ Partial Public Class KnownErrorAssociations
             'Check if the criteria was correct.
             strSQLWhere = SearchCriteria.Text & " and 1=2"
             strEAModule = EAModule.SelectedItem.Text
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             If Not objBiz.CheckCriteria(strEAModule, strSQLWhere, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 'Error Message.
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " The Advanced Search Criteria is invalid. Please using SQL Where clause syntax.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
@@ -37,7 +37,7 @@ Partial Public Class KnownErrorAssociations
             End If
         End If
         rsCriteria = New ADODB.Recordset
-        objBiz = Server.CreateObject("EasyAccess.biz")
+        objBiz = CreateObject("EasyAccess.biz")
         rsCriteria = objBiz.EAGet("SearchCriteria", "CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') and  EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Replace(SearchCriteria.Text, "'", "''") & "'", 1, "CriteriaID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rsCriteria.EOF Then
             'Error Message.

@@ -68,7 +68,7 @@ Partial Public Class KnownErrorAssociations
             ' Both module lists get the same licensed modules, capped at 100 rows.
             EAModule.Items.Add(" ")
             AssociatedEAModule.Items.Add(" ")
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
             r = obj.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not r.EOF Then r.MoveFirst()
             Do While Not r.EOF
@@ -106,7 +106,7 @@ Partial Public Class KnownErrorAssociations
         'Status combo box
         If Status.Items.Count < 1 Then 'Only add one blank line to the combo box
             Status.Items.Add(" ")
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
             r = obj.getStatusList("Association", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not r.EOF Then r.MoveFirst()
             Do While Not r.EOF
@@ -139,7 +139,7 @@ Partial Public Class KnownErrorAssociations
         'If there is a record lock going on and we are returning from a different page on the same system
         'load the associated data
         If Not IsNothing(Session("RecordLockKnownErrorAssociationID")) And Me.Page.IsPostBack = False Then
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
             r = obj.EAGet("Association", "*", "AssociationID =" & Session("RecordLockKnownErrorAssociationID"), 1, "AssociationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not r.EOF Then r.MoveFirst()

@@ -52,7 +52,7 @@ Partial Public Class KnownErrorAssociations
             Session.Add("KnownErrorAssociationSearchCriteria", "1=1")
             CheckOk = 1
         Else
-            oBiz = Server.CreateObject("EasyAccess.biz")
+            oBiz = CreateObject("EasyAccess.biz")
             CheckOk = oBiz.CheckCriteria(vTableName, vPreCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             oBiz = Nothing
             If Not CheckOk Then

@@ -44,7 +44,7 @@ Partial Public Class KnownErrorResolution
         If ClosureSource.Items.Count < 1 Then
             ClosureSource.Items.Add(" ")
 
-            Instance = Server.CreateObject("EasyAccess.biz")
+            Instance = CreateObject("EasyAccess.biz")
             rstClosure = Instance.eaget("ClosureSource", "ClosureSource", "EAModule='KnownError'", 9999, "ClosureSourceID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If rstClosure.EOF = False Then
@@ -64,7 +64,7 @@ Partial Public Class KnownErrorResolution
         If RootCause.Items.Count < 1 Then
             RootCause.Items.Add(" ")
 
-            Instance = Server.CreateObject("EasyAccess.biz")
+            Instance = CreateObject("EasyAccess.biz")
             rstRootCause = Instance.eaget("RootCause", "RootCause", "EAModule='KnownError'", 9999, "RootCauseID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If rstRootCause.EOF = False Then
@@ -128,7 +128,7 @@ Partial Public Class KnownErrorResolution
                         Session("Language") & " Resolution for Known Error") & " " & Session("RecordLockKnownErrorID")
 
                 Dim rst As ADODB.Recordset
-                Instance = Server.CreateObject("EasyAccess.biz")
+                Instance = CreateObject("EasyAccess.biz")
                 rst = Instance.EAGet("KnownError", "*", "KnownErrorID = " & RecordLockKnownErrorID, 1, "KnownErrorID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not IsDBNull(rst.Fields.Item("WorkAround").Value()) Then
                     WorkAround.Text = rst.Fields.Item("WorkAround").Value()

@@ -90,7 +90,7 @@ Partial Public Class KnownErrorSearch
         End If
         If Impact.Items.Count < 1 Then
             Impact.Items.Add(" ")
-            objBizTalk = Server.CreateObject("EasyAccess.biz")
+            objBizTalk = CreateObject("EasyAccess.biz")
             objRecordset = objBizTalk.eaget("Impact", "Impact", "EAModule='KnownError'", 9999, "Impact Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not objRecordset.EOF Then objRecordset.MoveFirst()
             Do Until objRecordset.EOF

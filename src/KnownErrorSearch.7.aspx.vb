@@ -17,13 +17,13 @@ Partial Class KnownErrorSearch
         If IsNothing(AdvancedSearchCriteria.Text) = False And Trim(AdvancedSearchCriteria.Text) <> "" Then
             strCriteriaList = AdvancedSearchCriteria.Text & " and 1=2"
 
-            oCriteria = Server.CreateObject("EasyAccess.biz")
+            oCriteria = CreateObject("EasyAccess.biz")
             If CBool(oCriteria.CheckCriteria("KnownError", strCriteriaList, Session("LoginType"), Session("LoginID"), Session.SessionID)) = False Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " The Advanced Search Criteria is invalid. Please use valid SQL Where Clause Syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub
             End If
         End If
-        oCriteria = Server.CreateObject("EasyAccess.biz")
+        oCriteria = CreateObject("EasyAccess.biz")
         rsData = oCriteria.EAGet("SearchCriteria", "CriteriaID", "Criteria = '" & Replace(AdvancedSearchCriteria.Text, "'", "''") & "' And EAModule = 'KnownError' And (AgentID = '" & Replace(strUser, "'", "''") & "' or AgentID = 'Global')", 1, "CriteriaID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rsData.EOF Then
             rsData.Close()

@@ -60,7 +60,7 @@ Partial Public Class KnownErrorSearch
 
             Dim obj As Object
             TestCriteriaString = AdvancedSearchCriteria.Text & " and 1=2"
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
             If CBool(obj.CheckCriteria("KnownError", TestCriteriaString, Session("LoginType"), Session("LoginID"), Session.SessionID)) <> True Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " The Advanced Search Criteria is invalid. Please specify valid SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub

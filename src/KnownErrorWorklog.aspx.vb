@@ -135,7 +135,7 @@ Public Class KnownErrorWorklog
 
             'get saved data
             Dim EasyAccessVB3
-            EasyAccessVB3 = Server.CreateObject("EasyAccess.biz")
+            EasyAccessVB3 = CreateObject("EasyAccess.biz")
 
             RecordSet = EasyAccessVB3.EAGet("KnownErrorWorkLog", "*", "KnownErrorWorkLogID = " & RecordLockKnownErrorWorkLogID, 1, "KnownErrorWorkLogID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -704,7 +704,7 @@ ErrorHandler:
         Dim DeleteWorklogID As Object = WorklogID.Text
         Dim EasyAccessVB
         Dim DeleteResult
-        EasyAccessVB = Server.CreateObject("EasyAccess.biz")
+        EasyAccessVB = CreateObject("EasyAccess.biz")
         DeleteResult = EasyAccessVB.EADelete("KnownErrorWorkLog", "KnownErrorWorkLogID= " & Val(DeleteWorklogID), Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         EasyAccessVB = Nothing

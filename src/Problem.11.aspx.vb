@@ -184,7 +184,7 @@ Partial Public Class Problem
         ' just the blank entry.
         If Session("LoginType") = "Agent" or Session("LoginType") = "LDAP-Agent" then
             CompanyDropDownList.Items.Add(" ")
-            EA = Server.CreateObject("EasyAccess.biz")
+            EA = CreateObject("EasyAccess.biz")
             ' The 99999 argument caps the company list at that many rows.
             RS = EA.EAGet("Company","CompanyName","1=1",99999,"CompanyName Asc", Session("LoginType"), Session("LoginID"),Session.SessionID)
             If RS.EOF = False Then RS.MoveFirst()
@@ -207,7 +207,7 @@ Partial Public Class Problem
         ' "no parent".
         BusinessUnit.Items(0).Value = 0
         Dim BusinessUnitCount As Integer = 0
-        EA = Server.CreateObject("EasyAccess.biz")
+        EA = CreateObject("EasyAccess.biz")
         ' A blank form has no company chosen, so only business units not tied to a company
         ' (CompanyID 0 or null) are offered.
         RS = EA.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -242,7 +242,7 @@ Partial Public Class Problem
         SiteDropDown.Items(0).Value = 0
 
         Dim SiteCount As Integer = 0
-        EA = Server.CreateObject("EasyAccess.biz")
+        EA = CreateObject("EasyAccess.biz")
         ' Sites are likewise limited to those tied to neither a business unit nor a company.
         RS = EA.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If RS.EOF = False Then
@@ -271,7 +271,7 @@ Partial Public Class Problem
         Organization.Items(0).Text = " "
         Organization.Items(0).Value = 0
         Dim OrganizationCount As Integer = 0
-        EA = Server.CreateObject("EasyAccess.biz")
+        EA = CreateObject("EasyAccess.biz")
         ' Organizations are limited to those tied to no site, business unit or company.
         RS = EA.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If RS.EOF = False Then
@@ -300,7 +300,7 @@ Partial Public Class Problem
         Department.Items(0).Text = " "
         Department.Items(0).Value = 0
         Dim DepartmentCount As Integer = 0
-        EA = Server.CreateObject("EasyAccess.biz")
+        EA = CreateObject("EasyAccess.biz")
         ' Departments are limited to those tied to no company, business unit, site or
         ' organization.
         RS = EA.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -326,7 +326,7 @@ Partial Public Class Problem
         Product.Items.Clear
         Product.Items.Add(" ")
 
-        EA = Server.CreateObject("EasyAccess.biz")
+        EA = CreateObject("EasyAccess.biz")
         ' Products come only from categorizations with no company or with a company named after a
         ' group this login belongs to. The appended Group by gives one row per product.
         RS = EA.EAGet("Categorizations","Product","(EAModule='Incident' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"),"'","''") & "'))))  Group by Product",9999,"Product Asc",Session("LoginType"),Session("LoginID"),Session.SessionID)
@@ -353,7 +353,7 @@ Partial Public Class Problem
         'Load SLA
         SLA.Items.Clear
         SLA.Items.Add(" ")
-        EA = Server.CreateObject("EasyAccess.biz")
+        EA = CreateObject("EasyAccess.biz")
         RS = EA.getSLAShortList("Problem", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If RS.EOF = False Then RS.MoveFirst()
         While RS.EOF = False
@@ -368,7 +368,7 @@ Partial Public Class Problem
         AssignedToGroup.Items.Clear
         AssignedToGroup.Items.Add(" ")
 
-        EA = Server.CreateObject("EasyAccess.biz")
+        EA = CreateObject("EasyAccess.biz")
         ' Inactive groups and the group named Contacts are never offered for assignment.
         RS = EA.EAGet("Groups", "*", "GroupStatus <> 'Inactive' and GroupName <> 'Contacts'", 9999, "GroupName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If RS.EOF = False Then RS.MoveFirst()

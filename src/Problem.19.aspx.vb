@@ -131,7 +131,7 @@ ErrorHandler:
         End If
 
         nRecCount = 0
-        objbiz = Server.CreateObject("EasyAccess.biz")
+        objbiz = CreateObject("EasyAccess.biz")
         ' The same filter, built from company and business unit only, feeds the site, organization
         ' and department queries.
         Rs2 = objbiz.EAGet("Site", "SiteName", sDBWhere2, 9999, "SiteName Asc", _
@@ -160,7 +160,7 @@ ErrorHandler:
         '----------- Code for generating dropdown "Organization"
 
         nRecCount = 0
-        objbiz = Server.CreateObject("EasyAccess.biz")
+        objbiz = CreateObject("EasyAccess.biz")
         Rs2 = objbiz.EAGet("Organization", "OrganizationID, OrganizationName", sDBWhere2, 9999, "OrganizationName Asc", _
                             Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -182,7 +182,7 @@ ErrorHandler:
         objbiz = Nothing
 
         nRecCount = 0
-        objbiz = Server.CreateObject("EasyAccess.biz")
+        objbiz = CreateObject("EasyAccess.biz")
         Rs2 = objbiz.EAGet("Department", "DepartmentID, DepartmentName", sDBWhere2, 9999, "DepartmentName Asc", _
                            Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -250,7 +250,7 @@ ErrorHandler:
         Organization.Items(0).Value = 0
 
         nRecCount = 0
-        objbiz = Server.CreateObject("EasyAccess.biz")
+        objbiz = CreateObject("EasyAccess.biz")
         Rs2 = objbiz.EAGet("Organization", "OrganizationID, OrganizationName", sDBWhere, 9999, "OrganizationName Asc", _
                            Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -276,7 +276,7 @@ ErrorHandler:
         Department.Items.Add(New System.Web.UI.WebControls.ListItem("", ""))
 
         nRecCount = 0
-        objbiz = Server.CreateObject("EasyAccess.biz")
+        objbiz = CreateObject("EasyAccess.biz")
         Rs2 = objbiz.EAGet("Department", "DepartmentID, DepartmentName", sDBWhere, 9999, "DepartmentName Asc", _
                            Session("LoginType"), Session("LoginID"), Session.SessionID)
 

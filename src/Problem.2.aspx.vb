@@ -57,7 +57,7 @@ Partial Public Class Problem
         If State.Items.Count < 1 Then
             State.Items.Add(" ")
 
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             'Call the widget to get the recordset.
             rs = biz.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then rs.MoveFirst()
@@ -80,7 +80,7 @@ Partial Public Class Problem
         If Status.Items.Count < 1 Then
 
             Status.Items.Add(" ")
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             'Call the widget to get the recordset.
             rs = biz.getStatusList("Problem", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then rs.MoveFirst()
@@ -112,7 +112,7 @@ Partial Public Class Problem
             'Add a blank item to Priority drop down list
             Priority.Items.Add(" ")
 
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             'Call the widget to get the recordset.
             rs = biz.getPriorityList("Problem", Session("LoginType"), Session("LoginID"), Session.SessionID)
             rs.Sort = "PriorityID Asc"
@@ -139,7 +139,7 @@ Partial Public Class Problem
             Impact.Items.Add(" ")
 
             'Call the widget to get the recordset.
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             rs = biz.eaget("Impact", "Impact", "EAModule='Problem'", 9999, "Impact Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then rs.MoveFirst()
 
@@ -164,7 +164,7 @@ Partial Public Class Problem
             Urgency.Items.Add(" ")
 
             'Call the widget to get the recordset.
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             rs = biz.eaget("Urgency", "Urgency", "EAModule='Problem'", 9999, "UrgencyID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then rs.MoveFirst()
 
@@ -188,7 +188,7 @@ Partial Public Class Problem
             'Add an empty item to the dropdown list. This will handle the unselect scenario
             ProblemDriver.Items.Add(" ")
 
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             'Call the widget to get the recordset.
             rs = biz.EAGet("ProblemDriver", "ProblemDriver", "EAModule = 'Problem'", 9999, "ProblemDriverID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If Not rs.EOF Then rs.MoveFirst()
@@ -215,7 +215,7 @@ Partial Public Class Problem
             'Add an empty item to the dropdown list. This will handle the unselect scenario
             Product.Items.Add(" ")
 
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             'Call the widget to get the recordset.
             rs = biz.EAGet("Categorizations", "Product", "(EAModule='Incident' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If Not rs.EOF Then rs.MoveFirst()
@@ -264,7 +264,7 @@ Partial Public Class Problem
             'Add an empty item to the dropdown list. This will handle the unselect scenario
             SLA.Items.Add(" ")
 
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             'Call the widget to get the recordset.
             rs = biz.getSLAShortList("Problem", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If Not rs.EOF Then rs.MoveFirst()
@@ -292,7 +292,7 @@ Partial Public Class Problem
             'Add an empty item to the dropdown list. This will handle the unselect scenario
             VendorSLA.Items.Add(" ")
 
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             'Call the widget to get the recordset.
             rs = biz.getSLAShortList("Problem", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If Not rs.EOF Then rs.MoveFirst()
@@ -346,7 +346,7 @@ Partial Public Class Problem
             Me.BusinessUnit.Items(0).Value = 0
             Dim counter1 As Integer = 0
 
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             rs = biz.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -378,7 +378,7 @@ Partial Public Class Problem
             SiteDropDown.Items(0).Value = 0
             Dim counter1 As Integer = 0
 
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             rs = biz.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -410,7 +410,7 @@ Partial Public Class Problem
             Organization.Items(0).Value = 0
             Dim counter1 As Integer = 0
 
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             rs = biz.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -442,7 +442,7 @@ Partial Public Class Problem
             Me.Department.Items(0).Value = 0
             Dim counter1 As Integer = 0
 
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             rs = biz.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -473,7 +473,7 @@ Partial Public Class Problem
             'Add a blank item to the dropdown list
             ContactID.Items.Add(" ")
 
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
 
             'If the logged in user is a Contact then restrict the Contact IDs listed
             If Session("LoginType") = "Contact" Then
@@ -510,7 +510,7 @@ Partial Public Class Problem
             'Add a blank item to the dropdown list
             AssignedToGroup.Items.Add(" ")
 
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             'Call the widget to get the recordset.
             rs = biz.EAGet("Groups", "*", "GroupStatus <> 'Inactive' and GroupName <> 'Contacts'", 99999, "GroupName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If Not rs.EOF Then rs.MoveFirst()
@@ -688,7 +688,7 @@ Partial Public Class Problem
 
 
             'Show the Problem Record
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             rs = biz.EAGet("Problem", "*", "ProblemID = " & ProblemIDTryAndGet, 999, "ProblemID Desc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
             'Loop through the records and put the data into the labels and dropdownlists that will display
@@ -846,7 +846,7 @@ Partial Public Class Problem
                 Product.Items.Add(" ")
                 'Call the widget to get the recordset.
 
-                Record = Server.CreateObject("EasyAccess.biz")
+                Record = CreateObject("EasyAccess.biz")
                 rs2 = Record.EAGet("Categorizations", "Product", "(EAModule='Incident' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
                 If Not rs2.EOF Then rs2.MoveFirst()
@@ -1217,7 +1217,7 @@ Partial Public Class Problem
 
                 ProductCheck = ""
                 'Call the widget to get the recordset.
-                biz = Server.CreateObject("EasyAccess.biz")
+                biz = CreateObject("EasyAccess.biz")
                 If Not IsNothing(CompanyDropDownList.SelectedItem) Then
 
                     'Call the widget to get the recordset filtered by selected company name

@@ -75,7 +75,7 @@ Partial Public Class Problem
         cntRows = 0
 
 
-        objBizObject = Server.CreateObject("EasyAccess.biz")
+        objBizObject = CreateObject("EasyAccess.biz")
         ' Returns at most 9999 departments, sorted by name.
         recBizList = objBizObject.EAGet("Department", "DepartmentID, DepartmentName", WhereClause, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         'Override the prototype to return an ADODB recordset

@@ -242,7 +242,7 @@ Partial Public Class Problem
 
                 'Populate Product CategoryDropDownList
                 strProductName = ""
-                oBusObj = Server.CreateObject("EasyAccess.biz")
+                oBusObj = CreateObject("EasyAccess.biz")
                 oRs2 = oBusObj.EAGet("Categorizations", "Product", "(EAModule = 'Incident' or EAModule = '' or EAModule is Null) And (Company = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "' or (Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))) Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not oRs2.EOF Then
                     oRs2.MoveFirst()

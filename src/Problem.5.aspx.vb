@@ -37,7 +37,7 @@ Partial Class Problem
 
         If Not IsNothing(Product.SelectedItem) And Not IsNothing(Version.SelectedItem) Then
             'load corresponding platforms based on version and product selected
-            objEasy = Server.CreateObject("EasyAccess.biz")
+            objEasy = CreateObject("EasyAccess.biz")
             If Not IsNothing(CompanyDropDownList.SelectedItem) Then
                 ' Single quotes are doubled to keep each value inside its SQL literal. Rows match
                 ' the selected company, rows with no company, or a company named after a group the

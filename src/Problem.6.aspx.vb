@@ -43,7 +43,7 @@ Partial Public Class Problem
             LastValue = ""
 
 
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             If Not IsNothing(CompanyDropDownList.SelectedItem) Then
                 rstBiz = objBiz.EAGet("Categorizations", _
                     "DB", _

@@ -41,7 +41,7 @@ Partial Public Class Problem
         iRecCount = 0
         ' A new EasyAccess.biz object is made for each lookup and released once its recordset is
         ' read.
-        objEasyAccess = Server.CreateObject("EasyAccess.biz")
+        objEasyAccess = CreateObject("EasyAccess.biz")
         Recs = objEasyAccess.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", strCriteria, 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Recs.EOF = False Then
             Recs.MoveFirst()
@@ -69,7 +69,7 @@ Partial Public Class Problem
         SiteDropDown.Items.Item(0).Text = " "
         SiteDropDown.Items.Item(0).Value = 0
         iRecCount = 0
-        objEasyAccess = Server.CreateObject("EasyAccess.biz")
+        objEasyAccess = CreateObject("EasyAccess.biz")
         Recs = objEasyAccess.EAGet("Site", "SiteID, SiteName", strCriteria, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Recs.EOF = False Then
             Recs.MoveFirst()
@@ -102,7 +102,7 @@ Partial Public Class Problem
         Organization.Items.Item(0).Text = " "
         Organization.Items.Item(0).Value = 0
         iRecCount = 0
-        objEasyAccess = Server.CreateObject("EasyAccess.biz")
+        objEasyAccess = CreateObject("EasyAccess.biz")
         Recs = objEasyAccess.EAGet("Organization", "OrganizationID, OrganizationName", strCriteria, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Recs.EOF = False Then
             Recs.MoveFirst()
@@ -133,7 +133,7 @@ Partial Public Class Problem
         Me.Department.Items.Item(0).Text = " "
         Me.Department.Items.Item(0).Value = 0
         iRecCount = 0
-        objEasyAccess = Server.CreateObject("EasyAccess.biz")
+        objEasyAccess = CreateObject("EasyAccess.biz")
         Recs = objEasyAccess.EAGet("Department", "DepartmentID, DepartmentName", strCriteria, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Recs.EOF = False Then
             Recs.MoveFirst()
@@ -161,7 +161,7 @@ Partial Public Class Problem
         ' next to each other and only the first one is added.
         strProduct = ""
         If IsNothing(Me.CompanyDropDownList.SelectedItem) = False Then
-            objEasyAccess = Server.CreateObject("EasyAccess.biz")
+            objEasyAccess = CreateObject("EasyAccess.biz")
             ' The products offered are those for the Incident module or no module, and for this
             ' company, no company, or a group the logged-in agent belongs to. The Group by clause
             ' is sent as part of the criteria text.
@@ -192,7 +192,7 @@ Partial Public Class Problem
             Me.ContactID.Items.Clear()
             Me.ContactID.Items.Add(ContactVal)
             Me.ContactID.Items.Add(" ")
-            objEasyAccess = Server.CreateObject("EasyAccess.biz")
+            objEasyAccess = CreateObject("EasyAccess.biz")
             Recs = objEasyAccess.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Me.CompanyDropDownList.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Recs.EOF = False Then
                 Recs.MoveFirst()

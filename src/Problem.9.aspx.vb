@@ -195,7 +195,7 @@ errorhandler:
 		If IsNothing(Me.Status.SelectedItem) = True Or Trim(Status) = "" Then Exit Sub
 
 		Reason = 0
-		EA = Server.CreateObject(Application("EAObjectsName"))
+		EA = CreateObject(Application("EAObjectsName"))
 		rs = EA.EAGet( _
 			"StatusReason", _
 			"Reason", _

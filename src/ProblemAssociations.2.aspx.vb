@@ -51,7 +51,7 @@ Partial Public Class ProblemAssociations
         If EAModule.Items.Count < 1 Then
             EAModule.Items.Add(" ")
             AssociatedEAModule.Items.Add(" ")
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rs = objBiz.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If Not rs.EOF Then rs.MoveFirst()
             While Not rs.EOF
@@ -85,7 +85,7 @@ Partial Public Class ProblemAssociations
 
         If Status.Items.Count < 1 Then
             Status.Items.Add(" ")
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rs = objBiz.getStatusList("Association", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If Not rs.EOF Then rs.MoveFirst()
             While Not rs.EOF
@@ -111,7 +111,7 @@ Partial Public Class ProblemAssociations
         'Put user code to initialize the page here
         If Not IsNothing(Session("RecordLockProblemAssociationID")) And Not Page.IsPostBack Then
 
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             ' CLng forces the filter value to a number, so non-numeric session data raises an
             ' error here.
             rs = objBiz.EAGet("Association", "*", "AssociationID =" & CLng(Session("RecordLockProblemAssociationID")), 1, "AssociationID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)

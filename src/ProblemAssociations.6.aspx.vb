@@ -54,7 +54,7 @@ Partial Public Class ProblemAssociations
             vErrorFlag = True
         Else
             Dim cms As Object
-            cms = Server.CreateObject("EasyAccess.biz")
+            cms = CreateObject("EasyAccess.biz")
             vErrorFlag = cms.CheckCriteria(vModuleName, vSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
             cms = Nothing
             If vErrorFlag = False Then

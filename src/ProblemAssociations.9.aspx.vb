@@ -25,7 +25,7 @@ Partial Class ProblemAssociations
         If Not IsNothing(SearchCriteria.Text) And Not Trim(SearchCriteria.Text) = "" Then
             strSearchCriteria = SearchCriteria.Text & " and 1=2"
             strSelect = EAModule.SelectedItem.Text
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
             If Not obj.CheckCriteria(strSelect, strSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox "" The Advanced Search Criteria is invalid. Please use valid SQL Where clause syntax. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub
@@ -34,7 +34,7 @@ Partial Class ProblemAssociations
 
         'Now check to see if this same Where clause has already been entered
         objRecordset = New ADODB.Recordset
-        obj = Server.CreateObject("EasyAccess.biz")
+        obj = CreateObject("EasyAccess.biz")
         objRecordset = obj.EAGet("SearchCriteria", "CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') and  EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Replace(SearchCriteria.Text, "'", "''") & "'", 1, "CriteriaID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not objRecordset.EOF Then
             objRecordset.Close()

@@ -74,7 +74,7 @@ Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs
     'dropdownlists
     If CostCategory.Items.Count < 1 Then
         CostCategory.Items.Add("")
-        Dim Temp = Server.CreateObject("EasyAccess.biz")
+        Dim Temp = CreateObject("EasyAccess.biz")
 
         With Temp
             MyRecordset = .EASelect( _
@@ -97,7 +97,7 @@ Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs
 
     If CostType.Items.Count < 1 Then
         CostType.Items.Add("")
-        Dim Temp = Server.CreateObject("EasyAccess.biz")
+        Dim Temp = CreateObject("EasyAccess.biz")
 
         With Temp
             MyRecordset = .EASelect( _
@@ -119,7 +119,7 @@ Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs
 
     If CostCenterCode.Items.Count < 1 Then
         CostCenterCode.Items.Add("")
-        Dim Temp = Server.CreateObject("EasyAccess.biz")
+        Dim Temp = CreateObject("EasyAccess.biz")
 
         With Temp
             MyRecordset = .EASelect( _
@@ -143,7 +143,7 @@ Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs
 
     If CostCenterName.Items.Count < 1 Then
         CostCenterName.Items.Add("")
-        Dim Temp = Server.CreateObject("EasyAccess.biz")
+        Dim Temp = CreateObject("EasyAccess.biz")
 
         With Temp
             MyRecordset = .EASelect( _
@@ -166,7 +166,7 @@ Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs
 
     If BudgetCode.Items.Count < 1 Then
         BudgetCode.Items.Add("")
-        Dim Temp = Server.CreateObject("EasyAccess.biz")
+        Dim Temp = CreateObject("EasyAccess.biz")
 
         With Temp
             MyRecordset = .EASelect( _
@@ -189,7 +189,7 @@ Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs
 
     If AccountingCode.Items.Count < 1 Then
         AccountingCode.Items.Add("")
-        Dim Temp = Server.CreateObject("EasyAccess.biz")
+        Dim Temp = CreateObject("EasyAccess.biz")
 
         With Temp
             MyRecordset = .EASelect( _
@@ -212,7 +212,7 @@ Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs
 
     If CostTerm.Items.Count < 1 Then
         CostTerm.Items.Add("")
-        Dim Temp = Server.CreateObject("EasyAccess.biz")
+        Dim Temp = CreateObject("EasyAccess.biz")
 
         With Temp
             MyRecordset = .EASelect( _

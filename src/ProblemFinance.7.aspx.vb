@@ -159,7 +159,7 @@ Err_Renamed:
         ' Only a non-blank code triggers a lookup of its matching cost center name.
         If IsNothing(CostCenterCode.SelectedItem) = False And Trim(CostCenterCodeOption) <> "" Then
             TotalRecords = 0
-            EAObj = Server.CreateObject("EasyAccess.biz")
+            EAObj = CreateObject("EasyAccess.biz")
             ' Single quotes are doubled for the SQL literal, e.g. AB'1 becomes 'AB''1'.
             rs = EAObj.EASelect("Select Distinct CostCenterName  FROM CostCenter where EAModule='Problem' and CostCenterCode='" & Replace(CostCenterCodeOption, "'", "''") & "'", Session("LoginType"), Session("LoginID"),Session.SessionID)
 
@@ -200,7 +200,7 @@ Err_Renamed:
         CostCenterNameOption = CostCenterName.SelectedItem.Text
         If IsNothing(CostCenterName.SelectedItem) = False And Trim(CostCenterNameOption) <> "" Then
             TotalRecords = 0
-            EAObj = Server.CreateObject("EasyAccess.biz")
+            EAObj = CreateObject("EasyAccess.biz")
             ' Codes come back in ascending order and each one overwrites item 0, so the highest
             ' code wins; for codes 100 and 200, CostCenterCode ends showing 200.
             rs = EAObj.EAGet("CostCenter", "CostCenterCode", "CostCenterName = '" & Replace(CostCenterNameOption, "'", "''") & "'", 9999, "CostCenterCode Asc", Session("LoginType"), Session("LoginID"),Session.SessionID)
@@ -238,7 +238,7 @@ Err_Renamed:
         CostCategoryOption = CostCategory.SelectedItem.Text
         If IsNothing(CostCategory.SelectedItem) = False And Trim(CostCategoryOption) <> "" Then
             TotalRecords = 0
-            EAObj = Server.CreateObject("EasyAccess.biz")
+            EAObj = CreateObject("EasyAccess.biz")
             ' Types for the chosen category are returned in ascending order by Type.
             rs = EAObj.EAGet("CostCategorization", "Type", "Category = '" & Replace(CostCategoryOption, "'", "''") & "'", 9999, "Type  Asc", Session("LoginType"), Session("LoginID"),Session.SessionID)
 

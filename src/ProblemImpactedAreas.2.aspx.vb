@@ -69,7 +69,7 @@ Partial Class ProblemImpactedAreas
         If Status.Items.Count < 1 Then
             Status.Items.Add(" ")
             Dim objBizObject
-            objBizObject = Server.CreateObject("EasyAccess.biz")
+            objBizObject = CreateObject("EasyAccess.biz")
             oRS = objBizObject.EASelect("Select Distinct Status FROM Status where EAModule='Impacted Area' ORDER BY Status ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' MoveFirst is skipped on an empty result.
             If Not oRS.EOF Then
@@ -110,7 +110,7 @@ Partial Class ProblemImpactedAreas
             BusinessUnit.Items.Item(0).Value = 0
             intRecordCount = 0
             Dim objBizObject
-            objBizObject = Server.CreateObject("EasyAccess.biz")
+            objBizObject = CreateObject("EasyAccess.biz")
             oRS = objBizObject.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not oRS.EOF Then
                 oRS.MoveFirst()
@@ -145,7 +145,7 @@ Partial Class ProblemImpactedAreas
             ImpactedAreaSite.Items.Item(0).Value = 0
             intRecordCount = 0
             Dim objBizObject
-            objBizObject = Server.CreateObject("EasyAccess.biz")
+            objBizObject = CreateObject("EasyAccess.biz")
             oRS = objBizObject.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not oRS.EOF Then
                 oRS.MoveFirst()
@@ -174,7 +174,7 @@ Partial Class ProblemImpactedAreas
             Organization.Items.Item(0).Value = 0
             intRecordCount = 0
             Dim objBizObject
-            objBizObject = Server.CreateObject("EasyAccess.biz")
+            objBizObject = CreateObject("EasyAccess.biz")
             oRS = objBizObject.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not oRS.EOF Then
                 oRS.MoveFirst()
@@ -203,7 +203,7 @@ Partial Class ProblemImpactedAreas
             Department.Items.Item(0).Value = 0
             intRecordCount = 0
             Dim objBizObject
-            objBizObject = Server.CreateObject("EasyAccess.biz")
+            objBizObject = CreateObject("EasyAccess.biz")
             oRS = objBizObject.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not oRS.EOF Then
                 oRS.MoveFirst()
@@ -250,7 +250,7 @@ Partial Class ProblemImpactedAreas
             ImpactedAreasLabel.Text = Application.Item(Session.Item("Language") & " Impacted Areas")
             DeleteImpactedArea.Enabled = True
             Dim objBizObject
-            objBizObject = Server.CreateObject("EasyAccess.biz")
+            objBizObject = CreateObject("EasyAccess.biz")
             ' At most one row is requested. The ID is joined straight into the filter text.
             oRS = objBizObject.EAGet("ImpactedArea", "*", "ImpactedAreaID = " & intImpactedAreaID, 1, "ImpactedAreaID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not IsDBNull(oRS.Fields("Status").Value) Then

@@ -46,7 +46,7 @@ Partial Class ProblemImpactedAreas
 		BusinessUnit.Items(0).Value = 0
 		I = 0
 		' Add a new instance of the EasyAccess biz object
-		rsTemp = Server.CreateObject("EasyAccess.biz")
+		rsTemp = CreateObject("EasyAccess.biz")
 		'******************************************************************************************
 		' Note:  each call to the EasyAccess object should have new attributes for the call 
 		'				specific to the table or view being accessed.
@@ -93,7 +93,7 @@ Partial Class ProblemImpactedAreas
 		ImpactedAreaSite.Items(0).Value = 0
 		I = 0
 		' Add a new instance of the EasyAccess biz object
-		rsTemp = Server.CreateObject("EasyAccess.biz")
+		rsTemp = CreateObject("EasyAccess.biz")
 		'******************************************************************************************
 		' Note:  each call to the EasyAccess object should have new attributes for the call 
 		'				specific to the table or view being accessed.
@@ -137,7 +137,7 @@ Partial Class ProblemImpactedAreas
 		Organization.Items(0).Value = 0
 		I = 0
 		' Add a new instance of the EasyAccess biz object
-		rsTemp = Server.CreateObject("EasyAccess.biz")
+		rsTemp = CreateObject("EasyAccess.biz")
 		'******************************************************************************************
 		' Note:  each call to the EasyAccess object should have new attributes for the call 
 		'				specific to the table or view being accessed.
@@ -181,7 +181,7 @@ Partial Class ProblemImpactedAreas
 		Department.Items(0).Value = 0
 		I = 0
 		' Add a new instance of the EasyAccess biz object
-		rsTemp = Server.CreateObject("EasyAccess.biz")
+		rsTemp = CreateObject("EasyAccess.biz")
 		'******************************************************************************************
 		' Note:  each call to the EasyAccess object should have new attributes for the call 
 		'				specific to the table or view being accessed.

@@ -54,7 +54,7 @@ Partial Public Class ProblemImpactedAreas
 
         'Load the site
         rstData = 0
-        objCompany = Server.CreateObject("EasyAccess.biz")
+        objCompany = CreateObject("EasyAccess.biz")
         rstSource = objCompany.EAGet("Site", _
                                      "SiteName", _
                                      strWhere, _
@@ -82,7 +82,7 @@ Partial Public Class ProblemImpactedAreas
 
         'Load the Organization (Area)
         rstData = 0
-        objCompany = Server.CreateObject("EasyAccess.biz")
+        objCompany = CreateObject("EasyAccess.biz")
         rstSource = objCompany.EAGet("Organization", _
                                      "OrganizationID, OrganizationName", _
                                      strWhere, _
@@ -115,7 +115,7 @@ Partial Public Class ProblemImpactedAreas
 
         'load the departments
         rstData = 0
-        objCompany = Server.CreateObject("EasyAccess.biz")
+        objCompany = CreateObject("EasyAccess.biz")
         rstSource = objCompany.EAGet("Department", _
                                      "DepartmentID, DepartmentName", _
                                      strWhere, _
@@ -185,7 +185,7 @@ ErrorSub:
         Organization.Items.Item(0).Value = 0
 
         rstData = 0
-        objSite = Server.CreateObject("EasyAccess.biz")
+        objSite = CreateObject("EasyAccess.biz")
         rstSource = objSite.EAGet("Organization", _
                                      "OrganizationID, OrganizationName", _
                                      strWhere, _
@@ -220,7 +220,7 @@ ErrorSub:
         Department.Items.Clear()
         Department.Items.Add(New ListItem("", ""))
         rstData = 0
-        objSite = Server.CreateObject("EasyAccess.biz")
+        objSite = CreateObject("EasyAccess.biz")
         rstSource = objSite.EAGet("Department", _
                                      "DepartmentID, DepartmentName", _
                                      strWhere, _
@@ -303,7 +303,7 @@ ErrorSub:
         Department.Items.Item(0).Value = 0
 
         rstData = 0
-        objOrganization = Server.CreateObject("EasyAccess.biz")
+        objOrganization = CreateObject("EasyAccess.biz")
         rstSource = objOrganization.EAGet("Department", _
                                      "DepartmentID, DepartmentName", _
                                      strWhere, _

@@ -105,7 +105,7 @@ Public Class ProblemResolution
         'Populate the ClosureSource combobox
         If ClosureSource.Items.Count < 1 Then
             ClosureSource.Items.Add(" ")
-            EasyAccess = Server.CreateObject("EasyAccess.biz")
+            EasyAccess = CreateObject("EasyAccess.biz")
             objRs = EasyAccess.EAGet("ClosureSource", "ClosureSource", "EAModule='Problem'", 9999, "ClosureSourceID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not objRs.EOF Then objRs.MoveFirst()
             While Not objRs.EOF
@@ -119,7 +119,7 @@ Public Class ProblemResolution
         'Populate the RootCause combobox
         If RootCause.Items.Count < 1 Then
             RootCause.Items.Add(" ")
-            EasyAccess = Server.CreateObject("EasyAccess.biz")
+            EasyAccess = CreateObject("EasyAccess.biz")
             objRs = EasyAccess.EAGet("RootCause", "RootCause", "EAModule='Problem'", 9999, "RootCauseID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not objRs.EOF Then objRs.MoveFirst()
             While Not objRs.EOF
@@ -165,7 +165,7 @@ Public Class ProblemResolution
             If Not RecordLockProblemID Is Nothing And Not Page.IsPostBack Then
                 WorklogLabel.Text = Application.Item(Session("Language") & " Resolution For Problem") & " " & Session("RecordLockProblemID")
 
-                EasyAccess = Server.CreateObject("EasyAccess.biz")
+                EasyAccess = CreateObject("EasyAccess.biz")
                 objRsTemp = EasyAccess.EAGet("Problem", "*", "ProblemID = " & RecordLockProblemID, 1, "ProblemID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                 If Not IsDBNull(objRsTemp.Fields("WorkAround").Value) Then

@@ -65,7 +65,7 @@ Public Class ProblemSearch
             'add blank entry to allow for blank selection
             Product.Items.Add(" ")
 
-            objOO2 = Server.CreateObject("EasyAccess.biz")
+            objOO2 = CreateObject("EasyAccess.biz")
             objRS2 = objOO2.EAGet("Categorizations", "Product", "(EAModule='Incident' or EAModule = '' or EAModule is Null) Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If objRS2.EOF = False Then objRS2.MoveFirst()
             Do While objRS2.EOF = False
@@ -81,7 +81,7 @@ Public Class ProblemSearch
             'add blank entry to allow for blank selection
             Priority.Items.Add(" ")
 
-            objOO2 = Server.CreateObject("EasyAccess.biz")
+            objOO2 = CreateObject("EasyAccess.biz")
             objRS2 = objOO2.getPriorityList("Problem", Session("LoginType"), Session("LoginID"), Session.SessionID)
             objRS2.Sort = "PriorityID Asc"
             If objRS2.EOF = False Then objRS2.MoveFirst()
@@ -98,7 +98,7 @@ Public Class ProblemSearch
             AssignedToGroup.Items.Clear()
             AssignedToGroup.Items.Add(" ")
 
-            objOO2 = Server.CreateObject("EasyAccess.biz")
+            objOO2 = CreateObject("EasyAccess.biz")
             objRS2 = objOO2.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
             objRS2.Sort = "GroupName Asc"
             If objRS2.EOF = False Then objRS2.MoveFirst()
@@ -133,7 +133,7 @@ Public Class ProblemSearch
             'add blank entry to allow for blank selection
             Urgency.Items.Add(" ")
 
-            objOO2 = Server.CreateObject("EasyAccess.biz")
+            objOO2 = CreateObject("EasyAccess.biz")
             objRS2 = objOO2.eaget("Urgency", "Urgency", "EAModule='Problem'", 9999, "Urgency Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If objRS2.EOF = False Then objRS2.MoveFirst()
             Do While objRS2.EOF = False
@@ -148,7 +148,7 @@ Public Class ProblemSearch
         If SLA.Items.Count < 1 Then
             'add blank entry to allow for blank selection
             SLA.Items.Add(" ")
-            objOO2 = Server.CreateObject("EasyAccess.biz")
+            objOO2 = CreateObject("EasyAccess.biz")
             objRS2 = objOO2.getSLAShortList("Problem", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             objRS2.Sort = "SLAName Asc"
@@ -167,7 +167,7 @@ Public Class ProblemSearch
             'add blank entry to allow for blank selection
             Product.Items.Add(" ")
 
-            objOO2 = Server.CreateObject("EasyAccess.biz")
+            objOO2 = CreateObject("EasyAccess.biz")
             objRS2 = objOO2.getProductlist("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             objRS2.Sort = "Product Asc"
@@ -185,7 +185,7 @@ Public Class ProblemSearch
             'add blank entry to allow for blank selection
             Impact.Items.Add(" ")
 
-            objOO2 = Server.CreateObject("EasyAccess.biz")
+            objOO2 = CreateObject("EasyAccess.biz")
             objRS2 = objOO2.EAGet("Impact", "Impact", "EAModule='Problem'", 9999, "Impact Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If objRS2.EOF = False Then objRS2.MoveFirst()

@@ -86,7 +86,7 @@ Partial Public Class ProblemWorklog
                 WorklogLabel.Text = Application.Item(Session("Language") & " Worklog") & " " & Session("RecordLockProblemWorkLogID") & " " & Application.Item(Session("Language") & " for Problem") & " " & Session("RecordLockProblemID")
 
                 'BUILD SEARCH CRITERIA
-                Dim EAObj As Object = Server.CreateObject("EasyAccess.biz")
+                Dim EAObj As Object = CreateObject("EasyAccess.biz")
                 rst = EAObj.EAGet("ProblemWorkLog", "*", "ProblemWorkLogID = " & ProblemWorkLogID, 1, "ProblemWorkLogID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                 'LOAD DATAFIELDS INTO WIDGETS
@@ -586,7 +586,7 @@ ErrorHandler:
         End If
 
         myWorklogID = WorklogID.Text
-        Dim EAObj As Object = Server.CreateObject("EasyAccess.biz")
+        Dim EAObj As Object = CreateObject("EasyAccess.biz")
         myNewLastID = EAObj.EADelete("ProblemWorkLog", "ProblemWorkLogID= " & Val(myWorklogID), Session("LoginType"), Session("LoginID"), Session.SessionID)
         EAObj = Nothing
 

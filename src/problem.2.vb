@@ -48,7 +48,7 @@ Partial Public Class Problem
             Version.Items.Clear()
             Version.Items.Add(" ")
             strVersion = ""
-            obiz = Server.CreateObject("EasyAccess.biz")
+            obiz = CreateObject("EasyAccess.biz")
             If Not IsNothing(CompanyDropDownList.SelectedItem) Then
                 ' Versions must match the product and the Incident module, or have no module. The
                 ' company must be the selected one, blank, or a group the logged-in agent belongs
