@@ -1,0 +1,14 @@
+' The business-layer methods only the Problem and KnownError pages (issue 7) call.
+Partial Public Class EasyAccessBiz
+
+    ''' <summary>
+    ''' True when a contact with this first name, last name and phone is already recorded, so that the
+    ''' Problem page's AutoSaveContact does not add it twice. The names arrive with their quotes
+    ''' doubled for SQL text; the phone does not.
+    ''' </summary>
+    Public Function checkContactExists(ByVal FirstName As Object, ByVal LastName As Object, ByVal Phone As Object, ByVal ParamArray Context() As Object) As Boolean
+        Return CLng(SqlServer.Scalar("SELECT count(*) FROM Contact WHERE lower(FirstName) = lower(@p0) AND lower(LastName) = lower(@p1) " & _
+            "AND coalesce(Phone, '') = @p2", Unquote(FirstName), Unquote(LastName), AsText(Phone))) > 0
+    End Function
+
+End Class

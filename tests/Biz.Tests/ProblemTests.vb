@@ -1,0 +1,59 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+''' <summary>Problems and known errors (issue 7): one test a job of the issue, then the rules they rest on.</summary>
+Public Class ProblemTests
+
+    Private Shared Function F(ParamArray pairs() As String) As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For i = 0 To pairs.Length - 2 Step 2 : d(pairs(i)) = pairs(i + 1) : Next
+        Return d
+    End Function
+
+    Private Shared Function Message(html As String) As String
+        Return Regex.Match(html, "MsgBox\s*""\s*([^""]*)").Groups(1).Value.Trim()
+    End Function
+
+    Private Shared Function Login() As WebSession
+        Dim s As New WebSession()
+        s.Login("admin", "admin")
+        Return s
+    End Function
+
+    Private Shared Function Stamp() As String
+        Return DateTime.Now.Ticks.ToString().Substring(8)
+    End Function
+
+    Private Shared Function Db(sql As String, ParamArray args() As Object) As String
+        Return Convert.ToString(WebSession.DbScalar(sql, args))
+    End Function
+
+    ''' <summary>A new problem through the page: reproducible, categorised, assigned; its ID.</summary>
+    Private Shared Function CreateProblem(s As WebSession, summary As String) As Integer
+        s.GetPage("Problem.aspx")
+        s.PostBack("Problem.aspx", F(), "StartNewProblem")
+        s.PostBack("Problem.aspx", F("YesReproduce", "on"), Nothing, "YesReproduce")
+        s.PostBack("Problem.aspx", F("Product", "Printer"), Nothing, "Product")
+        s.PostBack("Problem.aspx", F("Version", "LaserJet 4"), Nothing, "Version")
+        s.PostBack("Problem.aspx", F("AssignedToGroup", "Administrators"), Nothing, "AssignedToGroup")
+        Dim html = s.PostBack("Problem.aspx", F("FirstName", "Pat", "LastName", "Tester", "Phone", "555-1234", "Status", "New",
+                                               "Priority", "3", "Summary", summary, "AssignedTo", "admin"), "SaveIncident")
+        Return CInt(Db("SELECT max(ProblemID) FROM Problem WHERE Summary = @p0", summary))
+    End Function
+
+    <Fact> Public Sub Job01_ProblemIsCreatedReproducibleCategorisedAssigned()
+        Dim s = Login()
+        s.GetPage("Problem.aspx")
+        Dim html = s.PostBack("Problem.aspx", F("FirstName", "Pat", "LastName", "Tester", "Phone", "555", "Status", "New", "Priority", "3", "Summary", ""), "SaveIncident")
+        Assert.Equal("Please enter a Summary.", Message(html))
+        Dim summary = "Printer jams " & Stamp()
+        Dim id = CreateProblem(s, summary)
+        Assert.True(id > 0)
+        Assert.Equal("True", Db("SELECT Reproducible FROM Problem WHERE ProblemID = @p0", id))
+        Assert.Equal("Printer", Db("SELECT Tier1 FROM Problem WHERE ProblemID = @p0", id))
+        Assert.Equal("LaserJet 4", Db("SELECT Tier2 FROM Problem WHERE ProblemID = @p0", id))
+        Assert.Equal("Administrators", Db("SELECT AssignedToGroup FROM Problem WHERE ProblemID = @p0", id))
+        Assert.Equal("admin", Db("SELECT AssignedTo FROM Problem WHERE ProblemID = @p0", id))
+    End Sub
+
+End Class
