@@ -282,6 +282,7 @@ PROC_ERR:
         Response.Buffer = True
         Response.ContentType = "application/pdf"
         Response.WriteFile(exportPath)
+        On Error GoTo 0
         Response.[End]()
 
         'delete .PDF from server

@@ -16,6 +16,9 @@ Public Class ProblemTests
 
     Private Shared Function Login() As WebSession
         Dim s As New WebSession()
+        ' A browser sends the page it came from; the search pages keep Request.UrlReferrer on first load.
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        client.DefaultRequestHeaders.Referrer = New Uri(WebSession.BaseUrl & "Console.aspx")
         s.Login("admin", "admin")
         Return s
     End Function
@@ -41,6 +44,17 @@ Public Class ProblemTests
         Return CInt(Db("SELECT max(ProblemID) FROM Problem WHERE Summary = @p0", summary))
     End Function
 
+    ''' <summary>Finds problems through the problem search (advanced criteria) and opens the first row.</summary>
+    Private Shared Function SearchAndOpenProblem(s As WebSession, criteria As String) As String
+        s.GetPage("ProblemSearch.aspx")
+        Dim html = s.PostBack("ProblemSearch.aspx", F("AdvancedSearchCriteria", criteria), "QuickSearch")
+        For i = 1 To 2 ' a first click on results older than the last save refreshes them
+            html = s.PostBack("ProblemSearch.aspx", Nothing, Nothing, "DataGrid1$ctl02$ctl00")
+            If s.Url.AbsolutePath.EndsWith("Problem.aspx") Then Exit For
+        Next
+        Return html
+    End Function
+
     <Fact> Public Sub Job01_ProblemIsCreatedReproducibleCategorisedAssigned()
         Dim s = Login()
         s.GetPage("Problem.aspx")
@@ -54,6 +68,31 @@ Public Class ProblemTests
         Assert.Equal("LaserJet 4", Db("SELECT Tier2 FROM Problem WHERE ProblemID = @p0", id))
         Assert.Equal("Administrators", Db("SELECT AssignedToGroup FROM Problem WHERE ProblemID = @p0", id))
         Assert.Equal("admin", Db("SELECT AssignedTo FROM Problem WHERE ProblemID = @p0", id))
+    End Sub
+
+
+    <Fact> Public Sub Job02_ProblemIsFoundChangedPrintedAndDeletedAfterYes()
+        Dim s = Login()
+        Dim summary = "Scanner fails " & Stamp()
+        Dim id = CreateProblem(s, summary)
+        s.GetPage("ProblemSearch.aspx")
+        Dim html = s.PostBack("ProblemSearch.aspx", F("SDate", "not a date"), "QuickSearch")
+        Assert.Contains("The Start Date is not a correct Date / Time format", Message(html))
+        html = SearchAndOpenProblem(s, "Summary = '" & summary & "'")
+        Assert.Contains("Problem " & id, html)
+        html = s.PostBack("Problem.aspx", F("Sequence", "1.5"), "SaveIncident")
+        Assert.Contains("Sequence", Message(html))
+        s.PostBack("Problem.aspx", F("Sequence", "", "Summary", summary & " changed", "Status", "Open"), "SaveIncident")
+        Assert.Equal(summary & " changed|Open", Db("SELECT Summary || '|' || Status FROM Problem WHERE ProblemID = @p0", id))
+        html = s.PostBack("Problem.aspx", Nothing, "PrintIncident")
+        Assert.StartsWith("%PDF", html)
+        s.GetPage("Problem.aspx")
+        s.PostBack("Problem.aspx", Nothing, "DeleteIncident")
+        s.PostBack("Problem.aspx", Nothing, "NoButton")
+        Assert.Equal("1", Db("SELECT count(*) FROM Problem WHERE ProblemID = @p0", id))
+        s.PostBack("Problem.aspx", Nothing, "DeleteIncident")
+        s.PostBack("Problem.aspx", Nothing, "YesButton")
+        Assert.Equal("0", Db("SELECT count(*) FROM Problem WHERE ProblemID = @p0", id))
     End Sub
 
 End Class
