@@ -117,7 +117,10 @@ ALTER TABLE KnownError
     ADD COLUMN IF NOT EXISTS ProblemID integer,
     ADD COLUMN IF NOT EXISTS Category varchar(255),
     ADD COLUMN IF NOT EXISTS ViewAccess varchar(255),
-    ADD COLUMN IF NOT EXISTS StatusReason varchar(255);
+    ADD COLUMN IF NOT EXISTS StatusReason varchar(255),
+    ADD COLUMN IF NOT EXISTS StartDate timestamp,
+    ADD COLUMN IF NOT EXISTS SLAName varchar(255),
+    ADD COLUMN IF NOT EXISTS Manager varchar(255);
 
 -- Worklogs of the two records.
 CREATE TABLE IF NOT EXISTS ProblemWorkLog (

@@ -92,6 +92,7 @@ Partial Public Class KnownError
             Response.Buffer = True
             Response.ContentType = "application/pdf"
             Response.WriteFile(ReportFilePath)
+            On Error GoTo 0
             Response.End()
 
             'Delete the temp pdf file

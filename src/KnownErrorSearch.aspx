@@ -52,7 +52,7 @@
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><asp:Button ID="KnownError" runat="server" Text="KnownError" /></div>
-    <div><span class="cap">LogicalOperator</span> <asp:RadioButtonList ID="LogicalOperator" runat="server" /></div>
+    <div><span class="cap">LogicalOperator</span> <asp:RadioButtonList ID="LogicalOperator" runat="server" RepeatDirection="Horizontal"><asp:ListItem Value="And" Selected="True">And</asp:ListItem><asp:ListItem Value="Or">Or</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:DropDownList ID="Manager" runat="server" /></div>
     <div><asp:TextBox ID="KnownErrorID" runat="server" /></div>
     <div><span class="cap">CompanyDropDown</span> <asp:DropDownList ID="CompanyDropDown" runat="server" /></div>

@@ -95,4 +95,42 @@ Public Class ProblemTests
         Assert.Equal("0", Db("SELECT count(*) FROM Problem WHERE ProblemID = @p0", id))
     End Sub
 
+
+    <Fact> Public Sub Job03_KnownErrorFromProblemFoundBySavedCriterionChangedPrintedDeleted()
+        Dim s = Login()
+        Dim summary = "Toner smears " & Stamp()
+        Dim pid = CreateProblem(s, summary)
+        s.GetPage("Problem.aspx")
+        Dim html = s.PostBack("Problem.aspx", Nothing, "CreateKnownError")
+        Dim keid = CInt(Db("SELECT KnownErrorID FROM Problem WHERE ProblemID = @p0", pid))
+        Assert.Equal(summary, Db("SELECT Summary FROM KnownError WHERE KnownErrorID = @p0", keid))
+        s.GetPage("KnownErrorSearch.aspx")
+        html = s.PostBack("KnownErrorSearch.aspx", F("AdvancedSearchCriteria", "Summry = 1"), "SaveCriteria")
+        Assert.Contains("The Advanced Search Criteria is invalid", Message(html))
+        Dim criterion = "Summary = '" & summary & "'"
+        s.PostBack("KnownErrorSearch.aspx", F("AdvancedSearchCriteria", criterion), "SaveCriteria")
+        Assert.Equal("1", Db("SELECT count(*) FROM SearchCriteria WHERE EAModule = 'KnownError' AND Criteria = @p0", criterion))
+        s.PostBack("KnownErrorSearch.aspx", Nothing, "ClearButton")
+        html = s.PostBack("KnownErrorSearch.aspx", F("PreSavedCriteria", criterion), "QuickSearch")
+        Assert.Contains("Displaying 1-1 of 1", html)
+        For i = 1 To 2
+            html = s.PostBack("KnownErrorSearch.aspx", Nothing, Nothing, "DataGrid1$ctl02$ctl00")
+            If s.Url.AbsolutePath.EndsWith("KnownError.aspx") Then Exit For
+        Next
+        Assert.EndsWith("KnownError.aspx", s.Url.AbsolutePath)
+        html = s.PostBack("KnownError.aspx", F("Summary", ""), "SaveIncident")
+        Assert.Equal("Please enter a Summary.", Message(html))
+        s.PostBack("KnownError.aspx", F("Summary", summary & " changed", "Status", "Open"), "SaveIncident")
+        Assert.Equal(summary & " changed|Open", Db("SELECT Summary || '|' || Status FROM KnownError WHERE KnownErrorID = @p0", keid))
+        html = s.PostBack("KnownError.aspx", Nothing, "PrintIncident")
+        Assert.StartsWith("%PDF", html)
+        s.GetPage("KnownError.aspx")
+        s.PostBack("KnownError.aspx", Nothing, "DeleteIncident")
+        s.PostBack("KnownError.aspx", Nothing, "NoButton")
+        Assert.Equal("1", Db("SELECT count(*) FROM KnownError WHERE KnownErrorID = @p0", keid))
+        s.PostBack("KnownError.aspx", Nothing, "DeleteIncident")
+        s.PostBack("KnownError.aspx", Nothing, "YesButton")
+        Assert.Equal("0", Db("SELECT count(*) FROM KnownError WHERE KnownErrorID = @p0", keid))
+    End Sub
+
 End Class
