@@ -254,3 +254,8 @@ WHERE NOT EXISTS (SELECT 1 FROM Categorizations WHERE Product = 'Printer' AND Ve
 INSERT INTO GroupAssignments (AssignProduct, AssignVersion, AssignPlatform, AssignDatabase, GroupName, EAModule)
 SELECT 'Printer', 'LaserJet 4', 'Windows', 'None', 'Administrators', m.m FROM (VALUES ('Problem'), ('KnownError')) AS m(m)
 WHERE NOT EXISTS (SELECT 1 FROM GroupAssignments WHERE AssignProduct = 'Printer' AND EAModule = m.m);
+
+-- Seed: the association type Problem.RelateIncident writes (and ResolveRelatedIncidents reads).
+INSERT INTO AssociationType (PrimaryAssociationType, SecondaryAssociationType, Status, EAModule)
+SELECT 'Related To', 'Related To', 'Valid', 'Global'
+WHERE NOT EXISTS (SELECT 1 FROM AssociationType WHERE PrimaryAssociationType = 'Related To' AND SecondaryAssociationType = 'Related To');

@@ -23,7 +23,7 @@ Partial Class KnownErrorAssociations
       ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " Please enter the Associated IncidentID.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
       Exit Sub
     ElseIf EAModuleID.Text = "" Then
-      ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " Please enter the Associated EAModule ID. Use the Search function" & _
+      ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " Please enter the Associated EAModule ID. Use the Search function " & _
                           "to select an Item.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
       Exit Sub
     ElseIf Session("RecordLockKnownErrorID") Is Nothing Then

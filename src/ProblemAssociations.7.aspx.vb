@@ -28,7 +28,7 @@ Partial Class ProblemAssociations
 
 
         If EAModuleID.Text = "" Or Not IsNumeric(EAModuleID.Text) Then
-            ErrorMessage.Text = "<script language=""vbscript""" & ">MsgBox """ & Application(Session("Language") & " Please enter the Associated EAModule ID. Use the Search function" & "to select an Item.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+            ErrorMessage.Text = "<script language=""vbscript""" & ">MsgBox """ & Application(Session("Language") & " Please enter the Associated EAModule ID. Use the Search function " & "to select an Item.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
             Exit Sub
         End If
 

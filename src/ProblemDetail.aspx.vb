@@ -63,7 +63,7 @@ Partial Public Class Problem
                     ' Only incidents that are still open come back. An empty result means the
                     ' incident is already Resolved or Closed, or is missing, so it is skipped
                     ' without being counted.
-                    dataSet2 = obj2.EAGet("Incident", "Status", "IncidentID = " & dataSet.Fields("AssociatedEAModuleID").Value & " and Status <> " & "'" & "Closed" & "'" & " and Status <> " & "'" & "Resolved" & "'", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    dataSet2 = obj2.EAGet("Incident", "Status, StartDate, SLAName", "IncidentID = " & dataSet.Fields("AssociatedEAModuleID").Value & " and Status <> " & "'" & "Closed" & "'" & " and Status <> " & "'" & "Resolved" & "'", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                     If Not dataSet2.EOF Then
                         If Not IsDBNull(dataSet2.Fields("Status").Value()) Then

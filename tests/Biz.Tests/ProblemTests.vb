@@ -133,4 +133,55 @@ Public Class ProblemTests
         Assert.Equal("0", Db("SELECT count(*) FROM KnownError WHERE KnownErrorID = @p0", keid))
     End Sub
 
+
+    ''' <summary>A known error created from a new problem, opened; its ID.</summary>
+    Private Shared Function CreateKnownError(s As WebSession, summary As String) As Integer
+        Dim pid = CreateProblem(s, summary)
+        s.GetPage("Problem.aspx")
+        s.PostBack("Problem.aspx", Nothing, "CreateKnownError")
+        s.PostBack("Problem.aspx", Nothing, "CreateKnownError")
+        Return CInt(Db("SELECT KnownErrorID FROM Problem WHERE ProblemID = @p0", pid))
+    End Function
+
+    <Fact> Public Sub Job04_IncidentRelatedToProblemIsResolvedWithIt()
+        Dim s = Login()
+        Dim pid = CreateProblem(s, "Paper feed " & Stamp())
+        Dim iid = CInt(Db("INSERT INTO Incident (Summary, Status, Priority, StartDate, AssignedTo) VALUES ('Paper feed stuck', 'Open', 3, localtimestamp - interval '1 hour', 'admin') RETURNING IncidentID"))
+        s.GetPage("ProblemAssociations.aspx")
+        s.PostBack("ProblemAssociations.aspx", F("AssociatedEAModule", "Incident", "AssociatedID", iid.ToString(), "EAModuleID", iid.ToString(),
+                                                 "AssociationType", "Related To", "Status", "Valid"), "AddAssociation")
+        Assert.Equal("1", Db("SELECT count(*) FROM Association WHERE EAModule = 'Problem' AND EAModuleID = @p0 AND AssociatedEAModule = 'Incident' AND AssociatedEAModuleID = @p1", pid, iid))
+        s.GetPage("Problem.aspx")
+        Dim html = s.PostBack("Problem.aspx", Nothing, "ResolveRelatedIncidents")
+        Assert.Equal("1 of 1 Related Incidents have been Resolved.", Message(html))
+        Assert.Equal("Resolved", Db("SELECT Status FROM Incident WHERE IncidentID = @p0", iid))
+        Assert.Equal("1", Db("SELECT count(*) FROM IncidentWorkLog WHERE IncidentID = @p0", iid))
+    End Sub
+
+    <Theory>
+    <InlineData("Problem")>
+    <InlineData("KnownError")>
+    Public Sub Job05_AssociationAddedOpenedDeleted(record As String)
+        Dim s = Login()
+        Dim other = CreateProblem(s, "Associated " & Stamp())
+        Dim id = If(record = "Problem", CreateProblem(s, "Associating " & Stamp()), CreateKnownError(s, "Associating " & Stamp()))
+        Dim page = record & "Associations.aspx"
+        s.GetPage(page)
+        Dim html = s.PostBack(page, F("AssociatedEAModule", "Problem", "AssociatedID", "1", "EAModuleID", ""), "AddAssociation")
+        Assert.Equal("Please enter the Associated EAModule ID. Use the Search function to select an Item.", Message(html))
+        html = s.PostBack(page, F("AssociatedEAModule", "Problem", "AssociatedID", other.ToString(), "EAModuleID", other.ToString(),
+                                  "AssociationType", "Related To", "Status", "Valid", "Description", "same cause"), "AddAssociation")
+        Assert.Contains("Displaying 1-1 of 1", html)
+        Assert.Equal("1", Db("SELECT count(*) FROM Association WHERE EAModule = @p0 AND EAModuleID = @p1 AND AssociatedEAModuleID = @p2", record, id, other))
+        s.PostBack(page, Nothing, Nothing, "DataGrid1$ctl02$ctl01")
+        s.PostBack(page, Nothing, "DeleteAssociation")
+        s.PostBack(page, Nothing, "Yes")
+        Assert.Equal("0", Db("SELECT count(*) FROM Association WHERE EAModule = @p0 AND EAModuleID = @p1", record, id))
+        s.PostBack(page, F("AssociatedEAModule", "Problem", "AssociatedID", other.ToString(), "EAModuleID", other.ToString(),
+                           "AssociationType", "Related To", "Status", "Valid"), "AddAssociation")
+        s.PostBack(page, Nothing, Nothing, "DataGrid1$ctl02$ctl00")
+        Assert.EndsWith("Problem.aspx", s.Url.AbsolutePath)
+        Assert.Contains("Problem " & other, s.GetPage("Problem.aspx"))
+    End Sub
+
 End Class
