@@ -875,7 +875,7 @@ EndofMethod:
 
 
         Dim RecordLockWorklogID As Object
-        If Session("RecordLockKnownErrorID") <> "" And Not Session("RecordLockKnownErrorID") Then
+        If CStr(Session("RecordLockKnownErrorID")) <> "" And Not Session("RecordLockKnownErrorID") Then
             RecordLockWorklogID = Session("RecordLockKnownErrorID")
         End If
         Response.Redirect("KnownErrorResolution.aspx")

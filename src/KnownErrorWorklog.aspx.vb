@@ -398,7 +398,7 @@ ErrorHandler:
         No.Enabled = False
         ClearDirtyData()
 
-        If Session("RecordLockKnownErrorID") <> "" And Not Session("RecordLockKnownErrorID") Then
+        If CStr(Session("RecordLockKnownErrorID")) <> "" And Not Session("RecordLockKnownErrorID") Then
             Dim TmpRecordLockID = Session("RecordLockKnownErrorID")
             BindData()
         End If
@@ -929,7 +929,7 @@ ErrorHandler:
 
         ClearDirtyData()
 
-        If Session("RecordLockKnownErrorID") <> "" And Not IsNothing(Session("RecordLockKnownErrorID")) Then
+        If CStr(Session("RecordLockKnownErrorID")) <> "" And Not IsNothing(Session("RecordLockKnownErrorID")) Then
             Dim tmpIncidentID
             tmpIncidentID = Session("RecordLockKnownErrorID")
             BindData()

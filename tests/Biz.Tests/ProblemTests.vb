@@ -184,4 +184,31 @@ Public Class ProblemTests
         Assert.Contains("Problem " & other, s.GetPage("Problem.aspx"))
     End Sub
 
+
+    <Theory>
+    <InlineData("Problem")>
+    <InlineData("KnownError")>
+    Public Sub Job06_WorklogAddedChangedDeleted(record As String)
+        Dim s = Login()
+        Dim id = If(record = "Problem", CreateProblem(s, "Worklogged " & Stamp()), CreateKnownError(s, "Worklogged " & Stamp()))
+        Dim page = record & "Worklog.aspx"
+        Dim count = "SELECT count(*) FROM " & record & "WorkLog WHERE " & record & "ID = @p0"
+        s.GetPage(page)
+        Dim html = s.PostBack(page, F("WorklogEntry", "", "WorklogDuration", "1"), "AddWorklog")
+        Assert.Equal("Please enter the Worklog Comment.", Message(html))
+        html = s.PostBack(page, F("WorklogEntry", "Replaced the roller", "WorklogDuration", "1.5"), "AddWorklog")
+        Assert.Contains("Replaced the roller", html)
+        Assert.Equal("1.5", Db("SELECT HoursWorked::text FROM " & record & "WorkLog WHERE " & record & "ID = @p0", id))
+        s.PostBack(page, Nothing, Nothing, "DataGrid1$ctl02$ctl00")
+        html = s.PostBack(page, F("WorklogEntry", "Replaced the roller and cleaned"), "AddWorklog")
+        Assert.Equal("Replaced the roller and cleaned", Db("SELECT Comments FROM " & record & "WorkLog WHERE " & record & "ID = @p0", id))
+        s.PostBack(page, Nothing, Nothing, "DataGrid1$ctl02$ctl00")
+        s.PostBack(page, Nothing, "DeleteWorklog")
+        s.PostBack(page, Nothing, "No")
+        Assert.Equal("1", Db(count, id))
+        s.PostBack(page, Nothing, "DeleteWorklog")
+        s.PostBack(page, Nothing, "Yes")
+        Assert.Equal("0", Db(count, id))
+    End Sub
+
 End Class
