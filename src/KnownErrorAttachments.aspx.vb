@@ -691,6 +691,7 @@ NoError:
         Response.AddHeader("Content-Disposition", "attachment; filename=" & """" & AttachmentList.SelectedItem.Text & """")
         Response.Flush()
         Response.WriteFile(sFilename)
+        On Error GoTo 0
         Response.End()
 NoError:
         If Err.Number <> 0 Then

@@ -211,4 +211,49 @@ Public Class ProblemTests
         Assert.Equal("0", Db(count, id))
     End Sub
 
+
+    ''' <summary>Posts the page's form as multipart with one file (an empty part when content is Nothing), as a browser does.</summary>
+    Private Shared Function PostFile(s As WebSession, page As String, html As String, fields As Dictionary(Of String, String), button As String,
+                                     fileName As String, content As String) As String
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        Dim form = WebSession.FormValues(html)
+        form("__EVENTTARGET") = "" : form("__EVENTARGUMENT") = "" : form(button) = button
+        For Each kv In fields : form(kv.Key) = kv.Value : Next
+        Using body As New Net.Http.MultipartFormDataContent()
+            For Each kv In form : body.Add(New Net.Http.StringContent(kv.Value), kv.Key) : Next
+            Dim file As New Net.Http.ByteArrayContent(Text.Encoding.UTF8.GetBytes(If(content, "")))
+            file.Headers.ContentType = New Net.Http.Headers.MediaTypeHeaderValue("text/plain")
+            file.Headers.ContentDisposition = New Net.Http.Headers.ContentDispositionHeaderValue("form-data") With {
+                .Name = """FileInput""", .FileName = """" & If(content Is Nothing, "", fileName) & """"}
+            body.Add(file)
+            Return client.PostAsync(page, body).Result.Content.ReadAsStringAsync().Result
+        End Using
+    End Function
+
+    <Theory>
+    <InlineData("Problem")>
+    <InlineData("KnownError")>
+    Public Sub Job07_AttachmentUploadedShownDownloadedDeleted(record As String)
+        Dim s = Login()
+        Dim id = If(record = "Problem", CreateProblem(s, "Attached " & Stamp()), CreateKnownError(s, "Attached " & Stamp()))
+        Dim page = record & "Attachments.aspx"
+        Dim name = "notes" & Stamp() & ".txt"
+        Dim html = s.GetPage(page)
+        html = PostFile(s, page, html, F(), "AddAttachment", name, Nothing)
+        Assert.Equal("Please select a file to attach by clicking the Browse button.", Message(html))
+        html = PostFile(s, page, s.GetPage(page), F(), "AddAttachment", name, "hello roller")
+        Assert.Contains(">" & name & "<", html)
+        Assert.Equal("1", Db("SELECT count(*) FROM Attachments WHERE EAModule = @p0 AND EAModuleID = @p1", record, id))
+        html = s.GetPage(page)
+        html = s.PostBack(page, F("AttachmentList", name), "ShowAttachment")
+        Assert.Contains("window.open('/Attachments/" & record & id & "/" & name & "')", html)
+        html = s.PostBack(page, F("AttachmentList", name), "SaveToDisk")
+        Assert.Equal("hello roller", html)
+        s.GetPage(page)
+        s.PostBack(page, F("AttachmentList", name), "DeleteAttachment")
+        html = s.PostBack(page, F("AttachmentList", name), "DeleteYes")
+        Assert.DoesNotContain(">" & name & "<", html)
+        Assert.Equal("0", Db("SELECT count(*) FROM Attachments WHERE EAModule = @p0 AND EAModuleID = @p1", record, id))
+    End Sub
+
 End Class
