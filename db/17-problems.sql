@@ -259,3 +259,22 @@ WHERE NOT EXISTS (SELECT 1 FROM GroupAssignments WHERE AssignProduct = 'Printer'
 INSERT INTO AssociationType (PrimaryAssociationType, SecondaryAssociationType, Status, EAModule)
 SELECT 'Related To', 'Related To', 'Valid', 'Global'
 WHERE NOT EXISTS (SELECT 1 FROM AssociationType WHERE PrimaryAssociationType = 'Related To' AND SecondaryAssociationType = 'Related To');
+
+-- Seed: the cost lists of the Problem finance page (EAModule 'Problem').
+ALTER TABLE CostCategorization ADD COLUMN IF NOT EXISTS EAModule varchar(100);
+ALTER TABLE CostCenter ADD COLUMN IF NOT EXISTS EAModule varchar(100);
+ALTER TABLE BudgetCode ADD COLUMN IF NOT EXISTS EAModule varchar(100);
+ALTER TABLE AccountingCode ADD COLUMN IF NOT EXISTS EAModule varchar(100);
+ALTER TABLE CostTerm ADD COLUMN IF NOT EXISTS EAModule varchar(100);
+INSERT INTO CostCategorization (Category, Type, EAModule)
+SELECT v.c, v.t, 'Problem' FROM (VALUES ('Labour', 'Internal'), ('Hardware', 'Purchase')) AS v(c, t)
+WHERE NOT EXISTS (SELECT 1 FROM CostCategorization x WHERE x.Category = v.c AND x.Type = v.t AND x.EAModule = 'Problem');
+INSERT INTO CostCenter (CostCenterCode, CostCenterName, EAModule)
+SELECT v.c, v.n, 'Problem' FROM (VALUES ('CC-100', 'Service Desk'), ('CC-200', 'Infrastructure')) AS v(c, n)
+WHERE NOT EXISTS (SELECT 1 FROM CostCenter x WHERE x.CostCenterCode = v.c AND x.EAModule = 'Problem');
+INSERT INTO BudgetCode (BudgetCode, EAModule) SELECT 'BUD-100', 'Problem'
+WHERE NOT EXISTS (SELECT 1 FROM BudgetCode WHERE BudgetCode = 'BUD-100' AND EAModule = 'Problem');
+INSERT INTO AccountingCode (AccountingCode, EAModule) SELECT 'ACC-100', 'Problem'
+WHERE NOT EXISTS (SELECT 1 FROM AccountingCode WHERE AccountingCode = 'ACC-100' AND EAModule = 'Problem');
+INSERT INTO CostTerm (CostTerm, EAModule) SELECT 'One-Time', 'Problem'
+WHERE NOT EXISTS (SELECT 1 FROM CostTerm WHERE CostTerm = 'One-Time' AND EAModule = 'Problem');

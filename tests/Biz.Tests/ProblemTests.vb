@@ -256,4 +256,25 @@ Public Class ProblemTests
         Assert.Equal("0", Db("SELECT count(*) FROM Attachments WHERE EAModule = @p0 AND EAModuleID = @p1", record, id))
     End Sub
 
+
+    <Fact> Public Sub Job08_FinanceLineSavedAndRemoved()
+        Dim s = Login()
+        Dim id = CreateProblem(s, "Costed " & Stamp())
+        Dim count = "SELECT count(*) FROM Finance WHERE EAModule = 'Problem' AND EAModuleID = @p0"
+        s.GetPage("ProblemFinance.aspx")
+        Dim html = s.PostBack("ProblemFinance.aspx", F("CostCenterCode", "", "CostAmount", "10"), "SaveFinance")
+        Assert.Equal("Please select a Cost Center Code.", Message(html))
+        s.PostBack("ProblemFinance.aspx", F("CostCenterCode", "CC-100"), Nothing, "CostCenterCode")
+        html = s.PostBack("ProblemFinance.aspx", F("CostAmount", "125.50", "Description", "new roller", "CostCategory", "Hardware", "CostDate", "12/1/2026"), "SaveFinance")
+        Assert.Contains("new roller", html)
+        Assert.Equal("125.50|CC-100|Service Desk", Db("SELECT CostAmount || '|' || CostCenterCode || '|' || CostCenterName FROM Finance WHERE EAModule = 'Problem' AND EAModuleID = @p0", id))
+        s.PostBack("ProblemFinance.aspx", Nothing, Nothing, "DataGrid1$ctl02$ctl00")
+        s.PostBack("ProblemFinance.aspx", Nothing, "RemoveFinance")
+        s.PostBack("ProblemFinance.aspx", Nothing, "No")
+        Assert.Equal("1", Db(count, id))
+        s.PostBack("ProblemFinance.aspx", Nothing, "RemoveFinance")
+        s.PostBack("ProblemFinance.aspx", Nothing, "Yes")
+        Assert.Equal("0", Db(count, id))
+    End Sub
+
 End Class
