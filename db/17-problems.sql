@@ -278,3 +278,8 @@ INSERT INTO AccountingCode (AccountingCode, EAModule) SELECT 'ACC-100', 'Problem
 WHERE NOT EXISTS (SELECT 1 FROM AccountingCode WHERE AccountingCode = 'ACC-100' AND EAModule = 'Problem');
 INSERT INTO CostTerm (CostTerm, EAModule) SELECT 'One-Time', 'Problem'
 WHERE NOT EXISTS (SELECT 1 FROM CostTerm WHERE CostTerm = 'One-Time' AND EAModule = 'Problem');
+
+-- Seed: the statuses of an impacted area (the Problem impacted-area page reads EAModule 'Impacted Area').
+INSERT INTO Status (Status, StatusValue, EAModule)
+SELECT v.s, v.n, 'Impacted Area' FROM (VALUES ('Impacted', 1), ('Restored', 2)) AS v(s, n)
+WHERE NOT EXISTS (SELECT 1 FROM Status x WHERE x.Status = v.s AND x.EAModule = 'Impacted Area');

@@ -54,7 +54,7 @@ ErrorHandler:
         ClearFields()
 
         Session.Remove("RecordLockProblemImpactedAreaID")
-        Response.Redirect("ProblemImpactedArea.aspx")
+        Response.Redirect("ProblemImpactedAreas.aspx")
 
 ErrorHandler:
     End Sub

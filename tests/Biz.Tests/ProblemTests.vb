@@ -277,4 +277,25 @@ Public Class ProblemTests
         Assert.Equal("0", Db(count, id))
     End Sub
 
+
+    <Fact> Public Sub Job09_ImpactedAreaSavedAndDeleted()
+        Dim s = Login()
+        Dim id = CreateProblem(s, "Impacting " & Stamp())
+        Dim count = "SELECT count(*) FROM ImpactedArea WHERE EAModule = 'Problem' AND EAModuleID = @p0"
+        s.GetPage("ProblemImpactedAreas.aspx")
+        Dim html = s.PostBack("ProblemImpactedAreas.aspx", Nothing, "DeleteImpactedArea")
+        Assert.Equal("Please select an Impacted Area.", Message(html))
+        html = s.PostBack("ProblemImpactedAreas.aspx", F("Status", "Impacted", "Description", "Floor 2 printers"), "SaveImpactedArea")
+        Assert.Contains("Floor 2 printers", html)
+        Assert.Equal("Impacted|Floor 2 printers", Db("SELECT Status || '|' || Description FROM ImpactedArea WHERE EAModule = 'Problem' AND EAModuleID = @p0", id))
+        s.PostBack("ProblemImpactedAreas.aspx", Nothing, Nothing, "DataGrid1$ctl02$ctl00")
+        s.PostBack("ProblemImpactedAreas.aspx", Nothing, "DeleteImpactedArea")
+        s.PostBack("ProblemImpactedAreas.aspx", Nothing, "No")
+        Assert.Equal("1", Db(count, id))
+        s.PostBack("ProblemImpactedAreas.aspx", Nothing, "DeleteImpactedArea")
+        html = s.PostBack("ProblemImpactedAreas.aspx", Nothing, "Yes")
+        Assert.Equal(Net.HttpStatusCode.OK, s.Status)
+        Assert.Equal("0", Db(count, id))
+    End Sub
+
 End Class
