@@ -21,6 +21,7 @@
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
     <div><asp:Button ID="DeleteWorklog" runat="server" Text="DeleteWorklog" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><asp:Button ID="ClearWorklog" runat="server" Text="ClearWorklog" /></div>
     <div><asp:Panel ID="Panel9" runat="server"></asp:Panel></div>
     <div><asp:Button ID="CurrentIncidentID" runat="server" Text="CurrentIncidentID" /></div>

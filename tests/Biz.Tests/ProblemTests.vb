@@ -298,4 +298,27 @@ Public Class ProblemTests
         Assert.Equal("0", Db(count, id))
     End Sub
 
+
+    <Theory>
+    <InlineData("Problem")>
+    <InlineData("KnownError")>
+    Public Sub Job10_ResolutionSavedAndWiped(record As String)
+        Dim s = Login()
+        Dim id = If(record = "Problem", CreateProblem(s, "Resolving " & Stamp()), CreateKnownError(s, "Resolving " & Stamp()))
+        Dim page = record & "Resolution.aspx"
+        Dim resolution = "SELECT coalesce(ResolutionSummary, '') || '|' || coalesce(WorkAround, '') || '|' || coalesce(RootCause, '') || '|' || coalesce(ClosureSource, '') || '|' || coalesce(CallDuration::text, '') FROM " & record & " WHERE " & record & "ID = @p0"
+        s.GetPage(page)
+        Dim html = s.PostBack(page, F("ProblemDuration", "abc", "KnownErrorDuration", "abc"), "AddResolution")
+        Assert.Equal("The Duration is not the correct format. Please enter a number.", Message(html))
+        s.PostBack(page, F("ProblemDuration", "2.5", "KnownErrorDuration", "2.5", "ResolutionDescription", "Replaced the roller", "WorkAround", "Use tray 2",
+                           "RootCause", "Hardware", "ClosureSource", "Permanent Fix"), "AddResolution")
+        Assert.Equal("Replaced the roller|Use tray 2|Hardware|Permanent Fix|2.5", Db(resolution, id))
+        s.PostBack(page, Nothing, "DeleteWorklog")
+        s.PostBack(page, Nothing, "No")
+        Assert.StartsWith("Replaced the roller", Db(resolution, id))
+        s.PostBack(page, Nothing, "DeleteWorklog")
+        s.PostBack(page, Nothing, "Yes")
+        Assert.Equal("||||", Db(resolution, id))
+    End Sub
+
 End Class
