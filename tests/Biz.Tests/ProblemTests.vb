@@ -321,4 +321,40 @@ Public Class ProblemTests
         Assert.Equal("||||", Db(resolution, id))
     End Sub
 
+
+    <Fact> Public Sub Job11_ProblemAuditShowsTheChangesMade()
+        Dim s = Login()
+        Dim summary = "Audited " & Stamp()
+        Dim id = CreateProblem(s, summary)
+        s.GetPage("Problem.aspx")
+        s.PostBack("Problem.aspx", F("Summary", summary & " changed", "Status", "Open"), "SaveIncident")
+        Dim html = s.GetPage("ProblemAudit.aspx")
+        Assert.Matches("Summary(</a>)?</td><td>admin</td><td>" & summary & "</td><td>" & summary & " changed</td>", html)
+        Assert.Matches("Status(</a>)?</td><td>admin</td><td>New</td><td>Open</td>", html)
+    End Sub
+
+    <Fact> Public Sub Job12_KnownErrorAuditShowsFieldNotificationAndEscalationViews()
+        Dim s = Login()
+        Dim summary = "Audited KE " & Stamp()
+        Dim id = CreateKnownError(s, summary)
+        Db("INSERT INTO Notifications (EAModule, NotificationCriteria, NotifyWho, EMailSubject, EMailBody, Enabled) VALUES ('KnownError', @p0, 'admin', 'Known error changed', 'It changed', 'True') RETURNING NotificationID",
+           "Summary = '" & summary & " changed'")
+        Try
+            s.PostBack("KnownError.aspx", F("Summary", summary & " changed", "Status", "Open"), "SaveIncident")
+        Finally
+            Db("DELETE FROM Notifications WHERE NotificationCriteria = @p0 RETURNING 1", "Summary = '" & summary & " changed'")
+        End Try
+        ' The escalation monitor (another part) records an escalation of the known error.
+        Db("INSERT INTO EscalationAudit (EscalationID, EscalationStartDate, EscalationDate, EAModule, EAModuleID) VALUES (4242, localtimestamp, localtimestamp, 'KnownError', @p0) RETURNING 1", id)
+        Dim html = s.GetPage("KnownErrorAudit.aspx")
+        Assert.Matches("Summary(</a>)?</td><td>admin</td><td>" & summary & "</td><td>" & summary & " changed</td>", html)
+        html = s.PostBack("KnownErrorAudit.aspx", Nothing, "ShowNotificationAudit")
+        Assert.Contains("admin@", html)
+        Assert.Equal("1", Db("SELECT count(*) FROM NotificationAudit WHERE EAModule = 'KnownError' AND EAModuleID = @p0", id))
+        html = s.PostBack("KnownErrorAudit.aspx", Nothing, "ShowEscalationAudit")
+        Assert.Contains("4242", html)
+        html = s.PostBack("KnownErrorAudit.aspx", Nothing, "ShowFieldAudit")
+        Assert.Contains(summary & " changed", html)
+    End Sub
+
 End Class
