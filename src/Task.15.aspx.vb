@@ -1,8 +1,6 @@
 Imports System.Data.SqlClient
 Imports System.Math
 Imports CrystalDecisions.CrystalReports
-Imports System.Web.HttpServerUtility
-Imports System.Web
 Imports System.XML.XmlDocument
 
 

@@ -1,6 +1,5 @@
 Option Strict Off
 
-Imports System.Web.HttpServerUtility
 Imports System.Web.HttpApplication
 Imports ADODB
 Imports System.Security.Principal

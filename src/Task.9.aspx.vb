@@ -5,7 +5,6 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
 Imports System.Web.HttpContext
-Imports System.Web.HttpServerUtility
 Imports EA.FreeTextBox
 Imports Microsoft.VisualBasic
 Imports System

@@ -3,7 +3,6 @@ Option Strict Off
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Data.SqlClient
-Imports System.String
 Imports Microsoft.Reporting
 Imports Microsoft.Reporting.WebForms
 

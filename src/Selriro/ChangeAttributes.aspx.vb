@@ -1,21 +1,9 @@
 Imports Biz
 Imports System.Web.UI.WebControls
 
-Namespace Global.Selriro
 Partial Public Class ChangeAttributes
     Inherits System.Web.UI.Page
 
-    Protected WithEvents Yes As System.Web.UI.WebControls.Button
-    Protected WithEvents Attachments As System.Web.UI.WebControls.Button
-    Protected WithEvents DeleteAttribute As System.Web.UI.WebControls.Button
-    Protected WithEvents No As System.Web.UI.WebControls.Button
-    Protected WithEvents SaveAttribute As System.Web.UI.WebControls.Button
-    Protected WithEvents Attribute As System.Web.UI.WebControls.TextBox
-    Protected WithEvents AttributeValueTextBox As System.Web.UI.WebControls.TextBox
-    Protected WithEvents DBID As System.Web.UI.WebControls.TextBox
-    Protected WithEvents AttributesList As System.Web.UI.WebControls.DropDownList
-    Protected WithEvents ChangePassword As System.Web.UI.WebControls.LinkButton
-    Protected WithEvents Audit As System.Web.UI.WebControls.Button
 
     Private Sub Yes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Yes.Click
         If Session("Tracing") = "False" Then
@@ -283,4 +271,3 @@ ErrorHandler:
     End Sub
 
 End Class
-End Namespace
