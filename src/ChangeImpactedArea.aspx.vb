@@ -122,7 +122,7 @@ PROC_ERR:
         ClearDirtyData()
         ClearFields()
         Session.Remove("RecordLockChangeImpactedAreaID")
-        Response.Redirect("ChangeImpactedArea.aspx")
+        Response.Redirect("ChangeImpactedAreas.aspx")
 
 PROC_EXIT:
         Exit Sub

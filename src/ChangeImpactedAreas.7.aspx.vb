@@ -272,7 +272,7 @@ ErrorHandler:
         Exit Sub
 ErrorHandler:
     End Sub
-    Private Sub LinkButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyChangeRequests.Click
+    Private Sub LinkButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         ' Pending edits are saved before the redirect, because Response.Redirect ends the request
         ' and nothing after it runs.

@@ -452,7 +452,7 @@ err_Renamed:
     End Sub
 
     Private Sub Approvals_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Response.Redirect("ChangeApprovals.apsx")
+        Response.Redirect("ChangeApprovals.aspx")
     End Sub
 
     Private Sub Worklogs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Worklogs.Click

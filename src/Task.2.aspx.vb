@@ -12,6 +12,16 @@ Imports System.Globalization.CultureInfo
 Partial Public Class Task
     Inherits System.Web.UI.Page
 
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         If (Session("Tracing") = "False") Then
             On Error GoTo err_Renamed

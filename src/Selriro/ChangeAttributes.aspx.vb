@@ -202,7 +202,7 @@ ErrorHandler:
 
         Call SaveDirtyData()
         ' The ImpactedAreas button opens the finance page.
-        Response.Redirect("ChangeFinance.aspx")
+        Response.Redirect("ChangeImpactedAreas.aspx")
         Exit Sub
 ErrorHandler:
     End Sub
@@ -210,7 +210,7 @@ ErrorHandler:
     Private Sub Worklogs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Worklogs.Click
 
         Call SaveDirtyData()
-        Response.Redirect("ChangeApprovals.aspx")
+        Response.Redirect("ChangeWorklog.aspx")
     End Sub
 
     Private Sub Resolution_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Resolution.Click

@@ -1,0 +1,32 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Biz.TaskAudit" %>
+<html>
+<head>
+  <title>TaskAudit</title>
+  <style type="text/css">div { margin: 2px 0; } .cap { font-size: smaller; color: #555; }</style>
+</head>
+<body>
+  <form id="Form1" method="post" runat="server">
+    <div><asp:Label ID="AuditLabel" runat="server" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="AuditField" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
+    <div><asp:Label ID="PageLabel1" runat="server" /></div>
+    <div><asp:Panel ID="Panel9" runat="server"></asp:Panel></div>
+    <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
+    <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
+    <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
+    <div><asp:Button ID="Change" runat="server" Text="Change" /></div>
+    <div><asp:Button ID="Task" runat="server" Text="Task" /></div>
+    <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
+    <div><asp:Button ID="Worklogs" runat="server" Text="Worklogs" /></div>
+    <div><asp:LinkButton ID="ChangeConsole" runat="server" Text="ChangeConsole" /></div>
+    <div><asp:LinkButton ID="CreateNewTask" runat="server" Text="CreateNewTask" /></div>
+    <div><asp:LinkButton ID="CreateNewChange" runat="server" Text="CreateNewChange" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+  </form>
+</body>
+</html>
