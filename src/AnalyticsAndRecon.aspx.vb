@@ -40,7 +40,7 @@ Partial Public Class ChangeAssociations
 
                 FullSearchCriteria = SearchCriteria.Text & " and 1=2"
                 EAModuleName = EAModule.SelectedItem.Text
-                BizObj = Server.CreateObject("EasyAccess.biz")
+                BizObj = CreateObject("EasyAccess.biz")
                 If Not BizObj.CheckCriteria(EAModuleName, FullSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                     ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " Advanced Search Criteria is invalid. Please use Valid SQL Where Clause Syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
                     Exit Sub
@@ -48,7 +48,7 @@ Partial Public Class ChangeAssociations
             End If
 
             MyPreSavedCriteria = New ADODB.Recordset
-            BizObj = Server.CreateObject("EasyAccess.biz")
+            BizObj = CreateObject("EasyAccess.biz")
             MyPreSavedCriteria = BizObj.EAGet("SearchCriteria", "CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') and  EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Replace(SearchCriteria.Text, "'", "''") & "'", 1, "CriteriaID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not MyPreSavedCriteria.EOF Then
                 MyPreSavedCriteria.Close()

@@ -212,7 +212,7 @@ Partial Public Class ChangeAssociations
 		If EAModule.Items.Count < 1 Then
 			EAModule.Items.Add(" ")
 			AssociatedEAModule.Items.Add(" ")
-			EA = Server.CreateObject("EasyAccess.biz")
+			EA = CreateObject("EasyAccess.biz")
 			oRs = EA.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 			If Not oRs.EOF Then oRs.MoveFirst()
 			Do While Not oRs.EOF
@@ -250,7 +250,7 @@ Partial Public Class ChangeAssociations
 
 		If Status.Items.Count < 1 Then
 			Status.Items.Add(" ")
-			EA = Server.CreateObject("EasyAccess.biz")
+			EA = CreateObject("EasyAccess.biz")
 			oRs = EA.getStatusList("Association", Session("LoginType"), Session("LoginID"), Session.SessionID)
 			If Not oRs.EOF Then oRs.MoveFirst()
 			Do While Not oRs.EOF
@@ -283,7 +283,7 @@ Partial Public Class ChangeAssociations
 
 		'IF RECORD LOCKED THEN LOAD DETAILS SPECIFIC INFORMATION
 		If Not IsNothing(Session("RecordLockChangeAssociationID")) And Page.IsPostBack = False Then
-			EA = Server.CreateObject("EasyAccess.biz")
+			EA = CreateObject("EasyAccess.biz")
 			oRs = EA.EAGet("Association", "*", "AssociationID =" & Session("RecordLockChangeAssociationID"), 1, "AssociationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 			If Not oRs.EOF Then oRs.MoveFirst()
 			If Not oRs.EOF Then

@@ -55,7 +55,7 @@ Partial Class Change
 
         ' *** Do Business Unit Lookup with external DLL ***
         j = 0
-        biz = Server.CreateObject("EasyAccess.biz")
+        biz = CreateObject("EasyAccess.biz")
         Rstemp = biz.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", strWhere, 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not Rstemp.EOF Then
             Rstemp.MoveFirst()
@@ -91,7 +91,7 @@ Partial Class Change
 
         ' *** Do Site Lookup with external DLL ***
         j = 0
-        biz = Server.CreateObject("EasyAccess.biz")
+        biz = CreateObject("EasyAccess.biz")
 
         Rstemp = biz.EAGet("Site", "SiteID, SiteName", strWhere, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not Rstemp.EOF Then
@@ -127,7 +127,7 @@ Partial Class Change
 
         ' *** Do Organization Lookup with external DLL ***
         j = 0
-        biz = Server.CreateObject("EasyAccess.biz")
+        biz = CreateObject("EasyAccess.biz")
         Rstemp = biz.EAGet("Organization", "OrganizationID, OrganizationName", strWhere, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not Rstemp.EOF Then
             Rstemp.MoveFirst()
@@ -162,7 +162,7 @@ Partial Class Change
 
         ' *** Do Department Lookup with external DLL ***
         j = 0
-        biz = Server.CreateObject("EasyAccess.biz")
+        biz = CreateObject("EasyAccess.biz")
 
         Rstemp = biz.EAGet("Department", "DepartmentID, DepartmentName", strWhere, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not Rstemp.EOF Then
@@ -193,7 +193,7 @@ Partial Class Change
         ' *** Do Product Lookup with external DLL ***
         strLastProduct = ""
         If Not IsNothing(CompanyDropDownList.SelectedItem) Then
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             ' Offers products for the Change module or for no module. They must also belong to
             ' this company, to no company, or to a group that the logged-in agent is a member of.
             Rstemp = biz.EAGet("Categorizations", "Product", "(EAModule = 'Change' or EAModule = '' or EAModule is Null) And ((Company = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "' or (Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))) Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -226,7 +226,7 @@ Partial Class Change
             ContactID.Items.Add(" ")
 
             ' *** Do Contact Lookup with external DLL ***
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             ' Contacts are filtered by company name only, not by the accumulated hierarchy filter.
             Rstemp = biz.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not Rstemp.EOF Then Rstemp.MoveFirst()

@@ -85,7 +85,7 @@ Partial Public Class Change
             ' This runs before CompanyDropDownList is rebuilt further down, so the products are
             ' filtered by the company selected when the event fired.
             If Not IsNothing(CompanyDropDownList.SelectedItem) Then
-                EAObject2 = Server.CreateObject("EasyAccess.biz")
+                EAObject2 = CreateObject("EasyAccess.biz")
                 ' Products for the Change module or for no module, belonging to the selected
                 ' company, to no company, or to a group the logged-in agent is a member of. At
                 ' most 9999 rows, sorted ascending.

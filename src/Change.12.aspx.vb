@@ -87,7 +87,7 @@ WrapItUp:
                 AssignedToGroup.Items.Add(OldGroup)
                 AssignedToGroup.Items.Add("")
                 AssignedToGroup.Items.Add("")
-                oAssignedGroup = Server.CreateObject("EasyAccess.biz")
+                oAssignedGroup = CreateObject("EasyAccess.biz")
                 rs = oAssignedGroup.getGroupNameList(Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
                 If Not rs.EOF Then
                     rs.MoveFirst()

@@ -56,7 +56,7 @@ ErrorHandler:
 
         If Not IsNothing(Status.SelectedItem) And Trim(StatusName) <> "" Then
             cnt = 0
-            obj = Server.CreateObject                         _
+            obj = CreateObject                         _
                             ("EasyAccess.biz")
 
             ' Single quotes in the status name are doubled so the value stays inside the SQL

@@ -107,7 +107,7 @@ Partial Public Class Change
         ' Only agent logins get the full company list; other logins get just the blank entry.
         If Session("LoginType") = "Agent" Or Session("LoginType") = "LDAP-Agent" Then
             CompanyDropDownList.Items.Add(" ")
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             rs = objBiz.getCompanyNameList("1=1", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' MoveFirst on an empty ADODB recordset raises an error, so it is guarded by the
             ' EOF test.
@@ -128,7 +128,7 @@ Partial Public Class Change
         Product.Items.Clear()
         Product.Items.Add(" ")
         'gets a list of of Products. Any changes made must also be made to the Console.Aspx.vb getProductList call!
-        objBiz = Server.CreateObject("EasyAccess.biz")
+        objBiz = CreateObject("EasyAccess.biz")
         ' Keeps products tagged for Change or untagged, whose company is empty or is a group
         ' the login belongs to. The trailing Group by sits inside the filter text so each
         ' product appears once.
@@ -151,7 +151,7 @@ Partial Public Class Change
         Database.Items.Add(" ")
 
         'Load SLAs
-        objBiz = Server.CreateObject("EasyAccess.biz")
+        objBiz = CreateObject("EasyAccess.biz")
         rs = objBiz.getSLAShortList("Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rs.EOF <> True Then
             rs.MoveFirst()
@@ -162,7 +162,7 @@ Partial Public Class Change
         'Load AssignedToGroup Field
         AssignedToGroup.Items.Clear()
         AssignedToGroup.Items.Add(" ")
-        objBiz = Server.CreateObject("EasyAccess.biz")
+        objBiz = CreateObject("EasyAccess.biz")
         rs = objBiz.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rs.EOF <> True Then
             rs.MoveFirst()
@@ -200,7 +200,7 @@ Partial Public Class Change
         'Get ContactID Field
         ContactID.Items.Clear()
         ContactID.Items.Add(" ")
-        objBiz = Server.CreateObject("EasyAccess.biz")
+        objBiz = CreateObject("EasyAccess.biz")
         ' Contact logins see only their own contact ID; everyone else sees all contacts.
         If Session("LoginType") = "Contact" Then
             rs = objBiz.getContactList("ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)

@@ -126,7 +126,7 @@ PROC_ERR:
         End If
 
         Temp = 0
-        TempObject = Server.CreateObject("EasyAccess.biz")
+        TempObject = CreateObject("EasyAccess.biz")
         rsTemp = TempObject.EAGet("Site", "SiteName", TempCriteria, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rsTemp.EOF Then
             rsTemp.MoveFirst()
@@ -151,7 +151,7 @@ PROC_ERR:
         TempObject = Nothing
 
         Temp = 0
-        TempObject = Server.CreateObject("EasyAccess.biz")
+        TempObject = CreateObject("EasyAccess.biz")
         rsTemp = TempObject.EAGet("Organization", "OrganizationID, OrganizationName", TempCriteria, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rsTemp.EOF Then
             rsTemp.MoveFirst()
@@ -170,7 +170,7 @@ PROC_ERR:
         TempObject = Nothing
 
         Temp = 0
-        TempObject = Server.CreateObject("EasyAccess.biz")
+        TempObject = CreateObject("EasyAccess.biz")
         rsTemp = TempObject.EAGet("Department", "DepartmentID, DepartmentName", TempCriteria, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rsTemp.EOF Then
             rsTemp.MoveFirst()
@@ -202,7 +202,7 @@ PROC_ERR:
 
         If Not IsNothing(Me.Department.SelectedItem) And Trim(DepartmentName) <> "" Then
             Temp = 0
-            TempObject = Server.CreateObject("EasyAccess.biz")
+            TempObject = CreateObject("EasyAccess.biz")
             ' Contacts are filtered by company and unit only, and contacts with no business unit
             ' are listed with those of the chosen unit.
             rsTemp = TempObject.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Trim(Company), "'", "''") & "' and (BusinessUnitName = '" & Replace(BusUnit, "'", "''") & "' OR BusinessUnitName IS NULL )", 9999,
@@ -272,7 +272,7 @@ PROC_ERR:
         Me.Organization.Items(0).Value = 0
 
         Temp = 0
-        TempObject = Server.CreateObject("EasyAccess.biz")
+        TempObject = CreateObject("EasyAccess.biz")
         rsTemp = TempObject.EAGet("Organization", "OrganizationID, OrganizationName", TempCriteria, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rsTemp.EOF Then
             rsTemp.MoveFirst()
@@ -293,7 +293,7 @@ PROC_ERR:
         Me.Department.Items.Clear()
         Me.Department.Items.Add(New ListItem("", ""))
         Temp = 0
-        TempObject = Server.CreateObject("EasyAccess.biz")
+        TempObject = CreateObject("EasyAccess.biz")
         rsTemp = TempObject.EAGet("Department", "DepartmentID, DepartmentName", TempCriteria, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rsTemp.EOF Then
             rsTemp.MoveFirst()

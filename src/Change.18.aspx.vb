@@ -76,7 +76,7 @@ Partial Public Class Change
 		Department.Items(0).Value = 0
 		uCntr = 0
 
-		obj = Server.CreateObject("EasyAccess.biz")
+		obj = CreateObject("EasyAccess.biz")
 
 		' Returns at most 9999 departments, sorted by name.
 		rstADO = obj.EAGet("Department", "DepartmentID, DepartmentName", sFilter, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -172,7 +172,7 @@ GeneralError:
 		Else
 			uCntr = 0
 
-			obj = Server.CreateObject("EasyAccess.biz")
+			obj = CreateObject("EasyAccess.biz")
 
 			' Company must match exactly, but business unit, site, organization and department
 			' each match either the chosen name or null, so contacts not assigned at a level still

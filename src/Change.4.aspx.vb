@@ -81,7 +81,7 @@ Partial Public Class Change
                 ' purpose: when a record is loaded, item 0 is overwritten with the stored value,
                 ' and the trailing blank added after the loop keeps an empty choice available.
                 State.Items.Add("")
-                objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                objAttributeClass = CreateObject("EasyAccess.biz")
                 objRecordset = objAttributeClass.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
                 objRecordset.Sort = "ShortName Asc"
                 If Not objRecordset.EOF Then objRecordset.MoveFirst()
@@ -100,7 +100,7 @@ Partial Public Class Change
 
             If Status.Items.Count < 1 Then
                 Status.Items.Add("")
-                objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                objAttributeClass = CreateObject("EasyAccess.biz")
                 objRecordset = objAttributeClass.getStatusList("Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 objRecordset.Sort = "Status Asc"
                 If Not objRecordset.EOF Then objRecordset.MoveFirst()
@@ -114,7 +114,7 @@ Partial Public Class Change
             End If
             If ApprovalPhase.Items.Count < 1 Then
                 ApprovalPhase.Items.Add("")
-                objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                objAttributeClass = CreateObject("EasyAccess.biz")
                 ' Phases are limited to those of the Approval module and ordered by PhaseID rather
                 ' than by name.
                 objRecordset = objAttributeClass.EAGet("Phase", "Phase", "EAModule='Approval'", 9999, "PhaseID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -134,7 +134,7 @@ Partial Public Class Change
             End If
             If [Type].Items.Count < 1 Then
                 [Type].Items.Add("")
-                objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                objAttributeClass = CreateObject("EasyAccess.biz")
                 objRecordset = objAttributeClass.eaget("Type", "Type", "EAModule='Change'", 9999, "Type Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not objRecordset.EOF Then objRecordset.MoveFirst()
                 Do While Not objRecordset.EOF
@@ -148,7 +148,7 @@ Partial Public Class Change
 
             If Risk.Items.Count < 1 Then
                 Risk.Items.Add("")
-                objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                objAttributeClass = CreateObject("EasyAccess.biz")
                 objRecordset = objAttributeClass.eaget("Risk", "Risk", "EAModule='Change'", 9999, "Risk Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not objRecordset.EOF Then objRecordset.MoveFirst()
                 Do While Not objRecordset.EOF
@@ -161,7 +161,7 @@ Partial Public Class Change
             End If
             If Impact.Items.Count < 1 Then
                 Impact.Items.Add("")
-                objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                objAttributeClass = CreateObject("EasyAccess.biz")
                 objRecordset = objAttributeClass.eaget("Impact", "Impact", "EAModule='Change'", 9999, "Impact Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not objRecordset.EOF Then objRecordset.MoveFirst()
                 Do While Not objRecordset.EOF
@@ -174,7 +174,7 @@ Partial Public Class Change
             End If
             If Urgency.Items.Count < 1 Then
                 Urgency.Items.Add("")
-                objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                objAttributeClass = CreateObject("EasyAccess.biz")
                 objRecordset = objAttributeClass.eaget("Urgency", "Urgency", "EAModule='Change'", 9999, "Urgency Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not objRecordset.EOF Then objRecordset.MoveFirst()
                 Do While Not objRecordset.EOF
@@ -188,7 +188,7 @@ Partial Public Class Change
 
             If Priority.Items.Count < 1 Then
                 Priority.Items.Add("")
-                objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                objAttributeClass = CreateObject("EasyAccess.biz")
                 objRecordset = objAttributeClass.getPriorityList("Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 objRecordset.Sort = "PriorityID Asc"
                 If Not objRecordset.EOF Then objRecordset.MoveFirst()
@@ -207,7 +207,7 @@ Partial Public Class Change
                 ' company, or a company that is one of the groups the current login is a member
                 ' of. The trailing "Group by Product" makes each product appear once.
                 Product.Items.Add("")
-                objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                objAttributeClass = CreateObject("EasyAccess.biz")
                 objRecordset = objAttributeClass.EAGet("Categorizations", "Product", "(EAModule = 'Change' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not objRecordset.EOF Then objRecordset.MoveFirst()
                 Do While Not objRecordset.EOF
@@ -246,7 +246,7 @@ Partial Public Class Change
                 BusinessUnit.Items(0).Text = " "
                 BusinessUnit.Items(0).Value = 0
                 Dim i As Integer = 0
-                objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                objAttributeClass = CreateObject("EasyAccess.biz")
                 ' Only business units that belong to no company are offered until a record or a
                 ' company narrows the list.
                 objRecordset = objAttributeClass.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -279,7 +279,7 @@ Partial Public Class Change
                 SiteDropDown.Items(0).Text = " "
                 SiteDropDown.Items(0).Value = 0
                 Dim i As Integer = 0
-                objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                objAttributeClass = CreateObject("EasyAccess.biz")
                 ' Only sites tied to neither a business unit nor a company are listed before a
                 ' record narrows the choice.
                 objRecordset = objAttributeClass.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -307,7 +307,7 @@ Partial Public Class Change
                 Organization.Items(0).Text = " "
                 Organization.Items(0).Value = 0
                 Dim i As Integer = 0
-                objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                objAttributeClass = CreateObject("EasyAccess.biz")
                 ' Organizations must be free of site, business unit and company.
                 objRecordset = objAttributeClass.eaget("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not objRecordset.EOF Then
@@ -334,7 +334,7 @@ Partial Public Class Change
                 Department.Items(0).Text = " "
                 Department.Items(0).Value = 0
                 Dim i As Integer = 0
-                objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                objAttributeClass = CreateObject("EasyAccess.biz")
                 ' Departments must be free of all four parent levels: company, business unit, site
                 ' and organization.
                 objRecordset = objAttributeClass.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -361,7 +361,7 @@ Partial Public Class Change
                 ' The contact list has no trailing blank. A stored ContactID replaces item 0 when
                 ' a record loads.
                 ContactID.Items.Add(" ")
-                objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                objAttributeClass = CreateObject("EasyAccess.biz")
                 'Check if the user is a Contact
                 If Session("LoginType") = "Contact" Then
                     objRecordset = objAttributeClass.getContactList("ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -383,7 +383,7 @@ Partial Public Class Change
                 ' blank is not doubled.
                 AssignedToGroup.Items.Clear()
                 AssignedToGroup.Items.Add(" ")
-                objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                objAttributeClass = CreateObject("EasyAccess.biz")
                 objRecordset = objAttributeClass.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
                 objRecordset.Sort = "GroupName Asc"
                 If Not objRecordset.EOF Then objRecordset.MoveFirst()
@@ -400,7 +400,7 @@ Partial Public Class Change
                 ' Built the same way as AssignedToGroup, but without a trailing blank.
                 ImplementorGroup.Items.Clear()
                 ImplementorGroup.Items.Add(" ")
-                objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                objAttributeClass = CreateObject("EasyAccess.biz")
                 objRecordset = objAttributeClass.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
                 objRecordset.Sort = "GroupName Asc"
                 If Not objRecordset.EOF Then objRecordset.MoveFirst()
@@ -463,7 +463,7 @@ Partial Public Class Change
             End If
             If SLA.Items.Count < 1 Then
                 SLA.Items.Add(" ")
-                objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                objAttributeClass = CreateObject("EasyAccess.biz")
                 objRecordset = objAttributeClass.getSLAShortList("Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 objRecordset.Sort = "SLAName Asc"
                 If Not objRecordset.EOF() Then objRecordset.MoveFirst()
@@ -573,7 +573,7 @@ Partial Public Class Change
 
                 'Now add to the existing dropdowns
 
-                objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                objAttributeClass = CreateObject("EasyAccess.biz")
                 ' The ID is joined in without quotes, so it must be numeric.
                 objRecordset = objAttributeClass.EAGet("Change", "*", "ChangeID = " & ChangeRequestID, 1, "ChangeID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -684,7 +684,7 @@ Partial Public Class Change
                         StatusReason.Items.Add("")
                         'Get the Status Reason List
                         If Trim(Status.SelectedItem.Text) <> "" Then
-                            objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                            objAttributeClass = CreateObject("EasyAccess.biz")
                             objRecordset2 = objAttributeClass.EAGet("StatusReason", "Reason", "EAModule = 'Change' AND Status = '" & Replace(Status.SelectedItem.Value, "'", "''") & "'", 9999, "Reason Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             l = 1
                             StatusReason.Items.Clear()
@@ -1043,7 +1043,7 @@ Partial Public Class Change
                         ' selection passed on to the next tier's query.
                         Product.Items.Add(objRecordset.Fields("Tier1").Value)
                         Product.Items.Add(" ")
-                        objAttributeClass = Server.CreateObject("EasyAccess.biz")
+                        objAttributeClass = CreateObject("EasyAccess.biz")
                         objRecordset2 = objAttributeClass.getProductlist("Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
                         If Not objRecordset2.EOF Then
                             objRecordset2.MoveFirst()

@@ -101,7 +101,7 @@ NoTrace:
                 AssignedToGroup.Items.Clear()
                 AssignedToGroup.Items.Add(CurrentAssignedToGroup)
                 AssignedToGroup.Items.Add("")
-                EACOM = Server.CreateObject("EasyAccess.biz")
+                EACOM = CreateObject("EasyAccess.biz")
                 EACOMRecordset = EACOM.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not EACOMRecordset.EOF Then
                     EACOMRecordset.MoveFirst()

@@ -128,7 +128,7 @@ Partial Public Class Change
                 AssignedToGroup.Items.Clear()
                 AssignedToGroup.Items.Add("")
 
-                Obj2 = Server.CreateObject("EasyAccess.biz")
+                Obj2 = CreateObject("EasyAccess.biz")
 
                 pDataRR = Obj2.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
 

@@ -134,7 +134,7 @@ Partial Public Class Change
                 '
                 'call business component
                 '
-                bizObj = Server.CreateObject("EasyAccess.biz")
+                bizObj = CreateObject("EasyAccess.biz")
                 rs = bizObj.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                 If rs.EOF = False Then

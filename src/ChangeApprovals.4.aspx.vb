@@ -230,7 +230,7 @@ Partial Public Class ChangeApprovals
         'Update Overarching Change Status
         Dim sChangeStatus As String = "Approved"
         Dim objUpdateChangeStatus As Object
-        objUpdateChangeStatus = Server.CreateObject("EasyAccess.biz")
+        objUpdateChangeStatus = CreateObject("EasyAccess.biz")
         With objUpdateChangeStatus
             rsCount = .EAGet("Approval", "ApprovalID, Status", "EAModule = 'Change' and EAModuleID = " & Session("RecordLockChangeID"), 99999, "ApprovalID", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End With

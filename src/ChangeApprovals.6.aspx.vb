@@ -23,7 +23,7 @@ Partial Public Class ChangeApprovals
 
             RejectionReason.Items.Add(" ")
 
-            con = Server.CreateObject("EasyAccess.biz")
+            con = CreateObject("EasyAccess.biz")
             oaspr = con.eaget("RejectionReason", "RejectionReason", "EAModule='Approval'", 9999, "RejectionReasonID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not oaspr.EOF Then

@@ -61,7 +61,7 @@ Partial Public Class ChangeAssociations
         Else
 
             Dim objEAObject As Object
-            objEAObject = Server.CreateObject("EasyAccess.biz")
+            objEAObject = CreateObject("EasyAccess.biz")
             boolCriteriaOK = objEAObject.CheckCriteria(ModuleName, SQLWhere, Session("LoginType"), Session("LoginID"), Session.SessionID)
             objEAObject = Nothing
             If boolCriteriaOK = False Then

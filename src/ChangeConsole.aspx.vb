@@ -296,7 +296,7 @@ ErrorHandler:
                 'then the status for the change will be "Pending Approval" - regardless of how the current
                 'approval was responded to
                 'Get the approvals for this change
-                objService = Server.CreateObject("EasyAccess.biz")
+                objService = CreateObject("EasyAccess.biz")
                 objEntries = objService.EAGet("Approval", "ApprovalID, Status", "EAModule = 'Change' and EAModuleID = " & ChangeID, 99999, "ApprovalID", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 tRS1 = objEntries
 
@@ -383,7 +383,7 @@ ErrorHandler:
                 tRS1 = New ADODB.Recordset
                 TempStatus1 = "Approved"
                 ChangeID = e.Item.Cells(1).Text
-                objService = Server.CreateObject("EasyAccess.biz")
+                objService = CreateObject("EasyAccess.biz")
                 objEntries = objService.EAGet("Approval", "ApprovalID, Status", "EAModule = 'Change' and EAModuleID = " & ChangeID, 99999, "ApprovalID", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 tRS1 = objEntries
 

@@ -173,7 +173,7 @@ Err_Renamed:
         If Not IsNothing(CostCenterCode.SelectedItem) And Trim(mysql) <> "" Then
             Dim MyBiz As Object
             count = 0
-            MyBiz = Server.CreateObject("EasyAccess.biz")
+            MyBiz = CreateObject("EasyAccess.biz")
             myaccess = MyBiz.EASelect("Select Distinct CostCenterName  FROM CostCenter where EAModule='Change' and CostCenterCode='" & Replace(mysql, "'", "''") & "'", Session("LoginType"), Session("LoginID"), CStr(Session.SessionID))
             If myaccess.EOF = False Then
                 myaccess.MoveFirst()
@@ -217,7 +217,7 @@ Err_Renamed:
         If Not IsNothing(CostCenterName.SelectedItem) And Trim(mysql) <> "" Then
             Dim MyBiz As Object
             count = 0
-            MyBiz = Server.CreateObject("EasyAccess.biz")
+            MyBiz = CreateObject("EasyAccess.biz")
             myaccess = MyBiz.EAGet("CostCenter", "CostCenterCode", "CostCenterName = '" + Replace(mysql, "'", "''") + "'", 9999, "CostCenterCode Asc", Session("LoginType"), Session("LoginID"), CStr(Session.SessionID))
             If myaccess.EOF = False Then
                 myaccess.MoveFirst()
@@ -261,7 +261,7 @@ Err_Renamed:
         If Not IsNothing(CostCategory.SelectedItem) And Trim(mysql) <> "" Then
             Dim MyBiz As Object
             count = 0
-            MyBiz = Server.CreateObject("EasyAccess.biz")
+            MyBiz = CreateObject("EasyAccess.biz")
             myaccess = MyBiz.EAGet("CostCategorization", "Type", "Category = '" + Replace(mysql, "'", "''") + "'", 9999, "Type  Asc", Session("LoginType"), Session("LoginID"), CStr(Session.SessionID))
             If myaccess.EOF = False Then
                 myaccess.MoveFirst()

@@ -81,7 +81,7 @@ Partial Public Class ChangeFinance
         If CostCategory.Items.Count < 1 Then
             CostCategory.Items.Add("")
             Dim objectCall As Object
-            objectCall = Server.CreateObject("EasyAccess.biz")
+            objectCall = CreateObject("EasyAccess.biz")
             oRs = objectCall.EASelect("Select Distinct Category FROM CostCategorization where EAModule='Change' ORDER BY Category ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If oRs.EOF = False Then
                 oRs.MoveFirst()
@@ -99,7 +99,7 @@ Partial Public Class ChangeFinance
         If CostType.Items.Count < 1 Then
             CostType.Items.Add("")
             Dim objectCall As Object
-            objectCall = Server.CreateObject("EasyAccess.biz")
+            objectCall = CreateObject("EasyAccess.biz")
             oRs = objectCall.EASelect("Select Distinct Type FROM CostCategorization where EAModule='Change' ORDER BY Type ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If oRs.EOF = False Then
                 oRs.MoveFirst()
@@ -115,7 +115,7 @@ Partial Public Class ChangeFinance
         If CostCenterCode.Items.Count < 1 Then
             CostCenterCode.Items.Add("")
             Dim objectCall As Object
-            objectCall = Server.CreateObject("EasyAccess.biz")
+            objectCall = CreateObject("EasyAccess.biz")
             oRs = objectCall.EASelect("Select Distinct CostCenterCode FROM CostCenter where EAModule='Change' ORDER BY CostCenterCode ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If oRs.EOF = False Then
                 oRs.MoveFirst()
@@ -137,7 +137,7 @@ Partial Public Class ChangeFinance
         If CostCenterName.Items.Count < 1 Then
             CostCenterName.Items.Add("")
             Dim objectCall As Object
-            objectCall = Server.CreateObject("EasyAccess.biz")
+            objectCall = CreateObject("EasyAccess.biz")
             oRs = objectCall.EASelect("Select Distinct CostCenterName FROM CostCenter where EAModule='Change' ORDER BY CostCenterName ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If oRs.EOF = False Then
                 oRs.MoveFirst()
@@ -156,7 +156,7 @@ Partial Public Class ChangeFinance
         If BudgetCode.Items.Count < 1 Then
             BudgetCode.Items.Add("")
             Dim objectCall As Object
-            objectCall = Server.CreateObject("EasyAccess.biz")
+            objectCall = CreateObject("EasyAccess.biz")
             oRs = objectCall.EASelect("Select Distinct BudgetCode FROM BudgetCode where EAModule='Change' ORDER BY BudgetCode ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If oRs.EOF = False Then
                 oRs.MoveFirst()
@@ -175,7 +175,7 @@ Partial Public Class ChangeFinance
         If AccountingCode.Items.Count < 1 Then
             AccountingCode.Items.Add("")
             Dim objectCall As Object
-            objectCall = Server.CreateObject("EasyAccess.biz")
+            objectCall = CreateObject("EasyAccess.biz")
             oRs = objectCall.EASelect("Select Distinct AccountingCode FROM AccountingCode where EAModule='Change' ORDER BY AccountingCode  ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If oRs.EOF = False Then
                 oRs.MoveFirst()
@@ -194,7 +194,7 @@ Partial Public Class ChangeFinance
         If CostTerm.Items.Count < 1 Then
             CostTerm.Items.Add("")
             Dim objectCall As Object
-            objectCall = Server.CreateObject("EasyAccess.biz")
+            objectCall = CreateObject("EasyAccess.biz")
             ' Unlike the other lists, this query has no DISTINCT and no ORDER BY. Terms appear in
             ' the order the rows come back, and repeated rows are listed twice.
             oRs = objectCall.EASelect("Select CostTerm FROM CostTerm where EAModule='Change'", Session("LoginType"), Session("LoginID"), Session.SessionID)

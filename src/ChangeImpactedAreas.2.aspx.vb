@@ -62,7 +62,7 @@ Partial Class ChangeImpactedAreas
             '************************************************************************************************
             'SQL statement built from Generator values.
             '************************************************************************************************
-            Dim bizObject As Object = Server.CreateObject("BeldaLia.biz")
+            Dim bizObject As Object = CreateObject("BeldaLia.biz")
             rs = bizObject.EASelect("Select Distinct Status FROM Status where EAModule='Impacted Area' ORDER BY Status ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rs.EOF = False Then rs.MoveFirst()
             While rs.EOF = False
@@ -106,7 +106,7 @@ Partial Class ChangeImpactedAreas
             'SQL statement built from Generator values.
             '************************************************************************************************
             intCounter = 0
-            Dim bizObject As Object = Server.CreateObject("BeldaLia.biz")
+            Dim bizObject As Object = CreateObject("BeldaLia.biz")
             rs = bizObject.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rs.EOF = False Then
                 rs.MoveFirst()
@@ -141,7 +141,7 @@ Partial Class ChangeImpactedAreas
             'SQL statement built from Generator values.
             '************************************************************************************************
             intCounter = 0
-            Dim bizObject As Object = Server.CreateObject("BeldaLia.biz")
+            Dim bizObject As Object = CreateObject("BeldaLia.biz")
             ' Sites are limited to those tied to neither a unit nor a company, matching the unit
             ' list above.
             rs = bizObject.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -173,7 +173,7 @@ Partial Class ChangeImpactedAreas
             'SQL statement built from Generator values.
             '************************************************************************************************
             intCounter = 0
-            Dim bizObject As Object = Server.CreateObject("BeldaLia.biz")
+            Dim bizObject As Object = CreateObject("BeldaLia.biz")
             ' Organizations are limited to those tied to no site, unit or company.
             rs = bizObject.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rs.EOF = False Then
@@ -204,7 +204,7 @@ Partial Class ChangeImpactedAreas
             'SQL statement built from Generator values.
             '************************************************************************************************
             intCounter = 0
-            Dim bizObject As Object = Server.CreateObject("BeldaLia.biz")
+            Dim bizObject As Object = CreateObject("BeldaLia.biz")
             ' Departments are limited to those tied to none of the four parent levels.
             rs = bizObject.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rs.EOF = False Then
@@ -243,7 +243,7 @@ Partial Class ChangeImpactedAreas
             '************************************************************************************************
             'SQL statement built from Generator values.
             '************************************************************************************************
-            Dim bizObject As Object = Server.CreateObject("BeldaLia.biz")
+            Dim bizObject As Object = CreateObject("BeldaLia.biz")
             ' This expects the row for this ID to exist. Fields are read without an EOF check, so
             ' an empty result raises on the first read.
             rs = bizObject.EAGet("ImpactedArea", "*", "ImpactedAreaID = " & RecordLockeChangeImpactedAreaID, 1, "ImpactedAreaID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)

@@ -52,7 +52,7 @@ Partial Public Class ChangeImpactedAreas
         BusinessUnit.Items(0).Text = " "
         BusinessUnit.Items(0).Value = 0
         TmpCounter = 0
-        TmpUsr = Server.CreateObject("EasyAccess.biz")
+        TmpUsr = CreateObject("EasyAccess.biz")
         TmpRecordset = TmpUsr.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", Filter, 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If Not TmpRecordset.EOF Then
@@ -88,7 +88,7 @@ Partial Public Class ChangeImpactedAreas
         ImpactedAreaSite.Items(0).Text = " "
         ImpactedAreaSite.Items(0).Value = 0
         TmpCounter = 0
-        TmpUsr = Server.CreateObject("EasyAccess.biz")
+        TmpUsr = CreateObject("EasyAccess.biz")
     TmpRecordset = TmpUsr.EAGet("Site", "SiteID, SiteName", Filter, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If Not TmpRecordset.EOF Then
@@ -124,7 +124,7 @@ Partial Public Class ChangeImpactedAreas
     Organization.Items(0).Text = " "
     Organization.Items(0).Value = 0
     TmpCounter = 0
-    TmpUsr = Server.CreateObject("EasyAccess.biz")
+    TmpUsr = CreateObject("EasyAccess.biz")
     TmpRecordset = TmpUsr.EAGet("Organization", "OrganizationID, OrganizationName", Filter, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
     If Not TmpRecordset.EOF Then
@@ -160,7 +160,7 @@ Partial Public Class ChangeImpactedAreas
         Department.Items(0).Text = " "
         Department.Items(0).Value = 0
         TmpCounter = 0
-        TmpUsr = Server.CreateObject("EasyAccess.biz")
+        TmpUsr = CreateObject("EasyAccess.biz")
         TmpRecordset = TmpUsr.EAGet("Department", "DepartmentID, DepartmentName", Filter, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If Not TmpRecordset.EOF Then

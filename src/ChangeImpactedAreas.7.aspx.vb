@@ -59,7 +59,7 @@ Partial Public Class ChangeImpactedAreas
 
         MyI = 0
         'get the dss from the data access service 
-        MyOb = Server.CreateObject("EasyAccess.biz")
+        MyOb = CreateObject("EasyAccess.biz")
         ' The same condition MyMC is reused for Site, Organization and Department, so each of
         ' these sources must expose CompanyName and BusinessUnitName.
         MyRS = MyOb.EAGet("Site", "SiteName", MyMC, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -83,7 +83,7 @@ Partial Public Class ChangeImpactedAreas
 
         MyI = 0
         'get the dss from the data access service 
-        MyOb = Server.CreateObject("EasyAccess.biz")
+        MyOb = CreateObject("EasyAccess.biz")
         MyRS = MyOb.EAGet("Organization", "OrganizationID, OrganizationName", MyMC, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not MyRS.EOF Then
             MyRS.MoveFirst()
@@ -106,7 +106,7 @@ Partial Public Class ChangeImpactedAreas
 
         MyI = 0
         'get the dss from the data access service 
-        MyOb = Server.CreateObject("EasyAccess.biz")
+        MyOb = CreateObject("EasyAccess.biz")
         MyRS = MyOb.EAGet("Department", "DepartmentID, DepartmentName", MyMC, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not MyRS.EOF Then
             MyRS.MoveFirst()
@@ -166,7 +166,7 @@ ErrorHandler:
         Organization.Items(0).Value = 0
         MyI = 0
         'get the dss from the data access service 
-        MyOb = Server.CreateObject("EasyAccess.biz")
+        MyOb = CreateObject("EasyAccess.biz")
         MyRS = MyOb.EAGet("Organization", "OrganizationID, OrganizationName", MyMC, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not MyRS.EOF Then
             MyRS.MoveFirst()
@@ -191,7 +191,7 @@ ErrorHandler:
         Department.Items.Add(New ListItem("", ""))
         MyI = 0
         'get the dss from the data access service 
-        MyOb = Server.CreateObject("EasyAccess.biz")
+        MyOb = CreateObject("EasyAccess.biz")
         MyRS = MyOb.EAGet("Department", "DepartmentID, DepartmentName", MyMC, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not MyRS.EOF Then
             MyRS.MoveFirst()
@@ -251,7 +251,7 @@ ErrorHandler:
         Department.Items(0).Value = 0
         MyI = 0
         'get the dss from the data access service 
-        MyOb = Server.CreateObject("EasyAccess.biz")
+        MyOb = CreateObject("EasyAccess.biz")
         MyRS = MyOb.EAGet("Department", "DepartmentID, DepartmentName", MyMC, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not MyRS.EOF Then
             MyRS.MoveFirst()

@@ -65,7 +65,7 @@ Partial Public Class ChangeSearch
 
         If Priority.Items.Count < 1 Then
             Priority.Items.Add(" ")
-            oResource = Server.CreateObject("EasyAccess.biz")
+            oResource = CreateObject("EasyAccess.biz")
             oRecordset = oResource.getPriorityList("Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
             oRecordset.Sort = "PriorityID Asc"
             If Not oRecordset.EOF Then oRecordset.MoveFirst()
@@ -81,7 +81,7 @@ Partial Public Class ChangeSearch
             AssignedToGroup.Items.Clear()
             AssignedToGroup.Items.Add(" ")
 
-            oResource = Server.CreateObject("EasyAccess.biz")
+            oResource = CreateObject("EasyAccess.biz")
             oRecordset = oResource.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
             oRecordset.Sort = "GroupName Asc"
             If Not oRecordset.EOF Then oRecordset.MoveFirst()
@@ -116,7 +116,7 @@ Partial Public Class ChangeSearch
 
         If Risk.Items.Count < 1 Then
             Risk.Items.Add(" ")
-            oResource = Server.CreateObject("EasyAccess.biz")
+            oResource = CreateObject("EasyAccess.biz")
             oRecordset = oResource.EAGet("Risk", "Risk", "EAModule='Change'", 9999, "Risk Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not oRecordset.EOF Then oRecordset.MoveFirst()
             While Not oRecordset.EOF
@@ -129,7 +129,7 @@ Partial Public Class ChangeSearch
 
         If SLA.Items.Count < 1 Then
             SLA.Items.Add(" ")
-            oResource = Server.CreateObject("EasyAccess.biz")
+            oResource = CreateObject("EasyAccess.biz")
             oRecordset = oResource.getSLAShortList("Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
             oRecordset.Sort = "SLAName Asc"
             If Not oRecordset.EOF Then oRecordset.MoveFirst()
@@ -143,7 +143,7 @@ Partial Public Class ChangeSearch
 
         If Product.Items.Count < 1 Then
             Product.Items.Add(" ")
-            oResource = Server.CreateObject("EasyAccess.biz")
+            oResource = CreateObject("EasyAccess.biz")
             oRecordset = oResource.EAGet("Categorizations", "Product", "(EAModule = 'Change' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             oRecordset.Sort = "Product Asc"
             If Not oRecordset.EOF Then oRecordset.MoveFirst()
@@ -158,7 +158,7 @@ Partial Public Class ChangeSearch
         If Impact.Items.Count < 1 Then
             Impact.Items.Add(" ")
 
-            oResource = Server.CreateObject("EasyAccess.biz")
+            oResource = CreateObject("EasyAccess.biz")
             oRecordset = oResource.eaget("Impact", "Impact", "EAModule='Change'", 9999, "Impact Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             oRecordset.Sort = "Impact Asc"
             If Not oRecordset.EOF Then oRecordset.MoveFirst()

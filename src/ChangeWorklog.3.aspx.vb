@@ -88,7 +88,7 @@ Partial Class ChangeWorklog
 
                     WorklogLabel.Text = Application(Session("Language") & " WorkLog") & " " & Session("RecordLockChangeWorkLogID") & " " & Application(Session("Language") & " For Change") & " " & Session("RecordLockChangeID")
 
-                    objBizBDO = Server.CreateObject("BeldaLia.biz")
+                    objBizBDO = CreateObject("BeldaLia.biz")
                     objRS = objBizBDO.EAGet("ChangeWorkLog", "*", "ChangeWorkLogID = " & Session("RecordLockChangeWorkLogID"), 1, "ChangeWorkLogID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                     If IsDBNull(objRS("Comments").Value) = False Then

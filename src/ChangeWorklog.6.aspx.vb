@@ -245,7 +245,7 @@ Skip:
         ' below.
         If strChangeWorkLogID <> "" AndAlso Long.TryParse(strChangeWorkLogID, lngChangeWorkLogID) Then
             Dim oBiz As Object
-            oBiz = Server.CreateObject("EasyAccess.biz")
+            oBiz = CreateObject("EasyAccess.biz")
             intResult = oBiz.EADelete("ChangeWorkLog", "ChangeWorkLogID= " & lngChangeWorkLogID, Session("LoginType"), Session("LoginID"), Session.SessionID)
             oBiz = Nothing
         End If

@@ -84,7 +84,7 @@ PROC_ERR:
                 ImplementorGroup.Items.Add("")
                 ImplementorGroup.Items.Add("")
 
-                Access = Server.CreateObject("EasyAccess.biz")
+                Access = CreateObject("EasyAccess.biz")
                 rs = Access.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not rs.EOF Then
                     rs.MoveFirst()

@@ -176,7 +176,7 @@ ErrorHandler:
 
         If Not IsNothing(Status.SelectedItem) And Not (Trim(sStatus) = "") Then
             RICount = 0
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             ADORs = Obj.EAGet("StatusReason", "Reason", "Status = '" & Replace(sStatus, "'", "''") & "' AND EAModule = 'Task'", 9999, "Reason Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not ADORs.EOF Then
                 ADORs.MoveFirst()

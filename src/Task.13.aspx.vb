@@ -162,7 +162,7 @@ Partial Class Task
         If Session("LoginType") = "Agent" Or Session("LoginType") = "LDAP-Agent" Then
             CompanyDropDownList.Items.Add(" ")
             Dim rs As ADODB.Recordset
-            eaObject = Server.CreateObject("EasyAccess.biz")
+            eaObject = CreateObject("EasyAccess.biz")
             rs = eaObject.getCompanyNameList("1=1", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' MoveFirst is called only when rows exist, because on an empty recordset it raises an
             ' error.
@@ -191,7 +191,7 @@ Partial Class Task
         ' Items(i) always points at the item added on that pass.
         Dim i As Integer = 0
         Dim rs2 As ADODB.Recordset
-        eaObject = Server.CreateObject("EasyAccess.biz")
+        eaObject = CreateObject("EasyAccess.biz")
         rs2 = eaObject.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs2.EOF Then
             rs2.MoveFirst()
@@ -216,7 +216,7 @@ Partial Class Task
         TaskSite.Items(0).Text = " "
         TaskSite.Items(0).Value = 0
         i = 0
-        eaObject = Server.CreateObject("EasyAccess.biz")
+        eaObject = CreateObject("EasyAccess.biz")
         ' Each level requires every parent key to be 0 or null, so after the reset the lists hold
         ' only entries not attached to any company, business unit or site.
         rs2 = eaObject.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -244,7 +244,7 @@ Partial Class Task
         Organization.Items(0).Text = " "
         Organization.Items(0).Value = 0
         i = 0
-        eaObject = Server.CreateObject("EasyAccess.biz")
+        eaObject = CreateObject("EasyAccess.biz")
         rs2 = eaObject.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs2.EOF Then
             rs2.MoveFirst()
@@ -270,7 +270,7 @@ Partial Class Task
         Department.Items(0).Text = " "
         Department.Items(0).Value = 0
         i = 0
-        eaObject = Server.CreateObject("EasyAccess.biz")
+        eaObject = CreateObject("EasyAccess.biz")
         rs2 = eaObject.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs2.EOF Then
             rs2.MoveFirst()
@@ -290,7 +290,7 @@ Partial Class Task
         Product.Items.Clear()
         Product.Items.Add(" ")
         Dim rs1 As ADODB.Recordset
-        eaObject = Server.CreateObject("EasyAccess.biz")
+        eaObject = CreateObject("EasyAccess.biz")
         ' Products come from categorizations for the Change module or with no module. Each must
         ' have no company or a company named after a group this login belongs to. Group by
         ' collapses repeated product names into one entry.
@@ -313,7 +313,7 @@ Partial Class Task
         Database.Items.Clear()
         Database.Items.Add(" ")
 
-        eaObject = Server.CreateObject("EasyAccess.biz")
+        eaObject = CreateObject("EasyAccess.biz")
         rs1 = eaObject.getSLAShortList("Task", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs1.EOF Then
             rs1.MoveFirst()
@@ -321,7 +321,7 @@ Partial Class Task
         rs1.Close()
         eaObject = Nothing
 
-        eaObject = Server.CreateObject("EasyAccess.biz")
+        eaObject = CreateObject("EasyAccess.biz")
         rs1 = eaObject.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs1.EOF Then
             rs1.MoveFirst()

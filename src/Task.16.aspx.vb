@@ -197,7 +197,7 @@ ErrorHandler:
         Department.Items(0).Text = " "
         Department.Items(0).Value = 0
         i = 0
-        objectTime = Server.CreateObject("EasyAccess.biz")
+        objectTime = CreateObject("EasyAccess.biz")
         ' The criteria string is built by concatenation, so each typed value has its single
         ' quotes doubled above.
         rsOrganization = objectTime.EAGet("Department", "DepartmentID, DepartmentName", SearchCriteria, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)

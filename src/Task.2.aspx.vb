@@ -65,7 +65,7 @@ Partial Public Class Task
 
         If State.Items.Count < 1 Then
             State.Items.Add(" ")
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             rs = objBiz.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -80,7 +80,7 @@ Partial Public Class Task
 
         If SLA.Items.Count < 1 Then
             SLA.Items.Add(" ")
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             rs = objBiz.getSLAShortList("Task", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -95,7 +95,7 @@ Partial Public Class Task
 
         If Status.Items.Count < 1 Then
             Status.Items.Add(" ")
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             rs = objBiz.getStatusList("Task", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -111,7 +111,7 @@ Partial Public Class Task
 
         If Priority.Items.Count < 1 Then
             Priority.Items.Add(" ")
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             rs = objBiz.getPriorityList("Task", Session("LoginType"), Session("LoginID"), Session.SessionID)
             rs.Sort = "PriorityID Asc"
             If Not rs.EOF Then
@@ -127,7 +127,7 @@ Partial Public Class Task
 
         If Product.Items.Count < 1 Then
             Product.Items.Add(" ")
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             rs = objBiz.EAGet("Categorizations", "Product", "(EAModule = 'Change' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -142,7 +142,7 @@ Partial Public Class Task
 
         If Risk.Items.Count < 1 Then
             Risk.Items.Add(" ")
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             rs = objBiz.eaget("Risk", "Risk", "EAModule='Task'", 9999, "Risk Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -157,7 +157,7 @@ Partial Public Class Task
 
         If ChangeRequestID.Items.Count < 1 Then
             ChangeRequestID.Items.Add(" ")
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             rs = objBiz.eaget("Change", "ChangeID", "ChangeID > 0 And Status <> 'Closed' and Status <> 'Completed' and Status <> 'Cancelled' and Status <> 'Completed' and Status <> 'Rejected'", 9999, "ChangeID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -172,7 +172,7 @@ Partial Public Class Task
 
         If Impact.Items.Count < 1 Then
             Impact.Items.Add(" ")
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             rs = objBiz.eaget("Impact", "Impact", "EAModule='Task'", 9999, "Impact Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -206,7 +206,7 @@ Partial Public Class Task
             BusinessUnit.Items.Item(0).Text = " "
             BusinessUnit.Items.Item(0).Value = 0
             l_SBOnumRows = 0
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             rs = objBiz.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -233,7 +233,7 @@ Partial Public Class Task
             TaskSite.Items.Item(0).Text = " "
             TaskSite.Items.Item(0).Value = 0
             l_SBOnumRows = 0
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             rs = objBiz.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -260,7 +260,7 @@ Partial Public Class Task
             Organization.Items.Item(0).Text = " "
             Organization.Items.Item(0).Value = 0
             l_SBOnumRows = 0
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             rs = objBiz.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -287,7 +287,7 @@ Partial Public Class Task
             Department.Items.Item(0).Text = " "
             Department.Items.Item(0).Value = 0
             l_SBOnumRows = 0
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             rs = objBiz.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -310,7 +310,7 @@ Partial Public Class Task
 
         If ContactID.Items.Count < 1 Then
             ContactID.Items.Add(" ")
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             If Session("LoginType") = "Contact" Then
                 rs = objBiz.getContactList("ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
@@ -331,7 +331,7 @@ Partial Public Class Task
         If ImplementorGroup.Items.Count < 2 Then
             ImplementorGroup.Items.Clear()
             ImplementorGroup.Items.Add(" ")
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             rs = objBiz.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
             rs.Sort = "GroupName Asc"
             If Not rs.EOF Then
@@ -380,7 +380,7 @@ Partial Public Class Task
 
         If CompletionType.Items.Count < 1 Then
             CompletionType.Items.Add(" ")
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             rs = objBiz.eaget("CompletionType", "CompletionType", "EAModule='Task'", 9999, "CompletionType Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             rs.Sort = "CompletionType Asc"
             If Not rs.EOF Then
@@ -447,7 +447,7 @@ Partial Public Class Task
                 End If
             End If
 
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             rs = objBiz.EAGet("Task", "*", "TaskID = " & CLng(recordLockID), 1, "TaskID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             DBID.Text = recordLockID
@@ -691,7 +691,7 @@ Partial Public Class Task
                 Product.Items.Add(rs.Fields("Tier1").Value)
 
                 Product.Items.Add(" ")
-                obj = Server.CreateObject("BeldaLia.biz")
+                obj = CreateObject("BeldaLia.biz")
                 rs1 = obj.EAGet("Categorizations", "Product", "(EAModule = 'Change' or EAModule is Null or EAModule = '') and (Company is NULL or Company = '' or Company = '" & Replace(CompanyDropDownList.SelectedItem.Value, "'", "''") & "') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not rs1.EOF Then
                     rs1.MoveFirst()

@@ -100,7 +100,7 @@ Partial Public Class Task
                 ImplementorGroup.Items.Add("")
 
 
-                oDB = Server.CreateObject("EasyAccess.biz")
+                oDB = CreateObject("EasyAccess.biz")
                 Rs = oDB.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not Rs.EOF Then Rs.MoveFirst()
                 Do While Not Rs.EOF

@@ -36,7 +36,7 @@ Partial Class Task
         BusinessUnit.Items(0).Value = 0
 
         BusinessUnitIndex = 0
-        Biz = Server.CreateObject("EasyAccess.biz")
+        Biz = CreateObject("EasyAccess.biz")
         rst = Biz.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", Filter, 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rst.EOF Then
             rst.MoveFirst()
@@ -63,7 +63,7 @@ Partial Class Task
         TaskSite.Items(0).Value = 0
 
         SiteIndex = 0
-        Biz = Server.CreateObject("EasyAccess.biz")
+        Biz = CreateObject("EasyAccess.biz")
         rst = Biz.EAGet("Site", "SiteID, SiteName", Filter, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rst.EOF Then
             rst.MoveFirst()
@@ -95,7 +95,7 @@ Partial Class Task
         Organization.Items(0).Value = 0
 
         OrgIndex = 0
-        Biz = Server.CreateObject("EasyAccess.biz")
+        Biz = CreateObject("EasyAccess.biz")
         rst = Biz.EAGet("Organization", "OrganizationID, OrganizationName", Filter, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rst.EOF Then
             rst.MoveFirst()
@@ -127,7 +127,7 @@ Partial Class Task
         Department.Items(0).Value = 0
 
         DepartmentIndex = 0
-        Biz = Server.CreateObject("EasyAccess.biz")
+        Biz = CreateObject("EasyAccess.biz")
         rst = Biz.EAGet("Department", "DepartmentID, DepartmentName", Filter, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rst.EOF Then
             rst.MoveFirst()
@@ -155,7 +155,7 @@ Partial Class Task
 
         AddItem = ""
         If Not IsNothing(CompanyDropDownList.SelectedItem) Then
-            Biz = Server.CreateObject("EasyAccess.biz")
+            Biz = CreateObject("EasyAccess.biz")
             rst = Biz.EAGet("Categorizations", "Product", "(EAModule = 'Change' or EAModule = '' or EAModule is Null) and ((Company = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "' or (Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))) Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rst.EOF Then rst.MoveFirst()
             Do While Not rst.EOF
@@ -181,7 +181,7 @@ Partial Class Task
             ContactID.Items.Add(tempContact)
             ContactID.Items.Add(" ")
 
-            Biz = Server.CreateObject("EasyAccess.biz")
+            Biz = CreateObject("EasyAccess.biz")
             rst = Biz.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rst.EOF Then rst.MoveFirst()
             Do While Not rst.EOF

@@ -59,7 +59,7 @@ Partial Class Task
                 Product.Items.Add(" ")
                 Dim TempProd As String = ""
                 If IsNothing(CompanyDropDownList.SelectedItem) = False Then
-                    EAObj = Server.CreateObject("EasyAccess.biz")
+                    EAObj = CreateObject("EasyAccess.biz")
                     InnerRecordSet = EAObj.EAGet("Categorizations", "Product", "(EAModule = 'Change' or EAModule = '' or EAModule is Null)" & " And (Company = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "' or (Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))) Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If InnerRecordSet.EOF = False Then InnerRecordSet.MoveFirst()
 
@@ -275,7 +275,7 @@ Partial Class Task
         Product.Items.Add(" ")
         Dim TempProduct As String = ""
         If IsNothing(CompanyDropDownList.SelectedItem) = False Then
-            EAObj = Server.CreateObject("EasyAccess.biz")
+            EAObj = CreateObject("EasyAccess.biz")
             RecordSet = EAObj.EAGet("Categorizations", "Product", "(EAModule = 'Change' or EAModule = '' or EAModule is Null) and (Company = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "' or (Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))) Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If RecordSet.EOF = False Then RecordSet.MoveFirst()
 

@@ -53,7 +53,7 @@ Partial Class TaskAssociations
                EAModule.Items.Add(" ")
                AssociatedEAModule.Items.Add(" ")
 
-               obj = Server.CreateObject("BeldaLia.biz")
+               obj = CreateObject("BeldaLia.biz")
                objtaskRS = obj.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                ' MoveFirst on an empty recordset raises an error, so it is called only when rows
@@ -95,7 +95,7 @@ Partial Class TaskAssociations
 
            If Status.Items.Count < 1 Then
                Status.Items.Add(" ")
-               obj = Server.CreateObject("BeldaLia.biz")
+               obj = CreateObject("BeldaLia.biz")
                objtaskRS = obj.getStatusList("Association", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                If Not objtaskRS.EOF Then objtaskRS.MoveFirst()
@@ -128,7 +128,7 @@ Partial Class TaskAssociations
            ' the user's changes.
            If Not IsNothing(Session("RecordLockTaskAssociationID")) And Not Page.IsPostBack Then
 
-               obj = Server.CreateObject("BeldaLia.biz")
+               obj = CreateObject("BeldaLia.biz")
                ' Val turns a non-numeric id into 0, so the query still runs and finds no row.
                objtaskRS = obj.EAGet("Association", "*", "AssociationID =" & CLng(Val(Session("RecordLockTaskAssociationID"))), 1, "AssociationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 

@@ -63,7 +63,7 @@ Partial Class TaskAssociations
             Session.Add("TaskAssociationSearchCriteria", "1=1")
             Valid = True
         Else
-            Dim oValid As Object = Server.CreateObject("EasyAccess.biz")
+            Dim oValid As Object = CreateObject("EasyAccess.biz")
             Valid = oValid.CheckCriteria(EASearch, Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
             oValid = Nothing
             If Valid = False Then

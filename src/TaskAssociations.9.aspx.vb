@@ -39,7 +39,7 @@ Partial Class TaskAssociations
         If IsNothing(SearchCriteria.Text) = False And Trim(SearchCriteria.Text) <> "" Then
             SearchCriteria1 = SearchCriteria.Text & " and 1=2"
             EAModule1 = EAModule.SelectedItem.Text
-            EAContext = Server.CreateObject("EasyAccess.biz")
+            EAContext = CreateObject("EasyAccess.biz")
             If Not EAContext.CheckCriteria(EAModule1, SearchCriteria1, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 'An invalid Search criteria has been passed. Warn the User.
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Advanced Search Criteria is invalid. Please use standard SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
@@ -48,7 +48,7 @@ Partial Class TaskAssociations
         End If
 
         srSearch = New ADODB.Recordset
-        EAContext = Server.CreateObject("EasyAccess.biz")
+        EAContext = CreateObject("EasyAccess.biz")
         srSearch = EAContext.EAGet("SearchCriteria", "CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') and  EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Replace(SearchCriteria.Text, "'", "''") & "'", 1, "CriteriaID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If srSearch.EOF = False Then
             srSearch.Close()

@@ -159,7 +159,7 @@ Partial Class TaskSearch
 
         If Risk.Items.Count < 1 Then
             Risk.Items.Add(" ")
-            LoginObj = Server.CreateObject("EasyAccess.biz")
+            LoginObj = CreateObject("EasyAccess.biz")
             IncidentRst = LoginObj.eaget("Risk", "Risk", "EAModule='Task'", 9999, "Risk Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not IncidentRst.EOF Then
                 IncidentRst.MoveFirst()
@@ -175,7 +175,7 @@ Partial Class TaskSearch
 
         If Product.Items.Count < 1 Then
             Product.Items.Add(" ")
-            LoginObj = Server.CreateObject("EasyAccess.biz")
+            LoginObj = CreateObject("EasyAccess.biz")
             IncidentRst = LoginObj.EAGet("Categorizations", "Product", "(EAModule = 'Change' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not IncidentRst.EOF Then
                 IncidentRst.MoveFirst()
@@ -191,7 +191,7 @@ Partial Class TaskSearch
 
         If Impact.Items.Count < 1 Then
             Impact.Items.Add(" ")
-            LoginObj = Server.CreateObject("EasyAccess.biz")
+            LoginObj = CreateObject("EasyAccess.biz")
             IncidentRst = LoginObj.eaget("Impact", "Impact", "EAModule='Task'", 9999, "Impact Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not IncidentRst.EOF Then
                 IncidentRst.MoveFirst()
@@ -496,7 +496,7 @@ Partial Class TaskSearch
             ' Check the Advanced Criteria
             AdvancedSearchString = AdvancedSearchCriteria.Text & " and 1=2"
 
-            LoginObj = Server.CreateObject("EasyAccess.biz")
+            LoginObj = CreateObject("EasyAccess.biz")
 
             If Not LoginObj.CheckCriteria("Task", AdvancedSearchString, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " The Advanced Search Criteria is invalid. Please specify valid SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"

@@ -163,7 +163,7 @@ ErrorHandler:
         End If
 
         i = 0
-        rsTempValue = Server.CreateObject("EasyAccess.biz")
+        rsTempValue = CreateObject("EasyAccess.biz")
         rsValue = rsTempValue.EAGet("Site", "SiteName", FilterText, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         ' On an empty recordset MoveFirst is skipped and the list keeps only its blank item.
         If Not rsValue.EOF Then
@@ -185,7 +185,7 @@ ErrorHandler:
         rsTempValue = Nothing
 
         i = 0
-        rsTempValue = Server.CreateObject("EasyAccess.biz")
+        rsTempValue = CreateObject("EasyAccess.biz")
         rsValue = rsTempValue.EAGet("Organization", "OrganizationID, OrganizationName", FilterText, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rsValue.EOF Then
             rsValue.MoveFirst()
@@ -204,7 +204,7 @@ ErrorHandler:
         rsTempValue = Nothing
 
         i = 0
-        rsTempValue = Server.CreateObject("EasyAccess.biz")
+        rsTempValue = CreateObject("EasyAccess.biz")
         rsValue = rsTempValue.EAGet("Department", "DepartmentID, DepartmentName", FilterText, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rsValue.EOF Then
             rsValue.MoveFirst()
@@ -269,7 +269,7 @@ ErrorHandler:
         Organization.Items.Item(0).Value = 0
 
         i = 0
-        rsTempValue = Server.CreateObject("EasyAccess.biz")
+        rsTempValue = CreateObject("EasyAccess.biz")
         rsValue = rsTempValue.EAGet("Organization", "OrganizationID, OrganizationName", FilterText, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rsValue.EOF Then
             rsValue.MoveFirst()
@@ -290,7 +290,7 @@ ErrorHandler:
         Department.Items.Add(New ListItem("", ""))
 
         i = 0
-        rsTempValue = Server.CreateObject("EasyAccess.biz")
+        rsTempValue = CreateObject("EasyAccess.biz")
         rsValue = rsTempValue.EAGet("Department", "DepartmentID, DepartmentName", FilterText, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rsValue.EOF Then
             rsValue.MoveFirst()

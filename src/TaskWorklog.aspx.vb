@@ -71,7 +71,7 @@ Public Class TaskWorklog
             RSWorklog = New ADODB.Recordset
 
             WorklogLabel.Text = Application(Session("Language") & " WorkLog") & " " & RecordLockTaskWorklogID & Application(Session("Language") & " For Task") & " " & Session("RecordLockTaskID")
-            Dim Lock As Object = Server.CreateObject("BeldaLia.biz")
+            Dim Lock As Object = CreateObject("BeldaLia.biz")
             RSWorklog = Lock.EAGet("TaskWorkLog", "*", "TaskWorkLogID = " & RecordLockTaskWorklogID, 1, "TaskWorkLogID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             'Comments
@@ -560,7 +560,7 @@ ErrorHandler:
         End If
         'Delete worklog
         TaskSegID = WorklogID.Text
-        Lock = Server.CreateObject("BeldaLia.biz")
+        Lock = CreateObject("BeldaLia.biz")
         DeleteResult = Lock.EADelete("TaskWorkLog", "TaskWorkLogID= " & TaskSegID, Session("LoginType"), Session("LoginID"), Session.SessionID)
         Lock = Nothing
         Session.Remove("RecordLockTaskWorklogID")

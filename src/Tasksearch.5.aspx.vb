@@ -28,7 +28,7 @@ Partial Public Class TaskSearch
             strSQL = AdvancedSearchCriteria.Text & " and 1=2"
             'The "1=2" has been added; otherwise it will retrieve all the records from the Task table if no value is selected on the dropdown lists.
 
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
             CriteriaOK = obj.CheckCriteria("Task", strSQL, Session("LoginType"), Session("LoginID"), Session.SessionID)
             If CriteriaOK = False Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Advanced Search Criteria is invalid. Please use valid SQL Where-clause syntax."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
