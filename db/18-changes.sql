@@ -318,3 +318,9 @@ WHERE NOT EXISTS (SELECT 1 FROM PreDefinedAttribute r WHERE r.AttributeName = v.
 INSERT INTO Status (Status, StatusValue, EAModule)
 SELECT v.S, v.V, 'Approval' FROM (VALUES ('Pending Approval', '1'), ('Approved', '2'), ('Rejected', '3')) AS v(S, V)
 WHERE NOT EXISTS (SELECT 1 FROM Status s WHERE s.EAModule = 'Approval' AND s.Status = v.S);
+-- Categorizations for changes and tasks (Product / Version / Platform / DB cascade).
+INSERT INTO Categorizations (Product, Version, Platform, DB, EAModule)
+SELECT v.P, v.V, v.PL, v.D, m.EAModule
+FROM (VALUES ('Email Service', '2.0', 'Linux', 'PostgreSQL'), ('Email Service', '2.0', 'Windows', 'SQL Server'), ('Web Portal', '1.5', 'Linux', 'PostgreSQL')) AS v(P, V, PL, D),
+     (VALUES ('Change'), ('Task')) AS m(EAModule)
+WHERE NOT EXISTS (SELECT 1 FROM Categorizations c WHERE c.Product = v.P AND c.Version = v.V AND c.Platform = v.PL AND c.DB = v.D AND c.EAModule = m.EAModule);

@@ -304,7 +304,7 @@ ErrorHandler:
             ReportLocation = Session.Item("ReportsURL")
         End If
         If Not System.IO.File.Exists(ReportLocation & "Change.rpt") Then
-            ReportLocation = (Server.MapPath(".") & "\") & (Session.Item("Version")) & ("\")
+            ReportLocation = System.IO.Path.Combine(Server.MapPath("."), Session.Item("Version")) & System.IO.Path.DirectorySeparatorChar
         End If
         If Not System.IO.File.Exists(ReportLocation & "Change.rpt") Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " The Report File could not be located. Please check your Report Configuration or contact your .Biz Administrator.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
@@ -328,7 +328,7 @@ ErrorHandler:
         CrystalReportViewer1.DisplayGroupTree = False
         CrystalReportViewer1.DisplayToolbar = False
 
-        Dim fileName As String = Environ("Temp") & "\" & "CrystalReportTempFile.pdf"
+        Dim fileName As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "CrystalReportTempFile.pdf")
 
         Dim diskOpts As New DiskFileDestinationOptions
         diskOpts.DiskFileName = fileName
