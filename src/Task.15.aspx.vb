@@ -125,7 +125,7 @@ Partial Public Class Task
         attributestring(5) = "State = '" & Replace(State.SelectedItem.Text, "'", "''") & "'"
         attributestring(6) = "ZipCode = '" & Replace(Zip.Text, "'", "''") & "'"
         If Not IsNothing(Priority.SelectedItem) = True Then
-            If Not Priority.SelectedItem.Text = " " Then
+            If Trim(Priority.SelectedItem.Text) <> "" Then
                 attributestring(7) = "Priority = '" & Replace(Priority.SelectedItem.Text, "'", "''") & "'"
             Else
                 attributestring(7) = "Priority = NULL"

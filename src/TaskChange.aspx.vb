@@ -1012,7 +1012,7 @@ ErrorHandler:
         strNewNote = " changed to AVAILABLE " & " at " & Application.Item(Session.Item("Language") & "ByLine4") & " "
 
         'Tasks
-        EAKeyArray(0) = "EAModuleID = '' , EAModule = ''"
+        EAKeyArray(0) = "EAModuleID = NULL , EAModule = ''"
         'Update Tasks
         objBiz = Interaction.CreateObject("EasyAccess.biz")
         'Function EAUpdate(ByVal DBID As String, ByVal SourceTable As String, ByVal Criteria As String, ByVal Submitter As String,  ByVal EAKeyArray As Object, ByVal AgentDBC As String, ByVal LoginID As String, ByVal SessionID As String) As String

@@ -28,10 +28,52 @@ Public Class ChangeTests
         Return If(v Is Nothing OrElse IsDBNull(v), "", CStr(v))
     End Function
 
+    ''' <summary>
+    ''' A session logged in as admin that, like a browser, sends a Referer (the tab pages read
+    ''' Request.UrlReferrer on first load).
+    ''' </summary>
     Private Shared Function LoggedIn() As WebSession
         Dim s As New WebSession()
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        client.DefaultRequestHeaders.Referrer = New Uri(New Uri(WebSession.BaseUrl), "Console.aspx")
         s.Login("admin", "admin")
         Return s
+    End Function
+
+    ''' <summary>The postback target of the first link (grid cell, LinkButton) showing this text.</summary>
+    Private Shared Function LinkTarget(html As String, text As String) As String
+        For Each m As Match In Regex.Matches(html, "__doPostBack\((?:'|&#39;)([^'&]*)(?:'|&#39;),(?:'|&#39;)(?:'|&#39;)\)""[^>]*>(.*?)</a>", RegexOptions.Singleline)
+            If Regex.Replace(m.Groups(2).Value, "<[^>]+>", "").Trim() = text Then Return m.Groups(1).Value
+        Next
+        Throw New Xunit.Sdk.XunitException("No link '" & text & "' on the page")
+    End Function
+
+    Private Shared Function Fields(ParamArray pairs() As String) As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For i = 0 To pairs.Length - 2 Step 2
+            d(pairs(i)) = pairs(i + 1)
+        Next
+        Return d
+    End Function
+
+    ''' <summary>Opens a change from the change search by its ID (Change.aspx, record locked).</summary>
+    Private Shared Function OpenChange(s As WebSession, id As Integer) As String
+        s.GetPage("ChangeSearch.aspx")
+        s.PostBack("ChangeSearch.aspx", Fields("ChangeID", CStr(id)), "ChangeIDLookup")
+        Return s.GetPage("Change.aspx")
+    End Function
+
+    ''' <summary>A new task, saved from the Task page reached by the change's Create Task button; returns its ID.</summary>
+    Private Shared Function NewTask(s As WebSession, changeId As Integer, summary As String) As Integer
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "CreateTask")
+        Dim html = s.PostBack("Task.aspx", TaskFields(changeId, summary), "SaveTask")
+        Return CInt(Field(html, "DBID"))
+    End Function
+
+    Private Shared Function TaskFields(changeId As Integer, summary As String) As Dictionary(Of String, String)
+        Return Fields("FirstName", "Ann", "LastName", "Lee", "Phone", "555-0101", "EMail", "ann@example.com", "Status", "New",
+                      "Summary", summary, "ChangeRequestID", CStr(changeId), "Implementor", "admin", "StartDate", "12/20/2026 10:00:00 PM")
     End Function
 
     Private Shared Function Unique(prefix As String) As String
@@ -103,6 +145,53 @@ Public Class ChangeTests
         Assert.Contains("Are you sure?", asked)
         s.PostBack("Change.aspx", Nothing, "YesButton")
         Assert.Equal("0", Scalar("SELECT count(*) FROM Change WHERE ChangeID = @p0", id))
+    End Sub
+
+    <Fact> Public Sub TaskIsCreatedUnderItsChangeFoundChangedOpenedUnlinkedAndDeleted()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Parent change"))
+        Dim summary = Unique("Child task")
+
+        ' The harmless mistake: a start date that is no date.
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "CreateTask")
+        Dim bad = TaskFields(changeId, summary)
+        bad("StartDate") = "soon"
+        Assert.Contains("Start Date is not a correct Date", Message(s.PostBack("Task.aspx", bad, "SaveTask")))
+
+        Dim id = NewTask(s, changeId, summary)
+        Assert.True(id > 0)
+        Assert.Equal("Change " & changeId, Scalar("SELECT EAModule || ' ' || EAModuleID FROM Task WHERE TaskID = @p0", id))
+
+        ' Found by the task search and opened from it; changed.
+        s.GetPage("TaskSearch.aspx")
+        Dim found = s.PostBack("TaskSearch.aspx", Fields("AdvancedSearchCriteria", "Summary = '" & summary & "'"), "QuickSearch")
+        Assert.Contains("Displaying 1-1 of 1", found)
+        Dim task = s.PostBack("TaskSearch.aspx", Nothing, eventTarget:=LinkTarget(found, CStr(id)))
+        Assert.Equal(CStr(id), Field(task, "DBID"))
+        s.PostBack("Task.aspx", Fields("Summary", summary & " (changed)"), "SaveTask")
+        Assert.Equal(summary & " (changed)", Scalar("SELECT Summary FROM Task WHERE TaskID = @p0", id))
+
+        ' Opened from its change's Tasks tab.
+        OpenChange(s, changeId)
+        Dim tasks = s.PostBack("Change.aspx", Nothing, "TasksButton")
+        task = s.PostBack("ChangeTasks.aspx", Nothing, eventTarget:=LinkTarget(tasks, CStr(id)))
+        Assert.Equal(CStr(id), Field(task, "DBID"))
+
+        ' Unlinked from its change (TaskChange: pick the row, Remove, Yes).
+        Dim parent = s.PostBack("Task.aspx", Nothing, "ChangeButton")
+        s.PostBack("TaskChange.aspx", Nothing, eventTarget:=LinkTarget(parent, "Remove"))
+        s.PostBack("TaskChange.aspx", Nothing, "RemoveTask")
+        s.PostBack("TaskChange.aspx", Nothing, "Yes")
+        Assert.Equal("", Scalar("SELECT EAModuleID FROM Task WHERE TaskID = @p0", id))
+
+        ' Deleted after Yes.
+        s.GetPage("TaskSearch.aspx")
+        found = s.PostBack("TaskSearch.aspx", Fields("AdvancedSearchCriteria", "TaskID = " & id), "QuickSearch")
+        s.PostBack("TaskSearch.aspx", Nothing, eventTarget:=LinkTarget(found, CStr(id)))
+        Assert.Contains("Are you sure?", s.PostBack("Task.aspx", Nothing, "DeleteTask"))
+        s.PostBack("Task.aspx", Nothing, "YesDeleteTaskButton")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Task WHERE TaskID = @p0", id))
     End Sub
 
 #End Region
