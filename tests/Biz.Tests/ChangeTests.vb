@@ -29,14 +29,21 @@ Public Class ChangeTests
     End Function
 
     ''' <summary>
-    ''' A session logged in as admin that, like a browser, sends a Referer (the tab pages read
+    ''' A logged-in session that, like a browser, sends a Referer (the tab pages read
     ''' Request.UrlReferrer on first load).
+    ''' The tests log in as their own agent, a member of Administrators, so that other parts' tests
+    ''' logging admin out do not end these sessions.
     ''' </summary>
+    Private Const Agent As String = "i8agent"
+
     Private Shared Function LoggedIn() As WebSession
+        WebSession.DbScalar("INSERT INTO Agents (AgentID, AgentPassword, Name, FirstName, LastName, Language, EMailAddress) " &
+            "SELECT @p0, 'i8pass', 'I8 Agent', 'I8', 'Agent', 'English', 'i8agent@example.com' WHERE NOT EXISTS (SELECT 1 FROM Agents WHERE AgentID = @p0)", Agent)
+        WebSession.DbScalar("INSERT INTO GroupMembers (GroupID, AgentID) SELECT GroupID, @p0 FROM Groups WHERE GroupName = 'Administrators' ON CONFLICT DO NOTHING", Agent)
         Dim s As New WebSession()
         Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
         client.DefaultRequestHeaders.Referrer = New Uri(New Uri(WebSession.BaseUrl), "Console.aspx")
-        s.Login("admin", "admin")
+        s.Login(Agent, "i8pass")
         Return s
     End Function
 
@@ -73,7 +80,7 @@ Public Class ChangeTests
 
     Private Shared Function TaskFields(changeId As Integer, summary As String) As Dictionary(Of String, String)
         Return Fields("FirstName", "Ann", "LastName", "Lee", "Phone", "555-0101", "EMail", "ann@example.com", "Status", "New",
-                      "Summary", summary, "ChangeRequestID", CStr(changeId), "Implementor", "admin", "StartDate", "12/20/2026 10:00:00 PM")
+                      "Summary", summary, "ChangeRequestID", CStr(changeId), "Implementor", Agent, "StartDate", "12/20/2026 10:00:00 PM")
     End Function
 
     Private Shared Function Unique(prefix As String) As String
@@ -93,8 +100,18 @@ Public Class ChangeTests
     Private Shared Function ChangeFields(summary As String) As Dictionary(Of String, String)
         Return New Dictionary(Of String, String) From {
             {"FirstName", "Ann"}, {"LastName", "Lee"}, {"Phone", "555-0101"}, {"EMail", "ann@example.com"},
-            {"Status", "New"}, {"Summary", summary}, {"Priority", "2"}, {"Risk", "Low"}, {"Impact", "Minor"}, {"AssignedTo", "admin"},
+            {"Status", "New"}, {"Summary", summary}, {"Priority", "2"}, {"Risk", "Low"}, {"Impact", "Minor"}, {"AssignedTo", Agent},
             {"PlannedStartDate", "12/20/2026 10:00:00 PM"}, {"PlannedEndDate", "12/20/2026 11:30:00 PM"}}
+    End Function
+
+    ''' <summary>The postback target of a link in the change console's grid row of this change and comment.</summary>
+    Private Shared Function ConsoleLink(html As String, changeId As Integer, comment As String, text As String) As String
+        Dim grid = Regex.Match(html, "<table[^>]*id=""Datagrid1"".*?</table>", RegexOptions.Singleline).Value
+        For Each tr As Match In Regex.Matches(grid, "<tr.*?</tr>", RegexOptions.Singleline)
+            Dim cells = Regex.Matches(tr.Value, "<td[^>]*>(.*?)</td>", RegexOptions.Singleline).Cast(Of Match)().Select(Function(c) Regex.Replace(c.Groups(1).Value, "<[^>]+>", "").Trim()).ToList()
+            If cells.Count > 3 AndAlso cells(1) = CStr(changeId) AndAlso cells(2) = comment Then Return LinkTarget(tr.Value, text)
+        Next
+        Throw New Xunit.Sdk.XunitException("No console row for change " & changeId & ", " & comment)
     End Function
 
 #End Region
@@ -192,6 +209,44 @@ Public Class ChangeTests
         Assert.Contains("Are you sure?", s.PostBack("Task.aspx", Nothing, "DeleteTask"))
         s.PostBack("Task.aspx", Nothing, "YesDeleteTaskButton")
         Assert.Equal("0", Scalar("SELECT count(*) FROM Task WHERE TaskID = @p0", id))
+    End Sub
+
+    <Fact> Public Sub ApprovalsAreAddedDecidedFromTheConsoleAndDeleted()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Change to approve"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "ApprovalsButton")
+
+        ' The harmless mistake: no description.
+        s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on"), eventTarget:="IndividualApprover")
+        Assert.Contains("Please enter the Approval Description", Message(s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on", "ApproverName", Agent), "SaveApproval")))
+
+        ' One for an individual, one for a group.
+        s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on", "ApproverName", Agent, "Comments", "CAB sign-off", "Sequence", "1"), "SaveApproval")
+        s.PostBack("ChangeApprovals.aspx", Nothing, "ClearApproval")
+        s.PostBack("ChangeApprovals.aspx", Fields("GroupApproval", "on"), eventTarget:="GroupApproval")
+        Dim listed = s.PostBack("ChangeApprovals.aspx", Fields("GroupApproval", "on", "ApprovalGroup", "Administrators", "Comments", "Group review", "Sequence", "2"), "SaveApproval")
+        Assert.Equal("Individual " & Agent & " Pending Approval", Scalar("SELECT ApprovalType || ' ' || ApproverName || ' ' || Status FROM Approval WHERE EAModule = 'Change' AND EAModuleID = @p0 AND Comments = 'CAB sign-off'", changeId))
+        Assert.Equal("Group Administrators Pending Approval", Scalar("SELECT ApprovalType || ' ' || ApprovalGroup || ' ' || Status FROM Approval WHERE EAModule = 'Change' AND EAModuleID = @p0 AND Comments = 'Group review'", changeId))
+
+        ' Decided from the change console: approve one, reject the other.
+        s.GetPage("ChangeConsole.aspx")
+        Dim pending = s.PostBack("ChangeConsole.aspx", Nothing, "PendingApprovalsButton")
+        pending = s.PostBack("ChangeConsole.aspx", Nothing, eventTarget:=ConsoleLink(pending, changeId, "CAB sign-off", "Approve?"))
+        s.PostBack("ChangeConsole.aspx", Nothing, eventTarget:=ConsoleLink(pending, changeId, "Group review", "Reject?"))
+        Assert.Equal("Approved " & Agent, Scalar("SELECT Status || ' ' || DecidedBy FROM Approval WHERE EAModuleID = @p0 AND Comments = 'CAB sign-off'", changeId))
+        Assert.Equal("Rejected", Scalar("SELECT Status FROM Approval WHERE EAModuleID = @p0 AND Comments = 'Group review'", changeId))
+        Assert.Equal("Rejected", Scalar("SELECT ApprovalStatus FROM Change WHERE ChangeID = @p0", changeId))
+
+        ' Deleted after Yes.
+        Dim approvalId = Scalar("SELECT ApprovalID FROM Approval WHERE EAModuleID = @p0 AND Comments = 'CAB sign-off'", changeId)
+        OpenChange(s, changeId)
+        listed = s.PostBack("Change.aspx", Nothing, "ApprovalsButton")
+        Dim chosen = s.PostBack("ChangeApprovals.aspx", Nothing, eventTarget:=LinkTarget(listed, approvalId))
+        Assert.Equal(approvalId, Field(chosen, "DBID"))
+        Assert.Contains("Are you sure?", s.PostBack("ChangeApprovals.aspx", Nothing, "DeleteApproval"))
+        s.PostBack("ChangeApprovals.aspx", Nothing, "Yes")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Approval WHERE ApprovalID = @p0", CInt(approvalId)))
     End Sub
 
 #End Region
