@@ -249,6 +249,33 @@ Public Class ChangeTests
         Assert.Equal("0", Scalar("SELECT count(*) FROM Approval WHERE ApprovalID = @p0", CInt(approvalId)))
     End Sub
 
+    ''' <summary>Worklog add (with the missing-comment mistake), change and delete on a worklog tab page.</summary>
+    Private Shared Sub WorklogRoundTrip(s As WebSession, page As String, table As String, idColumn As String, parentColumn As String, parentId As Integer)
+        Assert.Contains("Please enter the Worklog Comment", Message(s.PostBack(page, Fields("WorklogEntry", "", "WorklogDuration", "1.5"), "AddWorklog")))
+        Dim listed = s.PostBack(page, Fields("WorklogEntry", "Prepared server", "WorklogDuration", "1.5", "WorklogDate", "12/14/2026 9:00:00 AM"), "AddWorklog")
+        Dim id = Scalar("SELECT max(" & idColumn & ") FROM " & table & " WHERE " & parentColumn & " = @p0", parentId)
+        Assert.Equal("Prepared server 1.50", Scalar("SELECT Comments || ' ' || HoursWorked FROM " & table & " WHERE " & idColumn & " = @p0", CInt(id)))
+        s.PostBack(page, Nothing, eventTarget:=LinkTarget(listed, id))
+        listed = s.PostBack(page, Fields("WorklogEntry", "Prepared server and database"), "AddWorklog")
+        Assert.Equal("Prepared server and database", Scalar("SELECT Comments FROM " & table & " WHERE " & idColumn & " = @p0", CInt(id)))
+        s.PostBack(page, Nothing, eventTarget:=LinkTarget(listed, id))
+        Assert.Contains("Are you sure?", s.PostBack(page, Nothing, "DeleteWorklog"))
+        s.PostBack(page, Nothing, "Yes")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM " & table & " WHERE " & idColumn & " = @p0", CInt(id)))
+    End Sub
+
+    <Fact> Public Sub WorklogsAreAddedChangedAndDeletedOnChangeAndTask()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Worklog change"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "Worklogs")
+        WorklogRoundTrip(s, "ChangeWorklog.aspx", "ChangeWorkLog", "ChangeWorkLogID", "ChangeID", changeId)
+
+        Dim taskId = NewTask(s, changeId, Unique("Worklog task"))
+        s.PostBack("Task.aspx", Nothing, "Worklog")
+        WorklogRoundTrip(s, "TaskWorklog.aspx", "TaskWorkLog", "TaskWorkLogID", "TaskID", taskId)
+    End Sub
+
 #End Region
 
 End Class
