@@ -276,6 +276,47 @@ Public Class ChangeTests
         WorklogRoundTrip(s, "TaskWorklog.aspx", "TaskWorkLog", "TaskWorkLogID", "TaskID", taskId)
     End Sub
 
+    <Fact> Public Sub AttributesAreSavedSearchedAndDeletedAndTheChangeAuditShowsThem()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Attribute change"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "Attributes")
+
+        ' The harmless mistake: no attribute named or picked.
+        Assert.Contains("Please specify an Attribute", Message(s.PostBack("ChangeAttributes.aspx", Fields("Attribute", ""), "SaveAttribute")))
+
+        ' A predefined name and value picked from the lists, and one typed in.
+        Dim page = s.PostBack("ChangeAttributes.aspx", Fields("AttributesList", "Environment"), eventTarget:="AttributesList")
+        Assert.Contains("Production", Options(page, "ValuesList"))
+        Dim value = Regex.Match(page, "<option value=""([^""]*)"">Production<").Groups(1).Value
+        page = s.PostBack("ChangeAttributes.aspx", Fields("ValuesList", value), eventTarget:="ValuesList")
+        Assert.Equal("Production", Field(page, "AttributeValueTextBox"))
+        s.PostBack("ChangeAttributes.aspx", Nothing, "SaveAttribute")
+        s.PostBack("ChangeAttributes.aspx", Fields("AttributesList", " ", "Attribute", "Backout Plan", "AttributeValueTextBox", "Restore VM snapshot"), "SaveAttribute")
+        Assert.Equal("Production", Scalar("SELECT AttributeValue FROM Attribute WHERE EAModule = 'Change' AND EAModuleID = @p0 AND Attribute = 'Environment'", changeId))
+        Dim id = Scalar("SELECT AttributeID FROM Attribute WHERE EAModule = 'Change' AND EAModuleID = @p0 AND Attribute = 'Backout Plan'", changeId)
+        Assert.NotEqual("", id)
+
+        ' Searched: only the matching attribute is listed.
+        Dim found = s.PostBack("ChangeAttributes.aspx", Fields("Attribute", "Backout", "AttributeValueTextBox", ""), "Search")
+        Assert.Contains(">" & id & "<", found)
+        Assert.DoesNotContain("<td>Production</td>", found)
+
+        ' Deleted after Yes.
+        Dim chosen = s.PostBack("ChangeAttributes.aspx", Nothing, eventTarget:=LinkTarget(found, id))
+        Assert.Equal(id, Field(chosen, "DBID"))
+        Assert.Contains("Are you sure?", s.PostBack("ChangeAttributes.aspx", Nothing, "DeleteAttribute"))
+        s.PostBack("ChangeAttributes.aspx", Nothing, "Yes")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Attribute WHERE AttributeID = @p0", CInt(id)))
+
+        ' The change's audit page shows what was done.
+        Dim audit = s.PostBack("ChangeAttributes.aspx", Nothing, "Audit")
+        Assert.EndsWith("/ChangeAudit.aspx", s.Url.AbsolutePath)
+        Assert.Contains("Backout Plan", audit)
+        Assert.Contains("Restore VM snapshot", audit)
+        Assert.Contains("Environment", audit)
+    End Sub
+
 #End Region
 
 End Class
