@@ -40,9 +40,6 @@ On Error GoTo cmd_Error
 
         Dim ChangeID As Object
 
-        ' Only the exact string "False" stops the page. A missing Tracing value is not equal to
-        ' "False" under late-bound comparison, so the page still runs.
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         ' Contact logins may not view audits and are sent back to their console page.
         If (Session("LoginType") = "Contact") Or (Session("LoginType") = "LDAP-Contact") Then
@@ -433,7 +430,6 @@ ExitPage:
     ''' </summary>
     Private Sub Logout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logout.Click
 
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         Session.Abandon()
         Response.Redirect("Login.aspx")
@@ -452,7 +448,6 @@ ExitPage:
 
     Private Sub ChangeSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChangeSettings.Click
 
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         Response.Redirect("ChangeProfile.aspx")
 
@@ -489,7 +484,6 @@ ExitPage:
     Public Sub BindData()
         On Error GoTo cmd_Error
 
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         Dim MyDataset As New DataSet
         Dim cmd_ColAuditDesc, cmd_ColAuditDate, cmd_ColBeforeValue, cmd_ColAfterValue As BoundColumn
@@ -604,7 +598,6 @@ ExitPage:
 
     Private Sub ChangePassword_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChangePassword.Click
 
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         Response.Redirect("ChangePassword.aspx")
 
@@ -614,7 +607,6 @@ ExitPage:
 
 
     Private Sub Finances_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Finances.Click
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         Response.Redirect("ChangeFinance.aspx")
 
@@ -624,7 +616,6 @@ ExitPage:
 
 
     Private Sub Associations_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Associations.Click
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         Response.Redirect("ChangeAssociations.aspx")
 
@@ -634,7 +625,6 @@ ExitPage:
 
 
     Private Sub Attachments_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Attachments.Click
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         Response.Redirect("ChangeAttachments.aspx")
 
@@ -644,7 +634,6 @@ ExitPage:
 
 
     Private Sub Audit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Audit.Click
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         ' Redirects back to this same page, which reloads the audit list and every count from
         ' scratch.
@@ -656,7 +645,6 @@ ExitPage:
 
 
     Private Sub Search_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Search.Click
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         Response.Redirect("ChangeSearch.aspx")
 
@@ -666,7 +654,6 @@ ExitPage:
 
 
     Private Sub Change_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Change.Click
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         Response.Redirect("Change.aspx")
 
@@ -676,7 +663,6 @@ ExitPage:
 
 
     Private Sub ImpactedAreas_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImpactedAreas.Click
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         Response.Redirect("ChangeImpactedAreas.aspx")
 
@@ -686,7 +672,6 @@ ExitPage:
 
 
     Private Sub Task_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Task.Click
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         Response.Redirect("ChangeTasks.aspx")
 
@@ -696,7 +681,6 @@ ExitPage:
 
 
     Private Sub Approvals_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Approvals.Click
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         Response.Redirect("ChangeApprovals.aspx")
 
@@ -706,7 +690,6 @@ ExitPage:
 
 
     Private Sub Worklogs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Worklogs.Click
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         Response.Redirect("ChangeWorklog.aspx")
 
@@ -715,7 +698,6 @@ ExitPage:
     End Sub
 
     Private Sub ChangeConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChangeConsole.Click
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         Response.Redirect("ChangeConsole.aspx")
 
@@ -725,7 +707,6 @@ ExitPage:
 
 
     Private Sub CreateNewChange_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CreateNewChange.Click
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         ' The string "True" in StartNewChange is set just before moving to Change.aspx.
         Session.Remove("StartNewChange")
@@ -738,7 +719,6 @@ ExitPage:
 
 
     Private Sub CreateNewTask_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CreateNewTask.Click
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         ' The string "True" in StartNewTask is set just before moving to Task.aspx.
         Session.Remove("StartNewTask")
@@ -758,7 +738,6 @@ ExitPage:
 
     Protected Sub Attributes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Attributes.Click
 
-        If Session("Tracing") = "False" Then GoTo ExitPage
 
         Response.Redirect("ChangeAttributes.aspx")
 

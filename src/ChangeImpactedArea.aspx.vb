@@ -9,7 +9,6 @@ Partial Public Class ChangeImpactedAreas
     Private Sub ClearFields()
         On Error GoTo PROC_ERR
 
-        If Session("Tracing") = "False" Then GoTo PROC_EXIT
 
         DBID.Text = ""
         Description.Text = ""
@@ -52,7 +51,6 @@ PROC_ERR:
     Private Sub DeleteImpactedArea_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteImpactedArea.Click
         On Error GoTo PROC_ERR
 
-        If Session("Tracing") = "False" Then GoTo PROC_EXIT
 
         ' The selection check runs before the login check, so an empty ID shows the message even
         ' after the session has expired.
@@ -98,7 +96,6 @@ PROC_ERR:
         Dim BizObject
         On Error GoTo PROC_ERR
 
-        If Session("Tracing") = "False" Then GoTo PROC_EXIT
 
         If Session("LoggedIn") Is Nothing Then
             Response.Redirect("Login.aspx?SessionTimeout=True")
@@ -138,7 +135,6 @@ PROC_ERR:
     Private Sub No_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles No.Click
         On Error GoTo PROC_ERR
 
-        If Session("Tracing") = "False" Then GoTo PROC_EXIT
 
         If Session("LoggedIn") Is Nothing Then
             Response.Redirect("Login.aspx?SessionTimeout=True")
@@ -165,7 +161,6 @@ PROC_ERR:
     Private Sub SaveImpactedArea_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveImpactedArea.Click
         On Error GoTo PROC_ERR
 
-        If Session("Tracing") = "False" Then GoTo PROC_EXIT
 
         If Session("LoggedIn") Is Nothing Then
             Response.Redirect("Login.aspx?SessionTimeout=True")
