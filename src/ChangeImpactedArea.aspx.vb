@@ -76,7 +76,6 @@ PROC_ERR:
         Yes.Visible = True
         No.Visible = True
 
-        ClearDirtyData()
 PROC_EXIT:
         Exit Sub
 

@@ -317,6 +317,42 @@ Public Class ChangeTests
         Assert.Contains("Environment", audit)
     End Sub
 
+    <Fact> Public Sub FinanceLinesAndImpactedAreasAreSavedAndDeleted()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Costed change"))
+        OpenChange(s, changeId)
+
+        ' Finance: the harmless mistake (an amount that is no number), a line saved, then deleted after Yes.
+        Dim page = s.PostBack("Change.aspx", Nothing, "Finances")
+        Assert.Contains("Hardware", Options(page, "CostCategory"))
+        Dim line = Fields("Description", "New disks", "CostAmount", "1200.50", "CostDate", "12/14/2026", "CostCategory", "Hardware", "CostType", "Purchase",
+                          "CostTerm", "One-Time", "BudgetCode", "BUD-100", "AccountingCode", "ACC-100", "CostCenterCode", "CC-10", "PONumber", "PO-77", "UnitPrice", "600.25", "Currency", "USD")
+        Dim bad = New Dictionary(Of String, String)(line)
+        bad("CostAmount") = "lots"
+        Assert.Contains("Cost Amount is not a Number", Message(s.PostBack("ChangeFinance.aspx", bad, "SaveFinance")))
+        Dim listed = s.PostBack("ChangeFinance.aspx", line, "SaveFinance")
+        Dim financeId = Scalar("SELECT FinanceID FROM Finance WHERE EAModule = 'Change' AND EAModuleID = @p0", changeId)
+        Assert.Equal("New disks 1200.50 Hardware", Scalar("SELECT Description || ' ' || CostAmount || ' ' || CostCategory FROM Finance WHERE FinanceID = @p0", CInt(financeId)))
+        Assert.Equal(financeId, Field(s.PostBack("ChangeFinance.aspx", Nothing, eventTarget:=LinkTarget(listed, financeId)), "DBID"))
+        Assert.Contains("Are you sure?", s.PostBack("ChangeFinance.aspx", Nothing, "RemoveFinance"))
+        s.PostBack("ChangeFinance.aspx", Nothing, "Yes")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Finance WHERE FinanceID = @p0", CInt(financeId)))
+
+        ' Impacted area: the harmless mistake (nothing picked), an area saved, then deleted after Yes.
+        page = s.PostBack("ChangeFinance.aspx", Nothing, "ImpactedAreas")
+        Assert.EndsWith("/ChangeImpactedAreas.aspx", s.Url.AbsolutePath)
+        Assert.Contains("<script language=""vbscript"">MsgBox", s.PostBack("ChangeImpactedAreas.aspx", Fields("Description", "Nothing picked"), "SaveImpactedArea"))
+        Dim company = Regex.Match(page, "<option value=""([^""]*)"">Acme Corp<").Groups(1).Value
+        s.PostBack("ChangeImpactedAreas.aspx", Fields("Company", company), eventTarget:="Company")
+        listed = s.PostBack("ChangeImpactedAreas.aspx", Fields("Company", company, "Description", "Mail users", "Status", "Impacted"), "SaveImpactedArea")
+        Dim areaId = Scalar("SELECT ImpactedAreaID FROM ImpactedArea WHERE EAModule = 'Change' AND EAModuleID = @p0", changeId)
+        Assert.Equal("Acme Corp Mail users", Scalar("SELECT Company || ' ' || Description FROM ImpactedArea WHERE ImpactedAreaID = @p0", CInt(areaId)))
+        Assert.Equal(areaId, Field(s.PostBack("ChangeImpactedAreas.aspx", Nothing, eventTarget:=LinkTarget(listed, areaId)), "DBID"))
+        Assert.Contains("Are you sure?", s.PostBack("ChangeImpactedAreas.aspx", Nothing, "DeleteImpactedArea"))
+        s.PostBack("ChangeImpactedAreas.aspx", Nothing, "Yes")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM ImpactedArea WHERE ImpactedAreaID = @p0", CInt(areaId)))
+    End Sub
+
 #End Region
 
 End Class
