@@ -1,0 +1,358 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+''' <summary>Issue 8: changes and tasks, their tabs, the change console, change and task search, risk levels.</summary>
+Public Class ChangeTests
+
+#Region " Helpers "
+
+    Private Shared Function Field(html As String, name As String) As String
+        Dim tag = Regex.Match(html, "<input\b[^>]*\bname=""" & Regex.Escape(name) & """[^>]*>").Value
+        Dim m = Regex.Match(tag, "\bvalue=""([^""]*)""")
+        Return If(m.Success, Net.WebUtility.HtmlDecode(m.Groups(1).Value), "")
+    End Function
+
+    Private Shared Function Options(html As String, name As String) As List(Of String)
+        Dim m = Regex.Match(html, "<select\b[^>]*\bname=""" & Regex.Escape(name) & """[^>]*>(.*?)</select>", RegexOptions.Singleline)
+        Return Regex.Matches(m.Groups(1).Value, ">([^<]*)</option>").Cast(Of Match)().Select(Function(o) Net.WebUtility.HtmlDecode(o.Groups(1).Value)).ToList()
+    End Function
+
+    ''' <summary>The text of the page's MsgBox, "" when none.</summary>
+    Private Shared Function Message(html As String) As String
+        Return Regex.Match(html, "MsgBox\s+""\s*([^""]*)""").Groups(1).Value.Trim()
+    End Function
+
+    ''' <summary>The first value of a query as text, "" for NULL or no row.</summary>
+    Private Shared Function Scalar(sql As String, ParamArray args() As Object) As String
+        Dim v = WebSession.DbScalar(sql, args)
+        Return If(v Is Nothing OrElse IsDBNull(v), "", CStr(v))
+    End Function
+
+    ''' <summary>
+    ''' A logged-in session that, like a browser, sends a Referer (the tab pages read
+    ''' Request.UrlReferrer on first load).
+    ''' The tests log in as their own agent, a member of Administrators, so that other parts' tests
+    ''' logging admin out do not end these sessions.
+    ''' </summary>
+    Private Const Agent As String = "i8agent"
+
+    Private Shared Function LoggedIn() As WebSession
+        WebSession.DbScalar("INSERT INTO Agents (AgentID, AgentPassword, Name, FirstName, LastName, Language, EMailAddress) " &
+            "SELECT @p0, 'i8pass', 'I8 Agent', 'I8', 'Agent', 'English', 'i8agent@example.com' WHERE NOT EXISTS (SELECT 1 FROM Agents WHERE AgentID = @p0)", Agent)
+        WebSession.DbScalar("INSERT INTO GroupMembers (GroupID, AgentID) SELECT GroupID, @p0 FROM Groups WHERE GroupName = 'Administrators' ON CONFLICT DO NOTHING", Agent)
+        Dim s As New WebSession()
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        client.DefaultRequestHeaders.Referrer = New Uri(New Uri(WebSession.BaseUrl), "Console.aspx")
+        s.Login(Agent, "i8pass")
+        Return s
+    End Function
+
+    ''' <summary>The postback target of the first link (grid cell, LinkButton) showing this text.</summary>
+    Private Shared Function LinkTarget(html As String, text As String) As String
+        For Each m As Match In Regex.Matches(html, "__doPostBack\((?:'|&#39;)([^'&]*)(?:'|&#39;),(?:'|&#39;)(?:'|&#39;)\)""[^>]*>(.*?)</a>", RegexOptions.Singleline)
+            If Regex.Replace(m.Groups(2).Value, "<[^>]+>", "").Trim() = text Then Return m.Groups(1).Value
+        Next
+        Throw New Xunit.Sdk.XunitException("No link '" & text & "' on the page")
+    End Function
+
+    Private Shared Function Fields(ParamArray pairs() As String) As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For i = 0 To pairs.Length - 2 Step 2
+            d(pairs(i)) = pairs(i + 1)
+        Next
+        Return d
+    End Function
+
+    ''' <summary>Opens a change from the change search by its ID (Change.aspx, record locked).</summary>
+    Private Shared Function OpenChange(s As WebSession, id As Integer) As String
+        s.GetPage("ChangeSearch.aspx")
+        s.PostBack("ChangeSearch.aspx", Fields("ChangeID", CStr(id)), "ChangeIDLookup")
+        Return s.GetPage("Change.aspx")
+    End Function
+
+    ''' <summary>A new task, saved from the Task page reached by the change's Create Task button; returns its ID.</summary>
+    Private Shared Function NewTask(s As WebSession, changeId As Integer, summary As String) As Integer
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "CreateTask")
+        Dim html = s.PostBack("Task.aspx", TaskFields(changeId, summary), "SaveTask")
+        Return CInt(Field(html, "DBID"))
+    End Function
+
+    Private Shared Function TaskFields(changeId As Integer, summary As String) As Dictionary(Of String, String)
+        Return Fields("FirstName", "Ann", "LastName", "Lee", "Phone", "555-0101", "EMail", "ann@example.com", "Status", "New",
+                      "Summary", summary, "ChangeRequestID", CStr(changeId), "Implementor", Agent, "StartDate", "12/20/2026 10:00:00 PM")
+    End Function
+
+    Private Shared Function Unique(prefix As String) As String
+        Return prefix & " " & Guid.NewGuid().ToString("N").Substring(0, 8)
+    End Function
+
+    ''' <summary>A new change, categorised (product, version, platform) and scheduled, saved from the Change page; returns its ID.</summary>
+    Private Shared Function NewChange(s As WebSession, summary As String) As Integer
+        s.GetPage("Change.aspx")
+        s.PostBack("Change.aspx", New Dictionary(Of String, String) From {{"Product", "Email Service"}}, eventTarget:="Product")
+        s.PostBack("Change.aspx", New Dictionary(Of String, String) From {{"Version", "2.0"}}, eventTarget:="Version")
+        s.PostBack("Change.aspx", New Dictionary(Of String, String) From {{"Platform", "Linux"}}, eventTarget:="Platform")
+        Dim html = s.PostBack("Change.aspx", ChangeFields(summary), "SaveChange")
+        Return CInt(Field(html, "ChangeID"))
+    End Function
+
+    Private Shared Function ChangeFields(summary As String) As Dictionary(Of String, String)
+        Return New Dictionary(Of String, String) From {
+            {"FirstName", "Ann"}, {"LastName", "Lee"}, {"Phone", "555-0101"}, {"EMail", "ann@example.com"},
+            {"Status", "New"}, {"Summary", summary}, {"Priority", "2"}, {"Risk", "Low"}, {"Impact", "Minor"}, {"AssignedTo", Agent},
+            {"PlannedStartDate", "12/20/2026 10:00:00 PM"}, {"PlannedEndDate", "12/20/2026 11:30:00 PM"}}
+    End Function
+
+    ''' <summary>The postback target of a link in the change console's grid row of this change and comment.</summary>
+    Private Shared Function ConsoleLink(html As String, changeId As Integer, comment As String, text As String) As String
+        Dim grid = Regex.Match(html, "<table[^>]*id=""Datagrid1"".*?</table>", RegexOptions.Singleline).Value
+        For Each tr As Match In Regex.Matches(grid, "<tr.*?</tr>", RegexOptions.Singleline)
+            Dim cells = Regex.Matches(tr.Value, "<td[^>]*>(.*?)</td>", RegexOptions.Singleline).Cast(Of Match)().Select(Function(c) Regex.Replace(c.Groups(1).Value, "<[^>]+>", "").Trim()).ToList()
+            If cells.Count > 3 AndAlso cells(1) = CStr(changeId) AndAlso cells(2) = comment Then Return LinkTarget(tr.Value, text)
+        Next
+        Throw New Xunit.Sdk.XunitException("No console row for change " & changeId & ", " & comment)
+    End Function
+
+#End Region
+
+#Region " Jobs "
+
+    <Fact> Public Sub ChangeIsCreatedFoundChangedPrintedAndDeleted()
+        Dim s = LoggedIn()
+        Dim summary = Unique("Upgrade mail server")
+
+        ' The harmless mistake: an end date that is no date.
+        s.GetPage("Change.aspx")
+        Dim bad = ChangeFields(summary)
+        bad("PlannedEndDate") = "not a date"
+        Assert.Contains("Planned End Date is not a correct Date", Message(s.PostBack("Change.aspx", bad, "SaveChange")))
+
+        Dim id = NewChange(s, summary)
+        Assert.True(id > 0)
+        Assert.Equal("Email Service", Scalar("SELECT Tier1 FROM Change WHERE ChangeID = @p0", id))
+        Assert.NotEqual("", Scalar("SELECT PlannedStartDate FROM Change WHERE ChangeID = @p0", id))
+
+        ' Found by the search, by ID and under my changes.
+        s.GetPage("ChangeSearch.aspx")
+        Dim found = s.PostBack("ChangeSearch.aspx", New Dictionary(Of String, String) From {{"ChangeID", CStr(id)}}, "QuickSearch")
+        Assert.Contains("Displaying 1-1 of 1", found)
+        s.PostBack("ChangeSearch.aspx", New Dictionary(Of String, String) From {{"ChangeID", CStr(id)}}, "ChangeIDLookup")
+        Assert.EndsWith("/Change.aspx", s.Url.AbsolutePath)
+        Dim page = s.GetPage("Change.aspx")
+        Assert.Equal(CStr(id), Field(page, "ChangeID"))
+        s.GetPage("ChangeSearch.aspx")
+        Dim mine = s.PostBack("ChangeSearch.aspx", Nothing, eventTarget:="LinkButton2")
+        Assert.Contains(">" & id & "<", mine)
+
+        ' Changed.
+        s.GetPage("Change.aspx")
+        s.PostBack("Change.aspx", New Dictionary(Of String, String) From {{"Summary", summary & " (changed)"}}, "SaveChange")
+        Assert.Equal(summary & " (changed)", Scalar("SELECT Summary FROM Change WHERE ChangeID = @p0", id))
+
+        ' Printed: the Crystal stand-in's PDF names the change.
+        s.GetPage("Change.aspx")
+        Dim pdf = s.PostBack("Change.aspx", New Dictionary(Of String, String), "PrintChange")
+        Assert.StartsWith("%PDF", pdf)
+        Assert.Contains("ReportChangeID = " & id, pdf)
+
+        ' Deleted after Yes.
+        s.GetPage("Change.aspx")
+        Dim asked = s.PostBack("Change.aspx", Nothing, "DeleteChange")
+        Assert.Contains("Are you sure?", asked)
+        s.PostBack("Change.aspx", Nothing, "YesButton")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Change WHERE ChangeID = @p0", id))
+    End Sub
+
+    <Fact> Public Sub TaskIsCreatedUnderItsChangeFoundChangedOpenedUnlinkedAndDeleted()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Parent change"))
+        Dim summary = Unique("Child task")
+
+        ' The harmless mistake: a start date that is no date.
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "CreateTask")
+        Dim bad = TaskFields(changeId, summary)
+        bad("StartDate") = "soon"
+        Assert.Contains("Start Date is not a correct Date", Message(s.PostBack("Task.aspx", bad, "SaveTask")))
+
+        Dim id = NewTask(s, changeId, summary)
+        Assert.True(id > 0)
+        Assert.Equal("Change " & changeId, Scalar("SELECT EAModule || ' ' || EAModuleID FROM Task WHERE TaskID = @p0", id))
+
+        ' Found by the task search and opened from it; changed.
+        s.GetPage("TaskSearch.aspx")
+        Dim found = s.PostBack("TaskSearch.aspx", Fields("AdvancedSearchCriteria", "Summary = '" & summary & "'"), "QuickSearch")
+        Assert.Contains("Displaying 1-1 of 1", found)
+        Dim task = s.PostBack("TaskSearch.aspx", Nothing, eventTarget:=LinkTarget(found, CStr(id)))
+        Assert.Equal(CStr(id), Field(task, "DBID"))
+        s.PostBack("Task.aspx", Fields("Summary", summary & " (changed)"), "SaveTask")
+        Assert.Equal(summary & " (changed)", Scalar("SELECT Summary FROM Task WHERE TaskID = @p0", id))
+
+        ' Opened from its change's Tasks tab.
+        OpenChange(s, changeId)
+        Dim tasks = s.PostBack("Change.aspx", Nothing, "TasksButton")
+        task = s.PostBack("ChangeTasks.aspx", Nothing, eventTarget:=LinkTarget(tasks, CStr(id)))
+        Assert.Equal(CStr(id), Field(task, "DBID"))
+
+        ' Unlinked from its change (TaskChange: pick the row, Remove, Yes).
+        Dim parent = s.PostBack("Task.aspx", Nothing, "ChangeButton")
+        s.PostBack("TaskChange.aspx", Nothing, eventTarget:=LinkTarget(parent, "Remove"))
+        s.PostBack("TaskChange.aspx", Nothing, "RemoveTask")
+        s.PostBack("TaskChange.aspx", Nothing, "Yes")
+        Assert.Equal("", Scalar("SELECT EAModuleID FROM Task WHERE TaskID = @p0", id))
+
+        ' Deleted after Yes.
+        s.GetPage("TaskSearch.aspx")
+        found = s.PostBack("TaskSearch.aspx", Fields("AdvancedSearchCriteria", "TaskID = " & id), "QuickSearch")
+        s.PostBack("TaskSearch.aspx", Nothing, eventTarget:=LinkTarget(found, CStr(id)))
+        Assert.Contains("Are you sure?", s.PostBack("Task.aspx", Nothing, "DeleteTask"))
+        s.PostBack("Task.aspx", Nothing, "YesDeleteTaskButton")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Task WHERE TaskID = @p0", id))
+    End Sub
+
+    <Fact> Public Sub ApprovalsAreAddedDecidedFromTheConsoleAndDeleted()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Change to approve"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "ApprovalsButton")
+
+        ' The harmless mistake: no description.
+        s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on"), eventTarget:="IndividualApprover")
+        Assert.Contains("Please enter the Approval Description", Message(s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on", "ApproverName", Agent), "SaveApproval")))
+
+        ' One for an individual, one for a group.
+        s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on", "ApproverName", Agent, "Comments", "CAB sign-off", "Sequence", "1"), "SaveApproval")
+        s.PostBack("ChangeApprovals.aspx", Nothing, "ClearApproval")
+        s.PostBack("ChangeApprovals.aspx", Fields("GroupApproval", "on"), eventTarget:="GroupApproval")
+        Dim listed = s.PostBack("ChangeApprovals.aspx", Fields("GroupApproval", "on", "ApprovalGroup", "Administrators", "Comments", "Group review", "Sequence", "2"), "SaveApproval")
+        Assert.Equal("Individual " & Agent & " Pending Approval", Scalar("SELECT ApprovalType || ' ' || ApproverName || ' ' || Status FROM Approval WHERE EAModule = 'Change' AND EAModuleID = @p0 AND Comments = 'CAB sign-off'", changeId))
+        Assert.Equal("Group Administrators Pending Approval", Scalar("SELECT ApprovalType || ' ' || ApprovalGroup || ' ' || Status FROM Approval WHERE EAModule = 'Change' AND EAModuleID = @p0 AND Comments = 'Group review'", changeId))
+
+        ' Decided from the change console: approve one, reject the other.
+        s.GetPage("ChangeConsole.aspx")
+        Dim pending = s.PostBack("ChangeConsole.aspx", Nothing, "PendingApprovalsButton")
+        pending = s.PostBack("ChangeConsole.aspx", Nothing, eventTarget:=ConsoleLink(pending, changeId, "CAB sign-off", "Approve?"))
+        s.PostBack("ChangeConsole.aspx", Nothing, eventTarget:=ConsoleLink(pending, changeId, "Group review", "Reject?"))
+        Assert.Equal("Approved " & Agent, Scalar("SELECT Status || ' ' || DecidedBy FROM Approval WHERE EAModuleID = @p0 AND Comments = 'CAB sign-off'", changeId))
+        Assert.Equal("Rejected", Scalar("SELECT Status FROM Approval WHERE EAModuleID = @p0 AND Comments = 'Group review'", changeId))
+        Assert.Equal("Rejected", Scalar("SELECT ApprovalStatus FROM Change WHERE ChangeID = @p0", changeId))
+
+        ' Deleted after Yes.
+        Dim approvalId = Scalar("SELECT ApprovalID FROM Approval WHERE EAModuleID = @p0 AND Comments = 'CAB sign-off'", changeId)
+        OpenChange(s, changeId)
+        listed = s.PostBack("Change.aspx", Nothing, "ApprovalsButton")
+        Dim chosen = s.PostBack("ChangeApprovals.aspx", Nothing, eventTarget:=LinkTarget(listed, approvalId))
+        Assert.Equal(approvalId, Field(chosen, "DBID"))
+        Assert.Contains("Are you sure?", s.PostBack("ChangeApprovals.aspx", Nothing, "DeleteApproval"))
+        s.PostBack("ChangeApprovals.aspx", Nothing, "Yes")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Approval WHERE ApprovalID = @p0", CInt(approvalId)))
+    End Sub
+
+    ''' <summary>Worklog add (with the missing-comment mistake), change and delete on a worklog tab page.</summary>
+    Private Shared Sub WorklogRoundTrip(s As WebSession, page As String, table As String, idColumn As String, parentColumn As String, parentId As Integer)
+        Assert.Contains("Please enter the Worklog Comment", Message(s.PostBack(page, Fields("WorklogEntry", "", "WorklogDuration", "1.5"), "AddWorklog")))
+        Dim listed = s.PostBack(page, Fields("WorklogEntry", "Prepared server", "WorklogDuration", "1.5", "WorklogDate", "12/14/2026 9:00:00 AM"), "AddWorklog")
+        Dim id = Scalar("SELECT max(" & idColumn & ") FROM " & table & " WHERE " & parentColumn & " = @p0", parentId)
+        Assert.Equal("Prepared server 1.50", Scalar("SELECT Comments || ' ' || HoursWorked FROM " & table & " WHERE " & idColumn & " = @p0", CInt(id)))
+        s.PostBack(page, Nothing, eventTarget:=LinkTarget(listed, id))
+        listed = s.PostBack(page, Fields("WorklogEntry", "Prepared server and database"), "AddWorklog")
+        Assert.Equal("Prepared server and database", Scalar("SELECT Comments FROM " & table & " WHERE " & idColumn & " = @p0", CInt(id)))
+        s.PostBack(page, Nothing, eventTarget:=LinkTarget(listed, id))
+        Assert.Contains("Are you sure?", s.PostBack(page, Nothing, "DeleteWorklog"))
+        s.PostBack(page, Nothing, "Yes")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM " & table & " WHERE " & idColumn & " = @p0", CInt(id)))
+    End Sub
+
+    <Fact> Public Sub WorklogsAreAddedChangedAndDeletedOnChangeAndTask()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Worklog change"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "Worklogs")
+        WorklogRoundTrip(s, "ChangeWorklog.aspx", "ChangeWorkLog", "ChangeWorkLogID", "ChangeID", changeId)
+
+        Dim taskId = NewTask(s, changeId, Unique("Worklog task"))
+        s.PostBack("Task.aspx", Nothing, "Worklog")
+        WorklogRoundTrip(s, "TaskWorklog.aspx", "TaskWorkLog", "TaskWorkLogID", "TaskID", taskId)
+    End Sub
+
+    <Fact> Public Sub AttributesAreSavedSearchedAndDeletedAndTheChangeAuditShowsThem()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Attribute change"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "Attributes")
+
+        ' The harmless mistake: no attribute named or picked.
+        Assert.Contains("Please specify an Attribute", Message(s.PostBack("ChangeAttributes.aspx", Fields("Attribute", ""), "SaveAttribute")))
+
+        ' A predefined name and value picked from the lists, and one typed in.
+        Dim page = s.PostBack("ChangeAttributes.aspx", Fields("AttributesList", "Environment"), eventTarget:="AttributesList")
+        Assert.Contains("Production", Options(page, "ValuesList"))
+        Dim value = Regex.Match(page, "<option value=""([^""]*)"">Production<").Groups(1).Value
+        page = s.PostBack("ChangeAttributes.aspx", Fields("ValuesList", value), eventTarget:="ValuesList")
+        Assert.Equal("Production", Field(page, "AttributeValueTextBox"))
+        s.PostBack("ChangeAttributes.aspx", Nothing, "SaveAttribute")
+        s.PostBack("ChangeAttributes.aspx", Fields("AttributesList", " ", "Attribute", "Backout Plan", "AttributeValueTextBox", "Restore VM snapshot"), "SaveAttribute")
+        Assert.Equal("Production", Scalar("SELECT AttributeValue FROM Attribute WHERE EAModule = 'Change' AND EAModuleID = @p0 AND Attribute = 'Environment'", changeId))
+        Dim id = Scalar("SELECT AttributeID FROM Attribute WHERE EAModule = 'Change' AND EAModuleID = @p0 AND Attribute = 'Backout Plan'", changeId)
+        Assert.NotEqual("", id)
+
+        ' Searched: only the matching attribute is listed.
+        Dim found = s.PostBack("ChangeAttributes.aspx", Fields("Attribute", "Backout", "AttributeValueTextBox", ""), "Search")
+        Assert.Contains(">" & id & "<", found)
+        Assert.DoesNotContain("<td>Production</td>", found)
+
+        ' Deleted after Yes.
+        Dim chosen = s.PostBack("ChangeAttributes.aspx", Nothing, eventTarget:=LinkTarget(found, id))
+        Assert.Equal(id, Field(chosen, "DBID"))
+        Assert.Contains("Are you sure?", s.PostBack("ChangeAttributes.aspx", Nothing, "DeleteAttribute"))
+        s.PostBack("ChangeAttributes.aspx", Nothing, "Yes")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Attribute WHERE AttributeID = @p0", CInt(id)))
+
+        ' The change's audit page shows what was done.
+        Dim audit = s.PostBack("ChangeAttributes.aspx", Nothing, "Audit")
+        Assert.EndsWith("/ChangeAudit.aspx", s.Url.AbsolutePath)
+        Assert.Contains("Backout Plan", audit)
+        Assert.Contains("Restore VM snapshot", audit)
+        Assert.Contains("Environment", audit)
+    End Sub
+
+    <Fact> Public Sub FinanceLinesAndImpactedAreasAreSavedAndDeleted()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Costed change"))
+        OpenChange(s, changeId)
+
+        ' Finance: the harmless mistake (an amount that is no number), a line saved, then deleted after Yes.
+        Dim page = s.PostBack("Change.aspx", Nothing, "Finances")
+        Assert.Contains("Hardware", Options(page, "CostCategory"))
+        Dim line = Fields("Description", "New disks", "CostAmount", "1200.50", "CostDate", "12/14/2026", "CostCategory", "Hardware", "CostType", "Purchase",
+                          "CostTerm", "One-Time", "BudgetCode", "BUD-100", "AccountingCode", "ACC-100", "CostCenterCode", "CC-10", "PONumber", "PO-77", "UnitPrice", "600.25", "Currency", "USD")
+        Dim bad = New Dictionary(Of String, String)(line)
+        bad("CostAmount") = "lots"
+        Assert.Contains("Cost Amount is not a Number", Message(s.PostBack("ChangeFinance.aspx", bad, "SaveFinance")))
+        Dim listed = s.PostBack("ChangeFinance.aspx", line, "SaveFinance")
+        Dim financeId = Scalar("SELECT FinanceID FROM Finance WHERE EAModule = 'Change' AND EAModuleID = @p0", changeId)
+        Assert.Equal("New disks 1200.50 Hardware", Scalar("SELECT Description || ' ' || CostAmount || ' ' || CostCategory FROM Finance WHERE FinanceID = @p0", CInt(financeId)))
+        Assert.Equal(financeId, Field(s.PostBack("ChangeFinance.aspx", Nothing, eventTarget:=LinkTarget(listed, financeId)), "DBID"))
+        Assert.Contains("Are you sure?", s.PostBack("ChangeFinance.aspx", Nothing, "RemoveFinance"))
+        s.PostBack("ChangeFinance.aspx", Nothing, "Yes")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Finance WHERE FinanceID = @p0", CInt(financeId)))
+
+        ' Impacted area: the harmless mistake (nothing picked), an area saved, then deleted after Yes.
+        page = s.PostBack("ChangeFinance.aspx", Nothing, "ImpactedAreas")
+        Assert.EndsWith("/ChangeImpactedAreas.aspx", s.Url.AbsolutePath)
+        Assert.Contains("<script language=""vbscript"">MsgBox", s.PostBack("ChangeImpactedAreas.aspx", Fields("Description", "Nothing picked"), "SaveImpactedArea"))
+        Dim company = Regex.Match(page, "<option value=""([^""]*)"">Acme Corp<").Groups(1).Value
+        s.PostBack("ChangeImpactedAreas.aspx", Fields("Company", company), eventTarget:="Company")
+        listed = s.PostBack("ChangeImpactedAreas.aspx", Fields("Company", company, "Description", "Mail users", "Status", "Impacted"), "SaveImpactedArea")
+        Dim areaId = Scalar("SELECT ImpactedAreaID FROM ImpactedArea WHERE EAModule = 'Change' AND EAModuleID = @p0", changeId)
+        Assert.Equal("Acme Corp Mail users", Scalar("SELECT Company || ' ' || Description FROM ImpactedArea WHERE ImpactedAreaID = @p0", CInt(areaId)))
+        Assert.Equal(areaId, Field(s.PostBack("ChangeImpactedAreas.aspx", Nothing, eventTarget:=LinkTarget(listed, areaId)), "DBID"))
+        Assert.Contains("Are you sure?", s.PostBack("ChangeImpactedAreas.aspx", Nothing, "DeleteImpactedArea"))
+        s.PostBack("ChangeImpactedAreas.aspx", Nothing, "Yes")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM ImpactedArea WHERE ImpactedAreaID = @p0", CInt(areaId)))
+    End Sub
+
+#End Region
+
+End Class
