@@ -1,6 +1,6 @@
 Imports System.Configuration.ConfigurationManager
 Imports System.Web.UI.WebControls
-Partial Class Component
+Partial Class c
     Inherits System.Web.UI.Page
     Private Sub SaveComponent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveComponent.Click
         If Session("Tracing") = "False" Then

@@ -1,5 +1,4 @@
 Imports System.Web.UI.WebControls
-Imports System.Web.HttpServerUtility
 Imports System.Web.UI
 Imports System.Web
 
