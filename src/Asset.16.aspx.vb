@@ -40,7 +40,7 @@ Partial Public Class Asset
         ' The blank first entry carries value 0, the same ID that marks an unassigned entry.
         BusinessUnit.Items.Item(0).Value = 0
         CountRecords = 0
-        MyBiz = Server.CreateObject("EasyAccess.biz")
+        MyBiz = CreateObject("EasyAccess.biz")
         rs = MyBiz.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", WhereClause, 9999, "BusinessUnitName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         If Not rs.EOF Then
             rs.MoveFirst()
@@ -74,7 +74,7 @@ Partial Public Class Asset
         AssetSite.Items.Item(0).Text = " "
         AssetSite.Items.Item(0).Value = 0
         CountRecords = 0
-        MyBiz = Server.CreateObject("EasyAccess.biz")
+        MyBiz = CreateObject("EasyAccess.biz")
         rs = MyBiz.EAGet("Site", "SiteID, SiteName", WhereClause, 9999, "SiteName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         If Not rs.EOF Then
             rs.MoveFirst()
@@ -105,7 +105,7 @@ Partial Public Class Asset
         Organization.Items.Item(0).Text = " "
         Organization.Items.Item(0).Value = 0
         CountRecords = 0
-        MyBiz = Server.CreateObject("EasyAccess.biz")
+        MyBiz = CreateObject("EasyAccess.biz")
         rs = MyBiz.EAGet("Organization", "OrganizationID, OrganizationName", WhereClause, 9999, "OrganizationName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         If Not rs.EOF Then
             rs.MoveFirst()
@@ -136,7 +136,7 @@ Partial Public Class Asset
         Department.Items.Item(0).Text = " "
         Department.Items.Item(0).Value = 0
         CountRecords = 0
-        MyBiz = Server.CreateObject("EasyAccess.biz")
+        MyBiz = CreateObject("EasyAccess.biz")
         rs = MyBiz.EAGet("Department", "DepartmentID, DepartmentName", WhereClause, 9999, "DepartmentName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         If Not rs.EOF Then
             rs.MoveFirst()
@@ -170,7 +170,7 @@ Partial Public Class Asset
             End If
             ' The empty entry lets the assignee be cleared.
             AssignedTo.Items.Add("")
-            MyBiz = Server.CreateObject("EasyAccess.biz")
+            MyBiz = CreateObject("EasyAccess.biz")
             ' Contacts are ordered by ContactID so that repeated IDs come next to each other.
             rs = MyBiz.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Company.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If Not rs.EOF Then

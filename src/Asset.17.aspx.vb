@@ -47,7 +47,7 @@ Partial Public Class Asset
             strWhere = strWhere & " and BusinessUnitName = '" & Replace(Me.BusinessUnit.SelectedItem.Text, "'", "''") & "'"
         End If
         lIndex = 0
-        oBiz = Server.CreateObject("EasyAccess.biz")
+        oBiz = CreateObject("EasyAccess.biz")
         With oBiz
             oRst = .EAGet("Site", "SiteName", strWhere, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End With
@@ -65,7 +65,7 @@ Partial Public Class Asset
         oRst.Close()
         oBiz = Nothing
         lIndex = 0
-        oBiz = Server.CreateObject("EasyAccess.biz")
+        oBiz = CreateObject("EasyAccess.biz")
         With oBiz
             oRst = .EAGet("Organization", "OrganizationID, OrganizationName", strWhere, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End With
@@ -84,7 +84,7 @@ Partial Public Class Asset
         oRst.Close()
         oBiz = Nothing
         lIndex = 0
-        oBiz = Server.CreateObject("EasyAccess.biz")
+        oBiz = CreateObject("EasyAccess.biz")
         With oBiz
             oRst = .EAGet("Department", "DepartmentID, DepartmentName", strWhere, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End With
@@ -113,7 +113,7 @@ Partial Public Class Asset
                 AssignedTo.Items.Add(strCurrent)
             End If
             AssignedTo.Items.Add("")
-            oBiz = Server.CreateObject("EasyAccess.biz")
+            oBiz = CreateObject("EasyAccess.biz")
             With oBiz
                 oRst = .EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Me.Company.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End With

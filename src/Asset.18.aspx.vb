@@ -61,7 +61,7 @@ Partial Public Class Asset
         Organization.Items.Item(0).Value = 0
 
         rsRecordCount = 0
-        conx = Server.CreateObject("EasyAccess.biz")
+        conx = CreateObject("EasyAccess.biz")
         ' Organizations, departments and contacts all share one filter string, with 9999 rows at
         ' most.
         rs = conx.EAGet("Organization", "OrganizationID, OrganizationName", sCriteria, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -90,7 +90,7 @@ Partial Public Class Asset
         Me.Department.Items.Add(New ListItem("", ""))
 
         rsRecordCount = 0
-        conx = Server.CreateObject("EasyAccess.biz")
+        conx = CreateObject("EasyAccess.biz")
         rs = conx.EAGet("Department", "DepartmentID, DepartmentName", sCriteria, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then
             rs.MoveFirst()
@@ -124,7 +124,7 @@ Partial Public Class Asset
             End If
             AssignedTo.Items.Add("")
 
-            conx = Server.CreateObject("EasyAccess.biz")
+            conx = CreateObject("EasyAccess.biz")
             rs = conx.EAGet("Contact", "ContactID", sCriteria, 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -204,7 +204,7 @@ BarErrorHandler:
         Me.Department.Items.Item(0).Value = 0
 
         rsRecordCount = 0
-        conx = Server.CreateObject("EasyAccess.biz")
+        conx = CreateObject("EasyAccess.biz")
         rs = conx.EAGet("Department", "DepartmentID, DepartmentName", sCriteria, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then
             rs.MoveFirst()
@@ -234,7 +234,7 @@ BarErrorHandler:
             End If
             AssignedTo.Items.Add("")
 
-            conx = Server.CreateObject("EasyAccess.biz")
+            conx = CreateObject("EasyAccess.biz")
             rs = conx.EAGet("Contact", "ContactID", sCriteria, 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()

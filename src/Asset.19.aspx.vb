@@ -97,7 +97,7 @@ Partial Public Class Asset
             ' the saved one stays selected.
             AssignedTo.Items.Add("")
 
-            j = Server.CreateObject("EasyAccess.biz")
+            j = CreateObject("EasyAccess.biz")
             ' ContactID is both the selected column and the list text, so each item's text and
             ' value are the contact ID. The "ContactID Asc" order is what makes duplicate IDs
             ' adjacent for the check below.
@@ -312,7 +312,7 @@ ErrorTrap:
 
             ' Retrieve and populate StatusReason here
             intItems = 0
-            j = Server.CreateObject("EasyAccess.biz")
+            j = CreateObject("EasyAccess.biz")
             ' Reasons are limited to the chosen status and to the Asset module, sorted
             ' alphabetically.
             objStatusReason = j.EAGet("StatusReason", "Reason", "Status = '" & Replace(strStatus, "'", "''") & "' AND EAModule = 'Asset'", 9999, "Reason Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -395,7 +395,7 @@ ErrorTrap:
 
             ' Retrieve and populate AssetType here
             intItems = 0
-            j = Server.CreateObject("EasyAccess.biz")
+            j = CreateObject("EasyAccess.biz")
             ' Types are limited to the chosen class and to the Asset module, sorted
             ' alphabetically.
             objAssetType = j.EAGet("Type", "Type", "Class = '" & Replace(strAssetClass, "'", "''") & "' AND EAModule = 'Asset'", 9999, "Type Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)

@@ -190,7 +190,7 @@ NoErrorHandler:
         ' An empty or blank code triggers no lookup and leaves CostCenterName unchanged.
         If Not IsNothing(CostCenterCode.SelectedItem) And Trim(passedChildText) <> "" Then
             iCostCode = 0
-            oRemoteObject = Server.CreateObject("EasyAccess.biz")
+            oRemoteObject = CreateObject("EasyAccess.biz")
             ' Single quotes are doubled so the code can sit inside a SQL string literal. Only rows
             ' for the Asset module match.
             rs = oRemoteObject.EASelect("Select Distinct CostCenterName " & _
@@ -236,7 +236,7 @@ NoErrorHandler:
 
         If Not IsNothing(CostCenterName.SelectedItem) And Trim(passedChildText) <> "" Then
             iCostName = 0
-            oRemoteObject = Server.CreateObject("EasyAccess.biz")
+            oRemoteObject = CreateObject("EasyAccess.biz")
             ' This is the reverse lookup of the handler above. It also overwrites item 0, so with
             ' rows sorted by code ascending, the highest code is the one that remains.
             rs = oRemoteObject.EAGet("CostCenter", "CostCenterCode", "CostCenterName = '" & Replace(passedChildText, "'", "''") & "'", 9999, "CostCenterCode Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
@@ -277,7 +277,7 @@ NoErrorHandler:
 
         If Not IsNothing(CostCategory.SelectedItem) And Trim(passedChildText) <> "" Then
             iCostType = 0
-            oRemoteObject = Server.CreateObject("EasyAccess.biz")
+            oRemoteObject = CreateObject("EasyAccess.biz")
             rs = oRemoteObject.EAGet("CostCategorization", "Type", "Category = '" & Replace(passedChildText, "'", "''") & "'", 9999, "Type  Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()

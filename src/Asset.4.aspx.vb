@@ -135,7 +135,7 @@ Inherits System.Web.UI.Page
         If AssignedTo.Items.Count < 1 Then
             AssignedTo.Items.Add("")
             AssignedTo.Items.Add("")
-            tempObj = Server.CreateObject("EasyAccess.biz")
+            tempObj = CreateObject("EasyAccess.biz")
             rs = tempObj.EAGet("Contact", "ContactID", "1=1", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rs.EOF = False Then
                 rs.MoveFirst()
@@ -152,7 +152,7 @@ Inherits System.Web.UI.Page
         If AssetClass.Items.Count < 1 Then
             AssetClass.Items.Add("")
             AssetClass.Items.Add("")
-            tempObj = Server.CreateObject("EasyAccess.biz")
+            tempObj = CreateObject("EasyAccess.biz")
             rs = tempObj.EAGet("Class", "Class", "EAModule='Asset'", 9999, "Class", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rs.EOF = False Then
                 rs.MoveFirst()
@@ -175,7 +175,7 @@ Inherits System.Web.UI.Page
         If BackupAssetID.Items.Count < 1 Then
             BackupAssetID.Items.Add("")
             BackupAssetID.Items.Add("")
-            tempObj = Server.CreateObject("EasyAccess.biz")
+            tempObj = CreateObject("EasyAccess.biz")
             ' Only assets with AssetID above 0 are offered as backups.
             rs = tempObj.EAGet("Asset", "Asset", "AssetID > 0", 9999, "Asset", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rs.EOF = False Then
@@ -246,7 +246,7 @@ Inherits System.Web.UI.Page
             BusinessUnit.Items(0).Value = 0
             FoundRowCount = 0
             ' Populate BusinessUnit List
-            tempobj = Server.CreateObject("EasyAccess.biz")
+            tempobj = CreateObject("EasyAccess.biz")
             ' Only business units not tied to any company are listed at first. The list narrows by
             ' company once a record loads.
             rs = tempobj.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", _
@@ -286,7 +286,7 @@ Inherits System.Web.UI.Page
             AssetSite.Items(0).Value = 0
             FoundRowCount = 0
             ' Populate Site List
-            tempobj = Server.CreateObject("EasyAccess.biz")
+            tempobj = CreateObject("EasyAccess.biz")
             ' Each level starts with entries tied to no parent level at all: sites with no unit or
             ' company, organizations with no site, unit or company, and so on.
             rs = tempobj.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", _
@@ -318,7 +318,7 @@ Inherits System.Web.UI.Page
             Organization.Items(0).Value = 0
             FoundRowCount = 0
             ' Populate Organization List
-            tempobj = Server.CreateObject("EasyAccess.biz")
+            tempobj = CreateObject("EasyAccess.biz")
             rs = tempobj.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", _
                 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rs.EOF = False Then
@@ -348,7 +348,7 @@ Inherits System.Web.UI.Page
             Department.Items(0).Value = 0
             FoundRowCount = 0
             ' Populate Department List
-            tempobj = Server.CreateObject("EasyAccess.biz")
+            tempobj = CreateObject("EasyAccess.biz")
             rs = tempobj.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", _
                 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rs.EOF = False Then
@@ -372,7 +372,7 @@ Inherits System.Web.UI.Page
         End If
         If AssignedTo.Items.Count < 1 Then
             AssignedTo.Items.Add(" ")
-            tempObj = Server.CreateObject("EasyAccess.biz")
+            tempObj = CreateObject("EasyAccess.biz")
             If Session("LoginType") = "Contact" Then
                 rs = tempObj.getContactList("ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
@@ -563,7 +563,7 @@ Inherits System.Web.UI.Page
                 If BackupAssetID.Items.Count < 1 Then
                     BackupAssetID.Items.Add("")
                     BackupAssetID.Items.Add("")
-                    tempObj = Server.CreateObject("EasyAccess.biz")
+                    tempObj = CreateObject("EasyAccess.biz")
                     rs2 = tempObj.EAGet("Asset", "Asset", "AssetID > 0 and AssetID <> '" & DBID.Text & "'", 9999, "Asset", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If rs2.EOF = False Then
                         rs2.MoveFirst()
@@ -602,7 +602,7 @@ Inherits System.Web.UI.Page
                     'Process StatusReason
                     If Not IsNothing(StatusReason.SelectedItem) Then
                         If Not Trim(Company.SelectedItem.Text) = "" Then
-                            tempobj = Server.CreateObject("EasyAccess.biz")
+                            tempobj = CreateObject("EasyAccess.biz")
                             rs2 = tempobj.EAGet("StatusReason", "Reason", "EAModule = 'Asset' AND Status = '" & Replace(Status.SelectedItem.Value, "'", "''") & "'", 9999, "Reason Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             ' FoundRowCount starts at 1 here because the blank reason occupies
                             ' index 0. It is incremented after the add, so it points to the item
@@ -636,7 +636,7 @@ Inherits System.Web.UI.Page
                     AssetClass.SelectedIndex = AssetClass.Items.IndexOf(AssetClass.Items.FindByValue(rs.Fields("Class").Value))
                     If Not IsNothing(AssetClass.SelectedItem) Then
                         If Not Trim(AssetClass.SelectedItem.Text) = "" Then
-                            tempobj = Server.CreateObject("EasyAccess.biz")
+                            tempobj = CreateObject("EasyAccess.biz")
                             rs2 = tempobj.EAGet("Type", "Type", "EAModule = 'Asset' AND Class = '" & Replace(AssetClass.SelectedItem.Value, "'", "''") & "'", 9999, "Type Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             ' FoundRowCount starts at 1 because the blank type occupies index 0.
                             FoundRowCount = 1

@@ -184,7 +184,7 @@ Partial Public Class Asset
 
         p = 0
 
-        i = Server.CreateObject("EasyAccess.biz")
+        i = CreateObject("EasyAccess.biz")
         Dim j As Object, iRS As Recordset
         ' Only business units not tied to a company (CompanyID 0 or Null) are listed.
         j = i.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -219,7 +219,7 @@ Partial Public Class Asset
         AssetSite.Items(0).Value = 0
         p = 0
 
-        i = Server.CreateObject("EasyAccess.biz")
+        i = CreateObject("EasyAccess.biz")
         ' Only sites tied to neither a business unit nor a company are listed.
         j = i.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         iRS = j
@@ -251,7 +251,7 @@ Partial Public Class Asset
         Organization.Items(0).Value = 0
         p = 0
 
-        i = Server.CreateObject("EasyAccess.biz")
+        i = CreateObject("EasyAccess.biz")
         ' Only organizations tied to no site, business unit or company are listed.
         j = i.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         iRS = j
@@ -283,7 +283,7 @@ Partial Public Class Asset
         Department.Items(0).Value = 0
         p = 0
 
-        i = Server.CreateObject("EasyAccess.biz")
+        i = CreateObject("EasyAccess.biz")
         ' Only departments tied to no company, business unit, site or organization are listed.
         j = i.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         iRS = j
@@ -313,7 +313,7 @@ Partial Public Class Asset
         AssignedTo.Items.Add(" ")
 
         Dim y As Object
-        y = Server.CreateObject("EasyAccess.biz")
+        y = CreateObject("EasyAccess.biz")
 
         Dim z As RecordSet
         ' A Contact login sees only its own ID in the assignee list. Every other login type gets

@@ -49,7 +49,7 @@ Partial Public Class AssetAssociations
             ' The leading blank entry lets the lists start with no module chosen.
             EAModule.Items.Add(" ")
             AssociatedEAModule.Items.Add(" ")
-            MyObject = Server.CreateObject("EasyAccess.biz")
+            MyObject = CreateObject("EasyAccess.biz")
             ' One query of licensed modules (at most 100) fills both module lists, so the two
             ' lists always offer the same choices.
             MyRecordset = MyObject.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -91,7 +91,7 @@ Partial Public Class AssetAssociations
 
         If Status.Items.Count < 1 Then
             Status.Items.Add(" ")
-            MyObject = Server.CreateObject("EasyAccess.biz")
+            MyObject = CreateObject("EasyAccess.biz")
             MyRecordset = MyObject.getStatusList("Association", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If MyRecordset.EOF = False Then MyRecordset.MoveFirst()
 
@@ -120,7 +120,7 @@ Partial Public Class AssetAssociations
         ' The stored association loads only on the first request, so edits posted back are not
         ' overwritten by the saved record.
         If Not IsNothing(Session("RecordLockAssetAssociationID")) And Not IsPostBack = True Then
-            MyObject = Server.CreateObject("EasyAccess.biz")
+            MyObject = CreateObject("EasyAccess.biz")
             MyRecordset = MyObject.EAGet("Association", "*", "AssociationID =" & Val(Session("RecordLockAssetAssociationID")), 1, "AssociationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If MyRecordset.EOF = False Then MyRecordset.MoveFirst()
 

@@ -49,7 +49,7 @@ Partial Public Class AssetAssociations
             Session.Add("AssetAssociationSearchCriteria", "1=1")
             bIsValid = True
         Else
-            oBiz = Server.CreateObject("EasyAccess.biz")
+            oBiz = CreateObject("EasyAccess.biz")
             bIsValid = oBiz.CheckCriteria(sModule, PreSavedSearch, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             oBiz = Nothing

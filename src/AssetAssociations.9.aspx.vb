@@ -46,7 +46,7 @@ Partial Public Class AssetAssociations
             If EAModule.SelectedItem.Text = "TaskWorklog" Then
                 TempModule = "TaskWorkLog"
             End If
-            myBiz = Server.CreateObject("EasyAccess.biz")
+            myBiz = CreateObject("EasyAccess.biz")
             If Not CBool(myBiz.CheckCriteria(TempModule, TempSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " The Advanced Search Criteria is invalid. Please use valid SQL Where clause syntax.") & """, vbInformation, """ & Session("MsgBoxTitle") & """" & "</" & "script>"
                 Exit Sub
@@ -56,7 +56,7 @@ Partial Public Class AssetAssociations
         ' Checking to see if the criteria is unique
 
         rs = New Recordset
-        myBiz = Server.CreateObject("EasyAccess.biz")
+        myBiz = CreateObject("EasyAccess.biz")
         rs = myBiz.EAGet("SearchCriteria", _
                                         "CriteriaID", _
    "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') and " & _

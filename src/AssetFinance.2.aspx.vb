@@ -71,7 +71,7 @@ Dim myConnection As New ADODB.Recordset()
 'Retrieve Dropdown Options for this Module
 If CostCategory.Items.Count < 1 Then
             CostCategory.Items.Add("")
-    Dim oReportingVariable = Server.CreateObject("EasyAccess.biz")
+    Dim oReportingVariable = CreateObject("EasyAccess.biz")
     myConnection = oReportingVariable.EASelect("Select Distinct Category FROM CostCategorization where EAModule='Asset' ORDER BY Category ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
     If Not myConnection.EOF Then
         myConnection.MoveFirst()
@@ -88,7 +88,7 @@ End If
 
 If CostType.Items.Count < 1 Then
             CostType.Items.Add("")
-    Dim oReportingVariable = Server.CreateObject("EasyAccess.biz")
+    Dim oReportingVariable = CreateObject("EasyAccess.biz")
     myConnection = oReportingVariable.EASelect("Select Distinct Type FROM CostCategorization where EAModule='Asset' ORDER BY Type ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
     If Not myConnection.EOF Then
         myConnection.MoveFirst()
@@ -103,7 +103,7 @@ End If
 
 If CostCenterCode.Items.Count < 1 Then
             CostCenterCode.Items.Add("")
-    Dim oReportingVariable = Server.CreateObject("EasyAccess.biz")
+    Dim oReportingVariable = CreateObject("EasyAccess.biz")
     myConnection = oReportingVariable.EASelect("Select Distinct CostCenterCode FROM CostCenter where EAModule='Asset' ORDER BY CostCenterCode ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
     If Not myConnection.EOF Then
         myConnection.MoveFirst()
@@ -121,7 +121,7 @@ End If
 
 If CostCenterName.Items.Count < 1 Then
             CostCenterName.Items.Add("")
-    Dim oReportingVariable = Server.CreateObject("EasyAccess.biz")
+    Dim oReportingVariable = CreateObject("EasyAccess.biz")
     myConnection = oReportingVariable.EASelect("Select Distinct CostCenterName FROM CostCenter where EAModule='Asset' ORDER BY CostCenterName ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
     If Not myConnection.EOF Then
         myConnection.MoveFirst()
@@ -137,7 +137,7 @@ End If
 
 If BudgetCode.Items.Count < 1 Then
             BudgetCode.Items.Add("")
-    Dim oReportingVariable = Server.CreateObject("EasyAccess.biz")
+    Dim oReportingVariable = CreateObject("EasyAccess.biz")
     myConnection = oReportingVariable.EASelect("Select Distinct BudgetCode FROM BudgetCode where EAModule='Asset' ORDER BY BudgetCode ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
     If Not myConnection.EOF Then
         myConnection.MoveFirst()
@@ -154,7 +154,7 @@ End If
 
 If AccountingCode.Items.Count < 1 Then
             AccountingCode.Items.Add("")
-    Dim oReportingVariable = Server.CreateObject("EasyAccess.biz")
+    Dim oReportingVariable = CreateObject("EasyAccess.biz")
     myConnection = oReportingVariable.EASelect("Select Distinct AccountingCode FROM AccountingCode where EAModule='Asset' ORDER BY AccountingCode  ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
     If Not myConnection.EOF Then
         myConnection.MoveFirst()
@@ -170,7 +170,7 @@ End If
 
 If CostTerm.Items.Count < 1 Then
             CostTerm.Items.Add("")
-    Dim oReportingVariable = Server.CreateObject("EasyAccess.biz")
+    Dim oReportingVariable = CreateObject("EasyAccess.biz")
     ' Unlike the other lists, terms are not de-duplicated or sorted. They appear in the order the
     ' query returns them.
     myConnection = oReportingVariable.EASelect("Select CostTerm FROM CostTerm where EAModule='Asset'", Session("LoginType"), Session("LoginID"), Session.SessionID)

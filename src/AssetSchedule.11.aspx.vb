@@ -24,7 +24,7 @@ Partial Public Class AssetSchedule
                 BusinessUnit.Items(0).Text = " "
                 BusinessUnit.Items(0).Value = 0
                 i = 0
-                objScreen = Server.CreateObject("EasyAccess.biz")
+                objScreen = CreateObject("EasyAccess.biz")
                 Rs = objScreen.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not Rs.EOF Then
                     Rs.MoveFirst()
@@ -46,7 +46,7 @@ Partial Public Class AssetSchedule
                 ScheduleSite.Items(0).Text = " "
                 ScheduleSite.Items(0).Value = 0
                 i = 0
-                objScreen = Server.CreateObject("EasyAccess.biz")
+                objScreen = CreateObject("EasyAccess.biz")
                 Rs = objScreen.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not Rs.EOF Then
                     Rs.MoveFirst()
@@ -71,7 +71,7 @@ Partial Public Class AssetSchedule
                 Organization.Items(0).Text = " "
                 Organization.Items(0).Value = 0
                 i = 0
-                objScreen = Server.CreateObject("EasyAccess.biz")
+                objScreen = CreateObject("EasyAccess.biz")
                 Rs = objScreen.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not Rs.EOF Then
                     Rs.MoveFirst()
@@ -96,7 +96,7 @@ Partial Public Class AssetSchedule
                 Department.Items(0).Text = " "
                 Department.Items(0).Value = 0
                 i = 0
-                objScreen = Server.CreateObject("EasyAccess.biz")
+                objScreen = CreateObject("EasyAccess.biz")
                 Rs = objScreen.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not Rs.EOF Then
                     Rs.MoveFirst()
@@ -126,7 +126,7 @@ Partial Public Class AssetSchedule
                     BusinessUnit.Items(0).Text = " "
                     BusinessUnit.Items(0).Value = 0
                     i = 0
-                    objScreen = Server.CreateObject("EasyAccess.biz")
+                    objScreen = CreateObject("EasyAccess.biz")
                     Rs = objScreen.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyName = '" & Replace(Trim(Company.SelectedItem.Text), "'", "''") & "'", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If Not Rs.EOF Then
                         Rs.MoveFirst()
@@ -176,7 +176,7 @@ Partial Public Class AssetSchedule
         Tier1.Items.Add(" ")
         SQL = ""
         If Not IsNothing(Company.SelectedItem) Then
-            objScreen = Server.CreateObject("EasyAccess.biz")
+            objScreen = CreateObject("EasyAccess.biz")
             Rs = objScreen.EAGet("Categorizations", "Product", "(EAModule = 'Change' or EAModule = '' or EAModule is Null) And (Company = '" & Replace(Company.SelectedItem.Text, "'", "''") & "' or (Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))) Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not Rs.EOF Then
                 Rs.MoveFirst()
@@ -201,7 +201,7 @@ Partial Public Class AssetSchedule
             AssignedTo.Items.Clear()
             AssignedTo.Items.Add(ContactItem)
             AssignedTo.Items.Add(" ")
-            objScreen = Server.CreateObject("EasyAccess.biz")
+            objScreen = CreateObject("EasyAccess.biz")
             Rs = objScreen.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Company.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not Rs.EOF Then
                 Rs.MoveFirst()

@@ -42,7 +42,7 @@ Partial Public Class AssetSchedule
             ScheduleSite.Items.Item(0).Text = " "
             ScheduleSite.Items.Item(0).Value = 0
             lngCountSite = 0
-            rstCount = Server.CreateObject("EasyAccess.biz")
+            rstCount = CreateObject("EasyAccess.biz")
 
             ' Apostrophes are doubled so that a name such as O'Neil stays one SQL string
             ' literal. Results come back ordered by SiteName.
@@ -101,7 +101,7 @@ ErrorHandler:
             Organization.Items.Item(0).Text = " "
             Organization.Items.Item(0).Value = 0
             lngCountSite = 0
-            rstCount = Server.CreateObject("EasyAccess.biz")
+            rstCount = CreateObject("EasyAccess.biz")
 
             rst = rstCount.EAGet("Organization", "OrganizationID, OrganizationName", "SiteName = '" & Replace(Trim(strSite), "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rst.EOF Then
@@ -155,7 +155,7 @@ ErrorHandler:
             Me.Department.Items.Item(0).Text = " "
             Me.Department.Items.Item(0).Value = 0
             lngCountSite = 0
-            rstCount = Server.CreateObject("EasyAccess.biz")
+            rstCount = CreateObject("EasyAccess.biz")
 
             rst = rstCount.EAGet("Department", "DepartmentID, DepartmentName", "OrganizationName = '" & Replace(Trim(strOrganization), "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rst.EOF Then
@@ -209,7 +209,7 @@ ErrorHandler:
         AssignedTo.Items.Item(0).Text = " "
         If Not IsNothing(Me.Department.SelectedItem) And Not Trim(strDepartment) = "" Then
             lngCountSite = 0
-            rstCount = Server.CreateObject("EasyAccess.biz")
+            rstCount = CreateObject("EasyAccess.biz")
 
             ' Each level matches the selected name or a NULL. A contact not tied to a business
             ' unit, site, organization or department therefore shows for any choice at that

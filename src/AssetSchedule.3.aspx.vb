@@ -209,7 +209,7 @@ Partial Public Class AssetSchedule
             BusinessUnit.Items(0).Text = " "
             BusinessUnit.Items(0).Value = 0
             Counter = 0
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             objBizRecordset = objBiz.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not objBizRecordset.EOF Then
                 objBizRecordset.MoveFirst()
@@ -238,7 +238,7 @@ Partial Public Class AssetSchedule
             ScheduleSite.Items(0).Text = " "
             ScheduleSite.Items(0).Value = 0
             Counter = 0
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             objBizRecordset = objBiz.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not objBizRecordset.EOF Then
                 objBizRecordset.MoveFirst()
@@ -266,7 +266,7 @@ Partial Public Class AssetSchedule
             Organization.Items(0).Text = " "
             Organization.Items(0).Value = 0
             Counter = 0
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             objBizRecordset = objBiz.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not objBizRecordset.EOF Then
                 objBizRecordset.MoveFirst()
@@ -294,7 +294,7 @@ Partial Public Class AssetSchedule
             Department.Items(0).Text = " "
             Department.Items(0).Value = 0
             Counter = 0
-            objBiz = Server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             objBizRecordset = objBiz.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not objBizRecordset.EOF Then
                 objBizRecordset.MoveFirst()

@@ -97,7 +97,7 @@ Partial Class AssetSchedule
         BusinessUnit.Items(0).Text = " "
         BusinessUnit.Items(0).Value = 0
         Dim iBusinessUnitCount As Integer = 0
-        lobjBiz = Server.CreateObject("EasyAccess.biz")
+        lobjBiz = CreateObject("EasyAccess.biz")
         ' Company was just reset to blank, so only business units not tied to any company are
         ' listed (CompanyID 0 or Null).
         lrsBusinessUnit = lobjBiz.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -129,7 +129,7 @@ Partial Class AssetSchedule
         ScheduleSite.Items(0).Text = " "
         ScheduleSite.Items(0).Value = 0
         Dim iSiteCount As Integer = 0
-        lobjBiz = Server.CreateObject("EasyAccess.biz")
+        lobjBiz = CreateObject("EasyAccess.biz")
         ' A site is listed only when it has neither a business unit nor a company, matching the
         ' blank selections above.
         lrsScheduleSite = lobjBiz.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -158,7 +158,7 @@ Partial Class AssetSchedule
         Organization.Items(0).Text = " "
         Organization.Items(0).Value = 0
         Dim iOrganizationCount As Integer = 0
-        lobjBiz = Server.CreateObject("EasyAccess.biz")
+        lobjBiz = CreateObject("EasyAccess.biz")
         ' An organization is listed only when site, business unit and company are all unset.
         lrsOrganization = lobjBiz.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -186,7 +186,7 @@ Partial Class AssetSchedule
         Department.Items(0).Text = " "
         Department.Items(0).Value = 0
         Dim iDepartmentCount As Integer = 0
-        lobjBiz = Server.CreateObject("EasyAccess.biz")
+        lobjBiz = CreateObject("EasyAccess.biz")
         ' A department is listed only when all four parent levels are unset.
         lrsDepartment = lobjBiz.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -212,7 +212,7 @@ Partial Class AssetSchedule
         AssignedTo.Items.Clear()
         ' The blank entry added by text alone also gets " " as its value.
         AssignedTo.Items.Add(" ")
-        lobjBiz = Server.CreateObject("EasyAccess.biz")
+        lobjBiz = CreateObject("EasyAccess.biz")
 
         ' A Contact login may only assign to itself. Single quotes in the ID are doubled so it
         ' stays inside the quoted filter literal.

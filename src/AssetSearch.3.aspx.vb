@@ -127,7 +127,7 @@ Partial Public Class AssetSearch
         If AssetClass.Items.Count < 1 Then
             AssetClass.Items.Add("")
             AssetClass.Items.Add("")
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             rs = Obj.EAGet("Class", "Class", "EAModule='Asset'", 9999, "Class", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -142,7 +142,7 @@ Partial Public Class AssetSearch
         End If
         If AssetType.Items.Count < 1 Then
             AssetType.Items.Add(" ")
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             rs = Obj.EAGet("Type", "Type", "EAModule = 'Asset'", 9999, "Type Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -192,7 +192,7 @@ Partial Public Class AssetSearch
         End If
         If BackUpDropDown.Items.Count < 1 Then
             BackUpDropDown.Items.Add("")
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             rs = Obj.EAGet("Asset", "Asset", "AssetID > 0", 9999, "Asset", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -334,7 +334,7 @@ Partial Public Class AssetSearch
 
         If Not IsNothing(AdvancedSearchCriteria.Text) And Trim(AdvancedSearchCriteria.Text) <> "" Then
             SelectString = AdvancedSearchCriteria.Text & " and 1=2"
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             If Not Obj.CheckCriteria("Asset", SelectString, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " The Advanced Search Criteria is invalid. Please use standard SQL Where clause syntax.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub

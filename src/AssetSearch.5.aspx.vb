@@ -50,7 +50,7 @@ Partial Public Class AssetSearch
         'Check if the Advanced Search Criteria and PreSaved Search Criteria are valid
         If Not IsNothing(AdvancedSearchCriteria.Text) And Not Trim(AdvancedSearchCriteria.Text) = "" Then
             QuickSearchCriteria = AdvancedSearchCriteria.Text
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             If Not objBiz.CheckCriteria("Asset", QuickSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " The Advanced Search Criteria is invalid. Please using SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 BindData()  'change 365 - SessionLost
@@ -68,7 +68,7 @@ Partial Public Class AssetSearch
         'Check if the Advanced Search Criteria and PreSaved Search Criteria are valid
         If Not IsNothing(PreSavedCriteria.SelectedItem.Text) And Not Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
             PreSavedSearchCriteria = PreSavedCriteria.SelectedItem.Text
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
             If Not objBiz.CheckCriteria("Asset", PreSavedSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " The Advanced Search Criteria is invalid. Please using SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 BindData()  'change 365 - SessionLost
@@ -249,7 +249,7 @@ Partial Public Class AssetSearch
             NewSearchCriteria = strCriteria & " and 1=2"
 
 
-            objBiz = Server.CreateObject("EasyAccess.biz")
+            objBiz = CreateObject("EasyAccess.biz")
 
             If Not objBiz.CheckCriteria("Asset", NewSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Search Criteria is invalid. Please use Valid SQL Where clause syntax.  "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"

@@ -11,7 +11,7 @@ Partial Class AssetSearch
         'Checks to make sure the Keyword is valid
         If IsNothing(Session("AssetSearchTabCriteria")) = False AndAlso Trim(Session("AssetSearchTabCriteria")) <> "" Then
             Dim Criteria As String = Session("AssetSearchTabCriteria")
-            myBizObject = Server.CreateObject("EasyAccess.biz")
+            myBizObject = CreateObject("EasyAccess.biz")
             If Not CBool(myBizObject.CheckCriteria("Asset", Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  " & Chr(34) & " " & Application.Item(Session("Language") & " The Advanced Search Criteria is invalid. Please using SQL Where clause syntax.") & " " & Chr(34) & ", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
                 Exit Sub

@@ -155,7 +155,7 @@ ErrHandler:
 
         BusinessUnitCount = 0
 
-        obj = Server.CreateObject("EasyAccess.biz")
+        obj = CreateObject("EasyAccess.biz")
         ' Only business units not tied to any company (0 or Null) are listed, matching the Company
         ' list now having no selection.
         rs = obj.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -188,7 +188,7 @@ ErrHandler:
 
         SiteCount = 0
 
-        obj = Server.CreateObject("EasyAccess.biz")
+        obj = CreateObject("EasyAccess.biz")
         ' Each lower list is likewise limited to rows with no parent at every higher level, since
         ' all parents were just cleared.
         rs = obj.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -221,7 +221,7 @@ ErrHandler:
 
         OrganizationCount = 0
 
-        obj = Server.CreateObject("EasyAccess.biz")
+        obj = CreateObject("EasyAccess.biz")
         rs = obj.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then
             rs.MoveFirst()
@@ -250,7 +250,7 @@ ErrHandler:
 
         DepartmentCount = 0
 
-        obj = Server.CreateObject("EasyAccess.biz")
+        obj = CreateObject("EasyAccess.biz")
         rs = obj.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then
             rs.MoveFirst()
@@ -275,7 +275,7 @@ ErrHandler:
         'AssignedTo dropdown
         If AssignedTo.Items.Count < 1 Then
             AssignedTo.Items.Add(" ")
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
             ' A Contact login sees only its own ID in the list; other login types get every
             ' contact.
             If Session("LoginType") = "Contact" Then

@@ -52,9 +52,9 @@ Partial Class c
         AttachmentUNC = Session("AttachmentUNC")
         On Error Resume Next
         If Right$(AttachmentUNC, 1) = "\" Then
-            AttachmentUNC = AttachmentUNC & "Change" & DBID.Text
+            AttachmentUNC = AttachmentUNC & "Component" & DBID.Text
         Else
-            AttachmentUNC = AttachmentUNC & "\Change" & DBID.Text
+            AttachmentUNC = AttachmentUNC & "\Component" & DBID.Text
         End If
         Kill(AttachmentUNC & "\*.*")
         RmDir(AttachmentUNC)

@@ -29,7 +29,7 @@ Partial Public Class c
         If Not IsNothing(Department.SelectedItem) And Trim(strDepartment) <> "" Then
 
             intCount = 0
-            objGeneral = Server.CreateObject("EasyAccess.biz")
+            objGeneral = CreateObject("EasyAccess.biz")
             rstTemp = objGeneral.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(strCompany, "'", "''") & "' and (BusinessUnitName = '" & Replace(strBusinessUnit, "'", "''") & "' OR BusinessUnitName IS NULL )and (SiteName = '" & Replace(strSite, "'", "''") & "'OR SiteName IS NULL) and (OrganizationName = '" & Replace(strOrganization, "'", "''") & "' OR OrganizationName IS NULL) and (DepartmentName = '" & Replace(strDepartment, "'", "''") & "' OR DepartmentName IS NULL)", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rstTemp.EOF = False Then
                 rstTemp.MoveFirst()
@@ -77,7 +77,7 @@ End Sub
         If Not IsNothing(Status.SelectedItem) And Trim(strStatus) <> "" Then
 
             intCount = 0
-            objGeneral = Server.CreateObject("EasyAccess.biz")
+            objGeneral = CreateObject("EasyAccess.biz")
             rstTemp = objGeneral.EAGet("StatusReason", "Reason", "Status = '" & Replace(strStatus, "'", "''") & "' AND EAModule = 'Component'", 9999, "Reason Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rstTemp.EOF = False Then
                 rstTemp.MoveFirst()
@@ -125,7 +125,7 @@ End Sub
         If Not IsNothing(ComponentClass.SelectedItem) And Trim(strClass) <> "" Then
 
             intCount = 0
-            objGeneral = Server.CreateObject("EasyAccess.biz")
+            objGeneral = CreateObject("EasyAccess.biz")
             rstTemp = objGeneral.EAGet("Type", "Type", "Class = '" & Replace(strClass, "'", "''") & "' AND EAModule = 'Component'", 9999, "Type Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rstTemp.EOF = False Then
                 rstTemp.MoveFirst()
@@ -154,6 +154,10 @@ End Sub
 	Private Sub InitializeComponent()
 
 	End Sub
+
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Init
+        InitializeComponent()
+    End Sub
 
     Private Sub AssetConsole_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AssetConsole.Click
         Response.Redirect("AssetConsole.aspx")

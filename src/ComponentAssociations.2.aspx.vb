@@ -65,7 +65,7 @@ Partial Public Class ComponentAssociations
             ' filled from the same rows, so their items stay in the same order.
             EAModule.Items.Add(" ")
             AssociatedEAModule.Items.Add(" ")
-            objAssMgr = Server.CreateObject("EasyAccess.biz")
+            objAssMgr = CreateObject("EasyAccess.biz")
             rs = objAssMgr.EAGet("EAModule", "EAModule", "Status = 'Licensed'", 100, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not (rs.EOF) Then rs.MoveFirst()
             Do Until rs.EOF
@@ -101,7 +101,7 @@ Partial Public Class ComponentAssociations
         If (Status.Items.Count < 1) Then
 
             Status.Items.Add(" ")
-            objAssMgr = Server.CreateObject("EasyAccess.biz")
+            objAssMgr = CreateObject("EasyAccess.biz")
             rs = objAssMgr.getStatusList("Association", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not (rs.EOF) Then rs.MoveFirst()
@@ -130,7 +130,7 @@ Partial Public Class ComponentAssociations
 
         'If the form has lost its record lock then restore the controls to an uneditable state 
         If Not IsNothing(Session("RecordLockComponentAssociationID")) And Not Page.IsPostBack Then
-            objAssMgr = Server.CreateObject("EasyAccess.biz")
+            objAssMgr = CreateObject("EasyAccess.biz")
             rs = objAssMgr.EAGet("Association", "*", "AssociationID =" & CLng(Session("RecordLockComponentAssociationID")), 1, "AssociationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not (rs.EOF) Then rs.MoveFirst()
             If Not (rs.EOF) Then

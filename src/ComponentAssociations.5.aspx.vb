@@ -58,7 +58,7 @@ Partial Public Class ComponentAssociations
             Session.Add("ComponentAssociationSearchCriteria", "1=1")
             boolIsSearchCriteriaValid = True
         Else
-            objZero = Server.CreateObject("EasyAccess.biz")
+            objZero = CreateObject("EasyAccess.biz")
             boolIsSearchCriteriaValid = objZero.CheckCriteria(strModuleName, strGeneratedSearchCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             objZero = Nothing
             If boolIsSearchCriteriaValid = False Then

@@ -48,7 +48,7 @@ Partial Public Class ComponentAssociations
             End If
 
             'tests a non returning statement to see if syntax is ok
-            objEAHelper = Server.CreateObject("EasyAccess.biz")
+            objEAHelper = CreateObject("EasyAccess.biz")
 
             If Not objEAHelper.CheckCriteria(strSQLSyntax, strTestSQL, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " Advanced Search Criteria is invalid. Please use Valid SQL Where Clause Syntax.") & """, vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
@@ -60,7 +60,7 @@ Partial Public Class ComponentAssociations
         'Checking to see if criteria has already been saved
         recSearchCriteria = New ADODB.Recordset
 
-        objEAHelper = Server.CreateObject("EasyAccess.biz")
+        objEAHelper = CreateObject("EasyAccess.biz")
 
         recSearchCriteria = objEAHelper.EAGet("SearchCriteria", "CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') and " & " EAModule = '" & Replace(Me.EAModule.SelectedItem.Text, "'", "''") & "'" & " And Criteria = '" & Replace(Me.SearchCriteria.Text, "'", "''") & "'", 1, "CriteriaID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 

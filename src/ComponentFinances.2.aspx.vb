@@ -63,7 +63,7 @@ Partial Public Class ComponentFinances
 
         If (CostCategory.Items.Count < 1) Then
             CostCategory.Items.Add("")
-            User = Server.CreateObject("EasyAccess.biz")
+            User = CreateObject("EasyAccess.biz")
             RecordSet = User.EASelect("Select Distinct Category FROM CostCategorization where EAModule='Component' ORDER BY Category ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not RecordSet.EOF Then
@@ -80,7 +80,7 @@ Partial Public Class ComponentFinances
 
         If (CostType.Items.Count < 1) Then
             CostType.Items.Add("")
-            User = Server.CreateObject("EasyAccess.biz")
+            User = CreateObject("EasyAccess.biz")
             RecordSet = User.EASelect("Select Distinct Type FROM CostCategorization where EAModule='Component' ORDER BY Type ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not RecordSet.EOF Then
@@ -97,7 +97,7 @@ Partial Public Class ComponentFinances
 
         If (CostCenterCode.Items.Count < 1) Then
             CostCenterCode.Items.Add("")
-            User = Server.CreateObject("EasyAccess.biz")
+            User = CreateObject("EasyAccess.biz")
             RecordSet = User.EASelect("Select Distinct CostCenterCode FROM CostCenter where EAModule='Asset' ORDER BY CostCenterCode ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not RecordSet.EOF Then
@@ -114,7 +114,7 @@ Partial Public Class ComponentFinances
 
         If (CostCenterName.Items.Count < 1) Then
             CostCenterName.Items.Add("")
-            User = Server.CreateObject("EasyAccess.biz")
+            User = CreateObject("EasyAccess.biz")
             RecordSet = User.EASelect("Select Distinct CostCenterName FROM CostCenter where EAModule='Asset' ORDER BY CostCenterName ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not RecordSet.EOF Then
@@ -132,7 +132,7 @@ Partial Public Class ComponentFinances
 
         If (BudgetCode.Items.Count < 1) Then
             BudgetCode.Items.Add("")
-            User = Server.CreateObject("EasyAccess.biz")
+            User = CreateObject("EasyAccess.biz")
             RecordSet = User.EASelect("Select Distinct BudgetCode FROM BudgetCode where EAModule='Asset' ORDER BY BudgetCode ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not RecordSet.EOF Then
@@ -149,7 +149,7 @@ Partial Public Class ComponentFinances
 
         If (AccountingCode.Items.Count < 1) Then
             AccountingCode.Items.Add("")
-            User = Server.CreateObject("EasyAccess.biz")
+            User = CreateObject("EasyAccess.biz")
             RecordSet = User.EASelect("Select Distinct AccountingCode FROM AccountingCode where EAModule='Asset' ORDER BY AccountingCode  ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not RecordSet.EOF Then
@@ -167,7 +167,7 @@ Partial Public Class ComponentFinances
         If (CostTerm.Items.Count < 1) Then
             CostTerm.Items.Add("")
 
-            User = Server.CreateObject("EasyAccess.biz")
+            User = CreateObject("EasyAccess.biz")
             RecordSet = User.EASelect("Select CostTerm FROM CostTerm where EAModule='Asset'", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not RecordSet.EOF Then

@@ -164,7 +164,7 @@ InternalError:
         If Not IsNothing(CostCenterCode.SelectedItem) And Not Trim(displayitem) = "" Then
             intCount = 0
 
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
             rsResults = obj.EASelect("Select Distinct CostCenterName " & " FROM CostCenter where EAModule='Asset' and CostCenterCode='" & Replace(displayitem, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
             obj = Nothing
 
@@ -204,7 +204,7 @@ InternalError:
         If Not IsNothing(CostCenterName.SelectedItem) And Not Trim(displayitem) = "" Then
             intCount = 0
 
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
             rsResults = obj.EAGet("CostCenter", "CostCenterCode", "CostCenterName = '" & Replace(displayitem, "'", "''") & "'", 9999, "CostCenterCode Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             obj = Nothing
 
@@ -245,7 +245,7 @@ InternalError:
         If Not IsNothing(CostCategory.SelectedItem) And Not Trim(displayitem) = "" Then
             intCount = 0
 
-            obj = Server.CreateObject("EasyAccess.biz")
+            obj = CreateObject("EasyAccess.biz")
             rsResults = obj.EAGet("CostCategorization", "Type", "Category = '" & Replace(displayitem, "'", "''") & "'", 9999, "Type  Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             obj = Nothing
 

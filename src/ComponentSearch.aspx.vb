@@ -330,7 +330,7 @@ Partial Public Class ComponentSearch
             Dim BizCriteria As String
             BizCriteria = AdvancedSearchCriteria.Text
 
-            biz = Server.CreateObject("EasyAccess.biz")
+            biz = CreateObject("EasyAccess.biz")
             If Not CBool(biz.CheckCriteria("Component", BizCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ &
                                     Application(Session("Language") & " The Advanced Search Criteria is invalid. Please use standard SQL Where clause syntax.") &
@@ -443,7 +443,7 @@ ErrorHandler:
             Dim AdvCriteriaEval As Boolean
             SearchCriteria = AdvancedSearchCriteria.Text
 
-            Dim biz As Object = Server.CreateObject("EasyAccess.biz")
+            Dim biz As Object = CreateObject("EasyAccess.biz")
             AdvCriteriaEval = biz.CheckCriteria("Component", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
             biz = Nothing
             If Not AdvCriteriaEval Then
@@ -459,7 +459,7 @@ ErrorHandler:
         If IsNothing(PreSavedCriteria.SelectedItem.Text) = False And Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
             Dim PreCriteria As String
             PreCriteria = PreSavedCriteria.SelectedItem.Text
-            Dim biz As Object = Server.CreateObject("EasyAccess.biz")
+            Dim biz As Object = CreateObject("EasyAccess.biz")
             If Not CBool(biz.CheckCriteria("Component", PreCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " The Predefined Advanced Search Criteria is invalid. Please using SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
                 BindData()

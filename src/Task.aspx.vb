@@ -38,7 +38,7 @@ Partial Public Class c
 			BusinessUnit.Items(0).Text = " "
 			BusinessUnit.Items(0).Value = 0
 			i = 0
-			EAObj = Server.CreateObject("EasyAccess.biz")
+			EAObj = CreateObject("EasyAccess.biz")
 			Results = EAObj.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 			If Not Results.EOF Then
 				Results.MoveFirst()
@@ -59,7 +59,7 @@ Partial Public Class c
 			ComponentSite.Items(0).Text = " "
 			ComponentSite.Items(0).Value = 0
 			i = 0
-			EAObj = Server.CreateObject("EasyAccess.biz")
+			EAObj = CreateObject("EasyAccess.biz")
 			Results = EAObj.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 			If Not Results.EOF Then
 				Results.MoveFirst()
@@ -83,7 +83,7 @@ Partial Public Class c
 			Organization.Items(0).Text = " "
 			Organization.Items(0).Value = 0
 			i = 0
-			EAObj = Server.CreateObject("EasyAccess.biz")
+			EAObj = CreateObject("EasyAccess.biz")
 			Results = EAObj.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 			If Not Results.EOF Then
 				Results.MoveFirst()
@@ -107,7 +107,7 @@ Partial Public Class c
 			Department.Items(0).Text = " "
 			Department.Items(0).Value = 0
 			i = 0
-			EAObj = Server.CreateObject("EasyAccess.biz")
+			EAObj = CreateObject("EasyAccess.biz")
 			Results = EAObj.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 			If Not Results.EOF Then
 				Results.MoveFirst()
@@ -136,7 +136,7 @@ Partial Public Class c
 			BusinessUnit.Items(0).Text = " "
 			BusinessUnit.Items(0).Value = 0
 			i = 0
-			EAObj = Server.CreateObject("EasyAccess.biz")
+			EAObj = CreateObject("EasyAccess.biz")
 			' Single quotes are doubled so a name like O'Neil becomes 'O''Neil' inside the SQL
 			' literal.
 			Results = EAObj.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyName = '" & Replace(Trim(company.SelectedItem.Text), "'", "''") & "'", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -195,7 +195,7 @@ Partial Public Class c
 		Tier1.Items.Add(" ")
 		CurrValue = ""
 		If Not IsNothing(company.SelectedItem) Then
-			EAObj = Server.CreateObject("EasyAccess.biz")
+			EAObj = CreateObject("EasyAccess.biz")
 			' This loads products for the Asset module or no module that belong to this company,
 			' to no company, or to a group the logged-in agent is a member of. The Group by clause
 			' rides inside the filter string.
@@ -226,7 +226,7 @@ Partial Public Class c
 			AssignedTo.Items.Clear()
 			AssignedTo.Items.Add(PrevAssignedTo)
 			AssignedTo.Items.Add(" ")
-			EAObj = Server.CreateObject("EasyAccess.biz")
+			EAObj = CreateObject("EasyAccess.biz")
 			Results = EAObj.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(company.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 			If Not Results.EOF Then
 				Results.MoveFirst()

@@ -35,7 +35,7 @@ Partial Public Class c
 
             'Load 3rd level dropdown "ComponentSite"
             Oint = 0
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             'With {RecPerPg, col, sort, rest}
             rst = Obj.EAGet("Site", "SiteID, SiteName", "BusinessUnitName = '" & Replace(Trim(Business), "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -75,7 +75,7 @@ Partial Public Class c
         'Load 4th level dropdown "Organization"
         If Not IsNothing(Me.BusinessUnit.SelectedItem) And Not Trim(Business) = "" Then
             Oint = 0
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             'With {RecPerPg, col, sort, rest}
             rst = Obj.EAGet("Organization", "OrganizationID, OrganizationName", "BusinessUnitName = '" & Replace(Trim(Business), "'", "''") & "' AND " & " SiteID=0", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -96,7 +96,7 @@ Partial Public Class c
 
             'Load 5th level dropdown "Department"
             Oint = 0
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             'With {RecPerPg, col, sort, rest}
             rst = Obj.EAGet("Department", "DepartmentID, DepartmentName", "BusinessUnitName = '" & Replace(Trim(Business), "'", "''") & "' AND OrganizationID = 0 AND SiteID = 0", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -140,7 +140,7 @@ Err_Handler:
             Organization.Items(0).Value = 0
 
             Oint = 0
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             'With {RecPerPg, col, sort, rest}
             rst = Obj.EAGet("Organization", "OrganizationID, OrganizationName", "SiteName = '" & Replace(Trim(CompSite), "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -173,7 +173,7 @@ Err_Handler:
         'Load 4th level dropdown "Department"
         If Not IsNothing(ComponentSite.SelectedItem.Text) And Not Trim(ComponentSite.SelectedItem.Text) = "" Then
             Oint = 0
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             'With {RecPerPg, col, sort, rest}
             rst = Obj.EAGet("Department", "DepartmentID, DepartmentName", "SiteName = '" & Replace(Trim(CompSite), "'", "''") & "' AND OrganizationID = 0", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -221,7 +221,7 @@ Err_Handler:
             Department.Items(0).Value = 0
 
             Oint = 0
-            Obj = Server.CreateObject("EasyAccess.biz")
+            Obj = CreateObject("EasyAccess.biz")
             'With {RecPerPg, col, sort, rest}
             rst = Obj.EAGet("Department", "DepartmentID, DepartmentName", "OrganizationName = '" & Replace(Trim(Organ), "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 

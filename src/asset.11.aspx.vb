@@ -76,7 +76,7 @@ Partial Public Class Asset
             'Get the AssetTypes for the selected Class
             If Not IsNothing(AssetClass.SelectedItem) Then
                 If Trim(AssetClass.SelectedItem.Text) <> "" Then
-                    ocn_Restore = Server.CreateObject("EasyAccess.biz")
+                    ocn_Restore = CreateObject("EasyAccess.biz")
                     With ocn_Restore
                         DBRestore = .EAGet("Type", "Type", "EAModule = 'Asset' AND Class = '" & Replace(AssetClass.SelectedItem.Value, "'", "''") & "'", 9999, "Type Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     End With

@@ -177,7 +177,7 @@ Partial Public Class c
         If (ComponentClass.Items.Count < 1) Then
             ComponentClass.Items.Add("")
             'Populate Component Class Drop Down List
-            objEAGet = Server.CreateObject("BeldaLia.biz")
+            objEAGet = CreateObject("BeldaLia.biz")
             rs = (objEAGet.EAGet("Class", "Class", "EAModule='Component'", 9999, "Class", Session("LoginType"), Session("LoginID"), Session.SessionID))
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -283,7 +283,7 @@ Partial Public Class c
             ' and 2.
             lcount = 0
 
-            objEAGet = Server.CreateObject("BeldaLia.biz")
+            objEAGet = CreateObject("BeldaLia.biz")
             ' Only business units tied to no company are listed here. Company-specific ones are
             ' added when a record is loaded.
             rs = (objEAGet.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID))
@@ -324,7 +324,7 @@ Partial Public Class c
 
             lcount = 0
 
-            objEAGet = Server.CreateObject("BeldaLia.biz")
+            objEAGet = CreateObject("BeldaLia.biz")
             ' Only sites tied to neither a business unit nor a company are listed until a record
             ' supplies its parents.
             rs = (objEAGet.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID))
@@ -363,7 +363,7 @@ Partial Public Class c
 
             lcount = 0
 
-            objEAGet = Server.CreateObject("BeldaLia.biz")
+            objEAGet = CreateObject("BeldaLia.biz")
             rs = (objEAGet.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID))
 
             If Not (rs.EOF) Then
@@ -400,7 +400,7 @@ Partial Public Class c
 
             lcount = 0
 
-            objEAGet = Server.CreateObject("BeldaLia.biz")
+            objEAGet = CreateObject("BeldaLia.biz")
             rs = (objEAGet.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID))
 
             If Not (rs.EOF) Then
@@ -431,7 +431,7 @@ Partial Public Class c
         If (AssignedTo.Items.Count < 1) Then
             'Populate Assigned To, & opened By Drop Down Lists
             AssignedTo.Items.Add(" ")
-            objEAGet = Server.CreateObject("BeldaLia.biz")
+            objEAGet = CreateObject("BeldaLia.biz")
 
             If (Session("LoginType") = "Contact") Then
                 'Persuant to bug 1877, Only want to allow contacts to re-assign to themselves

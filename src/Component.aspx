@@ -1,0 +1,136 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Biz.c" %>
+<html>
+<head>
+  <title>Component</title>
+  <style type="text/css">div { margin: 2px 0; } .cap { font-size: smaller; color: #555; }</style>
+</head>
+<body>
+  <form id="Form1" method="post" runat="server">
+    <div><asp:Label ID="SystemInformationLabel" runat="server" Text="System Information" /></div>
+    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /></div>
+    <div><asp:TextBox ID="Submitter" runat="server" /></div>
+    <div><asp:Label ID="SubmitDateLabel" runat="server" Text="Submit Date" /></div>
+    <div><asp:TextBox ID="SubmitDate" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /></div>
+    <div><asp:TextBox ID="LastModifiedBy" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /></div>
+    <div><asp:TextBox ID="LastModifiedDate" runat="server" /></div>
+    <div><asp:TextBox ID="DisposalDate" runat="server" /></div>
+    <div><asp:TextBox ID="TagNumber" runat="server" /></div>
+    <div><asp:Button ID="ViewAssignedTo" runat="server" Text="ViewAssignedTo" /></div>
+    <div><asp:Button ID="ViewDepartment" runat="server" Text="ViewDepartment" /></div>
+    <div><asp:Button ID="ViewOrganization" runat="server" Text="ViewOrganization" /></div>
+    <div><asp:Button ID="ViewSite" runat="server" Text="ViewSite" /></div>
+    <div><asp:Button ID="ViewBusinessUnit" runat="server" Text="ViewBusinessUnit" /></div>
+    <div><asp:Button ID="ViewCompany" runat="server" Text="ViewCompany" /></div>
+    <div><asp:DropDownList ID="MfgName" runat="server" /></div>
+    <div><asp:DropDownList ID="SupplierName" runat="server" /></div>
+    <div><asp:Label ID="MfgNameLabel" runat="server" /></div>
+    <div><asp:Button ID="Asset" runat="server" Text="Asset" /></div>
+    <div><asp:Button ID="Component" runat="server" Text="Component" /></div>
+    <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
+    <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
+    <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
+    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="CreateNewAsset" /></div>
+    <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="CreateNewComponent" /></div>
+    <div><asp:Label ID="ComponentsLabel" runat="server" /></div>
+    <div><asp:Button ID="ComponentButton" runat="server" Text="ComponentButton" /></div>
+    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="AssetConsole" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Button ID="SavePreDefined" runat="server" Text="SavePreDefined" /></div>
+    <div><asp:LinkButton ID="SelectPreDefined" runat="server" Text="SelectPreDefined" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
+    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
+    <div><asp:Panel ID="Panel2" runat="server"></asp:Panel></div>
+    <div><asp:TextBox ID="ComponentName" runat="server" /></div>
+    <div><asp:Label ID="ComponentNameLabel" runat="server" /></div>
+    <div><asp:TextBox ID="Location" runat="server" /></div>
+    <div><asp:Label ID="LocationLabel" runat="server" /></div>
+    <div><asp:Label ID="GeneralInformationLabel" runat="server" /></div>
+    <div><asp:Label ID="SupplierNameLabel" runat="server" /></div>
+    <div><asp:Label ID="SupportedLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="Supported" runat="server" /></div>
+    <div><asp:TextBox ID="ReturnDate" runat="server" /></div>
+    <div><asp:Label ID="ReturnDateLabel" runat="server" /></div>
+    <div><asp:Label ID="AvailabilityDateLabel" runat="server" Text="Availability Date" /></div>
+    <div><asp:Label ID="OwnershipLabel" runat="server" /></div>
+    <div><span class="cap">OwnershipType</span> <asp:DropDownList ID="OwnershipType" runat="server" /></div>
+    <div><asp:TextBox ID="AvailabilityDate" runat="server" /></div>
+    <div><asp:Label ID="DateInformationLabel" runat="server" /></div>
+    <div><asp:Label ID="DisposalDateLabel" runat="server" /></div>
+    <div><asp:Button ID="MfgProfile" runat="server" Text="MfgProfile" /></div>
+    <div><asp:Button ID="SupplierProfile" runat="server" Text="SupplierProfile" /></div>
+    <div><asp:Label ID="Tier1Label" runat="server" /></div>
+    <div><asp:Label ID="Tier2Label" runat="server" /></div>
+    <div><asp:Label ID="Tier3Label" runat="server" /></div>
+    <div><asp:Label ID="Tier4Label" runat="server" /></div>
+    <div><asp:DropDownList ID="Tier1" runat="server" AutoPostBack="True" /></div>
+    <div><asp:DropDownList ID="Tier2" runat="server" AutoPostBack="True" /></div>
+    <div><asp:DropDownList ID="Tier3" runat="server" AutoPostBack="True" /></div>
+    <div><asp:DropDownList ID="Tier4" runat="server" /></div>
+    <div><asp:Label ID="ComponentCategorizationLabel" runat="server" /></div>
+    <div><span class="cap">TextBox1</span> <asp:TextBox ID="TextBox1" runat="server" /></div>
+    <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
+    <div><asp:Label ID="StatusReasonLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="StatusReason" runat="server" /></div>
+    <div><asp:Label ID="PriorityLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="Priority" runat="server" /></div>
+    <div><asp:Label ID="ImpactLabel" runat="server" /></div>
+    <div><asp:Label ID="AssetIDLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="AssetID" runat="server" /></div>
+    <div><asp:DropDownList ID="Impact" runat="server" /></div>
+    <div><asp:Label ID="TagNumberLabel" runat="server" /></div>
+    <div><asp:Label ID="ClassLabel" runat="server" /></div>
+    <div><asp:Label ID="TypeLabel" runat="server" /></div>
+    <div><span class="cap">ComponentClass</span> <asp:DropDownList ID="ComponentClass" runat="server" AutoPostBack="True" /></div>
+    <div><asp:DropDownList ID="Type" runat="server" /></div>
+    <div><asp:Label ID="AuditDateLabel" runat="server" /></div>
+    <div><asp:TextBox ID="AuditDate" runat="server" /></div>
+    <div><asp:Label ID="IdentificationLabel" runat="server" /></div>
+    <div><asp:Label ID="Companylabel" runat="server" /></div>
+    <div><asp:DropDownList ID="Company" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="BusinessUnitLabel" runat="server" /></div>
+    <div><asp:Label ID="SiteLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="BusinessUnit" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">ComponentSite</span> <asp:DropDownList ID="ComponentSite" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="OrganizationLabel" runat="server" /></div>
+    <div><asp:Label ID="DepartmentLabel" runat="server" /></div>
+    <div><asp:Label ID="AssignedToLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="Organization" runat="server" AutoPostBack="True" /></div>
+    <div><asp:DropDownList ID="Department" runat="server" AutoPostBack="True" /></div>
+    <div><asp:DropDownList ID="AssignedTo" runat="server" /></div>
+    <div><asp:TextBox ID="ComponentID" runat="server" /></div>
+    <div><asp:Label ID="ComponentIDLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="Status" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="StatusLabel" runat="server" /></div>
+    <div><asp:TextBox ID="PartNumber" runat="server" /></div>
+    <div><asp:Label ID="PartNumberLabel" runat="server" /></div>
+    <div><asp:TextBox ID="SerialNumber" runat="server" /></div>
+    <div><asp:Label ID="SerialNumberLabel" runat="server" /></div>
+    <div><asp:TextBox ID="Model" runat="server" /></div>
+    <div><asp:Label ID="ModelLabel" runat="server" /></div>
+    <div><asp:TextBox ID="Version" runat="server" /></div>
+    <div><asp:Label ID="VersionLabel" runat="server" /></div>
+    <div><asp:TextBox ID="Comment" runat="server" /></div>
+    <div><asp:Label ID="CommentLabel" runat="server" /></div>
+    <div><asp:Label ID="ReceivedDateLabel" runat="server" /></div>
+    <div><asp:Label ID="DeployedDateLabel" runat="server" /></div>
+    <div><asp:Button ID="ClearButton" runat="server" Text="ClearButton" /></div>
+    <div><asp:Button ID="SaveComponent" runat="server" Text="SaveComponent" /></div>
+    <div><asp:Button ID="DeleteComponent" runat="server" Text="DeleteComponent" /></div>
+    <div><asp:TextBox ID="DBID" runat="server" /></div>
+    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
+    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="No" runat="server" Text="No" /></div>
+    <div><asp:TextBox ID="ReceivedDate" runat="server" /></div>
+    <div><asp:TextBox ID="DeployedDate" runat="server" /></div>
+  </form>
+</body>
+</html>

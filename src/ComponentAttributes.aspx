@@ -1,0 +1,60 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Biz.ComponentAttributes" %>
+<html>
+<head>
+  <title>ComponentAttributes</title>
+  <style type="text/css">div { margin: 2px 0; } .cap { font-size: smaller; color: #555; }</style>
+</head>
+<body>
+  <form id="Form1" method="post" runat="server">
+    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
+    <div><asp:Button ID="Component" runat="server" Text="Component" /></div>
+    <div><asp:Button ID="Asset" runat="server" Text="Asset" /></div>
+    <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
+    <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
+    <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
+    <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
+    <div><asp:Label ID="Label6" runat="server" /></div>
+    <div><asp:Label ID="SelectPredefinedAttributeLabel" runat="server" /></div>
+    <div><asp:Label ID="AttributeLabel" runat="server" /></div>
+    <div><asp:Label ID="AttributeValueLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="AttributeValue" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="CreateNewAttributeLabel" runat="server" /></div>
+    <div><asp:Label ID="NewAttributeLabel" runat="server" /></div>
+    <div><asp:TextBox ID="NewAttribute" runat="server" /></div>
+    <div><asp:Label ID="SystemInformationLabel" runat="server" Text="System Information" /></div>
+    <div><span class="cap">NewAttributeValue</span> <asp:TextBox ID="NewAttributeValue" runat="server" /></div>
+    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
+    <div><asp:TextBox ID="DBID" runat="server" /></div>
+    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /></div>
+    <div><asp:Label ID="SubmitDateLabel" runat="server" Text="Submit Date" /></div>
+    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /></div>
+    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /></div>
+    <div><asp:TextBox ID="Submitter" runat="server" /></div>
+    <div><asp:TextBox ID="SubmitDate" runat="server" /></div>
+    <div><asp:TextBox ID="LastModifiedDate" runat="server" /></div>
+    <div><asp:TextBox ID="LastModifiedBy" runat="server" /></div>
+    <div><asp:Button ID="ClearAttribute" runat="server" Text="ClearAttribute" /></div>
+    <div><asp:Button ID="SaveAttribute" runat="server" Text="SaveAttribute" /></div>
+    <div><asp:Button ID="DeleteAttribute" runat="server" Text="DeleteAttribute" /></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="AttributeID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:Label ID="PageLabel1" runat="server" /></div>
+    <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
+    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="CreateNewAsset" /></div>
+    <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="CreateNewComponent" /></div>
+    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="No" runat="server" Text="No" /></div>
+    <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
+    <div><asp:Label ID="ComponentAttributesLabel" runat="server" /></div>
+    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="AssetConsole" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+  </form>
+</body>
+</html>

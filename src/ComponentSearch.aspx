@@ -1,0 +1,86 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Biz.ComponentSearch" %>
+<html>
+<head>
+  <title>ComponentSearch</title>
+  <style type="text/css">div { margin: 2px 0; } .cap { font-size: smaller; color: #555; }</style>
+</head>
+<body>
+  <form id="Form1" method="post" runat="server">
+    <div><asp:TextBox ID="Status" runat="server" /></div>
+    <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /></div>
+    <div><asp:Button ID="QuickSearch" runat="server" Text="QuickSearch" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Label ID="QuickSearchLabel" runat="server" /></div>
+    <div><span class="cap">AdvancedSearchCriteria</span> <asp:TextBox ID="AdvancedSearchCriteria" runat="server" /></div>
+    <div><asp:Button ID="ClearButton" runat="server" Text="ClearButton" /></div>
+    <div><asp:Label ID="SearchCriteriaLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="SortBy" runat="server" /></div>
+    <div><asp:Label ID="SortByLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="SortOrder" runat="server" /></div>
+    <div><asp:Label ID="SortOrderLabel" runat="server" /></div>
+    <div><span class="cap">SaveSrchCheckBox</span> <asp:CheckBox ID="SaveSrchCheckBox" runat="server" /></div>
+    <div><asp:Label ID="PageLabel1" runat="server" /></div>
+    <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="Component" OnSortCommand="SortResults" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
+    <div><asp:TextBox ID="DeployedDate" runat="server" /></div>
+    <div><asp:TextBox ID="ReceivedDate" runat="server" /></div>
+    <div><span class="cap">Location</span> <asp:TextBox ID="Location" runat="server" /></div>
+    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
+    <div><asp:TextBox ID="DBID" runat="server" /></div>
+    <div><asp:Label ID="DeployedDateLabel" runat="server" /></div>
+    <div><asp:Label ID="ReceivedDateLabel" runat="server" /></div>
+    <div><asp:Label ID="PurchaseOrderLabel" runat="server" /></div>
+    <div><asp:TextBox ID="PurchaseOrder" runat="server" /></div>
+    <div><asp:Label ID="SupplierLabel" runat="server" /></div>
+    <div><asp:Label ID="CommentLabel" runat="server" /></div>
+    <div><asp:TextBox ID="Comment" runat="server" /></div>
+    <div><asp:Label ID="Label1" runat="server" /></div>
+    <div><asp:Label ID="PriorityLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="Priority" runat="server" /></div>
+    <div><asp:Label ID="OwnerLabel" runat="server" /></div>
+    <div><span class="cap">StatusDropDownList</span> <asp:DropDownList ID="StatusDropDownList" runat="server" /></div>
+    <div><asp:Label ID="StatusLabel2" runat="server" /></div>
+    <div><asp:Label ID="ComponentLabel" runat="server" /></div>
+    <div><asp:Button ID="Component" runat="server" Text="Component" /></div>
+    <div><asp:Button ID="Asset" runat="server" Text="Asset" /></div>
+    <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
+    <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
+    <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
+    <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
+    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="CreateNewAsset" /></div>
+    <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="CreateNewComponent" /></div>
+    <div><asp:Label ID="AssetIDLabel" runat="server" /></div>
+    <div><asp:Label ID="ImpactLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="Impact" runat="server" /></div>
+    <div><span class="cap">ComponentName</span> <asp:TextBox ID="ComponentName" runat="server" /></div>
+    <div><span class="cap">ComponentID</span> <asp:TextBox ID="ComponentID" runat="server" /></div>
+    <div><asp:DropDownList ID="AssetID" runat="server" /></div>
+    <div><asp:Label ID="AvailabilityDateLabel" runat="server" /></div>
+    <div><asp:TextBox ID="AvailabilityDate" runat="server" /></div>
+    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="AssetConsole" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:DropDownList ID="Supplier" runat="server" /></div>
+    <div><span class="cap">PreSavedCriteria</span> <asp:DropDownList ID="PreSavedCriteria" runat="server" /></div>
+    <div><asp:Label ID="SelectCriteriaLabel" runat="server" Text="Select Criteria" /></div>
+    <div><asp:Button ID="SaveCriteria" runat="server" Text="SaveCriteria" /></div>
+    <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="DeletePreSavedCriteria" /></div>
+    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="No" runat="server" Text="No" /></div>
+    <div><asp:DropDownList ID="Manufacturer" runat="server" /></div>
+    <div><asp:Label ID="ManufacturerLabel" runat="server" /></div>
+    <div><asp:LinkButton ID="PreDefinedComponents" runat="server" Text="PreDefinedComponents" /></div>
+    <div><span class="cap">ValuesList</span> <asp:DropDownList ID="ValuesList" runat="server" /></div>
+    <div><asp:Label ID="Label3" runat="server" /></div>
+    <div><asp:Label ID="Label5" runat="server" /></div>
+    <div><span class="cap">AttributesList</span> <asp:DropDownList ID="AttributesList" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="SerialNumberLabel" runat="server" Text="Serial Number" /></div>
+    <div><asp:TextBox ID="SerialNumber" runat="server" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
+  </form>
+</body>
+</html>

@@ -1,0 +1,41 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Biz.PreDefinedAsset" %>
+<html>
+<head>
+  <title>PreDefinedAsset</title>
+  <style type="text/css">div { margin: 2px 0; } .cap { font-size: smaller; color: #555; }</style>
+</head>
+<body>
+  <form id="Form1" method="post" runat="server">
+    <div><asp:TextBox ID="Status" runat="server" /></div>
+    <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Label ID="QuickSearchLabel" runat="server" /></div>
+    <div><asp:Button ID="ClearButton" runat="server" Text="ClearButton" /></div>
+    <div><asp:Label ID="PageLabel1" runat="server" /></div>
+    <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="AssetName" OnSortCommand="SortResults" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
+    <div><asp:LinkButton ID="StartNewAsset" runat="server" Text="StartNewAsset" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:Button ID="Asset" runat="server" Text="Asset" /></div>
+    <div><asp:Button ID="Components" runat="server" Text="Components" /></div>
+    <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
+    <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
+    <div><asp:Button ID="Schedule" runat="server" Text="Schedule" /></div>
+    <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
+    <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
+    <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
+    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="CreateNewAsset" /></div>
+    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="AssetConsole" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="DeletePreSavedCriteria" /></div>
+    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="No" runat="server" Text="No" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
+    <div><asp:Button ID="Licenses" runat="server" Text="Licenses" /></div>
+  </form>
+</body>
+</html>

@@ -1,0 +1,40 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Biz.PreDefinedAttribute" %>
+<html>
+<head>
+  <title>PreDefinedAttribute</title>
+  <style type="text/css">div { margin: 2px 0; } .cap { font-size: smaller; color: #555; }</style>
+</head>
+<body>
+  <form id="Form1" method="post" runat="server">
+    <div><asp:Label ID="ChangeSettingsLabel" runat="server" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
+    <div><asp:Button ID="SaveRisk" runat="server" Text="SaveRisk" /></div>
+    <div><asp:Button ID="DeleteRisk" runat="server" Text="DeleteRisk" /></div>
+    <div><asp:Button ID="ClearRisk" runat="server" Text="ClearRisk" /></div>
+    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="No" runat="server" Text="No" /></div>
+    <div><asp:Button ID="PreDefinedApprovalsButton" runat="server" Text="PreDefinedApprovalsButton" /></div>
+    <div><asp:Button ID="Email" runat="server" Text="Email" /></div>
+    <div><asp:Button ID="PreDefinedTasks" runat="server" Text="PreDefinedTasks" /></div>
+    <div><asp:Button ID="RiskLevelButton" runat="server" Text="RiskLevelButton" /></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="10" DataKeyField="PreDefinedAttributeID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
+    <div><asp:Label ID="PageLabel1" runat="server" /></div>
+    <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><span class="cap">DBID</span> <asp:TextBox ID="DBID" runat="server" /></div>
+    <div><asp:Label ID="Label1" runat="server" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:Label ID="Attribute" runat="server" /></div>
+    <div><asp:Button ID="PreDefinedAttributebutton" runat="server" Text="PreDefinedAttributebutton" /></div>
+    <div><asp:Label ID="AttributeValueLabel" runat="server" Text="Attribute Value" /></div>
+    <div><span class="cap">Modules</span> <asp:DropDownList ID="Modules" runat="server" /></div>
+    <div><asp:Label ID="ModuleLabel" runat="server" Text="Module" /></div>
+    <div><asp:TextBox ID="AttributeValue" runat="server" /></div>
+    <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
+    <div><span class="cap">AttributeName</span> <asp:TextBox ID="AttributeName" runat="server" /></div>
+  </form>
+</body>
+</html>
