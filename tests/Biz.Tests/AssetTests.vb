@@ -1,0 +1,103 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+''' <summary>Assets and components (issue 9): each job from the login page, then the rules they rest on.</summary>
+Public Class AssetTests
+
+    Private Shared Function F(ParamArray kv() As String) As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For i = 0 To kv.Length - 2 Step 2 : d(kv(i)) = kv(i + 1) : Next
+        Return d
+    End Function
+
+    Private Shared Function Unique(prefix As String) As String
+        Return prefix & "-" & DateTime.Now.Ticks.ToString().Substring(8)
+    End Function
+
+    Private Shared Function Msg(html As String) As String
+        Return String.Join(" | ", Regex.Matches(html, "MsgBox ""([^""]*)""").Cast(Of Match)().Select(Function(m) m.Groups(1).Value))
+    End Function
+
+    ''' <summary>The first value of a query as text ("" for none).</summary>
+    Private Shared Function Q(sql As String, ParamArray args() As Object) As String
+        Return Convert.ToString(WebSession.DbScalar(sql, args))
+    End Function
+
+    Private Shared Function Field(html As String, name As String) As String
+        Dim v As String = Nothing
+        WebSession.FormValues(html).TryGetValue(name, v)
+        Return v
+    End Function
+
+    Private Shared Function Admin() As WebSession
+        Dim s As New WebSession()
+        s.Login("admin", "admin")
+        Return s
+    End Function
+
+    ''' <summary>A new asset saved from Asset.aspx with class Hardware/Laptop, status Down/Hardware fault.</summary>
+    Private Shared Function NewAsset(s As WebSession, tag As String) As String
+        s.GetPage("Asset.aspx")
+        s.PostBack("Asset.aspx", F("AssetClass", "Hardware"), eventTarget:="AssetClass")
+        s.PostBack("Asset.aspx", F("Status", "Down"), eventTarget:="Status")
+        Return s.PostBack("Asset.aspx", F("AssetID", tag, "AssetName", "Test " & tag, "AssetType", "Laptop",
+                                          "StatusReason", "Hardware fault", "Priority", "2"), "SaveAsset")
+    End Function
+
+    ''' <summary>The postback target of the grid link whose text is text.</summary>
+    Private Shared Function RowLink(html As String, text As String) As String
+        Dim m = Regex.Match(html, "__doPostBack\(&#39;(DataGrid1\$ctl\d+\$ctl\d+)&#39;,&#39;&#39;\)""[^>]*>" & Regex.Escape(text) & "</a>")
+        Assert.True(m.Success, "no grid link " & text)
+        Return m.Groups(1).Value
+    End Function
+
+    ''' <summary>Finds the asset by its tag on the search page and opens it.</summary>
+    Private Shared Function OpenAsset(s As WebSession, tag As String) As String
+        s.GetPage("AssetSearch.aspx")
+        Dim html = s.PostBack("AssetSearch.aspx", F("AssetID", tag), "QuickSearch")
+        Assert.Contains(">" & tag & "<", html)
+        Return s.PostBack("AssetSearch.aspx", Nothing, eventTarget:="DataGrid1$ctl02$ctl00")
+    End Function
+
+    <Fact> Public Sub AssetIsCreatedFoundChangedTemplatedAndDeleted()
+        Dim s = Admin()
+        Dim tag = Unique("AT")
+        ' the page checks for a missing AssetID
+        s.GetPage("Asset.aspx")
+        Assert.Contains("Please enter the AssetID", Msg(s.PostBack("Asset.aspx", F("AssetName", "no id"), "SaveAsset")))
+        ' categorised and saved: class -> type, status -> reason cascade
+        Dim html = s.GetPage("Asset.aspx")
+        html = s.PostBack("Asset.aspx", F("AssetClass", "Hardware"), eventTarget:="AssetClass")
+        Assert.Contains(">Laptop<", html)
+        html = s.PostBack("Asset.aspx", F("Status", "Down"), eventTarget:="Status")
+        Assert.Contains(">Hardware fault<", html)
+        html = s.PostBack("Asset.aspx", F("AssetID", tag, "AssetName", "Test " & tag, "AssetType", "Laptop",
+                                          "StatusReason", "Hardware fault", "Priority", "2"), "SaveAsset")
+        Assert.Equal("Laptop", Q("select Type from Asset where Asset = @p0", tag))
+        Assert.Equal("Hardware fault", Q("select StatusReason from Asset where Asset = @p0", tag))
+        ' found by the search, opened, changed
+        html = OpenAsset(s, tag)
+        Assert.Equal(tag, Field(html, "AssetID"))
+        html = s.PostBack("Asset.aspx", F("Location", "Room 7"), "SaveAsset")
+        Assert.Equal("Room 7", Q("select Location from Asset where Asset = @p0", tag))
+        ' saved as a template, a new asset made from it
+        Dim tpl = Unique("TPL")
+        html = s.PostBack("Asset.aspx", F("AssetID", tpl, "AssetName", tpl), "SavePreDefinedAsset")
+        Assert.Contains("PreDefinedAsset.aspx", s.Url.ToString())
+        Assert.True(CInt(WebSession.DbScalar("select AssetID from Asset where Asset = @p0", tpl)) < 0)
+        html = s.PostBack("PreDefinedAsset.aspx", Nothing, eventTarget:=RowLink(html, tpl))
+        Assert.Equal("Room 7", Field(html, "Location"))
+        Assert.Equal("", Field(html, "DBID"))
+        Dim copy = Unique("AC")
+        html = s.PostBack("Asset.aspx", F("AssetID", copy), "SaveAsset")
+        Assert.Equal("Room 7", Q("select Location from Asset where Asset = @p0 and AssetID > 0", copy))
+        ' deleted after Yes
+        html = OpenAsset(s, copy)
+        html = s.PostBack("Asset.aspx", Nothing, "DeleteAsset")
+        Assert.Equal("1", Q("select count(*) from Asset where Asset = @p0", copy))
+        s.PostBack("Asset.aspx", Nothing, "Yes")
+        Assert.Equal("0", Q("select count(*) from Asset where Asset = @p0", copy))
+        WebSession.DbScalar("delete from Asset where Asset = @p0 and AssetID < 0", tpl)
+    End Sub
+
+End Class
