@@ -155,6 +155,10 @@ End Sub
 
 	End Sub
 
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Init
+        InitializeComponent()
+    End Sub
+
     Private Sub AssetConsole_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AssetConsole.Click
         Response.Redirect("AssetConsole.aspx")
 
