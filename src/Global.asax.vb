@@ -27,6 +27,14 @@ Partial Public Class Global_asax
 
     End Sub
 
+    Sub Application_EndRequest(ByVal sender As Object, ByVal e As EventArgs)
+        ' Mono: when a page's On Error handler catches the thread abort of Response.Redirect or
+        ' Response.End, the abort stays requested on the thread and would end a later request on it.
+        If (System.Threading.Thread.CurrentThread.ThreadState And System.Threading.ThreadState.AbortRequested) <> 0 Then
+            System.Threading.Thread.ResetAbort()
+        End If
+    End Sub
+
     Sub Application_AuthenticateRequest(ByVal sender As Object, ByVal e As EventArgs)
         ' Fires upon attempting to authenticate the user
 
