@@ -92,8 +92,7 @@ Partial Public Class KnownError
             Response.Buffer = True
             Response.ContentType = "application/pdf"
             Response.WriteFile(ReportFilePath)
-            On Error GoTo 0
-            Response.End()
+            Response.Flush() : Response.SuppressContent = True : Context.ApplicationInstance.CompleteRequest()
 
             'Delete the temp pdf file
             File.Delete(ReportFilePath)

@@ -691,8 +691,7 @@ NoError:
         Response.AddHeader("Content-Disposition", "attachment; filename=" & """" & AttachmentList.SelectedItem.Text & """")
         Response.Flush()
         Response.WriteFile(sFilename)
-        On Error GoTo 0
-        Response.End()
+        Response.Flush() : Response.SuppressContent = True : Context.ApplicationInstance.CompleteRequest()
 NoError:
         If Err.Number <> 0 Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " Please select an Attachment to display.") & " """ & _

@@ -282,8 +282,7 @@ PROC_ERR:
         Response.Buffer = True
         Response.ContentType = "application/pdf"
         Response.WriteFile(exportPath)
-        On Error GoTo 0
-        Response.[End]()
+        Response.Flush() : Response.SuppressContent = True : Context.ApplicationInstance.CompleteRequest()
 
         'delete .PDF from server
         File.Delete(exportPath)

@@ -635,8 +635,7 @@ PageError:
         'sFullPath is no longer the complete path for a network drive connection as IIs5 gives a permission denied error, so 
         'sFullPath2 has to be a UNC path(as viewed on the server) and sFullPath has to be the path you see on your computer
         Response.WriteFile(sFullPath2)
-        On Error GoTo 0
-        Response.End()
+        Response.Flush() : Response.SuppressContent = True : Context.ApplicationInstance.CompleteRequest()
 
         'catch error thrown by the Response.End statement
 PageError:

@@ -11,16 +11,33 @@ Public Class ProblemTests
     End Function
 
     Private Shared Function Message(html As String) As String
-        Return Regex.Match(html, "MsgBox\s*""\s*([^""]*)").Groups(1).Value.Trim()
+        Dim m = Regex.Match(html, "MsgBox\s*""\s*([^""]*)").Groups(1).Value.Trim()
+        Return m
     End Function
 
+    ' The tests' own agent, a member of Administrators, so that other parts' tests changing admin's settings
+    ' (its language, say) do not reach these sessions.
+    Private Const Agent As String = "i7tester"
+
     Private Shared Function Login() As WebSession
-        Dim s As New WebSession()
-        ' A browser sends the page it came from; the search pages keep Request.UrlReferrer on first load.
-        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
-        client.DefaultRequestHeaders.Referrer = New Uri(WebSession.BaseUrl & "Console.aspx")
-        s.Login("admin", "admin")
-        Return s
+        If Db("SELECT count(*) FROM Agents WHERE AgentID = @p0", Agent) = "0" Then
+            Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) VALUES (@p0, 'Issue 7 tester', 'i7', 'Logged Out', 'English', 'i7tester@localhost', 'Available') RETURNING 1", Agent)
+        End If
+        Db("UPDATE Agents SET AgentPassword = 'i7', Language = 'English' WHERE AgentID = @p0 RETURNING 1", Agent)
+        If Db("SELECT count(*) FROM GroupMembers WHERE GroupID = 1 AND AgentID = @p0", Agent) = "0" Then
+            Db("INSERT INTO GroupMembers (GroupID, AgentID) VALUES (1, @p0) RETURNING 1", Agent)
+        End If
+        ' A login that could not read its settings (another part's test holding the shared EAConfiguration
+        ' row, say) has no display language; such a session is dropped and the login made again.
+        For attempt = 1 To 3
+            Dim s As New WebSession()
+            ' A browser sends the page it came from; the search pages keep Request.UrlReferrer on first load.
+            Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+            client.DefaultRequestHeaders.Referrer = New Uri(WebSession.BaseUrl & "Console.aspx")
+            s.Login(Agent, "i7")
+            If s.GetPage("Problem.aspx").Contains("id=""ProblemLabel"">Problem<") OrElse attempt = 3 Then Return s
+        Next
+        Return Nothing
     End Function
 
     Private Shared Function Stamp() As String
@@ -329,8 +346,8 @@ Public Class ProblemTests
         s.GetPage("Problem.aspx")
         s.PostBack("Problem.aspx", F("Summary", summary & " changed", "Status", "Open"), "SaveIncident")
         Dim html = s.GetPage("ProblemAudit.aspx")
-        Assert.Matches("Summary(</a>)?</td><td>admin</td><td>" & summary & "</td><td>" & summary & " changed</td>", html)
-        Assert.Matches("Status(</a>)?</td><td>admin</td><td>New</td><td>Open</td>", html)
+        Assert.Matches("Summary(</a>)?</td><td>" & Agent & "</td><td>" & summary & "</td><td>" & summary & " changed</td>", html)
+        Assert.Matches("Status(</a>)?</td><td>" & Agent & "</td><td>New</td><td>Open</td>", html)
     End Sub
 
     <Fact> Public Sub Job12_KnownErrorAuditShowsFieldNotificationAndEscalationViews()
@@ -347,7 +364,7 @@ Public Class ProblemTests
         ' The escalation monitor (another part) records an escalation of the known error.
         Db("INSERT INTO EscalationAudit (EscalationID, EscalationStartDate, EscalationDate, EAModule, EAModuleID) VALUES (4242, localtimestamp, localtimestamp, 'KnownError', @p0) RETURNING 1", id)
         Dim html = s.GetPage("KnownErrorAudit.aspx")
-        Assert.Matches("Summary(</a>)?</td><td>admin</td><td>" & summary & "</td><td>" & summary & " changed</td>", html)
+        Assert.Matches("Summary(</a>)?</td><td>" & Agent & "</td><td>" & summary & "</td><td>" & summary & " changed</td>", html)
         html = s.PostBack("KnownErrorAudit.aspx", Nothing, "ShowNotificationAudit")
         Assert.Contains("admin@", html)
         Assert.Equal("1", Db("SELECT count(*) FROM NotificationAudit WHERE EAModule = 'KnownError' AND EAModuleID = @p0", id))
