@@ -160,19 +160,37 @@ Public Class ProblemTests
         Return CInt(Db("SELECT KnownErrorID FROM Problem WHERE ProblemID = @p0", pid))
     End Function
 
-    <Fact> Public Sub Job04_IncidentRelatedToProblemIsResolvedWithIt()
+    ''' <summary>An incident logged through the Incident page for a new contact; its ID (it stays the session's incident).</summary>
+    Private Shared Function CreateIncident(s As WebSession, summary As String) As Integer
+        Dim contact = "i7c" & Stamp()
+        Db("INSERT INTO Contact (ContactID, FirstName, LastName, Phone, EMail, CompanyName) VALUES (@p0, 'Ann', 'Lee', '555-0101', 'ann@example.com', '') RETURNING 1", contact)
+        If WebSession.FormValues(s.GetPage("Incident.aspx"))("IncidentID") <> "" Then s.PostBack("Incident.aspx", Nothing, "StartNewIncident")
+        s.PostBack("Incident.aspx", F("ContactID", contact), Nothing, "ContactID")
+        s.PostBack("Incident.aspx", F("Status", "New", "Priority", "3", "Summary", summary), "SaveIncident")
+        Return CInt(Db("SELECT max(IncidentID) FROM Incident WHERE Summary = @p0", summary))
+    End Function
+
+    <Fact> Public Sub Job04_ProblemFromIncidentRelatedIncidentsResolvedWithIt()
         Dim s = Login()
-        Dim pid = CreateProblem(s, "Paper feed " & Stamp())
-        Dim iid = CInt(Db("INSERT INTO Incident (Summary, Status, Priority, StartDate, AssignedTo) VALUES ('Paper feed stuck', 'Open', 3, localtimestamp - interval '1 hour', 'admin') RETURNING IncidentID"))
-        s.GetPage("ProblemAssociations.aspx")
-        s.PostBack("ProblemAssociations.aspx", F("AssociatedEAModule", "Incident", "AssociatedID", iid.ToString(), "EAModuleID", iid.ToString(),
-                                                 "AssociationType", "Related To", "Status", "Valid"), "AddAssociation")
-        Assert.Equal("1", Db("SELECT count(*) FROM Association WHERE EAModule = 'Problem' AND EAModuleID = @p0 AND AssociatedEAModule = 'Incident' AND AssociatedEAModuleID = @p1", pid, iid))
-        s.GetPage("Problem.aspx")
-        Dim html = s.PostBack("Problem.aspx", Nothing, "ResolveRelatedIncidents")
-        Assert.Equal("1 of 1 Related Incidents have been Resolved.", Message(html))
-        Assert.Equal("Resolved", Db("SELECT Status FROM Incident WHERE IncidentID = @p0", iid))
-        Assert.Equal("1", Db("SELECT count(*) FROM IncidentWorkLog WHERE IncidentID = @p0", iid))
+        Dim t = Stamp()
+        Dim a = CreateIncident(s, "Paper feed A " & t)
+        s.GetPage("Incident.aspx")
+        s.PostBack("Incident.aspx", Nothing, "CreateProblem")
+        Dim pid = CInt(Db("SELECT ProblemID FROM Incident WHERE IncidentID = @p0", a))
+        Assert.Equal("Paper feed A " & t, Db("SELECT Summary FROM Problem WHERE ProblemID = @p0", pid))
+        SearchAndOpenProblem(s, "ProblemID = " & pid)
+        ' The agent then works another incident and comes back to the problem, which offers to relate it.
+        Dim b = CreateIncident(s, "Paper feed B " & t)
+        Dim html = s.GetPage("Problem.aspx")
+        Assert.Contains("Relate Incident " & b, html)
+        html = s.PostBack("Problem.aspx", Nothing, "RelateIncident")
+        Assert.Equal("The Incident has been related to this Problem successfully.", Message(html))
+        html = s.PostBack("Problem.aspx", Nothing, "RelateIncident")
+        Assert.Equal("This Incident has already been Related to this Problem.", Message(html))
+        html = s.PostBack("Problem.aspx", Nothing, "ResolveRelatedIncidents")
+        Assert.Equal("2 of 2 Related Incidents have been Resolved.", Message(html))
+        Assert.Equal("Resolved|Resolved", Db("SELECT string_agg(Status, '|') FROM Incident WHERE IncidentID IN (@p0, @p1)", a, b))
+        Assert.Equal("1", Db("SELECT count(*) FROM IncidentWorkLog WHERE IncidentID = @p0", b))
     End Sub
 
     <Theory>
