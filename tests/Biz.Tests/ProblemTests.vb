@@ -392,4 +392,27 @@ Public Class ProblemTests
         Assert.Contains(summary & " changed", html)
     End Sub
 
+    ' Rules the jobs rest on.
+
+    <Fact> Public Sub Rule_SavingAProblemRecordsItsNewContactOnce()
+        Dim s = Login()
+        Dim last = "Contact" & Stamp()
+        For i = 1 To 2
+            s.GetPage("Problem.aspx")
+            s.PostBack("Problem.aspx", F(), "StartNewProblem")
+            s.PostBack("Problem.aspx", F("FirstName", "Kim", "LastName", last, "Phone", "555-0199", "Status", "New", "Priority", "2", "Summary", "Contact rule " & i), "SaveIncident")
+        Next
+        Assert.Equal("2", Db("SELECT count(*) FROM Problem WHERE LastName = @p0", last))
+        Assert.Equal("1", Db("SELECT count(*) FROM Contact WHERE LastName = @p0", last))
+        Assert.Equal("Kim " & last, Db("SELECT ContactID FROM Contact WHERE LastName = @p0", last))
+    End Sub
+
+    <Fact> Public Sub Rule_ProblemWithStatusResolvedGetsItsResolutionDate()
+        Dim s = Login()
+        Dim id = CreateProblem(s, "Resolved rule " & Stamp())
+        s.GetPage("Problem.aspx")
+        s.PostBack("Problem.aspx", F("Status", "Resolved"), "SaveIncident")
+        Assert.Equal("1", Db("SELECT count(*) FROM Problem WHERE ProblemID = @p0 AND ResolutionDate IS NOT NULL AND CallDuration IS NOT NULL", id))
+    End Sub
+
 End Class
