@@ -11,4 +11,13 @@ Partial Public Class EasyAccessBiz
             "AND coalesce(Phone, '') = @p2", Unquote(FirstName), Unquote(LastName), AsText(Phone))) > 0
     End Function
 
+    ''' <summary>
+    ''' The contact with this ContactID (quotes doubled for SQL text), all its columns: the Problem page's
+    ''' contact list fills the form from FirstName, LastName, Phone, EMail, StreetAddress, City, StateProv,
+    ''' PCode and CompanyName (Change and Task pages call it the same way).
+    ''' </summary>
+    Public Function getContact(ByVal ContactID As Object, ByVal ParamArray Context() As Object) As ADODB.Recordset
+        Return GetRecordset("SELECT * FROM Contact WHERE ContactID = @p0 ORDER BY Contact_ID", Unquote(ContactID))
+    End Function
+
 End Class

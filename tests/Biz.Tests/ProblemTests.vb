@@ -407,6 +407,15 @@ Public Class ProblemTests
         Assert.Equal("Kim " & last, Db("SELECT ContactID FROM Contact WHERE LastName = @p0", last))
     End Sub
 
+    <Fact> Public Sub Rule_PickingAContactFillsTheProblemForm()
+        Dim s = Login()
+        Dim contact = "i7p" & Stamp()
+        Db("INSERT INTO Contact (ContactID, FirstName, LastName, Phone, EMail, City, CompanyName) VALUES (@p0, 'Robin', 'Pick', '555-0177', 'robin@example.com', 'Springfield', '') RETURNING 1", contact)
+        s.GetPage("Problem.aspx")
+        Dim form = WebSession.FormValues(s.PostBack("Problem.aspx", F("ContactID", contact), Nothing, "ContactID"))
+        Assert.Equal("Robin|Pick|555-0177|Springfield", form("FirstName") & "|" & form("LastName") & "|" & form("Phone") & "|" & form("City"))
+    End Sub
+
     <Fact> Public Sub Rule_ProblemWithStatusResolvedGetsItsResolutionDate()
         Dim s = Login()
         Dim id = CreateProblem(s, "Resolved rule " & Stamp())
