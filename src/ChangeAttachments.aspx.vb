@@ -650,7 +650,6 @@ Err_Handler:
         Response.AddHeader("Content-Disposition", "attachment; filename=""" & AttachmentList.SelectedItem.Text & """")
         Response.Flush()
         Response.WriteFile(UNCFile)
-        Response.End()
 
         'Add the event to the audit log
         If Session("Auditing") = "Enabled" Then
@@ -659,7 +658,7 @@ Err_Handler:
             arrAudit(1) = "AuditField = 'Change Attachment'"
             arrAudit(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             arrAudit(3) = "Action = 'Save Attachment to Disk'"
-            arrAudit(4) = "EAModule = 'Incident'"
+            arrAudit(4) = "EAModule = 'Change'"
             arrAudit(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
             arrAudit(6) = "BeforeValue = '" & UNCPathname & "'"
             arrAudit(7) = "AfterValue = ''"
@@ -669,6 +668,7 @@ Err_Handler:
             Message = roBiz.EASave("Audit", "AuditID", arrAudit, Session("LoginType"), Session("LoginID"), Session.SessionID)
             roBiz = Nothing
         End If
+        Response.End()
 
 Err_Handler:
         If Err.Number <> 0 Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " Please select an Attachment to Save to Disk.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"

@@ -564,15 +564,13 @@ ErrorHandler:
 
         Response.WriteFile(ClientPath)
 
-        Response.End()
-
         If Session("Auditing") = "Enabled" Then
             ReDim ValueList(255)
             ValueList(0) = "ID = " & Session("RecordLockTaskID")
             ValueList(1) = "AuditField = 'Task Attachment'"
             ValueList(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             ValueList(3) = "Action = 'Save Attachment to Disk'"
-            ValueList(4) = "EAModule = 'Incident'"
+            ValueList(4) = "EAModule = 'Task'"
             ValueList(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
             ValueList(6) = "BeforeValue = '" & ClientPath & "'"
             ValueList(7) = "AfterValue = ''"
@@ -580,6 +578,7 @@ ErrorHandler:
             ObjectReference = AuditReference.EASave("Audit", "AuditID", ValueList, Session("LoginType"), Session("LoginID"), Session.SessionID)
             AuditReference = Nothing
         End If
+        Response.End()
 ErrorHandler:
         If Err.Number <> 0 Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application("Item")(Session("Language") & " Please select an Attachment to Save to Disk.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"

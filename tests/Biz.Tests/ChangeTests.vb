@@ -114,6 +114,44 @@ Public Class ChangeTests
         Throw New Xunit.Sdk.XunitException("No console row for change " & changeId & ", " & comment)
     End Function
 
+    ''' <summary>Posts the page's form with a file in the FileInput field and the clicked button (multipart, as a browser).</summary>
+    Private Shared Function Upload(s As WebSession, page As String, fileName As String, content As String, button As String) As Net.Http.HttpResponseMessage
+        Dim html = s.GetPage(page)
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        Using form As New Net.Http.MultipartFormDataContent()
+            For Each f In WebSession.FormValues(html)
+                form.Add(New Net.Http.StringContent(f.Value), f.Key)
+            Next
+            form.Add(New Net.Http.StringContent(button), button)
+            Dim file As New Net.Http.ByteArrayContent(Text.Encoding.UTF8.GetBytes(content))
+            file.Headers.ContentType = New Net.Http.Headers.MediaTypeHeaderValue("text/plain")
+            If fileName = "" Then
+                file.Headers.TryAddWithoutValidation("Content-Disposition", "form-data; name=""FileInput""; filename=""""")
+                form.Add(file)
+            Else
+                form.Add(file, "FileInput", fileName)
+            End If
+            Return client.PostAsync(page, form).Result
+        End Using
+    End Function
+
+    ''' <summary>Attachment upload (and the no-file mistake), show, download and delete on an attachments page.</summary>
+    Private Shared Sub AttachmentRoundTrip(s As WebSession, page As String, folder As String)
+        Dim name = Unique("plan").Replace(" ", "-") & ".txt"
+        Assert.Contains("Please select a file to attach", Message(Upload(s, page, "", "", "AddAttachment").Content.ReadAsStringAsync().Result))
+        Dim html = Upload(s, page, name, "Rollout plan v1", "AddAttachment").Content.ReadAsStringAsync().Result
+        Assert.Contains(name, Options(html, "AttachmentList"))
+        s.GetPage(page)
+        Dim shown = s.PostBack(page, Fields("AttachmentList", name), "ShowAttachment")
+        Assert.Contains("window.open('/Attachments/" & folder & "/" & name & "')", shown)
+        Dim download = s.PostBack(page, Fields("AttachmentList", name), "SaveToDisk")
+        Assert.Equal("Rollout plan v1", download)
+        s.GetPage(page)
+        Assert.Contains("Are you sure?", s.PostBack(page, Fields("AttachmentList", name), "DeleteAttachment"))
+        html = s.PostBack(page, Fields("AttachmentList", name), "DeleteYes")
+        Assert.DoesNotContain(name, Options(html, "AttachmentList"))
+    End Sub
+
 #End Region
 
 #Region " Jobs "
@@ -351,6 +389,24 @@ Public Class ChangeTests
         Assert.Contains("Are you sure?", s.PostBack("ChangeImpactedAreas.aspx", Nothing, "DeleteImpactedArea"))
         s.PostBack("ChangeImpactedAreas.aspx", Nothing, "Yes")
         Assert.Equal("0", Scalar("SELECT count(*) FROM ImpactedArea WHERE ImpactedAreaID = @p0", CInt(areaId)))
+    End Sub
+
+    <Fact> Public Sub AttachmentsAreUploadedShownDownloadedAndDeletedAndTheAuditsShowThem()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Attachment change"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "Attachments")
+        AttachmentRoundTrip(s, "ChangeAttachments.aspx", "Change" & changeId)
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Attachments WHERE EAModule = 'Change' AND EAModuleID = @p0", changeId))
+        Assert.Contains("Change Attachment", s.PostBack("ChangeAttachments.aspx", Nothing, "Audit"))
+
+        Dim taskId = NewTask(s, changeId, Unique("Attachment task"))
+        s.PostBack("Task.aspx", Nothing, "AttachmentsButton")
+        AttachmentRoundTrip(s, "TaskAttachments.aspx", "Task" & taskId)
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Attachments WHERE EAModule = 'Task' AND EAModuleID = @p0", taskId))
+        Dim audit = s.PostBack("TaskAttachments.aspx", Nothing, "Audit")
+        Assert.EndsWith("/TaskAudit.aspx", s.Url.AbsolutePath)
+        Assert.Contains("Task Attachment", audit)
     End Sub
 
 #End Region
