@@ -152,6 +152,33 @@ Public Class ChangeTests
         Assert.DoesNotContain(name, Options(html, "AttachmentList"))
     End Sub
 
+    ''' <summary>
+    ''' Association add (search the Change module, pick the result; the missing-ID mistake first),
+    ''' open (the linked change) and delete on an associations page; page is where to come back to.
+    ''' </summary>
+    Private Shared Sub AssociationRoundTrip(s As WebSession, page As String, ownId As Integer, linkedChange As Integer, back As Func(Of String))
+        s.PostBack(page, Fields("EAModule", "Change"), eventTarget:="EAModule")
+        Dim found = s.PostBack(page, Fields("EAModule", "Change", "SearchCriteria", "ChangeID = " & linkedChange), "Search")
+        s.PostBack(page, Nothing, eventTarget:=LinkTarget(found, CStr(linkedChange)))
+        Assert.Contains("Please enter the Associated", Message(s.PostBack(page, Fields("Status", "Valid", "AssociationType", "Related To"), "AddAssociation")))
+        Dim listed = s.PostBack(page, Fields("Status", "Valid", "AssociationType", "Related To", "AssociatedID", CStr(ownId), "Description", "Same mail cluster"), "AddAssociation")
+        Dim owner = page.Replace("Associations.aspx", "")
+        Dim id = Scalar("SELECT AssociationID FROM Association WHERE EAModule = @p0 AND EAModuleID = @p1 AND AssociatedEAModule = 'Change' AND AssociatedEAModuleID = @p2", owner, ownId, linkedChange)
+        Assert.NotEqual("", id)
+
+        ' Open: the linked change comes up.
+        Dim opened = s.PostBack(page, Nothing, eventTarget:=LinkTarget(listed, "Change"))
+        Assert.EndsWith("/Change.aspx", s.Url.AbsolutePath)
+        Assert.Equal(CStr(linkedChange), Field(opened, "ChangeID"))
+
+        ' Delete after Yes.
+        listed = back()
+        s.PostBack(page, Nothing, eventTarget:=LinkTarget(listed, "Modify"))
+        Assert.Contains("Are you sure?", s.PostBack(page, Nothing, "DeleteAssociation"))
+        s.PostBack(page, Nothing, "Yes")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Association WHERE AssociationID = @p0", CInt(id)))
+    End Sub
+
 #End Region
 
 #Region " Jobs "
@@ -407,6 +434,31 @@ Public Class ChangeTests
         Dim audit = s.PostBack("TaskAttachments.aspx", Nothing, "Audit")
         Assert.EndsWith("/TaskAudit.aspx", s.Url.AbsolutePath)
         Assert.Contains("Task Attachment", audit)
+    End Sub
+
+    <Fact> Public Sub AssociationsAreAddedOpenedAndDeletedOnChangeAndTask()
+        Dim other = LoggedIn()
+        Dim linked = NewChange(other, Unique("Linked change"))
+
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Associated change"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "Associations")
+        AssociationRoundTrip(s, "ChangeAssociations.aspx", changeId, linked,
+                             Function()
+                                 OpenChange(s, changeId)
+                                 Return s.PostBack("Change.aspx", Nothing, "Associations")
+                             End Function)
+
+        Dim taskId = NewTask(s, changeId, Unique("Associated task"))
+        s.PostBack("Task.aspx", Nothing, "Associations")
+        AssociationRoundTrip(s, "TaskAssociations.aspx", taskId, linked,
+                             Function()
+                                 s.GetPage("TaskSearch.aspx")
+                                 Dim found = s.PostBack("TaskSearch.aspx", Fields("AdvancedSearchCriteria", "TaskID = " & taskId), "QuickSearch")
+                                 s.PostBack("TaskSearch.aspx", Nothing, eventTarget:=LinkTarget(found, CStr(taskId)))
+                                 Return s.PostBack("Task.aspx", Nothing, "Associations")
+                             End Function)
     End Sub
 
 #End Region
