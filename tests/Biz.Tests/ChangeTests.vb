@@ -461,6 +461,24 @@ Public Class ChangeTests
                              End Function)
     End Sub
 
+    <Fact> Public Sub RiskLevelRuleIsSavedWithItsCriteriaCheckedAndDeleted()
+        Dim s = LoggedIn()
+        s.GetPage("PreDefinedRiskLevel.aspx")
+        Assert.Contains("Risk Level Criteria is not valid", Message(s.PostBack("PreDefinedRiskLevel.aspx", Fields("RiskLevelCriteria", "Risk = = 'High'", "LeadTime", "60"), "SaveRisk")))
+        Assert.Contains("Lead Time as a whole number", Message(s.PostBack("PreDefinedRiskLevel.aspx", Fields("RiskLevelCriteria", "Risk = 'High'", "LeadTime", "soon"), "SaveRisk")))
+
+        Dim criteria = "Risk = 'High' and Summary = '" & Unique("risky") & "'"
+        Dim saved = s.PostBack("PreDefinedRiskLevel.aspx", Fields("RiskLevelCriteria", criteria, "LeadTime", "120"), "SaveRisk")
+        Dim id = Field(saved, "DBID")
+        Assert.Equal(criteria & " 120", Scalar("SELECT RiskCriteria || ' ' || LeadTime FROM PreDefinedRisk WHERE PreDefinedRiskID = @p0", CInt(id)))
+
+        Dim listed = s.GetPage("PreDefinedRiskLevel.aspx")
+        Assert.Equal(id, Field(s.PostBack("PreDefinedRiskLevel.aspx", Nothing, eventTarget:=LinkTarget(listed, id)), "DBID"))
+        Assert.Contains("Are you sure?", s.PostBack("PreDefinedRiskLevel.aspx", Nothing, "DeleteRisk"))
+        s.PostBack("PreDefinedRiskLevel.aspx", Nothing, "Yes")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM PreDefinedRisk WHERE PreDefinedRiskID = @p0", CInt(id)))
+    End Sub
+
 #End Region
 
 End Class
