@@ -355,6 +355,8 @@ ErrorHandler:
 
         Response.ContentType = "application/pdf"
         Response.WriteFile(fileName)
+        Response.Flush()
+        Response.SuppressContent = True
         Response.End()
 
         File.Delete(fileName)

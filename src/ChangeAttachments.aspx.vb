@@ -668,6 +668,8 @@ Err_Handler:
             Message = roBiz.EASave("Audit", "AuditID", arrAudit, Session("LoginType"), Session("LoginID"), Session.SessionID)
             roBiz = Nothing
         End If
+        Response.Flush()
+        Response.SuppressContent = True
         Response.End()
 
 Err_Handler:

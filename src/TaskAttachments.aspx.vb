@@ -578,6 +578,8 @@ ErrorHandler:
             ObjectReference = AuditReference.EASave("Audit", "AuditID", ValueList, Session("LoginType"), Session("LoginID"), Session.SessionID)
             AuditReference = Nothing
         End If
+        Response.Flush()
+        Response.SuppressContent = True
         Response.End()
 ErrorHandler:
         If Err.Number <> 0 Then

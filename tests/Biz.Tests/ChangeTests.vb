@@ -40,11 +40,16 @@ Public Class ChangeTests
         WebSession.DbScalar("INSERT INTO Agents (AgentID, AgentPassword, Name, FirstName, LastName, Language, EMailAddress) " &
             "SELECT @p0, 'i8pass', 'I8 Agent', 'I8', 'Agent', 'English', 'i8agent@example.com' WHERE NOT EXISTS (SELECT 1 FROM Agents WHERE AgentID = @p0)", Agent)
         WebSession.DbScalar("INSERT INTO GroupMembers (GroupID, AgentID) SELECT GroupID, @p0 FROM Groups WHERE GroupName = 'Administrators' ON CONFLICT DO NOTHING", Agent)
-        Dim s As New WebSession()
-        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
-        client.DefaultRequestHeaders.Referrer = New Uri(New Uri(WebSession.BaseUrl), "Console.aspx")
-        s.Login(Agent, "i8pass")
-        Return s
+        ' Mono's fastcgi host now and then answers the login's redirect with a 500 ("Unable to reset
+        ' abort because no abort was requested") and the session keeps nothing: log in afresh then.
+        For attempt = 1 To 3
+            Dim s As New WebSession()
+            Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+            client.DefaultRequestHeaders.Referrer = New Uri(New Uri(WebSession.BaseUrl), "Console.aspx")
+            s.Login(Agent, "i8pass")
+            If s.Status = Net.HttpStatusCode.OK AndAlso Not s.Url.AbsolutePath.EndsWith("Login.aspx") Then Return s
+        Next
+        Throw New Xunit.Sdk.XunitException("Could not log in as " & Agent)
     End Function
 
     ''' <summary>The postback target of the first link (grid cell, LinkButton) showing this text.</summary>
