@@ -168,7 +168,7 @@ Partial Class AlternateManagementConsole
             Dim GroupCounter
             GroupCounter = 0
             Dim testval As String
-            EAObj = Server.CreateObject("EasyAccess.biz")
+            EAObj = CreateObject("EasyAccess.biz")
             Rst = EAObj.EAGet("Groups", "GroupName", "1=1", 999, "GroupName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             'This section of code will get the list of workgroupIDs and put them into an array.
             If Rst.RecordCount < 1 Then
@@ -497,7 +497,7 @@ ErrHandler: '   User pressed Cancel button
             Else
                 Dim IncidentIDListString As String
                 IncidentIDListString = DataGrid1.DataKeys(e.Item.ItemIndex)
-                If Session("ConsoleSearchCriteria") = "Incidents" Then
+                If Left(Session("ConsoleSearchCriteria"), 9) = "Incidents" Then
                     Session.Remove("RecordLockIncidentIDTryAndGetLock")
                     Session.Add("RecordLockIncidentIDTryAndGetLock", IncidentIDListString)
                     Session.Remove("RecordLockIncidentIDTryAndGetLock")

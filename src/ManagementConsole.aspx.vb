@@ -178,7 +178,7 @@ Public Class ManagementAdminConsole
             AssignedToGroup.Items.Clear()
             AssignedToGroup.Items.Add(" ")
 
-            oBiz = Server.CreateObject("EasyAccess.biz")
+            oBiz = CreateObject("EasyAccess.biz")
 
             rs = oBiz.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -428,7 +428,7 @@ ErrorHandler:
 
                     Dim IncidentID As String = DataGrid1.DataKeys(E.Item.ItemIndex)
 
-                    If Session("ConsoleSearchCriteria") = "Incidents" Then
+                    If Left(Session("ConsoleSearchCriteria"), 9) = "Incidents" Then
 
                         Session.Remove("RecordLockIncidentIDTryAndGetLock")
                         Session.Add("RecordLockIncidentIDTryAndGetLock", IncidentID)
