@@ -6,50 +6,50 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
-    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
-    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
+    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="New Change Request" /></div>
+    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="My Change Requests" /></div>
     <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
     <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="Approvals" runat="server" Text="Approvals" /></div>
-    <div><asp:Label ID="ApprovalsLabel" runat="server" /></div>
-    <div><asp:Button ID="ChangeButton" runat="server" Text="ChangeButton" /></div>
-    <div><asp:Button ID="ApprovalsButton" runat="server" Text="ApprovalsButton" /></div>
-    <div><asp:Button ID="TasksButton" runat="server" Text="TasksButton" /></div>
-    <div><asp:Button ID="ClearApproval" runat="server" Text="ClearApproval" /></div>
-    <div><asp:Button ID="SaveApproval" runat="server" Text="SaveApproval" /></div>
+    <div><asp:Label ID="ApprovalsLabel" runat="server" Text="Change Approvals" /></div>
+    <div><asp:Button ID="ChangeButton" runat="server" Text="Change" /></div>
+    <div><asp:Button ID="ApprovalsButton" runat="server" Text="Approvals" /></div>
+    <div><asp:Button ID="TasksButton" runat="server" Text="Tasks" /></div>
+    <div><asp:Button ID="ClearApproval" runat="server" Text="Clear" /></div>
+    <div><asp:Button ID="SaveApproval" runat="server" Text="Save" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
-    <div><asp:Button ID="DeleteApproval" runat="server" Text="DeleteApproval" /></div>
+    <div><asp:Button ID="DeleteApproval" runat="server" Text="Delete" /></div>
     <div><asp:DropDownList ID="ApprovalGroup" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="ApprovalGroupLabel" runat="server" /></div>
-    <div><asp:Label ID="ApproverNameLabel" runat="server" /></div>
+    <div><asp:Label ID="ApprovalGroupLabel" runat="server" Text="Approval Group" /></div>
+    <div><asp:Label ID="ApproverNameLabel" runat="server" Text="Approver Name" /></div>
     <div><asp:DropDownList ID="ApproverName" runat="server" AutoPostBack="True" /></div>
     <div><asp:DropDownList ID="RejectionReason" runat="server" /></div>
-    <div><asp:Label ID="RejectionReasonLabel" runat="server" /></div>
-    <div><asp:Label ID="SequenceLabel" runat="server" /></div>
-    <div><asp:Label ID="ApprovalStatusLabel" runat="server" /></div>
-    <div><asp:Label ID="CommentsLabel" runat="server" /></div>
+    <div><asp:Label ID="RejectionReasonLabel" runat="server" Text="Rejection Reason" /></div>
+    <div><asp:Label ID="SequenceLabel" runat="server" Text="Sequence" /></div>
+    <div><asp:Label ID="ApprovalStatusLabel" runat="server" Text="Approval Status" /></div>
+    <div><asp:Label ID="CommentsLabel" runat="server" Text="Description" /></div>
     <div><asp:TextBox ID="Comments" runat="server" /></div>
-    <div><asp:LinkButton ID="ChangeProfile" runat="server" Text="ChangeProfile" /></div>
+    <div><asp:LinkButton ID="ChangeProfile" runat="server" Text="Change My Profile" /></div>
     <div><asp:DropDownList ID="ApprovalStatus" runat="server" AutoPostBack="True" /></div>
     <div><span class="cap">ApprovalDeadline</span> <asp:TextBox ID="ApprovalDeadline" runat="server" /></div>
-    <div><asp:Label ID="Label1" runat="server" /></div>
+    <div><asp:Label ID="Label1" runat="server" Text="Deadline" /></div>
     <div><span class="cap">DecisionDate</span> <asp:TextBox ID="DecisionDate" runat="server" /></div>
-    <div><asp:Label ID="Label2" runat="server" /></div>
-    <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
+    <div><asp:Label ID="Label2" runat="server" Text="Descision Date" /></div>
+    <div><asp:Label ID="NumFoundLabel" runat="server" Text="No Approvals for this Change Request" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:TextBox ID="ActualApprover" runat="server" /></div>
-    <div><asp:Label ID="ActualApproverLabel" runat="server" /></div>
-    <div><asp:Label ID="AprovalInformationLabel" runat="server" /></div>
+    <div><asp:Label ID="ActualApproverLabel" runat="server" Text="Decision Maker" /></div>
+    <div><asp:Label ID="AprovalInformationLabel" runat="server" Text="Approval Information" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
-    <div><asp:LinkButton ID="ChangeConsole" runat="server" Text="ChangeConsole" /></div>
-    <div><asp:Button ID="ImpactedAreasButton" runat="server" Text="ImpactedAreasButton" /></div>
+    <div><asp:LinkButton ID="ChangeConsole" runat="server" Text="Change Console" /></div>
+    <div><asp:Button ID="ImpactedAreasButton" runat="server" Text="Impacted Areas" /></div>
     <div><asp:Button ID="Worklogs" runat="server" Text="Worklogs" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
@@ -64,17 +64,17 @@
     <div><asp:TextBox ID="LastModifiedDate" runat="server" /></div>
     <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /></div>
     <div><asp:TextBox ID="LastModifiedBy" runat="server" /></div>
-    <div><span class="cap">GroupApproval</span> <asp:CheckBox ID="GroupApproval" runat="server" AutoPostBack="True" /></div>
-    <div><span class="cap">IndividualApprover</span> <asp:CheckBox ID="IndividualApprover" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">GroupApproval</span> <asp:CheckBox ID="GroupApproval" runat="server" Text="Group Approval" AutoPostBack="True" /></div>
+    <div><span class="cap">IndividualApprover</span> <asp:CheckBox ID="IndividualApprover" runat="server" Text="Individual Approval" AutoPostBack="True" /></div>
     <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
     <div><asp:DropDownList ID="ApprovalPhase" runat="server" /></div>
     <div><asp:Label ID="ApprovalPhaseLabel" runat="server" Text="Approval Phase" /></div>
     <div><asp:DropDownList ID="Sequence" runat="server" /></div>
-    <div><asp:Label ID="Label3" runat="server" /></div>
+    <div><asp:Label ID="Label3" runat="server" Text="Decision Information" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="ApprovalID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
+    <div><asp:Button ID="Attributes" runat="server" Text="Request Fields" /></div>
   </form>
 </body>
 </html>

@@ -6,95 +6,95 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Label ID="SummaryLabel" runat="server" /></div>
+    <div><asp:Label ID="SummaryLabel" runat="server" Text="Summary" /></div>
     <div><asp:DropDownList ID="Priority" runat="server" /></div>
-    <div><asp:Label ID="PriorityLabel" runat="server" /></div>
+    <div><asp:Label ID="PriorityLabel" runat="server" Text="Priority" /></div>
     <div><span class="cap">Status</span> <asp:DropDownList ID="Status" runat="server" AutoPostBack="True" /></div>
     <div><asp:DropDownList ID="Product" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="ProductLabel" runat="server" /></div>
+    <div><asp:Label ID="ProductLabel" runat="server" Text="Tier 1" /></div>
     <div><asp:DropDownList ID="Version" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="VersionLabel" runat="server" /></div>
+    <div><asp:Label ID="VersionLabel" runat="server" Text="Tier 2" /></div>
     <div><asp:DropDownList ID="Platform" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="Platformlabel" runat="server" /></div>
+    <div><asp:Label ID="Platformlabel" runat="server" Text="Tier 3" /></div>
     <div><asp:DropDownList ID="Database" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="DatabaseLabel" runat="server" /></div>
     <div><asp:TextBox ID="Duration" runat="server" /></div>
-    <div><asp:Label ID="ContactInformation" runat="server" /></div>
-    <div><asp:Label ID="Categorizationlabel" runat="server" /></div>
+    <div><asp:Label ID="ContactInformation" runat="server" Text="Contact Information" /></div>
+    <div><asp:Label ID="Categorizationlabel" runat="server" Text="Categorization" /></div>
     <div><asp:TextBox ID="Summary" runat="server" /></div>
     <div><asp:DropDownList ID="ContactID" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="FirstNameLabel" runat="server" /></div>
     <div><asp:TextBox ID="FirstName" runat="server" /></div>
-    <div><asp:Label ID="CompanyLabel" runat="server" /></div>
+    <div><asp:Label ID="CompanyLabel" runat="server" Text="Company" /></div>
     <div><span class="cap">CompanyDropDownList</span> <asp:DropDownList ID="CompanyDropDownList" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="LastNameLabel" runat="server" /></div>
     <div><asp:TextBox ID="LastName" runat="server" /></div>
-    <div><asp:Label ID="AddressLabel" runat="server" /></div>
+    <div><asp:Label ID="AddressLabel" runat="server" Text="Address" /></div>
     <div><asp:TextBox ID="Address" runat="server" /></div>
-    <div><asp:Label ID="PhoneLabel" runat="server" /></div>
+    <div><asp:Label ID="PhoneLabel" runat="server" Text="Phone" /></div>
     <div><asp:TextBox ID="Phone" runat="server" /></div>
-    <div><asp:Label ID="CityLabel" runat="server" /></div>
+    <div><asp:Label ID="CityLabel" runat="server" Text="City" /></div>
     <div><asp:TextBox ID="City" runat="server" /></div>
-    <div><asp:Label ID="EMailLabel" runat="server" /></div>
+    <div><asp:Label ID="EMailLabel" runat="server" Text="E-Mail" /></div>
     <div><asp:TextBox ID="EMail" runat="server" /></div>
     <div><asp:DropDownList ID="State" runat="server" /></div>
-    <div><asp:Label ID="ZipLabel" runat="server" /></div>
+    <div><asp:Label ID="ZipLabel" runat="server" Text="Zip" /></div>
     <div><asp:TextBox ID="Zip" runat="server" /></div>
-    <div><asp:Label ID="StateLabel" runat="server" /></div>
+    <div><asp:Label ID="StateLabel" runat="server" Text="State" /></div>
     <div><asp:Button ID="YesDeleteIncidentButton" runat="server" Text="YesDeleteIncidentButton" /></div>
     <div><asp:Button ID="NoDeleteIncidentButton" runat="server" Text="NoDeleteIncidentButton" /></div>
     <div><asp:Label ID="ContactIDLabel" runat="server" /></div>
-    <div><asp:Label ID="Assignmentlabel" runat="server" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Label ID="Assignmentlabel" runat="server" Text="Assignment" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search" /></div>
     <div><span class="cap">Attachments</span> <asp:ListBox ID="Attachments" runat="server" /></div>
     <div><span class="cap">AssetDropDownList</span> <asp:DropDownList ID="AssetDropDownList" runat="server" /></div>
-    <div><asp:Label ID="AssetsDropDownListLabel" runat="server" /></div>
+    <div><asp:Label ID="AssetsDropDownListLabel" runat="server" Text="Asset" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
-    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
+    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="New Change Request" /></div>
     <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
     <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
     <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
-    <div><asp:Label ID="ChangeDescriptionLabel" runat="server" /></div>
-    <div><asp:Label ID="RiskLabel" runat="server" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
+    <div><asp:Label ID="ChangeDescriptionLabel" runat="server" Text="Task Description" /></div>
+    <div><asp:Label ID="RiskLabel" runat="server" Text="Risk" /></div>
     <div><asp:DropDownList ID="Risk" runat="server" /></div>
-    <div><asp:Label ID="ImpactLabel" runat="server" /></div>
+    <div><asp:Label ID="ImpactLabel" runat="server" Text="Impact" /></div>
     <div><asp:DropDownList ID="Impact" runat="server" /></div>
-    <div><asp:Label ID="CompletionDateLabel" runat="server" /></div>
+    <div><asp:Label ID="CompletionDateLabel" runat="server" Text="Completion Date" /></div>
     <div><asp:TextBox ID="CompletionDate" runat="server" /></div>
     <div><asp:Label ID="CompletionTypeLabel" runat="server" /></div>
     <div><asp:DropDownList ID="CompletionType" runat="server" /></div>
-    <div><asp:Label ID="ClassificationLabel" runat="server" /></div>
-    <div><asp:Label ID="CompletionLabel" runat="server" /></div>
+    <div><asp:Label ID="ClassificationLabel" runat="server" Text="Classification" /></div>
+    <div><asp:Label ID="CompletionLabel" runat="server" Text="Completion Information" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><span class="cap">DBID</span> <asp:TextBox ID="DBID" runat="server" /></div>
     <div><asp:Label ID="TaskIDLabel" runat="server" Text="Task ID" /></div>
-    <div><asp:Button ID="StartNewTask" runat="server" Text="StartNewTask" /></div>
+    <div><asp:Button ID="StartNewTask" runat="server" Text="Clear" /></div>
     <div><asp:Label ID="TaskLabel" runat="server" Text="Task" /></div>
-    <div><asp:Label ID="ImplementorGroupLabel" runat="server" /></div>
+    <div><asp:Label ID="ImplementorGroupLabel" runat="server" Text="Implementor Group" /></div>
     <div><asp:DropDownList ID="ImplementorGroup" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="ImplementorLabel" runat="server" /></div>
+    <div><asp:Label ID="ImplementorLabel" runat="server" Text="Implementor" /></div>
     <div><asp:DropDownList ID="Implementor" runat="server" /></div>
     <div><asp:Label ID="TaskStatusLabel" runat="server" /></div>
-    <div><asp:Label ID="ImplementorManagerLabel" runat="server" /></div>
+    <div><asp:Label ID="ImplementorManagerLabel" runat="server" Text="Implementor Manager" /></div>
     <div><asp:DropDownList ID="ImplementorManager" runat="server" /></div>
     <div><asp:Label ID="ChangeRequestIDLabel" runat="server" /></div>
     <div><asp:Label ID="SequenceLabel" runat="server" /></div>
-    <div><asp:Button ID="SaveTask" runat="server" Text="SaveTask" /></div>
-    <div><asp:Label ID="CurrentTasklabel" runat="server" /></div>
-    <div><asp:Button ID="YesDeleteTaskButton" runat="server" Text="YesDeleteTaskButton" /></div>
-    <div><asp:Button ID="NoDeleteTaskButton" runat="server" Text="NoDeleteTaskButton" /></div>
-    <div><asp:Button ID="DeleteTask" runat="server" Text="DeleteTask" /></div>
-    <div><asp:LinkButton ID="ChangeConsole" runat="server" Text="ChangeConsole" /></div>
-    <div><asp:Button ID="TaskButton" runat="server" Text="TaskButton" /></div>
+    <div><asp:Button ID="SaveTask" runat="server" Text="Save" /></div>
+    <div><asp:Label ID="CurrentTasklabel" runat="server" Text="Task ID" /></div>
+    <div><asp:Button ID="YesDeleteTaskButton" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="NoDeleteTaskButton" runat="server" Text="No" /></div>
+    <div><asp:Button ID="DeleteTask" runat="server" Text="Delete" /></div>
+    <div><asp:LinkButton ID="ChangeConsole" runat="server" Text="Change Console" /></div>
+    <div><asp:Button ID="TaskButton" runat="server" Text="Task" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
-    <div><asp:Button ID="ChangeButton" runat="server" Text="ChangeButton" /></div>
-    <div><asp:Button ID="Worklog" runat="server" Text="Worklog" /></div>
-    <div><asp:Button ID="AttachmentsButton" runat="server" Text="AttachmentsButton" /></div>
+    <div><asp:Button ID="ChangeButton" runat="server" Text="Change" /></div>
+    <div><asp:Button ID="Worklog" runat="server" Text="Worklogs" /></div>
+    <div><asp:Button ID="AttachmentsButton" runat="server" Text="Attachments" /></div>
     <div><asp:Label ID="SystemInformationLabel" runat="server" Text="System Information" /></div>
     <div><asp:Label ID="CreateDateLabel" runat="server" Text="Create Date" /></div>
     <div><asp:TextBox ID="CreateDate" runat="server" /></div>
@@ -104,13 +104,13 @@
     <div><asp:TextBox ID="LastModifiedDate" runat="server" /></div>
     <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /></div>
     <div><asp:TextBox ID="LastModifiedBy" runat="server" /></div>
-    <div><asp:Label ID="BusinessUnitLabel" runat="server" /></div>
+    <div><asp:Label ID="BusinessUnitLabel" runat="server" Text="Business Unit" /></div>
     <div><asp:DropDownList ID="BusinessUnit" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="SiteLabel" runat="server" /></div>
+    <div><asp:Label ID="SiteLabel" runat="server" Text="Site" /></div>
     <div><span class="cap">TaskSite</span> <asp:DropDownList ID="TaskSite" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="DepartmentLabel" runat="server" /></div>
+    <div><asp:Label ID="DepartmentLabel" runat="server" Text="Department" /></div>
     <div><asp:DropDownList ID="Department" runat="server" /></div>
-    <div><asp:Label ID="OrganizationLabel" runat="server" /></div>
+    <div><asp:Label ID="OrganizationLabel" runat="server" Text="Organization" /></div>
     <div><asp:DropDownList ID="Organization" runat="server" AutoPostBack="True" /></div>
     <div><asp:Button ID="Button2" runat="server" Text="Button2" /></div>
     <div><asp:Button ID="Button3" runat="server" Text="Button3" /></div>
@@ -126,7 +126,7 @@
     <div><asp:Button ID="Button13" runat="server" Text="Button13" /></div>
     <div><asp:Button ID="Button14" runat="server" Text="Button14" /></div>
     <div><asp:Label ID="StatusReasonLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="TaskRequests" runat="server" Text="TaskRequests" /></div>
+    <div><asp:LinkButton ID="TaskRequests" runat="server" Text="My Task Requests" /></div>
     <div><asp:TextBox ID="Sequence" runat="server" /></div>
     <div><asp:TextBox ID="StartDate" runat="server" /></div>
     <div><asp:Label ID="StartDateLabel" runat="server" /></div>
@@ -134,9 +134,9 @@
     <div><asp:DropDownList ID="StatusReason" runat="server" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:DropDownList ID="SLA" runat="server" /></div>
-    <div><asp:Label ID="SLALabel" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><asp:Label ID="DurationLabel" runat="server" /></div>
+    <div><asp:Label ID="SLALabel" runat="server" Text="SLA" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
+    <div><asp:Label ID="DurationLabel" runat="server" Text="Duration" /></div>
   </form>
 </body>
 </html>

@@ -6,11 +6,11 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Label ID="AuditLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:Label ID="AuditLabel" runat="server" Text="Task Audit" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="AuditField" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
@@ -22,11 +22,11 @@
     <div><asp:Button ID="Task" runat="server" Text="Task" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
     <div><asp:Button ID="Worklogs" runat="server" Text="Worklogs" /></div>
-    <div><asp:LinkButton ID="ChangeConsole" runat="server" Text="ChangeConsole" /></div>
-    <div><asp:LinkButton ID="CreateNewTask" runat="server" Text="CreateNewTask" /></div>
-    <div><asp:LinkButton ID="CreateNewChange" runat="server" Text="CreateNewChange" /></div>
+    <div><asp:LinkButton ID="ChangeConsole" runat="server" Text="Change Console" /></div>
+    <div><asp:LinkButton ID="CreateNewTask" runat="server" Text="New Task Request" /></div>
+    <div><asp:LinkButton ID="CreateNewChange" runat="server" Text="New Change Request" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
   </form>
 </body>
 </html>

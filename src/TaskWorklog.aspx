@@ -7,42 +7,42 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><asp:Button ID="IncidentButton" runat="server" Text="IncidentButton" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
-    <div><asp:Button ID="AddWorklog" runat="server" Text="AddWorklog" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search" /></div>
+    <div><asp:Button ID="AddWorklog" runat="server" Text="Save" /></div>
     <div><span class="cap">WorklogDuration</span> <asp:TextBox ID="WorklogDuration" runat="server" /></div>
-    <div><asp:Label ID="DurationLabel1" runat="server" /></div>
+    <div><asp:Label ID="DurationLabel1" runat="server" Text="Duration" /></div>
     <div><asp:TextBox ID="WorklogDate" runat="server" /></div>
-    <div><asp:Label ID="WorkLogDateLabel" runat="server" /></div>
-    <div><asp:Label ID="CommentLabel" runat="server" /></div>
+    <div><asp:Label ID="WorkLogDateLabel" runat="server" Text="Date" /></div>
+    <div><asp:Label ID="CommentLabel" runat="server" Text="Comments" /></div>
     <div><span class="cap">WorklogEntry</span> <asp:TextBox ID="WorklogEntry" runat="server" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:Label ID="WorklogLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:Label ID="WorklogLabel" runat="server" Text="Task Worklog" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="WorklogButton" runat="server" Text="WorklogButton" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="TaskWorkLogID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
-    <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
+    <div><asp:Label ID="NumFoundLabel" runat="server" Text="No Worklogs for Task" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
-    <div><asp:Button ID="DeleteWorklog" runat="server" Text="DeleteWorklog" /></div>
+    <div><asp:Button ID="DeleteWorklog" runat="server" Text="Delete" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><span class="cap">WorklogID</span> <asp:TextBox ID="WorklogID" runat="server" /></div>
-    <div><asp:Button ID="ClearWorklog" runat="server" Text="ClearWorklog" /></div>
+    <div><asp:Button ID="ClearWorklog" runat="server" Text="Clear" /></div>
     <div><asp:Panel ID="Panel9" runat="server"></asp:Panel></div>
     <div><asp:Button ID="CurrentIncidentID" runat="server" Text="CurrentIncidentID" /></div>
-    <div><asp:Button ID="ChangeButton" runat="server" Text="ChangeButton" /></div>
+    <div><asp:Button ID="ChangeButton" runat="server" Text="Change" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
-    <div><asp:Button ID="TasksButton" runat="server" Text="TasksButton" /></div>
-    <div><asp:LinkButton ID="ChangeConsole" runat="server" Text="ChangeConsole" /></div>
+    <div><asp:Button ID="TasksButton" runat="server" Text="Task" /></div>
+    <div><asp:LinkButton ID="ChangeConsole" runat="server" Text="Change Console" /></div>
     <div><asp:Button ID="Worklogs" runat="server" Text="Worklogs" /></div>
-    <div><asp:Button ID="AuditButton" runat="server" Text="AuditButton" /></div>
-    <div><asp:Button ID="AttachmentsButton" runat="server" Text="AttachmentsButton" /></div>
-    <div><asp:LinkButton ID="NewChangeRequest" runat="server" Text="NewChangeRequest" /></div>
+    <div><asp:Button ID="AuditButton" runat="server" Text="Audit" /></div>
+    <div><asp:Button ID="AttachmentsButton" runat="server" Text="Attachments" /></div>
+    <div><asp:LinkButton ID="NewChangeRequest" runat="server" Text="New Change Request" /></div>
     <div><asp:LinkButton ID="MyPendingApprovals" runat="server" Text="MyPendingApprovals" /></div>
-    <div><asp:LinkButton ID="MyChangeRequests" runat="server" Text="MyChangeRequests" /></div>
+    <div><asp:LinkButton ID="MyChangeRequests" runat="server" Text="My Change Requests" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
     <div><asp:Label ID="CreateDateLabel" runat="server" Text="Create Date" /></div>
     <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /></div>
@@ -54,7 +54,7 @@
     <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
     <div><asp:TextBox ID="CreateDate" runat="server" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
   </form>
 </body>
 </html>
