@@ -486,4 +486,78 @@ Public Class ChangeTests
 
 #End Region
 
+#Region " Rules the jobs rest on "
+
+    <Fact> Public Sub ApprovalStatusRollsUpToTheChangeAndTheConsoleListsOnlyMine()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Roll-up change"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "ApprovalsButton")
+        s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on"), eventTarget:="IndividualApprover")
+        s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on", "ApproverName", Agent, "Comments", "Mine", "Sequence", "1"), "SaveApproval")
+        s.PostBack("ChangeApprovals.aspx", Nothing, "ClearApproval")
+        s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on"), eventTarget:="IndividualApprover")
+        s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on", "ApproverName", "admin", "Comments", "Someone else's", "Sequence", "2"), "SaveApproval")
+        Assert.Equal("Pending Approval", Scalar("SELECT ApprovalStatus FROM Change WHERE ChangeID = @p0", changeId))
+
+        s.GetPage("ChangeConsole.aspx")
+        Dim pending = s.PostBack("ChangeConsole.aspx", Nothing, "PendingApprovalsButton")
+        Assert.Contains("Mine", pending)
+        Assert.DoesNotContain("Someone else", pending)
+
+        ' One of two approved: the change stays pending; both approved: the change is approved.
+        s.PostBack("ChangeConsole.aspx", Nothing, eventTarget:=ConsoleLink(pending, changeId, "Mine", "Approve?"))
+        Assert.Equal("Pending Approval", Scalar("SELECT ApprovalStatus FROM Change WHERE ChangeID = @p0", changeId))
+        WebSession.DbScalar("UPDATE Approval SET ApproverName = @p0 WHERE EAModuleID = @p1 AND Comments = 'Someone else''s'", Agent, changeId)
+        pending = s.PostBack("ChangeConsole.aspx", Nothing, "PendingApprovalsButton")
+        s.PostBack("ChangeConsole.aspx", Nothing, eventTarget:=ConsoleLink(pending, changeId, "Someone else's", "Approve?"))
+        Assert.Equal("Approved", Scalar("SELECT ApprovalStatus FROM Change WHERE ChangeID = @p0", changeId))
+    End Sub
+
+    <Fact> Public Sub SearchesRejectBadInputAndDuplicatesAreRefused()
+        Dim s = LoggedIn()
+        s.GetPage("ChangeSearch.aspx")
+        Assert.Contains("ChangeID is not a Numeric", Message(s.PostBack("ChangeSearch.aspx", Fields("ChangeID", "12a"), "QuickSearch")))
+        Assert.Contains("Advanced Search Criteria is invalid", Message(s.PostBack("ChangeSearch.aspx", Fields("ChangeID", "", "AdvancedSearchCriteria", "Summary = = 'x'"), "QuickSearch")))
+        s.GetPage("TaskSearch.aspx")
+        Assert.Contains("Advanced Search Criteria is invalid", Message(s.PostBack("TaskSearch.aspx", Fields("AdvancedSearchCriteria", "Summery = 'x'"), "QuickSearch")))
+
+        ' The same attribute twice on one change, the same file twice on one change.
+        Dim changeId = NewChange(s, Unique("Duplicate change"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "Attributes")
+        s.PostBack("ChangeAttributes.aspx", Fields("AttributesList", " ", "Attribute", "Window", "AttributeValueTextBox", "Sunday"), "SaveAttribute")
+        s.GetPage("ChangeAttributes.aspx")
+        Assert.Contains("This Attribute already exists", Message(s.PostBack("ChangeAttributes.aspx", Fields("AttributesList", " ", "Attribute", "Window", "AttributeValueTextBox", "Monday"), "SaveAttribute")))
+        s.PostBack("ChangeAttributes.aspx", Nothing, "Attachments")
+        Dim name = Unique("twice").Replace(" ", "-") & ".txt"
+        Upload(s, "ChangeAttachments.aspx", name, "one", "AddAttachment")
+        Dim again = Upload(s, "ChangeAttachments.aspx", name, "two", "AddAttachment").Content.ReadAsStringAsync().Result
+        Assert.Contains("A file by this name is already attached to the Change", Message(again))
+    End Sub
+
+    <Fact> Public Sub DeletingAChangeRemovesItsTasksWorklogsAndApprovals()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Cascade change"))
+        Dim taskId = NewTask(s, changeId, Unique("Cascade task"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "Worklogs")
+        s.PostBack("ChangeWorklog.aspx", Fields("WorklogEntry", "Work", "WorklogDuration", "1"), "AddWorklog")
+        s.PostBack("ChangeWorklog.aspx", Nothing, "ApprovalsButton")
+        s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on"), eventTarget:="IndividualApprover")
+        s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on", "ApproverName", Agent, "Comments", "Cascade", "Sequence", "1"), "SaveApproval")
+        Assert.Equal("1", Scalar("SELECT count(*) FROM ChangeWorkLog WHERE ChangeID = @p0", changeId))
+        Assert.Equal("1", Scalar("SELECT count(*) FROM Approval WHERE EAModule = 'Change' AND EAModuleID = @p0", changeId))
+
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "DeleteChange")
+        s.PostBack("Change.aspx", Nothing, "YesButton")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Change WHERE ChangeID = @p0", changeId))
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Task WHERE TaskID = @p0", taskId))
+        Assert.Equal("0", Scalar("SELECT count(*) FROM ChangeWorkLog WHERE ChangeID = @p0", changeId))
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Approval WHERE EAModule = 'Change' AND EAModuleID = @p0", changeId))
+    End Sub
+
+#End Region
+
 End Class
