@@ -40,11 +40,16 @@ Public Class ChangeTests
         WebSession.DbScalar("INSERT INTO Agents (AgentID, AgentPassword, Name, FirstName, LastName, Language, EMailAddress) " &
             "SELECT @p0, 'i8pass', 'I8 Agent', 'I8', 'Agent', 'English', 'i8agent@example.com' WHERE NOT EXISTS (SELECT 1 FROM Agents WHERE AgentID = @p0)", Agent)
         WebSession.DbScalar("INSERT INTO GroupMembers (GroupID, AgentID) SELECT GroupID, @p0 FROM Groups WHERE GroupName = 'Administrators' ON CONFLICT DO NOTHING", Agent)
-        Dim s As New WebSession()
-        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
-        client.DefaultRequestHeaders.Referrer = New Uri(New Uri(WebSession.BaseUrl), "Console.aspx")
-        s.Login(Agent, "i8pass")
-        Return s
+        ' Mono's fastcgi host now and then answers the login's redirect with a 500 ("Unable to reset
+        ' abort because no abort was requested") and the session keeps nothing: log in afresh then.
+        For attempt = 1 To 3
+            Dim s As New WebSession()
+            Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+            client.DefaultRequestHeaders.Referrer = New Uri(New Uri(WebSession.BaseUrl), "Console.aspx")
+            s.Login(Agent, "i8pass")
+            If s.Status = Net.HttpStatusCode.OK AndAlso Not s.Url.AbsolutePath.EndsWith("Login.aspx") Then Return s
+        Next
+        Throw New Xunit.Sdk.XunitException("Could not log in as " & Agent)
     End Function
 
     ''' <summary>The postback target of the first link (grid cell, LinkButton) showing this text.</summary>
@@ -113,6 +118,71 @@ Public Class ChangeTests
         Next
         Throw New Xunit.Sdk.XunitException("No console row for change " & changeId & ", " & comment)
     End Function
+
+    ''' <summary>Posts the page's form with a file in the FileInput field and the clicked button (multipart, as a browser).</summary>
+    Private Shared Function Upload(s As WebSession, page As String, fileName As String, content As String, button As String) As Net.Http.HttpResponseMessage
+        Dim html = s.GetPage(page)
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        Using form As New Net.Http.MultipartFormDataContent()
+            For Each f In WebSession.FormValues(html)
+                form.Add(New Net.Http.StringContent(f.Value), f.Key)
+            Next
+            form.Add(New Net.Http.StringContent(button), button)
+            Dim file As New Net.Http.ByteArrayContent(Text.Encoding.UTF8.GetBytes(content))
+            file.Headers.ContentType = New Net.Http.Headers.MediaTypeHeaderValue("text/plain")
+            If fileName = "" Then
+                file.Headers.TryAddWithoutValidation("Content-Disposition", "form-data; name=""FileInput""; filename=""""")
+                form.Add(file)
+            Else
+                form.Add(file, "FileInput", fileName)
+            End If
+            Return client.PostAsync(page, form).Result
+        End Using
+    End Function
+
+    ''' <summary>Attachment upload (and the no-file mistake), show, download and delete on an attachments page.</summary>
+    Private Shared Sub AttachmentRoundTrip(s As WebSession, page As String, folder As String)
+        Dim name = Unique("plan").Replace(" ", "-") & ".txt"
+        Assert.Contains("Please select a file to attach", Message(Upload(s, page, "", "", "AddAttachment").Content.ReadAsStringAsync().Result))
+        Dim html = Upload(s, page, name, "Rollout plan v1", "AddAttachment").Content.ReadAsStringAsync().Result
+        Assert.Contains(name, Options(html, "AttachmentList"))
+        s.GetPage(page)
+        Dim shown = s.PostBack(page, Fields("AttachmentList", name), "ShowAttachment")
+        Assert.Contains("window.open('/Attachments/" & folder & "/" & name & "')", shown)
+        Dim download = s.PostBack(page, Fields("AttachmentList", name), "SaveToDisk")
+        Assert.Equal("Rollout plan v1", download)
+        s.GetPage(page)
+        Assert.Contains("Are you sure?", s.PostBack(page, Fields("AttachmentList", name), "DeleteAttachment"))
+        html = s.PostBack(page, Fields("AttachmentList", name), "DeleteYes")
+        Assert.DoesNotContain(name, Options(html, "AttachmentList"))
+    End Sub
+
+    ''' <summary>
+    ''' Association add (search the Change module, pick the result; the missing-ID mistake first),
+    ''' open (the linked change) and delete on an associations page; page is where to come back to.
+    ''' </summary>
+    Private Shared Sub AssociationRoundTrip(s As WebSession, page As String, ownId As Integer, linkedChange As Integer, back As Func(Of String))
+        s.PostBack(page, Fields("EAModule", "Change"), eventTarget:="EAModule")
+        Dim found = s.PostBack(page, Fields("EAModule", "Change", "SearchCriteria", "ChangeID = " & linkedChange), "Search")
+        s.PostBack(page, Nothing, eventTarget:=LinkTarget(found, CStr(linkedChange)))
+        Assert.Contains("Please enter the Associated", Message(s.PostBack(page, Fields("Status", "Valid", "AssociationType", "Related To"), "AddAssociation")))
+        Dim listed = s.PostBack(page, Fields("Status", "Valid", "AssociationType", "Related To", "AssociatedID", CStr(ownId), "Description", "Same mail cluster"), "AddAssociation")
+        Dim owner = page.Replace("Associations.aspx", "")
+        Dim id = Scalar("SELECT AssociationID FROM Association WHERE EAModule = @p0 AND EAModuleID = @p1 AND AssociatedEAModule = 'Change' AND AssociatedEAModuleID = @p2", owner, ownId, linkedChange)
+        Assert.NotEqual("", id)
+
+        ' Open: the linked change comes up.
+        Dim opened = s.PostBack(page, Nothing, eventTarget:=LinkTarget(listed, "Change"))
+        Assert.EndsWith("/Change.aspx", s.Url.AbsolutePath)
+        Assert.Equal(CStr(linkedChange), Field(opened, "ChangeID"))
+
+        ' Delete after Yes.
+        listed = back()
+        s.PostBack(page, Nothing, eventTarget:=LinkTarget(listed, "Modify"))
+        Assert.Contains("Are you sure?", s.PostBack(page, Nothing, "DeleteAssociation"))
+        s.PostBack(page, Nothing, "Yes")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Association WHERE AssociationID = @p0", CInt(id)))
+    End Sub
 
 #End Region
 
@@ -351,6 +421,141 @@ Public Class ChangeTests
         Assert.Contains("Are you sure?", s.PostBack("ChangeImpactedAreas.aspx", Nothing, "DeleteImpactedArea"))
         s.PostBack("ChangeImpactedAreas.aspx", Nothing, "Yes")
         Assert.Equal("0", Scalar("SELECT count(*) FROM ImpactedArea WHERE ImpactedAreaID = @p0", CInt(areaId)))
+    End Sub
+
+    <Fact> Public Sub AttachmentsAreUploadedShownDownloadedAndDeletedAndTheAuditsShowThem()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Attachment change"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "Attachments")
+        AttachmentRoundTrip(s, "ChangeAttachments.aspx", "Change" & changeId)
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Attachments WHERE EAModule = 'Change' AND EAModuleID = @p0", changeId))
+        Assert.Contains("Change Attachment", s.PostBack("ChangeAttachments.aspx", Nothing, "Audit"))
+
+        Dim taskId = NewTask(s, changeId, Unique("Attachment task"))
+        s.PostBack("Task.aspx", Nothing, "AttachmentsButton")
+        AttachmentRoundTrip(s, "TaskAttachments.aspx", "Task" & taskId)
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Attachments WHERE EAModule = 'Task' AND EAModuleID = @p0", taskId))
+        Dim audit = s.PostBack("TaskAttachments.aspx", Nothing, "Audit")
+        Assert.EndsWith("/TaskAudit.aspx", s.Url.AbsolutePath)
+        Assert.Contains("Task Attachment", audit)
+    End Sub
+
+    <Fact> Public Sub AssociationsAreAddedOpenedAndDeletedOnChangeAndTask()
+        Dim other = LoggedIn()
+        Dim linked = NewChange(other, Unique("Linked change"))
+
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Associated change"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "Associations")
+        AssociationRoundTrip(s, "ChangeAssociations.aspx", changeId, linked,
+                             Function()
+                                 OpenChange(s, changeId)
+                                 Return s.PostBack("Change.aspx", Nothing, "Associations")
+                             End Function)
+
+        Dim taskId = NewTask(s, changeId, Unique("Associated task"))
+        s.PostBack("Task.aspx", Nothing, "Associations")
+        AssociationRoundTrip(s, "TaskAssociations.aspx", taskId, linked,
+                             Function()
+                                 s.GetPage("TaskSearch.aspx")
+                                 Dim found = s.PostBack("TaskSearch.aspx", Fields("AdvancedSearchCriteria", "TaskID = " & taskId), "QuickSearch")
+                                 s.PostBack("TaskSearch.aspx", Nothing, eventTarget:=LinkTarget(found, CStr(taskId)))
+                                 Return s.PostBack("Task.aspx", Nothing, "Associations")
+                             End Function)
+    End Sub
+
+    <Fact> Public Sub RiskLevelRuleIsSavedWithItsCriteriaCheckedAndDeleted()
+        Dim s = LoggedIn()
+        s.GetPage("PreDefinedRiskLevel.aspx")
+        Assert.Contains("Risk Level Criteria is not valid", Message(s.PostBack("PreDefinedRiskLevel.aspx", Fields("RiskLevelCriteria", "Risk = = 'High'", "LeadTime", "60"), "SaveRisk")))
+        Assert.Contains("Lead Time as a whole number", Message(s.PostBack("PreDefinedRiskLevel.aspx", Fields("RiskLevelCriteria", "Risk = 'High'", "LeadTime", "soon"), "SaveRisk")))
+
+        Dim criteria = "Risk = 'High' and Summary = '" & Unique("risky") & "'"
+        Dim saved = s.PostBack("PreDefinedRiskLevel.aspx", Fields("RiskLevelCriteria", criteria, "LeadTime", "120"), "SaveRisk")
+        Dim id = Field(saved, "DBID")
+        Assert.Equal(criteria & " 120", Scalar("SELECT RiskCriteria || ' ' || LeadTime FROM PreDefinedRisk WHERE PreDefinedRiskID = @p0", CInt(id)))
+
+        Dim listed = s.GetPage("PreDefinedRiskLevel.aspx")
+        Assert.Equal(id, Field(s.PostBack("PreDefinedRiskLevel.aspx", Nothing, eventTarget:=LinkTarget(listed, id)), "DBID"))
+        Assert.Contains("Are you sure?", s.PostBack("PreDefinedRiskLevel.aspx", Nothing, "DeleteRisk"))
+        s.PostBack("PreDefinedRiskLevel.aspx", Nothing, "Yes")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM PreDefinedRisk WHERE PreDefinedRiskID = @p0", CInt(id)))
+    End Sub
+
+#End Region
+
+#Region " Rules the jobs rest on "
+
+    <Fact> Public Sub ApprovalStatusRollsUpToTheChangeAndTheConsoleListsOnlyMine()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Roll-up change"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "ApprovalsButton")
+        s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on"), eventTarget:="IndividualApprover")
+        s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on", "ApproverName", Agent, "Comments", "Mine", "Sequence", "1"), "SaveApproval")
+        s.PostBack("ChangeApprovals.aspx", Nothing, "ClearApproval")
+        s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on"), eventTarget:="IndividualApprover")
+        s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on", "ApproverName", "admin", "Comments", "Someone else's", "Sequence", "2"), "SaveApproval")
+        Assert.Equal("Pending Approval", Scalar("SELECT ApprovalStatus FROM Change WHERE ChangeID = @p0", changeId))
+
+        s.GetPage("ChangeConsole.aspx")
+        Dim pending = s.PostBack("ChangeConsole.aspx", Nothing, "PendingApprovalsButton")
+        Assert.Contains("Mine", pending)
+        Assert.DoesNotContain("Someone else", pending)
+
+        ' One of two approved: the change stays pending; both approved: the change is approved.
+        s.PostBack("ChangeConsole.aspx", Nothing, eventTarget:=ConsoleLink(pending, changeId, "Mine", "Approve?"))
+        Assert.Equal("Pending Approval", Scalar("SELECT ApprovalStatus FROM Change WHERE ChangeID = @p0", changeId))
+        WebSession.DbScalar("UPDATE Approval SET ApproverName = @p0 WHERE EAModuleID = @p1 AND Comments = 'Someone else''s'", Agent, changeId)
+        pending = s.PostBack("ChangeConsole.aspx", Nothing, "PendingApprovalsButton")
+        s.PostBack("ChangeConsole.aspx", Nothing, eventTarget:=ConsoleLink(pending, changeId, "Someone else's", "Approve?"))
+        Assert.Equal("Approved", Scalar("SELECT ApprovalStatus FROM Change WHERE ChangeID = @p0", changeId))
+    End Sub
+
+    <Fact> Public Sub SearchesRejectBadInputAndDuplicatesAreRefused()
+        Dim s = LoggedIn()
+        s.GetPage("ChangeSearch.aspx")
+        Assert.Contains("ChangeID is not a Numeric", Message(s.PostBack("ChangeSearch.aspx", Fields("ChangeID", "12a"), "QuickSearch")))
+        Assert.Contains("Advanced Search Criteria is invalid", Message(s.PostBack("ChangeSearch.aspx", Fields("ChangeID", "", "AdvancedSearchCriteria", "Summary = = 'x'"), "QuickSearch")))
+        s.GetPage("TaskSearch.aspx")
+        Assert.Contains("Advanced Search Criteria is invalid", Message(s.PostBack("TaskSearch.aspx", Fields("AdvancedSearchCriteria", "Summery = 'x'"), "QuickSearch")))
+
+        ' The same attribute twice on one change, the same file twice on one change.
+        Dim changeId = NewChange(s, Unique("Duplicate change"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "Attributes")
+        s.PostBack("ChangeAttributes.aspx", Fields("AttributesList", " ", "Attribute", "Window", "AttributeValueTextBox", "Sunday"), "SaveAttribute")
+        s.GetPage("ChangeAttributes.aspx")
+        Assert.Contains("This Attribute already exists", Message(s.PostBack("ChangeAttributes.aspx", Fields("AttributesList", " ", "Attribute", "Window", "AttributeValueTextBox", "Monday"), "SaveAttribute")))
+        s.PostBack("ChangeAttributes.aspx", Nothing, "Attachments")
+        Dim name = Unique("twice").Replace(" ", "-") & ".txt"
+        Upload(s, "ChangeAttachments.aspx", name, "one", "AddAttachment")
+        Dim again = Upload(s, "ChangeAttachments.aspx", name, "two", "AddAttachment").Content.ReadAsStringAsync().Result
+        Assert.Contains("A file by this name is already attached to the Change", Message(again))
+    End Sub
+
+    <Fact> Public Sub DeletingAChangeRemovesItsTasksWorklogsAndApprovals()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Cascade change"))
+        Dim taskId = NewTask(s, changeId, Unique("Cascade task"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "Worklogs")
+        s.PostBack("ChangeWorklog.aspx", Fields("WorklogEntry", "Work", "WorklogDuration", "1"), "AddWorklog")
+        s.PostBack("ChangeWorklog.aspx", Nothing, "ApprovalsButton")
+        s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on"), eventTarget:="IndividualApprover")
+        s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on", "ApproverName", Agent, "Comments", "Cascade", "Sequence", "1"), "SaveApproval")
+        Assert.Equal("1", Scalar("SELECT count(*) FROM ChangeWorkLog WHERE ChangeID = @p0", changeId))
+        Assert.Equal("1", Scalar("SELECT count(*) FROM Approval WHERE EAModule = 'Change' AND EAModuleID = @p0", changeId))
+
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "DeleteChange")
+        s.PostBack("Change.aspx", Nothing, "YesButton")
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Change WHERE ChangeID = @p0", changeId))
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Task WHERE TaskID = @p0", taskId))
+        Assert.Equal("0", Scalar("SELECT count(*) FROM ChangeWorkLog WHERE ChangeID = @p0", changeId))
+        Assert.Equal("0", Scalar("SELECT count(*) FROM Approval WHERE EAModule = 'Change' AND EAModuleID = @p0", changeId))
     End Sub
 
 #End Region
