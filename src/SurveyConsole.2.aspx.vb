@@ -5,7 +5,7 @@ Imports System.Web.UI.WebControls
 ''' Survey response console. It fills the filter lists, builds a WHERE-style criteria string, and
 ''' keeps that string and the grid page in session across requests.
 ''' </summary>
-Public Class SurveyConsole
+Public Class SurveySearch
     Inherits System.Web.UI.Page
 
 #Region " Web Form Designer Generated Code "
