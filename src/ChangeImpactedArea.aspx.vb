@@ -9,7 +9,6 @@ Partial Public Class ChangeImpactedAreas
     Private Sub ClearFields()
         On Error GoTo PROC_ERR
 
-        If Session("Tracing") = "False" Then GoTo PROC_EXIT
 
         DBID.Text = ""
         Description.Text = ""
@@ -52,7 +51,6 @@ PROC_ERR:
     Private Sub DeleteImpactedArea_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteImpactedArea.Click
         On Error GoTo PROC_ERR
 
-        If Session("Tracing") = "False" Then GoTo PROC_EXIT
 
         ' The selection check runs before the login check, so an empty ID shows the message even
         ' after the session has expired.
@@ -78,7 +76,6 @@ PROC_ERR:
         Yes.Visible = True
         No.Visible = True
 
-        ClearDirtyData()
 PROC_EXIT:
         Exit Sub
 
@@ -98,7 +95,6 @@ PROC_ERR:
         Dim BizObject
         On Error GoTo PROC_ERR
 
-        If Session("Tracing") = "False" Then GoTo PROC_EXIT
 
         If Session("LoggedIn") Is Nothing Then
             Response.Redirect("Login.aspx?SessionTimeout=True")
@@ -122,7 +118,7 @@ PROC_ERR:
         ClearDirtyData()
         ClearFields()
         Session.Remove("RecordLockChangeImpactedAreaID")
-        Response.Redirect("ChangeImpactedArea.aspx")
+        Response.Redirect("ChangeImpactedAreas.aspx")
 
 PROC_EXIT:
         Exit Sub
@@ -138,7 +134,6 @@ PROC_ERR:
     Private Sub No_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles No.Click
         On Error GoTo PROC_ERR
 
-        If Session("Tracing") = "False" Then GoTo PROC_EXIT
 
         If Session("LoggedIn") Is Nothing Then
             Response.Redirect("Login.aspx?SessionTimeout=True")
@@ -165,7 +160,6 @@ PROC_ERR:
     Private Sub SaveImpactedArea_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveImpactedArea.Click
         On Error GoTo PROC_ERR
 
-        If Session("Tracing") = "False" Then GoTo PROC_EXIT
 
         If Session("LoggedIn") Is Nothing Then
             Response.Redirect("Login.aspx?SessionTimeout=True")

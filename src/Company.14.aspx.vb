@@ -4,7 +4,7 @@ Imports System.Web.UI.WebControls
 Imports System.Drawing
 Imports System.ComponentModel
 
-Partial Public Class Company : Inherits System.Web.UI.Page
+Partial Public Class f : Inherits System.Web.UI.Page
 
     ''' <summary>
     ''' Fills the lookup lists, loads the locked organisation on first request, and sets which
@@ -36,7 +36,7 @@ Partial Public Class Company : Inherits System.Web.UI.Page
 
         ' The referrer is stored only when it is another page. A postback or reload of this page
         ' therefore keeps the earlier return address.
-        If Not (Page.IsPostBack) And (InStr(Request.UrlReferrer.ToString, "Company.aspx") < 1) Then
+        If Not (Page.IsPostBack) AndAlso Request.UrlReferrer IsNot Nothing AndAlso (InStr(Request.UrlReferrer.ToString, "Company.aspx") < 1) Then
             Session.Remove("LastPage")
             Session.Add("LastPage", Request.UrlReferrer.ToString)
         End If
