@@ -4,6 +4,14 @@ Option Explicit On
 Partial Public Class SurveyTemplate
     Inherits System.Web.UI.Page
 
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Init
+        InitializeComponent()
+    End Sub
+
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         ' When Session("Tracing") is exactly "False", any runtime error below jumps to NextStep
         ' and the page renders with whatever was filled so far. If the value is anything else or
