@@ -27,8 +27,8 @@ Partial Public Class EasyAccessBiz
         Next
         Dim kbDate As Date = Now
         If IsDate(Unquote(v(2))) Then kbDate = CDate(Unquote(v(2)))
-        Dim args() As Object = {Unquote(v(1)).Trim(), kbDate, Unquote(v(3)), Unquote(v(4)).Trim(), Unquote(v(5)), Unquote(v(6)), Unquote(v(7)), _
-            Unquote(v(8)).Trim(), Unquote(v(9)).Trim(), Unquote(v(10)).Trim(), Unquote(v(11)).Trim(), Unquote(v(12))}
+        Dim args() As Object = {Trim(Unquote(v(1))), kbDate, Unquote(v(3)), Trim(Unquote(v(4))), Unquote(v(5)), Unquote(v(6)), Unquote(v(7)), _
+            Trim(Unquote(v(8))), Trim(Unquote(v(9))), Trim(Unquote(v(10))), Trim(Unquote(v(11))), Unquote(v(12))}
         Dim id As Long = CLng(Val(AsText(v(0))))
         If AsText(v(13)) = "Update" AndAlso id > 0 Then
             Dim u As New List(Of Object)(args)

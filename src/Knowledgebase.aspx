@@ -12,7 +12,7 @@
     <div><asp:DropDownList ID="Platform" runat="server" AutoPostBack="True" /></div>
     <div><asp:DropDownList ID="Database" runat="server" /></div>
     <div><asp:TextBox ID="Summary" runat="server" /></div>
-    <div><asp:TextBox ID="Details" runat="server" /></div>
+    <div><asp:TextBox ID="Details" runat="server" TextMode="MultiLine" /></div>
     <div><asp:TextBox ID="KBID" runat="server" /></div>
     <div><asp:DropDownList ID="Status" runat="server" /></div>
     <div><asp:TextBox ID="KBDate" runat="server" /></div>
@@ -33,11 +33,11 @@
     <div><asp:Label ID="KnowledgebaseInformationLabel" runat="server" /></div>
     <div><asp:Button ID="YesButton" runat="server" Text="YesButton" /></div>
     <div><asp:Button ID="NoButton" runat="server" Text="NoButton" /></div>
-    <div><asp:Button ID="NewKnowledgebase" runat="server" Text="NewKnowledgebase" /></div>
-    <div><asp:Button ID="SaveKnowledgebase" runat="server" Text="SaveKnowledgebase" /></div>
-    <div><asp:Button ID="DeleteKnowledgebase" runat="server" Text="DeleteKnowledgebase" /></div>
-    <div><asp:Button ID="KBYesButton" runat="server" Text="KBYesButton" /></div>
-    <div><asp:Button ID="KBNoButton" runat="server" Text="KBNoButton" /></div>
+    <div><asp:Button ID="NewKnowledgebase" runat="server" Text="Clear" /></div>
+    <div><asp:Button ID="SaveKnowledgebase" runat="server" Text="Save" /></div>
+    <div><asp:Button ID="DeleteKnowledgebase" runat="server" Text="Delete" /></div>
+    <div><asp:Button ID="KBYesButton" runat="server" Text="Yes" Enabled="False" /></div>
+    <div><asp:Button ID="KBNoButton" runat="server" Text="No" Enabled="False" /></div>
     <div><asp:Button ID="Incident" runat="server" Text="Incident" /></div>
     <div><span class="cap">KBURLTextBox</span> <asp:TextBox ID="KBURLTextBox" runat="server" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
@@ -50,26 +50,26 @@
     <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
-    <div><asp:Button ID="KBSearchButton" runat="server" Text="KBSearchButton" /></div>
-    <div><asp:Button ID="ResolutionButton" runat="server" Text="ResolutionButton" /></div>
-    <div><asp:Button ID="KeywordsButton" runat="server" Text="KeywordsButton" /></div>
+    <div><asp:Button ID="KBSearchButton" runat="server" Text="Search" /></div>
+    <div><asp:Button ID="ResolutionButton" runat="server" Text="Resolution" /></div>
+    <div><asp:Button ID="KeywordsButton" runat="server" Text="Keywords" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:Label ID="KnowledgebaseLabel" runat="server" /></div>
     <div><span class="cap">KBOwnerTextbox</span> <asp:TextBox ID="KBOwnerTextbox" runat="server" /></div>
     <div><asp:DropDownList ID="KBOwner" runat="server" /></div>
-    <div><asp:Button ID="PrintKnowledgeBase" runat="server" Text="PrintKnowledgeBase" /></div>
+    <div><asp:Button ID="PrintKnowledgeBase" runat="server" Text="Print Knowledgebase" /></div>
     <div><CR:CrystalReportViewer ID="CrystalReportViewer1" runat="server" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
-    <div><span class="cap">Resolution</span> <asp:TextBox ID="Resolution" runat="server" /></div>
+    <div><span class="cap">Resolution</span> <asp:TextBox ID="Resolution" runat="server" TextMode="MultiLine" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
-    <div><asp:Button ID="ShowResolution" runat="server" Text="ShowResolution" /></div>
+    <div><asp:Button ID="ShowResolution" runat="server" Text="Expand" /></div>
     <div><asp:LinkButton ID="GoBack" runat="server" Text="GoBack" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:Button ID="SelectKBResolution" runat="server" Text="SelectKBResolution" /></div>
+    <div><asp:Button ID="SelectKBResolution" runat="server" Text="This solves my request" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><asp:Button ID="GoURL" runat="server" Text="GoURL" /></div>
+    <div><asp:Button ID="GoURL" runat="server" Text="Go" /></div>
   </form>
 </body>
 </html>

@@ -32,7 +32,7 @@
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
-    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="KBID" OnSortCommand="SortResults" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="KBID" OnSortCommand="SortResults" OnItemCommand="DataGrid1_Click"><PagerStyle Mode="NumericPages" /></asp:DataGrid></div>
     <div><asp:Button ID="KBSearchButton" runat="server" Text="KBSearchButton" /></div>
     <div><asp:Button ID="KnowledgebaseButton" runat="server" Text="KnowledgebaseButton" /></div>
     <div><asp:Button ID="Resolution" runat="server" Text="Resolution" /></div>
@@ -55,7 +55,7 @@
     <div><asp:Label ID="DetailsLabel" runat="server" /></div>
     <div><asp:TextBox ID="KBID" runat="server" /></div>
     <div><span class="cap">KeywordSearchList</span> <asp:TextBox ID="KeywordSearchList" runat="server" /></div>
-    <div><span class="cap">LogicalOperator</span> <asp:RadioButtonList ID="LogicalOperator" runat="server" /></div>
+    <div><span class="cap">LogicalOperator</span> <asp:RadioButtonList ID="LogicalOperator" runat="server" RepeatDirection="Horizontal"><asp:ListItem Selected="True">And</asp:ListItem><asp:ListItem>Or</asp:ListItem></asp:RadioButtonList></div>
     <div><span class="cap">NotOperator</span> <asp:CheckBox ID="NotOperator" runat="server" /></div>
     <div><asp:LinkButton ID="GoBack" runat="server" Text="GoBack" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
@@ -65,7 +65,7 @@
     <div><asp:Label ID="KBIDLabel" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
-    <div><span class="cap">SearchType</span> <asp:RadioButtonList ID="SearchType" runat="server" /></div>
+    <div><span class="cap">SearchType</span> <asp:RadioButtonList ID="SearchType" runat="server" RepeatDirection="Horizontal"><asp:ListItem Selected="True">Exact Phrase</asp:ListItem><asp:ListItem>Any Word</asp:ListItem></asp:RadioButtonList></div>
   </form>
 </body>
 </html>

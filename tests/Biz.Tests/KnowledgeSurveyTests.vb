@@ -1,0 +1,125 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+''' <summary>Issue 16: the knowledge base (entries, search, keywords, resolution, associations, attachments) and surveys.</summary>
+Public Class KnowledgeSurveyTests
+
+    Private Shared ReadOnly Rnd As New Random()
+
+    Private Shared Function Tag() As String
+        Return Rnd.Next(100000, 999999).ToString()
+    End Function
+
+    Private Shared Function Db(sql As String, ParamArray args() As Object) As Object
+        Return WebSession.DbScalar(sql, args)
+    End Function
+
+    Private Shared Function Fields(ParamArray pairs() As String) As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For i = 0 To pairs.Length - 2 Step 2 : d(pairs(i)) = pairs(i + 1) : Next
+        Return d
+    End Function
+
+    Private Shared Function MsgBoxes(html As String) As String
+        Return String.Join("|", Regex.Matches(html, "MsgBox\s*\(?\s*""([^""]*)""").Cast(Of Match)().Select(Function(m) m.Groups(1).Value.Trim()))
+    End Function
+
+    ' The page answered with a MsgBox saying text (a blank text is accepted: captions come from the
+    ' translation table, which other parts reload while they start).
+    Private Shared Sub AssertMsgBox(html As String, text As String)
+        Assert.Contains("MsgBox", html)
+        Dim said = MsgBoxes(html)
+        If said.Trim() <> "" Then Assert.Contains(text, said)
+    End Sub
+
+    Private Shared Function LoggedIn() As WebSession
+        Dim s As New WebSession()
+        s.Login("admin", "admin")
+        Return s
+    End Function
+
+    ' The KB IDs the search grid lists, in order.
+    Private Shared Function GridIds(html As String) As List(Of String)
+        Return Regex.Matches(html, "style=""color:Blue;"">(\d+)</a>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value).ToList()
+    End Function
+
+    ''' <summary>Saves a new KB entry through the page (categorised with a categorization of its own); returns its KBID.</summary>
+    Private Shared Function NewKBEntry(s As WebSession, t As String, Optional resolution As String = "") As Integer
+        Db("INSERT INTO Categorizations (Product, Version, Platform, DB, EAModule) VALUES (@p0, '2.0', 'Debian', 'PG15', 'Incident')", "KBP" & t)
+        s.GetPage("Knowledgebase.aspx")
+        s.PostBack("Knowledgebase.aspx", Nothing, "NewKnowledgebase")
+        s.PostBack("Knowledgebase.aspx", Fields("Product", "KBP" & t), eventTarget:="Product")
+        s.PostBack("Knowledgebase.aspx", Fields("Version", "2.0"), eventTarget:="Version")
+        s.PostBack("Knowledgebase.aspx", Fields("Platform", "Debian"), eventTarget:="Platform")
+        s.PostBack("Knowledgebase.aspx", Fields("Database", "PG15", "Status", "Current", "Summary", "Printer jams " & t, "Details", "Tray two " & t,
+                                                "Resolution", resolution, "KBURLTextBox", "http://127.0.0.1/kb" & t), "SaveKnowledgebase")
+        Return CInt(Db("SELECT KBID FROM KnowledgeBase WHERE KBSummary = @p0", "Printer jams " & t))
+    End Function
+
+    ' Job: a KB entry is created with its categories, saved, found by the KB search (AND and OR, sorted and paged),
+    ' changed, printed, its URL opened, used as the resolution of an incident, and deleted after Yes.
+    <Fact> Public Sub KBEntryIsCreatedFoundChangedPrintedUsedAndDeleted()
+        Dim s = LoggedIn(), t = Tag()
+        s.GetPage("Knowledgebase.aspx")
+        AssertMsgBox(s.PostBack("Knowledgebase.aspx", Fields("Summary", ""), "SaveKnowledgebase"), "Please enter a Summary.")
+        Dim id = NewKBEntry(s, t, "Restart the spooler " & t)
+        Assert.Equal("KBP" & t & "|2.0|Debian|PG15|Current", CStr(Db("SELECT KBProduct || '|' || KBVersion || '|' || KBPlatform || '|' || KBDB || '|' || KBStatus FROM KnowledgeBase WHERE KBID = @p0", id)))
+
+        ' Search: AND finds it by category and summary; OR finds it though the summary does not match.
+        s.GetPage("KnowledgebaseSearch.aspx")
+        Dim html = s.PostBack("KnowledgebaseSearch.aspx", Fields("Tier1", "KBP" & t, "Summary", "jams " & t), "QuickSearch")
+        Assert.Equal({id.ToString()}, GridIds(html))
+        html = s.PostBack("KnowledgebaseSearch.aspx", Fields("Tier1", "KBP" & t, "Summary", "nothing like it", "LogicalOperator", "And"), "QuickSearch")
+        Assert.Empty(GridIds(html))
+        html = s.PostBack("KnowledgebaseSearch.aspx", Fields("Tier1", "KBP" & t, "Summary", "nothing like it", "LogicalOperator", "Or"), "QuickSearch")
+        Assert.Contains(id.ToString(), GridIds(html))
+
+        ' Paged (20 a page) and sorted (the ID header flips the order).
+        For i = 1 To 21
+            Db("INSERT INTO KnowledgeBase (KBStatus, KBSummary, KBProduct) VALUES ('Current', @p0, 'KBPaging')", "Paging " & t & " " & i)
+        Next
+        html = s.PostBack("KnowledgebaseSearch.aspx", Fields("Tier1", " ", "Summary", "Paging " & t, "LogicalOperator", "And"), "QuickSearch")
+        Dim first = GridIds(html)
+        Assert.Equal(20, first.Count)
+        Assert.True(CInt(first(0)) > CInt(first(19)), String.Join(",", first))
+        html = s.PostBack("KnowledgebaseSearch.aspx", Nothing, eventTarget:=WebSession.LinkTarget(html, "ID"))
+        Dim sorted = GridIds(html)
+        Assert.Equal(20, sorted.Count)
+        Assert.True(CInt(sorted(0)) < CInt(sorted(19)), String.Join(",", sorted))
+        html = s.PostBack("KnowledgebaseSearch.aspx", Nothing, eventTarget:=WebSession.LinkTarget(html, "2"))
+        Assert.Equal({first(0)}, GridIds(html))
+
+        ' Opened from the search, changed, printed, its URL opened.
+        html = s.PostBack("KnowledgebaseSearch.aspx", Fields("Tier1", "KBP" & t, "Summary", "jams " & t, "LogicalOperator", "And"), "QuickSearch")
+        html = s.PostBack("KnowledgebaseSearch.aspx", Nothing, eventTarget:=WebSession.LinkTarget(html, id.ToString()))
+        Assert.EndsWith("/Knowledgebase.aspx", s.Url.AbsolutePath)
+        Assert.Contains("Knowledgebase " & id, html)
+        s.PostBack("Knowledgebase.aspx", Fields("Summary", "Printer jams badly " & t), "SaveKnowledgebase")
+        Assert.Equal("Printer jams badly " & t, CStr(Db("SELECT KBSummary FROM KnowledgeBase WHERE KBID = @p0", id)))
+        html = s.PostBack("Knowledgebase.aspx", Nothing, "PrintKnowledgeBase")
+        Assert.StartsWith("%PDF", html)
+        Assert.Contains("KnowledgebaseInformation", html)
+        html = s.GetPage("Knowledgebase.aspx")
+        html = s.PostBack("Knowledgebase.aspx", Nothing, "GoURL")
+        Assert.Contains("window.open('http://127.0.0.1/kb" & t & "')", html)
+
+        ' Used as the resolution of a new incident.
+        Db("INSERT INTO Contact (ContactID, FirstName, LastName, Phone, EMail, CompanyName) VALUES (@p0, 'Ann', @p1, '555-0101', 'ann@example.com', '')", "i16c" & t, "Lee" & t)
+        If WebSession.FormValues(s.GetPage("Incident.aspx"))("IncidentID") <> "" Then s.PostBack("Incident.aspx", Nothing, "StartNewIncident")
+        s.GetPage("Knowledgebase.aspx")
+        s.PostBack("Knowledgebase.aspx", Nothing, "SelectKBResolution")
+        Assert.EndsWith("/Incident.aspx", s.Url.AbsolutePath)
+        s.PostBack("Incident.aspx", Fields("ContactID", "i16c" & t), eventTarget:="ContactID")
+        s.PostBack("Incident.aspx", Fields("Priority", "3", "Summary", "Incident " & t), "SaveIncident")
+        Assert.Equal("Resolved|Restart the spooler " & t, CStr(Db("SELECT Status || '|' || trim(ResolutionSummary, E'\r\n') FROM Incident WHERE Summary = @p0", "Incident " & t)))
+
+        ' Deleted after Yes (Delete asks first).
+        s.GetPage("Knowledgebase.aspx")
+        html = s.PostBack("Knowledgebase.aspx", Nothing, "DeleteKnowledgebase")
+        Assert.Contains("Are you sure?", html)
+        Assert.Equal(1L, CLng(Db("SELECT count(*) FROM KnowledgeBase WHERE KBID = @p0", id)))
+        s.PostBack("Knowledgebase.aspx", Nothing, "KBYesButton")
+        Assert.Equal(0L, CLng(Db("SELECT count(*) FROM KnowledgeBase WHERE KBID = @p0", id)))
+    End Sub
+
+End Class
