@@ -11,8 +11,8 @@
     <div><asp:DropDownList ID="Platform" runat="server" /></div>
     <div><asp:DropDownList ID="Database" runat="server" /></div>
     <div><asp:TextBox ID="KeywordSearchList" runat="server" /></div>
-    <div><asp:Button ID="AddKeyword" runat="server" Text="AddKeyword" /></div>
-    <div><asp:Button ID="DeleteKeyword" runat="server" Text="DeleteKeyword" /></div>
+    <div><asp:Button ID="AddKeyword" runat="server" Text="Add Keyword" /></div>
+    <div><asp:Button ID="DeleteKeyword" runat="server" Text="Delete Keyword" /></div>
     <div><asp:TextBox ID="Summary" runat="server" /></div>
     <div><asp:TextBox ID="Resolution" runat="server" /></div>
     <div><asp:TextBox ID="Details" runat="server" /></div>
@@ -47,8 +47,8 @@
     <div><asp:Button ID="NewKnowledgebase" runat="server" Text="NewKnowledgebase" /></div>
     <div><asp:Button ID="SaveKnowledgebase" runat="server" Text="SaveKnowledgebase" /></div>
     <div><asp:Button ID="DeleteKnowledgebase" runat="server" Text="DeleteKnowledgebase" /></div>
-    <div><asp:Button ID="KBYesButton" runat="server" Text="KBYesButton" /></div>
-    <div><asp:Button ID="KBNoButton" runat="server" Text="KBNoButton" /></div>
+    <div><asp:Button ID="KBYesButton" runat="server" Text="Yes" Enabled="False" /></div>
+    <div><asp:Button ID="KBNoButton" runat="server" Text="No" Enabled="False" /></div>
     <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
     <div><span class="cap">FileInput</span> <input type="file" id="FileInput" runat="server" /></div>
     <div><asp:Button ID="AddAttachment" runat="server" Text="AddAttachment" /></div>

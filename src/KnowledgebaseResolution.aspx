@@ -6,11 +6,11 @@
 </head>
 <body>
   <form id="Form2" method="post" runat="server">
-    <div><span class="cap">Resolution</span> <asp:TextBox ID="Resolution" runat="server" /></div>
+    <div><span class="cap">Resolution</span> <asp:TextBox ID="Resolution" runat="server" TextMode="MultiLine" /></div>
     <div><asp:Button ID="YesButton" runat="server" Text="YesButton" /></div>
     <div><asp:Button ID="NoButton" runat="server" Text="NoButton" /></div>
-    <div><asp:Button ID="NewKnowledgebase" runat="server" Text="NewKnowledgebase" /></div>
-    <div><asp:Button ID="SaveKnowledgebase" runat="server" Text="SaveKnowledgebase" /></div>
+    <div><asp:Button ID="NewKnowledgebase" runat="server" Text="Clear" /></div>
+    <div><asp:Button ID="SaveKnowledgebase" runat="server" Text="Save" /></div>
     <div><asp:Button ID="Incident" runat="server" Text="Incident" /></div>
     <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>

@@ -122,4 +122,44 @@ Public Class KnowledgeSurveyTests
         Assert.Equal(0L, CLng(Db("SELECT count(*) FROM KnowledgeBase WHERE KBID = @p0", id)))
     End Sub
 
+    ' Job: keywords are added and deleted (an empty keyword and a repeated one are refused).
+    <Fact> Public Sub KeywordsAreAddedAndDeleted()
+        Dim s = LoggedIn(), t = Tag()
+        Dim id = NewKBEntry(s, t)
+        s.PostBack("Knowledgebase.aspx", Nothing, "KeywordsButton")
+        Assert.EndsWith("/KnowledgebaseKeywords.aspx", s.Url.AbsolutePath)
+        AssertMsgBox(s.PostBack("KnowledgebaseKeywords.aspx", Fields("KeywordSearchList", ""), "AddKeyword"), "Please enter the Keyword to add.")
+        Dim html = s.PostBack("KnowledgebaseKeywords.aspx", Fields("KeywordSearchList", "spooler" & t), "AddKeyword")
+        Assert.Contains("spooler" & t, html)
+        Dim kid = CInt(Db("SELECT KBKeywordID FROM KnowledgeBaseKeyWords WHERE KBID = @p0 AND KBKeyWord = @p1", id, "spooler" & t))
+        AssertMsgBox(s.PostBack("KnowledgebaseKeywords.aspx", Fields("KeywordSearchList", "spooler" & t), "AddKeyword"), "This keyword already exists for this Knowledgebase.")
+        Assert.Equal(1L, CLng(Db("SELECT count(*) FROM KnowledgeBaseKeyWords WHERE KBID = @p0", id)))
+        ' The KB search finds the entry by its keyword.
+        s.GetPage("KnowledgebaseSearch.aspx")
+        Assert.Equal({id.ToString()}, GridIds(s.PostBack("KnowledgebaseSearch.aspx", Fields("Tier1", " ", "KeywordSearchList", "spooler" & t), "QuickSearch")))
+        html = s.GetPage("KnowledgebaseKeywords.aspx")
+        html = s.PostBack("KnowledgebaseKeywords.aspx", Nothing, eventTarget:=WebSession.LinkTarget(html, kid.ToString()))
+        html = s.PostBack("KnowledgebaseKeywords.aspx", Nothing, "DeleteKeyword")
+        Assert.Contains("Are you sure?", html)
+        s.PostBack("KnowledgebaseKeywords.aspx", Nothing, "KBYesButton")
+        Assert.Equal(0L, CLng(Db("SELECT count(*) FROM KnowledgeBaseKeyWords WHERE KBID = @p0", id)))
+    End Sub
+
+    ' Job: a KB resolution is saved and cleared (without an open entry Save stores nothing).
+    <Fact> Public Sub KBResolutionIsSavedAndCleared()
+        Dim fresh = LoggedIn(), t = Tag()
+        fresh.GetPage("KnowledgebaseResolution.aspx")
+        fresh.PostBack("KnowledgebaseResolution.aspx", Fields("Resolution", "Stray " & t), "SaveKnowledgebase")
+        Assert.Equal(0L, CLng(Db("SELECT count(*) FROM KnowledgeBase WHERE KBResolution LIKE @p0", "%Stray " & t & "%")))
+        Dim s = LoggedIn()
+        Dim id = NewKBEntry(s, t)
+        Dim html = s.PostBack("Knowledgebase.aspx", Nothing, "ResolutionButton")
+        Assert.Contains("Resolution for Knowledgebase " & id, html)
+        s.PostBack("KnowledgebaseResolution.aspx", Fields("Resolution", "Reboot twice " & t), "SaveKnowledgebase")
+        Assert.Equal("Reboot twice " & t, CStr(Db("SELECT trim(KBResolution, E'\r\n') FROM KnowledgeBase WHERE KBID = @p0", id)))
+        html = s.PostBack("KnowledgebaseResolution.aspx", Nothing, "NewKnowledgebase")
+        s.PostBack("KnowledgebaseResolution.aspx", Nothing, "SaveKnowledgebase")
+        Assert.Equal("", CStr(Db("SELECT coalesce(trim(KBResolution, E'\r\n'), '') FROM KnowledgeBase WHERE KBID = @p0", id)))
+    End Sub
+
 End Class
