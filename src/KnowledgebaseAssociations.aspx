@@ -17,23 +17,23 @@
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
     <div><asp:Label ID="AssociationLabel" runat="server" /></div>
-    <div><asp:Button ID="DeleteAssociation" runat="server" Text="DeleteAssociation" /></div>
+    <div><asp:Button ID="DeleteAssociation" runat="server" Text="Delete Association" /></div>
     <div><asp:Label ID="ModuleLabel" runat="server" /></div>
     <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="SearchCriteriaLabel" runat="server" /></div>
     <div><asp:Label ID="CurrentAssocationsLabel" runat="server" /></div>
     <div><asp:Label ID="SearchCriteriatitleLabel" runat="server" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
-    <div><asp:Button ID="AddAssociation" runat="server" Text="AddAssociation" /></div>
-    <div><asp:Button ID="ClearAssociation" runat="server" Text="ClearAssociation" /></div>
+    <div><asp:Button ID="AddAssociation" runat="server" Text="Add Association" /></div>
+    <div><asp:Button ID="ClearAssociation" runat="server" Text="Clear" /></div>
     <div><asp:Label ID="AssociationTypeLabel" runat="server" /></div>
     <div><asp:DropDownList ID="AssociationType" runat="server" /></div>
     <div><asp:Label ID="IsAssociatedToLabel" runat="server" /></div>
     <div><span class="cap">EAModuleID</span> <asp:TextBox ID="EAModuleID" runat="server" /></div>
     <div><asp:Label ID="AssetIDLabel" runat="server" Text="Asset ID" /></div>
     <div><asp:Label ID="AssociationSummaryLabel" runat="server" /></div>
-    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="C3" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
-    <div><asp:DataGrid ID="Datagrid2" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" OnItemCommand="Datagrid2_Click"></asp:DataGrid></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="5" DataKeyField="C3" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:DataGrid ID="Datagrid2" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="PageLabel2" runat="server" /></div>
@@ -44,8 +44,8 @@
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><span class="cap">Description</span> <asp:TextBox ID="Description" runat="server" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
-    <div><asp:Button ID="No" runat="server" Text="No" /></div>
-    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="No" runat="server" Text="No" Enabled="False" /></div>
+    <div><asp:Button ID="Yes" runat="server" Text="Yes" Enabled="False" /></div>
     <div><span class="cap">PreSavedCriteria</span> <asp:DropDownList ID="PreSavedCriteria" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:Button ID="SaveCriteria" runat="server" Text="SaveCriteria" /></div>

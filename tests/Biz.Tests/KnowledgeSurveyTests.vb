@@ -162,4 +162,37 @@ Public Class KnowledgeSurveyTests
         Assert.Equal("", CStr(Db("SELECT coalesce(trim(KBResolution, E'\r\n'), '') FROM KnowledgeBase WHERE KBID = @p0", id)))
     End Sub
 
+    ' Job: an association is added (the page refuses one without its details), opened (the association and the
+    ' associated record) and deleted after Yes.
+    <Fact> Public Sub AssociationIsAddedOpenedAndDeleted()
+        Dim s = LoggedIn(), t = Tag()
+        Dim id = NewKBEntry(s, t)
+        Dim incident = CInt(Db("INSERT INTO Incident (Summary, Status) VALUES (@p0, 'New') RETURNING IncidentID", "Linked " & t))
+        s.PostBack("Knowledgebase.aspx", Nothing, "Associations")
+        Assert.EndsWith("/KnowledgebaseAssociations.aspx", s.Url.AbsolutePath)
+        AssertMsgBox(s.PostBack("KnowledgebaseAssociations.aspx", Nothing, "AddAssociation"), "Please enter the Associated Knowledgebase ID")
+        s.PostBack("KnowledgebaseAssociations.aspx", Fields("EAModule", "Incident"), eventTarget:="EAModule")
+        Dim html = s.PostBack("KnowledgebaseAssociations.aspx", Fields("EAModule", "Incident", "SearchCriteria", "IncidentID = " & incident), "Search")
+        html = s.PostBack("KnowledgebaseAssociations.aspx", Nothing, eventTarget:=WebSession.LinkTarget(html, incident.ToString()))
+        Assert.Matches("name=""EAModuleID""[^>]*value=""" & incident & """|value=""" & incident & """[^>]*name=""EAModuleID""", html)
+        html = s.PostBack("KnowledgebaseAssociations.aspx", Fields("AssociationType", "Related To", "Status", "Valid", "Description", "see also " & t), "AddAssociation")
+        Dim aid = CInt(Db("SELECT AssociationID FROM Association WHERE EAModule = 'KnowledgeBase' AND EAModuleID = @p0 AND AssociatedEAModule = 'Incident' AND AssociatedEAModuleID = @p1", id, incident))
+        ' Opened: the association into the form, then the associated incident.
+        html = s.PostBack("KnowledgebaseAssociations.aspx", Nothing, eventTarget:=WebSession.LinkTarget(html, "Modify"))
+        Assert.Equal(aid.ToString(), WebSession.FormValues(html)("AssociationDBID"))
+        Assert.Equal("see also " & t, WebSession.FormValues(html)("Description"))
+        Dim target = WebSession.LinkTarget(html, "Incident")
+        html = s.PostBack("KnowledgebaseAssociations.aspx", Nothing, "DeleteAssociation")
+        Assert.Contains("Are you sure?", html)
+        s.PostBack("KnowledgebaseAssociations.aspx", Nothing, "Yes")
+        Assert.Equal(0L, CLng(Db("SELECT count(*) FROM Association WHERE AssociationID = @p0", aid)))
+        ' The associated record opens from the list (a second association, opened and left).
+        html = s.PostBack("KnowledgebaseAssociations.aspx", Fields("EAModule", "Incident", "SearchCriteria", "IncidentID = " & incident), "Search")
+        html = s.PostBack("KnowledgebaseAssociations.aspx", Nothing, eventTarget:=WebSession.LinkTarget(html, incident.ToString()))
+        html = s.PostBack("KnowledgebaseAssociations.aspx", Fields("AssociationType", "Related To", "Status", "Valid"), "AddAssociation")
+        html = s.PostBack("KnowledgebaseAssociations.aspx", Nothing, eventTarget:=WebSession.LinkTarget(html, "Incident"))
+        Assert.EndsWith("/Incident.aspx", s.Url.AbsolutePath)
+        Assert.Equal(incident.ToString(), WebSession.FormValues(html)("IncidentID"))
+    End Sub
+
 End Class
