@@ -10,11 +10,11 @@
     <div><asp:Button ID="NoButton" runat="server" Text="NoButton" /></div>
     <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
     <div><span class="cap">FileInput</span> <input type="file" id="FileInput" runat="server" /></div>
-    <div><asp:Button ID="AddAttachment" runat="server" Text="AddAttachment" /></div>
-    <div><asp:Button ID="ShowAttachment" runat="server" Text="ShowAttachment" /></div>
-    <div><asp:Button ID="DeleteAttachment" runat="server" Text="DeleteAttachment" /></div>
-    <div><asp:Button ID="DeleteYes" runat="server" Text="DeleteYes" /></div>
-    <div><asp:Button ID="DeleteNo" runat="server" Text="DeleteNo" /></div>
+    <div><asp:Button ID="AddAttachment" runat="server" Text="Add Attachment" /></div>
+    <div><asp:Button ID="ShowAttachment" runat="server" Text="Show Attachment" /></div>
+    <div><asp:Button ID="DeleteAttachment" runat="server" Text="Delete Attachment" /></div>
+    <div><asp:Button ID="DeleteYes" runat="server" Text="Yes" Enabled="False" /></div>
+    <div><asp:Button ID="DeleteNo" runat="server" Text="No" Enabled="False" /></div>
     <div><span class="cap">KBAttachments</span> <asp:ListBox ID="KBAttachments" runat="server" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
@@ -35,7 +35,7 @@
     <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><asp:Button ID="SaveToDisk" runat="server" Text="SaveToDisk" /></div>
+    <div><asp:Button ID="SaveToDisk" runat="server" Text="Save to Disk" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
   </form>
 </body>

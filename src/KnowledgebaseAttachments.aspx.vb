@@ -659,6 +659,8 @@ ErrorHandler:
         Response.AddHeader("Content-Disposition", "attachment; filename=""" & KBAttachments.SelectedItem.Text & """")
         Response.Flush()
         Response.WriteFile(templatepath2) 'Use UNC path to get physical location
+        Response.Flush()
+        Response.SuppressContent = True
         Response.End()
 
         If Session("Auditing") = "Enabled" Then

@@ -195,4 +195,43 @@ Public Class KnowledgeSurveyTests
         Assert.Equal(incident.ToString(), WebSession.FormValues(html)("IncidentID"))
     End Sub
 
+    ' Posts the page's form with a file in FileInput (WebSession posts url-encoded forms only).
+    Private Shared Function PostFile(s As WebSession, path As String, button As String, fileName As String, content As String) As String
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        Dim form = WebSession.FormValues(s.GetPage(path))
+        Dim body As New Net.Http.MultipartFormDataContent()
+        For Each f In form : body.Add(New Net.Http.StringContent(f.Value), f.Key) : Next
+        body.Add(New Net.Http.StringContent(button), button)
+        Dim part As New Net.Http.ByteArrayContent(Text.Encoding.UTF8.GetBytes(content))
+        part.Headers.ContentDisposition = New Net.Http.Headers.ContentDispositionHeaderValue("form-data") With {.Name = """FileInput""", .FileName = """" & fileName & """"}
+        body.Add(part)
+        Return client.PostAsync(path, body).Result.Content.ReadAsStringAsync().Result
+    End Function
+
+    ' Job: a file is attached (not without a file), shown, saved to disk and deleted after Yes.
+    <Fact> Public Sub FileIsAttachedShownSavedAndDeleted()
+        Dim s = LoggedIn(), t = Tag(), name = "kbnotes" & t & ".txt"
+        Dim id = NewKBEntry(s, t)
+        s.PostBack("Knowledgebase.aspx", Nothing, "Attachments")
+        Assert.EndsWith("/KnowledgebaseAttachments.aspx", s.Url.AbsolutePath)
+        Dim html = PostFile(s, "KnowledgebaseAttachments.aspx", "AddAttachment", "", "")
+        AssertMsgBox(html, "Please select a file to attach by clicking the Browse button.")
+        html = PostFile(s, "KnowledgebaseAttachments.aspx", "AddAttachment", name, "hello " & t)
+        Assert.Contains("<option value=""" & name & """", html)
+        Dim stored = CStr(Db("SELECT FileName FROM Attachments WHERE EAModule = 'KnowledgeBase' AND EAModuleID = @p0", id))
+        Assert.True(IO.File.Exists(stored.Replace("\", "/")), stored)
+        s.GetPage("KnowledgebaseAttachments.aspx")
+        html = s.PostBack("KnowledgebaseAttachments.aspx", Fields("KBAttachments", name), "ShowAttachment")
+        Assert.Contains("window.open('", html)
+        Assert.Contains("/k" & id & "/" & name, html)
+        html = s.PostBack("KnowledgebaseAttachments.aspx", Fields("KBAttachments", name), "SaveToDisk")
+        Assert.Equal("hello " & t, html)
+        s.GetPage("KnowledgebaseAttachments.aspx")
+        html = s.PostBack("KnowledgebaseAttachments.aspx", Fields("KBAttachments", name), "DeleteAttachment")
+        Assert.Contains("Are you sure?", html)
+        s.PostBack("KnowledgebaseAttachments.aspx", Nothing, "DeleteYes")
+        Assert.Equal(0L, CLng(Db("SELECT count(*) FROM Attachments WHERE EAModule = 'KnowledgeBase' AND EAModuleID = @p0", id)))
+        Assert.False(IO.File.Exists(stored.Replace("\", "/")))
+    End Sub
+
 End Class
