@@ -234,4 +234,99 @@ Public Class KnowledgeSurveyTests
         Assert.False(IO.File.Exists(stored.Replace("\", "/")))
     End Sub
 
+    ''' <summary>A new contact (login sc&lt;t&gt; / pw&lt;t&gt;) signs in, answers survey 1 (lowest or highest answers)
+    ''' and submits it; returns the response's ID.</summary>
+    Private Shared Function ContactAnswers(t As String, low As Boolean) As Integer
+        Db("INSERT INTO Contact (ContactID, ContactPassword, FirstName, LastName, EMail) VALUES (@p0, @p1, 'Sue', @p2, 'sue@example.com')", "sc" & t, "pw" & t, "Vey" & t)
+        Dim c As New WebSession()
+        c.Login("sc" & t, "pw" & t)
+        c.GetPage("Survey.aspx")
+        Dim answers = If(low, Fields("Q2C5", "on", "Q3C5", "on", "Q4C5", "on", "Q5C4", "on", "Q6C4", "on", "Q7C4", "on", "Q8C4", "on", "Q10C1", "on"),
+                              Fields("Q2C1", "on", "Q3C1", "on", "Q4C1", "on", "Q5C1", "on", "Q6C1", "on", "Q7C1", "on", "Q8C1", "on", "Q10C1", "on"))
+        answers("EAModule") = "Incident" : answers("EAModuleID") = "7"
+        c.PostBack("Survey.aspx", answers, "SaveSurvey")
+        Assert.EndsWith("/SurveyThankYou.aspx", c.Url.AbsolutePath)
+        Return CInt(Db("SELECT SurveyResponseID FROM SurveyResponse WHERE Submitter = @p0", "sc" & t))
+    End Function
+
+    ' Job: the survey template's questions, answers and weights are saved (not with a weight that is not a number),
+    ' and the survey is tried.
+    <Fact> Public Sub SurveyTemplateIsSavedAndTried()
+        Dim s = LoggedIn(), t = Tag()
+        s.GetPage("SurveyConsole.aspx")
+        s.PostBack("SurveyConsole.aspx", Nothing, "HelpDesk")
+        Assert.EndsWith("/SurveyTemplate.aspx", s.Url.AbsolutePath)
+        AssertMsgBox(s.PostBack("SurveyTemplate.aspx", Fields("Q2Answer1Weight", "lots"), "NextPage"), "The Answer Weight for Question 2's first answer is not numeric.")
+        s.PostBack("SurveyTemplate.aspx", Fields("Question2", "How courteous were we? " & t, "Q2Answer1", "Very courteous " & t, "Q2Answer1Weight", "95",
+                                                 "Q5Answer2", "Mostly " & t, "Q5Answer2Weight", "70"), "NextPage")
+        Assert.Equal("How courteous were we? " & t, CStr(Db("SELECT SurveyQuestion FROM SurveyQuestion WHERE SurveyQuestionID = 2")))
+        Assert.Equal("Very courteous " & t & "|95", CStr(Db("SELECT SurveyAnswer || '|' || AnswerWeight::int FROM SurveyAnswer WHERE SurveyID = 1 AND SurveyQuestionID = 2 AND ValueOrder = 1")))
+        Assert.Equal("Mostly " & t & "|70", CStr(Db("SELECT SurveyAnswer || '|' || AnswerWeight::int FROM SurveyAnswer WHERE SurveyID = 1 AND SurveyQuestionID = 5 AND ValueOrder = 2")))
+        Dim html = s.PostBack("SurveyTemplate.aspx", Nothing, "TrySurvey")
+        Assert.EndsWith("/Survey.aspx", s.Url.AbsolutePath)
+        Assert.Contains("How courteous were we? " & t, html)
+        Assert.Contains("Very courteous " & t, html)
+    End Sub
+
+    ' Job: a contact answers the survey (not without answering a question) and reaches the thank-you page.
+    <Fact> Public Sub ContactAnswersTheSurvey()
+        Dim t = Tag()
+        Db("INSERT INTO Contact (ContactID, ContactPassword, FirstName, LastName, EMail) VALUES (@p0, @p1, 'Sue', @p2, 'sue@example.com')", "sk" & t, "pw" & t, "Key" & t)
+        Dim c As New WebSession()
+        c.Login("sk" & t, "pw" & t)
+        Dim html = c.GetPage("Survey.aspx")
+        Dim question2 = Net.WebUtility.HtmlDecode(Regex.Match(html, "id=""Question2"">([^<]*)<").Groups(1).Value)
+        AssertMsgBox(c.PostBack("Survey.aspx", Nothing, "SaveSurvey"), question2)
+        Assert.Equal(0L, CLng(Db("SELECT count(*) FROM SurveyResponse WHERE Submitter = @p0", "sk" & t)))
+        Dim answers = Fields("Q2C1", "on", "Q3C2", "on", "Q4C1", "on", "Q5C1", "on", "Q6C1", "on", "Q7C1", "on", "Q8C1", "on", "Q10C1", "on", "EAModule", "Incident", "EAModuleID", "7")
+        html = c.PostBack("Survey.aspx", answers, "SaveSurvey")
+        Assert.EndsWith("/SurveyThankYou.aspx", c.Url.AbsolutePath)
+        Assert.Contains(CStr(Db("SELECT SurveyThankYouMessage FROM Survey WHERE SurveyID = 1")), html)
+        Dim id = CInt(Db("SELECT SurveyResponseID FROM SurveyResponse WHERE Submitter = @p0", "sk" & t))
+        Assert.Equal(10L, CLng(Db("SELECT count(*) FROM SurveyResponseEntry WHERE SurveyResponseID = @p0", id)))
+        ' Scores: the sum of the question scores, of the answers' scores, and their ratio.
+        Assert.True(CDec(Db("SELECT ResponsePercentage FROM SurveyResponse WHERE SurveyResponseID = @p0", id)) > 50D)
+        Assert.Equal(CDec(Db("SELECT Sum(QuestionScore) FROM SurveyQuestion WHERE SurveyID = 1")), CDec(Db("SELECT SurveyScore FROM SurveyResponse WHERE SurveyResponseID = @p0", id)))
+    End Sub
+
+    ' Job: the survey console lists responses with the low-score filter; a response is reviewed and assigned.
+    <Fact> Public Sub ConsoleListsLowScoresAndResponseIsReviewedAndAssigned()
+        Dim t = Tag()
+        Dim low = ContactAnswers(t, True)
+        Dim high = ContactAnswers(Tag(), False)
+        Dim s = LoggedIn()
+        Dim html = s.GetPage("SurveyConsole.aspx")
+        Assert.Empty(GridIds(html))
+        html = s.PostBack("SurveyConsole.aspx", Nothing, "KnownErrors")
+        Dim ids = GridIds(html)
+        Assert.Contains(low.ToString(), ids)
+        Assert.DoesNotContain(high.ToString(), ids)
+        html = s.PostBack("SurveyConsole.aspx", Nothing, eventTarget:=WebSession.LinkTarget(html, low.ToString()))
+        Assert.EndsWith("/SurveyResponse.aspx", s.Url.AbsolutePath)
+        Assert.Contains("Survey by sc" & t, html)
+        Assert.Contains("Score: 0 %", html)
+        html = s.PostBack("SurveyResponse.aspx", Fields("AssignedToGroup", "Administrators"), eventTarget:="AssignedToGroup")
+        Assert.Contains("<option value=""admin"">admin</option>", html)
+        s.PostBack("SurveyResponse.aspx", Fields("AssignedTo", "admin"), "SaveSurvey")
+        Assert.Equal("Administrators|admin", CStr(Db("SELECT AssignedToGroup || '|' || AssignedTo FROM SurveyResponse WHERE SurveyResponseID = @p0", low)))
+    End Sub
+
+    ' Job: the survey search filters responses (not with a start date that is no date) and opens one.
+    <Fact> Public Sub SurveySearchFiltersAndOpensAResponse()
+        Dim t = Tag()
+        Dim id = ContactAnswers(t, True)
+        Dim s = LoggedIn()
+        s.GetPage("SurveyConsole.aspx")
+        s.PostBack("SurveyConsole.aspx", Nothing, "Problems")
+        Assert.EndsWith("/SurveySearch.aspx", s.Url.AbsolutePath)
+        AssertMsgBox(s.PostBack("SurveySearch.aspx", Fields("StartDate", "someday"), "Search"), "The Start Date is not a correct Date / Time format.")
+        Dim html = s.PostBack("SurveySearch.aspx", Fields("StartDate", "", "Submitter", "sc" & t, "ResponseScore", "10"), "Search")
+        Assert.Equal({id.ToString()}, GridIds(html))
+        Assert.Empty(GridIds(s.PostBack("SurveySearch.aspx", Fields("Submitter", "sc" & t, "ResponseScore", "", "Status", "Inactive"), "Search")))
+        html = s.PostBack("SurveySearch.aspx", Fields("Submitter", "sc" & t, "Status", " "), "Search")
+        html = s.PostBack("SurveySearch.aspx", Nothing, eventTarget:=WebSession.LinkTarget(html, id.ToString()))
+        Assert.EndsWith("/SurveyResponse.aspx", s.Url.AbsolutePath)
+        Assert.Contains("Survey by sc" & t, html)
+    End Sub
+
 End Class
