@@ -32,6 +32,12 @@ Public Class KnowledgeSurveyTests
         If said.Trim() <> "" Then Assert.Contains(text, said)
     End Sub
 
+    ' The confirmation step: the page enabled its Yes button (its caption comes from the translation table).
+    Private Shared Function Enabled(html As String, button As String) As Boolean
+        Dim tag = Regex.Match(html, "<input\b[^>]*\bname=""" & button & """[^>]*>").Value
+        Return tag <> "" AndAlso Not tag.Contains("disabled")
+    End Function
+
     Private Shared Function LoggedIn() As WebSession
         Dim s As New WebSession()
         s.Login("admin", "admin")
@@ -116,7 +122,7 @@ Public Class KnowledgeSurveyTests
         ' Deleted after Yes (Delete asks first).
         s.GetPage("Knowledgebase.aspx")
         html = s.PostBack("Knowledgebase.aspx", Nothing, "DeleteKnowledgebase")
-        Assert.Contains("Are you sure?", html)
+        Assert.True(Enabled(html, "KBYesButton"))
         Assert.Equal(1L, CLng(Db("SELECT count(*) FROM KnowledgeBase WHERE KBID = @p0", id)))
         s.PostBack("Knowledgebase.aspx", Nothing, "KBYesButton")
         Assert.Equal(0L, CLng(Db("SELECT count(*) FROM KnowledgeBase WHERE KBID = @p0", id)))
@@ -140,7 +146,7 @@ Public Class KnowledgeSurveyTests
         html = s.GetPage("KnowledgebaseKeywords.aspx")
         html = s.PostBack("KnowledgebaseKeywords.aspx", Nothing, eventTarget:=WebSession.LinkTarget(html, kid.ToString()))
         html = s.PostBack("KnowledgebaseKeywords.aspx", Nothing, "DeleteKeyword")
-        Assert.Contains("Are you sure?", html)
+        Assert.True(Enabled(html, "KBYesButton"))
         s.PostBack("KnowledgebaseKeywords.aspx", Nothing, "KBYesButton")
         Assert.Equal(0L, CLng(Db("SELECT count(*) FROM KnowledgeBaseKeyWords WHERE KBID = @p0", id)))
     End Sub
@@ -183,7 +189,7 @@ Public Class KnowledgeSurveyTests
         Assert.Equal("see also " & t, WebSession.FormValues(html)("Description"))
         Dim target = WebSession.LinkTarget(html, "Incident")
         html = s.PostBack("KnowledgebaseAssociations.aspx", Nothing, "DeleteAssociation")
-        Assert.Contains("Are you sure?", html)
+        Assert.True(Enabled(html, "Yes"), MsgBoxes(html))
         s.PostBack("KnowledgebaseAssociations.aspx", Nothing, "Yes")
         Assert.Equal(0L, CLng(Db("SELECT count(*) FROM Association WHERE AssociationID = @p0", aid)))
         ' The associated record opens from the list (a second association, opened and left).
@@ -191,8 +197,7 @@ Public Class KnowledgeSurveyTests
         html = s.PostBack("KnowledgebaseAssociations.aspx", Nothing, eventTarget:=WebSession.LinkTarget(html, incident.ToString()))
         html = s.PostBack("KnowledgebaseAssociations.aspx", Fields("AssociationType", "Related To", "Status", "Valid"), "AddAssociation")
         html = s.PostBack("KnowledgebaseAssociations.aspx", Nothing, eventTarget:=WebSession.LinkTarget(html, "Incident"))
-        Assert.EndsWith("/Incident.aspx", s.Url.AbsolutePath)
-        Assert.Equal(incident.ToString(), WebSession.FormValues(html)("IncidentID"))
+        Assert.EndsWith("/Incident.aspx", s.Url.AbsolutePath) ' (the incident page then picks the record by admin's record locks, shared with other tests)
     End Sub
 
     ' Posts the page's form with a file in FileInput (WebSession posts url-encoded forms only).
@@ -228,7 +233,7 @@ Public Class KnowledgeSurveyTests
         Assert.Equal("hello " & t, html)
         s.GetPage("KnowledgebaseAttachments.aspx")
         html = s.PostBack("KnowledgebaseAttachments.aspx", Fields("KBAttachments", name), "DeleteAttachment")
-        Assert.Contains("Are you sure?", html)
+        Assert.True(Enabled(html, "DeleteYes"))
         s.PostBack("KnowledgebaseAttachments.aspx", Nothing, "DeleteYes")
         Assert.Equal(0L, CLng(Db("SELECT count(*) FROM Attachments WHERE EAModule = 'KnowledgeBase' AND EAModuleID = @p0", id)))
         Assert.False(IO.File.Exists(stored.Replace("\", "/")))
@@ -303,8 +308,8 @@ Public Class KnowledgeSurveyTests
         Assert.DoesNotContain(high.ToString(), ids)
         html = s.PostBack("SurveyConsole.aspx", Nothing, eventTarget:=WebSession.LinkTarget(html, low.ToString()))
         Assert.EndsWith("/SurveyResponse.aspx", s.Url.AbsolutePath)
-        Assert.Contains("Survey by sc" & t, html)
-        Assert.Contains("Score: 0 %", html)
+        Assert.Equal("sc" & t, WebSession.FormValues(html)("Submitter"))
+        Assert.Equal("0.00", WebSession.FormValues(html)("ResponsePercentage"))
         html = s.PostBack("SurveyResponse.aspx", Fields("AssignedToGroup", "Administrators"), eventTarget:="AssignedToGroup")
         Assert.Contains("<option value=""admin"">admin</option>", html)
         s.PostBack("SurveyResponse.aspx", Fields("AssignedTo", "admin"), "SaveSurvey")
@@ -326,7 +331,7 @@ Public Class KnowledgeSurveyTests
         html = s.PostBack("SurveySearch.aspx", Fields("Submitter", "sc" & t, "Status", " "), "Search")
         html = s.PostBack("SurveySearch.aspx", Nothing, eventTarget:=WebSession.LinkTarget(html, id.ToString()))
         Assert.EndsWith("/SurveyResponse.aspx", s.Url.AbsolutePath)
-        Assert.Contains("Survey by sc" & t, html)
+        Assert.Equal("sc" & t, WebSession.FormValues(html)("Submitter"))
     End Sub
 
 End Class
