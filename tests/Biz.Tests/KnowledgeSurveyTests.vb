@@ -334,4 +334,52 @@ Public Class KnowledgeSurveyTests
         Assert.Equal("sc" & t, WebSession.FormValues(html)("Submitter"))
     End Sub
 
+    ' Rules of the KB jobs: contacts find only published entries; keywords need an open entry; deleting an entry
+    ' removes its keywords and associations; the status list.
+    <Fact> Public Sub KnowledgeBaseRules()
+        Dim t = Tag()
+        Db("INSERT INTO KnowledgeBase (KBStatus, KBSummary) VALUES ('Current', @p0), ('Internal', @p1), ('Proposed', @p2)", "Rule " & t & " a", "Rule " & t & " b", "Rule " & t & " c")
+        Db("INSERT INTO Contact (ContactID, ContactPassword, FirstName, LastName, EMail) VALUES (@p0, @p1, 'Sue', @p2, 'sue@example.com')", "sr" & t, "pw" & t, "R" & t)
+        Dim c As New WebSession()
+        c.Login("sr" & t, "pw" & t)
+        c.GetPage("KnowledgebaseSearch.aspx")
+        Assert.Single(GridIds(c.PostBack("KnowledgebaseSearch.aspx", Fields("Summary", "Rule " & t), "QuickSearch")))
+        Dim s = LoggedIn()
+        s.GetPage("KnowledgebaseSearch.aspx")
+        Assert.Equal(3, GridIds(s.PostBack("KnowledgebaseSearch.aspx", Fields("Summary", "Rule " & t), "QuickSearch")).Count)
+
+        s.GetPage("KnowledgebaseKeywords.aspx")
+        AssertMsgBox(s.PostBack("KnowledgebaseKeywords.aspx", Fields("KeywordSearchList", "orphan" & t), "AddKeyword"), "You must be viewing a Knowledgebase in order to add Keywords.")
+        Assert.Equal(0L, CLng(Db("SELECT count(*) FROM KnowledgeBaseKeyWords WHERE KBKeyWord = @p0", "orphan" & t)))
+
+        Dim html = s.GetPage("Knowledgebase.aspx")
+        For Each status In {"Current", "Proposed", "Internal"}
+            Assert.Contains("<option value=""" & status & """>", html)
+        Next
+
+        Dim id = NewKBEntry(s, t)
+        Dim incident = CInt(Db("INSERT INTO Incident (Summary, Status) VALUES (@p0, 'New') RETURNING IncidentID", "Resolved by " & t))
+        Db("INSERT INTO KnowledgeBaseKeyWords (KBID, KBKeyWord) VALUES (@p0, 'gone')", id)
+        Db("INSERT INTO Association (EAModule, EAModuleID, AssociatedEAModule, AssociatedEAModuleID, Status) VALUES ('KnowledgeBase', @p0, 'Incident', @p1, 'Valid')", id, incident)
+        s.PostBack("Knowledgebase.aspx", Nothing, "DeleteKnowledgebase")
+        s.PostBack("Knowledgebase.aspx", Nothing, "KBYesButton")
+        Assert.Equal(0L, CLng(Db("SELECT count(*) FROM KnowledgeBase WHERE KBID = @p0", id)))
+        Assert.Equal(0L, CLng(Db("SELECT count(*) FROM KnowledgeBaseKeyWords WHERE KBID = @p0", id)))
+        Assert.Equal(0L, CLng(Db("SELECT count(*) FROM Association WHERE EAModule = 'KnowledgeBase' AND EAModuleID = @p0", id)))
+    End Sub
+
+    ' Rules of the survey jobs: the template needs question 2; a response's percentage is its score over the survey's.
+    <Fact> Public Sub SurveyRules()
+        Dim s = LoggedIn()
+        s.GetPage("SurveyTemplate.aspx")
+        Dim html = s.PostBack("SurveyTemplate.aspx", Fields("Question2", "", "SurveyName", "Emptied"), "NextPage")
+        Assert.Contains("Please enter Question number 2.", html)
+        Assert.NotEqual("Emptied", CStr(Db("SELECT SurveyName FROM Survey WHERE SurveyID = 1")))
+        Dim id = ContactAnswers(Tag(), False)
+        Assert.Equal(CDec(Db("SELECT round(ResponseScore * 100 / SurveyScore, 2) FROM SurveyResponse WHERE SurveyResponseID = @p0", id)),
+                     CDec(Db("SELECT ResponsePercentage FROM SurveyResponse WHERE SurveyResponseID = @p0", id)))
+        Assert.Equal(CDec(Db("SELECT Sum(ResponseScore) FROM SurveyResponseEntry WHERE SurveyResponseID = @p0", id)),
+                     CDec(Db("SELECT ResponseScore FROM SurveyResponse WHERE SurveyResponseID = @p0", id)))
+    End Sub
+
 End Class
