@@ -689,7 +689,7 @@ EndActivities:
         Response.Redirect("ProjectPhases.aspx")
     End Sub
 
-    Private Sub Items_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Items.Click
+    Protected Sub Items_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Response.Redirect("ProjectItems.aspx")
     End Sub
 

@@ -994,7 +994,7 @@ Err_Handler:
 Err_Handler:
     End Sub
 
-    Private Sub Items_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Items.Click
+    Protected Sub Items_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If Session("Tracing") = "False" Then On Error GoTo Err_Handler
 
         SaveDirtyData

@@ -1,5 +1,4 @@
 Imports System.Data.SqlClient
-Imports System.IO.File
 Imports System.Web.UI.WebControls
 Imports System.Web.UI
 Partial Class ProjectItems

@@ -164,7 +164,7 @@ Partial Public Class ProjectItems
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents Items As Global.System.Web.UI.WebControls.Button
+    Protected Items As Global.System.Web.UI.WebControls.Button
 
     '''<summary>
     '''Phase control.

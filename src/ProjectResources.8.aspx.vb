@@ -87,7 +87,7 @@ TryAgain:
         Response.Redirect("ProjectPhases.aspx")
     End Sub
 
-    Private Sub Items_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Items.Click
+    Protected Sub Items_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         SaveDirtyData()
         Response.Redirect("ProjectItems.aspx")
     End Sub

@@ -15,20 +15,6 @@ Partial Public Class ProjectResources
 
 #Region " Web Form Designer Generated Code "
 
-    Protected WithEvents Project As System.Web.UI.WebControls.Button
-    Protected WithEvents Role As System.Web.UI.WebControls.DropDownList
-    Protected WithEvents AddIndividual As System.Web.UI.WebControls.Button
-    Protected WithEvents ppAgentList As System.Web.UI.WebControls.DropDownList
-    Protected WithEvents ppOvertimeRate As System.Web.UI.WebControls.TextBox
-    Protected WithEvents ppBookingType As System.Web.UI.WebControls.DropDownList
-    Protected WithEvents ppStatus As System.Web.UI.WebControls.DropDownList
-    Protected WithEvents ppRole As System.Web.UI.WebControls.DropDownList
-    Protected WithEvents ppStandardRate As System.Web.UI.WebControls.TextBox
-    Protected WithEvents ProjectPlayerResourceID As System.Web.UI.WebControls.TextBox
-    Protected WithEvents RemoveProjectPlayerYes As System.Web.UI.WebControls.Button
-    Protected WithEvents RemoveProjectPlayerNo As System.Web.UI.WebControls.Button
-    Protected WithEvents RemoveProjectPlayer As System.Web.UI.WebControls.Button
-    Protected WithEvents ErrorMessage As System.Web.UI.WebControls.Literal
 
 #End Region
 

@@ -36,7 +36,7 @@ Partial Public Class ProjectResources
     Protected WithEvents Attachments As System.Web.UI.WebControls.Button
     Protected WithEvents Associations As System.Web.UI.WebControls.Button
     Protected WithEvents SearchButton As System.Web.UI.WebControls.Button
-    Protected WithEvents Items As System.Web.UI.WebControls.Button
+    Protected Items As System.Web.UI.WebControls.Button
     Protected WithEvents Phases As System.Web.UI.WebControls.Button
     Protected WithEvents Resources As System.Web.UI.WebControls.Button
     Protected WithEvents Project As System.Web.UI.WebControls.Button

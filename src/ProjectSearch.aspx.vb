@@ -41,7 +41,7 @@ Partial Public Class ProjectSearch
     Protected WithEvents Project As Global.System.Web.UI.WebControls.Button
     Protected WithEvents Resources As Global.System.Web.UI.WebControls.Button
     Protected WithEvents Phases As Global.System.Web.UI.WebControls.Button
-    Protected WithEvents Items As Global.System.Web.UI.WebControls.Button
+    Protected Items As Global.System.Web.UI.WebControls.Button
     Protected WithEvents Tracking As Global.System.Web.UI.WebControls.Button
     Protected WithEvents ActualStart As Global.System.Web.UI.WebControls.TextBox
     Protected WithEvents ProposedStart As Global.System.Web.UI.WebControls.TextBox

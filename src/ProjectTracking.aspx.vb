@@ -32,7 +32,7 @@ Partial Public Class ProjectTracking
     Protected WithEvents Attachments As Global.System.Web.UI.WebControls.Button
     Protected WithEvents Associations As Global.System.Web.UI.WebControls.Button
     Protected WithEvents SearchButton As Global.System.Web.UI.WebControls.Button
-    Protected WithEvents Items As Global.System.Web.UI.WebControls.Button
+    Protected Items As Global.System.Web.UI.WebControls.Button
     Protected WithEvents Phases As Global.System.Web.UI.WebControls.Button
     Protected WithEvents Resources As Global.System.Web.UI.WebControls.Button
     Protected WithEvents Project As Global.System.Web.UI.WebControls.Button

@@ -325,7 +325,7 @@ ErrorHandler:
 ErrorHandler:
     End Sub
 
-    Private Sub Items_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Items.Click
+    Protected Sub Items_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
 
         SaveDirtyData()
