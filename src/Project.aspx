@@ -6,6 +6,7 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
+    <div><asp:Button ID="Items" runat="server" Text="Items" OnClick="Items_Click" /></div>
     <div><asp:DropDownList ID="Priority" runat="server" /></div>
     <div><asp:Label ID="PriorityLabel" runat="server" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>

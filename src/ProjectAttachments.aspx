@@ -6,6 +6,7 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server" enctype="multipart/form-data">
+    <div><asp:Button ID="Items" runat="server" Text="Items" OnClick="Items_Click" /></div>
     <div><span class="cap">AttachmentList</span> <asp:ListBox ID="AttachmentList" runat="server" /></div>
     <div><asp:Button ID="AddAttachment" runat="server" Text="AddAttachment" /></div>
     <div><asp:Button ID="ShowAttachment" runat="server" Text="ShowAttachment" /></div>

@@ -6,6 +6,7 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
+    <div><asp:Button ID="Items" runat="server" Text="Items" OnClick="Items_Click" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
     <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>

@@ -6,6 +6,7 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
+    <div><asp:Button ID="Items" runat="server" Text="Items" OnClick="Items_Click" /></div>
     <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /></div>
     <div><asp:Button ID="QuickSearch" runat="server" Text="QuickSearch" /></div>
     <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>

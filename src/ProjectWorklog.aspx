@@ -6,6 +6,7 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
+    <div><asp:Button ID="Items" runat="server" Text="Items" OnClick="Items_Click" /></div>
     <div><asp:Button ID="AddWorklog" runat="server" Text="AddWorklog" /></div>
     <div><span class="cap">WorklogDuration</span> <asp:TextBox ID="WorklogDuration" runat="server" /></div>
     <div><asp:Label ID="DurationLabel1" runat="server" /></div>
