@@ -13,7 +13,7 @@ Partial Public Class ProjectSearch
         On Error GoTo ErrorHandler
         ' With Tracing set to "False" nothing is queried and the function returns its default,
         ' False.
-        If Session("Tracing") = "False" Then GoTo NoTrace
+        If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         Dim MyLogin As String
         ' Single quotes are doubled so the login ID can sit inside the quoted filter string.
         MyLogin = Replace(Session("LoginID"), "'", "''")
@@ -122,7 +122,7 @@ ErrorHandler:
     Private Sub ClearDirtyData()
         On Error GoTo ErrorHandler
         ' Same Tracing guard as StillLoggedIn; errors are swallowed silently.
-        If Session("Tracing") = "False" Then GoTo NoTrace
+        If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         Dim bizNow As New bizClass
         Call bizNow.ClearProjectDirtyData()
         bizNow = Nothing
