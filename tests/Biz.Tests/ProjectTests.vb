@@ -1,0 +1,107 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+''' <summary>Projects (issue 14): one test a job of the issue, then the rules they rest on.</summary>
+Public Class ProjectTests
+
+    Private Shared Function F(ParamArray pairs() As String) As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For i = 0 To pairs.Length - 2 Step 2 : d(pairs(i)) = pairs(i + 1) : Next
+        Return d
+    End Function
+
+    Private Shared Function Message(html As String) As String
+        Return Regex.Match(html, "MsgBox\s*""\s*([^""]*)").Groups(1).Value.Trim()
+    End Function
+
+    ' The tests' own agent, a member of Administrators.
+    Private Const Agent As String = "i14tester"
+
+    Private Shared Function Login() As WebSession
+        If Db("SELECT count(*) FROM Agents WHERE AgentID = @p0", Agent) = "0" Then
+            Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) VALUES (@p0, 'Issue 14 tester', 'i14', 'Logged Out', 'English', 'i14tester@localhost', 'Available') RETURNING 1", Agent)
+        End If
+        Db("UPDATE Agents SET AgentPassword = 'i14', Language = 'English' WHERE AgentID = @p0 RETURNING 1", Agent)
+        If Db("SELECT count(*) FROM GroupMembers WHERE GroupID = 1 AND AgentID = @p0", Agent) = "0" Then
+            Db("INSERT INTO GroupMembers (GroupID, AgentID) VALUES (1, @p0) RETURNING 1", Agent)
+        End If
+        For attempt = 1 To 3
+            Dim s As New WebSession()
+            Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+            client.DefaultRequestHeaders.Referrer = New Uri(WebSession.BaseUrl & "Console.aspx")
+            s.Login(Agent, "i14")
+            If s.GetPage("Project.aspx").Contains("id=""Name""") OrElse attempt = 3 Then Return s
+        Next
+        Return Nothing
+    End Function
+
+    Private Shared Function Stamp() As String
+        Return DateTime.Now.Ticks.ToString().Substring(8)
+    End Function
+
+    Private Shared Function Db(sql As String, ParamArray args() As Object) As String
+        Return Convert.ToString(WebSession.DbScalar(sql, args))
+    End Function
+
+    ''' <summary>A new project through the page (company, steering group, players); its ID.</summary>
+    Private Shared Function CreateProject(s As WebSession, name As String) As Integer
+        s.GetPage("Project.aspx")
+        s.PostBack("Project.aspx", F(), "Clear")
+        Dim html = s.PostBack("Project.aspx", F("Name", name, "Company", Db("SELECT min(CompanyID) FROM Company WHERE CompanyName = 'Acme Corp'"),
+                                               "Status", "Active", "Priority", "2", "Location", "Room 1",
+                                               "SteeringCommitteeList", "1", "ProjectPlayerList", "1"), "Save")
+        Return CInt(Db("SELECT max(ProjectID) FROM Project WHERE ProjectName = @p0", name))
+    End Function
+
+    ''' <summary>Opens a project the way the search page does.</summary>
+    Private Shared Function OpenProject(s As WebSession, name As String) As String
+        s.GetPage("ProjectSearch.aspx")
+        Dim html = s.PostBack("ProjectSearch.aspx", F("ProjectName", name), "QuickSearch")
+        Return s.PostBack("ProjectSearch.aspx", F(), Nothing, WebSession.LinkTarget(html, name))
+    End Function
+
+    <Fact> Public Sub ProjectIsCreatedFoundChangedAndDeleted()
+        Dim s = Login()
+        Dim name = "Prj" & Stamp()
+        ' The harmless mistake: no name.
+        s.GetPage("Project.aspx")
+        Assert.Contains("Please enter a Project Name", Message(s.PostBack("Project.aspx", F("Name", ""), "Save")))
+        Dim id = CreateProject(s, name)
+        Assert.True(id > 0)
+        Assert.Equal("Acme Corp", Db("SELECT CompanyName FROM Project WHERE ProjectID = @p0", id))
+        Assert.Equal("Administrators", Db("SELECT SteeringCommittee FROM Project WHERE ProjectID = @p0", id))
+        Assert.Equal("1", Db("SELECT count(*) FROM Categorizations WHERE EAModule = 'Project' AND Product = @p0", name))
+
+        ' Found by the search, sorted and paged: 21 more projects of the same stamp fill more than one page.
+        For i = 1 To 21
+            Db("INSERT INTO Project (ProjectName, Status, Priority) VALUES (@p0, 'Active', 3) RETURNING 1", name & "-" & i.ToString("00"))
+        Next
+        s.GetPage("ProjectSearch.aspx")
+        Dim html = s.PostBack("ProjectSearch.aspx", F("ProjectName", name), "QuickSearch")
+        Assert.Contains(">" & name & "-21<", html)
+        html = s.PostBack("ProjectSearch.aspx", F(), Nothing, WebSession.LinkTarget(html, "Project Name"))
+        Dim names = Regex.Matches(html, ">(" & name & "[^<]*)</a>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value).ToList()
+        Assert.Equal(20, names.Count)
+        Assert.Equal(names.OrderBy(Function(n) n, StringComparer.Ordinal).ToList(), names)
+        Assert.Equal(name, names(0))
+        html = s.PostBack("ProjectSearch.aspx", F(), Nothing, WebSession.LinkTarget(html, "&gt;"))
+        Assert.Matches(">" & name & "-\d\d</a>", html)
+        Assert.DoesNotContain(">" & names(0) & "<", html)
+
+        ' Changed.
+        html = OpenProject(s, name)
+        Assert.Contains("value=""" & name & """", html)
+        s.PostBack("Project.aspx", F("Location", "Room 9"), "Save")
+        Assert.Equal("Room 9", Db("SELECT Location FROM Project WHERE ProjectID = @p0", id))
+
+        ' Deleted after Yes, with its children.
+        Db("INSERT INTO ProjectItem (ProjectID, ItemName) VALUES (@p0, 'child') RETURNING 1", id)
+        Db("INSERT INTO ProjectWorkLog (ProjectID, Comments) VALUES (@p0, 'child') RETURNING 1", id)
+        s.PostBack("Project.aspx", F(), "Delete")
+        Assert.Equal("1", Db("SELECT count(*) FROM Project WHERE ProjectID = @p0", id))
+        s.PostBack("Project.aspx", F(), "Yes")
+        Assert.Equal("0", Db("SELECT count(*) FROM Project WHERE ProjectID = @p0", id))
+        Assert.Equal("0", Db("SELECT count(*) FROM ProjectItem WHERE ProjectID = @p0", id))
+        Assert.Equal("0", Db("SELECT count(*) FROM ProjectWorkLog WHERE ProjectID = @p0", id))
+    End Sub
+End Class
