@@ -715,7 +715,7 @@ Partial Class ProjectItems
         ItemResources.Items.Add(" ")
 
         Obj = CreateObject("EasyAccess.biz")
-        Recordset1 = Obj.EAGet("ProjectItemResource", "AgentID", "ProjectItemID = " & ProjectItemId, 99999, "AgentID Asc", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Recordset1 = Obj.EAGet("ProjectItemResource", "AgentID", "ProjectItemID = " & Val(Session("RecordLockProjectItemID") & ""), 99999, "AgentID Asc", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Recordset1.EOF = False Then
             While Recordset1.EOF = False
                 ItemResources.Items.Add(New System.Web.UI.WebControls.ListItem(Recordset1.Fields("AgentID").Value))

@@ -196,6 +196,7 @@ DataGrid1_Click_Bye:
         Exit Sub
 
 DataGrid1_Click_Error:
+        If TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then Exit Sub
         Session.Add("ErrorPage", "ProjectItems.aspx")
         Session.Add("LastError", Err.Description)
         Response.Redirect("ErrorPage.aspx")

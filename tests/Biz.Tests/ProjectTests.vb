@@ -104,4 +104,54 @@ Public Class ProjectTests
         Assert.Equal("0", Db("SELECT count(*) FROM ProjectItem WHERE ProjectID = @p0", id))
         Assert.Equal("0", Db("SELECT count(*) FROM ProjectWorkLog WHERE ProjectID = @p0", id))
     End Sub
+
+    <Fact> Public Sub ItemsAreAddedFilteredSortedChangedResourcedAndDeleted()
+        Dim s = Login()
+        Dim name = "PrjI" & Stamp()
+        Dim id = CreateProject(s, name)
+        Dim phase = Db("INSERT INTO ProjectPhase (ProjectID, PhaseName, Sequence) VALUES (@p0, 'Build', 1) RETURNING ProjectPhaseID", id)
+        Dim html = s.GetPage("ProjectItems.aspx")
+        ' The harmless mistake: a sequence that is not a whole number.
+        Assert.Contains("not an Integer", Message(s.PostBack("ProjectItems.aspx", F("Name", "Alpha", "Sequence", "1.5", "Description", "d"), "SaveProjectItem")))
+        s.PostBack("ProjectItems.aspx", F("Name", "Alpha", "Sequence", "2", "Description", "first", "ItemType", "Milestone", "Status", "Active", "Priority", "2"), "SaveProjectItem")
+        s.PostBack("ProjectItems.aspx", F(), "ClearProjectItem")
+        s.PostBack("ProjectItems.aspx", F("Phase", phase), Nothing, "Phase")
+        html = s.PostBack("ProjectItems.aspx", F("Name", "Beta", "Sequence", "1", "Description", "second", "ItemType", "Milestone", "Status", "Active", "Priority", "3", "Phase", phase), "SaveProjectItem")
+        Assert.Equal("2", Db("SELECT count(*) FROM ProjectItem WHERE ProjectID = @p0", id))
+        Assert.Equal(phase, Db("SELECT ProjectPhaseID FROM ProjectItem WHERE ProjectID = @p0 AND ItemName = 'Beta'", id))
+        ' Filtered by phase: only Beta; then all items again.
+        s.GetPage("ProjectSearch.aspx")
+        OpenProject(s, name)
+        html = s.GetPage("ProjectItems.aspx")
+        Assert.Contains(">Alpha<", html)
+        html = s.PostBack("ProjectItems.aspx", F("Phase", phase), Nothing, "Phase")
+        Assert.Contains(">Beta<", html)
+        Assert.DoesNotContain(">Alpha<", html)
+        html = s.PostBack("ProjectItems.aspx", F("Phase", ""), Nothing, "Phase")
+        Assert.Contains(">Alpha<", html)
+        ' Sorted by sequence, descending (the order kept), then ascending on a second click.
+        html = s.PostBack("ProjectItems.aspx", F(), Nothing, WebSession.LinkTarget(html, "Sequence"))
+        Assert.True(html.IndexOf(">Alpha<") < html.IndexOf(">Beta<") AndAlso html.IndexOf(">Alpha<") > 0)
+        html = s.PostBack("ProjectItems.aspx", F(), Nothing, WebSession.LinkTarget(html, "Sequence"))
+        Assert.True(html.IndexOf(">Beta<") < html.IndexOf(">Alpha<") AndAlso html.IndexOf(">Beta<") > 0)
+        ' Changed: open Alpha, rename it.
+        Dim alpha = Db("SELECT ProjectItemID FROM ProjectItem WHERE ProjectID = @p0 AND ItemName = 'Alpha'", id)
+        html = s.PostBack("ProjectItems.aspx", F(), Nothing, WebSession.LinkTarget(html, alpha))
+        Assert.Contains("value=""Alpha""", html)
+        s.PostBack("ProjectItems.aspx", F("Name", "Alpha2"), "SaveProjectItem")
+        Assert.Equal("Alpha2", Db("SELECT ItemName FROM ProjectItem WHERE ProjectItemID = @p0", CInt(alpha)))
+        ' Given a resource.
+        html = s.PostBack("ProjectItems.aspx", F("SelectResource", Agent), "AddResource")
+        Assert.Equal("1", Db("SELECT count(*) FROM ProjectItemResource WHERE ProjectItemID = @p0 AND AgentID = @p1", CInt(alpha), Agent))
+        ' Deleted after Yes.
+        s.PostBack("ProjectItems.aspx", F(), "Delete")
+        s.PostBack("ProjectItems.aspx", F(), "Yes")
+        Assert.Equal("0", Db("SELECT count(*) FROM ProjectItem WHERE ProjectItemID = @p0", CInt(alpha)))
+        ' A linked record (a change filed under the project's categorization) is listed and opens.
+        Dim change = Db("INSERT INTO Change (Summary, Tier1, Sequence) VALUES ('linked change', @p0, '5') RETURNING ChangeID", name)
+        html = s.GetPage("ProjectItems.aspx")
+        Assert.Contains(">linked change<", html)
+        s.PostBack("ProjectItems.aspx", F(), Nothing, WebSession.LinkTarget(html, change))
+        Assert.EndsWith("/Change.aspx", s.Url.AbsolutePath)
+    End Sub
 End Class
