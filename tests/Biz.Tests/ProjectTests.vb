@@ -140,7 +140,10 @@ Public Class ProjectTests
         Assert.Contains("value=""Alpha""", html)
         s.PostBack("ProjectItems.aspx", F("Name", "Alpha2"), "SaveProjectItem")
         Assert.Equal("Alpha2", Db("SELECT ItemName FROM ProjectItem WHERE ProjectItemID = @p0", CInt(alpha)))
-        ' Given a resource.
+        ' Given a resource (one of the project's resources, the resources page's job).
+        Db("INSERT INTO ProjectResource (ProjectID, ResourceName, ResourceType) VALUES (@p0, @p1, 'Project Player') RETURNING 1", id, Agent)
+        html = s.GetPage("ProjectItems.aspx")
+        Assert.Contains("<option value=""" & Agent & """>", html)
         html = s.PostBack("ProjectItems.aspx", F("SelectResource", Agent), "AddResource")
         Assert.Equal("1", Db("SELECT count(*) FROM ProjectItemResource WHERE ProjectItemID = @p0 AND AgentID = @p1", CInt(alpha), Agent))
         ' Deleted after Yes.
