@@ -70,7 +70,7 @@
     <div><asp:TextBox ID="DBID" runat="server" /></div>
     <div><span class="cap">Tier2</span> <asp:TextBox ID="Tier2" runat="server" /></div>
     <div><span class="cap">Tier1</span> <asp:TextBox ID="Tier1" runat="server" /></div>
-    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="PhaseName" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="ProjectPhaseID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="ProjectLabel" runat="server" /></div>

@@ -157,4 +157,24 @@ Public Class ProjectTests
         s.PostBack("ProjectItems.aspx", F(), Nothing, WebSession.LinkTarget(html, change))
         Assert.EndsWith("/Change.aspx", s.Url.AbsolutePath)
     End Sub
+
+    <Fact> Public Sub PhasesAreSavedAndDeleted()
+        Dim s = Login()
+        Dim name = "PrjP" & Stamp()
+        Dim id = CreateProject(s, name)
+        s.GetPage("ProjectPhases.aspx")
+        ' The harmless mistake: no phase name.
+        Assert.Contains("Please enter a Name for the Phase", Message(s.PostBack("ProjectPhases.aspx", F("Name", "", "Sequence", "1"), "Save")))
+        Dim html = s.PostBack("ProjectPhases.aspx", F("Name", "Design", "Sequence", "1", "Description", "the design phase", "Status", "Active"), "Save")
+        Dim phase = Db("SELECT ProjectPhaseID FROM ProjectPhase WHERE ProjectID = @p0 AND PhaseName = 'Design'", id)
+        Assert.NotEqual("", phase)
+        s.PostBack("ProjectPhases.aspx", F(), "Clear")
+        html = s.GetPage("ProjectPhases.aspx")
+        Assert.Contains(">Design<", html)
+        html = s.PostBack("ProjectPhases.aspx", F(), Nothing, WebSession.LinkTarget(html, "Design"))
+        Assert.Contains("value=""Design""", html)
+        s.PostBack("ProjectPhases.aspx", F(), "Delete")
+        s.PostBack("ProjectPhases.aspx", F(), "Yes")
+        Assert.Equal("0", Db("SELECT count(*) FROM ProjectPhase WHERE ProjectPhaseID = @p0", CInt(phase)))
+    End Sub
 End Class
