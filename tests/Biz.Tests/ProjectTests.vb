@@ -177,4 +177,34 @@ Public Class ProjectTests
         s.PostBack("ProjectPhases.aspx", F(), "Yes")
         Assert.Equal("0", Db("SELECT count(*) FROM ProjectPhase WHERE ProjectPhaseID = @p0", CInt(phase)))
     End Sub
+
+    <Fact> Public Sub DependencyIsSetAndDeleted()
+        Dim s = Login()
+        Dim name = "PrjD" & Stamp()
+        Dim id = CreateProject(s, name)
+        Dim first = Db("INSERT INTO ProjectItem (ProjectID, ItemName, Description, Sequence, Tier1) VALUES (@p0, 'First', 'first item', '1', @p1) RETURNING ProjectItemID", id, name)
+        Dim second = Db("INSERT INTO ProjectItem (ProjectID, ItemName, Description, Sequence, Tier1) VALUES (@p0, 'Second', 'second item', '2', @p1) RETURNING ProjectItemID", id, name)
+        s.GetPage("ProjectDependencies.aspx")
+        ' Show the project's items, pick the first as predecessor and the second as successor.
+        Dim html = s.PostBack("ProjectDependencies.aspx", F(), "Button4")
+        html = s.PostBack("ProjectDependencies.aspx", F(), Nothing, WebSession.LinkTarget(html, first))
+        html = s.PostBack("ProjectDependencies.aspx", F(), "Button1")
+        Assert.Contains("value=""" & first & """", html)
+        html = s.PostBack("ProjectDependencies.aspx", F(), Nothing, WebSession.LinkTarget(html, second))
+        html = s.PostBack("ProjectDependencies.aspx", F(), "Button2")
+        Assert.Contains("value=""" & second & """", html)
+        Assert.Contains("value=""" & first & """", html)
+        ' The harmless mistake: a completion criteria that is not valid SQL.
+        Assert.Contains("invalid SQL", Message(s.PostBack("ProjectDependencies.aspx", F("Criteria", "Status = = 'Completed'"), "SaveAssociationType")))
+        html = s.PostBack("ProjectDependencies.aspx", F("Criteria", "Status = 'Completed'", "Message", "finish the first item first"), "SaveAssociationType")
+        Dim dep = Db("SELECT DependencyID FROM Dependency WHERE EAModule = 'Project' AND EAModuleID = @p0 AND PredecessorEAModuleID = @p1 AND SuccessorEAModuleID = @p2", id, CInt(first), CInt(second))
+        Assert.NotEqual("", dep)
+        Assert.Equal("ProjectItem", Db("SELECT PredecessorEAModule FROM Dependency WHERE DependencyID = @p0", CInt(dep)))
+        ' Deleted after Yes.
+        html = s.PostBack("ProjectDependencies.aspx", F(), "Button3")
+        html = s.PostBack("ProjectDependencies.aspx", F(), Nothing, WebSession.LinkTarget(html, dep))
+        s.PostBack("ProjectDependencies.aspx", F(), "DeleteAssociationType")
+        s.PostBack("ProjectDependencies.aspx", F(), "Yes")
+        Assert.Equal("0", Db("SELECT count(*) FROM Dependency WHERE DependencyID = @p0", CInt(dep)))
+    End Sub
 End Class
