@@ -242,3 +242,12 @@ ALTER TABLE Task ADD COLUMN IF NOT EXISTS Summary text, ADD COLUMN IF NOT EXISTS
 INSERT INTO ItemType (ItemType, EAModule)
 SELECT v.t, 'Project' FROM (VALUES ('Deliverable'), ('Milestone'), ('Work Package')) v(t)
 WHERE NOT EXISTS (SELECT 1 FROM ItemType i WHERE i.ItemType = v.t AND i.EAModule = 'Project');
+INSERT INTO Role (Role, EAModule)
+SELECT v.t, 'Project' FROM (VALUES ('Developer'), ('Analyst'), ('Sponsor'), ('Tester')) v(t)
+WHERE NOT EXISTS (SELECT 1 FROM Role r WHERE r.Role = v.t AND r.EAModule = 'Project');
+INSERT INTO BookingType (BookingType, EAModule)
+SELECT v.t, 'Project' FROM (VALUES ('Hard'), ('Soft')) v(t)
+WHERE NOT EXISTS (SELECT 1 FROM BookingType b WHERE b.BookingType = v.t AND b.EAModule = 'Project');
+INSERT INTO Status (Status, StatusValue, EAModule)
+SELECT v.t, v.t, 'ProjectResource' FROM (VALUES ('Requested'), ('Assigned'), ('Released')) v(t)
+WHERE NOT EXISTS (SELECT 1 FROM Status s WHERE s.Status = v.t AND s.EAModule = 'ProjectResource');

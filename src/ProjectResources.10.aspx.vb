@@ -100,7 +100,7 @@ Partial Public Class ProjectResources
         End If
 
         objectHandle = CreateObject("EasyAccess.biz")
-        rst = objectHandle.EASQL("INSERT INTO GroupMembers VALUES (" & scgid & ", '" & Replace(Trim(scAgentList.SelectedItem.Value), "'", "''") & "')", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        objectHandle.EASQL("INSERT INTO GroupMembers (GroupID, AgentID) VALUES (" & scgid & ", '" & Replace(Trim(scAgentList.SelectedItem.Value), "'", "''") & "') ON CONFLICT DO NOTHING", Session("LoginType"), Session("LoginID"), Session.SessionID)
         objectHandle = Nothing
         BindData1()
         BindData2()

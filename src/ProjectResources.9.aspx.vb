@@ -105,7 +105,7 @@ Partial Public Class ProjectResources
 
             'Add Record to GroupMembers to increment the count when adding new players
             myObject = CreateObject("EasyAccess.biz")
-            myResult = myObject.EASQL("INSERT INTO GroupMembers VALUES (" & ObjectID & ", '" & Replace(Trim(ppAgentList.SelectedItem.Value), "'", "''") & "')", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            myObject.EASQL("INSERT INTO GroupMembers (GroupID, AgentID) VALUES (" & ObjectID & ", '" & Replace(Trim(ppAgentList.SelectedItem.Value), "'", "''") & "') ON CONFLICT DO NOTHING", Session("LoginType"), Session("LoginID"), Session.SessionID)
             myObject = Nothing
 
         Else

@@ -41,9 +41,9 @@
     <div><asp:Button ID="AddAsset" runat="server" Text="AddAsset" /></div>
     <div><asp:Label ID="Label9" runat="server" /></div>
     <div><asp:Button ID="Tracking" runat="server" Text="Tracking" /></div>
-    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="5" DataKeyField="ResourceName" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
-    <div><asp:DataGrid ID="Datagrid2" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="5" DataKeyField="ResourceName"></asp:DataGrid></div>
-    <div><asp:DataGrid ID="Datagrid3" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="5" DataKeyField="ResourceName"></asp:DataGrid></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="5" DataKeyField="ProjectResourceID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:DataGrid ID="Datagrid2" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="5" DataKeyField="ProjectResourceID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:DataGrid ID="Datagrid3" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="5" DataKeyField="ProjectResourceID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="Label14" runat="server" /></div>
     <div><asp:Label ID="ResourceLabel" runat="server" /></div>
     <div><span class="cap">ppAgentList</span> <asp:DropDownList ID="ppAgentList" runat="server" /></div>

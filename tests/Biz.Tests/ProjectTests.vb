@@ -207,4 +207,44 @@ Public Class ProjectTests
         s.PostBack("ProjectDependencies.aspx", F(), "Yes")
         Assert.Equal("0", Db("SELECT count(*) FROM Dependency WHERE DependencyID = @p0", CInt(dep)))
     End Sub
+
+    <Fact> Public Sub PlayerCommitteeMemberAndAssetAreAddedAndRemoved()
+        Dim s = Login()
+        Dim name = "PrjR" & Stamp()
+        Dim id = CreateProject(s, name)
+        Dim asset = "AST" & Stamp()
+        Db("INSERT INTO Asset (Asset, AssetName) VALUES (@p0, @p0) RETURNING 1", asset)
+        Dim html = s.GetPage("ProjectResources.aspx")
+        ' The harmless mistake: a rate that is not a number.
+        Assert.Contains("Standard Rate as a Number", Message(s.PostBack("ProjectResources.aspx", F("ppAgentList", Agent, "ppStandardRate", "fifty"), "AddIndividual")))
+        ' A player.
+        html = s.PostBack("ProjectResources.aspx", F("ppAgentList", Agent, "ppStandardRate", "50", "ppRole", "Developer", "ppStatus", "Assigned", "ppBookingType", "Hard"), "AddIndividual")
+        Dim player = Db("SELECT ProjectResourceID FROM ProjectResource WHERE ProjectID = @p0 AND ResourceType = 'Project Player' AND ResourceName = @p1", id, Agent)
+        Assert.NotEqual("", player)
+        Assert.Equal("Developer", Db("SELECT Role FROM ProjectResource WHERE ProjectResourceID = @p0", CInt(player)))
+        ' A committee member.
+        html = s.PostBack("ProjectResources.aspx", F("scAgentList", "admin", "scRole", "Sponsor"), "AddSteeringCommitteeResource")
+        Dim member = Db("SELECT ProjectResourceID FROM ProjectResource WHERE ProjectID = @p0 AND ResourceType = 'Steering Committee' AND ResourceName = 'admin'", id)
+        Assert.NotEqual("", member)
+        ' An asset.
+        html = s.PostBack("ProjectResources.aspx", F("aAsset", asset, "aStandardRate", "10"), "AddAsset")
+        Dim assetRow = Db("SELECT ProjectResourceID FROM ProjectResource WHERE ProjectID = @p0 AND ResourceType = 'Asset' AND ResourceName = @p1", id, asset)
+        Assert.NotEqual("", assetRow)
+        ' Each removed after Yes, picked from its grid.
+        html = s.GetPage("ProjectResources.aspx")
+        html = s.PostBack("ProjectResources.aspx", F(), Nothing, WebSession.LinkTarget(html, Agent))
+        s.PostBack("ProjectResources.aspx", F(), "RemoveProjectPlayer")
+        html = s.PostBack("ProjectResources.aspx", F(), "RemoveProjectPlayerYes")
+        Assert.Equal("0", Db("SELECT count(*) FROM ProjectResource WHERE ProjectResourceID = @p0", CInt(player)))
+        html = s.GetPage("ProjectResources.aspx")
+        html = s.PostBack("ProjectResources.aspx", F(), Nothing, WebSession.LinkTarget(html, "admin"))
+        s.PostBack("ProjectResources.aspx", F(), "RemoveSteeringCommitteeMember")
+        html = s.PostBack("ProjectResources.aspx", F(), "RemoveSteeringCommitteeMemberYes")
+        Assert.Equal("0", Db("SELECT count(*) FROM ProjectResource WHERE ProjectResourceID = @p0", CInt(member)))
+        html = s.GetPage("ProjectResources.aspx")
+        html = s.PostBack("ProjectResources.aspx", F(), Nothing, WebSession.LinkTarget(html, asset))
+        s.PostBack("ProjectResources.aspx", F(), "RemoveAsset")
+        html = s.PostBack("ProjectResources.aspx", F(), "RemoveAssetYes")
+        Assert.Equal("0", Db("SELECT count(*) FROM ProjectResource WHERE ProjectResourceID = @p0", CInt(assetRow)))
+    End Sub
 End Class
