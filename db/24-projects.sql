@@ -198,7 +198,7 @@ ALTER TABLE ProjectWorkLog
     ADD COLUMN IF NOT EXISTS LastModifiedBy varchar(255),
     ADD COLUMN IF NOT EXISTS LastModifiedDate timestamp,
     ADD COLUMN IF NOT EXISTS ProjectID integer,
-    ADD COLUMN IF NOT EXISTS Rate numeric(18,2),
+    ADD COLUMN IF NOT EXISTS Rate varchar(50),
     ADD COLUMN IF NOT EXISTS Submitter varchar(255),
     ADD COLUMN IF NOT EXISTS Tier1 varchar(255),
     ADD COLUMN IF NOT EXISTS Tier2 varchar(255),
@@ -251,3 +251,5 @@ WHERE NOT EXISTS (SELECT 1 FROM BookingType b WHERE b.BookingType = v.t AND b.EA
 INSERT INTO Status (Status, StatusValue, EAModule)
 SELECT v.t, v.t, 'ProjectResource' FROM (VALUES ('Requested'), ('Assigned'), ('Released')) v(t)
 WHERE NOT EXISTS (SELECT 1 FROM Status s WHERE s.Status = v.t AND s.EAModule = 'ProjectResource');
+-- The worklog's Rate names the rate applied ('Standard Rate', 'Overtime Rate').
+ALTER TABLE ProjectWorkLog ALTER COLUMN Rate TYPE varchar(50);

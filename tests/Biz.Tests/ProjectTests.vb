@@ -247,4 +247,40 @@ Public Class ProjectTests
         html = s.PostBack("ProjectResources.aspx", F(), "RemoveAssetYes")
         Assert.Equal("0", Db("SELECT count(*) FROM ProjectResource WHERE ProjectResourceID = @p0", CInt(assetRow)))
     End Sub
+
+    ' The __doPostBack target of the first row link of a grid.
+    Private Shared Function FirstRowLink(html As String, grid As String) As String
+        Return Regex.Match(html, "__doPostBack\(&#39;(" & grid & "\$ctl02\$[^&]+)&#39;").Groups(1).Value
+    End Function
+
+    <Fact> Public Sub WorklogEntryIsAddedChangedDeletedAndTracked()
+        Dim s = Login()
+        Dim name = "PrjW" & Stamp()
+        Dim id = CreateProject(s, name)
+        Dim html = s.GetPage("ProjectWorklog.aspx")
+        ' The harmless mistake: hours that are not a number.
+        Assert.Contains("Hours is not the correct format", Message(s.PostBack("ProjectWorklog.aspx", F("WorklogEntry", "work", "WorklogDuration", "two"), "AddWorklog")))
+        html = s.PostBack("ProjectWorklog.aspx", F("WorklogEntry", "designed the schema", "WorklogDuration", "2.5", "WorklogDate", "12/01/2026 10:00:00"), "AddWorklog")
+        Dim entry = Db("SELECT ProjectWorkLogID FROM ProjectWorkLog WHERE ProjectID = @p0", id)
+        Assert.NotEqual("", entry)
+        Assert.Equal("True", Db("SELECT HoursWorked = 2.5 FROM ProjectWorkLog WHERE ProjectWorkLogID = @p0", CInt(entry)))
+        ' Changed.
+        html = s.GetPage("ProjectWorklog.aspx")
+        Assert.Contains("designed the schema", html)
+        html = s.PostBack("ProjectWorklog.aspx", F(), Nothing, FirstRowLink(html, "DataGrid1"))
+        Assert.Contains(">designed the schema<", html)
+        s.PostBack("ProjectWorklog.aspx", F("WorklogEntry", "designed and reviewed the schema", "WorklogDuration", "3"), "AddWorklog")
+        Assert.Equal("designed and reviewed the schema", Db("SELECT Comments FROM ProjectWorkLog WHERE ProjectWorkLogID = @p0", CInt(entry)))
+        ' The tracking page shows the project's counts and its worklog.
+        Db("INSERT INTO ProjectItem (ProjectID, ItemName, Sequence) VALUES (@p0, 'one', '1') RETURNING 1", id)
+        html = s.GetPage("ProjectTracking.aspx")
+        Assert.Contains("designed and reviewed the schema", html)
+        Assert.Matches(">1\s+Item<", html)
+        ' Deleted after Yes.
+        html = s.GetPage("ProjectWorklog.aspx")
+        html = s.PostBack("ProjectWorklog.aspx", F(), Nothing, FirstRowLink(html, "DataGrid1"))
+        s.PostBack("ProjectWorklog.aspx", F(), "DeleteWorklog")
+        s.PostBack("ProjectWorklog.aspx", F(), "Yes")
+        Assert.Equal("0", Db("SELECT count(*) FROM ProjectWorkLog WHERE ProjectWorkLogID = @p0", CInt(entry)))
+    End Sub
 End Class
