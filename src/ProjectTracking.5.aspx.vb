@@ -128,7 +128,7 @@ Finish:
         Criteria = Criteria & " where(ProjectWorkLog.ProjectID = " & ProjectID & " And ProjectResource.ProjectID = " & ProjectID & ") and ProjectWorkLog.Agent = ProjectResource.ResourceName and ProjectWorkLog.Rate = 'Standard Rate' Group by ProjectWorkLog.WorkLogDate, ProjectResource.StandardRate, ProjectWorkLog.HoursWorked, ProjectWorkLog.Agent, ProjectWorkLog.Rate, ProjectWorkLog.Tier2, ProjectWorkLog.Tier3"
         Dim ObjectSearch
         ObjectSearch = CreateObject("EasyAccess.biz")
-        oRs = ObjectSearch.EAGet(" ProjectWorkLog, ProjectResource", "ProjectWorkLog.WorkLogDate, ProjectWorkLog.Agent, ProjectWorkLog.HoursWorked, ProjectWorkLog.Rate, ProjectWorkLog.Tier2, ProjectWorkLog.Tier3, ProjectResource.OvertimeRate, cast(ProjectWorkLog.HoursWorked * ProjectResource.OvertimeRate as Decimal(10,2)) as TotalCost", Criteria, 999999, "ProjectWorkLog.WorkLogDate Asc ", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        oRs = ObjectSearch.EAGet(" ProjectWorkLog, ProjectResource", "ProjectWorkLog.WorkLogDate, ProjectWorkLog.Agent, ProjectWorkLog.HoursWorked, ProjectWorkLog.Rate, ProjectWorkLog.Tier2, ProjectWorkLog.Tier3, ProjectResource.OvertimeRate, cast(ProjectWorkLog.HoursWorked * ProjectResource.OvertimeRate as Decimal(10,2)) as TotalCost", Criteria, 999999, "WorkLogDate Asc ", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Dim NumFound
 
         NumFound = oRs.RecordCount

@@ -146,7 +146,7 @@ Partial Public Class ProjectWorklog
         If Not ProjectID Is Nothing And Not SelectedWorklogID Is Nothing And Me.Page.IsPostBack = False Then
         
             Dim Biz
-            Dim WorklogFilter As String = "ProjectID = " & ProjectID & "And ProjectWorkLogID = " & SelectedWorklogID
+            Dim WorklogFilter As String = "ProjectID = " & ProjectID & " And ProjectWorkLogID = " & SelectedWorklogID
         
             Biz = CreateObject("BeldaLia.biz")
             PR = Biz.EAGet("ProjectWorklog", "*", WorklogFilter, 200,"ProjectWorkLogID",Session("LoginType"),Session("LoginID"), Session.SessionID)

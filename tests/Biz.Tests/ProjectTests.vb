@@ -257,10 +257,12 @@ Public Class ProjectTests
         Dim s = Login()
         Dim name = "PrjW" & Stamp()
         Dim id = CreateProject(s, name)
+        ' The tester works on the project as a player at a standard rate (the resources page's job).
+        Db("INSERT INTO ProjectResource (ProjectID, ResourceName, ResourceType, StandardRate) VALUES (@p0, @p1, 'Project Player', 40) RETURNING 1", id, Agent)
         Dim html = s.GetPage("ProjectWorklog.aspx")
         ' The harmless mistake: hours that are not a number.
         Assert.Contains("Hours is not the correct format", Message(s.PostBack("ProjectWorklog.aspx", F("WorklogEntry", "work", "WorklogDuration", "two"), "AddWorklog")))
-        html = s.PostBack("ProjectWorklog.aspx", F("WorklogEntry", "designed the schema", "WorklogDuration", "2.5", "WorklogDate", "12/01/2026 10:00:00"), "AddWorklog")
+        html = s.PostBack("ProjectWorklog.aspx", F("WorklogEntry", "designed the schema", "WorklogDuration", "2.5", "WorklogDate", "12/01/2026 10:00:00", "Resource", Agent, "Rate", "Standard Rate"), "AddWorklog")
         Dim entry = Db("SELECT ProjectWorkLogID FROM ProjectWorkLog WHERE ProjectID = @p0", id)
         Assert.NotEqual("", entry)
         Assert.Equal("True", Db("SELECT HoursWorked = 2.5 FROM ProjectWorkLog WHERE ProjectWorkLogID = @p0", CInt(entry)))
@@ -274,8 +276,9 @@ Public Class ProjectTests
         ' The tracking page shows the project's counts and its worklog.
         Db("INSERT INTO ProjectItem (ProjectID, ItemName, Sequence) VALUES (@p0, 'one', '1') RETURNING 1", id)
         html = s.GetPage("ProjectTracking.aspx")
-        Assert.Contains("designed and reviewed the schema", html)
-        Assert.Matches(">1\s+Item<", html)
+        Assert.Contains("120.00", html)
+        Assert.Contains("value=""1"" name=""NumberOfProjectItems""", html)
+        Assert.Contains("value=""3"" name=""TotalProjectHours""", html)
         ' Deleted after Yes.
         html = s.GetPage("ProjectWorklog.aspx")
         html = s.PostBack("ProjectWorklog.aspx", F(), Nothing, FirstRowLink(html, "DataGrid1"))
