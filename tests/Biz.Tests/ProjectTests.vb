@@ -286,4 +286,30 @@ Public Class ProjectTests
         s.PostBack("ProjectWorklog.aspx", F(), "Yes")
         Assert.Equal("0", Db("SELECT count(*) FROM ProjectWorkLog WHERE ProjectWorkLogID = @p0", CInt(entry)))
     End Sub
+
+    <Fact> Public Sub AssociationIsAddedOpenedAndDeleted()
+        Dim s = Login()
+        Dim name = "PrjA" & Stamp()
+        Dim id = CreateProject(s, name)
+        Dim change = CInt(Db("INSERT INTO Change (Summary, Tier1, Sequence) VALUES ('associated change', 'x', '1') RETURNING ChangeID"))
+        Dim page = "ProjectAssociations.aspx"
+        s.GetPage(page)
+        s.PostBack(page, F("EAModule", "Change"), Nothing, "EAModule")
+        Dim found = s.PostBack(page, F("EAModule", "Change", "SearchCriteria", "ChangeID = " & change), "Search")
+        s.PostBack(page, F(), Nothing, WebSession.LinkTarget(found, CStr(change)))
+        ' The harmless mistake: the project's own ID left out.
+        Assert.Contains("Please enter the Associated ProjectID", Message(s.PostBack(page, F("Status", "Valid", "AssociationType", "Related To"), "AddAssociation")))
+        Dim listed = s.PostBack(page, F("Status", "Valid", "AssociationType", "Related To", "AssociatedID", CStr(id), "Description", "needs this change"), "AddAssociation")
+        Dim assoc = Db("SELECT AssociationID FROM Association WHERE EAModule = 'Project' AND EAModuleID = @p0 AND AssociatedEAModule = 'Change' AND AssociatedEAModuleID = @p1", id, change)
+        Assert.NotEqual("", assoc)
+        ' Opened: the linked change comes up.
+        s.PostBack(page, F(), Nothing, WebSession.LinkTarget(listed, "Change"))
+        Assert.EndsWith("/Change.aspx", s.Url.AbsolutePath)
+        ' Deleted after Yes.
+        listed = s.GetPage(page)
+        s.PostBack(page, F(), Nothing, WebSession.LinkTarget(listed, "Modify"))
+        s.PostBack(page, F(), "DeleteAssociation")
+        s.PostBack(page, F(), "Yes")
+        Assert.Equal("0", Db("SELECT count(*) FROM Association WHERE AssociationID = @p0", CInt(assoc)))
+    End Sub
 End Class
