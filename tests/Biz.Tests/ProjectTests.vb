@@ -312,4 +312,43 @@ Public Class ProjectTests
         s.PostBack(page, F(), "Yes")
         Assert.Equal("0", Db("SELECT count(*) FROM Association WHERE AssociationID = @p0", CInt(assoc)))
     End Sub
+
+    ' Posts the page's form with a file in FileInput (content Nothing: no file chosen).
+    Private Shared Function PostFile(s As WebSession, page As String, html As String, button As String, fileName As String, content As String) As String
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        Dim form = WebSession.FormValues(html)
+        form("__EVENTTARGET") = "" : form("__EVENTARGUMENT") = "" : form(button) = button
+        Using body As New Net.Http.MultipartFormDataContent()
+            For Each kv In form : body.Add(New Net.Http.StringContent(kv.Value), kv.Key) : Next
+            Dim file As New Net.Http.ByteArrayContent(Text.Encoding.UTF8.GetBytes(If(content, "")))
+            file.Headers.ContentType = New Net.Http.Headers.MediaTypeHeaderValue("text/plain")
+            file.Headers.ContentDisposition = New Net.Http.Headers.ContentDispositionHeaderValue("form-data") With {
+                .Name = """FileInput""", .FileName = """" & If(content Is Nothing, "", fileName) & """"}
+            body.Add(file)
+            Return client.PostAsync(page, body).Result.Content.ReadAsStringAsync().Result
+        End Using
+    End Function
+
+    <Fact> Public Sub FileIsAttachedShownSavedAndDeleted()
+        Dim s = Login()
+        Dim id = CreateProject(s, "PrjF" & Stamp())
+        Dim page = "ProjectAttachments.aspx"
+        Dim name = "plan" & Stamp() & ".txt"
+        Dim html = s.GetPage(page)
+        ' The harmless mistake: no file chosen.
+        Assert.Contains("Please select a file to attach", Message(PostFile(s, page, html, "AddAttachment", name, Nothing)))
+        html = PostFile(s, page, s.GetPage(page), "AddAttachment", name, "project plan")
+        Assert.Contains(">" & name & "<", html)
+        Assert.Equal("1", Db("SELECT count(*) FROM Attachments WHERE EAModule = 'Project' AND EAModuleID = @p0", id))
+        html = s.GetPage(page)
+        html = s.PostBack(page, F("AttachmentList", name), "ShowAttachment")
+        Assert.Contains("window.open('/Attachments/Project" & id & "/" & name & "')", html)
+        html = s.PostBack(page, F("AttachmentList", name), "SaveToDisk")
+        Assert.Equal("project plan", html)
+        s.GetPage(page)
+        s.PostBack(page, F("AttachmentList", name), "DeleteAttachment")
+        html = s.PostBack(page, F("AttachmentList", name), "DeleteYes")
+        Assert.DoesNotContain(">" & name & "<", html)
+        Assert.Equal("0", Db("SELECT count(*) FROM Attachments WHERE EAModule = 'Project' AND EAModuleID = @p0", id))
+    End Sub
 End Class
