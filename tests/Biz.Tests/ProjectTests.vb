@@ -351,4 +351,29 @@ Public Class ProjectTests
         Assert.DoesNotContain(">" & name & "<", html)
         Assert.Equal("0", Db("SELECT count(*) FROM Attachments WHERE EAModule = 'Project' AND EAModuleID = @p0", id))
     End Sub
+
+    <Fact> Public Sub ConsoleListsProjectsUnderItsFiltersAndOpensOne()
+        Dim s = Login()
+        Dim late = "PrjL" & Stamp()
+        Dim lateId = CreateProject(s, late)
+        ' A late project: its proposed end has passed and it has not ended.
+        s.PostBack("Project.aspx", F("Name", late, "ProposedEnd", "1/15/2020 10:00:00"), "Save")
+        Assert.Equal("2020", Db("SELECT extract(year FROM ProposedEnd)::int FROM Project WHERE ProjectID = @p0", lateId))
+        Dim proposed = "PrjQ" & Stamp()
+        Dim proposedId = CreateProject(s, proposed)
+        s.PostBack("Project.aspx", F("Name", proposed, "Status", "Proposed"), "Save")
+        Dim html = s.GetPage("ProjectConsole.aspx")
+        ' Late projects: the late one, not the proposed one.
+        html = s.PostBack("ProjectConsole.aspx", F(), "Button1")
+        Assert.Contains(">" & late & "<", html)
+        Assert.DoesNotContain(">" & proposed & "<", html)
+        ' Awaiting approval: the proposed one only.
+        html = s.PostBack("ProjectConsole.aspx", F(), "Button3")
+        Assert.Contains(">" & proposed & "<", html)
+        Assert.DoesNotContain(">" & late & "<", html)
+        ' Opens one.
+        html = s.PostBack("ProjectConsole.aspx", F(), Nothing, WebSession.LinkTarget(html, CStr(proposedId)))
+        Assert.EndsWith("/Project.aspx", s.Url.AbsolutePath)
+        Assert.Contains("value=""" & proposed & """", html)
+    End Sub
 End Class
