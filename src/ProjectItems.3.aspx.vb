@@ -710,6 +710,7 @@ Partial Class ProjectItems
             End If
         End If
 
+        If Not Me.Page.IsPostBack Then ' on a postback the lists keep what the user picked
         ' The item's own resources are rebuilt on every request.
         ItemResources.Items.Clear()
         ItemResources.Items.Add(" ")
@@ -753,6 +754,7 @@ Partial Class ProjectItems
         End If
         Recordset1.Close()
         Obj = Nothing
+        End If
 
         ' The button caption is looked up on every request in the user's language.
         SaveProjectItem.Text = Application.Item(Session("Language") & " Modify")

@@ -37,7 +37,7 @@ Err_PopulateTable:
 
     End Sub
 
-    Private Sub Inventory_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Phases.Click
+    Private Sub Inventory_Click(ByVal sender As Object, ByVal e As EventArgs)
 
         Response.Redirect("ProjectPhases.aspx")
 

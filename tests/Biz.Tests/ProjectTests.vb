@@ -16,6 +16,7 @@ Public Class ProjectTests
 
     ' The tests' own agent, a member of Administrators.
     Private Const Agent As String = "i14tester"
+    Private Const Company As String = "I14 Works"
 
     Private Shared Function Login() As WebSession
         If Db("SELECT count(*) FROM Agents WHERE AgentID = @p0", Agent) = "0" Then
@@ -45,9 +46,12 @@ Public Class ProjectTests
 
     ''' <summary>A new project through the page (company, steering group, players); its ID.</summary>
     Private Shared Function CreateProject(s As WebSession, name As String) As Integer
+        If Db("SELECT count(*) FROM Company WHERE CompanyName = @p0", Company) = "0" Then
+            Db("INSERT INTO Company (CompanyName) VALUES (@p0) RETURNING 1", Company)
+        End If
         s.GetPage("Project.aspx")
         s.PostBack("Project.aspx", F(), "Clear")
-        Dim html = s.PostBack("Project.aspx", F("Name", name, "Company", Db("SELECT min(CompanyID) FROM Company WHERE CompanyName = 'Acme Corp'"),
+        Dim html = s.PostBack("Project.aspx", F("Name", name, "Company", Db("SELECT min(CompanyID) FROM Company WHERE CompanyName = @p0", Company),
                                                "Status", "Active", "Priority", "2", "Location", "Room 1",
                                                "SteeringCommitteeList", "1", "ProjectPlayerList", "1"), "Save")
         Return CInt(Db("SELECT max(ProjectID) FROM Project WHERE ProjectName = @p0", name))
@@ -68,7 +72,7 @@ Public Class ProjectTests
         Assert.Contains("Please enter a Project Name", Message(s.PostBack("Project.aspx", F("Name", ""), "Save")))
         Dim id = CreateProject(s, name)
         Assert.True(id > 0)
-        Assert.Equal("Acme Corp", Db("SELECT CompanyName FROM Project WHERE ProjectID = @p0", id))
+        Assert.Equal(Company, Db("SELECT CompanyName FROM Project WHERE ProjectID = @p0", id))
         Assert.Equal("Administrators", Db("SELECT SteeringCommittee FROM Project WHERE ProjectID = @p0", id))
         Assert.Equal("1", Db("SELECT count(*) FROM Categorizations WHERE EAModule = 'Project' AND Product = @p0", name))
 
