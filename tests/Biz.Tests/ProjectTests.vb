@@ -380,4 +380,73 @@ Public Class ProjectTests
         Assert.EndsWith("/Project.aspx", s.Url.AbsolutePath)
         Assert.Contains("value=""" & proposed & """", html)
     End Sub
+
+    ' Rules the jobs rest on.
+
+    <Fact> Public Sub ProjectRules()
+        Dim s = Login()
+        Dim name = "PrjU" & Stamp()
+        Dim id = CreateProject(s, name)
+        ' A second project of the same name would share its categorization: refused.
+        s.PostBack("Project.aspx", F(), "Clear")
+        Assert.Contains("Project Categorization already exists", Message(s.PostBack("Project.aspx", F("Name", name, "Status", "Active"), "Save")))
+        Assert.Equal("1", Db("SELECT count(*) FROM Project WHERE ProjectName = @p0", name))
+        ' A date that is no date is refused.
+        OpenProject(s, name)
+        Assert.Contains("Deadline Date is not a correct Date", Message(s.PostBack("Project.aspx", F("Deadline", "soon"), "Save")))
+        ' Delete, then No: the project stays.
+        OpenProject(s, name)
+        s.PostBack("Project.aspx", F(), "Delete")
+        s.PostBack("Project.aspx", F(), "No")
+        Assert.Equal("1", Db("SELECT count(*) FROM Project WHERE ProjectID = @p0", id))
+    End Sub
+
+    <Fact> Public Sub ItemPhaseAndResourceRules()
+        Dim s = Login()
+        Dim name = "PrjV" & Stamp()
+        Dim id = CreateProject(s, name)
+        s.GetPage("ProjectItems.aspx")
+        Assert.Contains("Please enter the Item Name", Message(s.PostBack("ProjectItems.aspx", F("Name", "", "Sequence", "1"), "SaveProjectItem")))
+        Assert.Contains("Please enter the Item Description", Message(s.PostBack("ProjectItems.aspx", F("Name", "x", "Sequence", "1", "Description", ""), "SaveProjectItem")))
+        Assert.Contains("Please select a Project Item", Message(s.PostBack("ProjectItems.aspx", F(), "AddResource")))
+        ' Deleting a phase clears it from the items filed under it.
+        s.GetPage("ProjectPhases.aspx")
+        Assert.Contains("Please enter the Sequence", Message(s.PostBack("ProjectPhases.aspx", F("Name", "Test", "Sequence", ""), "Save")))
+        s.PostBack("ProjectPhases.aspx", F("Name", "Test", "Sequence", "1", "Description", "testing"), "Save")
+        Dim phase = Db("SELECT ProjectPhaseID FROM ProjectPhase WHERE ProjectID = @p0", id)
+        Db("INSERT INTO ProjectItem (ProjectID, ItemName, ProjectPhase, ProjectPhaseID) VALUES (@p0, 'in test', 'Test', @p1) RETURNING 1", id, CInt(phase))
+        s.PostBack("ProjectPhases.aspx", F(), "Clear")
+        Dim html = s.GetPage("ProjectPhases.aspx")
+        s.PostBack("ProjectPhases.aspx", F(), Nothing, WebSession.LinkTarget(html, "Test"))
+        s.PostBack("ProjectPhases.aspx", F(), "Delete")
+        s.PostBack("ProjectPhases.aspx", F(), "Yes")
+        Assert.Equal("", Db("SELECT ProjectPhase FROM ProjectItem WHERE ProjectID = @p0 AND ItemName = 'in test'", id))
+        ' Resources: an agent is needed.
+        s.GetPage("ProjectResources.aspx")
+        Assert.Contains("Please select an Agent", Message(s.PostBack("ProjectResources.aspx", F("ppAgentList", ""), "AddIndividual")))
+        Assert.Contains("Please select an Asset", Message(s.PostBack("ProjectResources.aspx", F("aAsset", ""), "AddAsset")))
+    End Sub
+
+    <Fact> Public Sub WorklogDependencyAssociationAndAttachmentRules()
+        Dim s = Login()
+        Dim name = "PrjX" & Stamp()
+        Dim id = CreateProject(s, name)
+        s.GetPage("ProjectWorklog.aspx")
+        Assert.Contains("Please enter the Worklog Details", Message(s.PostBack("ProjectWorklog.aspx", F("WorklogEntry", ""), "AddWorklog")))
+        Assert.Contains("Worklog Date is not the correct format", Message(s.PostBack("ProjectWorklog.aspx", F("WorklogEntry", "x", "WorklogDate", "someday"), "AddWorklog")))
+        s.GetPage("ProjectDependencies.aspx")
+        Assert.Contains("Please enter the Predecessor EAModule", Message(s.PostBack("ProjectDependencies.aspx", F("Criteria", "Status = 'Completed'"), "SaveAssociationType")))
+        ' A project is not associated with itself.
+        Dim page = "ProjectAssociations.aspx"
+        s.GetPage(page)
+        s.PostBack(page, F("EAModule", "Project"), Nothing, "EAModule")
+        Dim found = s.PostBack(page, F("EAModule", "Project", "SearchCriteria", "ProjectID = " & id), "Search")
+        s.PostBack(page, F(), Nothing, WebSession.LinkTarget(found, CStr(id)))
+        Assert.Contains("cannot Associate a Project to itself", Message(s.PostBack(page, F("Status", "Valid", "AssociationType", "Related To", "AssociatedID", CStr(id)), "AddAssociation")))
+        ' The same file name twice is refused.
+        Dim file = "twice" & Stamp() & ".txt"
+        PostFile(s, "ProjectAttachments.aspx", s.GetPage("ProjectAttachments.aspx"), "AddAttachment", file, "one")
+        Assert.Contains("already attached to the Project", Message(PostFile(s, "ProjectAttachments.aspx", s.GetPage("ProjectAttachments.aspx"), "AddAttachment", file, "two")))
+        Assert.Equal("1", Db("SELECT count(*) FROM Attachments WHERE EAModule = 'Project' AND EAModuleID = @p0", id))
+    End Sub
 End Class
