@@ -3,6 +3,12 @@ Imports System.Data.SqlClient
 Partial Public Class PurchaseOrder
     Inherits System.Web.UI.Page
 
+    Private blLoggedIn As Boolean
+    ' Page_Load reloads the order from the database by RecordLockPurchaseOrderID and no page reads
+    ' form fields back from the session, so there are no pending edits to keep here.
+    Private Sub SaveDirtyData()
+    End Sub
+
     Private Sub WhiteBoard_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Whiteboard.Click
         ' Pending edits are saved before Redirect, because code after Redirect does not run.
         SaveDirtyData()

@@ -3,6 +3,11 @@ Imports System.Web.UI.WebControls
 Partial Public Class ServiceRequestPurchaseOrder
 	Inherits System.Web.UI.Page
 
+	' Page_Load reloads the order from the database by RecordLockPurchaseOrderID and no page reads
+	' form fields back from the session, so there are no pending edits to keep here.
+	Private Sub SaveDirtyData()
+	End Sub
+
 #Region "Failsafe Routines"
 	Private Sub WhiteBoard_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Whiteboard.Click
 
