@@ -1,0 +1,40 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Biz.EMailSupplier" %>
+<html>
+<head>
+  <title>EMailSupplier</title>
+  <style type="text/css">div { margin: 2px 0; } .cap { font-size: smaller; color: #555; }</style>
+</head>
+<body>
+  <form id="Form1" method="post" runat="server">
+    <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
+    <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
+    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
+    <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
+    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
+    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
+    <div><asp:LinkButton ID="GoBack" runat="server" Text="GoBack" /></div>
+    <div><span class="cap">Comments</span> <asp:TextBox ID="Comments" runat="server" /></div>
+    <div><asp:Button ID="SendFeedback" runat="server" Text="SendFeedback" /></div>
+    <div><asp:Label ID="YourNameLabel" runat="server" /></div>
+    <div><asp:TextBox ID="EMailAddress" runat="server" /></div>
+    <div><asp:Label ID="YourPhoneNumberLabel" runat="server" /></div>
+    <div><asp:Label ID="FeedbackTextLabel" runat="server" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><span class="cap">Name</span> <asp:TextBox ID="Name" runat="server" /></div>
+    <div><span class="cap">Subject</span> <asp:TextBox ID="Subject" runat="server" /></div>
+    <div><span class="cap">BCC</span> <asp:TextBox ID="BCC" runat="server" /></div>
+    <div><span class="cap">CC</span> <asp:TextBox ID="CC" runat="server" /></div>
+    <div><asp:Label ID="EMailAddressLabel" runat="server" /></div>
+    <div><asp:Label ID="Label1" runat="server" /></div>
+    <div><asp:Label ID="Label2" runat="server" /></div>
+    <div><asp:Label ID="EMailContactLabel" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:Label ID="AttachmentLabel" runat="server" Text="Attachment" /></div>
+    <div><asp:TextBox ID="Attachment" runat="server" /></div>
+  </form>
+</body>
+</html>

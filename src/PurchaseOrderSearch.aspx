@@ -1,0 +1,77 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Biz.PurchaseOrderSearch" %>
+<html>
+<head>
+  <title>PurchaseOrderSearch</title>
+  <style type="text/css">div { margin: 2px 0; } .cap { font-size: smaller; color: #555; }</style>
+</head>
+<body>
+  <form id="Form1" method="post" runat="server">
+    <div><asp:Label ID="StatusLabel" runat="server" /></div>
+    <div><asp:Label ID="ReceivingDateLabel" runat="server" /></div>
+    <div><asp:Label ID="OrderDateLabel" runat="server" /></div>
+    <div><asp:Button ID="QuickSearch" runat="server" Text="QuickSearch" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Label ID="QuickSearchLabel" runat="server" /></div>
+    <div><asp:Label ID="StartDateLabel" runat="server" Text="Start Date" /></div>
+    <div><asp:Label ID="EndDateLabel" runat="server" Text="End Date" /></div>
+    <div><span class="cap">AdvancedSearchCriteria</span> <asp:TextBox ID="AdvancedSearchCriteria" runat="server" /></div>
+    <div><asp:Button ID="ClearButton" runat="server" Text="ClearButton" /></div>
+    <div><asp:Label ID="SearchCriteriaLabel" runat="server" Text="Search Criteria" /></div>
+    <div><asp:DropDownList ID="SortBy" runat="server" /></div>
+    <div><asp:Label ID="SortByLabel" runat="server" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:DropDownList ID="SortOrder" runat="server" /></div>
+    <div><asp:Label ID="SortOrderLabel" runat="server" /></div>
+    <div><span class="cap">SaveSrchCheckBox</span> <asp:CheckBox ID="SaveSrchCheckBox" runat="server" /></div>
+    <div><asp:TextBox ID="ReceivingDate" runat="server" /></div>
+    <div><asp:TextBox ID="OrderDate" runat="server" /></div>
+    <div><asp:Label ID="PageLabel1" runat="server" /></div>
+    <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="PurchaseOrderID" OnSortCommand="SortResults" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
+    <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
+    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
+    <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
+    <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:Button ID="Change" runat="server" Text="Change" /></div>
+    <div><asp:Button ID="Schedule" runat="server" Text="Schedule" /></div>
+    <div><asp:Button ID="Approvals" runat="server" Text="Approvals" /></div>
+    <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
+    <div><asp:Button ID="Whiteboard" runat="server" Text="Whiteboard" /></div>
+    <div><asp:Button ID="Tasks" runat="server" Text="Tasks" /></div>
+    <div><asp:Label ID="Categorizationlabel" runat="server" /></div>
+    <div><asp:DropDownList ID="Database" runat="server" /></div>
+    <div><asp:Label ID="DatabaseLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="Platform" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="Platformlabel" runat="server" /></div>
+    <div><asp:DropDownList ID="Version" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="VersionLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="Product" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="ProductLabel" runat="server" /></div>
+    <div><asp:TextBox ID="RequisitionID" runat="server" /></div>
+    <div><asp:Label ID="RequisitionIDLabel" runat="server" /></div>
+    <div><asp:Label ID="ClassificationLabel" runat="server" /></div>
+    <div><asp:TextBox ID="PurchaseOrder" runat="server" /></div>
+    <div><asp:Label ID="PurchaseOrderLabel" runat="server" /></div>
+    <div><asp:Label ID="RiskLabel" runat="server" Text="Risk" /></div>
+    <div><asp:DropDownList ID="Supplier" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="SupplierLabel" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:DropDownList ID="SupplierContact" runat="server" /></div>
+    <div><asp:Label ID="SupplierContactLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="AttentionTo" runat="server" /></div>
+    <div><asp:Label ID="AttentionToLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="Status" runat="server" /></div>
+    <div><asp:Label ID="Assign" runat="server" /></div>
+    <div><asp:Label ID="Assignmentlabel" runat="server" /></div>
+    <div><asp:LinkButton ID="Linkbutton3" runat="server" Text="Linkbutton3" /></div>
+    <div><asp:Button ID="Costs" runat="server" Text="Costs" /></div>
+    <div><asp:Button ID="PreviewPurchaseOrderButton" runat="server" Text="PreviewPurchaseOrderButton" /></div>
+  </form>
+</body>
+</html>
