@@ -128,7 +128,7 @@
     <div><asp:TextBox ID="City" runat="server" /></div>
     <div><asp:TextBox ID="Zip" runat="server" /></div>
     <div><asp:TextBox ID="ShippingAccount" runat="server" /></div>
-    <div><asp:DropDownList ID="Company" runat="server" /></div>
+    <div><asp:DropDownList ID="Company" runat="server" AutoPostBack="True" /></div>
     <div><CR:CrystalReportViewer ID="CrystalReportViewer1" runat="server" /></div>
     <div><asp:Button ID="PrintPurchaseOrder" runat="server" Text="PrintPurchaseOrder" /></div>
     <div><asp:Button ID="EMailSupplierButton" runat="server" Text="EMailSupplierButton" /></div>
@@ -136,7 +136,7 @@
     <div><asp:Label ID="BillingCompanyLabel" runat="server" Text="Billing Company" /></div>
     <div><asp:DropDownList ID="BillingCompany" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="BillingAttentionToLabel" runat="server" Text="Billing Attention To" /></div>
-    <div><asp:DropDownList ID="BillingAttentionTo" runat="server" /></div>
+    <div><asp:DropDownList ID="BillingAttentionTo" runat="server" AutoPostBack="True" /></div>
     <div><asp:TextBox ID="BillingPhone" runat="server" /></div>
     <div><asp:Label ID="BillingPhoneLabel" runat="server" Text="Billing Phone" /></div>
     <div><asp:TextBox ID="BillingEMail" runat="server" /></div>

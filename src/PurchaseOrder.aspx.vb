@@ -772,6 +772,11 @@ Partial Public Class PurchaseOrder
 
         End If
 
+        ' The e-mail to the supplier (EMailSupplier.aspx) reads the order shown here from these keys.
+        Session("PurchaseOrderSupplierEMail") = ContactEmail.Text
+        Session("PurchaseOrderNumber") = PurchaseOrderNumber.Text
+        Session("PurchaseOrderSummary") = POSummary.Text
+
         ' This keeps the normal path from running into the ErrorHandler label.
         Exit Sub
 
