@@ -81,8 +81,8 @@
     <div><asp:Button ID="ClearPO" runat="server" Text="ClearPO" /></div>
     <div><asp:TextBox ID="ProjectNumber" runat="server" /></div>
     <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
-    <div><asp:Button ID="SavePurchaseOrder" runat="server" Text="SavePurchaseOrder" /></div>
-    <div><asp:Button ID="DeletePurchaseOrder" runat="server" Text="DeletePurchaseOrder" /></div>
+    <div><asp:Button ID="SavePurchaseOrder" runat="server" Text="Save" /></div>
+    <div><asp:Button ID="DeletePurchaseOrder" runat="server" Text="Delete" /></div>
     <div><asp:Button ID="Button2" runat="server" Text="Button2" /></div>
     <div><span class="cap">DBID</span> <asp:TextBox ID="DBID" runat="server" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
@@ -93,9 +93,9 @@
     <div><asp:Button ID="RequisitionLookup" runat="server" Text="RequisitionLookup" /></div>
     <div><span class="cap">RequisitionID</span> <asp:TextBox ID="RequisitionID" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
-    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="Yes" runat="server" Text="Yes" Enabled="False" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:Button ID="No" runat="server" Text="No" /></div>
+    <div><asp:Button ID="No" runat="server" Text="No" Enabled="False" /></div>
     <div><asp:Label ID="SupplierInfoLabel" runat="server" /></div>
     <div><asp:Label ID="SupplierContactInfoLabel" runat="server" Text="Supplier Contact Info" /></div>
     <div><asp:Label ID="ContactPhoneLabel" runat="server" /></div>

@@ -1,0 +1,144 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+''' <summary>Purchase orders (issue 12): one test a job of the issue, then the rules they rest on.</summary>
+Public Class PurchaseOrderTests
+
+    Private Shared Function F(ParamArray pairs() As String) As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For i = 0 To pairs.Length - 2 Step 2 : d(pairs(i)) = pairs(i + 1) : Next
+        Return d
+    End Function
+
+    Private Shared Function Message(html As String) As String
+        Return Regex.Match(html, "MsgBox\s*\(?\s*""\s*([^""]*)").Groups(1).Value.Trim()
+    End Function
+
+    Private Shared Function Db(sql As String, ParamArray args() As Object) As String
+        Return Convert.ToString(WebSession.DbScalar(sql, args))
+    End Function
+
+    Private Shared Function Stamp() As String
+        Return DateTime.Now.Ticks.ToString().Substring(8)
+    End Function
+
+    ''' <summary>The value of an option shown with text in the select named name.</summary>
+    Private Shared Function OptionValue(html As String, name As String, text As String) As String
+        Dim sel = Regex.Match(html, "<select[^>]*name=""" & Regex.Escape(name) & """[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
+        Return Net.WebUtility.HtmlDecode(Regex.Match(sel, "<option[^>]*value=""([^""]*)""[^>]*>\s*" & Regex.Escape(text) & "\s*<").Groups(1).Value)
+    End Function
+
+    Private Shared Function Options(html As String, name As String) As List(Of String)
+        Dim sel = Regex.Match(html, "<select[^>]*name=""" & Regex.Escape(name) & """[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
+        Return Regex.Matches(sel, "<option[^>]*>([^<]*)<").Cast(Of Match)().Select(Function(m) Net.WebUtility.HtmlDecode(m.Groups(1).Value).Trim()).ToList()
+    End Function
+
+    Private Shared Function Field(html As String, name As String) As String
+        Dim tag = Regex.Match(html, "<input\b[^>]*\bname=""" & Regex.Escape(name) & """[^>]*>").Value
+        Return Net.WebUtility.HtmlDecode(Regex.Match(tag, "\svalue=""([^""]*)""").Groups(1).Value)
+    End Function
+
+    Private Const Agent As String = "i12tester"
+
+    ''' <summary>A logged-in agent of the Administrators group whose browser sends a Referer.</summary>
+    Private Shared Function Login(Optional referer As String = "Console.aspx") As WebSession
+        If Db("SELECT count(*) FROM Agents WHERE AgentID = @p0", Agent) = "0" Then
+            Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) VALUES (@p0, 'Issue 12 tester', 'i12', 'Logged Out', 'English', 'i12tester@localhost', 'Available') RETURNING 1", Agent)
+        End If
+        Db("UPDATE Agents SET AgentPassword = 'i12', Language = 'English' WHERE AgentID = @p0 RETURNING 1", Agent)
+        If Db("SELECT count(*) FROM GroupMembers WHERE GroupID = 1 AND AgentID = @p0", Agent) = "0" Then
+            Db("INSERT INTO GroupMembers (GroupID, AgentID) VALUES (1, @p0) RETURNING 1", Agent)
+        End If
+        Dim s As New WebSession()
+        SetReferer(s, referer)
+        s.Login(Agent, "i12")
+        Return s
+    End Function
+
+    Private Shared Sub SetReferer(s As WebSession, page As String)
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        client.DefaultRequestHeaders.Referrer = New Uri(WebSession.BaseUrl & page)
+    End Sub
+
+    ''' <summary>The supplier, ship-to and bill-to companies with their contacts (the tests' own rows).</summary>
+    Private Shared Sub EnsureCompanies()
+        For Each c In {"I12 Supplier", "I12 Ship Co"}
+            If Db("SELECT count(*) FROM Company WHERE CompanyName = @p0", c) = "0" Then Db("INSERT INTO Company (CompanyName) VALUES (@p0) RETURNING 1", c)
+        Next
+        For Each row In {({"i12sup", "I12 Supplier", "sup@i12.test", "1 Supply Rd", "Supplytown"}),
+                         ({"i12ship", "I12 Ship Co", "ship@i12.test", "2 Ship St", "Shipville"}),
+                         ({"i12bill", "I12 Ship Co", "bill@i12.test", "3 Bill Ave", "Billburg"})}
+            If Db("SELECT count(*) FROM Contact WHERE ContactID = @p0", row(0)) = "0" Then
+                Db("INSERT INTO Contact (ContactID, CompanyName, EMail, Phone, StreetAddress, City, StateProv, PCode) VALUES (@p0, @p1, @p2, '555', @p3, @p4, 'ON', 'Z1') RETURNING 1", row(0), row(1), row(2), row(3), row(4))
+            End If
+        Next
+    End Sub
+
+    ''' <summary>A new order through the page (page is PurchaseOrder or ServiceRequestPurchaseOrder): supplier and its
+    ''' contact, ship-to company and attention-to, bill-to company and attention-to; its ID.</summary>
+    Private Shared Function CreateOrder(s As WebSession, number As String, Optional page As String = "PurchaseOrder.aspx") As Integer
+        EnsureCompanies()
+        Dim html = s.GetPage(page)
+        html = s.PostBack(page, F("Supplier", OptionValue(html, "Supplier", "I12 Supplier")), Nothing, "Supplier")
+        html = s.PostBack(page, F("SupplierContact", "i12sup"), Nothing, "SupplierContact")
+        html = s.PostBack(page, F("Company", "I12 Ship Co"), Nothing, "Company")
+        html = s.PostBack(page, F("AttentionTo", "i12ship"), Nothing, "AttentionTo")
+        html = s.PostBack(page, Nothing, "BillingInformationButton")
+        html = s.PostBack(page, F("BillingCompany", OptionValue(html, "BillingCompany", "I12 Ship Co")), Nothing, "BillingCompany")
+        html = s.PostBack(page, F("BillingAttentionTo", "i12bill"), Nothing, "BillingAttentionTo")
+        html = s.PostBack(page, F("PurchaseOrderNumber", number, "POSummary", "Order " & number, "ShippingCost", "5"), "SavePurchaseOrder")
+        Return CInt(Db("SELECT max(PurchaseOrderID) FROM PurchaseOrder WHERE PurchaseOrder = @p0", number))
+    End Function
+
+    <Fact> Public Sub Job01_OrderIsCreatedFoundChangedAndDeletedWithItsLines()
+        Dim s = Login()
+        EnsureCompanies()
+        Dim P = "PurchaseOrder.aspx"
+        Dim html = s.GetPage(P)
+        ' The attention-to lists follow their company, and an attention-to fills its address.
+        html = s.PostBack(P, F("Supplier", OptionValue(html, "Supplier", "I12 Supplier")), Nothing, "Supplier")
+        Assert.Contains("i12sup", Options(html, "SupplierContact"))
+        html = s.PostBack(P, F("SupplierContact", "i12sup"), Nothing, "SupplierContact")
+        Assert.Equal("sup@i12.test", Field(html, "ContactEmail"))
+        html = s.PostBack(P, F("Company", "I12 Ship Co"), Nothing, "Company")
+        Assert.Contains("i12ship", Options(html, "AttentionTo"))
+        Assert.DoesNotContain("i12sup", Options(html, "AttentionTo"))
+        html = s.PostBack(P, F("AttentionTo", "i12ship"), Nothing, "AttentionTo")
+        Assert.Equal("2 Ship St", Field(html, "Address"))
+        html = s.PostBack(P, Nothing, "BillingInformationButton")
+        Assert.DoesNotContain("name=""Address""", html)
+        html = s.PostBack(P, F("BillingCompany", OptionValue(html, "BillingCompany", "I12 Ship Co")), Nothing, "BillingCompany")
+        Assert.Contains("i12bill", Options(html, "BillingAttentionTo"))
+        html = s.PostBack(P, F("BillingAttentionTo", "i12bill"), Nothing, "BillingAttentionTo")
+        Assert.Equal("3 Bill Ave", Field(html, "BillingAddress"))
+        ' The mistake: a shipping cost that is no number.
+        Dim number = "PO-" & Stamp()
+        html = s.PostBack(P, F("PurchaseOrderNumber", number, "POSummary", "Paper", "ShippingCost", "five"), "SavePurchaseOrder")
+        Assert.Equal("The Shipping Cost must be a number.", Message(html))
+        Assert.Equal("0", Db("SELECT count(*) FROM PurchaseOrder WHERE PurchaseOrder = @p0", number))
+        html = s.PostBack(P, F("PurchaseOrderNumber", number, "POSummary", "Paper", "ShippingCost", "5"), "SavePurchaseOrder")
+        Dim id = CInt(Db("SELECT max(PurchaseOrderID) FROM PurchaseOrder WHERE PurchaseOrder = @p0", number))
+        Assert.Equal("I12 Supplier|i12sup|i12ship|2 Ship St|I12 Ship Co|i12bill|3 Bill Ave",
+                     Db("SELECT concat_ws('|', Supplier, SupplierContact, AttentionTo, Address, BillingCompany, BillingContact, BillingAddress) FROM PurchaseOrder WHERE PurchaseOrderID = @p0", id))
+        ' Found by the search (supplier) and opened.
+        Dim SP = "PurchaseOrderSearch.aspx"
+        html = s.GetPage(SP)
+        html = s.PostBack(SP, F("Supplier", OptionValue(html, "Supplier", "I12 Supplier")), "QuickSearch")
+        Dim target = WebSession.LinkTarget(html, id.ToString())
+        Assert.NotEqual("", target)
+        html = s.PostBack(SP, Nothing, Nothing, target)
+        Assert.EndsWith("PurchaseOrder.aspx", s.Url.AbsolutePath)
+        Assert.Equal(number, Field(html, "PurchaseOrderNumber"))
+        ' Changed.
+        html = s.PostBack(P, F("POSummary", "Paper and toner"), "SavePurchaseOrder")
+        Assert.Equal("Paper and toner", Db("SELECT Summary FROM PurchaseOrder WHERE PurchaseOrderID = @p0", id))
+        ' Deleted with its lines, after Yes.
+        Db("INSERT INTO LineItem (PurchaseOrderID, EAModule, ItemNumber) VALUES (@p0, 'PurchaseOrder', 'L1') RETURNING 1", id)
+        html = s.PostBack(P, Nothing, "DeletePurchaseOrder")
+        Assert.Equal("Are you sure?", Field(html, "DeletePurchaseOrder"))
+        html = s.PostBack(P, Nothing, "Yes")
+        Assert.Equal("0", Db("SELECT count(*) FROM PurchaseOrder WHERE PurchaseOrderID = @p0", id))
+        Assert.Equal("0", Db("SELECT count(*) FROM LineItem WHERE PurchaseOrderID = @p0", id))
+    End Sub
+
+End Class
