@@ -103,3 +103,9 @@ ALTER TABLE LineItem
     ADD COLUMN IF NOT EXISTS CreateDate timestamp,
     ADD COLUMN IF NOT EXISTS LastModifiedBy varchar(255),
     ADD COLUMN IF NOT EXISTS LastModifiedDate timestamp;
+
+-- Line item statuses (the line item and catalogue pages' Status list).
+INSERT INTO Status (Status, StatusValue, EAModule)
+SELECT v.Status, v.StatusValue, 'PurchaseOrderLineItem'
+FROM (VALUES ('Requested', '1'), ('Ordered', '2'), ('Back Ordered', '3'), ('Received', '4'), ('Cancelled', '5'), ('Catalogue', '6')) AS v(Status, StatusValue)
+WHERE NOT EXISTS (SELECT 1 FROM Status s WHERE s.EAModule = 'PurchaseOrderLineItem' AND s.Status = v.Status);

@@ -7,22 +7,22 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
-    <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="Site Feedback" /></div>
+    <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="Start New Incident" /></div>
     <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
     <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
-    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
+    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="Frequently Asked" /></div>
     <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="GoBack" runat="server" Text="GoBack" /></div>
+    <div><asp:LinkButton ID="GoBack" runat="server" Text="Go Back" /></div>
     <div><span class="cap">Comments</span> <asp:TextBox ID="Comments" runat="server" /></div>
-    <div><asp:Button ID="SendFeedback" runat="server" Text="SendFeedback" /></div>
+    <div><asp:Button ID="SendFeedback" runat="server" Text="Send Feedback" /></div>
     <div><asp:Label ID="YourNameLabel" runat="server" /></div>
     <div><asp:TextBox ID="EMailAddress" runat="server" /></div>
     <div><asp:Label ID="YourPhoneNumberLabel" runat="server" /></div>
     <div><asp:Label ID="FeedbackTextLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><span class="cap">Name</span> <asp:TextBox ID="Name" runat="server" /></div>
     <div><span class="cap">Subject</span> <asp:TextBox ID="Subject" runat="server" /></div>
     <div><span class="cap">BCC</span> <asp:TextBox ID="BCC" runat="server" /></div>
@@ -32,7 +32,7 @@
     <div><asp:Label ID="Label2" runat="server" /></div>
     <div><asp:Label ID="EMailContactLabel" runat="server" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
     <div><asp:Label ID="AttachmentLabel" runat="server" Text="Attachment" /></div>
     <div><asp:TextBox ID="Attachment" runat="server" /></div>
   </form>

@@ -7,26 +7,26 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="Site Feedback" /></div>
     <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
     <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
     <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
-    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="Frequently Asked" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change Settings" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Label ID="AssociationLabel" runat="server" /></div>
-    <div><asp:Button ID="DeleteAssociation" runat="server" Text="DeleteAssociation" /></div>
+    <div><asp:Button ID="DeleteAssociation" runat="server" Text="Delete Association" /></div>
     <div><asp:Label ID="ModuleLabel" runat="server" /></div>
     <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="SearchCriteriaLabel" runat="server" /></div>
     <div><asp:Label ID="CurrentAssocationsLabel" runat="server" /></div>
     <div><asp:Label ID="SearchCriteriatitleLabel" runat="server" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
-    <div><asp:Button ID="AddAssociation" runat="server" Text="AddAssociation" /></div>
-    <div><asp:Button ID="ClearAssociation" runat="server" Text="ClearAssociation" /></div>
+    <div><asp:Button ID="AddAssociation" runat="server" Text="Add Association" /></div>
+    <div><asp:Button ID="ClearAssociation" runat="server" Text="Clear Association" /></div>
     <div><asp:Label ID="AssociationTypeLabel" runat="server" /></div>
     <div><asp:DropDownList ID="AssociationType" runat="server" /></div>
     <div><asp:Label ID="IsAssociatedToLabel" runat="server" /></div>
@@ -45,18 +45,18 @@
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><span class="cap">Description</span> <asp:TextBox ID="Description" runat="server" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
-    <div><asp:Button ID="No" runat="server" Text="No" /></div>
-    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="No" runat="server" Text="No" Enabled="False" /></div>
+    <div><asp:Button ID="Yes" runat="server" Text="Yes" Enabled="False" /></div>
     <div><span class="cap">PreSavedCriteria</span> <asp:DropDownList ID="PreSavedCriteria" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
-    <div><asp:Button ID="SaveCriteria" runat="server" Text="SaveCriteria" /></div>
-    <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="DeletePreSavedCriteria" /></div>
+    <div><asp:Button ID="SaveCriteria" runat="server" Text="Save Criteria" /></div>
+    <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="Delete Pre Saved Criteria" /></div>
     <div><asp:DropDownList ID="Status" runat="server" /></div>
     <div><span class="cap">AssociatedID</span> <asp:TextBox ID="AssociatedID" runat="server" /></div>
     <div><span class="cap">AssociationDBID</span> <asp:TextBox ID="AssociationDBID" runat="server" /></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
-    <div><asp:Button ID="DeleteCriteriaNo" runat="server" Text="DeleteCriteriaNo" /></div>
-    <div><asp:Button ID="DeleteCriteriaYes" runat="server" Text="DeleteCriteriaYes" /></div>
+    <div><asp:Button ID="DeleteCriteriaNo" runat="server" Text="Delete Criteria No" /></div>
+    <div><asp:Button ID="DeleteCriteriaYes" runat="server" Text="Delete Criteria Yes" /></div>
     <div><span class="cap">GlobalCriteria</span> <asp:CheckBox ID="GlobalCriteria" runat="server" /></div>
     <div><asp:Label ID="StatusLabel" runat="server" /></div>
     <div><asp:Label ID="Label4" runat="server" /></div>
@@ -69,10 +69,10 @@
     <div><asp:Button ID="Approvals" runat="server" Text="Approvals" /></div>
     <div><asp:Button ID="Schedule" runat="server" Text="Schedule" /></div>
     <div><asp:Button ID="Change" runat="server" Text="Change" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
     <div><asp:LinkButton ID="Linkbutton4" runat="server" Text="Linkbutton4" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:Button ID="PreviewPurchaseOrderButton" runat="server" Text="PreviewPurchaseOrderButton" /></div>
+    <div><asp:Button ID="PreviewPurchaseOrderButton" runat="server" Text="Preview Purchase Order Button" /></div>
   </form>
 </body>
 </html>

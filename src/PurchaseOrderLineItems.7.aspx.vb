@@ -26,7 +26,7 @@ Partial Class PurchaseOrderLineItems
         Session.Remove("MyPurchaseOrderRedirect")
         ' This flag tells PurchaseOrderSearch.aspx to open with the user's own purchase orders.
         Session.Add("MyPurchaseOrderRedirect", "True")
-        Response.Redirect("PurchaseOrderSearch.aspx")
+        Response.Redirect("PurchaseOrderSearch.aspx", False)
         Exit Sub
 ' The error is logged with the customer and request details. Err.Description is left in
 ' Session("Error") for BizError.aspx to show.
@@ -44,7 +44,7 @@ ErrorHandler:
         ' This flag tells PurchaseOrderSearch.aspx to open with the user's pending purchase
         ' orders.
         Session.Add("MyPendingPurchaseOrderRedirect", "True")
-        Response.Redirect("PurchaseOrderSearch.aspx")
+        Response.Redirect("PurchaseOrderSearch.aspx", False)
         Exit Sub
 ErrorHandler:
         ErrorHandler.LogCustomer(Application("ErrorLog"), Err.Description, Err.Source, Err.Number, Session("CustomerUserID"), Session("CustomerAccountID"), System.Reflection.MethodInfo.GetCurrentMethod.Name, Session.SessionID, HttpContext.Current.Request.Url.ToString, HttpContext.Current.Request.UserHostAddress)
@@ -60,7 +60,7 @@ ErrorHandler:
         Session.Remove("ShowMyFavorites")
         Session.Add("ShowMyFavorites", False)
         ' The redirect reloads the page so it rebinds from the reset session state.
-        Response.Redirect("PurchaseOrderLineItems.aspx")
+        Response.Redirect("PurchaseOrderLineItems.aspx", False)
         Exit Sub
 ErrorHandler:
         ErrorHandler.LogCustomer(Application("ErrorLog"), Err.Description, Err.Source, Err.Number, Session("CustomerUserID"), Session("CustomerAccountID"), System.Reflection.MethodInfo.GetCurrentMethod.Name, Session.SessionID, HttpContext.Current.Request.Url.ToString, HttpContext.Current.Request.UserHostAddress)
@@ -373,7 +373,7 @@ ErrorHandler:
         Session.Remove("HighlightedLineItem")
         Session.Remove("PurchaseOrderLineitemDatagridPage")
 
-        Response.Redirect("PurchaseOrderLineItems.aspx")
+        Response.Redirect("PurchaseOrderLineItems.aspx", False)
         Exit Sub
 ErrorHandler:
         ErrorHandler.LogCustomer(Application("ErrorLog"), Err.Description, Err.Source, Err.Number, Session("CustomerUserID"), Session("CustomerAccountID"), System.Reflection.MethodInfo.GetCurrentMethod.Name, Session.SessionID, HttpContext.Current.Request.Url.ToString, HttpContext.Current.Request.UserHostAddress)
@@ -395,7 +395,7 @@ ErrorHandler:
         Session.Remove("HighlightedLineItem")
         Session.Remove("PurchaseOrderLineitemDatagridPage")
 
-        Response.Redirect("PurchaseOrderLineItems.aspx")
+        Response.Redirect("PurchaseOrderLineItems.aspx", False)
         Exit Sub
 ErrorHandler:
         ErrorHandler.LogCustomer(Application("ErrorLog"), Err.Description, Err.Source, Err.Number, Session("CustomerUserID"), Session("CustomerAccountID"), System.Reflection.MethodInfo.GetCurrentMethod.Name, Session.SessionID, HttpContext.Current.Request.Url.ToString, HttpContext.Current.Request.UserHostAddress)

@@ -9,17 +9,17 @@
     <div><asp:Label ID="StatusLabel" runat="server" /></div>
     <div><asp:Label ID="ReceivingDateLabel" runat="server" /></div>
     <div><asp:Label ID="OrderDateLabel" runat="server" /></div>
-    <div><asp:Button ID="QuickSearch" runat="server" Text="QuickSearch" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Button ID="QuickSearch" runat="server" Text="Quick Search" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
     <div><asp:Label ID="QuickSearchLabel" runat="server" /></div>
     <div><asp:Label ID="StartDateLabel" runat="server" Text="Start Date" /></div>
     <div><asp:Label ID="EndDateLabel" runat="server" Text="End Date" /></div>
     <div><span class="cap">AdvancedSearchCriteria</span> <asp:TextBox ID="AdvancedSearchCriteria" runat="server" /></div>
-    <div><asp:Button ID="ClearButton" runat="server" Text="ClearButton" /></div>
+    <div><asp:Button ID="ClearButton" runat="server" Text="Clear Button" /></div>
     <div><asp:Label ID="SearchCriteriaLabel" runat="server" Text="Search Criteria" /></div>
     <div><asp:DropDownList ID="SortBy" runat="server" /></div>
     <div><asp:Label ID="SortByLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
     <div><asp:DropDownList ID="SortOrder" runat="server" /></div>
     <div><asp:Label ID="SortOrderLabel" runat="server" /></div>
     <div><span class="cap">SaveSrchCheckBox</span> <asp:CheckBox ID="SaveSrchCheckBox" runat="server" /></div>
@@ -29,15 +29,15 @@
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="PurchaseOrderID" OnSortCommand="SortResults" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
-    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
+    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="Frequently Asked" /></div>
     <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
     <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
-    <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
-    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
+    <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="Start New Incident" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="Site Feedback" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change Settings" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="Change" runat="server" Text="Change" /></div>
     <div><asp:Button ID="Schedule" runat="server" Text="Schedule" /></div>
     <div><asp:Button ID="Approvals" runat="server" Text="Approvals" /></div>
@@ -71,7 +71,7 @@
     <div><asp:Label ID="Assignmentlabel" runat="server" /></div>
     <div><asp:LinkButton ID="Linkbutton3" runat="server" Text="Linkbutton3" /></div>
     <div><asp:Button ID="Costs" runat="server" Text="Costs" /></div>
-    <div><asp:Button ID="PreviewPurchaseOrderButton" runat="server" Text="PreviewPurchaseOrderButton" /></div>
+    <div><asp:Button ID="PreviewPurchaseOrderButton" runat="server" Text="Preview Purchase Order Button" /></div>
   </form>
 </body>
 </html>

@@ -10,19 +10,19 @@
     <div><asp:TextBox ID="Status" runat="server" /></div>
     <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /></div>
     <div><asp:Label ID="SupplierContactLabel" runat="server" /></div>
-    <div><asp:Button ID="QuickSearch" runat="server" Text="QuickSearch" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:Button ID="QuickSearch" runat="server" Text="Quick Search" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
-    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
+    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="Frequently Asked" /></div>
     <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
     <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
-    <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
-    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
+    <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="Start New Incident" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="Site Feedback" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change Settings" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="Change" runat="server" Text="Change" /></div>
     <div><asp:Button ID="Schedule" runat="server" Text="Schedule" /></div>
     <div><asp:Button ID="Approvals" runat="server" Text="Approvals" /></div>
@@ -78,7 +78,7 @@
     <div><asp:TextBox ID="SupplierName" runat="server" /></div>
     <div><asp:TextBox ID="OutstandingOrders" runat="server" /></div>
     <div><asp:Label ID="CostInformationLabel" runat="server" /></div>
-    <div><asp:Button ID="ClearPO" runat="server" Text="ClearPO" /></div>
+    <div><asp:Button ID="ClearPO" runat="server" Text="Clear PO" /></div>
     <div><asp:TextBox ID="ProjectNumber" runat="server" /></div>
     <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
     <div><asp:Button ID="SavePurchaseOrder" runat="server" Text="Save" /></div>
@@ -90,7 +90,7 @@
     <div><span class="cap">EstimatedPrice</span> <asp:TextBox ID="EstimatedPrice" runat="server" /></div>
     <div><asp:LinkButton ID="Linkbutton3" runat="server" Text="Linkbutton3" /></div>
     <div><asp:Button ID="Costs" runat="server" Text="Costs" /></div>
-    <div><asp:Button ID="RequisitionLookup" runat="server" Text="RequisitionLookup" /></div>
+    <div><asp:Button ID="RequisitionLookup" runat="server" Text="Requisition Lookup" /></div>
     <div><span class="cap">RequisitionID</span> <asp:TextBox ID="RequisitionID" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" Enabled="False" /></div>
@@ -131,9 +131,9 @@
     <div><asp:TextBox ID="ShippingAccount" runat="server" /></div>
     <div><asp:DropDownList ID="Company" runat="server" AutoPostBack="True" /></div>
     <div><CR:CrystalReportViewer ID="CrystalReportViewer1" runat="server" /></div>
-    <div><asp:Button ID="PrintPurchaseOrder" runat="server" Text="PrintPurchaseOrder" /></div>
-    <div><asp:Button ID="EMailSupplierButton" runat="server" Text="EMailSupplierButton" /></div>
-    <div><asp:Button ID="PreviewPurchaseOrderButton" runat="server" Text="PreviewPurchaseOrderButton" /></div>
+    <div><asp:Button ID="PrintPurchaseOrder" runat="server" Text="Print Purchase Order" /></div>
+    <div><asp:Button ID="EMailSupplierButton" runat="server" Text="EMail Supplier Button" /></div>
+    <div><asp:Button ID="PreviewPurchaseOrderButton" runat="server" Text="Preview Purchase Order Button" /></div>
     <div><asp:Label ID="BillingCompanyLabel" runat="server" Text="Billing Company" /></div>
     <div><asp:DropDownList ID="BillingCompany" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="BillingAttentionToLabel" runat="server" Text="Billing Attention To" /></div>
@@ -152,8 +152,8 @@
     <div><asp:Label ID="BillingZipLabel" runat="server" Text="Billing Zip" /></div>
     <div><asp:TextBox ID="BillingNotes" runat="server" /></div>
     <div><asp:Label ID="BillingNotesLabel" runat="server" Text="Billing Notes" /></div>
-    <div><asp:Button ID="ShippingInformationButton" runat="server" Text="ShippingInformationButton" /></div>
-    <div><asp:Button ID="BillingInformationButton" runat="server" Text="BillingInformationButton" /></div>
+    <div><asp:Button ID="ShippingInformationButton" runat="server" Text="Shipping Information Button" /></div>
+    <div><asp:Button ID="BillingInformationButton" runat="server" Text="Billing Information Button" /></div>
     <div><span class="cap">BillingSameCheckBox</span> <asp:CheckBox ID="BillingSameCheckBox" runat="server" /></div>
     <div><asp:Label ID="CompanyLabel" runat="server" Text="Company" /></div>
     <div><asp:Label ID="ShippingCostLabel" runat="server" Text="Shipping Cost" /></div>
@@ -169,7 +169,7 @@
     <div><asp:TextBox ID="Discount" runat="server" /></div>
     <div><asp:Label ID="DiscountLabel" runat="server" Text="Discount" /></div>
     <div><asp:Panel ID="Panel2" runat="server"></asp:Panel></div>
-    <div><asp:Button ID="SupplierLookup" runat="server" Text="SupplierLookup" /></div>
+    <div><asp:Button ID="SupplierLookup" runat="server" Text="Supplier Lookup" /></div>
   </form>
 </body>
 </html>

@@ -6,25 +6,25 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Button ID="No" runat="server" Text="No" /></div>
+    <div><asp:Button ID="No" runat="server" Text="No" Enabled="False" /></div>
     <div><asp:LinkButton ID="Linkbutton4" runat="server" Text="Linkbutton4" /></div>
-    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
-    <div><asp:Button ID="IncidentButton" runat="server" Text="IncidentButton" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Button ID="Yes" runat="server" Text="Yes" Enabled="False" /></div>
+    <div><asp:Button ID="IncidentButton" runat="server" Text="Incident Button" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="Site Feedback" /></div>
     <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
     <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
     <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
-    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="Frequently Asked" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change Settings" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:HyperLink ID="EasyAccessAdmin" runat="server" Text="EasyAccessAdmin" NavigateUrl="#" /></div>
     <div><asp:Label ID="WorklogLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
-    <div><asp:Button ID="WorklogButton" runat="server" Text="WorklogButton" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
+    <div><asp:Button ID="WorklogButton" runat="server" Text="Worklog Button" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:Button ID="Knowledgebasebutton" runat="server" Text="Knowledgebasebutton" /></div>
     <div><asp:Button ID="Whiteboard" runat="server" Text="Whiteboard" /></div>
@@ -53,9 +53,9 @@
     <div><asp:Label ID="ApproverNameLabel" runat="server" /></div>
     <div><asp:Label ID="ApprovalGroupLabel" runat="server" /></div>
     <div><asp:DropDownList ID="ApprovalGroup" runat="server" /></div>
-    <div><asp:Button ID="DeleteApproval" runat="server" Text="DeleteApproval" /></div>
-    <div><asp:Button ID="SaveApproval" runat="server" Text="SaveApproval" /></div>
-    <div><asp:Button ID="ClearApproval" runat="server" Text="ClearApproval" /></div>
+    <div><asp:Button ID="DeleteApproval" runat="server" Text="Delete Approval" /></div>
+    <div><asp:Button ID="SaveApproval" runat="server" Text="Save Approval" /></div>
+    <div><asp:Button ID="ClearApproval" runat="server" Text="Clear Approval" /></div>
     <div><asp:TextBox ID="ActualApprover" runat="server" /></div>
     <div><asp:Label ID="ActualApproverLabel" runat="server" /></div>
     <div><asp:Label ID="ApprovalInformationLabel" runat="server" /></div>
@@ -66,7 +66,7 @@
     <div><span class="cap">IndividualApproverRadioButton</span> <asp:CheckBox ID="IndividualApproverRadioButton" runat="server" /></div>
     <div><span class="cap">GroupApprovalRadioButton</span> <asp:CheckBox ID="GroupApprovalRadioButton" runat="server" /></div>
     <div><span class="cap">DBID</span> <asp:TextBox ID="DBID" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
   </form>
 </body>
 </html>

@@ -7,8 +7,8 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Button ID="IncidentButton" runat="server" Text="IncidentButton" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Button ID="IncidentButton" runat="server" Text="Incident Button" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
     <div><asp:Table ID="WorklogTable" runat="server"></asp:Table></div>
     <div><span class="cap">WorklogDuration</span> <asp:TextBox ID="WorklogDuration" runat="server" /></div>
     <div><asp:Label ID="DurationLabel1" runat="server" /></div>
@@ -18,21 +18,21 @@
     <div><asp:Label ID="CommentLabel" runat="server" Text="Comment" /></div>
     <div><span class="cap">WorklogEntry</span> <asp:TextBox ID="WorklogEntry" runat="server" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="Site Feedback" /></div>
     <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
     <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
     <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
-    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="Frequently Asked" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change Settings" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:HyperLink ID="EasyAccessAdmin" runat="server" Text="EasyAccessAdmin" NavigateUrl="#" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
     <div><asp:Label ID="WorklogLabel" runat="server" /></div>
-    <div><asp:Button ID="GoBack" runat="server" Text="GoBack" /></div>
-    <div><asp:LinkButton ID="ReportButton" runat="server" Text="ReportButton" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
-    <div><asp:Button ID="WorklogButton" runat="server" Text="WorklogButton" /></div>
+    <div><asp:Button ID="GoBack" runat="server" Text="Go Back" /></div>
+    <div><asp:LinkButton ID="ReportButton" runat="server" Text="Report Button" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
+    <div><asp:Button ID="WorklogButton" runat="server" Text="Worklog Button" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:Button ID="Knowledgebasebutton" runat="server" Text="Knowledgebasebutton" /></div>
     <div><asp:Button ID="Whiteboard" runat="server" Text="Whiteboard" /></div>
@@ -47,9 +47,9 @@
     <div><asp:Label ID="ItemNumberLabel" runat="server" /></div>
     <div><asp:TextBox ID="ItemNumber" runat="server" /></div>
     <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
-    <div><asp:Button ID="AddLineItem" runat="server" Text="AddLineItem" /></div>
+    <div><asp:Button ID="AddLineItem" runat="server" Text="Add Line Item" /></div>
     <div><asp:TextBox ID="Description" runat="server" /></div>
-    <div><asp:Button ID="RemoveLineItem" runat="server" Text="RemoveLineItem" /></div>
+    <div><asp:Button ID="RemoveLineItem" runat="server" Text="Remove Line Item" /></div>
     <div><span class="cap">LineItemAmount</span> <asp:TextBox ID="LineItemAmount" runat="server" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><asp:Label ID="StatusLabel" runat="server" /></div>
@@ -69,24 +69,24 @@
     <div><asp:TextBox ID="ItemCost" runat="server" AutoPostBack="True" /></div>
     <div><asp:TextBox ID="DBID" runat="server" /></div>
     <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
-    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
-    <div><asp:Button ID="No" runat="server" Text="No" /></div>
+    <div><asp:Button ID="Yes" runat="server" Text="Yes" Enabled="False" /></div>
+    <div><asp:Button ID="No" runat="server" Text="No" Enabled="False" /></div>
     <div><asp:Button ID="Clear" runat="server" Text="Clear" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:Button ID="AddasAsset" runat="server" Text="AddasAsset" /></div>
-    <div><asp:Button ID="AddToCatalogue" runat="server" Text="AddToCatalogue" /></div>
-    <div><asp:Button ID="ShowItemCatalogue" runat="server" Text="ShowItemCatalogue" /></div>
-    <div><asp:Button ID="ShowPOLineItems" runat="server" Text="ShowPOLineItems" /></div>
-    <div><asp:Button ID="AddItemToCatalogue" runat="server" Text="AddItemToCatalogue" /></div>
-    <div><asp:Button ID="PrintPurchaseOrder" runat="server" Text="PrintPurchaseOrder" /></div>
+    <div><asp:Button ID="AddasAsset" runat="server" Text="Addas Asset" /></div>
+    <div><asp:Button ID="AddToCatalogue" runat="server" Text="Add To Catalogue" /></div>
+    <div><asp:Button ID="ShowItemCatalogue" runat="server" Text="Show Item Catalogue" /></div>
+    <div><asp:Button ID="ShowPOLineItems" runat="server" Text="Show POLine Items" /></div>
+    <div><asp:Button ID="AddItemToCatalogue" runat="server" Text="Add Item To Catalogue" /></div>
+    <div><asp:Button ID="PrintPurchaseOrder" runat="server" Text="Print Purchase Order" /></div>
     <div><CR:CrystalReportViewer ID="CrystalReportViewer1" runat="server" /></div>
-    <div><asp:Button ID="PreviewPurchaseOrderButton" runat="server" Text="PreviewPurchaseOrderButton" /></div>
+    <div><asp:Button ID="PreviewPurchaseOrderButton" runat="server" Text="Preview Purchase Order Button" /></div>
     <div><span class="cap">ProductDropDown</span> <asp:DropDownList ID="ProductDropDown" runat="server" AutoPostBack="True" /></div>
     <div><span class="cap">VersionDropDown</span> <asp:DropDownList ID="VersionDropDown" runat="server" AutoPostBack="True" /></div>
     <div><span class="cap">PlatformDropDown</span> <asp:DropDownList ID="PlatformDropDown" runat="server" AutoPostBack="True" /></div>
     <div><span class="cap">DatabaseDropDown</span> <asp:DropDownList ID="DatabaseDropDown" runat="server" /></div>
-    <div><asp:Button ID="AddToMyFavorites" runat="server" Text="AddToMyFavorites" /></div>
-    <div><asp:Button ID="ShowMyFavorites" runat="server" Text="ShowMyFavorites" /></div>
+    <div><asp:Button ID="AddToMyFavorites" runat="server" Text="Add To My Favorites" /></div>
+    <div><asp:Button ID="ShowMyFavorites" runat="server" Text="Show My Favorites" /></div>
   </form>
 </body>
 </html>

@@ -141,4 +141,52 @@ Public Class PurchaseOrderTests
         Assert.Equal("0", Db("SELECT count(*) FROM LineItem WHERE PurchaseOrderID = @p0", id))
     End Sub
 
+    ''' <summary>The __doPostBack target of the grid link showing text and the name of the catalogue row's control.</summary>
+    Private Shared Function RowControl(html As String, rowText As String, control As String) As String
+        For Each row As Match In Regex.Matches(html, "<tr[^>]*>(.*?)</tr>", RegexOptions.Singleline)
+            If row.Groups(1).Value.Contains(rowText) Then Return Regex.Match(row.Groups(1).Value, "name=""([^""]*" & control & ")""").Groups(1).Value
+        Next
+        Return ""
+    End Function
+
+    <Fact> Public Sub Job02_LineItemsAddedFromCatalogueAndByHandRemovedTotalsFollow()
+        Dim s = Login()
+        Dim id = CreateOrder(s, "PO-L" & Stamp())
+        Dim L = "PurchaseOrderLineItems.aspx"
+        Dim html = s.PostBack("PurchaseOrder.aspx", Nothing, "Schedule")
+        Assert.EndsWith(L, s.Url.AbsolutePath)
+        html = s.PostBack(L, Nothing, "ShowPOLineItems")
+        ' By hand, after the mistake of a quantity that is no number.
+        html = s.PostBack(L, F("ItemNumber", "PEN", "PartNumber", "P-1", "Status", "Requested", "QuantityRequested", "three", "ItemCost", "2.5", "Description", "Pens"), "AddLineItem")
+        Assert.Equal("Please enter the Quantity as a Number.", Message(html))
+        html = s.PostBack(L, F("ItemNumber", "PEN", "PartNumber", "P-1", "Status", "Requested", "QuantityRequested", "3", "ItemCost", "2.5", "Description", "Pens"), "AddLineItem")
+        Assert.Equal("7.5", Db("SELECT Amount FROM LineItem WHERE PurchaseOrderID = @p0 AND ItemNumber = 'PEN'", id))
+        ' A catalogue item of the supplier, then picked from the catalogue with a quantity.
+        Dim cat = "STAPLER" & Stamp()
+        html = s.PostBack(L, Nothing, "ShowPOLineItems")
+        html = s.PostBack(L, F("ItemNumber", cat, "PartNumber", "S-1", "Status", "Catalogue", "QuantityRequested", "1", "ItemCost", "4", "Description", "Stapler"), "AddToCatalogue")
+        Assert.Equal("I12 Supplier", Db("SELECT CompanyName FROM LineItem WHERE ItemNumber = @p0 AND LineItemID < 0", cat))
+        html = s.PostBack(L, Nothing, "ShowItemCatalogue")
+        Dim check = RowControl(html, cat, "CheckBox1"), qty = RowControl(html, cat, "TextBox1")
+        Assert.NotEqual("", check)
+        html = s.PostBack(L, F(check, "on", qty, "2"), "AddLineItem")
+        Assert.Equal("2|8", Db("SELECT concat_ws('|', QuantityRequested, Amount) FROM LineItem WHERE PurchaseOrderID = @p0 AND ItemNumber = @p1", id, cat))
+        ' The total follows a changed quantity.
+        html = s.PostBack(L, Nothing, "ShowPOLineItems")
+        Dim lineId = Db("SELECT LineItemID FROM LineItem WHERE PurchaseOrderID = @p0 AND ItemNumber = @p1", id, cat)
+        Dim link = WebSession.LinkTarget(html, lineId)
+        html = s.PostBack(L, Nothing, Nothing, link)
+        html = s.PostBack(L, F("QuantityRequested", "5"), Nothing, "QuantityRequested")
+        Assert.Equal("20", Field(html, "LineItemAmount"))
+        html = s.PostBack(L, F("QuantityRequested", "5"), "AddLineItem")
+        Assert.Equal("20", Db("SELECT Amount FROM LineItem WHERE LineItemID = @p0", CInt(lineId)))
+        ' Removed after Yes.
+        html = s.PostBack(L, Nothing, Nothing, link)
+        html = s.PostBack(L, Nothing, "RemoveLineItem")
+        Assert.DoesNotContain("disabled", Regex.Match(html, "<input[^>]*name=""Yes""[^>]*>").Value)
+        html = s.PostBack(L, Nothing, "Yes")
+        Assert.Equal("0", Db("SELECT count(*) FROM LineItem WHERE LineItemID = @p0", CInt(lineId)))
+        Assert.Equal("1", Db("SELECT count(*) FROM LineItem WHERE PurchaseOrderID = @p0", id))
+    End Sub
+
 End Class
