@@ -189,4 +189,40 @@ Public Class PurchaseOrderTests
         Assert.Equal("1", Db("SELECT count(*) FROM LineItem WHERE PurchaseOrderID = @p0", id))
     End Sub
 
+    <Fact> Public Sub Job03_CatalogueItemsFilteredAndAFavouritePicked()
+        Dim s = Login()
+        EnsureCompanies()
+        Dim tag = Stamp(), item = "LAMP" & tag, product = "Lamps" & tag
+        Dim C = "PurchaseOrderCatalogue.aspx"
+        Dim html = s.GetPage(C)
+        Dim supplier = OptionValue(html, "CompanyDropDownList", "I12 Supplier")
+        html = s.PostBack(C, F("CompanyDropDownList", supplier), Nothing, "CompanyDropDownList")
+        ' The mistake: no item cost.
+        html = s.PostBack(C, F("ItemNumber", item, "PartNumber", "L-1", "Description", "Desk lamp", "ItemCost", "", "Status", "Catalogue", "Product", product), "AddToCatalogue")
+        Assert.Equal("Please enter the Item Cost.", Message(html))
+        html = s.PostBack(C, F("ItemNumber", item, "PartNumber", "L-1", "Description", "Desk lamp", "ItemCost", "12", "Status", "Catalogue", "Product", product), "AddToCatalogue")
+        Assert.Equal("I12 Supplier|" & supplier & "|" & product, Db("SELECT concat_ws('|', CompanyName, CompanyID, Tier1) FROM LineItem WHERE ItemNumber = @p0 AND LineItemID < 0", item))
+        ' Filtered by supplier on the catalogue page.
+        html = s.GetPage(C)
+        html = s.PostBack(C, F("CompanyDropDownList", OptionValue(html, "CompanyDropDownList", "I12 Ship Co")), Nothing, "CompanyDropDownList")
+        Assert.DoesNotContain(item, html)
+        html = s.PostBack(C, F("CompanyDropDownList", supplier), Nothing, "CompanyDropDownList")
+        Assert.Contains(item, html)
+        ' Filtered by product in an order's catalogue view, made a favourite, and picked from the favourites.
+        Dim id = CreateOrder(s, "PO-F" & tag)
+        Dim L = "PurchaseOrderLineItems.aspx"
+        html = s.PostBack("PurchaseOrder.aspx", Nothing, "Schedule")
+        html = s.PostBack(L, Nothing, "ShowItemCatalogue")
+        html = s.PostBack(L, F("ProductDropDown", product), Nothing, "ProductDropDown")
+        Assert.Contains(item, html)
+        Assert.Equal(1, Regex.Matches(html, "name=""[^""]*CheckBox1""").Count)
+        html = s.PostBack(L, F(RowControl(html, item, "CheckBox1"), "on"), "AddToMyFavorites")
+        Dim lineId = Db("SELECT LineItemID FROM LineItem WHERE ItemNumber = @p0", item)
+        Assert.Equal("1", Db("SELECT count(*) FROM Association WHERE EAModule = 'Agent' AND AssociatedEAModule = 'LineItem' AND AssociatedEAModuleID = @p0 AND EAModuleID = (SELECT AgentIDInt FROM Agents WHERE AgentID = @p1)", CInt(lineId), Agent))
+        html = s.PostBack(L, Nothing, "ShowMyFavorites")
+        Assert.Contains(item, html)
+        html = s.PostBack(L, F(RowControl(html, item, "CheckBox1"), "on", RowControl(html, item, "TextBox1"), "2"), "AddLineItem")
+        Assert.Equal("2|24", Db("SELECT concat_ws('|', QuantityRequested, Amount) FROM LineItem WHERE PurchaseOrderID = @p0 AND ItemNumber = @p1", id, item))
+    End Sub
+
 End Class
