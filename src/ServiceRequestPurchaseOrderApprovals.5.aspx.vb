@@ -53,4 +53,87 @@ Partial Public Class ServiceRequestPurchaseOrderApprovals
         End If
     End Sub
 
+    ' No file of this page had a Load handler: this fills the lists, loads the approval chosen in the grid (Session
+    ' RecordLockPurchaseOrderApprovalID) and binds the order's approvals, as Translate, BindData and the handlers expect.
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        If Session("Tracing") = "False" Then On Error GoTo PageError
+        If Session("LoggedIn") Is Nothing Then
+            Response.Redirect("Login.aspx?SessionTimeout=True")
+            Exit Sub
+        End If
+        ErrorMessage.Text = ""
+        If Not Page.IsPostBack Then
+            If Session("Language") <> "English" Then Translate()
+            WorklogLabel.Text = Application(Session("Language") & " PurchaseOrder Approvals") & " " & Session("RecordLockPurchaseOrderID")
+            Dim oBiz As Object = CreateObject("EasyAccess.biz")
+            Dim rs As ADODB.Recordset
+            FillList(ApprovalStatus, oBiz.getStatusList("Approval", Session("LoginType"), Session("LoginID"), Session.SessionID), "Status")
+            FillList(ApprovalPhase, oBiz.EAGet("Phase", "Phase", "EAModule='Approval'", 9999, "PhaseID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID), "Phase")
+            FillList(ApproverName, oBiz.EAGet("Agents", "AgentID", "1=1", 9999, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID), "AgentID")
+            FillList(ApprovalGroup, oBiz.EAGet("Groups", "GroupName", "1=1", 9999, "GroupName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID), "GroupName")
+            FillList(RejectionReason, oBiz.EAGet("RejectionReason", "RejectionReason", "EAModule='Approval'", 9999, "RejectionReasonID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID), "RejectionReason")
+            Sequence.Items.Clear()
+            For i As Integer = 1 To 10
+                Sequence.Items.Add(CStr(i))
+            Next
+            Yes.Enabled = False
+            No.Enabled = False
+            DeleteApproval.Enabled = False
+            RejectionReason.Enabled = False
+            Session.Remove("PurchaseOrderApprovalOriginalStatus")
+            If IsNumeric(Session("RecordLockPurchaseOrderApprovalID")) Then
+                rs = oBiz.EAGet("Approval", "*", "ApprovalID = " & CLng(Session("RecordLockPurchaseOrderApprovalID")) & " And EAModule = 'PurchaseOrder'", 1, "ApprovalID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                If Not rs.EOF Then
+                    DBID.Text = rs.Fields("ApprovalID").Value
+                    WorklogLabel.Text = Application(Session("Language") & " Approval") & " " & DBID.Text & Application(Session("Language") & " For PurchaseOrder") & " " & Session("RecordLockPurchaseOrderID")
+                    Comments.Text = rs.Fields("Comments").Value & ""
+                    ApprovalDeadline.Text = rs.Fields("ApprovalDeadline").Value & ""
+                    DecisionDate.Text = rs.Fields("DecisionDate").Value & ""
+                    ActualApprover.Text = rs.Fields("DecidedBy").Value & ""
+                    SelectText(Sequence, rs.Fields("Sequence").Value & "")
+                    SelectText(ApprovalStatus, rs.Fields("Status").Value & "")
+                    SelectText(ApprovalPhase, rs.Fields("Phase").Value & "")
+                    SelectText(ApproverName, rs.Fields("ApproverName").Value & "")
+                    SelectText(ApprovalGroup, rs.Fields("ApprovalGroup").Value & "")
+                    SelectText(RejectionReason, rs.Fields("RejectionReason").Value & "")
+                    IndividualApproverRadioButton.Checked = (rs.Fields("ApprovalType").Value & "" = "Individual")
+                    GroupApprovalRadioButton.Checked = Not IndividualApproverRadioButton.Checked
+                    ApproverName.Enabled = IndividualApproverRadioButton.Checked
+                    ApprovalGroup.Enabled = GroupApprovalRadioButton.Checked
+                    RejectionReason.Enabled = (ApprovalStatus.SelectedItem.Text = "Rejected")
+                    Session.Add("PurchaseOrderApprovalOriginalStatus", ApprovalStatus.SelectedItem.Text)
+                    DeleteApproval.Enabled = True
+                    SaveApproval.Text = Application(Session("Language") & " Modify")
+                End If
+                rs.Close()
+            End If
+            oBiz = Nothing
+        End If
+        BindData()
+        If IsNumeric(Session("HighlightedPurchaseOrderApprovalsDatagridID")) AndAlso DataGrid1.Items.Count > CInt(Session("HighlightedPurchaseOrderApprovalsDatagridID")) Then
+            DataGrid1.SelectedIndex = Session("HighlightedPurchaseOrderApprovalsDatagridID")
+            DataGrid1.SelectedItem.BackColor = System.Drawing.Color.Gray
+            DataGrid1.SelectedItem.ForeColor = System.Drawing.Color.White
+        End If
+        Exit Sub
+PageError:
+    End Sub
+
+    ' A blank first entry, then the named field of every row.
+    Private Sub FillList(ByVal List As DropDownList, ByVal rs As ADODB.Recordset, ByVal FieldName As String)
+        List.Items.Clear()
+        List.Items.Add(" ")
+        While Not rs.EOF
+            If Not IsDBNull(rs.Fields(FieldName).Value) Then List.Items.Add(rs.Fields(FieldName).Value)
+            rs.MoveNext()
+        End While
+        rs.Close()
+    End Sub
+
+    Private Sub SelectText(ByVal List As DropDownList, ByVal Text As String)
+        If Trim(Text) = "" Then Exit Sub
+        If List.Items.FindByText(Text) Is Nothing Then List.Items.Add(Text)
+        List.ClearSelection()
+        List.Items.FindByText(Text).Selected = True
+    End Sub
 End Class

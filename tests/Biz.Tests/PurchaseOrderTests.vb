@@ -225,4 +225,42 @@ Public Class PurchaseOrderTests
         Assert.Equal("2|24", Db("SELECT concat_ws('|', QuantityRequested, Amount) FROM LineItem WHERE PurchaseOrderID = @p0 AND ItemNumber = @p1", id, item))
     End Sub
 
+    ''' <summary>Approvals of a new order of page (reached with its tab button) added, decided and deleted.</summary>
+    Private Shared Sub ApprovalsJob(page As String, tab As String)
+        Dim s = Login()
+        Dim id = CreateOrder(s, "PO-A" & Stamp(), page)
+        Dim html = s.PostBack(page, Nothing, tab)
+        Dim A = s.Url.AbsolutePath.TrimStart("/"c)
+        Assert.Equal(page.Replace(".aspx", "Approvals.aspx"), A)
+        ' The mistake: no description.
+        html = s.PostBack(A, F("Comments", "", "IndividualApproverRadioButton", "on", "ApproverName", Agent, "ApprovalStatus", "Pending Approval"), "SaveApproval")
+        Assert.Equal("Please enter the Approval Description.", Message(html))
+        html = s.PostBack(A, F("Comments", "Please approve", "IndividualApproverRadioButton", "on", "ApproverName", Agent, "ApprovalStatus", "Pending Approval"), "SaveApproval")
+        Dim approvalId = CInt(Db("SELECT max(ApprovalID) FROM Approval WHERE EAModule = 'PurchaseOrder' AND EAModuleID = @p0", id))
+        Assert.Equal("Individual|" & Agent & "|Pending Approval", Db("SELECT concat_ws('|', ApprovalType, ApproverName, Status) FROM Approval WHERE ApprovalID = @p0", approvalId))
+        Assert.Equal("Pending Approval", Db("SELECT ApprovalStatus FROM PurchaseOrder WHERE PurchaseOrderID = @p0", id))
+        ' Opened from the grid and decided by its approver.
+        html = s.GetPage(A)
+        html = s.PostBack(A, Nothing, Nothing, WebSession.LinkTarget(html, approvalId.ToString()))
+        Assert.Equal(approvalId.ToString(), Field(html, "DBID"))
+        html = s.PostBack(A, F("ApprovalStatus", "Approved"), Nothing, "ApprovalStatus")
+        Assert.Equal("", Message(html))
+        html = s.PostBack(A, F("ApprovalStatus", "Approved"), "SaveApproval")
+        Assert.Equal("Approved|" & Agent, Db("SELECT concat_ws('|', Status, DecidedBy) FROM Approval WHERE ApprovalID = @p0", approvalId))
+        Assert.Equal("Approved", Db("SELECT ApprovalStatus FROM PurchaseOrder WHERE PurchaseOrderID = @p0", id))
+        ' Deleted after Yes.
+        html = s.PostBack(A, Nothing, "DeleteApproval")
+        Assert.DoesNotContain("disabled", Regex.Match(html, "<input[^>]*name=""Yes""[^>]*>").Value)
+        html = s.PostBack(A, Nothing, "Yes")
+        Assert.Equal("0", Db("SELECT count(*) FROM Approval WHERE ApprovalID = @p0", approvalId))
+    End Sub
+
+    <Fact> Public Sub Job04_ApprovalsAddedDecidedAndDeleted()
+        ApprovalsJob("PurchaseOrder.aspx", "Approvals")
+    End Sub
+
+    <Fact> Public Sub Job12_ServiceRequestOrderApprovalsAddedDecidedAndDeleted()
+        ApprovalsJob("ServiceRequestPurchaseOrder.aspx", "Associations")
+    End Sub
+
 End Class
