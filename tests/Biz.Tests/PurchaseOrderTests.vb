@@ -79,6 +79,7 @@ Public Class PurchaseOrderTests
     Private Shared Function CreateOrder(s As WebSession, number As String, Optional page As String = "PurchaseOrder.aspx") As Integer
         EnsureCompanies()
         Dim html = s.GetPage(page)
+        html = s.PostBack(page, Nothing, "ClearPO")
         html = s.PostBack(page, F("Supplier", OptionValue(html, "Supplier", "I12 Supplier")), Nothing, "Supplier")
         html = s.PostBack(page, F("SupplierContact", "i12sup"), Nothing, "SupplierContact")
         html = s.PostBack(page, F("Company", "I12 Ship Co"), Nothing, "Company")
@@ -261,6 +262,42 @@ Public Class PurchaseOrderTests
 
     <Fact> Public Sub Job12_ServiceRequestOrderApprovalsAddedDecidedAndDeleted()
         ApprovalsJob("ServiceRequestPurchaseOrder.aspx", "Associations")
+    End Sub
+
+    Private Shared Function Links(html As String, grid As String) As List(Of String())
+        Return Regex.Matches(html, "__doPostBack\(&#39;(" & grid & "[^&]+)&#39;,&#39;&#39;\)""[^>]*>\s*([^<]*)<").Cast(Of Match)().Select(Function(m) {m.Groups(1).Value, m.Groups(2).Value.Trim()}).ToList()
+    End Function
+
+    <Fact> Public Sub Job05_AssociationAddedOpenedAndDeleted()
+        Dim s = Login()
+        Dim tag = Stamp()
+        Dim other = CreateOrder(s, "PO-X" & tag)
+        Dim id = CreateOrder(s, "PO-Y" & tag)
+        Assert.NotEqual(other, id)
+        Dim A = "PurchaseOrderAssociations.aspx"
+        Dim html = s.PostBack("PurchaseOrder.aspx", Nothing, "Associations")
+        Assert.EndsWith(A, s.Url.AbsolutePath)
+        html = s.PostBack(A, F("EAModule", "PurchaseOrder"), Nothing, "EAModule")
+        html = s.PostBack(A, F("EAModule", "PurchaseOrder", "SearchCriteria", "PurchaseOrderID = " & other), "Search")
+        html = s.PostBack(A, Nothing, Nothing, Links(html, "Datagrid2").First(Function(l) l(1) = other.ToString())(0))
+        Assert.Equal(other.ToString(), Field(html, "EAModuleID"))
+        ' The mistake: no association type.
+        html = s.PostBack(A, F("AssociationType", "", "Status", "Valid"), "AddAssociation")
+        Assert.StartsWith("Please select the Association", Message(html))
+        html = s.PostBack(A, F("AssociationType", "Caused By", "Status", "Valid"), "AddAssociation")
+        Dim associationId = CInt(Db("SELECT max(AssociationID) FROM Association WHERE EAModule = 'PurchaseOrder' AND EAModuleID = @p0 AND AssociatedEAModule = 'PurchaseOrder' AND AssociatedEAModuleID = @p1", id, other))
+        ' Opened: the associated order.
+        html = s.GetPage(A)
+        html = s.PostBack(A, Nothing, Nothing, Links(html, "DataGrid1").First(Function(l) l(1) = "PurchaseOrder")(0))
+        Assert.EndsWith("PurchaseOrder.aspx", s.Url.AbsolutePath)
+        Assert.Equal("PO-X" & tag, Field(html, "PurchaseOrderNumber"))
+        ' Seen from the associated order too, and deleted there after Yes.
+        html = s.PostBack("PurchaseOrder.aspx", Nothing, "Associations")
+        html = s.PostBack(A, Nothing, Nothing, Links(html, "DataGrid1").First(Function(l) l(1) = "Modify")(0))
+        Assert.Equal(associationId.ToString(), Field(html, "AssociationDBID"))
+        html = s.PostBack(A, Nothing, "DeleteAssociation")
+        html = s.PostBack(A, Nothing, "Yes")
+        Assert.Equal("0", Db("SELECT count(*) FROM Association WHERE AssociationID = @p0", associationId))
     End Sub
 
 End Class
