@@ -317,7 +317,7 @@ ErrorHandler:
         End If
     End Sub
 
-    Private Sub DeleteNo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DeleteNo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteNo.Click
         If Session("Tracing") = "False" Then
             On Error GoTo ErrorHandler
         End If
@@ -447,13 +447,6 @@ ErrorHandler:
 ErrorHandler:
     End Sub
 
-    Protected Sub DeleteNo_Click1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteNo.Click
-        DeleteAttachment.Text = Application("Item")(Session("Language") & " Delete Attachment")
-        DeleteAttachment.Enabled = True
-        DeleteNo.Enabled = False
-        DeleteYes.Enabled = False
-    End Sub
-
     Protected Sub ChangePassword_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChangePassword.Click
         Response.Redirect("ChangePassword.aspx")
     End Sub
@@ -522,6 +515,7 @@ ErrorHandler:
         Response.AddHeader("Content-Disposition", "attachment; filename=" + Chr(34) & AttachmentList.SelectedItem.Text + Chr(34))
         Response.Flush()
         Response.WriteFile(pfile)
+        Response.Flush() : Response.SuppressContent = True
         Response.End()
 
         If Session("Auditing") = "Enabled" Then

@@ -302,7 +302,7 @@ ERROR_HANDLER:
 
     End Sub
 
-    Private Sub DeleteNo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DeleteNo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteNo.Click
 
 
         If Session("Tracing") = "False" Then
@@ -456,12 +456,6 @@ ERROR_HANDLER:
 ERROR_HANDLER:
 
     End Sub
-    Protected Sub DeleteNo_Click1(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeleteNo.Click
-        DeleteAttachment.Text = Application(Session("Language") & " Delete Attachment")
-        DeleteAttachment.Enabled = True
-        DeleteNo.Enabled = False
-        DeleteYes.Enabled = False
-    End Sub
     Protected Sub ChangePassword_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChangePassword.Click
         Response.Redirect("ChangePassword.aspx")
     End Sub
@@ -527,6 +521,7 @@ ERROR_HANDLER:
         Response.AddHeader("Content-Disposition", "attachment; filename=""" & AttachmentList.SelectedItem.Text & """")
         Response.Flush()
         Response.WriteFile(sPath2)
+        Response.Flush() : Response.SuppressContent = True
         Response.End()
 
         If Session("Auditing") = "Enabled" Then

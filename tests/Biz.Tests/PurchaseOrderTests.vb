@@ -300,4 +300,53 @@ Public Class PurchaseOrderTests
         Assert.Equal("0", Db("SELECT count(*) FROM Association WHERE AssociationID = @p0", associationId))
     End Sub
 
+    Private Shared Function PostFile(s As WebSession, page As String, html As String, button As String, fileName As String, content As String) As String
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        Dim form = WebSession.FormValues(html)
+        form("__EVENTTARGET") = "" : form("__EVENTARGUMENT") = "" : form(button) = button
+        Using body As New Net.Http.MultipartFormDataContent()
+            For Each kv In form : body.Add(New Net.Http.StringContent(kv.Value), kv.Key) : Next
+            Dim file As New Net.Http.ByteArrayContent(Text.Encoding.UTF8.GetBytes(If(content, "")))
+            file.Headers.ContentType = New Net.Http.Headers.MediaTypeHeaderValue("text/plain")
+            file.Headers.ContentDisposition = New Net.Http.Headers.ContentDispositionHeaderValue("form-data") With {
+                .Name = """FileInput""", .FileName = """" & If(content Is Nothing, "", fileName) & """"}
+            body.Add(file)
+            Return client.PostAsync(page, body).Result.Content.ReadAsStringAsync().Result
+        End Using
+    End Function
+
+    ''' <summary>A file attached to a new order of page, shown, saved to disk and deleted.</summary>
+    Private Shared Sub AttachmentsJob(page As String)
+        Dim s = Login()
+        Dim id = CreateOrder(s, "PO-T" & Stamp(), page)
+        Dim html = s.PostBack(page, Nothing, "Whiteboard")
+        Dim A = s.Url.AbsolutePath.TrimStart("/"c)
+        Assert.Equal(page.Replace(".aspx", "Attachments.aspx"), A)
+        Dim name = "quote" & Stamp() & ".txt"
+        ' The mistake: no file chosen.
+        html = PostFile(s, A, html, "AddAttachment", name, Nothing)
+        Assert.Equal("Please select a file to attach by clicking the Browse button.", Message(html))
+        html = PostFile(s, A, s.GetPage(A), "AddAttachment", name, "ten reams")
+        Assert.Contains(">" & name & "<", html)
+        Assert.Equal("1", Db("SELECT count(*) FROM Attachments WHERE EAModule = 'PurchaseOrder' AND EAModuleID = @p0", id))
+        html = s.GetPage(A)
+        html = s.PostBack(A, F("AttachmentList", name), "ShowAttachment")
+        Assert.Contains("window.open('/Attachments/PurchaseOrder" & id & "/" & name & "')", html)
+        html = s.PostBack(A, F("AttachmentList", name), "SaveToDisk")
+        Assert.Equal("ten reams", html)
+        s.GetPage(A)
+        s.PostBack(A, F("AttachmentList", name), "DeleteAttachment")
+        html = s.PostBack(A, F("AttachmentList", name), "DeleteYes")
+        Assert.DoesNotContain(">" & name & "<", html)
+        Assert.Equal("0", Db("SELECT count(*) FROM Attachments WHERE EAModule = 'PurchaseOrder' AND EAModuleID = @p0", id))
+    End Sub
+
+    <Fact> Public Sub Job06_FileAttachedShownSavedToDiskAndDeleted()
+        AttachmentsJob("PurchaseOrder.aspx")
+    End Sub
+
+    <Fact> Public Sub Job12_ServiceRequestOrderFileAttachedShownSavedToDiskAndDeleted()
+        AttachmentsJob("ServiceRequestPurchaseOrder.aspx")
+    End Sub
+
 End Class
