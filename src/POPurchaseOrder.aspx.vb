@@ -812,6 +812,11 @@ Partial Class ServiceRequestPurchaseOrder
             BillingNotes.Visible = False
             BillingNotesLabel.Visible = False
         End If
+        ' The e-mail to the supplier (EMailSupplier.aspx) reads the order shown here from these keys.
+        Session("PurchaseOrderSupplierEMail") = ContactEmail.Text
+        Session("PurchaseOrderNumber") = PurchaseOrderNumber.Text
+        Session("PurchaseOrderSummary") = POSummary.Text
+
         ' Without this exit, normal flow would fall into Err_Handler.
         Exit Sub
 Err_Handler:

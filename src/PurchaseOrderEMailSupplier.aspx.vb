@@ -249,7 +249,7 @@ ErrorHandler:
             Dim SQL(255)
 
             SQL(0) = "ID = " & Session.Item("RecordLockPurchaseOrderID")
-            SQL(1) = "AuditField = 'E-Mailed Supplier PurchaseOrder" & Session.Item("RecordLockPurchaseOrderID") & ".pdf"
+            SQL(1) = "AuditField = 'E-Mailed Supplier PurchaseOrder" & Session.Item("RecordLockPurchaseOrderID") & ".pdf'"
             SQL(2) = "AgentID = '" & Replace(Session.Item("LoginID"), "'", "''") & "'"
             SQL(3) = "Action = 'E-Mail Supplier'"
             SQL(4) = "EAModule = 'PurchaseOrder'"

@@ -21,7 +21,7 @@
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="Site Feedback" /></div>
     <div><asp:Button ID="AgentReport" runat="server" Text="Agent Report" /></div>
     <div><asp:Button ID="PrintReport" runat="server" Text="Print Report" /></div>
-    <div><span class="cap">ExportToApplication</span> <asp:RadioButtonList ID="ExportToApplication" runat="server" /></div>
+    <div><span class="cap">ExportToApplication</span> <asp:RadioButtonList ID="ExportToApplication" runat="server"><asp:ListItem Selected="True">Adobe Acrobat (v5+)</asp:ListItem><asp:ListItem>Microsoft Word</asp:ListItem><asp:ListItem>Microsoft Excel</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
     <div><asp:Button ID="ReportConfiguration" runat="server" Text="Report Configuration" /></div>
     <div><asp:Button ID="ReportAdministration" runat="server" Text="Report Administration" /></div>

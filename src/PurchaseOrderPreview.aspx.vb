@@ -674,6 +674,7 @@ HandleErr:
             Response.WriteFile(lcWriteFileName)
         End If
 
+        Response.Flush() : Response.SuppressContent = True
         'Calling Response.End here causes an error: Thread was being aborted.
         Response.End()
 

@@ -12,7 +12,7 @@ Partial Public Class ServiceRequestPurchaseOrder
     Protected Sub AttentionTo_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AttentionTo.SelectedIndexChanged
         On Error GoTo Err_Renamed
         If Session("Tracing") = "False" Then
-            GoTo NoTrace
+            On Error GoTo NoTrace
         End If
         '****************
         '*** SECURITY ***
@@ -81,7 +81,7 @@ NoTrace:
     Protected Sub DeletePurchaseOrder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeletePurchaseOrder.Click
         On Error GoTo Err_Renamed
         If Session("Tracing") = "False" Then
-            GoTo NoTrace
+            On Error GoTo NoTrace
         End If
         '****************
         '*** SECURITY ***
@@ -110,7 +110,7 @@ NoTrace:
     Protected Sub Yes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Yes.Click
         On Error GoTo Err_Renamed
         If Session("Tracing") = "False" Then
-            GoTo NoTrace
+            On Error GoTo NoTrace
         End If
         '****************
         '*** SECURITY ***
@@ -224,7 +224,7 @@ NoTrace:
     Protected Sub No_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles No.Click
         On Error GoTo Err_Renamed
         If Session("Tracing") = "False" Then
-            GoTo NoTrace
+            On Error GoTo NoTrace
         End If
         '****************
         '*** SECURITY ***
@@ -248,7 +248,7 @@ NoTrace:
     Protected Sub RequisitionLookup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RequisitionLookup.Click
         On Error GoTo Err_Renamed
         If Session("Tracing") = "False" Then
-            GoTo NoTrace
+            On Error GoTo NoTrace
         End If
         If Trim(RequisitionID.Text) = "" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " There is no Requisition ID selected.*") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
