@@ -349,4 +349,85 @@ Public Class PurchaseOrderTests
         AttachmentsJob("ServiceRequestPurchaseOrder.aspx")
     End Sub
 
+    Private Shared ReadOnly MailDir As String = If(Environment.GetEnvironmentVariable("BIZ_MAIL_DIR"), "/work/main/var/mail/new")
+
+    ''' <summary>The mail to the supplier of order number that reached the loopback SMTP server, or "".</summary>
+    Private Shared Function MailFor(number As String) As String
+        For attempt = 1 To 20
+            If IO.Directory.Exists(MailDir) Then
+                For Each mailFile In IO.Directory.GetFiles(MailDir)
+                    Dim mailText = IO.File.ReadAllText(mailFile)
+                    If mailText.Contains("Subject: Purchase Order #" & number & vbCr) OrElse mailText.Contains("Subject: Purchase Order #" & number & vbLf) Then Return mailText
+                Next
+            End If
+            Threading.Thread.Sleep(250)
+        Next
+        Return ""
+    End Function
+
+    Private Shared Function PostRaw(s As WebSession, page As String, html As String, fields As Dictionary(Of String, String)) As Net.Http.HttpResponseMessage
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        Dim form = WebSession.FormValues(html)
+        form("__EVENTTARGET") = "" : form("__EVENTARGUMENT") = ""
+        For Each kv In fields : form(kv.Key) = kv.Value : Next
+        Return client.PostAsync(page, New Net.Http.FormUrlEncodedContent(form)).Result
+    End Function
+
+    ''' <summary>A new order of page previewed, paged, exported, printed and e-mailed to its supplier with the PDF.</summary>
+    Private Shared Sub PreviewPrintMailJob(page As String)
+        Dim s = Login()
+        Dim number = "PO-M" & Stamp()
+        Dim id = CreateOrder(s, number, page)
+        ' Printed from the order page.
+        Dim html = s.GetPage(page)
+        Dim r = PostRaw(s, page, html, F("PrintPurchaseOrder", "Print"))
+        Assert.Equal("application/pdf", r.Content.Headers.ContentType.MediaType)
+        Assert.StartsWith("%PDF", r.Content.ReadAsStringAsync().Result)
+        ' Previewed and paged.
+        Dim V = "PurchaseOrderPreview.aspx"
+        html = s.PostBack(page, Nothing, "PreviewPurchaseOrderButton")
+        Assert.EndsWith(V, s.Url.AbsolutePath)
+        Assert.Contains("ReportPurchaseOrderID", html)
+        html = s.PostBack(V, Nothing, "ShowNextPage")
+        Assert.Contains(">Page 2<", html)
+        html = s.PostBack(V, Nothing, "ShowPreviousPage")
+        Assert.Contains(">Page 1<", html)
+        ' Exported as PDF and as a Word document.
+        r = PostRaw(s, V, html, F("PrintReport", "Print Report", "ExportToApplication", "Adobe Acrobat (v5+)"))
+        Assert.Equal("application/pdf", r.Content.Headers.ContentType.MediaType)
+        html = s.GetPage(V)
+        r = PostRaw(s, V, html, F("PrintReport", "Print Report", "ExportToApplication", "Microsoft Word"))
+        Assert.Equal("application/msword", r.Content.Headers.ContentType.MediaType)
+        Assert.Contains("ReportPurchaseOrderID = " & id, r.Content.ReadAsStringAsync().Result)
+        ' E-mailed to the supplier from the preview, after the mistake of an empty To address.
+        html = s.GetPage(V)
+        SetReferer(s, V)
+        html = s.PostBack(V, Nothing, "EMailSupplierButton")
+        Assert.EndsWith("EMailSupplier.aspx", s.Url.AbsolutePath)
+        Assert.Equal("sup@i12.test", Field(html, "EMailAddress"))
+        Assert.Equal("Purchase Order #" & number, Field(html, "Subject"))
+        SetReferer(s, "EMailSupplier.aspx")
+        html = s.PostBack("EMailSupplier.aspx", F("EMailAddress", ""), "SendFeedback")
+        Assert.Equal("Please enter the To E-Mail Address.", Message(html))
+        html = s.PostBack("EMailSupplier.aspx", F("EMailAddress", "sup@i12.test"), "SendFeedback")
+        Dim mail = MailFor(number)
+        Assert.Contains("To: <sup@i12.test>", mail)
+        Assert.Contains("Content-Type: application/pdf; name=""PurchaseOrder" & id & ".pdf""", mail)
+        Assert.Equal("1", Db("SELECT count(*) FROM Attachments WHERE EAModule = 'PurchaseOrder' AND EAModuleID = @p0 AND FileName LIKE @p1", id, "%PurchaseOrder" & id & ".pdf"))
+        ' The order page's own E-Mail Supplier button leads to the same form.
+        SetReferer(s, page)
+        html = s.GetPage(page)
+        html = s.PostBack(page, Nothing, "EMailSupplierButton")
+        Assert.EndsWith("EMailSupplier.aspx", s.Url.AbsolutePath)
+        Assert.Equal("sup@i12.test", Field(html, "EMailAddress"))
+    End Sub
+
+    <Fact> Public Sub Job07_OrderPreviewedPagedExportedPrintedAndEMailedToTheSupplier()
+        PreviewPrintMailJob("PurchaseOrder.aspx")
+    End Sub
+
+    <Fact> Public Sub Job12_ServiceRequestOrderPreviewedPagedExportedPrintedAndEMailed()
+        PreviewPrintMailJob("ServiceRequestPurchaseOrder.aspx")
+    End Sub
+
 End Class
