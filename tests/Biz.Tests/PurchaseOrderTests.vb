@@ -92,9 +92,17 @@ Public Class PurchaseOrderTests
     End Function
 
     <Fact> Public Sub Job01_OrderIsCreatedFoundChangedAndDeletedWithItsLines()
+        OrderJob("PurchaseOrder.aspx")
+    End Sub
+
+    <Fact> Public Sub Job12_ServiceRequestOrderIsCreatedFoundChangedAndDeletedWithItsLines()
+        OrderJob("ServiceRequestPurchaseOrder.aspx")
+    End Sub
+
+    ''' <summary>An order of page P created for a supplier with its addresses, found, changed, deleted with its lines.</summary>
+    Private Shared Sub OrderJob(P As String)
         Dim s = Login()
         EnsureCompanies()
-        Dim P = "PurchaseOrder.aspx"
         Dim html = s.GetPage(P)
         ' The attention-to lists follow their company, and an attention-to fills its address.
         html = s.PostBack(P, F("Supplier", OptionValue(html, "Supplier", "I12 Supplier")), Nothing, "Supplier")
@@ -122,13 +130,13 @@ Public Class PurchaseOrderTests
         Assert.Equal("I12 Supplier|i12sup|i12ship|2 Ship St|I12 Ship Co|i12bill|3 Bill Ave",
                      Db("SELECT concat_ws('|', Supplier, SupplierContact, AttentionTo, Address, BillingCompany, BillingContact, BillingAddress) FROM PurchaseOrder WHERE PurchaseOrderID = @p0", id))
         ' Found by the search (supplier) and opened.
-        Dim SP = "PurchaseOrderSearch.aspx"
+        Dim SP = P.Replace(".aspx", "Search.aspx")
         html = s.GetPage(SP)
         html = s.PostBack(SP, F("Supplier", OptionValue(html, "Supplier", "I12 Supplier")), "QuickSearch")
         Dim target = WebSession.LinkTarget(html, id.ToString())
         Assert.NotEqual("", target)
         html = s.PostBack(SP, Nothing, Nothing, target)
-        Assert.EndsWith("PurchaseOrder.aspx", s.Url.AbsolutePath)
+        Assert.EndsWith(P, s.Url.AbsolutePath)
         Assert.Equal(number, Field(html, "PurchaseOrderNumber"))
         ' Changed.
         html = s.PostBack(P, F("POSummary", "Paper and toner"), "SavePurchaseOrder")
@@ -151,10 +159,18 @@ Public Class PurchaseOrderTests
     End Function
 
     <Fact> Public Sub Job02_LineItemsAddedFromCatalogueAndByHandRemovedTotalsFollow()
+        LineItemsJob("PurchaseOrder.aspx")
+    End Sub
+
+    <Fact> Public Sub Job12_ServiceRequestOrderLineItemsAddedFromCatalogueAndByHandRemoved()
+        LineItemsJob("ServiceRequestPurchaseOrder.aspx")
+    End Sub
+
+    Private Shared Sub LineItemsJob(page As String)
         Dim s = Login()
-        Dim id = CreateOrder(s, "PO-L" & Stamp())
-        Dim L = "PurchaseOrderLineItems.aspx"
-        Dim html = s.PostBack("PurchaseOrder.aspx", Nothing, "Schedule")
+        Dim id = CreateOrder(s, "PO-L" & Stamp(), page)
+        Dim L = page.Replace(".aspx", "LineItems.aspx")
+        Dim html = s.PostBack(page, Nothing, "Schedule")
         Assert.EndsWith(L, s.Url.AbsolutePath)
         html = s.PostBack(L, Nothing, "ShowPOLineItems")
         ' By hand, after the mistake of a quantity that is no number.
