@@ -446,4 +446,72 @@ Public Class PurchaseOrderTests
         PreviewPrintMailJob("ServiceRequestPurchaseOrder.aspx")
     End Sub
 
+    ' ---- Rules the jobs rest on ----
+
+    <Fact> Public Sub Rule_OrderNeedsANumberAndAWholeRequisitionID()
+        Dim s = Login()
+        Dim P = "PurchaseOrder.aspx"
+        s.GetPage(P)
+        Dim html = s.PostBack(P, F("PurchaseOrderNumber", "", "POSummary", "No number"), "SavePurchaseOrder")
+        Assert.Equal("Please enter the Purchase Order Number.", Message(html))
+        html = s.PostBack(P, F("PurchaseOrderNumber", "PO-R" & Stamp(), "RequisitionID", "12a"), "SavePurchaseOrder")
+        Assert.Equal("The RequisitionID must be an integer.", Message(html))
+        Assert.Equal("0", Db("SELECT count(*) FROM PurchaseOrder WHERE Summary = 'No number'"))
+    End Sub
+
+    <Fact> Public Sub Rule_DeletingAnOrderRemovesItsLinesAssociationsAndAttachments()
+        Dim s = Login()
+        Dim id = CreateOrder(s, "PO-D" & Stamp())
+        Db("INSERT INTO Association (EAModule, EAModuleID, AssociatedEAModule, AssociatedEAModuleID, Status) VALUES ('Incident', 1, 'PurchaseOrder', @p0, 'Valid') RETURNING 1", id)
+        Db("INSERT INTO Attachments (EAModule, EAModuleID, FileName) VALUES ('PurchaseOrder', @p0, 'x.txt') RETURNING 1", id)
+        Db("INSERT INTO LineItem (PurchaseOrderID, EAModule, ItemNumber) VALUES (@p0, 'PurchaseOrder', 'D1') RETURNING 1", id)
+        s.GetPage("PurchaseOrder.aspx")
+        s.PostBack("PurchaseOrder.aspx", Nothing, "DeletePurchaseOrder")
+        ' No keeps the order.
+        s.PostBack("PurchaseOrder.aspx", Nothing, "No")
+        Assert.Equal("1", Db("SELECT count(*) FROM PurchaseOrder WHERE PurchaseOrderID = @p0", id))
+        s.PostBack("PurchaseOrder.aspx", Nothing, "DeletePurchaseOrder")
+        s.PostBack("PurchaseOrder.aspx", Nothing, "Yes")
+        Assert.Equal("0|0|0|0", Db("SELECT concat_ws('|', (SELECT count(*) FROM PurchaseOrder WHERE PurchaseOrderID = @p0), (SELECT count(*) FROM Association WHERE AssociatedEAModule = 'PurchaseOrder' AND AssociatedEAModuleID = @p0), (SELECT count(*) FROM Attachments WHERE EAModule = 'PurchaseOrder' AND EAModuleID = @p0), (SELECT count(*) FROM LineItem WHERE PurchaseOrderID = @p0))", id))
+    End Sub
+
+    <Fact> Public Sub Rule_AnOrderIsNotAssociatedWithItself()
+        Dim s = Login()
+        Dim id = CreateOrder(s, "PO-I" & Stamp())
+        Dim A = "PurchaseOrderAssociations.aspx"
+        Dim html = s.PostBack("PurchaseOrder.aspx", Nothing, "Associations")
+        html = s.PostBack(A, F("EAModule", "PurchaseOrder"), Nothing, "EAModule")
+        html = s.PostBack(A, F("EAModule", "PurchaseOrder", "SearchCriteria", "PurchaseOrderID = " & id), "Search")
+        html = s.PostBack(A, Nothing, Nothing, Links(html, "Datagrid2").First(Function(l) l(1) = id.ToString())(0))
+        html = s.PostBack(A, F("AssociationType", "Related To", "Status", "Valid"), "AddAssociation")
+        Assert.Equal("You cannot Associate a PurchaseOrder to itself. Please select another Item to Associate.", Message(html))
+        Assert.Equal("0", Db("SELECT count(*) FROM Association WHERE EAModule = 'PurchaseOrder' AND EAModuleID = @p0", id))
+    End Sub
+
+    <Fact> Public Sub Rule_OneRejectedApprovalRejectsTheOrder()
+        Dim s = Login()
+        Dim id = CreateOrder(s, "PO-J" & Stamp())
+        Dim A = "PurchaseOrderApprovals.aspx"
+        s.PostBack("PurchaseOrder.aspx", Nothing, "Approvals")
+        s.PostBack(A, F("Comments", "First", "IndividualApproverRadioButton", "on", "ApproverName", Agent, "ApprovalStatus", "Approved"), "SaveApproval")
+        Assert.Equal("Approved", Db("SELECT ApprovalStatus FROM PurchaseOrder WHERE PurchaseOrderID = @p0", id))
+        s.PostBack(A, Nothing, "ClearApproval")
+        s.PostBack(A, F("Comments", "Second", "IndividualApproverRadioButton", "on", "ApproverName", Agent, "ApprovalStatus", "Rejected"), "SaveApproval")
+        Assert.Equal("2", Db("SELECT count(*) FROM Approval WHERE EAModule = 'PurchaseOrder' AND EAModuleID = @p0", id))
+        Assert.Equal("Rejected", Db("SELECT ApprovalStatus FROM PurchaseOrder WHERE PurchaseOrderID = @p0", id))
+    End Sub
+
+    <Fact> Public Sub Rule_TheCatalogueViewShowsOnlyTheSuppliersItems()
+        Dim s = Login()
+        Dim tag = Stamp()
+        Db("INSERT INTO LineItem (LineItemID, CompanyName, ItemNumber, Status, ItemCost) VALUES (-900000000 - @p0, 'I12 Ship Co', @p1, 'Catalogue', 1) RETURNING 1", CInt(tag.Substring(tag.Length - 6)), "OTHER" & tag)
+        Dim id = CreateOrder(s, "PO-C" & tag)
+        Dim L = "PurchaseOrderLineItems.aspx"
+        s.PostBack("PurchaseOrder.aspx", Nothing, "Schedule")
+        Dim html = s.PostBack(L, F("ItemNumber", "MINE" & tag, "PartNumber", "M", "Status", "Catalogue", "ItemCost", "1", "Description", "Mine"), "AddToCatalogue")
+        html = s.PostBack(L, Nothing, "ShowItemCatalogue")
+        Assert.Contains("MINE" & tag, html)
+        Assert.DoesNotContain("OTHER" & tag, html)
+    End Sub
+
 End Class
