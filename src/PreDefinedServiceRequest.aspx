@@ -1,0 +1,88 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Biz.PreDefinedServiceRequest" %>
+<%@ Register TagPrefix="CR" Namespace="CrystalDecisions.Web" Assembly="Biz" %>
+<html>
+<head>
+  <title>PreDefinedServiceRequest</title>
+  <style type="text/css">div { margin: 2px 0; } .cap { font-size: smaller; color: #555; }</style>
+</head>
+<body>
+  <form id="Form1" method="post" runat="server">
+    <div><asp:Label ID="SummaryLabel" runat="server" /></div>
+    <div><asp:TextBox ID="IncidentID" runat="server" /></div>
+    <div><asp:Label ID="IncidentIDLabel" runat="server" Text="Incident ID" /></div>
+    <div><asp:DropDownList ID="Priority" runat="server" /></div>
+    <div><asp:DropDownList ID="Status" runat="server" /></div>
+    <div><asp:Label ID="StatusLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="SLA" runat="server" /></div>
+    <div><asp:Label ID="SLALabel" runat="server" /></div>
+    <div><asp:DropDownList ID="Product" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="ProductLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="Version" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="VersionLabel" runat="server" /></div>
+    <div><asp:DropDownList ID="Platform" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="Platformlabel" runat="server" /></div>
+    <div><asp:DropDownList ID="Database" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="DatabaseLabel" runat="server" /></div>
+    <div><asp:Label ID="ResolutionLabel" runat="server" Text="Resolution" /></div>
+    <div><asp:Label ID="CauseTypeLabel" runat="server" Text="Cause Type" /></div>
+    <div><asp:Label ID="IncidentDescriptionLabel" runat="server" /></div>
+    <div><asp:Label ID="Categorizationlabel" runat="server" /></div>
+    <div><asp:TextBox ID="Summary" runat="server" /></div>
+    <div><asp:TextBox ID="Resolution" runat="server" /></div>
+    <div><asp:DropDownList ID="AssignedTo" runat="server" /></div>
+    <div><asp:Label ID="AssignedToLabel" runat="server" /></div>
+    <div><span class="cap">AssignedToGroup</span> <asp:DropDownList ID="AssignedToGroup" runat="server" AutoPostBack="True" /></div>
+    <div><asp:TextBox ID="Submitter" runat="server" /></div>
+    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /></div>
+    <div><asp:Button ID="DeleteIncident" runat="server" Text="DeleteIncident" /></div>
+    <div><asp:Button ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
+    <div><asp:Button ID="SaveIncident" runat="server" Text="SaveIncident" /></div>
+    <div><asp:Label ID="Assign" runat="server" /></div>
+    <div><asp:Button ID="YesDeleteIncidentButton" runat="server" Text="YesDeleteIncidentButton" /></div>
+    <div><asp:Button ID="NoDeleteIncidentButton" runat="server" Text="NoDeleteIncidentButton" /></div>
+    <div><asp:Button ID="YesButton" runat="server" Text="YesButton" /></div>
+    <div><asp:Button ID="NoButton" runat="server" Text="NoButton" /></div>
+    <div><asp:Label ID="Assignmentlabel" runat="server" /></div>
+    <div><span class="cap">Attachments</span> <asp:ListBox ID="Attachments" runat="server" /></div>
+    <div><asp:Label ID="AssetsDropDownListLabel" runat="server" Text="Assets Drop Down List" /></div>
+    <div><span class="cap">StartDate</span> <asp:TextBox ID="StartDate" runat="server" /></div>
+    <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
+    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
+    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
+    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
+    <div><asp:Label ID="IncidentLabel" runat="server" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><CR:CrystalReportViewer ID="CrystalReportViewer1" runat="server" /></div>
+    <div><asp:Label ID="Label1" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:ImageButton ID="KnowledgeImage" runat="server" AlternateText="KnowledgeImage" /></div>
+    <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
+    <div><asp:ImageButton ID="SearchSimilarImageButton1" runat="server" AlternateText="SearchSimilarImageButton1" /></div>
+    <div><asp:Button ID="SearchSimilarProblems" runat="server" Text="SearchSimilarProblems" /></div>
+    <div><asp:Label ID="Label2" runat="server" /></div>
+    <div><span class="cap">StatusReason</span> <asp:TextBox ID="StatusReason" runat="server" /></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="True"></asp:DataGrid></div>
+    <div><asp:TextBox ID="RequestField" runat="server" /></div>
+    <div><asp:TextBox ID="RequestFieldValue" runat="server" /></div>
+    <div><asp:Label ID="RequestFieldLabel" runat="server" Text="Request Field" /></div>
+    <div><asp:Label ID="RequestFieldValueLabel" runat="server" Text="Request Field Value" /></div>
+    <div><asp:Button ID="SaveAttribute" runat="server" Text="SaveAttribute" /></div>
+    <div><asp:Button ID="DeleteAttribute" runat="server" Text="DeleteAttribute" /></div>
+    <div><asp:Button ID="No" runat="server" Text="No" /></div>
+    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:Label ID="PriorityLabel" runat="server" /></div>
+    <div><asp:Label ID="PreDefinedServiceRequestlabel" runat="server" /></div>
+    <div><asp:Label ID="RequestFieldsHeaderLabel" runat="server" Text="Request Fields Header" /></div>
+    <div><asp:Button ID="Incident" runat="server" Text="Incident" /></div>
+    <div><asp:Button ID="PreDefinedServiceRequestSearchButton" runat="server" Text="PreDefinedServiceRequestSearchButton" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><span class="cap">RequestType</span> <asp:RadioButtonList ID="RequestType" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="Label3" runat="server" /></div>
+    <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
+  </form>
+</body>
+</html>

@@ -1,0 +1,45 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Biz.SelectServiceRequest" %>
+<html>
+<head>
+  <title>SelectServiceRequest</title>
+  <style type="text/css">div { margin: 2px 0; } .cap { font-size: smaller; color: #555; }</style>
+</head>
+<body>
+  <form id="Form1" method="post" runat="server">
+    <div><asp:TextBox ID="Status" runat="server" /></div>
+    <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /></div>
+    <div><asp:Button ID="QuickSearch" runat="server" Text="QuickSearch" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Button ID="Incident" runat="server" Text="Incident" /></div>
+    <div><asp:Label ID="QuickSearchLabel" runat="server" Text="Quick Search" /></div>
+    <div><asp:Button ID="ClearButton" runat="server" Text="ClearButton" /></div>
+    <div><asp:Label ID="PageLabel1" runat="server" /></div>
+    <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="C1" OnSortCommand="SortResults" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
+    <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
+    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
+    <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:Button ID="Worklog" runat="server" Text="Worklog" /></div>
+    <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
+    <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
+    <div><asp:LinkButton ID="Knowledgebase" runat="server" Text="Knowledgebase" /></div>
+    <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="DeletePreSavedCriteria" /></div>
+    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="IncidentAssociations" runat="server" Text="IncidentAssociations" /></div>
+    <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
+    <div><asp:Button ID="ServiceConsole" runat="server" Text="ServiceConsole" /></div>
+    <div><asp:Button ID="ServiceRequestButton" runat="server" Text="ServiceRequestButton" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:Button ID="No" runat="server" Text="No" /></div>
+    <div><asp:Panel ID="Panel103" runat="server"></asp:Panel></div>
+  </form>
+</body>
+</html>
