@@ -65,7 +65,7 @@
     <div><asp:Button ID="SearchSimilarProblems" runat="server" Text="SearchSimilarProblems" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
     <div><span class="cap">StatusReason</span> <asp:TextBox ID="StatusReason" runat="server" /></div>
-    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="True"></asp:DataGrid></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AutoGenerateColumns="False" DataKeyField="AttributeID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:TextBox ID="RequestField" runat="server" /></div>
     <div><asp:TextBox ID="RequestFieldValue" runat="server" /></div>
     <div><asp:Label ID="RequestFieldLabel" runat="server" Text="Request Field" /></div>
@@ -80,7 +80,7 @@
     <div><asp:Button ID="Incident" runat="server" Text="Incident" /></div>
     <div><asp:Button ID="PreDefinedServiceRequestSearchButton" runat="server" Text="PreDefinedServiceRequestSearchButton" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><span class="cap">RequestType</span> <asp:RadioButtonList ID="RequestType" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">RequestType</span> <asp:RadioButtonList ID="RequestType" runat="server" AutoPostBack="True" RepeatDirection="Horizontal"><asp:ListItem Value="Incident" Selected="True">Incident Request</asp:ListItem><asp:ListItem Value="Change">Change Request</asp:ListItem><asp:ListItem Value="Requisition">Requisition Request</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
   </form>

@@ -98,7 +98,7 @@
     <div><asp:ImageButton ID="SearchSimilarImageButton1" runat="server" AlternateText="SearchSimilarImageButton1" /></div>
     <div><asp:Button ID="SearchSimilarProblems" runat="server" Text="SearchSimilarProblems" /></div>
     <div><asp:TextBox ID="StatusReason" runat="server" /></div>
-    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="Attribute" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="AttributeID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Button ID="NextButton" runat="server" Text="NextButton" /></div>
     <div><asp:TextBox ID="RequestField" runat="server" /></div>
     <div><asp:TextBox ID="RequestFieldValue" runat="server" /></div>
@@ -119,7 +119,7 @@
     <div><asp:TextBox ID="LDAPDepartment" runat="server" /></div>
     <div><asp:Label ID="LDAPDepartmentLabel" runat="server" Text="LDAP Department" /></div>
     <div><asp:Label ID="DurationLabel" runat="server" Text="Duration" /></div>
-    <div><asp:RadioButtonList ID="RequestType" runat="server" AutoPostBack="True" /></div>
+    <div><asp:RadioButtonList ID="RequestType" runat="server" AutoPostBack="True" RepeatDirection="Horizontal"><asp:ListItem Value="Incident" Selected="True">Incident Request</asp:ListItem><asp:ListItem Value="Change">Change Request</asp:ListItem><asp:ListItem Value="Requisition">Requisition Request</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:TextBox ID="BusinessUnit" runat="server" /></div>
     <div><asp:Label ID="BusinessUnitLabel" runat="server" Text="Business Unit" /></div>
     <div><asp:TextBox ID="Organization" runat="server" /></div>

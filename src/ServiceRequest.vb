@@ -12,7 +12,7 @@ Partial Public Class ServiceRequest
 	Inherits System.Web.UI.Page
 
 
-	Private Sub FinishRequest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FinishRequest.Click
+	Private Sub FinishRequest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FinishRequest.Click, SaveIncident.Click
 		If Session("Tracing") = "False" Then On Error GoTo ErrorCatch
 
 		If Not IsNothing(Session("LCID")) Then
