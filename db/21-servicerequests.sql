@@ -61,3 +61,16 @@ ALTER TABLE RequisitionWorkLog
   ADD COLUMN IF NOT EXISTS Submitter varchar(100),
   ADD COLUMN IF NOT EXISTS LastModifiedBy varchar(100),
   ADD COLUMN IF NOT EXISTS LastModifiedDate timestamp;
+
+-- A group for requesters (contacts who file service requests): members may read, create and modify
+-- incident, change and requisition requests. The administrator adds contacts to it on the Groups page.
+INSERT INTO Groups (GroupName, GroupComment, GroupStatus, Manager, GroupLead, CreateDate, Submitter)
+SELECT 'Service Requesters', 'Contacts who file service requests', 'Active', 'admin', 'admin', now(), 'admin'
+WHERE NOT EXISTS (SELECT 1 FROM Groups WHERE GroupName = 'Service Requesters');
+
+INSERT INTO GroupPermissions (GroupID, PermissionType, EAModule)
+SELECT g.GroupID, p.PermissionType, m.EAModule
+FROM Groups g, (VALUES ('Read'), ('Create'), ('Modify')) AS p(PermissionType),
+     (VALUES ('Incident'), ('Change'), ('Requisition')) AS m(EAModule)
+WHERE g.GroupName = 'Service Requesters'
+ON CONFLICT DO NOTHING;

@@ -354,7 +354,7 @@ Partial Public Class PreDefinedServiceRequestSearch
         End If
         SetLoginView()
 
-        If Page.IsPostBack = False Then
+        If Page.IsPostBack = False And IsNothing(Request.UrlReferrer) = False Then
             Session.Remove("LastPage")
             Session.Add("LastPage", Request.UrlReferrer.ToString())
         End If

@@ -15,7 +15,7 @@
     <div><asp:Button ID="ClearButton" runat="server" Text="ClearButton" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
-    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="C1" OnSortCommand="SortResults" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="C2" OnSortCommand="SortResults" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
     <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>

@@ -51,7 +51,7 @@ Public Class SelectServiceRequest
 
         ' The referrer is captured only on the first GET, so postbacks to this page don't
         ' overwrite it with this page's own URL.
-        If Not (Page.IsPostBack) Then
+        If Not (Page.IsPostBack) And IsNothing(Request.UrlReferrer) = False Then
             Session.Remove("LastPage")
             Session.Add("LastPage", Request.UrlReferrer.ToString)
         End If

@@ -41,7 +41,11 @@ Partial Public Class ServiceRequest
             If StillLoggedIn() = False Then Response.Redirect("Login.aspx")
         End If
         ErrorMessage.Text = ""
-        If Page.IsPostBack Then Exit Sub
+        If Page.IsPostBack Then
+            ' The custom-field grid builds its columns in code, so it is bound again for its events.
+            BindData()
+            Exit Sub
+        End If
 
         Dim RequestKey As Object = Session("RecordLockServiceRequestIDTryAndGetLock")
         Dim RequestTypeText As Object = Session("RecordLockPreDefinedServiceRequestType")
@@ -50,7 +54,6 @@ Partial Public Class ServiceRequest
         Dim TemplateKey As Object = Session("PreDefinedServiceRequestID")
         If IsNothing(RequestKey) Then RequestKey = Session("RecordLockServiceRequestID")
         If IsNothing(RequestTypeText) Then RequestTypeText = "Incident Request"
-
         LoadLists()
         ClearIncident()
         Session.Remove("RecordLockPreDefinedServiceRequestType")
@@ -70,10 +73,9 @@ Partial Public Class ServiceRequest
             Session.Add("PreDefinedServiceRequestID", RequestKey)
             Dim EAModule As String = Replace(RequestTypeText, " Request", "")
             Dim oBiz As Object = CreateObject("EasyAccess.biz")
-            oBiz.EADelete("Attribute", "EAModule = '" & EAModule & "' and EAModuleID = 0 and AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            ClearDirtyData()  ' drops this user's unsaved custom fields (EAModuleID 0)
             oBiz.EASQL("Insert into Attribute (EAModule, EAModuleID, AgentID, Attribute, AttributeValue, Submitter, CreateDate) select EAModule, 0, '" & Replace(Session("LoginID"), "'", "''") & "', Attribute, AttributeValue, '" & Replace(Session("LoginID"), "'", "''") & "', getdate() from Attribute where EAModule = '" & EAModule & "' and EAModuleID = " & CLng(RequestKey) & " order by AttributeID", Session("LoginType"), Session("LoginID"), Session.SessionID)
             oBiz = Nothing
-            ClearDirtyData()
             Highlighted = 0
         ElseIf IsNumeric(RequestKey) AndAlso CLng(RequestKey) > 0 Then
             LoadServiceRequest(RequestKey, RequestTypeText)
@@ -145,8 +147,10 @@ ErrorHandler:
             RS.MoveNext()
         Loop
         RS.Close()
-        If ContactID.Items.Count < 1 Then ContactID.Items.Add(" ")
-        If CauseType.Items.Count < 1 Then CauseType.Items.Add(" ")
+        ' ClearIncident writes the first item of these lists.
+        For Each List As ListControl In New ListControl() {ContactID, CauseType, CompanyDropDownList, SLA}
+            If List.Items.Count < 1 Then List.Items.Add(" ")
+        Next
         oBiz = Nothing
     End Sub
 
