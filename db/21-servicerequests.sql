@@ -30,6 +30,7 @@ ALTER TABLE Requisition
   ADD COLUMN IF NOT EXISTS BusinessUnit varchar(255),
   ADD COLUMN IF NOT EXISTS Department varchar(255),
   ADD COLUMN IF NOT EXISTS ResolutionSummary text,
+  ADD COLUMN IF NOT EXISTS StatusReason varchar(255),
   ADD COLUMN IF NOT EXISTS ResolutionDate timestamp,
   ADD COLUMN IF NOT EXISTS Inbound varchar(50),
   ADD COLUMN IF NOT EXISTS ApprovalStatus varchar(50),

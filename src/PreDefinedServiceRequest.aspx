@@ -34,14 +34,14 @@
     <div><span class="cap">AssignedToGroup</span> <asp:DropDownList ID="AssignedToGroup" runat="server" AutoPostBack="True" /></div>
     <div><asp:TextBox ID="Submitter" runat="server" /></div>
     <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /></div>
-    <div><asp:Button ID="DeleteIncident" runat="server" Text="DeleteIncident" /></div>
+    <div><asp:Button ID="DeleteIncident" runat="server" Text="Delete" /></div>
     <div><asp:Button ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
     <div><asp:Button ID="SaveIncident" runat="server" Text="SaveIncident" /></div>
     <div><asp:Label ID="Assign" runat="server" /></div>
     <div><asp:Button ID="YesDeleteIncidentButton" runat="server" Text="YesDeleteIncidentButton" /></div>
     <div><asp:Button ID="NoDeleteIncidentButton" runat="server" Text="NoDeleteIncidentButton" /></div>
-    <div><asp:Button ID="YesButton" runat="server" Text="YesButton" /></div>
-    <div><asp:Button ID="NoButton" runat="server" Text="NoButton" /></div>
+    <div><asp:Button ID="YesButton" runat="server" Text="Yes" Enabled="False" /></div>
+    <div><asp:Button ID="NoButton" runat="server" Text="No" Enabled="False" /></div>
     <div><asp:Label ID="Assignmentlabel" runat="server" /></div>
     <div><span class="cap">Attachments</span> <asp:ListBox ID="Attachments" runat="server" /></div>
     <div><asp:Label ID="AssetsDropDownListLabel" runat="server" Text="Assets Drop Down List" /></div>
