@@ -86,7 +86,7 @@ Partial Public Class ServiceRequest
       If Not IsNothing(Session("HighlightedServiceRequestAttributeID")) Then
          ' The stored value is the grid's zero-based SelectedIndex, so 3 selects index 2 and
          ' stores 2; 1 or less wraps to the last row.
-         If Session("HighlightedServiceRequestAttributeID") > 1 Then
+         If Session("HighlightedServiceRequestAttributeID") > 0 Then
             ' SELECT THE CURRENT ROW WHICH IS (A CALLED PARAMETER MINUS 1)
             DataGrid1.SelectedIndex = Session("HighlightedServiceRequestAttributeID") - 1
             DataGrid1.SelectedItem.BackColor = Drawing.Color.LightSteelBlue

@@ -1,0 +1,111 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+''' <summary>Service requests: templates, the request form, the console, search, worklog and attachments.</summary>
+Public Class ServiceRequestTests
+    Private Shared Function Fields(ParamArray pairs() As String) As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For i = 0 To pairs.Length - 1 Step 2 : d(pairs(i)) = pairs(i + 1) : Next
+        Return d
+    End Function
+
+    Private Shared Function Admin() As WebSession
+        Dim s As New WebSession()
+        s.Login("admin", "admin")
+        Return s
+    End Function
+
+    ''' <summary>A new contact in the Service Requesters group, signed in (lands on the service request console).</summary>
+    Private Shared Function NewContact(ByRef id As String) As WebSession
+        id = "src" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        WebSession.DbScalar("insert into Contact (ContactID, ContactPassword, FirstName, LastName, EMail, Phone, CompanyName) values (@p0, 'pw', 'Pat', 'Requester', 'pat@example.test', '555-0111', 'Acme')", id)
+        WebSession.DbScalar("insert into GroupMembers (GroupID, AgentID) select GroupID, @p0 from Groups where GroupName = 'Service Requesters'", id)
+        Dim s As New WebSession()
+        s.Login(id, "pw")
+        Return s
+    End Function
+
+    ''' <summary>Makes a template of the given type ("Incident", "Change", "Requisition") with custom fields; returns its (negative) ID.</summary>
+    Private Shared Function MakeTemplate(s As WebSession, type As String, summary As String, ParamArray customFields() As String) As Integer
+        s.GetPage("PreDefinedServiceRequest.aspx")
+        s.PostBack("PreDefinedServiceRequest.aspx", Nothing, "StartNewIncident")
+        If type <> "Incident" Then
+            s.PostBack("PreDefinedServiceRequest.aspx", Fields("RequestType", type), Nothing, "RequestType$" & If(type = "Change", "1", "2"))
+        End If
+        s.PostBack("PreDefinedServiceRequest.aspx", Fields("Summary", summary), "SaveIncident")
+        For i = 0 To customFields.Length - 1 Step 2
+            s.PostBack("PreDefinedServiceRequest.aspx", Fields("RequestField", customFields(i), "RequestFieldValue", customFields(i + 1)), "SaveAttribute")
+        Next
+        Return CInt(WebSession.DbScalar("select " & type & "ID from " & type & " where Summary = @p0 and " & type & "ID < 0", summary))
+    End Function
+
+    Private Shared Function CustomFieldCount(type As String, id As Integer) As Long
+        Return CLng(WebSession.DbScalar("select count(*) from Attribute where EAModule = @p0 and EAModuleID = @p1", type, id))
+    End Function
+
+    <Fact> Public Sub TemplatesAreMadeFoundAndDeleted()
+        Dim s = Admin()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim incident = MakeTemplate(s, "Incident", "New laptop " & tag, "Laptop model", "", "Docking station", "No")
+        Dim change = MakeTemplate(s, "Change", "Firewall rule " & tag, "Port", "")
+        Dim requisition = MakeTemplate(s, "Requisition", "Office chair " & tag)
+        Assert.True(incident < 0 And change < 0 And requisition < 0)
+        Assert.Equal("ServiceRequest", CStr(WebSession.DbScalar("select Inbound from Incident where IncidentID = @p0", incident)))
+        Assert.Equal(2L, CustomFieldCount("Incident", incident))
+        Assert.Equal(1L, CustomFieldCount("Change", change))
+
+        ' A custom field needs a name.
+        Dim html = s.PostBack("PreDefinedServiceRequest.aspx", Fields("RequestField", "", "RequestFieldValue", "x"), "SaveAttribute")
+        Assert.Contains("Please specify a Service Request field.", html)
+
+        ' The template search: a mistaken ID is refused, the right one finds the template.
+        s.GetPage("PreDefinedServiceRequestSearch.aspx")
+        html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Fields("IncidentID", "abc"), "QuickSearch")
+        Assert.Contains("The IncidentID must be Numeric.", html)
+        html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Fields("IncidentID", CStr(-incident)), "QuickSearch")
+        Assert.Contains("Displaying 1-1 of 1", html)
+        html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Nothing, Nothing, WebSession.LinkTarget(html, CStr(incident)))
+        Assert.EndsWith("/PreDefinedServiceRequest.aspx", s.Url.AbsolutePath)
+        Assert.Contains("New laptop " & tag, html)
+
+        ' Deleted after the confirmation.
+        s.PostBack("PreDefinedServiceRequest.aspx", Nothing, "DeleteIncident")
+        s.PostBack("PreDefinedServiceRequest.aspx", Nothing, "YesButton")
+        Assert.Equal(0L, CLng(WebSession.DbScalar("select count(*) from Incident where IncidentID = @p0", incident)))
+        Assert.Equal(0L, CustomFieldCount("Incident", incident))
+    End Sub
+
+    <Fact> Public Sub AContactFilesARequestFromATemplate()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        MakeTemplate(Admin(), "Incident", "Laptop request " & tag, "Laptop model", "", "Docking station", "No")
+        Dim id As String = Nothing
+        Dim c = NewContact(id)
+        Assert.EndsWith("/ServiceRequestConsole.aspx", c.Url.AbsolutePath)
+
+        Dim html = c.GetPage("SelectServiceRequest.aspx")
+        Assert.Contains("Laptop request " & tag, html)
+        Dim row = Regex.Match(html, "<tr[^>]*>(?:(?!</tr>).)*Laptop request " & tag, RegexOptions.Singleline).Value
+        Dim target = Regex.Match(row, "__doPostBack\(&#39;([^&]+)&#39;").Groups(1).Value
+        html = c.PostBack("SelectServiceRequest.aspx", Nothing, Nothing, target)
+        Assert.EndsWith("/ServiceRequest.aspx", c.Url.AbsolutePath)
+        Assert.Contains("value=""Laptop model""", html)
+
+        ' First field over Next, second over Previous; a field left empty is refused at submit.
+        c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "ThinkPad"), "NextButton")
+        c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", ""), "PreviousButton")
+        html = c.PostBack("ServiceRequest.aspx", Nothing, "FinishRequest")
+        Assert.Contains("Please enter a value for each Request Field.", html)
+        html = c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "ThinkPad"), "NextButton")
+        html = c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "Yes"), "FinishRequest")
+        Assert.Contains("Your Service Request has been submitted", html)
+
+        Dim incident = CInt(WebSession.DbScalar("select max(IncidentID) from Incident where ContactID = @p0", id))
+        Assert.Equal("Laptop request " & tag, CStr(WebSession.DbScalar("select Summary from Incident where IncidentID = @p0", incident)))
+        Assert.Equal("ThinkPad", CStr(WebSession.DbScalar("select AttributeValue from Attribute where EAModule = 'Incident' and EAModuleID = @p0 and Attribute = 'Laptop model'", incident)))
+        Assert.Equal("Yes", CStr(WebSession.DbScalar("select AttributeValue from Attribute where EAModule = 'Incident' and EAModuleID = @p0 and Attribute = 'Docking station'", incident)))
+
+        ' The console lists it among my requests.
+        html = c.GetPage("ServiceRequestConsole.aspx")
+        Assert.Contains("Laptop request " & tag, html)
+    End Sub
+End Class
