@@ -379,7 +379,11 @@ Partial Public Class ServiceRequest
             objADO = Nothing
         End If
 
+        Dim wkSourceID As Object = Session("PreDefinedServiceRequestID") ' ClearDirtyData drops these keys; the copy's custom fields and the reload need them
         ClearDirtyData()
+        Session("PreDefinedServiceRequestID") = wkSourceID
+        Session("RecordLockServiceRequestID") = numIncidents
+        Session("RecordLockServiceRequestIDTryAndGetLock") = numIncidents
 
         SaveIncident.Text = Application(Session("Language") & " Modify Request")
         'enable the Tabs
