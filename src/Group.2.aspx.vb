@@ -100,7 +100,7 @@ Partial Public Class Group
             If rcdSet.EOF Then
                 rcdSet.Close()
                 obj = Nothing
-                Exit Sub
+                GoTo NoContacts ' no contacts yet: go on filling the form
             End If
             rcdSet.MoveFirst()
             While Not rcdSet.EOF
@@ -109,6 +109,7 @@ Partial Public Class Group
             End While
             rcdSet.Close()
             obj = Nothing
+NoContacts:
         End If
 
         If GroupStatus.Items.Count < 1 Then

@@ -1,0 +1,360 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+''' <summary>Problems and known errors (issue 7): one test a job of the issue, then the rules they rest on.</summary>
+Public Class ProblemTests
+
+    Private Shared Function F(ParamArray pairs() As String) As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For i = 0 To pairs.Length - 2 Step 2 : d(pairs(i)) = pairs(i + 1) : Next
+        Return d
+    End Function
+
+    Private Shared Function Message(html As String) As String
+        Return Regex.Match(html, "MsgBox\s*""\s*([^""]*)").Groups(1).Value.Trim()
+    End Function
+
+    Private Shared Function Login() As WebSession
+        Dim s As New WebSession()
+        ' A browser sends the page it came from; the search pages keep Request.UrlReferrer on first load.
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        client.DefaultRequestHeaders.Referrer = New Uri(WebSession.BaseUrl & "Console.aspx")
+        s.Login("admin", "admin")
+        Return s
+    End Function
+
+    Private Shared Function Stamp() As String
+        Return DateTime.Now.Ticks.ToString().Substring(8)
+    End Function
+
+    Private Shared Function Db(sql As String, ParamArray args() As Object) As String
+        Return Convert.ToString(WebSession.DbScalar(sql, args))
+    End Function
+
+    ''' <summary>A new problem through the page: reproducible, categorised, assigned; its ID.</summary>
+    Private Shared Function CreateProblem(s As WebSession, summary As String) As Integer
+        s.GetPage("Problem.aspx")
+        s.PostBack("Problem.aspx", F(), "StartNewProblem")
+        s.PostBack("Problem.aspx", F("YesReproduce", "on"), Nothing, "YesReproduce")
+        s.PostBack("Problem.aspx", F("Product", "Printer"), Nothing, "Product")
+        s.PostBack("Problem.aspx", F("Version", "LaserJet 4"), Nothing, "Version")
+        s.PostBack("Problem.aspx", F("AssignedToGroup", "Administrators"), Nothing, "AssignedToGroup")
+        Dim html = s.PostBack("Problem.aspx", F("FirstName", "Pat", "LastName", "Tester", "Phone", "555-1234", "Status", "New",
+                                               "Priority", "3", "Summary", summary, "AssignedTo", "admin"), "SaveIncident")
+        Return CInt(Db("SELECT max(ProblemID) FROM Problem WHERE Summary = @p0", summary))
+    End Function
+
+    ''' <summary>Finds problems through the problem search (advanced criteria) and opens the first row.</summary>
+    Private Shared Function SearchAndOpenProblem(s As WebSession, criteria As String) As String
+        s.GetPage("ProblemSearch.aspx")
+        Dim html = s.PostBack("ProblemSearch.aspx", F("AdvancedSearchCriteria", criteria), "QuickSearch")
+        For i = 1 To 2 ' a first click on results older than the last save refreshes them
+            html = s.PostBack("ProblemSearch.aspx", Nothing, Nothing, "DataGrid1$ctl02$ctl00")
+            If s.Url.AbsolutePath.EndsWith("Problem.aspx") Then Exit For
+        Next
+        Return html
+    End Function
+
+    <Fact> Public Sub Job01_ProblemIsCreatedReproducibleCategorisedAssigned()
+        Dim s = Login()
+        s.GetPage("Problem.aspx")
+        Dim html = s.PostBack("Problem.aspx", F("FirstName", "Pat", "LastName", "Tester", "Phone", "555", "Status", "New", "Priority", "3", "Summary", ""), "SaveIncident")
+        Assert.Equal("Please enter a Summary.", Message(html))
+        Dim summary = "Printer jams " & Stamp()
+        Dim id = CreateProblem(s, summary)
+        Assert.True(id > 0)
+        Assert.Equal("True", Db("SELECT Reproducible FROM Problem WHERE ProblemID = @p0", id))
+        Assert.Equal("Printer", Db("SELECT Tier1 FROM Problem WHERE ProblemID = @p0", id))
+        Assert.Equal("LaserJet 4", Db("SELECT Tier2 FROM Problem WHERE ProblemID = @p0", id))
+        Assert.Equal("Administrators", Db("SELECT AssignedToGroup FROM Problem WHERE ProblemID = @p0", id))
+        Assert.Equal("admin", Db("SELECT AssignedTo FROM Problem WHERE ProblemID = @p0", id))
+    End Sub
+
+
+    <Fact> Public Sub Job02_ProblemIsFoundChangedPrintedAndDeletedAfterYes()
+        Dim s = Login()
+        Dim summary = "Scanner fails " & Stamp()
+        Dim id = CreateProblem(s, summary)
+        s.GetPage("ProblemSearch.aspx")
+        Dim html = s.PostBack("ProblemSearch.aspx", F("SDate", "not a date"), "QuickSearch")
+        Assert.Contains("The Start Date is not a correct Date / Time format", Message(html))
+        html = SearchAndOpenProblem(s, "Summary = '" & summary & "'")
+        Assert.Contains("Problem " & id, html)
+        html = s.PostBack("Problem.aspx", F("Sequence", "1.5"), "SaveIncident")
+        Assert.Contains("Sequence", Message(html))
+        s.PostBack("Problem.aspx", F("Sequence", "", "Summary", summary & " changed", "Status", "Open"), "SaveIncident")
+        Assert.Equal(summary & " changed|Open", Db("SELECT Summary || '|' || Status FROM Problem WHERE ProblemID = @p0", id))
+        html = s.PostBack("Problem.aspx", Nothing, "PrintIncident")
+        Assert.StartsWith("%PDF", html)
+        s.GetPage("Problem.aspx")
+        s.PostBack("Problem.aspx", Nothing, "DeleteIncident")
+        s.PostBack("Problem.aspx", Nothing, "NoButton")
+        Assert.Equal("1", Db("SELECT count(*) FROM Problem WHERE ProblemID = @p0", id))
+        s.PostBack("Problem.aspx", Nothing, "DeleteIncident")
+        s.PostBack("Problem.aspx", Nothing, "YesButton")
+        Assert.Equal("0", Db("SELECT count(*) FROM Problem WHERE ProblemID = @p0", id))
+    End Sub
+
+
+    <Fact> Public Sub Job03_KnownErrorFromProblemFoundBySavedCriterionChangedPrintedDeleted()
+        Dim s = Login()
+        Dim summary = "Toner smears " & Stamp()
+        Dim pid = CreateProblem(s, summary)
+        s.GetPage("Problem.aspx")
+        Dim html = s.PostBack("Problem.aspx", Nothing, "CreateKnownError")
+        Dim keid = CInt(Db("SELECT KnownErrorID FROM Problem WHERE ProblemID = @p0", pid))
+        Assert.Equal(summary, Db("SELECT Summary FROM KnownError WHERE KnownErrorID = @p0", keid))
+        s.GetPage("KnownErrorSearch.aspx")
+        html = s.PostBack("KnownErrorSearch.aspx", F("AdvancedSearchCriteria", "Summry = 1"), "SaveCriteria")
+        Assert.Contains("The Advanced Search Criteria is invalid", Message(html))
+        Dim criterion = "Summary = '" & summary & "'"
+        s.PostBack("KnownErrorSearch.aspx", F("AdvancedSearchCriteria", criterion), "SaveCriteria")
+        Assert.Equal("1", Db("SELECT count(*) FROM SearchCriteria WHERE EAModule = 'KnownError' AND Criteria = @p0", criterion))
+        s.PostBack("KnownErrorSearch.aspx", Nothing, "ClearButton")
+        html = s.PostBack("KnownErrorSearch.aspx", F("PreSavedCriteria", criterion), "QuickSearch")
+        Assert.Contains("Displaying 1-1 of 1", html)
+        For i = 1 To 2
+            html = s.PostBack("KnownErrorSearch.aspx", Nothing, Nothing, "DataGrid1$ctl02$ctl00")
+            If s.Url.AbsolutePath.EndsWith("KnownError.aspx") Then Exit For
+        Next
+        Assert.EndsWith("KnownError.aspx", s.Url.AbsolutePath)
+        html = s.PostBack("KnownError.aspx", F("Summary", ""), "SaveIncident")
+        Assert.Equal("Please enter a Summary.", Message(html))
+        s.PostBack("KnownError.aspx", F("Summary", summary & " changed", "Status", "Open"), "SaveIncident")
+        Assert.Equal(summary & " changed|Open", Db("SELECT Summary || '|' || Status FROM KnownError WHERE KnownErrorID = @p0", keid))
+        html = s.PostBack("KnownError.aspx", Nothing, "PrintIncident")
+        Assert.StartsWith("%PDF", html)
+        s.GetPage("KnownError.aspx")
+        s.PostBack("KnownError.aspx", Nothing, "DeleteIncident")
+        s.PostBack("KnownError.aspx", Nothing, "NoButton")
+        Assert.Equal("1", Db("SELECT count(*) FROM KnownError WHERE KnownErrorID = @p0", keid))
+        s.PostBack("KnownError.aspx", Nothing, "DeleteIncident")
+        s.PostBack("KnownError.aspx", Nothing, "YesButton")
+        Assert.Equal("0", Db("SELECT count(*) FROM KnownError WHERE KnownErrorID = @p0", keid))
+    End Sub
+
+
+    ''' <summary>A known error created from a new problem, opened; its ID.</summary>
+    Private Shared Function CreateKnownError(s As WebSession, summary As String) As Integer
+        Dim pid = CreateProblem(s, summary)
+        s.GetPage("Problem.aspx")
+        s.PostBack("Problem.aspx", Nothing, "CreateKnownError")
+        s.PostBack("Problem.aspx", Nothing, "CreateKnownError")
+        Return CInt(Db("SELECT KnownErrorID FROM Problem WHERE ProblemID = @p0", pid))
+    End Function
+
+    <Fact> Public Sub Job04_IncidentRelatedToProblemIsResolvedWithIt()
+        Dim s = Login()
+        Dim pid = CreateProblem(s, "Paper feed " & Stamp())
+        Dim iid = CInt(Db("INSERT INTO Incident (Summary, Status, Priority, StartDate, AssignedTo) VALUES ('Paper feed stuck', 'Open', 3, localtimestamp - interval '1 hour', 'admin') RETURNING IncidentID"))
+        s.GetPage("ProblemAssociations.aspx")
+        s.PostBack("ProblemAssociations.aspx", F("AssociatedEAModule", "Incident", "AssociatedID", iid.ToString(), "EAModuleID", iid.ToString(),
+                                                 "AssociationType", "Related To", "Status", "Valid"), "AddAssociation")
+        Assert.Equal("1", Db("SELECT count(*) FROM Association WHERE EAModule = 'Problem' AND EAModuleID = @p0 AND AssociatedEAModule = 'Incident' AND AssociatedEAModuleID = @p1", pid, iid))
+        s.GetPage("Problem.aspx")
+        Dim html = s.PostBack("Problem.aspx", Nothing, "ResolveRelatedIncidents")
+        Assert.Equal("1 of 1 Related Incidents have been Resolved.", Message(html))
+        Assert.Equal("Resolved", Db("SELECT Status FROM Incident WHERE IncidentID = @p0", iid))
+        Assert.Equal("1", Db("SELECT count(*) FROM IncidentWorkLog WHERE IncidentID = @p0", iid))
+    End Sub
+
+    <Theory>
+    <InlineData("Problem")>
+    <InlineData("KnownError")>
+    Public Sub Job05_AssociationAddedOpenedDeleted(record As String)
+        Dim s = Login()
+        Dim other = CreateProblem(s, "Associated " & Stamp())
+        Dim id = If(record = "Problem", CreateProblem(s, "Associating " & Stamp()), CreateKnownError(s, "Associating " & Stamp()))
+        Dim page = record & "Associations.aspx"
+        s.GetPage(page)
+        Dim html = s.PostBack(page, F("AssociatedEAModule", "Problem", "AssociatedID", "1", "EAModuleID", ""), "AddAssociation")
+        Assert.Equal("Please enter the Associated EAModule ID. Use the Search function to select an Item.", Message(html))
+        html = s.PostBack(page, F("AssociatedEAModule", "Problem", "AssociatedID", other.ToString(), "EAModuleID", other.ToString(),
+                                  "AssociationType", "Related To", "Status", "Valid", "Description", "same cause"), "AddAssociation")
+        Assert.Contains("Displaying 1-1 of 1", html)
+        Assert.Equal("1", Db("SELECT count(*) FROM Association WHERE EAModule = @p0 AND EAModuleID = @p1 AND AssociatedEAModuleID = @p2", record, id, other))
+        s.PostBack(page, Nothing, Nothing, "DataGrid1$ctl02$ctl01")
+        s.PostBack(page, Nothing, "DeleteAssociation")
+        s.PostBack(page, Nothing, "Yes")
+        Assert.Equal("0", Db("SELECT count(*) FROM Association WHERE EAModule = @p0 AND EAModuleID = @p1", record, id))
+        s.PostBack(page, F("AssociatedEAModule", "Problem", "AssociatedID", other.ToString(), "EAModuleID", other.ToString(),
+                           "AssociationType", "Related To", "Status", "Valid"), "AddAssociation")
+        s.PostBack(page, Nothing, Nothing, "DataGrid1$ctl02$ctl00")
+        Assert.EndsWith("Problem.aspx", s.Url.AbsolutePath)
+        Assert.Contains("Problem " & other, s.GetPage("Problem.aspx"))
+    End Sub
+
+
+    <Theory>
+    <InlineData("Problem")>
+    <InlineData("KnownError")>
+    Public Sub Job06_WorklogAddedChangedDeleted(record As String)
+        Dim s = Login()
+        Dim id = If(record = "Problem", CreateProblem(s, "Worklogged " & Stamp()), CreateKnownError(s, "Worklogged " & Stamp()))
+        Dim page = record & "Worklog.aspx"
+        Dim count = "SELECT count(*) FROM " & record & "WorkLog WHERE " & record & "ID = @p0"
+        s.GetPage(page)
+        Dim html = s.PostBack(page, F("WorklogEntry", "", "WorklogDuration", "1"), "AddWorklog")
+        Assert.Equal("Please enter the Worklog Comment.", Message(html))
+        html = s.PostBack(page, F("WorklogEntry", "Replaced the roller", "WorklogDuration", "1.5"), "AddWorklog")
+        Assert.Contains("Replaced the roller", html)
+        Assert.Equal("1.5", Db("SELECT HoursWorked::text FROM " & record & "WorkLog WHERE " & record & "ID = @p0", id))
+        s.PostBack(page, Nothing, Nothing, "DataGrid1$ctl02$ctl00")
+        html = s.PostBack(page, F("WorklogEntry", "Replaced the roller and cleaned"), "AddWorklog")
+        Assert.Equal("Replaced the roller and cleaned", Db("SELECT Comments FROM " & record & "WorkLog WHERE " & record & "ID = @p0", id))
+        s.PostBack(page, Nothing, Nothing, "DataGrid1$ctl02$ctl00")
+        s.PostBack(page, Nothing, "DeleteWorklog")
+        s.PostBack(page, Nothing, "No")
+        Assert.Equal("1", Db(count, id))
+        s.PostBack(page, Nothing, "DeleteWorklog")
+        s.PostBack(page, Nothing, "Yes")
+        Assert.Equal("0", Db(count, id))
+    End Sub
+
+
+    ''' <summary>Posts the page's form as multipart with one file (an empty part when content is Nothing), as a browser does.</summary>
+    Private Shared Function PostFile(s As WebSession, page As String, html As String, fields As Dictionary(Of String, String), button As String,
+                                     fileName As String, content As String) As String
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        Dim form = WebSession.FormValues(html)
+        form("__EVENTTARGET") = "" : form("__EVENTARGUMENT") = "" : form(button) = button
+        For Each kv In fields : form(kv.Key) = kv.Value : Next
+        Using body As New Net.Http.MultipartFormDataContent()
+            For Each kv In form : body.Add(New Net.Http.StringContent(kv.Value), kv.Key) : Next
+            Dim file As New Net.Http.ByteArrayContent(Text.Encoding.UTF8.GetBytes(If(content, "")))
+            file.Headers.ContentType = New Net.Http.Headers.MediaTypeHeaderValue("text/plain")
+            file.Headers.ContentDisposition = New Net.Http.Headers.ContentDispositionHeaderValue("form-data") With {
+                .Name = """FileInput""", .FileName = """" & If(content Is Nothing, "", fileName) & """"}
+            body.Add(file)
+            Return client.PostAsync(page, body).Result.Content.ReadAsStringAsync().Result
+        End Using
+    End Function
+
+    <Theory>
+    <InlineData("Problem")>
+    <InlineData("KnownError")>
+    Public Sub Job07_AttachmentUploadedShownDownloadedDeleted(record As String)
+        Dim s = Login()
+        Dim id = If(record = "Problem", CreateProblem(s, "Attached " & Stamp()), CreateKnownError(s, "Attached " & Stamp()))
+        Dim page = record & "Attachments.aspx"
+        Dim name = "notes" & Stamp() & ".txt"
+        Dim html = s.GetPage(page)
+        html = PostFile(s, page, html, F(), "AddAttachment", name, Nothing)
+        Assert.Equal("Please select a file to attach by clicking the Browse button.", Message(html))
+        html = PostFile(s, page, s.GetPage(page), F(), "AddAttachment", name, "hello roller")
+        Assert.Contains(">" & name & "<", html)
+        Assert.Equal("1", Db("SELECT count(*) FROM Attachments WHERE EAModule = @p0 AND EAModuleID = @p1", record, id))
+        html = s.GetPage(page)
+        html = s.PostBack(page, F("AttachmentList", name), "ShowAttachment")
+        Assert.Contains("window.open('/Attachments/" & record & id & "/" & name & "')", html)
+        html = s.PostBack(page, F("AttachmentList", name), "SaveToDisk")
+        Assert.Equal("hello roller", html)
+        s.GetPage(page)
+        s.PostBack(page, F("AttachmentList", name), "DeleteAttachment")
+        html = s.PostBack(page, F("AttachmentList", name), "DeleteYes")
+        Assert.DoesNotContain(">" & name & "<", html)
+        Assert.Equal("0", Db("SELECT count(*) FROM Attachments WHERE EAModule = @p0 AND EAModuleID = @p1", record, id))
+    End Sub
+
+
+    <Fact> Public Sub Job08_FinanceLineSavedAndRemoved()
+        Dim s = Login()
+        Dim id = CreateProblem(s, "Costed " & Stamp())
+        Dim count = "SELECT count(*) FROM Finance WHERE EAModule = 'Problem' AND EAModuleID = @p0"
+        s.GetPage("ProblemFinance.aspx")
+        Dim html = s.PostBack("ProblemFinance.aspx", F("CostCenterCode", "", "CostAmount", "10"), "SaveFinance")
+        Assert.Equal("Please select a Cost Center Code.", Message(html))
+        s.PostBack("ProblemFinance.aspx", F("CostCenterCode", "CC-100"), Nothing, "CostCenterCode")
+        html = s.PostBack("ProblemFinance.aspx", F("CostAmount", "125.50", "Description", "new roller", "CostCategory", "Hardware", "CostDate", "12/1/2026"), "SaveFinance")
+        Assert.Contains("new roller", html)
+        Assert.Equal("125.50|CC-100|Service Desk", Db("SELECT CostAmount || '|' || CostCenterCode || '|' || CostCenterName FROM Finance WHERE EAModule = 'Problem' AND EAModuleID = @p0", id))
+        s.PostBack("ProblemFinance.aspx", Nothing, Nothing, "DataGrid1$ctl02$ctl00")
+        s.PostBack("ProblemFinance.aspx", Nothing, "RemoveFinance")
+        s.PostBack("ProblemFinance.aspx", Nothing, "No")
+        Assert.Equal("1", Db(count, id))
+        s.PostBack("ProblemFinance.aspx", Nothing, "RemoveFinance")
+        s.PostBack("ProblemFinance.aspx", Nothing, "Yes")
+        Assert.Equal("0", Db(count, id))
+    End Sub
+
+
+    <Fact> Public Sub Job09_ImpactedAreaSavedAndDeleted()
+        Dim s = Login()
+        Dim id = CreateProblem(s, "Impacting " & Stamp())
+        Dim count = "SELECT count(*) FROM ImpactedArea WHERE EAModule = 'Problem' AND EAModuleID = @p0"
+        s.GetPage("ProblemImpactedAreas.aspx")
+        Dim html = s.PostBack("ProblemImpactedAreas.aspx", Nothing, "DeleteImpactedArea")
+        Assert.Equal("Please select an Impacted Area.", Message(html))
+        html = s.PostBack("ProblemImpactedAreas.aspx", F("Status", "Impacted", "Description", "Floor 2 printers"), "SaveImpactedArea")
+        Assert.Contains("Floor 2 printers", html)
+        Assert.Equal("Impacted|Floor 2 printers", Db("SELECT Status || '|' || Description FROM ImpactedArea WHERE EAModule = 'Problem' AND EAModuleID = @p0", id))
+        s.PostBack("ProblemImpactedAreas.aspx", Nothing, Nothing, "DataGrid1$ctl02$ctl00")
+        s.PostBack("ProblemImpactedAreas.aspx", Nothing, "DeleteImpactedArea")
+        s.PostBack("ProblemImpactedAreas.aspx", Nothing, "No")
+        Assert.Equal("1", Db(count, id))
+        s.PostBack("ProblemImpactedAreas.aspx", Nothing, "DeleteImpactedArea")
+        html = s.PostBack("ProblemImpactedAreas.aspx", Nothing, "Yes")
+        Assert.Equal(Net.HttpStatusCode.OK, s.Status)
+        Assert.Equal("0", Db(count, id))
+    End Sub
+
+
+    <Theory>
+    <InlineData("Problem")>
+    <InlineData("KnownError")>
+    Public Sub Job10_ResolutionSavedAndWiped(record As String)
+        Dim s = Login()
+        Dim id = If(record = "Problem", CreateProblem(s, "Resolving " & Stamp()), CreateKnownError(s, "Resolving " & Stamp()))
+        Dim page = record & "Resolution.aspx"
+        Dim resolution = "SELECT coalesce(ResolutionSummary, '') || '|' || coalesce(WorkAround, '') || '|' || coalesce(RootCause, '') || '|' || coalesce(ClosureSource, '') || '|' || coalesce(CallDuration::text, '') FROM " & record & " WHERE " & record & "ID = @p0"
+        s.GetPage(page)
+        Dim html = s.PostBack(page, F("ProblemDuration", "abc", "KnownErrorDuration", "abc"), "AddResolution")
+        Assert.Equal("The Duration is not the correct format. Please enter a number.", Message(html))
+        s.PostBack(page, F("ProblemDuration", "2.5", "KnownErrorDuration", "2.5", "ResolutionDescription", "Replaced the roller", "WorkAround", "Use tray 2",
+                           "RootCause", "Hardware", "ClosureSource", "Permanent Fix"), "AddResolution")
+        Assert.Equal("Replaced the roller|Use tray 2|Hardware|Permanent Fix|2.5", Db(resolution, id))
+        s.PostBack(page, Nothing, "DeleteWorklog")
+        s.PostBack(page, Nothing, "No")
+        Assert.StartsWith("Replaced the roller", Db(resolution, id))
+        s.PostBack(page, Nothing, "DeleteWorklog")
+        s.PostBack(page, Nothing, "Yes")
+        Assert.Equal("||||", Db(resolution, id))
+    End Sub
+
+
+    <Fact> Public Sub Job11_ProblemAuditShowsTheChangesMade()
+        Dim s = Login()
+        Dim summary = "Audited " & Stamp()
+        Dim id = CreateProblem(s, summary)
+        s.GetPage("Problem.aspx")
+        s.PostBack("Problem.aspx", F("Summary", summary & " changed", "Status", "Open"), "SaveIncident")
+        Dim html = s.GetPage("ProblemAudit.aspx")
+        Assert.Matches("Summary(</a>)?</td><td>admin</td><td>" & summary & "</td><td>" & summary & " changed</td>", html)
+        Assert.Matches("Status(</a>)?</td><td>admin</td><td>New</td><td>Open</td>", html)
+    End Sub
+
+    <Fact> Public Sub Job12_KnownErrorAuditShowsFieldNotificationAndEscalationViews()
+        Dim s = Login()
+        Dim summary = "Audited KE " & Stamp()
+        Dim id = CreateKnownError(s, summary)
+        Db("INSERT INTO Notifications (EAModule, NotificationCriteria, NotifyWho, EMailSubject, EMailBody, Enabled) VALUES ('KnownError', @p0, 'admin', 'Known error changed', 'It changed', 'True') RETURNING NotificationID",
+           "Summary = '" & summary & " changed'")
+        Try
+            s.PostBack("KnownError.aspx", F("Summary", summary & " changed", "Status", "Open"), "SaveIncident")
+        Finally
+            Db("DELETE FROM Notifications WHERE NotificationCriteria = @p0 RETURNING 1", "Summary = '" & summary & " changed'")
+        End Try
+        ' The escalation monitor (another part) records an escalation of the known error.
+        Db("INSERT INTO EscalationAudit (EscalationID, EscalationStartDate, EscalationDate, EAModule, EAModuleID) VALUES (4242, localtimestamp, localtimestamp, 'KnownError', @p0) RETURNING 1", id)
+        Dim html = s.GetPage("KnownErrorAudit.aspx")
+        Assert.Matches("Summary(</a>)?</td><td>admin</td><td>" & summary & "</td><td>" & summary & " changed</td>", html)
+        html = s.PostBack("KnownErrorAudit.aspx", Nothing, "ShowNotificationAudit")
+        Assert.Contains("admin@", html)
+        Assert.Equal("1", Db("SELECT count(*) FROM NotificationAudit WHERE EAModule = 'KnownError' AND EAModuleID = @p0", id))
+        html = s.PostBack("KnownErrorAudit.aspx", Nothing, "ShowEscalationAudit")
+        Assert.Contains("4242", html)
+        html = s.PostBack("KnownErrorAudit.aspx", Nothing, "ShowFieldAudit")
+        Assert.Contains(summary & " changed", html)
+    End Sub
+
+End Class
