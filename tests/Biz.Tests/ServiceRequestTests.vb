@@ -43,6 +43,24 @@ Public Class ServiceRequestTests
         Return CLng(WebSession.DbScalar("select count(*) from Attribute where EAModule = @p0 and EAModuleID = @p1", type, id))
     End Function
 
+    ''' <summary>Files an incident request from a new template as a new contact; returns the contact's session, ID and the request's ID.</summary>
+    Private Shared Function FileRequest(summary As String, ByRef contact As String, ByRef incident As Integer) As WebSession
+        MakeTemplate(Admin(), "Incident", summary, "Laptop model", "")
+        Dim c = NewContact(contact)
+        Dim html = c.GetPage("SelectServiceRequest.aspx")
+        Dim row = Regex.Match(html, "<tr[^>]*>(?:(?!</tr>).)*" & Regex.Escape(summary), RegexOptions.Singleline).Value
+        c.PostBack("SelectServiceRequest.aspx", Nothing, Nothing, Regex.Match(row, "__doPostBack\(&#39;([^&]+)&#39;").Groups(1).Value)
+        c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "ThinkPad"), "FinishRequest")
+        incident = CInt(WebSession.DbScalar("select max(IncidentID) from Incident where ContactID = @p0", contact))
+        Return c
+    End Function
+
+    ''' <summary>Opens a request from the console's grid.</summary>
+    Private Shared Function OpenFromConsole(c As WebSession, id As Integer) As String
+        Dim html = c.GetPage("ServiceRequestConsole.aspx")
+        Return c.PostBack("ServiceRequestConsole.aspx", Nothing, Nothing, WebSession.LinkTarget(html, CStr(id)))
+    End Function
+
     <Fact> Public Sub TemplatesAreMadeFoundAndDeleted()
         Dim s = Admin()
         Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
@@ -107,5 +125,33 @@ Public Class ServiceRequestTests
         ' The console lists it among my requests.
         html = c.GetPage("ServiceRequestConsole.aspx")
         Assert.Contains("Laptop request " & tag, html)
+    End Sub
+    <Fact> Public Sub ARequestIsCopiedModifiedAndPrinted()
+        Dim contact As String = Nothing, incident As Integer
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim c = FileRequest("Monitor request " & tag, contact, incident)
+        Dim html = OpenFromConsole(c, incident)
+        Assert.EndsWith("/ServiceRequest.aspx", c.Url.AbsolutePath)
+        Assert.Contains("Monitor request " & tag, html)
+
+        html = c.PostBack("ServiceRequest.aspx", Nothing, "CopyToNew")
+        Dim copy = CInt(WebSession.DbScalar("select max(IncidentID) from Incident where ContactID = @p0", contact))
+        Assert.True(copy > incident)
+        Assert.Equal(CStr(incident), CStr(WebSession.DbScalar("select Outbound from Incident where IncidentID = @p0", copy)))
+        Assert.Equal("ThinkPad", CStr(WebSession.DbScalar("select AttributeValue from Attribute where EAModule = 'Incident' and EAModuleID = @p0", copy)))
+        Assert.Matches("name=""IncidentID""[^>]*value=""" & copy & """|value=""" & copy & """[^>]*name=""IncidentID""", html)
+
+        ' A summary is required; then the copy is modified in place.
+        html = c.PostBack("ServiceRequest.aspx", Fields("Summary", "", "Phone", ""), "SaveIncident")
+        Assert.Contains("Please enter the Phone Number of the Contact.", html)
+        c.PostBack("ServiceRequest.aspx", Fields("Summary", "Two monitors " & tag, "Phone", "555-0111"), "SaveIncident")
+        Assert.Equal("Two monitors " & tag, CStr(WebSession.DbScalar("select Summary from Incident where IncidentID = @p0", copy)))
+        Assert.Equal(2L, CLng(WebSession.DbScalar("select count(*) from Incident where ContactID = @p0", contact)))
+
+        ' Printed: the report stand-in's PDF names the request.
+        OpenFromConsole(c, incident)
+        html = c.PostBack("ServiceRequest.aspx", Nothing, "PrintIncident")
+        Assert.StartsWith("%PDF", html)
+        Assert.Contains("ReportIncidentID = " & incident, html)
     End Sub
 End Class
