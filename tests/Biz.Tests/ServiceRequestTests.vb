@@ -154,4 +154,42 @@ Public Class ServiceRequestTests
         Assert.StartsWith("%PDF", html)
         Assert.Contains("ReportIncidentID = " & incident, html)
     End Sub
+    <Fact> Public Sub TheConsoleListsMyRequestsAndApprovalsAreApprovedAndRejected()
+        Dim requester As String = Nothing, incident As Integer
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim c = FileRequest("Desk phone " & tag, requester, incident)
+        Dim html = c.GetPage("ServiceRequestConsole.aspx")
+        Assert.Contains("Desk phone " & tag, html)
+        Assert.DoesNotContain("name=""ApproverRadioButtonList""", html)
+
+        ' An approver: a contact whose group may approve incidents, named on two approvals of the request.
+        Dim approver As String = Nothing
+        Dim a = NewContact(approver)
+        WebSession.DbScalar("insert into Groups (GroupName, GroupStatus) values (@p0, 'Active')", "SR approvers " & tag)
+        WebSession.DbScalar("insert into GroupPermissions (GroupID, PermissionType, EAModule) select GroupID, 'Approval', 'Incident' from Groups where GroupName = @p0", "SR approvers " & tag)
+        WebSession.DbScalar("insert into GroupMembers (GroupID, AgentID) select GroupID, @p1 from Groups where GroupName = @p0", "SR approvers " & tag, approver)
+        For Each comment In {"first " & tag, "second " & tag}
+            WebSession.DbScalar("insert into Approval (EAModule, EAModuleID, ApprovalType, ApproverName, Status, Comments, ApprovalDeadline, CreateDate) values ('Incident', @p0, 'Individual', @p1, 'Pending', @p2, now() + interval '1 day', now())", incident, approver, comment)
+        Next
+
+        html = a.GetPage("ServiceRequestConsole.aspx")
+        Assert.Contains("name=""ApproverRadioButtonList""", html)
+        html = a.PostBack("ServiceRequestConsole.aspx", Fields("ApproverRadioButtonList", "Show my required Approvals"), Nothing, "ApproverRadioButtonList$2")
+        Assert.Contains("first " & tag, html)
+        html = a.PostBack("ServiceRequestConsole.aspx", Nothing, Nothing, RowLink(html, "first " & tag, "Approve?"))
+        Assert.Equal("Approved", CStr(WebSession.DbScalar("select Status from Approval where Comments = @p0", "first " & tag)))
+        Assert.Equal("Pending Approval", CStr(WebSession.DbScalar("select ApprovalStatus from Incident where IncidentID = @p0", incident)))
+        Assert.DoesNotContain("first " & tag, html)
+
+        html = a.PostBack("ServiceRequestConsole.aspx", Nothing, Nothing, RowLink(html, "second " & tag, "Reject?"))
+        Assert.Equal("Rejected", CStr(WebSession.DbScalar("select Status from Approval where Comments = @p0", "second " & tag)))
+        Assert.Equal("Rejected", CStr(WebSession.DbScalar("select ApprovalStatus from Incident where IncidentID = @p0", incident)))
+        Assert.Equal(approver, CStr(WebSession.DbScalar("select DecidedBy from Approval where Comments = @p0", "second " & tag)))
+    End Sub
+
+    ''' <summary>The postback target of the link showing text in the grid row that shows rowText.</summary>
+    Private Shared Function RowLink(html As String, rowText As String, text As String) As String
+        Dim row = Regex.Match(html, "<tr[^>]*>(?:(?!</tr>).)*" & Regex.Escape(rowText) & "(?:(?!</tr>).)*</tr>", RegexOptions.Singleline).Value
+        Return WebSession.LinkTarget(row, text)
+    End Function
 End Class
