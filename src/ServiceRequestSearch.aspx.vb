@@ -702,13 +702,13 @@ err_heaven:
                 If Len(TempSQLCriteria) < 1 Then
                     TempSQLCriteria = "ContactID = '" & Replace(Session("LoginID"), "'", "''", 1) & "'"
                 Else
-                    TempSQLCriteria = "ContactID = '" & Replace(Session("LoginID"), "'", "''", 1) & "'"
+                    TempSQLCriteria = TempSQLCriteria & " And ContactID = '" & Replace(Session("LoginID"), "'", "''", 1) & "'"
                 End If
             Else
                 If Len(TempSQLCriteria) < 1 Then
                     TempSQLCriteria = "ContactID = '" & Replace(Session("LDAPContactCompany"), "'", "''", 1) & "'"
                 Else
-                    TempSQLCriteria = "ContactID = '" & Replace(Session("LDAPContactCompany"), "'", "''", 1) & "'"
+                    TempSQLCriteria = TempSQLCriteria & " And ContactID = '" & Replace(Session("LDAPContactCompany"), "'", "''", 1) & "'"
                 End If
 
             End If
@@ -732,13 +732,13 @@ err_heaven:
                 If Len(TempCriteria1) < 1 Then
                     TempCriteria1 = "ContactID = '" & Replace(Session("LoginID"), "'", "''", 1) & "'"
                 Else
-                    TempCriteria1 = "ContactID = '" & Replace(Session("LoginID"), "'", "''", 1) & "'"
+                    TempCriteria1 = TempCriteria1 & " And ContactID = '" & Replace(Session("LoginID"), "'", "''", 1) & "'"
                 End If
             Else
                 If Len(TempCriteria1) < 1 Then
                     TempCriteria1 = "ContactID = '" & Replace(Session("LDAPContactCompany"), "'", "''", 1) & "'"
                 Else
-                    TempCriteria1 = "ContactID = '" & Replace(Session("LDAPContactCompany"), "'", "''", 1) & "'"
+                    TempCriteria1 = TempCriteria1 & " And ContactID = '" & Replace(Session("LDAPContactCompany"), "'", "''", 1) & "'"
                 End If
 
             End If

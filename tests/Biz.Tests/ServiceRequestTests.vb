@@ -192,4 +192,32 @@ Public Class ServiceRequestTests
         Dim row = Regex.Match(html, "<tr[^>]*>(?:(?!</tr>).)*" & Regex.Escape(rowText) & "(?:(?!</tr>).)*</tr>", RegexOptions.Singleline).Value
         Return WebSession.LinkTarget(row, text)
     End Function
+    <Fact> Public Sub TheSearchFindsOpensAndSortsRequests()
+        Dim contact As String = Nothing, incident As Integer
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim c = FileRequest("Printer request " & tag, contact, incident)
+        OpenFromConsole(c, incident)
+        c.PostBack("ServiceRequest.aspx", Nothing, "CopyToNew")
+        Dim copy = CInt(WebSession.DbScalar("select max(IncidentID) from Incident where ContactID = @p0", contact))
+
+        c.GetPage("ServiceRequestSearch.aspx")
+        Dim html = c.PostBack("ServiceRequestSearch.aspx", Fields("IncidentID", "x1"), "QuickSearch")
+        Assert.Contains("The Incident ID must be numeric.", html)
+        html = c.PostBack("ServiceRequestSearch.aspx", Fields("IncidentID", CStr(incident)), "QuickSearch")
+        Assert.Contains("Displaying 1-1 of 1", html)
+        html = c.PostBack("ServiceRequestSearch.aspx", Fields("IncidentID", ""), "QuickSearch")
+        Assert.Contains("Displaying 1-2 of 2", html)
+
+        ' Sorted by the request ID one way, then the other.
+        Dim header = WebSession.LinkTarget(html, "RequestID")
+        Dim order As Func(Of String, Boolean) = Function(h) h.IndexOf(">" & incident & "<") < h.IndexOf(">" & copy & "<")
+        html = c.PostBack("ServiceRequestSearch.aspx", Nothing, Nothing, header)
+        Dim first = order(html)
+        html = c.PostBack("ServiceRequestSearch.aspx", Nothing, Nothing, header)
+        Assert.NotEqual(first, order(html))
+
+        html = c.PostBack("ServiceRequestSearch.aspx", Nothing, Nothing, WebSession.LinkTarget(html, CStr(copy)))
+        Assert.EndsWith("/ServiceRequest.aspx", c.Url.AbsolutePath)
+        Assert.Matches("name=""IncidentID""[^>]*value=""" & copy & """|value=""" & copy & """[^>]*name=""IncidentID""", html)
+    End Sub
 End Class
