@@ -220,4 +220,21 @@ Public Class ServiceRequestTests
         Assert.EndsWith("/ServiceRequest.aspx", c.Url.AbsolutePath)
         Assert.Matches("name=""IncidentID""[^>]*value=""" & copy & """|value=""" & copy & """[^>]*name=""IncidentID""", html)
     End Sub
+    <Fact> Public Sub AWorklogEntryIsAdded()
+        Dim contact As String = Nothing, incident As Integer
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim c = FileRequest("Keyboard request " & tag, contact, incident)
+        OpenFromConsole(c, incident)
+        c.PostBack("ServiceRequest.aspx", Nothing, "Worklogs")
+        Assert.EndsWith("/ServiceRequestWorklog.aspx", c.Url.AbsolutePath)
+
+        Dim html = c.PostBack("ServiceRequestWorklog.aspx", Fields("FreeTextBox1", "Called back " & tag, "WorklogDuration", "half"), "AddWorklog")
+        Assert.Contains("The Duration is not the correct format.", html)
+        Assert.Equal(0L, CLng(WebSession.DbScalar("select count(*) from IncidentWorkLog where IncidentID = @p0", incident)))
+
+        html = c.PostBack("ServiceRequestWorklog.aspx", Fields("FreeTextBox1", "Called back " & tag, "WorklogDuration", "0.5"), "AddWorklog")
+        Assert.Equal(0.5D, CDec(WebSession.DbScalar("select HoursWorked from IncidentWorkLog where IncidentID = @p0 and Comments = @p1", incident, "Called back " & tag)))
+        Assert.Equal(contact, CStr(WebSession.DbScalar("select Agent from IncidentWorkLog where IncidentID = @p0", incident)))
+        Assert.Contains("Called back " & tag, html)
+    End Sub
 End Class
