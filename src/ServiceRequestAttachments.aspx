@@ -11,10 +11,10 @@
     <div><span class="cap">AttachmentList</span> <asp:ListBox ID="AttachmentList" runat="server" /></div>
     <div><asp:Button ID="AddAttachment" runat="server" Text="AddAttachment" /></div>
     <div><asp:Button ID="ShowAttachment" runat="server" Text="ShowAttachment" /></div>
-    <div><asp:Button ID="DeleteAttachment" runat="server" Text="DeleteAttachment" /></div>
-    <div><asp:Button ID="DeleteYes" runat="server" Text="DeleteYes" /></div>
+    <div><asp:Button ID="DeleteAttachment" runat="server" Text="Delete Attachment" /></div>
+    <div><asp:Button ID="DeleteYes" runat="server" Text="Yes" Visible="False" /></div>
     <div><span class="cap">FileInput</span> <input type="file" id="FileInput" runat="server" /></div>
-    <div><asp:Button ID="DeleteNo" runat="server" Text="DeleteNo" /></div>
+    <div><asp:Button ID="DeleteNo" runat="server" Text="No" Visible="False" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
     <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>

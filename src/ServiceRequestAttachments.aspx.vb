@@ -533,7 +533,7 @@ Cont:
 
     End Sub
 
-    Private Sub DeleteAttachment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DeleteAttachment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteAttachment.Click
 
         If Session("Tracing") = "False" Then
             On Error GoTo Cont
@@ -555,7 +555,7 @@ Cont:
 Cont:
     End Sub
 
-    Private Sub DeleteNo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DeleteNo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteNo.Click
 
         On Error GoTo Cont
 

@@ -237,4 +237,48 @@ Public Class ServiceRequestTests
         Assert.Equal(contact, CStr(WebSession.DbScalar("select Agent from IncidentWorkLog where IncidentID = @p0", incident)))
         Assert.Contains("Called back " & tag, html)
     End Sub
+    <Fact> Public Sub AFileIsAttachedShownSavedToDiskAndDeleted()
+        Dim contact As String = Nothing, incident As Integer
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim c = FileRequest("Scanner request " & tag, contact, incident)
+        OpenFromConsole(c, incident)
+        Dim html = c.PostBack("ServiceRequest.aspx", Nothing, "Attach")
+        Assert.EndsWith("/ServiceRequestAttachments.aspx", c.Url.AbsolutePath)
+
+        ' No file chosen is refused; then the file is attached and listed.
+        html = Upload(c, html, "", "")
+        Assert.Contains("Please select a file to attach", html)
+        html = Upload(c, html, "quote-" & tag & ".txt", "scanner quote " & tag)
+        Dim name = "quote-" & tag & ".txt"
+        Assert.Contains(">" & name & "<", html)
+        Dim stored = CStr(WebSession.DbScalar("select FileName from Attachments where EAModule = 'Incident' and EAModuleID = @p0", incident))
+        Assert.EndsWith(name, stored)
+
+        c.GetPage("ServiceRequestAttachments.aspx")
+        html = c.PostBack("ServiceRequestAttachments.aspx", Fields("AttachmentList", name), "ShowAttachment")
+        Assert.Contains("/i" & incident & "/" & name, html)
+        html = c.PostBack("ServiceRequestAttachments.aspx", Fields("AttachmentList", name), "SaveAttachmentToDisk")
+        Assert.Contains("scanner quote " & tag, html)
+
+        ' Deleting asks first: nothing selected is refused, then Yes removes the row and the file.
+        html = c.GetPage("ServiceRequestAttachments.aspx")
+        html = c.PostBack("ServiceRequestAttachments.aspx", Fields("AttachmentList", ""), "DeleteAttachment")
+        Assert.Contains("Please select an Attachment to delete.", html)
+        html = c.PostBack("ServiceRequestAttachments.aspx", Fields("AttachmentList", name), "DeleteAttachment")
+        Assert.Contains("name=""DeleteYes""", html)
+        html = c.PostBack("ServiceRequestAttachments.aspx", Fields("AttachmentList", name), "DeleteYes")
+        Assert.Equal(0L, CLng(WebSession.DbScalar("select count(*) from Attachments where EAModule = 'Incident' and EAModuleID = @p0", incident)))
+        Assert.DoesNotContain(">" & name & "<", html)
+    End Sub
+
+    ''' <summary>Posts the attachments form as multipart with a file (WebSession posts url-encoded forms only).</summary>
+    Private Shared Function Upload(s As WebSession, html As String, fileName As String, content As String) As String
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        Dim body As New Net.Http.MultipartFormDataContent()
+        Dim form = WebSession.FormValues(html)
+        form("__EVENTTARGET") = "" : form("__EVENTARGUMENT") = "" : form("AddAttachment") = "AddAttachment"
+        For Each f In form : body.Add(New Net.Http.StringContent(f.Value), f.Key) : Next
+        body.Add(New Net.Http.ByteArrayContent(Text.Encoding.UTF8.GetBytes(content)), "FileInput", If(fileName = "", """""", fileName))
+        Return client.PostAsync("ServiceRequestAttachments.aspx", body).Result.Content.ReadAsStringAsync().Result
+    End Function
 End Class
