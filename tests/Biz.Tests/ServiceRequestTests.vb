@@ -39,20 +39,43 @@ Public Class ServiceRequestTests
         Return CInt(WebSession.DbScalar("select " & type & "ID from " & type & " where Summary = @p0 and " & type & "ID < 0", summary))
     End Function
 
+    ' Test templates are removed again: the template list a contact sees is paged.
+    Private Shared Sub DropTemplate(type As String, id As Integer)
+        WebSession.DbScalar("delete from Attribute where EAModuleID = @p0", id)
+        WebSession.DbScalar("delete from " & type & " where " & type & "ID = @p0", id)
+    End Sub
+
     Private Shared Function CustomFieldCount(type As String, id As Integer) As Long
         Return CLng(WebSession.DbScalar("select count(*) from Attribute where EAModule = @p0 and EAModuleID = @p1", type, id))
     End Function
 
     ''' <summary>Files an incident request from a new template as a new contact; returns the contact's session, ID and the request's ID.</summary>
     Private Shared Function FileRequest(summary As String, ByRef contact As String, ByRef incident As Integer) As WebSession
-        MakeTemplate(Admin(), "Incident", summary, "Laptop model", "")
+        Dim template = MakeTemplate(Admin(), "Incident", summary, "Laptop model", "")
         Dim c = NewContact(contact)
-        Dim html = c.GetPage("SelectServiceRequest.aspx")
-        Dim row = Regex.Match(html, "<tr[^>]*>(?:(?!</tr>).)*" & Regex.Escape(summary), RegexOptions.Singleline).Value
-        c.PostBack("SelectServiceRequest.aspx", Nothing, Nothing, Regex.Match(row, "__doPostBack\(&#39;([^&]+)&#39;").Groups(1).Value)
-        c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "ThinkPad"), "FinishRequest")
+        PickTemplate(c, summary)
+        Dim html = c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "ThinkPad"), "FinishRequest")
+        DropTemplate("Incident", template)
+        Assert.Contains("Your Service Request has been submitted", html)
         incident = CInt(WebSession.DbScalar("select max(IncidentID) from Incident where ContactID = @p0", contact))
         Return c
+    End Function
+
+    ''' <summary>
+    ''' Starts a request from the template showing summary on SelectServiceRequest. The list is rebound on the
+    ''' click, so a template another test adds meanwhile can shift the rows: then it is picked again.
+    ''' </summary>
+    Private Shared Function PickTemplate(c As WebSession, summary As String) As String
+        Dim html As String = ""
+        For attempt = 1 To 3
+            html = c.GetPage("SelectServiceRequest.aspx")
+            Assert.Contains(summary, html)
+            Dim row = Regex.Match(html, "<tr[^>]*>(?:(?!</tr>).)*" & Regex.Escape(summary), RegexOptions.Singleline).Value
+            html = c.PostBack("SelectServiceRequest.aspx", Nothing, Nothing, Regex.Match(row, "__doPostBack\(&#39;([^&]+)&#39;").Groups(1).Value)
+            If html.Contains(">" & summary & "<") Or html.Contains("value=""" & summary & """") Then Exit For
+        Next
+        Assert.EndsWith("/ServiceRequest.aspx", c.Url.AbsolutePath)
+        Return html
     End Function
 
     ''' <summary>Opens a request from the console's grid.</summary>
@@ -91,20 +114,18 @@ Public Class ServiceRequestTests
         s.PostBack("PreDefinedServiceRequest.aspx", Nothing, "YesButton")
         Assert.Equal(0L, CLng(WebSession.DbScalar("select count(*) from Incident where IncidentID = @p0", incident)))
         Assert.Equal(0L, CustomFieldCount("Incident", incident))
+        DropTemplate("Change", change)
+        DropTemplate("Requisition", requisition)
     End Sub
 
     <Fact> Public Sub AContactFilesARequestFromATemplate()
         Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
-        MakeTemplate(Admin(), "Incident", "Laptop request " & tag, "Laptop model", "", "Docking station", "No")
+        Dim template = MakeTemplate(Admin(), "Incident", "Laptop request " & tag, "Laptop model", "", "Docking station", "No")
         Dim id As String = Nothing
         Dim c = NewContact(id)
         Assert.EndsWith("/ServiceRequestConsole.aspx", c.Url.AbsolutePath)
 
-        Dim html = c.GetPage("SelectServiceRequest.aspx")
-        Assert.Contains("Laptop request " & tag, html)
-        Dim row = Regex.Match(html, "<tr[^>]*>(?:(?!</tr>).)*Laptop request " & tag, RegexOptions.Singleline).Value
-        Dim target = Regex.Match(row, "__doPostBack\(&#39;([^&]+)&#39;").Groups(1).Value
-        html = c.PostBack("SelectServiceRequest.aspx", Nothing, Nothing, target)
+        Dim html = PickTemplate(c, "Laptop request " & tag)
         Assert.EndsWith("/ServiceRequest.aspx", c.Url.AbsolutePath)
         Assert.Contains("value=""Laptop model""", html)
 
@@ -116,6 +137,7 @@ Public Class ServiceRequestTests
         html = c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "ThinkPad"), "NextButton")
         html = c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "Yes"), "FinishRequest")
         Assert.Contains("Your Service Request has been submitted", html)
+        DropTemplate("Incident", template)
 
         Dim incident = CInt(WebSession.DbScalar("select max(IncidentID) from Incident where ContactID = @p0", id))
         Assert.Equal("Laptop request " & tag, CStr(WebSession.DbScalar("select Summary from Incident where IncidentID = @p0", incident)))
