@@ -303,4 +303,31 @@ Public Class ServiceRequestTests
         body.Add(New Net.Http.ByteArrayContent(Text.Encoding.UTF8.GetBytes(content)), "FileInput", If(fileName = "", """""", fileName))
         Return client.PostAsync("ServiceRequestAttachments.aspx", body).Result.Content.ReadAsStringAsync().Result
     End Function
+    <Fact> Public Sub ChangeRequestsAreFiledByAContactAndByAnAgent()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim agent = Admin()
+        Dim template = MakeTemplate(agent, "Change", "Firewall change " & tag, "Port", "")
+        Try
+            Dim contact As String = Nothing
+            Dim c = NewContact(contact)
+            Dim html = PickTemplate(c, "Firewall change " & tag)
+            Assert.Contains("value=""Port""", html)
+            html = c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "443"), "FinishRequest")
+            Assert.Contains("Your Service Request has been submitted", html)
+            Dim change = CInt(WebSession.DbScalar("select max(ChangeID) from Change where ContactID = @p0", contact))
+            Assert.Equal("Firewall change " & tag, CStr(WebSession.DbScalar("select Summary from Change where ChangeID = @p0", change)))
+            Assert.Equal("443", CStr(WebSession.DbScalar("select AttributeValue from Attribute where EAModule = 'Change' and EAModuleID = @p0", change)))
+
+            ' An agent files one for a caller: the caller's name is asked for first.
+            html = PickTemplate(agent, "Firewall change " & tag)
+            html = agent.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "8443"), "FinishRequest")
+            Assert.Contains("Please enter the First Name of the Contact.", html)
+            html = agent.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "8443", "FirstName", "Cal", "LastName", "Ler " & tag, "Phone", "555-0122", "EMail", "cal@example.test", "Status", "New"), "FinishRequest")
+            Assert.Contains("Your Service Request has been submitted", html)
+            change = CInt(WebSession.DbScalar("select max(ChangeID) from Change where LastName = @p0", "Ler " & tag))
+            Assert.Equal("8443", CStr(WebSession.DbScalar("select AttributeValue from Attribute where EAModule = 'Change' and EAModuleID = @p0", change)))
+        Finally
+            DropTemplate("Change", template)
+        End Try
+    End Sub
 End Class
