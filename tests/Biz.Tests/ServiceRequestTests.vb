@@ -330,4 +330,30 @@ Public Class ServiceRequestTests
             DropTemplate("Change", template)
         End Try
     End Sub
+    ' Rules the jobs rest on: a contact sees only his own requests; an approval decision rolls up to the request.
+    <Fact> Public Sub AContactSeesOnlyHisOwnRequestsAndTheLastApprovalDecidesTheRequest()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim mine As String = Nothing, myIncident As Integer, other As String = Nothing, otherIncident As Integer
+        Dim c = FileRequest("Headset " & tag, mine, myIncident)
+        FileRequest("Webcam " & tag, other, otherIncident)
+
+        Dim html = c.GetPage("ServiceRequestConsole.aspx")
+        Assert.Contains("Headset " & tag, html)
+        Assert.DoesNotContain("Webcam " & tag, html)
+        c.GetPage("ServiceRequestSearch.aspx")
+        html = c.PostBack("ServiceRequestSearch.aspx", Fields("IncidentID", CStr(otherIncident)), "QuickSearch")
+        Assert.DoesNotContain("Webcam " & tag, html)
+
+        ' One approval, approved: the request is Approved.
+        WebSession.DbScalar("insert into Approval (EAModule, EAModuleID, ApprovalType, ApproverName, Status, Comments, ApprovalDeadline, CreateDate) values ('Incident', @p0, 'Individual', 'admin', 'Pending', @p1, now() + interval '1 day', now())", myIncident, "only " & tag)
+        Dim a = Admin()
+        a.GetPage("ServiceRequestConsole.aspx")
+        html = a.PostBack("ServiceRequestConsole.aspx", Fields("ApproverRadioButtonList", "Show my required Approvals"), Nothing, "ApproverRadioButtonList$2")
+        For page = 1 To 20
+            If html.Contains("only " & tag) Then Exit For
+            html = a.PostBack("ServiceRequestConsole.aspx", Nothing, Nothing, WebSession.LinkTarget(html, "&gt;"))
+        Next
+        a.PostBack("ServiceRequestConsole.aspx", Nothing, Nothing, RowLink(html, "only " & tag, "Approve?"))
+        Assert.Equal("Approved", CStr(WebSession.DbScalar("select ApprovalStatus from Incident where IncidentID = @p0", myIncident)))
+    End Sub
 End Class
