@@ -33,7 +33,7 @@
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="IncidentAssociations" runat="server" Text="IncidentAssociations" /></div>
     <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
     <div><asp:Button ID="ServiceConsole" runat="server" Text="ServiceConsole" /></div>
     <div><asp:Button ID="ServiceRequestButton" runat="server" Text="ServiceRequestButton" /></div>

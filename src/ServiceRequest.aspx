@@ -92,7 +92,7 @@
     <div><asp:Button ID="PrintIncident" runat="server" Text="PrintIncident" /></div>
     <div><CR:CrystalReportViewer ID="CrystalReportViewer1" runat="server" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:ImageButton ID="KnowledgeImage" runat="server" AlternateText="KnowledgeImage" /></div>
     <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
     <div><asp:ImageButton ID="SearchSimilarImageButton1" runat="server" AlternateText="SearchSimilarImageButton1" /></div>

@@ -28,7 +28,7 @@
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
     <div><asp:Button ID="Worklog" runat="server" Text="Worklog" /></div>
     <div><asp:Button ID="AttachmentsButton" runat="server" Text="AttachmentsButton" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="SaveAttachmentToDisk" runat="server" Text="SaveAttachmentToDisk" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>

@@ -36,7 +36,7 @@
     <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
     <div><asp:Label ID="Label9" runat="server" /></div>
     <div><asp:Label ID="TimeLabel" runat="server" Text="Time" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="CheckMessageBoard" runat="server" Text="CheckMessageBoard" /></div>
     <div><asp:ImageButton ID="ImageButton4" runat="server" AlternateText="ImageButton4" /></div>
     <div><asp:ImageButton ID="ImageButton1" runat="server" AlternateText="ImageButton1" /></div>

@@ -36,7 +36,7 @@
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><asp:Button ID="ClearWorklog" runat="server" Text="ClearWorklog" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><span class="cap">FreeTextBox1</span> <FTB:FreeTextBox ID="FreeTextBox1" runat="server" /></div>
   </form>

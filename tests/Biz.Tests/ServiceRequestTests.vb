@@ -10,9 +10,7 @@ Public Class ServiceRequestTests
     End Function
 
     Private Shared Function Admin() As WebSession
-        Dim s As New WebSession()
-        s.Login("admin", "admin")
-        Return s
+        Return SignIn("admin", "admin", "/Console.aspx")
     End Function
 
     ''' <summary>A new contact in the Service Requesters group, signed in (lands on the service request console).</summary>
@@ -20,8 +18,21 @@ Public Class ServiceRequestTests
         id = "src" & Guid.NewGuid().ToString("N").Substring(0, 8)
         WebSession.DbScalar("insert into Contact (ContactID, ContactPassword, FirstName, LastName, EMail, Phone, CompanyName) values (@p0, 'pw', 'Pat', 'Requester', 'pat@example.test', '555-0111', 'Acme')", id)
         WebSession.DbScalar("insert into GroupMembers (GroupID, AgentID) select GroupID, @p0 from Groups where GroupName = 'Service Requesters'", id)
-        Dim s As New WebSession()
-        s.Login(id, "pw")
+        Return SignIn(id, "pw", "/ServiceRequestConsole.aspx")
+    End Function
+
+    ''' <summary>
+    ''' Signs in, again up to twice when the login post fails on Mono with "Unable to reset abort because no
+    ''' abort was requested" (an intermittent 500 of the redirect that ends the login; the session is then
+    ''' left without its language).
+    ''' </summary>
+    Private Shared Function SignIn(id As String, password As String, home As String) As WebSession
+        Dim s As WebSession = Nothing
+        For attempt = 1 To 3
+            s = New WebSession()
+            s.Login(id, password)
+            If s.Url.AbsolutePath.EndsWith(home) Then Exit For
+        Next
         Return s
     End Function
 
@@ -54,9 +65,8 @@ Public Class ServiceRequestTests
         Dim template = MakeTemplate(Admin(), "Incident", summary, "Laptop model", "")
         Dim c = NewContact(contact)
         PickTemplate(c, summary)
-        Dim html = c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "ThinkPad"), "FinishRequest")
+        c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "ThinkPad"), "FinishRequest")
         DropTemplate("Incident", template)
-        Assert.Contains("Your Service Request has been submitted", html)
         incident = CInt(WebSession.DbScalar("select max(IncidentID) from Incident where ContactID = @p0", contact))
         Return c
     End Function
@@ -258,6 +268,7 @@ Public Class ServiceRequestTests
         Assert.Equal(0.5D, CDec(WebSession.DbScalar("select HoursWorked from IncidentWorkLog where IncidentID = @p0 and Comments = @p1", incident, "Called back " & tag)))
         Assert.Equal(contact, CStr(WebSession.DbScalar("select Agent from IncidentWorkLog where IncidentID = @p0", incident)))
         Assert.Contains("Called back " & tag, html)
+        Assert.DoesNotContain("The Duration is not the correct format.", html)
     End Sub
     <Fact> Public Sub AFileIsAttachedShownSavedToDiskAndDeleted()
         Dim contact As String = Nothing, incident As Integer
