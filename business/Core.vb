@@ -79,7 +79,7 @@ Partial Public Class EasyAccessBiz
     ''' </summary>
     Public Function EASave(ByVal Table As Object, ByVal IDColumn As Object, ByVal Values As Object, ByVal ParamArray Context() As Object) As Object
         If LicenceExpired() Then Return -1
-        Dim slots As List(Of String()) = ReadSlots(Values)
+        Dim slots As List(Of String()) = ReadSlots(Values, Table)
         Dim sql As String
         If slots.Count = 0 Then
             sql = "INSERT INTO " & CStr(Table) & " DEFAULT VALUES"
@@ -109,7 +109,7 @@ Partial Public Class EasyAccessBiz
     Public Function EAUpdate(ByVal ID As Object, ByVal Table As Object, ByVal Where As Object, ByVal ModifiedBy As Object, ByVal Values As Object, ByVal ParamArray Context() As Object) As Object
         If LicenceExpired() Then Return -1
         Dim sets As New List(Of String)
-        For Each s As String() In ReadSlots(Values)
+        For Each s As String() In ReadSlots(Values, Table)
             sets.Add(s(0) & " = " & s(1))
         Next
         If sets.Count > 0 Then
@@ -178,7 +178,7 @@ Partial Public Class EasyAccessBiz
 
     ' Splits each value slot at its first "=" into column and SQL value text. A later slot for the
     ' same column replaces an earlier one; an empty value is NULL.
-    Private Shared Function ReadSlots(ByVal Values As Object) As List(Of String())
+    Private Shared Function ReadSlots(ByVal Values As Object, Optional ByVal Table As Object = Nothing) As List(Of String())
         Dim slots As New List(Of String())
         Dim seen As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
         If Values Is Nothing OrElse Not TypeOf Values Is Array Then Return slots
@@ -189,6 +189,7 @@ Partial Public Class EasyAccessBiz
                 Dim col As String = s.Substring(0, eq).Trim()
                 Dim val As String = s.Substring(eq + 1).Trim()
                 If val = "" Then val = "NULL"
+                If val = "''" AndAlso Table IsNot Nothing Then val = EmptyTextAs(CStr(Table), col)
                 If seen.ContainsKey(col) Then
                     slots(seen(col)) = New String() {col, val}
                 Else
@@ -198,6 +199,14 @@ Partial Public Class EasyAccessBiz
             End If
         Next
         Return slots
+    End Function
+
+    ' SQL Server stores '' in a number column as 0 and in a date column as 1900-01-01; PostgreSQL refuses it.
+    Private Shared Function EmptyTextAs(ByVal Table As String, ByVal Column As String) As String
+        Dim kind As String = AsText(SqlServer.Scalar("SELECT data_type FROM information_schema.columns WHERE table_name = lower(@p0) AND column_name = lower(@p1)", Trim(Table), Column))
+        If kind Like "*int*" OrElse kind = "numeric" OrElse kind = "real" OrElse kind = "double precision" Then Return "0"
+        If kind Like "timestamp*" OrElse kind = "date" Then Return "'1900-01-01'"
+        Return "''"
     End Function
 
 #End Region
