@@ -42,4 +42,35 @@ Partial Public Class TimeCalendar
 ErrorHandler:
     End Sub
 
+    ''' <summary>
+    ''' Fills the count label of every grid cell with the number of changes planned to start on that
+    ''' day (all agents when AgentOnly is False, only those assigned to the signed-in agent when True).
+    ''' The cell dates follow LoadDayTimercounts: row 1 above 7 is the previous month, rows 5 and 6
+    ''' below 15 the next month.
+    ''' </summary>
+    Sub LoadChangeSchedule(Optional ByVal AgentOnly As Boolean = False)
+        If Session("Tracing") = "False" Then On Error GoTo ErrHandler
+        Dim o = CreateObject("EasyAccess.biz")
+        Dim r As ADODB.Recordset
+        Dim dDate, dFirst As Date
+        Dim i, row, col As Integer
+        Dim qWhere As String
+        dFirst = CDate(Session("CurrentMonthYear"))
+        For row = 1 To 6
+            For col = 1 To 7
+                i = Val(CObj(FindControl("C" & row & col)).Text)
+                dDate = DateAdd(DateInterval.Day, -Day(dFirst) + i, dFirst)
+                If row = 1 And i > 7 Then dDate = DateAdd(DateInterval.Month, -1, dFirst) : dDate = DateAdd(DateInterval.Day, -Day(dDate) + i, dDate)
+                If row > 4 And i < 15 Then dDate = DateAdd(DateInterval.Month, 1, dFirst) : dDate = DateAdd(DateInterval.Day, -Day(dDate) + i, dDate)
+                qWhere = "PlannedStartDate >= '" & Year(dDate) & "-" & Month(dDate) & "-" & Day(dDate) & " 00:00:00' And PlannedStartDate < '" & Year(dDate.AddDays(1)) & "-" & Month(dDate.AddDays(1)) & "-" & Day(dDate.AddDays(1)) & " 00:00:00'"
+                If AgentOnly Then qWhere = qWhere & " And AssignedTo = '" & Replace(Session("LoginID"), "'", "''") & "'"
+                r = o.EAGet("Change", "ChangeID", qWhere, 1000, "ChangeID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                CObj(FindControl("C" & row & col & "TotalEntries")).Text = r.RecordCount & " " & Application.Item(Session("Language") & " Changes")
+                r.Close()
+            Next
+        Next
+        o = Nothing
+ErrHandler:
+    End Sub
+
 End Class

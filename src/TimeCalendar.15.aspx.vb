@@ -33,4 +33,9 @@ Partial Public Class TimeCalendar
 LocalErrorHandler:
     End Sub
 
+    ' My schedule: the changes planned for each day of the month that are assigned to the signed-in agent.
+    Sub LoadMySchedule()
+        LoadChangeSchedule(True)
+    End Sub
+
 End Class

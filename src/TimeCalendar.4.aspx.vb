@@ -1,4 +1,5 @@
 Imports Microsoft.VisualBasic
+Imports FirstDayOfWeek = Microsoft.VisualBasic.FirstDayOfWeek
 Imports System
 Imports System.Web
 Imports System.Web.UI

@@ -654,7 +654,7 @@ PageError:
     ''' Inserts one planner row for the session's date and login, and returns what EASave returns.
     ''' It returns 0 if an error is trapped, because that is the function's default Integer value.
     ''' </summary>
-    Function SaveDayTimerEntry(ByVal DayTimerEntryPosition As Integer, ByVal Description, ByVal Duration, ByVal EntryType) As Integer
+    Function SaveDayTimerEntry(ByVal DayTimerEntryPosition As Integer, ByVal Description As Object, ByVal Duration As Object, ByVal EntryType As Object) As Integer
         Dim objRS As Object
         ' Each element holds one "column = value" pair. Only indices 0 to 9 are filled, and the
         ' rest stay Nothing.
