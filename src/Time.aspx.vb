@@ -70,7 +70,7 @@ Partial Public Class TimeCalendar
 
     Private Sub ShowDayTimerCount_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowDayTimerCount.Click
         ' Only the exact string "False" skips the reload; a missing value still reloads.
-        If Session("Tracing") = "False" Then GoTo NoTracing
+        If Session("Tracing") = "False" Then On Error GoTo NoTracing
 
         Session.Remove("TimeCalendarResults")
         LoadDayTimercounts()

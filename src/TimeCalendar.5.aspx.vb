@@ -191,6 +191,10 @@ ErrorHandler:
         ' This only sets the session flag and does not redirect, so the page that reads ShowToday
         ' sees it on a later request.
         Session.Add("ShowToday", True)
+        ' The calendar goes back to the current month.
+        Session.Remove("CurrentMonthYear")
+        Session.Add("CurrentMonthYear", Now())
+        Response.Redirect("TimeCalendar.aspx")
 
 ErrorHandler:
         Exit Sub
