@@ -58,19 +58,24 @@ ErrorHandler:
         dFirst = CDate(Session("CurrentMonthYear"))
         For row = 1 To 6
             For col = 1 To 7
-                i = Val(CObj(FindControl("C" & row & col)).Text)
+                i = Val(CellControl("C" & row & col).Text)
                 dDate = DateAdd(DateInterval.Day, -Day(dFirst) + i, dFirst)
                 If row = 1 And i > 7 Then dDate = DateAdd(DateInterval.Month, -1, dFirst) : dDate = DateAdd(DateInterval.Day, -Day(dDate) + i, dDate)
                 If row > 4 And i < 15 Then dDate = DateAdd(DateInterval.Month, 1, dFirst) : dDate = DateAdd(DateInterval.Day, -Day(dDate) + i, dDate)
                 qWhere = "PlannedStartDate >= '" & Year(dDate) & "-" & Month(dDate) & "-" & Day(dDate) & " 00:00:00' And PlannedStartDate < '" & Year(dDate.AddDays(1)) & "-" & Month(dDate.AddDays(1)) & "-" & Day(dDate.AddDays(1)) & " 00:00:00'"
                 If AgentOnly Then qWhere = qWhere & " And AssignedTo = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 r = o.EAGet("Change", "ChangeID", qWhere, 1000, "ChangeID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                CObj(FindControl("C" & row & col & "TotalEntries")).Text = r.RecordCount & " " & Application.Item(Session("Language") & " Changes")
+                CellControl("C" & row & col & "TotalEntries").Text = r.RecordCount & " " & Application.Item(Session("Language") & " Change")
                 r.Close()
             Next
         Next
         o = Nothing
 ErrHandler:
     End Sub
+
+    ' A calendar cell's control by its name, in any case (one cell is declared c16).
+    Private Function CellControl(ByVal name As String) As Object
+        Return Me.GetType().GetProperty(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.IgnoreCase).GetValue(Me, Nothing)
+    End Function
 
 End Class

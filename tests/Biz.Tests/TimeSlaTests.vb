@@ -53,4 +53,95 @@ Public Class TimeSlaTests
         Assert.DoesNotContain(code, html)
     End Sub
 
+    ''' <summary>A browser session that came from the console (the calendar keeps its referrer as the last page).</summary>
+    Private Shared Function LoginFromConsole() As WebSession
+        Dim s As New WebSession()
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        client.DefaultRequestHeaders.Referrer = New Uri(WebSession.BaseUrl & "Console.aspx")
+        s.Login("admin", "admin")
+        Return s
+    End Function
+
+    ''' <summary>The calendar cell (C11..C67) showing day in the current month (not the padding days).</summary>
+    Private Shared Function Cell(html As String, day As Integer) As String
+        For Each m As Match In Regex.Matches(html, "id=""([cC]([1-6])\d)""[^>]*>(\d+)<")
+            Dim row = CInt(m.Groups(2).Value), n = CInt(m.Groups(3).Value)
+            If n = day AndAlso Not (row = 1 AndAlso n > 7) AndAlso Not (row >= 5 AndAlso n < 15) Then Return m.Groups(1).Value.ToUpper()
+        Next
+        Return ""
+    End Function
+
+    Private Shared Function CellText(html As String, id As String) As String
+        Return Regex.Match(html, "id=""" & id & """[^>]*>([^<]*)<").Groups(1).Value
+    End Function
+
+    Private Shared Function MonthShown(html As String) As String
+        Return Regex.Match(html, "id=""MonthLabel""[^>]*>([^<]*)<").Groups(1).Value
+    End Function
+
+    Private Shared Function MonthOf(d As DateTime) As String
+        Return d.ToString("MMMM yyyy", Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    <Fact> Public Sub Job02_CalendarMonthsViewsAndDayPlanner()
+        Dim s = LoginFromConsole()
+        Dim today = DateTime.Now
+        Dim day = If(today.Day > 25, 20, today.Day + 2)
+        Dim planned = New DateTime(today.Year, today.Month, day)
+        WebSession.DbScalar("DELETE FROM DayTimer WHERE LoginID = 'admin' AND DayTimerDate = @p0", planned)
+        Dim html = s.GetPage("TimeCalendar.aspx")
+        html = s.PostBack("TimeCalendar.aspx", Nothing, "NextMonth")
+        Assert.Equal(MonthOf(today.AddMonths(1)), MonthShown(html))
+        s.PostBack("TimeCalendar.aspx", Nothing, "PreviousMonth")
+        html = s.PostBack("TimeCalendar.aspx", Nothing, "PreviousMonth")
+        Assert.Equal(MonthOf(today.AddMonths(-1)), MonthShown(html))
+        html = s.PostBack("TimeCalendar.aspx", Nothing, "ShowToday")
+        Assert.Equal(MonthOf(today), MonthShown(html))
+        Dim c = Cell(html, day)
+        Assert.StartsWith("0 ", CellText(html, c & "TotalEntries"))
+        ' Open the day in the day planner and fill three slots; the third's duration is no number (the mistake):
+        ' it counts as an entry and adds no hours.
+        html = s.PostBack("TimeCalendar.aspx", Nothing, c & "TotalEntries")
+        Assert.EndsWith("TimeDayTimer.aspx", s.Url.AbsolutePath)
+        html = s.PostBack("TimeDayTimer.aspx", F("D1", "Team meeting", "Duration1", "1.5", "D2", "Customer call", "Duration2", "2", "D3", "Lunch", "Duration3", "an hour"), "SaveSchedule")
+        Assert.Equal("Team meeting", InputValue(html, "D1"))
+        Assert.Equal("3", Db("SELECT count(*) FROM DayTimer WHERE LoginID = 'admin' AND DayTimerDate = @p0", planned))
+        html = s.GetPage("TimeCalendar.aspx")
+        Assert.StartsWith("3 ", CellText(html, c & "TotalEntries"))
+        html = s.PostBack("TimeCalendar.aspx", Nothing, "ShowBillableHours")
+        Assert.EndsWith(":3.5", CellText(html, c & "TotalHours"))
+        html = s.PostBack("TimeCalendar.aspx", Nothing, "ShowDayTimerCount")
+        Assert.StartsWith("3 ", CellText(html, c & "TotalEntries"))
+        WebSession.DbScalar("DELETE FROM DayTimer WHERE LoginID = 'admin' AND DayTimerDate = @p0", planned)
+    End Sub
+
+    <Fact> Public Sub Job03_ChangeScheduleAndMySchedule()
+        Dim s = LoginFromConsole()
+        Dim today = DateTime.Now
+        Dim day = If(today.Day > 25, 21, today.Day + 1)
+        Dim d0 = New DateTime(today.Year, today.Month, day)
+        Dim summary = "Schedule " & Stamp()
+        Dim mine = Db("INSERT INTO Change (Summary, Status, AssignedTo, PlannedStartDate) VALUES (@p0, 'New', 'admin', @p1) RETURNING ChangeID", summary, d0.AddHours(10))
+        Dim other = Db("INSERT INTO Change (Summary, Status, AssignedTo, PlannedStartDate) VALUES (@p0, 'New', 'someone', @p1) RETURNING ChangeID", summary, d0.AddHours(14))
+        Try
+            Dim all = Db("SELECT count(*) FROM Change WHERE PlannedStartDate >= @p0 AND PlannedStartDate < @p1", d0, d0.AddDays(1))
+            Dim assigned = Db("SELECT count(*) FROM Change WHERE AssignedTo = 'admin' AND PlannedStartDate >= @p0 AND PlannedStartDate < @p1", d0, d0.AddDays(1))
+            s.GetPage("TimeCalendar.aspx")
+            Dim html = s.PostBack("TimeCalendar.aspx", Nothing, "ShowToday")
+            Dim c = Cell(html, day)
+            html = s.PostBack("TimeCalendar.aspx", Nothing, "ShowChangeSchedule")
+            Assert.Equal(all & " Change", CellText(html, c & "TotalEntries"))
+            html = s.PostBack("TimeCalendar.aspx", Nothing, "ShowMySchedule")
+            Assert.Equal(assigned & " Change", CellText(html, c & "TotalEntries"))
+            Assert.NotEqual(all, assigned)
+            ' The view is kept: the calendar opened again shows my schedule.
+            html = s.GetPage("TimeCalendar.aspx")
+            Assert.Equal(assigned & " Change", CellText(html, c & "TotalEntries"))
+            html = s.PostBack("TimeCalendar.aspx", Nothing, "ShowDayTimerCount")
+            Assert.EndsWith("Day Timer", CellText(html, c & "TotalEntries"))
+        Finally
+            WebSession.DbScalar("DELETE FROM Change WHERE ChangeID IN (" & CInt(mine) & ", " & CInt(other) & ")")
+        End Try
+    End Sub
+
 End Class
