@@ -601,6 +601,8 @@ Err_LinkButton2:
         Response.AddHeader("Content-Disposition", "attachment; filename=""" & AttachmentList.SelectedItem.Text & """")
         Response.Flush()
         Response.WriteFile(AttachmentUNC)
+        Response.Flush()
+        Response.SuppressContent = True
         Response.End()
 
 Err_SaveToDisk:

@@ -229,6 +229,9 @@ myErrorHandler:
             Response.WriteFile(FileName)
         End If
 
+        Response.Flush()
+
+        Response.SuppressContent = True
         Response.End()
 
         System.IO.File.Delete(FileName)

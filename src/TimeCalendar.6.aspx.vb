@@ -360,6 +360,8 @@ Partial Public Class TimeCalendar
 
         Response.BinaryWrite(pdfBytes)
         ' Ends the response so no page markup follows the PDF bytes.
+        Response.Flush()
+        Response.SuppressContent = True
         Response.End()
 
 ' When the handler is armed, any error jumps here and the sub ends with no message and no PDF.

@@ -772,6 +772,8 @@ ErrorHandler:
         'Now you can send the file to Adobe Acrobat Reader and let it show up in your browser
         'Adobe Acrobat Reader allows to go straight to the browser from within the .aspx page
         Response.WriteFile(Pdf)
+        Response.Flush()
+        Response.SuppressContent = True
         Response.End()
         File.Delete(Pdf)
 ErrorHandler:
@@ -909,6 +911,8 @@ ErrorHandler:
         'Now you can send the file to Adobe Acrobat Reader and let it show up in your browser
         'Adobe Acrobat Reader allows to go straight to the browser from within the .aspx page
         Response.WriteFile(Pdf)
+        Response.Flush()
+        Response.SuppressContent = True
         Response.End()
         File.Delete(Pdf)
 ErrorHandler:

@@ -144,4 +144,44 @@ Public Class TimeSlaTests
         End Try
     End Sub
 
+    <Fact> Public Sub Job04_TimeIsSearchedByAgentAndDatesAndPrinted()
+        Dim s = LoginFromConsole()
+        Dim d0 = New DateTime(2026, 3, 10)
+        WebSession.DbScalar("DELETE FROM DayTimer WHERE LoginID = 'admin' AND DayTimerDate = @p0", d0)
+        WebSession.DbScalar("INSERT INTO DayTimer (DayTimerDate, DayTimerEntryPosition, Description, Duration, DayTimerEntryType, LoginID) VALUES (@p0, 1, 'Audit', '2.25', 'Private', 'admin')", d0)
+        Try
+            s.GetPage("TimeSearch.aspx")
+            ' The mistake: a start date that is no date.
+            Dim html = s.PostBack("TimeSearch.aspx", F("Agents", "admin", "SDate", "3/40/2026", "EDate", "3/11/2026"), "QuickSearch")
+            Assert.Contains("Start date is not a proper Date", Message(html))
+            html = s.PostBack("TimeSearch.aspx", F("Agents", "admin", "SDate", "3/9/2026", "EDate", "3/11/2026"), "QuickSearch")
+            Dim grid = Regex.Match(html, "<table[^>]*id=""DataGrid1"".*?</table>", RegexOptions.Singleline).Value
+            Assert.Contains("3/10/2026", grid)
+            Assert.Contains(">2.25<", grid)
+            Dim pdf = s.PostBack("TimeSearch.aspx", F("Agents", "admin", "SDate", "3/9/2026", "EDate", "3/11/2026"), "PrintTimesheet")
+            Assert.StartsWith("%PDF-", pdf)
+            Assert.Contains("Report: TimeSheet.rpt", pdf)
+            Assert.Contains("ReportAgentID = admin", pdf)
+            Assert.EndsWith("%%EOF" & vbLf, pdf)
+            s.GetPage("TimeSearch.aspx")
+            pdf = s.PostBack("TimeSearch.aspx", F("Agents", "admin", "SDate", "3/9/2026", "EDate", "3/11/2026"), "PrintDetailReport")
+            Assert.Contains("Report: DetailedActivity.rpt", pdf)
+            Assert.Contains("ReportStartDate = 3/9/2026", pdf)
+        Finally
+            WebSession.DbScalar("DELETE FROM DayTimer WHERE LoginID = 'admin' AND DayTimerDate = @p0", d0)
+        End Try
+    End Sub
+
+    <Fact> Public Sub CalendarPrintsTheTimesheetAndDetailReport()
+        Dim s = LoginFromConsole()
+        s.GetPage("TimeCalendar.aspx")
+        Dim pdf = s.PostBack("TimeCalendar.aspx", Nothing, "PrintTimesheet")
+        Assert.StartsWith("%PDF-", pdf)
+        Assert.Contains("Report: TimeSheet.rpt", pdf)
+        Assert.EndsWith("%%EOF" & vbLf, pdf)
+        s.GetPage("TimeCalendar.aspx")
+        pdf = s.PostBack("TimeCalendar.aspx", Nothing, "PrintDetailReport")
+        Assert.Contains("Report: DetailedActivity.rpt", pdf)
+    End Sub
+
 End Class
