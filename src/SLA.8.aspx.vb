@@ -41,7 +41,7 @@ Partial Public Class sla
         'Instantiate Biz COM object
         objBiz = CreateObject("EasyAccess.biz")
         'Get Description and Holidays
-        rst = objBiz.EAGet("SLAHolidays", "SLAHolidayDescription", "SLAHolidayDate = '" & Replace(Holiday.Text, "'", "''") & "'", 2, "SLAHolidayDate Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        rst = objBiz.EAGet("SLAHolidays", "SLAHolidayDescription", "SLAID = " & Val(dbid.Text) & " And SLAHolidayDate = '" & Replace(Holiday.Text, "'", "''") & "'", 2, "SLAHolidayDate Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rst.EOF Then
             If Not IsDBNull(rst.Fields("SLAHolidayDescription").Value) Then
                 Desc = rst.Fields("SLAHolidayDescription").Value

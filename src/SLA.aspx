@@ -8,7 +8,7 @@
   <form id="Form1" method="post" runat="server">
     <div><span class="cap">dbid</span> <asp:TextBox ID="dbid" runat="server" /></div>
     <div><asp:Label ID="EnabledLabel" runat="server" /></div>
-    <div><asp:RadioButtonList ID="Enabled" runat="server" /></div>
+    <div><asp:RadioButtonList ID="Enabled" runat="server" RepeatDirection="Horizontal"><asp:ListItem Value="TRUE" Selected="True">Enabled</asp:ListItem><asp:ListItem Value="FALSE">Disabled</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Label ID="SLAInformationLabel" runat="server" /></div>
     <div><asp:Label ID="CallDurationLabel" runat="server" /></div>
     <div><asp:Label ID="HolidaysLabel" runat="server" /></div>
@@ -30,11 +30,11 @@
     <div><asp:Label ID="ModuleLabel" runat="server" /></div>
     <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" /></div>
     <div><asp:TextBox ID="Description" runat="server" /></div>
-    <div><asp:Button ID="AddHoliday" runat="server" Text="AddHoliday" /></div>
-    <div><asp:Button ID="DeleteHoliday" runat="server" Text="DeleteHoliday" /></div>
-    <div><asp:Button ID="ClearSLAInfo" runat="server" Text="ClearSLAInfo" /></div>
-    <div><asp:Button ID="SaveSLA" runat="server" Text="SaveSLA" /></div>
-    <div><asp:Button ID="DeleteSLA" runat="server" Text="DeleteSLA" /></div>
+    <div><asp:Button ID="AddHoliday" runat="server" Text="Add Holiday" /></div>
+    <div><asp:Button ID="DeleteHoliday" runat="server" Text="Delete Holiday" /></div>
+    <div><asp:Button ID="ClearSLAInfo" runat="server" Text="Clear" /></div>
+    <div><asp:Button ID="SaveSLA" runat="server" Text="Save" /></div>
+    <div><asp:Button ID="DeleteSLA" runat="server" Text="Delete" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="SLAID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>

@@ -11,7 +11,7 @@ Public Class TimeSlaTests
     End Function
 
     Private Shared Function Message(html As String) As String
-        Return Regex.Match(html, "MsgBox\s*""\s*([^""]*)").Groups(1).Value.Trim()
+        Return String.Join(" | ", Regex.Matches(html, "MsgBox\s*""\s*([^""]*)").Cast(Of Match)().Select(Function(m) m.Groups(1).Value.Trim()))
     End Function
 
     Private Shared Function Login() As WebSession
@@ -182,6 +182,63 @@ Public Class TimeSlaTests
         s.GetPage("TimeCalendar.aspx")
         pdf = s.PostBack("TimeCalendar.aspx", Nothing, "PrintDetailReport")
         Assert.Contains("Report: DetailedActivity.rpt", pdf)
+    End Sub
+
+    Private Shared Function OptionValue(html As String, list As String, text As String) As String
+        Dim sel = Regex.Match(html, "<select[^>]*name=""" & list & """.*?</select>", RegexOptions.Singleline).Value
+        Return Net.WebUtility.HtmlDecode(Regex.Match(sel, "<option[^>]*value=""([^""]*)""[^>]*>" & Regex.Escape(text) & "<").Groups(1).Value)
+    End Function
+
+    Private Shared Function SlaFields(name As String, ParamArray more() As String) As Dictionary(Of String, String)
+        Dim d = F("Name", name, "StartCriteria", "Summary = '" & name & "'", "EndCriteria", "Status = 'Closed'", "Measurement", "60",
+                  "EAModule", "Incident", "StartTime", "00:00", "EndTime", "23:59", "Monday", "on", "Tuesday", "on", "Wednesday", "on",
+                  "Thursday", "on", "Friday", "on")
+        For i = 0 To more.Length - 2 Step 2 : d(more(i)) = more(i + 1) : Next
+        Return d
+    End Function
+
+    ''' <summary>A new SLA through the SLA page with provider and receiver Acme Corp; its ID.</summary>
+    Private Shared Function CreateSla(s As WebSession, name As String) As String
+        Dim html = s.GetPage("SLA.aspx")
+        Dim acme = OptionValue(html, "ProviderCompany", "Acme Corp")
+        s.PostBack("SLA.aspx", F("ProviderCompany", acme), Nothing, "ProviderCompany")
+        s.PostBack("SLA.aspx", F("ReceiverCompany", acme), Nothing, "ReceiverCompany")
+        html = s.PostBack("SLA.aspx", SlaFields(name, "Saturday", "on", "Sunday", "on"), "SaveSLA")
+        Return InputValue(html, "dbid")
+    End Function
+
+    <Fact> Public Sub Job05_SlaIsCreatedWithHolidaysChangedAndDeleted()
+        Dim s = Login()
+        Dim name = "SLA " & Stamp()
+        Dim html = s.GetPage("SLA.aspx")
+        Dim acme = OptionValue(html, "ProviderCompany", "Acme Corp")
+        s.PostBack("SLA.aspx", F("ProviderCompany", acme), Nothing, "ProviderCompany")
+        s.PostBack("SLA.aspx", F("ReceiverCompany", acme), Nothing, "ReceiverCompany")
+        ' The mistake: a start time that is not in 24 hour form.
+        html = s.PostBack("SLA.aspx", SlaFields(name, "StartTime", "8am"), "SaveSLA")
+        Assert.Contains("Start Time Hours are not valid", Message(html))
+        html = s.PostBack("SLA.aspx", SlaFields(name, "StartTime", "08:00", "EndTime", "17:30"), "SaveSLA")
+        Dim id = InputValue(html, "dbid")
+        Assert.Equal(name, Db("SELECT SLAName FROM SLA WHERE SLAID = @p0", CInt(id)))
+        Assert.Equal("Acme Corp|Acme Corp|08:00|17:30|TRUE|FALSE", Db("SELECT ProviderCompany || '|' || ReceiverCompany || '|' || SLAStartTime || '|' || SLAEndTime || '|' || SLAFriday || '|' || SLASaturday FROM SLA WHERE SLAID = @p0", CInt(id)))
+        ' Holidays: one added, one added and deleted.
+        html = s.PostBack("SLA.aspx", F("Holiday", "12/25/2026", "Description", "Christmas"), "AddHoliday")
+        html = s.PostBack("SLA.aspx", F("Holiday", "1/1/2027", "Description", "New Year"), "AddHoliday")
+        Assert.Equal("2", Db("SELECT count(*) FROM SLAHolidays WHERE SLAID = @p0", CInt(id)))
+        html = s.PostBack("SLA.aspx", F("Holidays", "1/1/2027"), "DeleteHoliday")
+        Assert.Equal("Christmas", Db("SELECT string_agg(SLAHolidayDescription, ',') FROM SLAHolidays WHERE SLAID = @p0", CInt(id)))
+        ' Changed.
+        html = s.PostBack("SLA.aspx", F("Name", name & " v2", "Measurement", "90"), "SaveSLA")
+        Assert.Equal(name & " v2|90", Db("SELECT SLAName || '|' || SLAMeasurement FROM SLA WHERE SLAID = @p0", CInt(id)))
+        ' Opened from the list and deleted.
+        html = s.GetPage("SLA.aspx")
+        html = s.PostBack("SLA.aspx", Nothing, Nothing, WebSession.LinkTarget(html, id))
+        Assert.Equal(name & " v2", InputValue(html, "Name"))
+        Assert.Contains(">12/25/2026<", html)
+        s.PostBack("SLA.aspx", Nothing, "DeleteSLA")
+        s.PostBack("SLA.aspx", Nothing, "Yes")
+        Assert.Equal("0", Db("SELECT count(*) FROM SLA WHERE SLAID = @p0", CInt(id)))
+        Assert.Equal("0", Db("SELECT count(*) FROM SLAHolidays WHERE SLAID = @p0", CInt(id)))
     End Sub
 
 End Class
