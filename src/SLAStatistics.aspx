@@ -20,7 +20,7 @@
     <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
-    <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
+    <div><asp:Button ID="Button1" runat="server" Text="SLA Metrics" /></div>
     <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="StartDateLabel" runat="server" /></div>
     <div><asp:TextBox ID="StartDate" runat="server" /></div>
@@ -28,17 +28,17 @@
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><span class="cap">EndDate</span> <asp:TextBox ID="EndDate" runat="server" /></div>
     <div><asp:Label ID="Label4" runat="server" /></div>
-    <div><asp:Button ID="ShowSLAEntries" runat="server" Text="ShowSLAEntries" /></div>
+    <div><asp:Button ID="ShowSLAEntries" runat="server" Text="SLA Entries" /></div>
     <div><span class="cap">SLA</span> <asp:DropDownList ID="SLA" runat="server" /></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
     <div><asp:Button ID="Clear" runat="server" Text="Clear" /></div>
     <div><asp:LinkButton ID="SLAConsole" runat="server" Text="SLAConsole" /></div>
-    <div><asp:Button ID="ShowSLAViolations" runat="server" Text="ShowSLAViolations" /></div>
-    <div><asp:Button ID="OutstandingSLAEntries" runat="server" Text="OutstandingSLAEntries" /></div>
-    <div><asp:Button ID="ShowCompletedSLAEntries" runat="server" Text="ShowCompletedSLAEntries" /></div>
+    <div><asp:Button ID="ShowSLAViolations" runat="server" Text="SLA Violations" /></div>
+    <div><asp:Button ID="OutstandingSLAEntries" runat="server" Text="Outstanding SLA Entries" /></div>
+    <div><asp:Button ID="ShowCompletedSLAEntries" runat="server" Text="Completed SLA Entries" /></div>
     <div><asp:Label ID="Label6" runat="server" /></div>
-    <div><span class="cap">ExportToApplication</span> <asp:RadioButtonList ID="ExportToApplication" runat="server" /></div>
-    <div><asp:Button ID="PrintReport" runat="server" Text="PrintReport" /></div>
+    <div><span class="cap">ExportToApplication</span> <asp:RadioButtonList ID="ExportToApplication" runat="server" RepeatDirection="Horizontal"><asp:ListItem Selected="True">Adobe Acrobat (v5+)</asp:ListItem><asp:ListItem>Microsoft Word</asp:ListItem><asp:ListItem>Microsoft Excel</asp:ListItem></asp:RadioButtonList></div>
+    <div><asp:Button ID="PrintReport" runat="server" Text="Print" /></div>
     <div><asp:Panel ID="Panel21" runat="server"></asp:Panel></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>

@@ -241,4 +241,75 @@ Public Class TimeSlaTests
         Assert.Equal("0", Db("SELECT count(*) FROM SLAHolidays WHERE SLAID = @p0", CInt(id)))
     End Sub
 
+    Private Shared Function Grid(html As String) As String
+        Return Regex.Match(html, "<table[^>]*id=""DataGrid1"".*?</table>", RegexOptions.Singleline).Value
+    End Function
+
+    ''' <summary>An incident for a new contact, saved through the incident page with summary; its ID.</summary>
+    Private Shared Function NewIncident(s As WebSession, summary As String) As Integer
+        Dim contact = "t15c" & Stamp()
+        WebSession.DbScalar("INSERT INTO Contact (ContactID, FirstName, LastName, Phone, EMail, CompanyName) VALUES (@p0, 'Ann', 'Lee', '555-0101', 'ann@example.com', '')", contact)
+        If WebSession.FormValues(s.GetPage("Incident.aspx"))("IncidentID") <> "" Then s.PostBack("Incident.aspx", Nothing, "StartNewIncident")
+        s.PostBack("Incident.aspx", F("ContactID", contact), eventTarget:="ContactID")
+        s.PostBack("Incident.aspx", F("Status", "New", "Priority", "3", "Summary", summary), "SaveIncident")
+        Return CInt(Db("SELECT IncidentID FROM Incident WHERE Summary = @p0", summary))
+    End Function
+
+    Private Shared Sub RemoveSla(name As String)
+        WebSession.DbScalar("DELETE FROM SLAMeasurement WHERE SLAName = @p0", name)
+        WebSession.DbScalar("DELETE FROM SLAStatistic WHERE SLAName = @p0", name)
+        WebSession.DbScalar("DELETE FROM SLAMetric WHERE SLAName = @p0", name)
+        WebSession.DbScalar("DELETE FROM SLA WHERE SLAName = @p0", name)
+    End Sub
+
+    <Fact> Public Sub Job06_IncidentUnderSlaShowsOnConsoleAndInStatistics()
+        Dim s = LoginFromConsole()
+        Dim name = "SLA" & Stamp()
+        Try
+            ' An SLA on incidents whose summary is the SLA's name, running all day every day, due at once (0 minutes).
+            Dim slaId = CreateSla(s, name)
+            s.PostBack("SLA.aspx", F("Measurement", "0"), "SaveSLA")
+            Assert.Equal("0", Db("SELECT SLAMeasurement FROM SLA WHERE SLAID = @p0", CInt(slaId)))
+            Dim id = NewIncident(s, name)
+            Assert.Equal("1", Db("SELECT count(*) FROM SLAMeasurement WHERE SLAName = @p0 AND EAModuleID = @p1 AND SLAEndDate IS NULL", name, id))
+            Threading.Thread.Sleep(1500)
+            ' The SLA console: current violations list the incident with its clock.
+            s.GetPage("SLAConsole.aspx")
+            Dim html = s.PostBack("SLAConsole.aspx", Nothing, "KnownErrors")
+            Dim row = Regex.Match(Grid(html), "<tr>((?:(?!</tr>).)*>" & id & "<(?:(?!</tr>).)*)</tr>", RegexOptions.Singleline).Groups(1).Value
+            Assert.Contains(">Incident<", row)
+            Assert.Contains(">" & name & "<", row)
+            Assert.Contains(">Violation<", row)
+            Dim clock = Regex.Matches(row, "<td[^>]*>([^<]*)</td>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value).ToList()
+            Assert.True(CDbl(clock(clock.Count - 2)) > 0, "the clock runs: " & row)
+            ' Statistics: the mistake first (print before a view is chosen), then the views, each printed.
+            s.GetPage("SLAStatistics.aspx")
+            html = s.PostBack("SLAStatistics.aspx", Nothing, "PrintReport")
+            Assert.Contains("Report file not be located", Message(html))
+            s.PostBack("SLAStatistics.aspx", F("EAModule", "Incident"), Nothing, "EAModule")
+            Dim views = {"ShowSLAEntries", "SLAStatistic.rpt", "OutstandingSLAEntries", "SLAStatistic.rpt", "ShowSLAViolations", "SLAViolations.rpt", "Button1", "SLAMetric.rpt"}
+            For i = 0 To views.Length - 1 Step 2
+                html = s.PostBack("SLAStatistics.aspx", F("EAModule", "Incident", "SLA", name), views(i))
+                Assert.Contains(">" & name & "<", Grid(html))
+                If views(i) <> "Button1" Then Assert.Contains(">" & id & "<", Grid(html))
+                Dim pdf = s.PostBack("SLAStatistics.aspx", Nothing, "PrintReport")
+                Assert.StartsWith("%PDF-", pdf)
+                Assert.Contains("Report: " & views(i + 1), pdf)
+                s.GetPage("SLAStatistics.aspx")
+            Next
+            ' Metrics: one clock, one violation, 0 % within.
+            Assert.Equal("1|1|0", Db("SELECT TotalSLACount || '|' || TotalSLAViolations || '|' || round(SLAPercentage) FROM SLAMetric WHERE SLAName = @p0 AND AgentID = 'admin'", name))
+            ' Closing the incident stops its clock; it is then a completed entry.
+            s.GetPage("Incident.aspx")
+            s.PostBack("Incident.aspx", Nothing, "Resolution")
+            s.PostBack("IncidentResolution.aspx", F("ResolutionDescription", "Done", "RootCause", "User Error"), "AddResolution")
+            s.PostBack("IncidentResolution.aspx", F("ResolutionDescription", "Done"), "SaveAndCloseIncident")
+            Assert.Equal("1", Db("SELECT count(*) FROM SLAMeasurement WHERE SLAName = @p0 AND EAModuleID = @p1 AND SLAEndDate IS NOT NULL", name, id))
+            html = s.PostBack("SLAStatistics.aspx", F("EAModule", "Incident", "SLA", name), "ShowCompletedSLAEntries")
+            Assert.Contains(">" & id & "<", Grid(html))
+        Finally
+            RemoveSla(name)
+        End Try
+    End Sub
+
 End Class
