@@ -96,8 +96,8 @@
     <div><span class="cap">SLAEndDate</span> <asp:TextBox ID="SLAEndDate" runat="server" /></div>
     <div><asp:Label ID="Label17" runat="server" /></div>
     <div><asp:Label ID="Label18" runat="server" /></div>
-    <div><asp:Button ID="Button9" runat="server" Text="Button9" /></div>
-    <div><asp:Button ID="Button10" runat="server" Text="Button10" /></div>
+    <div><asp:Button ID="Button9" runat="server" Text="Associations" /></div>
+    <div><asp:Button ID="Button10" runat="server" Text="Attachments" /></div>
     <div><span class="cap">ProviderSite</span> <asp:DropDownList ID="ProviderSite" runat="server" AutoPostBack="True" /></div>
     <div><span class="cap">ProviderCompany</span> <asp:DropDownList ID="ProviderCompany" runat="server" AutoPostBack="True" /></div>
     <div><span class="cap">ProviderBusinessUnit</span> <asp:DropDownList ID="ProviderBusinessUnit" runat="server" AutoPostBack="True" /></div>

@@ -312,4 +312,45 @@ Public Class TimeSlaTests
         End Try
     End Sub
 
+    ''' <summary>Opens the SLA from the SLA page's list, so it is the one its tabs work on.</summary>
+    Private Shared Function OpenSla(s As WebSession, id As String) As String
+        Dim html = s.GetPage("SLA.aspx")
+        Return s.PostBack("SLA.aspx", Nothing, Nothing, WebSession.LinkTarget(html, id))
+    End Function
+
+    <Fact> Public Sub Job07_SlaAssociationIsAddedOpenedAndDeleted()
+        Dim s = Login()
+        Dim name = "SLA" & Stamp()
+        Try
+            Dim id = CreateSla(s, name)
+            Dim incident = Db("SELECT max(IncidentID) FROM Incident")
+            OpenSla(s, id)
+            Dim html = s.PostBack("SLA.aspx", Nothing, "Button9")
+            Assert.EndsWith("SLAAssociations.aspx", s.Url.AbsolutePath)
+            ' The mistake: no status chosen.
+            html = s.PostBack("SLAAssociations.aspx", F("AssociatedEAModule", "Incident", "EAModuleID", incident, "AssociatedID", incident, "AssociationType", "Related To", "Status", " "), "AddAssociation")
+            Assert.Contains("Please select the Status of the Association", Message(html))
+            html = s.PostBack("SLAAssociations.aspx", F("AssociatedEAModule", "Incident", "EAModuleID", incident, "AssociatedID", incident, "AssociationType", "Related To", "Status", "Valid", "Description", "Covers " & name), "AddAssociation")
+            Dim assoc = Db("SELECT AssociationID FROM Association WHERE EAModule = 'SLA' AND EAModuleID = @p0 AND AssociatedEAModule = 'Incident' AND AssociatedEAModuleID = @p1", CInt(id), CInt(incident))
+            Assert.NotEqual("", assoc)
+            Assert.Contains(">" & incident & "<", Grid(html))
+            ' Opened for change: its values come back into the form.
+            html = s.PostBack("SLAAssociations.aspx", Nothing, Nothing, WebSession.LinkTarget(html, "Modify"))
+            Assert.Equal(assoc, InputValue(html, "AssociationDBID"))
+            Assert.Equal(incident, InputValue(html, "EAModuleID"))
+            ' Opened as the record it points at.
+            s.PostBack("SLAAssociations.aspx", Nothing, Nothing, WebSession.LinkTarget(html, "Incident"))
+            Assert.EndsWith("Incident.aspx", s.Url.AbsolutePath)
+            ' Deleted.
+            html = s.GetPage("SLAAssociations.aspx")
+            html = s.PostBack("SLAAssociations.aspx", Nothing, Nothing, WebSession.LinkTarget(html, "Modify"))
+            s.PostBack("SLAAssociations.aspx", Nothing, "DeleteAssociation")
+            s.PostBack("SLAAssociations.aspx", Nothing, "Yes")
+            Assert.Equal("0", Db("SELECT count(*) FROM Association WHERE AssociationID = @p0", CInt(assoc)))
+        Finally
+            WebSession.DbScalar("DELETE FROM Association WHERE EAModule = 'SLA' AND EAModuleID IN (SELECT SLAID FROM SLA WHERE SLAName = @p0)", name)
+            RemoveSla(name)
+        End Try
+    End Sub
+
 End Class
