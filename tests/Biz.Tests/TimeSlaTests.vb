@@ -353,4 +353,54 @@ Public Class TimeSlaTests
         End Try
     End Sub
 
+    ''' <summary>Clicks button with a file chosen in the file field (fileName "" = none chosen), as a browser posts a multipart form.</summary>
+    Private Shared Function Upload(s As WebSession, path As String, button As String, fileField As String, fileName As String, content As String, Optional fields As Dictionary(Of String, String) = Nothing) As String
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        Dim form = WebSession.FormValues(s.GetPage(path))
+        form("__EVENTTARGET") = "" : form("__EVENTARGUMENT") = "" : form(button) = button
+        If fields IsNot Nothing Then
+            For Each kv In fields : form(kv.Key) = kv.Value : Next
+        End If
+        Dim body As New Net.Http.MultipartFormDataContent()
+        For Each kv In form : body.Add(New Net.Http.StringContent(kv.Value), kv.Key) : Next
+        Dim file As New Net.Http.ByteArrayContent(Text.Encoding.UTF8.GetBytes(content))
+        file.Headers.ContentDisposition = New Net.Http.Headers.ContentDispositionHeaderValue("form-data") With {.Name = """" & fileField & """", .FileName = """" & fileName & """"}
+        file.Headers.ContentType = New Net.Http.Headers.MediaTypeHeaderValue("text/plain")
+        body.Add(file)
+        Dim response = client.PostAsync(path, body).Result
+        Return response.Content.ReadAsStringAsync().Result
+    End Function
+
+    <Fact> Public Sub Job08_FileIsAttachedToSlaShownSavedAndDeleted()
+        Dim s = Login()
+        Dim name = "SLA" & Stamp()
+        Dim file = "terms" & Stamp() & ".txt"
+        Try
+            Dim id = CreateSla(s, name)
+            OpenSla(s, id)
+            s.PostBack("SLA.aspx", Nothing, "Button10")
+            Assert.EndsWith("SLAAttachments.aspx", s.Url.AbsolutePath)
+            ' The mistake: Add with no file chosen.
+            Dim html = Upload(s, "SLAAttachments.aspx", "AddAttachment", "FileInput", "", "")
+            Assert.Contains("Please select a file to attach", Message(html))
+            html = Upload(s, "SLAAttachments.aspx", "AddAttachment", "FileInput", file, "Terms of " & name)
+            Assert.Contains(">" & file & "<", html)
+            Assert.Equal("1", Db("SELECT count(*) FROM Attachments WHERE EAModule = 'SLA' AND EAModuleID = @p0", CInt(id)))
+            ' Shown: the page opens the file's address.
+            s.GetPage("SLAAttachments.aspx")
+            html = s.PostBack("SLAAttachments.aspx", F("AttachmentList", file), "ShowAttachment")
+            Assert.Contains("/SLA" & id & "/" & file & "')", html)
+            ' Saved to disk: the file itself, nothing after it.
+            Assert.Equal("Terms of " & name, s.PostBack("SLAAttachments.aspx", F("AttachmentList", file), "SaveToDisk"))
+            ' Deleted.
+            s.GetPage("SLAAttachments.aspx")
+            s.PostBack("SLAAttachments.aspx", F("AttachmentList", file), "DeleteAttachment")
+            html = s.PostBack("SLAAttachments.aspx", F("AttachmentList", file), "DeleteYes")
+            Assert.DoesNotContain(">" & file & "<", html)
+            Assert.Equal("0", Db("SELECT count(*) FROM Attachments WHERE EAModule = 'SLA' AND EAModuleID = @p0", CInt(id)))
+        Finally
+            RemoveSla(name)
+        End Try
+    End Sub
+
 End Class
