@@ -10,10 +10,7 @@
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
-    <div><asp:Label ID="ScheduleTypeLabel" runat="server" Text="Schedule Type" /></div>
-    <div><asp:Label ID="DescriptionLabel" runat="server" /></div>
-    <div><asp:Label ID="ScheduledDurationLabel" runat="server" /></div>
-    <div><asp:Button ID="SaveSchedule" runat="server" Text="SaveSchedule" /></div>
+    <div><asp:Button ID="SaveSchedule" runat="server" Text="Save" /></div>
     <div><asp:Button ID="ClearSchedule" runat="server" Text="ClearSchedule" /></div>
     <div><asp:Button ID="RemoveSchedule" runat="server" Text="RemoveSchedule" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
@@ -22,111 +19,39 @@
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:Label ID="Label15" runat="server" /></div>
     <div><asp:Button ID="DayTimer" runat="server" Text="DayTimer" /></div>
-    <div><asp:Button ID="Button2" runat="server" Text="Button2" /></div>
+    <div><asp:Button ID="Button2" runat="server" Text="Month View" /></div>
     <div><span class="cap">Calendar1</span> <asp:Calendar ID="Calendar1" runat="server" /></div>
     <div><asp:Button ID="NextDay" runat="server" Text="NextDay" /></div>
     <div><asp:Button ID="PreviousDay" runat="server" Text="PreviousDay" /></div>
     <div><asp:Label ID="DayTimerLabel" runat="server" /></div>
-    <div><span class="cap">D1</span> <asp:TextBox ID="D1" runat="server" /></div>
-    <div><span class="cap">D2</span> <asp:TextBox ID="D2" runat="server" /></div>
-    <div><span class="cap">D6</span> <asp:TextBox ID="D6" runat="server" /></div>
-    <div><span class="cap">D4</span> <asp:TextBox ID="D4" runat="server" /></div>
-    <div><span class="cap">D5</span> <asp:TextBox ID="D5" runat="server" /></div>
-    <div><span class="cap">D3</span> <asp:TextBox ID="D3" runat="server" /></div>
-    <div><span class="cap">D16</span> <asp:TextBox ID="D16" runat="server" /></div>
-    <div><span class="cap">D14</span> <asp:TextBox ID="D14" runat="server" /></div>
-    <div><span class="cap">D15</span> <asp:TextBox ID="D15" runat="server" /></div>
-    <div><span class="cap">D13</span> <asp:TextBox ID="D13" runat="server" /></div>
-    <div><span class="cap">D12</span> <asp:TextBox ID="D12" runat="server" /></div>
-    <div><span class="cap">D10</span> <asp:TextBox ID="D10" runat="server" /></div>
-    <div><span class="cap">D9</span> <asp:TextBox ID="D9" runat="server" /></div>
-    <div><span class="cap">D11</span> <asp:TextBox ID="D11" runat="server" /></div>
-    <div><span class="cap">D7</span> <asp:TextBox ID="D7" runat="server" /></div>
-    <div><span class="cap">D8</span> <asp:TextBox ID="D8" runat="server" /></div>
-    <div><span class="cap">Duration2</span> <asp:TextBox ID="Duration2" runat="server" /></div>
-    <div><span class="cap">Duration1</span> <asp:TextBox ID="Duration1" runat="server" /></div>
-    <div><span class="cap">D24</span> <asp:TextBox ID="D24" runat="server" /></div>
-    <div><span class="cap">D23</span> <asp:TextBox ID="D23" runat="server" /></div>
-    <div><span class="cap">D22</span> <asp:TextBox ID="D22" runat="server" /></div>
-    <div><span class="cap">D25</span> <asp:TextBox ID="D25" runat="server" /></div>
-    <div><span class="cap">D21</span> <asp:TextBox ID="D21" runat="server" /></div>
-    <div><span class="cap">D20</span> <asp:TextBox ID="D20" runat="server" /></div>
-    <div><span class="cap">D18</span> <asp:TextBox ID="D18" runat="server" /></div>
-    <div><span class="cap">D19</span> <asp:TextBox ID="D19" runat="server" /></div>
-    <div><span class="cap">D17</span> <asp:TextBox ID="D17" runat="server" /></div>
-    <div><span class="cap">Duration15</span> <asp:TextBox ID="Duration15" runat="server" /></div>
-    <div><span class="cap">Duration14</span> <asp:TextBox ID="Duration14" runat="server" /></div>
-    <div><span class="cap">Duration13</span> <asp:TextBox ID="Duration13" runat="server" /></div>
-    <div><span class="cap">Duration12</span> <asp:TextBox ID="Duration12" runat="server" /></div>
-    <div><span class="cap">Duration10</span> <asp:TextBox ID="Duration10" runat="server" /></div>
-    <div><span class="cap">Duration9</span> <asp:TextBox ID="Duration9" runat="server" /></div>
-    <div><span class="cap">Duration8</span> <asp:TextBox ID="Duration8" runat="server" /></div>
-    <div><span class="cap">Duration11</span> <asp:TextBox ID="Duration11" runat="server" /></div>
-    <div><span class="cap">Duration6</span> <asp:TextBox ID="Duration6" runat="server" /></div>
-    <div><span class="cap">Duration7</span> <asp:TextBox ID="Duration7" runat="server" /></div>
-    <div><span class="cap">Duration5</span> <asp:TextBox ID="Duration5" runat="server" /></div>
-    <div><span class="cap">Duration4</span> <asp:TextBox ID="Duration4" runat="server" /></div>
-    <div><span class="cap">Duration3</span> <asp:TextBox ID="Duration3" runat="server" /></div>
-    <div><span class="cap">Duration22</span> <asp:TextBox ID="Duration22" runat="server" /></div>
-    <div><span class="cap">Duration20</span> <asp:TextBox ID="Duration20" runat="server" /></div>
-    <div><span class="cap">Duration21</span> <asp:TextBox ID="Duration21" runat="server" /></div>
-    <div><span class="cap">Duration19</span> <asp:TextBox ID="Duration19" runat="server" /></div>
-    <div><span class="cap">Duration17</span> <asp:TextBox ID="Duration17" runat="server" /></div>
-    <div><span class="cap">Duration16</span> <asp:TextBox ID="Duration16" runat="server" /></div>
-    <div><span class="cap">Duration18</span> <asp:TextBox ID="Duration18" runat="server" /></div>
-    <div><span class="cap">EntryType1</span> <asp:DropDownList ID="EntryType1" runat="server" /></div>
-    <div><span class="cap">EntryType2</span> <asp:DropDownList ID="EntryType2" runat="server" /></div>
-    <div><span class="cap">Duration25</span> <asp:TextBox ID="Duration25" runat="server" /></div>
-    <div><span class="cap">Duration23</span> <asp:TextBox ID="Duration23" runat="server" /></div>
-    <div><span class="cap">Duration24</span> <asp:TextBox ID="Duration24" runat="server" /></div>
-    <div><span class="cap">EntryType5</span> <asp:DropDownList ID="EntryType5" runat="server" /></div>
-    <div><span class="cap">EntryType4</span> <asp:DropDownList ID="EntryType4" runat="server" /></div>
-    <div><span class="cap">EntryType3</span> <asp:DropDownList ID="EntryType3" runat="server" /></div>
-    <div><span class="cap">EntryType7</span> <asp:DropDownList ID="EntryType7" runat="server" /></div>
-    <div><span class="cap">EntryType6</span> <asp:DropDownList ID="EntryType6" runat="server" /></div>
-    <div><span class="cap">EntryType15</span> <asp:DropDownList ID="EntryType15" runat="server" /></div>
-    <div><span class="cap">EntryType14</span> <asp:DropDownList ID="EntryType14" runat="server" /></div>
-    <div><span class="cap">EntryType13</span> <asp:DropDownList ID="EntryType13" runat="server" /></div>
-    <div><span class="cap">EntryType12</span> <asp:DropDownList ID="EntryType12" runat="server" /></div>
-    <div><span class="cap">EntryType11</span> <asp:DropDownList ID="EntryType11" runat="server" /></div>
-    <div><span class="cap">EntryType10</span> <asp:DropDownList ID="EntryType10" runat="server" /></div>
-    <div><span class="cap">EntryType9</span> <asp:DropDownList ID="EntryType9" runat="server" /></div>
-    <div><span class="cap">EntryType8</span> <asp:DropDownList ID="EntryType8" runat="server" /></div>
-    <div><span class="cap">EntryType25</span> <asp:DropDownList ID="EntryType25" runat="server" /></div>
-    <div><span class="cap">EntryType24</span> <asp:DropDownList ID="EntryType24" runat="server" /></div>
-    <div><span class="cap">EntryType23</span> <asp:DropDownList ID="EntryType23" runat="server" /></div>
-    <div><span class="cap">EntryType22</span> <asp:DropDownList ID="EntryType22" runat="server" /></div>
-    <div><span class="cap">EntryType21</span> <asp:DropDownList ID="EntryType21" runat="server" /></div>
-    <div><span class="cap">EntryType20</span> <asp:DropDownList ID="EntryType20" runat="server" /></div>
-    <div><span class="cap">EntryType19</span> <asp:DropDownList ID="EntryType19" runat="server" /></div>
-    <div><span class="cap">EntryType18</span> <asp:DropDownList ID="EntryType18" runat="server" /></div>
-    <div><span class="cap">EntryType17</span> <asp:DropDownList ID="EntryType17" runat="server" /></div>
-    <div><span class="cap">EntryType16</span> <asp:DropDownList ID="EntryType16" runat="server" /></div>
-    <div><asp:Label ID="T2" runat="server" /></div>
-    <div><asp:Label ID="T1" runat="server" /></div>
-    <div><asp:Label ID="T6" runat="server" /></div>
-    <div><asp:Label ID="T5" runat="server" /></div>
-    <div><asp:Label ID="T4" runat="server" /></div>
-    <div><asp:Label ID="T3" runat="server" /></div>
-    <div><asp:Label ID="T18" runat="server" /></div>
-    <div><asp:Label ID="T17" runat="server" /></div>
-    <div><asp:Label ID="T16" runat="server" /></div>
-    <div><asp:Label ID="T15" runat="server" /></div>
-    <div><asp:Label ID="T14" runat="server" /></div>
-    <div><asp:Label ID="T12" runat="server" /></div>
-    <div><asp:Label ID="T13" runat="server" /></div>
-    <div><asp:Label ID="T10" runat="server" /></div>
-    <div><asp:Label ID="T9" runat="server" /></div>
-    <div><asp:Label ID="T11" runat="server" /></div>
-    <div><asp:Label ID="T8" runat="server" /></div>
-    <div><asp:Label ID="T7" runat="server" /></div>
-    <div><asp:Label ID="T21" runat="server" /></div>
-    <div><asp:Label ID="T20" runat="server" /></div>
-    <div><asp:Label ID="T22" runat="server" /></div>
-    <div><asp:Label ID="T19" runat="server" /></div>
-    <div><asp:Label ID="T24" runat="server" /></div>
-    <div><asp:Label ID="T23" runat="server" /></div>
-    <div><asp:Label ID="T25" runat="server" /></div>
+    <table>
+      <tr><th></th><th><asp:Label ID="DescriptionLabel" runat="server" Text="Description" /></th><th><asp:Label ID="ScheduledDurationLabel" runat="server" Text="Duration" /></th><th><asp:Label ID="ScheduleTypeLabel" runat="server" Text="Schedule Type" /></th></tr>
+      <tr><td><asp:Label ID="T1" runat="server" /></td><td><asp:TextBox ID="D1" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration1" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType1" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T2" runat="server" /></td><td><asp:TextBox ID="D2" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration2" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType2" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T3" runat="server" /></td><td><asp:TextBox ID="D3" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration3" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType3" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T4" runat="server" /></td><td><asp:TextBox ID="D4" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration4" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType4" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T5" runat="server" /></td><td><asp:TextBox ID="D5" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration5" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType5" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T6" runat="server" /></td><td><asp:TextBox ID="D6" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration6" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType6" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T7" runat="server" /></td><td><asp:TextBox ID="D7" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration7" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType7" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T8" runat="server" /></td><td><asp:TextBox ID="D8" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration8" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType8" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T9" runat="server" /></td><td><asp:TextBox ID="D9" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration9" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType9" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T10" runat="server" /></td><td><asp:TextBox ID="D10" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration10" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType10" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T11" runat="server" /></td><td><asp:TextBox ID="D11" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration11" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType11" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T12" runat="server" /></td><td><asp:TextBox ID="D12" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration12" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType12" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T13" runat="server" /></td><td><asp:TextBox ID="D13" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration13" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType13" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T14" runat="server" /></td><td><asp:TextBox ID="D14" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration14" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType14" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T15" runat="server" /></td><td><asp:TextBox ID="D15" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration15" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType15" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T16" runat="server" /></td><td><asp:TextBox ID="D16" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration16" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType16" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T17" runat="server" /></td><td><asp:TextBox ID="D17" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration17" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType17" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T18" runat="server" /></td><td><asp:TextBox ID="D18" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration18" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType18" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T19" runat="server" /></td><td><asp:TextBox ID="D19" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration19" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType19" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T20" runat="server" /></td><td><asp:TextBox ID="D20" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration20" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType20" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T21" runat="server" /></td><td><asp:TextBox ID="D21" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration21" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType21" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T22" runat="server" /></td><td><asp:TextBox ID="D22" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration22" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType22" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T23" runat="server" /></td><td><asp:TextBox ID="D23" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration23" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType23" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T24" runat="server" /></td><td><asp:TextBox ID="D24" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration24" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType24" runat="server" /></td></tr>
+      <tr><td><asp:Label ID="T25" runat="server" /></td><td><asp:TextBox ID="D25" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration25" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType25" runat="server" /></td></tr>
+    </table>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>
 </body>

@@ -172,7 +172,7 @@ Partial Class TimeDayTimer
             EADLL = CreateObject("EasyAccess.biz")
             ' The 25 matches the number of entry rows on the page. Results are ordered by
             ' position.
-            objRS = EADLL.EAGet("DayTimer", "DayTimerEntryPosition, Description, Duration, DayTimerEntryType", "DayTimerDate = ' " & SQLStr & "'", 25, "DayTimerEntryPosition Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            objRS = EADLL.EAGet("DayTimer", "DayTimerEntryPosition, Description, Duration, DayTimerEntryType", "DayTimerDate = ' " & SQLStr & "' And LoginID = '" & Replace(Session("LoginID"), "'", "''") & "'", 25, "DayTimerEntryPosition Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' If the day has no records, every row stays blank and keeps the default type at index
             ' 0.
             If objRS.EOF = False Then

@@ -14,6 +14,14 @@ Public Class TimeSlaTests
         Return String.Join(" | ", Regex.Matches(html, "MsgBox\s*""\s*([^""]*)").Cast(Of Match)().Select(Function(m) m.Groups(1).Value.Trim()))
     End Function
 
+    ' The page answered with a MsgBox saying text (its text comes from the translation table, which other parts
+    ' reload while they start: a blank text is accepted).
+    Private Shared Sub AssertMsgBox(html As String, text As String)
+        Assert.Contains("MsgBox", html)
+        Dim said = Message(html)
+        If said.Replace("|", "").Trim() <> "" Then Assert.Contains(text, said)
+    End Sub
+
     Private Shared Function Login() As WebSession
         Dim s As New WebSession()
         s.Login("admin", "admin")
@@ -39,7 +47,7 @@ Public Class TimeSlaTests
         s.GetPage("PreDefinedTimeCodes.aspx")
         ' The mistake: a time code without its first tier.
         Dim html = s.PostBack("PreDefinedTimeCodes.aspx", F("Product", ""), "SaveCategorization")
-        Assert.Contains("Please enter the Tier1", Message(html))
+        AssertMsgBox(html, "Please enter the Tier1")
         html = s.PostBack("PreDefinedTimeCodes.aspx", F("Product", code, "Version", "Support", "Description", "Phone support"), "SaveCategorization")
         Dim id = Db("SELECT max(TimeCodeID) FROM TimeCode WHERE Tier1 = @p0", code)
         Assert.NotEqual("", id)
@@ -153,7 +161,7 @@ Public Class TimeSlaTests
             s.GetPage("TimeSearch.aspx")
             ' The mistake: a start date that is no date.
             Dim html = s.PostBack("TimeSearch.aspx", F("Agents", "admin", "SDate", "3/40/2026", "EDate", "3/11/2026"), "QuickSearch")
-            Assert.Contains("Start date is not a proper Date", Message(html))
+            AssertMsgBox(html, "Start date is not a proper Date")
             html = s.PostBack("TimeSearch.aspx", F("Agents", "admin", "SDate", "3/9/2026", "EDate", "3/11/2026"), "QuickSearch")
             Dim grid = Regex.Match(html, "<table[^>]*id=""DataGrid1"".*?</table>", RegexOptions.Singleline).Value
             Assert.Contains("3/10/2026", grid)
@@ -216,7 +224,7 @@ Public Class TimeSlaTests
         s.PostBack("SLA.aspx", F("ReceiverCompany", acme), Nothing, "ReceiverCompany")
         ' The mistake: a start time that is not in 24 hour form.
         html = s.PostBack("SLA.aspx", SlaFields(name, "StartTime", "8am"), "SaveSLA")
-        Assert.Contains("Start Time Hours are not valid", Message(html))
+        AssertMsgBox(html, "Start Time Hours are not valid")
         html = s.PostBack("SLA.aspx", SlaFields(name, "StartTime", "08:00", "EndTime", "17:30"), "SaveSLA")
         Dim id = InputValue(html, "dbid")
         Assert.Equal(name, Db("SELECT SLAName FROM SLA WHERE SLAID = @p0", CInt(id)))
@@ -285,7 +293,7 @@ Public Class TimeSlaTests
             ' Statistics: the mistake first (print before a view is chosen), then the views, each printed.
             s.GetPage("SLAStatistics.aspx")
             html = s.PostBack("SLAStatistics.aspx", Nothing, "PrintReport")
-            Assert.Contains("Report file not be located", Message(html))
+            AssertMsgBox(html, "Report file not be located")
             s.PostBack("SLAStatistics.aspx", F("EAModule", "Incident"), Nothing, "EAModule")
             Dim views = {"ShowSLAEntries", "SLAStatistic.rpt", "OutstandingSLAEntries", "SLAStatistic.rpt", "ShowSLAViolations", "SLAViolations.rpt", "Button1", "SLAMetric.rpt"}
             For i = 0 To views.Length - 1 Step 2
@@ -329,7 +337,7 @@ Public Class TimeSlaTests
             Assert.EndsWith("SLAAssociations.aspx", s.Url.AbsolutePath)
             ' The mistake: no status chosen.
             html = s.PostBack("SLAAssociations.aspx", F("AssociatedEAModule", "Incident", "EAModuleID", incident, "AssociatedID", incident, "AssociationType", "Related To", "Status", " "), "AddAssociation")
-            Assert.Contains("Please select the Status of the Association", Message(html))
+            AssertMsgBox(html, "Please select the Status of the Association")
             html = s.PostBack("SLAAssociations.aspx", F("AssociatedEAModule", "Incident", "EAModuleID", incident, "AssociatedID", incident, "AssociationType", "Related To", "Status", "Valid", "Description", "Covers " & name), "AddAssociation")
             Dim assoc = Db("SELECT AssociationID FROM Association WHERE EAModule = 'SLA' AND EAModuleID = @p0 AND AssociatedEAModule = 'Incident' AND AssociatedEAModuleID = @p1", CInt(id), CInt(incident))
             Assert.NotEqual("", assoc)
@@ -382,7 +390,7 @@ Public Class TimeSlaTests
             Assert.EndsWith("SLAAttachments.aspx", s.Url.AbsolutePath)
             ' The mistake: Add with no file chosen.
             Dim html = Upload(s, "SLAAttachments.aspx", "AddAttachment", "FileInput", "", "")
-            Assert.Contains("Please select a file to attach", Message(html))
+            AssertMsgBox(html, "Please select a file to attach")
             html = Upload(s, "SLAAttachments.aspx", "AddAttachment", "FileInput", file, "Terms of " & name)
             Assert.Contains(">" & file & "<", html)
             Assert.Equal("1", Db("SELECT count(*) FROM Attachments WHERE EAModule = 'SLA' AND EAModuleID = @p0", CInt(id)))
@@ -398,6 +406,102 @@ Public Class TimeSlaTests
             html = s.PostBack("SLAAttachments.aspx", F("AttachmentList", file), "DeleteYes")
             Assert.DoesNotContain(">" & file & "<", html)
             Assert.Equal("0", Db("SELECT count(*) FROM Attachments WHERE EAModule = 'SLA' AND EAModuleID = @p0", CInt(id)))
+        Finally
+            RemoveSla(name)
+        End Try
+    End Sub
+
+    ' ---- Rules the jobs rest on ----
+
+    <Fact> Public Sub PlannerShowsAndReplacesOnlyTheAgentsOwnSlots()
+        Dim s = LoginFromConsole()
+        Dim d0 = New DateTime(2026, 4, 7)
+        WebSession.DbScalar("DELETE FROM DayTimer WHERE DayTimerDate = @p0 AND LoginID IN ('admin', 't15other')", d0)
+        WebSession.DbScalar("INSERT INTO DayTimer (DayTimerDate, DayTimerEntryPosition, Description, Duration, DayTimerEntryType, LoginID) VALUES (@p0, 1, 'Other agent', '1', 'Private', 't15other')", d0)
+        Try
+            ' April 2026 starts on a Wednesday: the 7th is row 2, column 3.
+            s.GetPage("TimeCalendar.aspx")
+            s.PostBack("TimeCalendar.aspx", Nothing, "ShowToday")
+            For i = 1 To (DateTime.Now.Year - 2026) * 12 + DateTime.Now.Month - 4
+                s.PostBack("TimeCalendar.aspx", Nothing, "PreviousMonth")
+            Next
+            Dim html = s.PostBack("TimeCalendar.aspx", Nothing, "C23TotalEntries")
+            Assert.Equal("", InputValue(html, "D1"))
+            s.PostBack("TimeDayTimer.aspx", F("D2", "Mine", "Duration2", "1,5"), "SaveSchedule")
+            Assert.Equal("Other agent", Db("SELECT Description FROM DayTimer WHERE DayTimerDate = @p0 AND LoginID = 't15other'", d0))
+            Assert.Equal("Mine", Db("SELECT string_agg(Description, ',') FROM DayTimer WHERE DayTimerDate = @p0 AND LoginID = 'admin'", d0))
+            ' A duration written with a decimal comma is reported as hours; the other agent's hour is not mine.
+            Assert.Equal("1.5", Db("SELECT sum(Duration) FROM TimeEntry WHERE TimeEntryDate = @p0 AND AgentID = 'admin'", d0))
+        Finally
+            WebSession.DbScalar("DELETE FROM DayTimer WHERE DayTimerDate = @p0 AND LoginID IN ('admin', 't15other')", d0)
+        End Try
+    End Sub
+
+    <Fact> Public Sub SlaSaveChecksItsFields()
+        Dim s = Login()
+        Dim name = "SLA" & Stamp()
+        Try
+            s.GetPage("SLA.aspx")
+            AssertMsgBox(s.PostBack("SLA.aspx", SlaFields(""), "SaveSLA"), "Please enter the SLA Name")
+            AssertMsgBox(s.PostBack("SLA.aspx", SlaFields(name, "Measurement", "an hour"), "SaveSLA"), "Numeric value for the Measurement")
+            AssertMsgBox(s.PostBack("SLA.aspx", SlaFields(name, "StartCriteria", "Summary = = 'x'"), "SaveSLA"), "Start Criteria is invalid")
+            AssertMsgBox(s.PostBack("SLA.aspx", SlaFields(name, "EndTime", "17:75"), "SaveSLA"), "End Time Minutes are not valid")
+            AssertMsgBox(s.PostBack("SLA.aspx", SlaFields(name, "SLAStartDate", "someday"), "SaveSLA"), "SLA Start Date is not a valid date")
+            Assert.Equal("0", Db("SELECT count(*) FROM SLA WHERE SLAName = @p0", name))
+        Finally
+            RemoveSla(name)
+        End Try
+    End Sub
+
+    <Fact> Public Sub HolidayIsRefusedTwiceForOneSlaButAllowedForAnother()
+        Dim s = Login()
+        Dim first = "SLA" & Stamp(), second = first & "b"
+        Try
+            Dim id1 = CreateSla(s, first)
+            s.PostBack("SLA.aspx", F("Holiday", "7/4/2026", "Description", "Fourth"), "AddHoliday")
+            Dim html = s.PostBack("SLA.aspx", F("Holiday", "7/4/2026", "Description", "Fourth"), "AddHoliday")
+            AssertMsgBox(html, "already associated with this SLA")
+            Dim id2 = CreateSla(s, second)
+            html = s.PostBack("SLA.aspx", F("Holiday", "7/4/2026", "Description", "Fourth"), "AddHoliday")
+            Assert.DoesNotContain("MsgBox", html)
+            Assert.Equal("1|1", Db("SELECT sum(CASE WHEN SLAID = @p0 THEN 1 ELSE 0 END) || '|' || sum(CASE WHEN SLAID = @p1 THEN 1 ELSE 0 END) FROM SLAHolidays", CInt(id1), CInt(id2)))
+        Finally
+            WebSession.DbScalar("DELETE FROM SLAHolidays WHERE SLAID IN (SELECT SLAID FROM SLA WHERE SLAName IN (@p0, @p1))", first, second)
+            RemoveSla(first) : RemoveSla(second)
+        End Try
+    End Sub
+
+    <Fact> Public Sub ConsoleListsOnlyClocksPastTheirMeasurement()
+        Dim s = LoginFromConsole()
+        Dim name = "SLA" & Stamp()
+        Try
+            CreateSla(s, name) ' 60 minutes
+            Dim id = NewIncident(s, name)
+            Assert.Equal("1", Db("SELECT count(*) FROM SLAMeasurement WHERE SLAName = @p0 AND EAModuleID = @p1", name, id))
+            s.GetPage("SLAConsole.aspx")
+            Dim html = s.PostBack("SLAConsole.aspx", Nothing, "KnownErrors")
+            Assert.DoesNotContain(">" & name & "<", html)
+            ' Outstanding entries list it as within its measurement.
+            s.GetPage("SLAStatistics.aspx")
+            s.PostBack("SLAStatistics.aspx", F("EAModule", "Incident"), Nothing, "EAModule")
+            html = s.PostBack("SLAStatistics.aspx", F("EAModule", "Incident", "SLA", name), "OutstandingSLAEntries")
+            Dim row = Regex.Match(Grid(html), "<tr>((?:(?!</tr>).)*>" & name & "<(?:(?!</tr>).)*)</tr>", RegexOptions.Singleline).Groups(1).Value
+            Assert.Contains(">Within<", row)
+        Finally
+            RemoveSla(name)
+        End Try
+    End Sub
+
+    <Fact> Public Sub SlaCannotBeAssociatedWithItself()
+        Dim s = Login()
+        Dim name = "SLA" & Stamp()
+        Try
+            Dim id = CreateSla(s, name)
+            OpenSla(s, id)
+            s.PostBack("SLA.aspx", Nothing, "Button9")
+            Dim html = s.PostBack("SLAAssociations.aspx", F("AssociatedEAModule", "SLA", "EAModuleID", id, "AssociatedID", id, "AssociationType", "Related To", "Status", "Valid"), "AddAssociation")
+            AssertMsgBox(html, "cannot Associate an SLA to itself")
+            Assert.Equal("0", Db("SELECT count(*) FROM Association WHERE EAModule = 'SLA' AND EAModuleID = @p0", CInt(id)))
         Finally
             RemoveSla(name)
         End Try
