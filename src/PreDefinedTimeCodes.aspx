@@ -9,9 +9,9 @@
     <div><asp:TextBox ID="dbid" runat="server" /></div>
     <div><asp:Label ID="ProductLabel" runat="server" /></div>
     <div><asp:Label ID="DatabaseLabel" runat="server" /></div>
-    <div><asp:Button ID="ClearCategorizationInfo" runat="server" Text="ClearCategorizationInfo" /></div>
-    <div><asp:Button ID="SaveCategorization" runat="server" Text="SaveCategorization" /></div>
-    <div><asp:Button ID="DeleteCategorization" runat="server" Text="DeleteCategorization" /></div>
+    <div><asp:Button ID="ClearCategorizationInfo" runat="server" Text="Clear" /></div>
+    <div><asp:Button ID="SaveCategorization" runat="server" Text="Save" /></div>
+    <div><asp:Button ID="DeleteCategorization" runat="server" Text="Delete" /></div>
     <div><asp:Label ID="VersionLabel" runat="server" /></div>
     <div><asp:Label ID="PlatformLabel" runat="server" /></div>
     <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>

@@ -12,15 +12,15 @@
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
     <div><asp:Label ID="AssociationLabel" runat="server" /></div>
-    <div><asp:Button ID="DeleteAssociation" runat="server" Text="DeleteAssociation" /></div>
+    <div><asp:Button ID="DeleteAssociation" runat="server" Text="Delete Association" /></div>
     <div><asp:Label ID="ModuleLabel" runat="server" /></div>
     <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="SearchCriteriaLabel" runat="server" /></div>
     <div><asp:Label ID="CurrentAssocationsLabel" runat="server" Text="Current Assocations" /></div>
     <div><asp:Label ID="SearchCriteriatitleLabel" runat="server" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
-    <div><asp:Button ID="AddAssociation" runat="server" Text="AddAssociation" /></div>
-    <div><asp:Button ID="ClearAssociation" runat="server" Text="ClearAssociation" /></div>
+    <div><asp:Button ID="AddAssociation" runat="server" Text="Add Association" /></div>
+    <div><asp:Button ID="ClearAssociation" runat="server" Text="Clear" /></div>
     <div><asp:Label ID="AssociationTypeLabel" runat="server" /></div>
     <div><asp:DropDownList ID="AssociationType" runat="server" /></div>
     <div><asp:Label ID="IsAssociatedToLabel" runat="server" /></div>
@@ -57,9 +57,9 @@
     <div><asp:TextBox ID="PrimaryDescription" runat="server" /></div>
     <div><asp:Label ID="PrimaryDescriptionLabel" runat="server" /></div>
     <div><asp:LinkButton ID="CreateNewAssociation" runat="server" Text="CreateNewAssociation" /></div>
-    <div><asp:Button ID="SLAButton" runat="server" Text="SLAButton" /></div>
-    <div><asp:Button ID="Button9" runat="server" Text="Button9" /></div>
-    <div><asp:Button ID="Button10" runat="server" Text="Button10" /></div>
+    <div><asp:Button ID="SLAButton" runat="server" Text="SLA" /></div>
+    <div><asp:Button ID="Button9" runat="server" Text="Associations" /></div>
+    <div><asp:Button ID="Button10" runat="server" Text="Attachments" /></div>
     <div><asp:LinkButton ID="SLAConsole" runat="server" Text="SLAConsole" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>

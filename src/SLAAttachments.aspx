@@ -7,12 +7,12 @@
 <body>
   <form id="Form1" method="post" runat="server" enctype="multipart/form-data">
     <div><span class="cap">AttachmentList</span> <asp:ListBox ID="AttachmentList" runat="server" /></div>
-    <div><asp:Button ID="AddAttachment" runat="server" Text="AddAttachment" /></div>
-    <div><asp:Button ID="ShowAttachment" runat="server" Text="ShowAttachment" /></div>
-    <div><asp:Button ID="DeleteAttachment" runat="server" Text="DeleteAttachment" /></div>
-    <div><asp:Button ID="DeleteYes" runat="server" Text="DeleteYes" /></div>
+    <div><asp:Button ID="AddAttachment" runat="server" Text="Add Attachment" /></div>
+    <div><asp:Button ID="ShowAttachment" runat="server" Text="Show Attachment" /></div>
+    <div><asp:Button ID="DeleteAttachment" runat="server" Text="Delete Attachment" /></div>
+    <div><asp:Button ID="DeleteYes" runat="server" Text="Yes" /></div>
     <div><span class="cap">FileInput</span> <input type="file" id="FileInput" runat="server" /></div>
-    <div><asp:Button ID="DeleteNo" runat="server" Text="DeleteNo" /></div>
+    <div><asp:Button ID="DeleteNo" runat="server" Text="No" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
     <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
@@ -26,10 +26,10 @@
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
     <div><asp:LinkButton ID="Knowledgebase" runat="server" Text="Knowledgebase" /></div>
     <div><asp:Panel ID="Panel9" runat="server"></asp:Panel></div>
-    <div><asp:Button ID="SaveToDisk" runat="server" Text="SaveToDisk" /></div>
+    <div><asp:Button ID="SaveToDisk" runat="server" Text="Save to Disk" /></div>
     <div><asp:Button ID="Button3" runat="server" Text="Button3" /></div>
-    <div><asp:Button ID="Button9" runat="server" Text="Button9" /></div>
-    <div><asp:Button ID="SLAButton" runat="server" Text="SLAButton" /></div>
+    <div><asp:Button ID="Button9" runat="server" Text="Associations" /></div>
+    <div><asp:Button ID="SLAButton" runat="server" Text="SLA" /></div>
     <div><asp:LinkButton ID="SLAConsole" runat="server" Text="SLAConsole" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>

@@ -7,7 +7,7 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><asp:Label ID="Label1" runat="server" /></div>
-    <div><asp:Button ID="HelpDesk" runat="server" Text="HelpDesk" /></div>
+    <div><asp:Button ID="HelpDesk" runat="server" Text="SLA Setup" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:Label ID="Label6" runat="server" /></div>
     <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
@@ -20,8 +20,8 @@
     <div><asp:LinkButton ID="QuickTicket" runat="server" Text="QuickTicket" /></div>
     <div><asp:LinkButton ID="ManagementConsole" runat="server" Text="ManagementConsole" /></div>
     <div><asp:LinkButton ID="Linkbutton6" runat="server" Text="Linkbutton6" /></div>
-    <div><asp:Button ID="Problems" runat="server" Text="Problems" /></div>
-    <div><asp:Button ID="KnownErrors" runat="server" Text="KnownErrors" /></div>
+    <div><asp:Button ID="Problems" runat="server" Text="SLA Statistics" /></div>
+    <div><asp:Button ID="KnownErrors" runat="server" Text="Current SLA Violations" /></div>
     <div><asp:Panel ID="Panel21" runat="server"></asp:Panel></div>
     <div><asp:ImageButton ID="ImageButton4" runat="server" AlternateText="ImageButton4" /></div>
     <div><asp:ImageButton ID="ImageButton1" runat="server" AlternateText="ImageButton1" /></div>

@@ -9,7 +9,7 @@
   <form id="Form1" method="post" runat="server">
     <div><asp:TextBox ID="Status" runat="server" /></div>
     <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /></div>
-    <div><asp:Button ID="QuickSearch" runat="server" Text="QuickSearch" /></div>
+    <div><asp:Button ID="QuickSearch" runat="server" Text="Search" /></div>
     <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
     <div><asp:Label ID="QuickSearchLabel" runat="server" /></div>
     <div><asp:Label ID="StartDateLabel" runat="server" /></div>
@@ -27,14 +27,14 @@
     <div><span class="cap">Agents</span> <asp:DropDownList ID="Agents" runat="server" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
-    <div><asp:Button ID="ShowToday" runat="server" Text="ShowToday" /></div>
+    <div><asp:Button ID="ShowToday" runat="server" Text="Today" /></div>
     <div><asp:Button ID="ShowWeek" runat="server" Text="ShowWeek" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:Button ID="PrintTimesheet" runat="server" Text="PrintTimesheet" /></div>
-    <div><asp:Button ID="PrintDetailReport" runat="server" Text="PrintDetailReport" /></div>
+    <div><asp:Button ID="PrintTimesheet" runat="server" Text="Print Timesheet" /></div>
+    <div><asp:Button ID="PrintDetailReport" runat="server" Text="Print Detail Report" /></div>
     <div><CR:CrystalReportViewer ID="CrystalReportViewer1" runat="server" /></div>
-    <div><asp:Button ID="TimeScheduling" runat="server" Text="TimeScheduling" /></div>
-    <div><asp:Button ID="DayTimer" runat="server" Text="DayTimer" /></div>
+    <div><asp:Button ID="TimeScheduling" runat="server" Text="Calendar" /></div>
+    <div><asp:Button ID="DayTimer" runat="server" Text="Day Timer" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Label ID="WarningLabel" runat="server" Text="Warning" /></div>
   </form>
