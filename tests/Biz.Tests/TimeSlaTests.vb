@@ -290,6 +290,10 @@ Public Class TimeSlaTests
             Assert.Contains(">Violation<", row)
             Dim clock = Regex.Matches(row, "<td[^>]*>([^<]*)</td>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value).ToList()
             Assert.True(CDbl(clock(clock.Count - 2)) > 0, "the clock runs: " & row)
+            ' The row opens its incident.
+            html = s.PostBack("SLAConsole.aspx", Nothing, Nothing, WebSession.LinkTarget(html, CStr(id)))
+            Assert.EndsWith("Incident.aspx", s.Url.AbsolutePath)
+            Assert.Equal(CStr(id), InputValue(html, "IncidentID"))
             ' Statistics: the mistake first (print before a view is chosen), then the views, each printed.
             s.GetPage("SLAStatistics.aspx")
             html = s.PostBack("SLAStatistics.aspx", Nothing, "PrintReport")
