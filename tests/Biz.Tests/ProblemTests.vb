@@ -11,16 +11,33 @@ Public Class ProblemTests
     End Function
 
     Private Shared Function Message(html As String) As String
-        Return Regex.Match(html, "MsgBox\s*""\s*([^""]*)").Groups(1).Value.Trim()
+        Dim m = Regex.Match(html, "MsgBox\s*""\s*([^""]*)").Groups(1).Value.Trim()
+        Return m
     End Function
 
+    ' The tests' own agent, a member of Administrators, so that other parts' tests changing admin's settings
+    ' (its language, say) do not reach these sessions.
+    Private Const Agent As String = "i7tester"
+
     Private Shared Function Login() As WebSession
-        Dim s As New WebSession()
-        ' A browser sends the page it came from; the search pages keep Request.UrlReferrer on first load.
-        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
-        client.DefaultRequestHeaders.Referrer = New Uri(WebSession.BaseUrl & "Console.aspx")
-        s.Login("admin", "admin")
-        Return s
+        If Db("SELECT count(*) FROM Agents WHERE AgentID = @p0", Agent) = "0" Then
+            Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) VALUES (@p0, 'Issue 7 tester', 'i7', 'Logged Out', 'English', 'i7tester@localhost', 'Available') RETURNING 1", Agent)
+        End If
+        Db("UPDATE Agents SET AgentPassword = 'i7', Language = 'English' WHERE AgentID = @p0 RETURNING 1", Agent)
+        If Db("SELECT count(*) FROM GroupMembers WHERE GroupID = 1 AND AgentID = @p0", Agent) = "0" Then
+            Db("INSERT INTO GroupMembers (GroupID, AgentID) VALUES (1, @p0) RETURNING 1", Agent)
+        End If
+        ' A login that could not read its settings (another part's test holding the shared EAConfiguration
+        ' row, say) has no display language; such a session is dropped and the login made again.
+        For attempt = 1 To 3
+            Dim s As New WebSession()
+            ' A browser sends the page it came from; the search pages keep Request.UrlReferrer on first load.
+            Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+            client.DefaultRequestHeaders.Referrer = New Uri(WebSession.BaseUrl & "Console.aspx")
+            s.Login(Agent, "i7")
+            If s.GetPage("Problem.aspx").Contains("id=""ProblemLabel"">Problem<") OrElse attempt = 3 Then Return s
+        Next
+        Return Nothing
     End Function
 
     Private Shared Function Stamp() As String
@@ -143,19 +160,37 @@ Public Class ProblemTests
         Return CInt(Db("SELECT KnownErrorID FROM Problem WHERE ProblemID = @p0", pid))
     End Function
 
-    <Fact> Public Sub Job04_IncidentRelatedToProblemIsResolvedWithIt()
+    ''' <summary>An incident logged through the Incident page for a new contact; its ID (it stays the session's incident).</summary>
+    Private Shared Function CreateIncident(s As WebSession, summary As String) As Integer
+        Dim contact = "i7c" & Stamp()
+        Db("INSERT INTO Contact (ContactID, FirstName, LastName, Phone, EMail, CompanyName) VALUES (@p0, 'Ann', 'Lee', '555-0101', 'ann@example.com', '') RETURNING 1", contact)
+        If WebSession.FormValues(s.GetPage("Incident.aspx"))("IncidentID") <> "" Then s.PostBack("Incident.aspx", Nothing, "StartNewIncident")
+        s.PostBack("Incident.aspx", F("ContactID", contact), Nothing, "ContactID")
+        s.PostBack("Incident.aspx", F("Status", "New", "Priority", "3", "Summary", summary), "SaveIncident")
+        Return CInt(Db("SELECT max(IncidentID) FROM Incident WHERE Summary = @p0", summary))
+    End Function
+
+    <Fact> Public Sub Job04_ProblemFromIncidentRelatedIncidentsResolvedWithIt()
         Dim s = Login()
-        Dim pid = CreateProblem(s, "Paper feed " & Stamp())
-        Dim iid = CInt(Db("INSERT INTO Incident (Summary, Status, Priority, StartDate, AssignedTo) VALUES ('Paper feed stuck', 'Open', 3, localtimestamp - interval '1 hour', 'admin') RETURNING IncidentID"))
-        s.GetPage("ProblemAssociations.aspx")
-        s.PostBack("ProblemAssociations.aspx", F("AssociatedEAModule", "Incident", "AssociatedID", iid.ToString(), "EAModuleID", iid.ToString(),
-                                                 "AssociationType", "Related To", "Status", "Valid"), "AddAssociation")
-        Assert.Equal("1", Db("SELECT count(*) FROM Association WHERE EAModule = 'Problem' AND EAModuleID = @p0 AND AssociatedEAModule = 'Incident' AND AssociatedEAModuleID = @p1", pid, iid))
-        s.GetPage("Problem.aspx")
-        Dim html = s.PostBack("Problem.aspx", Nothing, "ResolveRelatedIncidents")
-        Assert.Equal("1 of 1 Related Incidents have been Resolved.", Message(html))
-        Assert.Equal("Resolved", Db("SELECT Status FROM Incident WHERE IncidentID = @p0", iid))
-        Assert.Equal("1", Db("SELECT count(*) FROM IncidentWorkLog WHERE IncidentID = @p0", iid))
+        Dim t = Stamp()
+        Dim a = CreateIncident(s, "Paper feed A " & t)
+        s.GetPage("Incident.aspx")
+        s.PostBack("Incident.aspx", Nothing, "CreateProblem")
+        Dim pid = CInt(Db("SELECT ProblemID FROM Incident WHERE IncidentID = @p0", a))
+        Assert.Equal("Paper feed A " & t, Db("SELECT Summary FROM Problem WHERE ProblemID = @p0", pid))
+        SearchAndOpenProblem(s, "ProblemID = " & pid)
+        ' The agent then works another incident and comes back to the problem, which offers to relate it.
+        Dim b = CreateIncident(s, "Paper feed B " & t)
+        Dim html = s.GetPage("Problem.aspx")
+        Assert.Contains("Relate Incident " & b, html)
+        html = s.PostBack("Problem.aspx", Nothing, "RelateIncident")
+        Assert.Equal("The Incident has been related to this Problem successfully.", Message(html))
+        html = s.PostBack("Problem.aspx", Nothing, "RelateIncident")
+        Assert.Equal("This Incident has already been Related to this Problem.", Message(html))
+        html = s.PostBack("Problem.aspx", Nothing, "ResolveRelatedIncidents")
+        Assert.Equal("2 of 2 Related Incidents have been Resolved.", Message(html))
+        Assert.Equal("Resolved|Resolved", Db("SELECT string_agg(Status, '|') FROM Incident WHERE IncidentID IN (@p0, @p1)", a, b))
+        Assert.Equal("1", Db("SELECT count(*) FROM IncidentWorkLog WHERE IncidentID = @p0", b))
     End Sub
 
     <Theory>
@@ -329,8 +364,8 @@ Public Class ProblemTests
         s.GetPage("Problem.aspx")
         s.PostBack("Problem.aspx", F("Summary", summary & " changed", "Status", "Open"), "SaveIncident")
         Dim html = s.GetPage("ProblemAudit.aspx")
-        Assert.Matches("Summary(</a>)?</td><td>admin</td><td>" & summary & "</td><td>" & summary & " changed</td>", html)
-        Assert.Matches("Status(</a>)?</td><td>admin</td><td>New</td><td>Open</td>", html)
+        Assert.Matches("Summary(</a>)?</td><td>" & Agent & "</td><td>" & summary & "</td><td>" & summary & " changed</td>", html)
+        Assert.Matches("Status(</a>)?</td><td>" & Agent & "</td><td>New</td><td>Open</td>", html)
     End Sub
 
     <Fact> Public Sub Job12_KnownErrorAuditShowsFieldNotificationAndEscalationViews()
@@ -347,7 +382,7 @@ Public Class ProblemTests
         ' The escalation monitor (another part) records an escalation of the known error.
         Db("INSERT INTO EscalationAudit (EscalationID, EscalationStartDate, EscalationDate, EAModule, EAModuleID) VALUES (4242, localtimestamp, localtimestamp, 'KnownError', @p0) RETURNING 1", id)
         Dim html = s.GetPage("KnownErrorAudit.aspx")
-        Assert.Matches("Summary(</a>)?</td><td>admin</td><td>" & summary & "</td><td>" & summary & " changed</td>", html)
+        Assert.Matches("Summary(</a>)?</td><td>" & Agent & "</td><td>" & summary & "</td><td>" & summary & " changed</td>", html)
         html = s.PostBack("KnownErrorAudit.aspx", Nothing, "ShowNotificationAudit")
         Assert.Contains("admin@", html)
         Assert.Equal("1", Db("SELECT count(*) FROM NotificationAudit WHERE EAModule = 'KnownError' AND EAModuleID = @p0", id))
@@ -355,6 +390,38 @@ Public Class ProblemTests
         Assert.Contains("4242", html)
         html = s.PostBack("KnownErrorAudit.aspx", Nothing, "ShowFieldAudit")
         Assert.Contains(summary & " changed", html)
+    End Sub
+
+    ' Rules the jobs rest on.
+
+    <Fact> Public Sub Rule_SavingAProblemRecordsItsNewContactOnce()
+        Dim s = Login()
+        Dim last = "Contact" & Stamp()
+        For i = 1 To 2
+            s.GetPage("Problem.aspx")
+            s.PostBack("Problem.aspx", F(), "StartNewProblem")
+            s.PostBack("Problem.aspx", F("FirstName", "Kim", "LastName", last, "Phone", "555-0199", "Status", "New", "Priority", "2", "Summary", "Contact rule " & i), "SaveIncident")
+        Next
+        Assert.Equal("2", Db("SELECT count(*) FROM Problem WHERE LastName = @p0", last))
+        Assert.Equal("1", Db("SELECT count(*) FROM Contact WHERE LastName = @p0", last))
+        Assert.Equal("Kim " & last, Db("SELECT ContactID FROM Contact WHERE LastName = @p0", last))
+    End Sub
+
+    <Fact> Public Sub Rule_PickingAContactFillsTheProblemForm()
+        Dim s = Login()
+        Dim contact = "i7p" & Stamp()
+        Db("INSERT INTO Contact (ContactID, FirstName, LastName, Phone, EMail, City, CompanyName) VALUES (@p0, 'Robin', 'Pick', '555-0177', 'robin@example.com', 'Springfield', '') RETURNING 1", contact)
+        s.GetPage("Problem.aspx")
+        Dim form = WebSession.FormValues(s.PostBack("Problem.aspx", F("ContactID", contact), Nothing, "ContactID"))
+        Assert.Equal("Robin|Pick|555-0177|Springfield", form("FirstName") & "|" & form("LastName") & "|" & form("Phone") & "|" & form("City"))
+    End Sub
+
+    <Fact> Public Sub Rule_ProblemWithStatusResolvedGetsItsResolutionDate()
+        Dim s = Login()
+        Dim id = CreateProblem(s, "Resolved rule " & Stamp())
+        s.GetPage("Problem.aspx")
+        s.PostBack("Problem.aspx", F("Status", "Resolved"), "SaveIncident")
+        Assert.Equal("1", Db("SELECT count(*) FROM Problem WHERE ProblemID = @p0 AND ResolutionDate IS NOT NULL AND CallDuration IS NOT NULL", id))
     End Sub
 
 End Class
