@@ -404,6 +404,14 @@ Public Class SettingsTests
     ' ---- Management consoles ----
 
     ' The part of a page holding the grid with this ID.
+    ' Clicks t4avail in the console's agent grid, paging on while it is not shown.
+    Private Shared Sub PickAgent(s As WebSession, html As String)
+        Do While Not Grid(html, "Datagrid3").Contains(">t4avail<")
+            html = s.PostBack("AlternateManagementConsole.aspx", Nothing, Nothing, LinkTarget(Grid(html, "Datagrid3"), "&gt;"))
+        Loop
+        s.PostBack("AlternateManagementConsole.aspx", Nothing, Nothing, LinkTarget(Grid(html, "Datagrid3"), "t4avail"))
+    End Sub
+
     Private Shared Function Grid(html As String, id As String) As String
         Return Regex.Match(html, "<table[^>]*id=""" & id & """.*?</table>", RegexOptions.Singleline).Value
     End Function
@@ -442,11 +450,11 @@ Public Class SettingsTests
             Dim s = Admin()
             Dim html = s.GetPage("AlternateManagementConsole.aspx")
             Assert.Matches("<input[^>]*name=""ChangAvailability""[^>]*disabled", html)
-            s.PostBack("AlternateManagementConsole.aspx", Nothing, Nothing, LinkTarget(Grid(html, "Datagrid3"), "t4avail"))
+            PickAgent(s, html)
             s.PostBack("AlternateManagementConsole.aspx", Nothing, "ChangAvailability")
             Assert.Equal("Absent", DbText("SELECT AgentStatus FROM Agents WHERE AgentID = 't4avail'"))
             html = s.GetPage("AlternateManagementConsole.aspx")
-            s.PostBack("AlternateManagementConsole.aspx", Nothing, Nothing, LinkTarget(Grid(html, "Datagrid3"), "t4avail"))
+            PickAgent(s, html)
             s.PostBack("AlternateManagementConsole.aspx", Nothing, "ChangAvailability")
             Assert.Equal("Available", DbText("SELECT AgentStatus FROM Agents WHERE AgentID = 't4avail'"))
         Finally
