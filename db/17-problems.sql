@@ -299,32 +299,6 @@ ALTER TABLE AuditFields ADD COLUMN IF NOT EXISTS AuditField varchar(255);
 ALTER TABLE AuditFields ADD COLUMN IF NOT EXISTS EAModule varchar(100);
 ALTER TABLE Audit ADD COLUMN IF NOT EXISTS AfterValue text;
 
-CREATE OR REPLACE FUNCTION biz_audit_fields() RETURNS trigger LANGUAGE plpgsql AS $$
-DECLARE
-    f record;
-    before_value text;
-    after_value text;
-BEGIN
-    IF NOT EXISTS (SELECT 1 FROM EAConfiguration WHERE Auditing = 'Enabled') THEN
-        RETURN NEW;
-    END IF;
-    FOR f IN SELECT DISTINCT AuditField FROM AuditFields WHERE EAModule = TG_ARGV[0] LOOP
-        before_value := to_jsonb(OLD) ->> lower(f.AuditField);
-        after_value := to_jsonb(NEW) ->> lower(f.AuditField);
-        IF before_value IS DISTINCT FROM after_value THEN
-            INSERT INTO Audit (ID, AuditField, AgentID, Action, EAModule, AuditDate, BeforeValue, AfterValue)
-            VALUES ((to_jsonb(NEW) ->> lower(TG_ARGV[1]))::integer, f.AuditField, to_jsonb(NEW) ->> 'lastmodifiedby',
-                    'Modify', TG_ARGV[0], localtimestamp, before_value, after_value);
-        END IF;
-    END LOOP;
-    RETURN NEW;
-END $$;
-
-DROP TRIGGER IF EXISTS problem_audit ON Problem;
-CREATE TRIGGER problem_audit AFTER UPDATE ON Problem FOR EACH ROW EXECUTE FUNCTION biz_audit_fields('Problem', 'ProblemID');
-DROP TRIGGER IF EXISTS knownerror_audit ON KnownError;
-CREATE TRIGGER knownerror_audit AFTER UPDATE ON KnownError FOR EACH ROW EXECUTE FUNCTION biz_audit_fields('KnownError', 'KnownErrorID');
-
 -- Seed: the audited fields of both records.
 INSERT INTO AuditFields (AuditField, EAModule)
 SELECT v.f, m.m FROM (VALUES ('Summary'), ('Status'), ('Priority'), ('AssignedTo'), ('AssignedToGroup')) AS v(f),
