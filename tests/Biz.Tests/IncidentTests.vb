@@ -371,4 +371,26 @@ Public Class IncidentTests
         s.PostBack("IncidentConsole.aspx", Nothing, "Button3")
         Assert.Equal("/QuickTicket.aspx", s.Url.AbsolutePath)
     End Sub
+    ' Job: an incident saved with an SLA gets its SLA clock, and a notification rule matching it sends its mail.
+    <Fact> Public Sub IncidentWithAnSlaGetsItsClockAndItsNotificationMail()
+        Dim s = LoggedIn(), t = Tag(), sla = "I6SLA" & t, address = "i6notify" & t & "@example.com"
+        Db("INSERT INTO SLA (SLAName, EAModule, Enabled, SLAStartCriteria, SLAEndCriteria, SLAMeasurement) VALUES (@p0, 'Incident', 'TRUE', @p1, 'Status = ''Closed''', 240)", sla, "SLAName = '" & sla & "'")
+        Db("INSERT INTO Notifications (EAModule, NotificationCriteria, NotifyWho, EMailSubject, EMailBody, Enabled) VALUES ('Incident', @p0, @p1, @p2, 'An incident under the SLA was saved', 'TRUE')", "SLAName = '" & sla & "'", address, "SLA incident " & t)
+        Dim id = NewIncident(s, t)
+        s.GetPage("Incident.aspx")
+        s.PostBack("Incident.aspx", Fields("SLA", sla, "Status", "New", "Priority", "3"), "SaveIncident")
+        Assert.Equal(sla, CStr(Db("SELECT SLAName FROM Incident WHERE IncidentID = @p0", id)))
+        Assert.Equal(1L, CLng(Db("SELECT count(*) FROM SLAMeasurement WHERE SLAName = @p0 AND EAModule = 'Incident' AND EAModuleID = @p1 AND SLAStartDate IS NOT NULL", sla, id)))
+        Assert.NotNull(Db("SELECT EMailSentDate FROM NotificationAudit WHERE EMailAddress = @p0 AND EAModule = 'Incident' AND EAModuleID = @p1", address, id))
+        Dim mailDir = If(Environment.GetEnvironmentVariable("BIZ_MAIL_DIR"), "/work/main/var/mail/new")
+        If IO.Directory.Exists(mailDir) Then
+            Dim found = False
+            For attempt = 1 To 20
+                found = IO.Directory.GetFiles(mailDir).Any(Function(f) IO.File.ReadAllText(f).Contains("To: " & address))
+                If found Then Exit For
+                Threading.Thread.Sleep(250)
+            Next
+            Assert.True(found, "no mail to " & address & " in " & mailDir)
+        End If
+    End Sub
 End Class
