@@ -65,8 +65,7 @@ Partial Public Class EasyAccessBiz
     End Function
 
     ''' <summary>
-    ''' Runs an INSERT, UPDATE or DELETE. Returns the rows affected, or -1 when the trial has run out
-    ''' and no licence is recorded.
+    ''' Runs an INSERT, UPDATE or DELETE. Returns the rows affected, or -1 when the trial has run out.
     ''' </summary>
     Public Function EASQL(ByVal Sql As Object, ByVal ParamArray Context() As Object) As Object
         If LicenceExpired() Then Return -1
@@ -76,7 +75,7 @@ Partial Public Class EasyAccessBiz
     ''' <summary>
     ''' Inserts one row built from the value slots ("Col = 'text'", "Col = 12", "Col = NULL"; Nothing
     ''' or "" is an unused slot) and returns the new IDColumn value as a Long, or -1 when the trial
-    ''' has run out and no licence is recorded.
+    ''' has run out.
     ''' </summary>
     Public Function EASave(ByVal Table As Object, ByVal IDColumn As Object, ByVal Values As Object, ByVal ParamArray Context() As Object) As Object
         If LicenceExpired() Then Return -1
@@ -104,13 +103,11 @@ Partial Public Class EasyAccessBiz
 
     ''' <summary>
     ''' UPDATE Table SET value slots WHERE Where. Returns the ID it was given, or -1 when the trial has
-    ''' run out and no licence is recorded; the licence tables (EAConfiguration, License) stay open so
-    ''' that the Licensing page can record one. ModifiedBy is not written here: the pages put
+    ''' run out. ModifiedBy is not written here: the pages put
     ''' LastModifiedBy into the slots themselves.
     ''' </summary>
     Public Function EAUpdate(ByVal ID As Object, ByVal Table As Object, ByVal Where As Object, ByVal ModifiedBy As Object, ByVal Values As Object, ByVal ParamArray Context() As Object) As Object
-        Dim name As String = Trim(AsText(Table)).ToLowerInvariant()
-        If name <> "eaconfiguration" AndAlso name <> "license" AndAlso LicenceExpired() Then Return -1
+        If LicenceExpired() Then Return -1
         Dim sets As New List(Of String)
         For Each s As String() In ReadSlots(Values)
             sets.Add(s(0) & " = " & s(1))
@@ -118,10 +115,38 @@ Partial Public Class EasyAccessBiz
         If sets.Count > 0 Then
             Dim sql As String = "UPDATE " & CStr(Table) & " SET " & String.Join(", ", sets)
             If Trim(AsText(Where)) <> "" Then sql &= " WHERE " & CStr(Where)
+            Dim audited As DataTable = AuditedValues(Table, Where)
             SqlServer.Execute(sql)
+            If audited IsNot Nothing Then WriteAudit(ID, Table, Where, ModifiedBy, audited)
         End If
         Return ID
     End Function
+
+    ''' <summary>
+    ''' With Auditing enabled, the record's values of the fields the Auditing page lists for this
+    ''' module (AuditFields), read before an EAUpdate; Nothing when there is nothing to audit.
+    ''' </summary>
+    Private Function AuditedValues(ByVal Table As Object, ByVal Where As Object) As DataTable
+        If Trim(AsText(Where)) = "" OrElse AsText(SqlServer.Scalar("SELECT Auditing FROM EAConfiguration WHERE ConfigurationID = 1")) <> "Enabled" Then Return Nothing
+        Dim fields As New List(Of String)
+        For Each r As DataRow In SqlServer.Query("SELECT AuditField FROM AuditFields WHERE EAModule = @p0", Trim(AsText(Table))).Rows
+            fields.Add(CStr(r(0)))
+        Next
+        If fields.Count = 0 Then Return Nothing
+        Return SqlServer.Query("SELECT " & String.Join(", ", fields) & " FROM " & CStr(Table) & " WHERE " & CStr(Where))
+    End Function
+
+    ''' <summary>One Audit row (Action 'Modify') for each audited field whose value the update changed.</summary>
+    Private Sub WriteAudit(ByVal ID As Object, ByVal Table As Object, ByVal Where As Object, ByVal ModifiedBy As Object, ByVal Before As DataTable)
+        If Before.Rows.Count = 0 Then Exit Sub
+        Dim After As DataTable = SqlServer.Query("SELECT * FROM " & CStr(Table) & " WHERE " & CStr(Where))
+        If After.Rows.Count = 0 Then Exit Sub
+        For Each c As DataColumn In Before.Columns
+            Dim Was As String = FieldText(Before.Rows(0), c.ColumnName), Now As String = FieldText(After.Rows(0), c.ColumnName)
+            If Was <> Now Then SqlServer.Execute("INSERT INTO Audit (ID, AuditField, AgentID, Action, EAModule, AuditDate, BeforeValue, AfterValue) VALUES (@p0, @p1, @p2, 'Modify', @p3, localtimestamp, @p4, @p5)", _
+                AsText(ID), c.ColumnName, Unquote(ModifiedBy), Trim(AsText(Table)), Was, Now)
+        Next
+    End Sub
 
     ''' <summary>DELETE FROM Table WHERE Where; returns the rows deleted.</summary>
     Public Function EADelete(ByVal Table As Object, ByVal Where As Object, ByVal ParamArray Context() As Object) As Object
@@ -181,12 +206,11 @@ Partial Public Class EasyAccessBiz
 
     ''' <summary>
     ''' True once the 90-day trial that starts at EAConfiguration.InstallTime (the moment the database
-    ''' was created) has passed and no licence is recorded in EAConfiguration.License, where the
-    ''' Licensing page writes it ("0" or blank is no licence). A missing configuration row or install
-    ''' time counts as run out.
+    ''' was created) has passed. A key typed on the Licensing page is stored but cannot be verified
+    ''' here, so it does not end the trial. A missing configuration row or install time counts as run out.
     ''' </summary>
     Protected Function LicenceExpired() As Boolean
-        Dim v As Object = SqlServer.Scalar("SELECT CASE WHEN License IS NOT NULL AND btrim(CAST(License AS varchar)) NOT IN ('', '0') THEN 0 " & _
+        Dim v As Object = SqlServer.Scalar("SELECT CASE " & _
             "WHEN InstallTime IS NOT NULL AND localtimestamp < InstallTime + CAST(@p0 AS integer) * interval '1 day' THEN 0 ELSE 1 END " & _
             "FROM EAConfiguration WHERE ConfigurationID = 1", TrialDays)
         If v Is Nothing OrElse IsDBNull(v) Then Return True

@@ -2,7 +2,6 @@ Imports System.ComponentModel
 Imports System.Data.SqlClient
 Imports System.Web
 Imports System.Web.UI.WebControls
-Imports System.Web.HttpServerUtility
 Imports System.Web.UI.HtmlControls
 Imports ADODB
 
@@ -104,7 +103,7 @@ SkipCompanySearchCriteria:
         Response.Redirect("Company.aspx")
 Err_Handler:
     End Sub
-    Private Sub BusinessUnitLookUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BusinessUnitLookUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BusinessUnitLookUp.Click
         If Session.Item("Tracing") = "False" Then On Error GoTo Err_Handler
         SaveDirtyData()
         Dim lngBusinessUnitID As Long
@@ -123,7 +122,7 @@ SkipBusinessUnitSearchCriteria:
         Response.Redirect("BusinessUnit.aspx")
 Err_Handler:
     End Sub
-    Private Sub SiteLookUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SiteLookUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SiteLookUp.Click
         If Session.Item("Tracing") = "False" Then On Error GoTo Err_Handler
         SaveDirtyData()
         Dim lngSiteID As Long
