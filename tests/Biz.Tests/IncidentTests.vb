@@ -382,7 +382,7 @@ Public Class IncidentTests
         Assert.Equal(sla, CStr(Db("SELECT SLAName FROM Incident WHERE IncidentID = @p0", id)))
         Assert.Equal(1L, CLng(Db("SELECT count(*) FROM SLAMeasurement WHERE SLAName = @p0 AND EAModule = 'Incident' AND EAModuleID = @p1 AND SLAStartDate IS NOT NULL", sla, id)))
         Assert.NotNull(Db("SELECT EMailSentDate FROM NotificationAudit WHERE EMailAddress = @p0 AND EAModule = 'Incident' AND EAModuleID = @p1", address, id))
-        Dim mailDir = If(Environment.GetEnvironmentVariable("BIZ_MAIL_DIR"), "/work/main/var/mail/new")
+        Dim mailDir = IO.Path.Combine(If(Environment.GetEnvironmentVariable("BIZ_MAIL"), "/work/main/var/mail"), "new")
         If IO.Directory.Exists(mailDir) Then
             Dim found = False
             For attempt = 1 To 20
