@@ -281,6 +281,17 @@ Public Class AdministrationTests
         Pick(s, P, s.GetPage(P), id)
         s.PostBack(P, Fields("NotifyWhom", "$AssignedTo$;t3@localhost"), "SaveNotification")
         Assert.Equal("$AssignedTo$;t3@localhost", Q("SELECT NotifyWho FROM Notifications WHERE NotificationID = @p0", CInt(id)))
+        ' Saving a record that matches the rule sends its mail to the loopback SMTP server.
+        Dim summary = Unique("T3N")
+        NewIncident(Admin("Incident.aspx"), summary)
+        Dim mailbox = IO.Path.Combine(If(Environment.GetEnvironmentVariable("BIZ_MAIL"), "/work/main/var/mail"), "new")
+        Dim sent = False
+        For attempt = 1 To 20
+            sent = IO.Directory.Exists(mailbox) AndAlso IO.Directory.GetFiles(mailbox).Any(Function(f) IO.File.ReadAllText(f).Contains(subject) AndAlso IO.File.ReadAllText(f).Contains("t3@localhost"))
+            If sent Then Exit For
+            Threading.Thread.Sleep(250)
+        Next
+        Assert.True(sent, "no mail " & subject)
         s.PostBack(P, Nothing, "DeleteNotification")
         s.PostBack(P, Nothing, "Yes")
         Assert.True(N("SELECT count(*) FROM Notifications WHERE NotificationID = @p0", CInt(id)) = 0, "notification deleted")
@@ -309,6 +320,15 @@ Public Class AdministrationTests
         Assert.True(N("SELECT count(*) FROM Escalations WHERE EscalationID = @p0", CInt(id)) = 0, "escalation deleted")
     End Sub
 
+    ' Logs an incident for a new contact through the Incident page and leaves it open in s.
+    Private Shared Function NewIncident(s As WebSession, summary As String) As String
+        WebSession.DbScalar("INSERT INTO Contact (ContactID, FirstName, LastName, Phone, EMail) VALUES (@p0, 'Tess', 'Three', '555-0133', 't3@example.com')", summary)
+        s.GetPage("Incident.aspx")
+        s.PostBack("Incident.aspx", Fields("ContactID", summary), eventTarget:="ContactID")
+        s.PostBack("Incident.aspx", Fields("Status", "New", "Priority", "3", "Summary", summary), "SaveIncident")
+        Return Q("SELECT IncidentID FROM Incident WHERE Summary = @p0", summary)
+    End Function
+
     <Fact> Public Sub AuditedFieldIsAddedAndDeleted()
         Const P = "Auditing.aspx"
         WebSession.DbScalar("DELETE FROM AuditFields WHERE EAModule = 'Incident' AND AuditField = 'summary'")
@@ -320,6 +340,12 @@ Public Class AdministrationTests
         Dim id = Q("SELECT FieldAuditID FROM AuditFields WHERE EAModule = 'Incident' AND AuditField = 'summary'")
         Assert.NotEqual("", id)
         Assert.Contains("already being Audited", s.PostBack(P, Fields("SelectFieldtoAudit", "summary"), "SelectFieldToAuditButton"))
+        ' A change to an audited field of a record shows on its Audit page.
+        Dim summary = Unique("T3A")
+        Dim incident = NewIncident(s, summary)
+        s.PostBack("Incident.aspx", Fields("Summary", summary & " changed", "Status", "New", "Priority", "3"), "SaveIncident")
+        Dim audit = s.PostBack("Audit.aspx", Nothing, "ShowFieldAudit")
+        Assert.Matches(">summary<.*>admin<.*>" & summary & "<.*>" & summary & " changed<", Regex.Replace(audit, "\s+", " "))
         Pick(s, P, s.GetPage(P), id)
         s.PostBack(P, Nothing, "DeleteAuditField")
         Assert.True(N("SELECT count(*) FROM AuditFields WHERE FieldAuditID = @p0", CInt(id)) = 0, "audited field deleted")
