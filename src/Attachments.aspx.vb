@@ -6,13 +6,6 @@ Imports System.Drawing
 
 Public Class Attachments
     Inherits System.Web.UI.Page
-    ' Server.CreateObject through the business layer (Mono's throws "COM is not supported").
-    Protected Shadows ReadOnly Property Server() As PageServer
-        Get
-            Return New PageServer(MyBase.Server)
-        End Get
-    End Property
-
 #Region " Web Form Designer Generated Code "
 
     'This call is required by the Web Form Designer.

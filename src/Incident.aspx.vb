@@ -13,13 +13,6 @@ Imports System.IO.File
 
 Partial Public Class Incident
     Inherits System.Web.UI.Page
-    ' Server.CreateObject through the business layer (Mono's throws "COM is not supported").
-    Protected Shadows ReadOnly Property Server() As PageServer
-        Get
-            Return New PageServer(MyBase.Server)
-        End Get
-    End Property
-
 #Region "Generated Controls"
 
     'This region defines controls that were created by Visual Studio

@@ -18,13 +18,6 @@ Imports Config = System.Configuration.ConfigurationManager
 
 Partial Public Class IncidentAssociations
     Inherits System.Web.UI.Page
-    ' Server.CreateObject through the business layer (Mono's throws "COM is not supported").
-    Protected Shadows ReadOnly Property Server() As PageServer
-        Get
-            Return New PageServer(MyBase.Server)
-        End Get
-    End Property
-
 #Region " Web Form Designer Generated Code "
 
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()

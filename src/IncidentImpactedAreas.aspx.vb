@@ -6,13 +6,6 @@ Imports DataComponent
 
 Partial Public Class IncidentImpactedAreas
     Inherits System.Web.UI.Page
-    ' Server.CreateObject through the business layer (Mono's throws "COM is not supported").
-    Protected Shadows ReadOnly Property Server() As PageServer
-        Get
-            Return New PageServer(MyBase.Server)
-        End Get
-    End Property
-
     ''' <summary>
     ''' ASP.NET assigns each Protected field to the markup control with the same ID, so renaming a
     ''' field or a control ID means changing both; a field with no matching control stays Nothing.

@@ -4,13 +4,6 @@ Imports Microsoft.VisualBasic
 
 Partial Public Class Search
     Inherits System.Web.UI.Page
-    ' Server.CreateObject through the business layer (Mono's throws "COM is not supported").
-    Protected Shadows ReadOnly Property Server() As PageServer
-        Get
-            Return New PageServer(MyBase.Server)
-        End Get
-    End Property
-
 #Region "Global Variables and objects Initialization"
    ''' <summary>
    ''' An instance field, so its value is lost after each request like the Recordset below.
