@@ -507,7 +507,7 @@ INSERT INTO EAConfiguration (ConfigurationID, Version, MaxRecords, SessionTimeou
     AgentAssignments, Auditing, ServerTime, AttachmentUNC, PurgeCriteria, PurgeDateField, PurgeTime, Purging,
     PurgeCallsAfter, LDAP, LDAPType, ReservedField1, ReservedField2, ReservedField3)
 VALUES (1, '2.0', 200, 30, 'Disabled', 'Disabled',
-    'Disabled', 'Enabled', 'Enabled', NULL, '', 'Reports', NULL, NULL,
+    'Disabled', 'Enabled', 'Enabled', NULL, '', 'Reports', 'False', NULL,
     0, 'Disabled', 'Agent', 'Disabled', NULL, NULL)
 ON CONFLICT DO NOTHING;
 
