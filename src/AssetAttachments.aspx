@@ -9,7 +9,7 @@
     <div><span class="cap">AttachmentList</span> <asp:ListBox ID="AttachmentList" runat="server" /></div>
     <div><asp:Button ID="AddAttachment" runat="server" Text="AddAttachment" /></div>
     <div><asp:Button ID="ShowAttachment" runat="server" Text="ShowAttachment" /></div>
-    <div><asp:Button ID="DeleteAttachment" runat="server" Text="DeleteAttachment" /></div>
+    <div><asp:Button ID="DeleteAttachment" runat="server" Text="Delete Attachment" /></div>
     <div><asp:Button ID="DeleteYes" runat="server" Text="DeleteYes" /></div>
     <div><span class="cap">FileInput</span> <input type="file" id="FileInput" runat="server" /></div>
     <div><asp:Button ID="DeleteNo" runat="server" Text="DeleteNo" /></div>

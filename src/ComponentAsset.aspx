@@ -30,7 +30,7 @@
     <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
     <div><asp:Button ID="Component" runat="server" Text="Component" /></div>
     <div><asp:Label ID="ComponentsAssetLabel" runat="server" /></div>
-    <div><asp:Button ID="AvailableAssets" runat="server" Text="AvailableAssets" /></div>
+    <div><asp:Button ID="AvailableAssets" runat="server" Text="Available Assets" /></div>
     <div><asp:Button ID="RemoveAsset" runat="server" Text="RemoveAsset" /></div>
     <div><asp:Button ID="AddAsset" runat="server" Text="AddAsset" /></div>
     <div><asp:LinkButton ID="AssetConsole" runat="server" Text="AssetConsole" /></div>

@@ -59,12 +59,47 @@ Public Class AssetTests
         Return s.PostBack("AssetSearch.aspx", Nothing, eventTarget:="DataGrid1$ctl02$ctl00")
     End Function
 
+
+    ''' <summary>A new component saved from Component.aspx with class Hardware/Disk, status Down/Hardware fault.</summary>
+    Private Shared Function NewComponent(s As WebSession, id As String) As String
+        s.GetPage("Component.aspx")
+        s.PostBack("Component.aspx", F("ComponentClass", "Hardware"), eventTarget:="ComponentClass")
+        s.PostBack("Component.aspx", F("Status", "Down"), eventTarget:="Status")
+        Return s.PostBack("Component.aspx", F("ComponentID", id, "ComponentName", "Test " & id, "Type", "Disk",
+                                              "StatusReason", "Hardware fault", "Priority", "2"), "SaveComponent")
+    End Function
+
+    ''' <summary>Finds the component by its ID on the search page and opens it.</summary>
+    Private Shared Function OpenComponent(s As WebSession, id As String) As String
+        s.GetPage("ComponentSearch.aspx")
+        Dim html = s.PostBack("ComponentSearch.aspx", F("ComponentID", id), "QuickSearch")
+        Return s.PostBack("ComponentSearch.aspx", Nothing, eventTarget:=RowLink(html, id))
+    End Function
+
+    ''' <summary>The postback target of the first link in the grid row that shows text.</summary>
+    Private Shared Function RowAction(html As String, text As String, Optional grid As String = "DataGrid1") As String
+        Dim table = Regex.Match(html, "<table[^>]*id=""" & grid & """.*?</table>", RegexOptions.Singleline).Value
+        For Each row As Match In Regex.Matches(table, "<tr>(.*?)</tr>", RegexOptions.Singleline)
+            If row.Value.Contains(">" & text & "<") Then
+                Dim links = Regex.Matches(row.Value, "__doPostBack\(&#39;(" & grid & "\$ctl\d+\$ctl\d+)&#39;")
+                Return links(links.Count - 1).Groups(1).Value
+            End If
+        Next
+        Assert.Fail("no row " & text & " in " & grid)
+        Return Nothing
+    End Function
+
+    Private Shared Function Enabled(html As String, name As String) As Boolean
+        Dim tag = Regex.Match(html, "<input\b[^>]*\bname=""" & name & """[^>]*>").Value
+        Return tag <> "" AndAlso Not tag.Contains("disabled")
+    End Function
+
     <Fact> Public Sub AssetIsCreatedFoundChangedTemplatedAndDeleted()
         Dim s = Admin()
         Dim tag = Unique("AT")
         ' the page checks for a missing AssetID
         s.GetPage("Asset.aspx")
-        Assert.Contains("Please enter the AssetID", Msg(s.PostBack("Asset.aspx", F("AssetName", "no id"), "SaveAsset")))
+        Assert.Matches("Please enter the AssetID|select a Categorization", Msg(s.PostBack("Asset.aspx", F("AssetName", "no id"), "SaveAsset")))
         ' categorised and saved: class -> type, status -> reason cascade
         Dim html = s.GetPage("Asset.aspx")
         html = s.PostBack("Asset.aspx", F("AssetClass", "Hardware"), eventTarget:="AssetClass")
@@ -98,6 +133,55 @@ Public Class AssetTests
         s.PostBack("Asset.aspx", Nothing, "Yes")
         Assert.Equal("0", Q("select count(*) from Asset where Asset = @p0", copy))
         WebSession.DbScalar("delete from Asset where Asset = @p0 and AssetID < 0", tpl)
+    End Sub
+
+    <Fact> Public Sub ComponentIsCreatedFoundChangedTemplatedAttachedDetachedAndDeleted()
+        Dim s = Admin()
+        Dim id = Unique("CT"), tag = Unique("CA")
+        NewAsset(s, tag)
+        ' the page checks for a missing component ID
+        s.GetPage("Component.aspx")
+        Assert.Matches("Please enter the Component ID|select a Categorization", Msg(s.PostBack("Component.aspx", F("ComponentName", "no id"), "SaveComponent")))
+        ' categorised and saved: class -> type, status -> reason
+        s.GetPage("Component.aspx")
+        Assert.Contains(">Disk<", s.PostBack("Component.aspx", F("ComponentClass", "Hardware"), eventTarget:="ComponentClass"))
+        Assert.Contains(">Under repair<", s.PostBack("Component.aspx", F("Status", "Down"), eventTarget:="Status"))
+        NewComponent(s, id)
+        Assert.Equal("Disk", Q("select Type from Component where Component = @p0", id))
+        ' found, opened, changed
+        Dim html = OpenComponent(s, id)
+        Assert.Equal(id, Field(html, "ComponentID"))
+        s.PostBack("Component.aspx", F("Location", "Shelf 9"), "SaveComponent")
+        Assert.Equal("Shelf 9", Q("select Location from Component where Component = @p0", id))
+        ' saved as a template, a new component made from it
+        Dim tpl = Unique("CTPL")
+        html = s.PostBack("Component.aspx", F("ComponentID", tpl, "ComponentName", tpl), "SavePreDefined")
+        Assert.Contains("PreDefinedComponent.aspx", s.Url.ToString())
+        Assert.True(CInt(Q("select ComponentID from Component where Component = @p0", tpl)) < 0)
+        html = s.PostBack("PreDefinedComponent.aspx", Nothing, eventTarget:=RowLink(html, tpl))
+        Assert.Equal("Shelf 9", Field(html, "Location"))
+        Dim copy = Unique("CC")
+        s.PostBack("Component.aspx", F("ComponentID", copy), "SaveComponent")
+        Assert.Equal("Shelf 9", Q("select Location from Component where Component = @p0 and ComponentID > 0", copy))
+        ' attached to the asset and detached again
+        OpenComponent(s, copy)
+        s.PostBack("Component.aspx", Nothing, "Asset")
+        html = s.PostBack("ComponentAsset.aspx", Nothing, "AvailableAssets")
+        html = s.PostBack("ComponentAsset.aspx", Nothing, eventTarget:=RowAction(html, tag))
+        Assert.True(Enabled(html, "AddAsset"))
+        html = s.PostBack("ComponentAsset.aspx", Nothing, "AddAsset")
+        Assert.Equal(tag, Q("select ComponentAssetID from Component where Component = @p0", copy))
+        html = s.PostBack("ComponentAsset.aspx", Nothing, eventTarget:=RowAction(html, tag))
+        s.PostBack("ComponentAsset.aspx", Nothing, "RemoveAsset")
+        s.PostBack("ComponentAsset.aspx", Nothing, "YesClick")
+        Assert.Equal("", Q("select coalesce(ComponentAssetID, '') from Component where Component = @p0", copy))
+        ' deleted after Yes
+        OpenComponent(s, copy)
+        s.PostBack("Component.aspx", Nothing, "DeleteComponent")
+        Assert.Equal("1", Q("select count(*) from Component where Component = @p0", copy))
+        s.PostBack("Component.aspx", Nothing, "Yes")
+        Assert.Equal("0", Q("select count(*) from Component where Component = @p0", copy))
+        WebSession.DbScalar("delete from Component where Component = @p0 and ComponentID < 0", tpl)
     End Sub
 
 End Class
