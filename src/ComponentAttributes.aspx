@@ -23,6 +23,7 @@
     <div><asp:Label ID="Label6" runat="server" /></div>
     <div><asp:Label ID="SelectPredefinedAttributeLabel" runat="server" /></div>
     <div><asp:Label ID="AttributeLabel" runat="server" /></div>
+    <div><span class="cap">Attribute</span> <asp:DropDownList ID="Attribute" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="AttributeValueLabel" runat="server" /></div>
     <div><asp:DropDownList ID="AttributeValue" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="CreateNewAttributeLabel" runat="server" /></div>

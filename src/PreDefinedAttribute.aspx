@@ -30,7 +30,7 @@
     <div><asp:Label ID="Attribute" runat="server" /></div>
     <div><asp:Button ID="PreDefinedAttributebutton" runat="server" Text="PreDefinedAttributebutton" /></div>
     <div><asp:Label ID="AttributeValueLabel" runat="server" Text="Attribute Value" /></div>
-    <div><span class="cap">Modules</span> <asp:DropDownList ID="Modules" runat="server" /></div>
+    <div><span class="cap">Modules</span> <asp:DropDownList ID="Modules" runat="server"><asp:ListItem>Asset</asp:ListItem><asp:ListItem>Component</asp:ListItem><asp:ListItem>Software</asp:ListItem><asp:ListItem> </asp:ListItem></asp:DropDownList></div>
     <div><asp:Label ID="ModuleLabel" runat="server" Text="Module" /></div>
     <div><asp:TextBox ID="AttributeValue" runat="server" /></div>
     <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>

@@ -15,7 +15,7 @@ Public Class AssetTests
     End Function
 
     Private Shared Function Msg(html As String) As String
-        Return String.Join(" | ", Regex.Matches(html, "MsgBox ""([^""]*)""").Cast(Of Match)().Select(Function(m) m.Groups(1).Value))
+        Return String.Join(" | ", Regex.Matches(html, "MsgBox\s+""([^""]*)""").Cast(Of Match)().Select(Function(m) m.Groups(1).Value))
     End Function
 
     ''' <summary>The first value of a query as text ("" for none).</summary>
@@ -87,6 +87,14 @@ Public Class AssetTests
         Next
         Assert.Fail("no row " & text & " in " & grid)
         Return Nothing
+    End Function
+
+    ''' <summary>The value of the option whose text is text in the list name.</summary>
+    Private Shared Function OptionValue(html As String, name As String, text As String) As String
+        Dim list = Regex.Match(html, "<select\b[^>]*name=""" & name & """[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
+        Dim m = Regex.Match(list, "<option[^>]*value=""([^""]*)""[^>]*>" & Regex.Escape(text) & "</option>")
+        Assert.True(m.Success, "no option " & text & " in " & name)
+        Return m.Groups(1).Value
     End Function
 
     Private Shared Function Enabled(html As String, name As String) As Boolean
@@ -182,6 +190,50 @@ Public Class AssetTests
         s.PostBack("Component.aspx", Nothing, "Yes")
         Assert.Equal("0", Q("select count(*) from Component where Component = @p0", copy))
         WebSession.DbScalar("delete from Component where Component = @p0 and ComponentID < 0", tpl)
+    End Sub
+
+    <Fact> Public Sub PreDefinedAttributesAreMaintainedAndUsedOnBothAttributeTabs()
+        Dim s = Admin()
+        Dim name = Unique("Attr"), cname = Unique("CAttr")
+        ' the admin page checks for a value, then saves names and values for Asset and Component
+        s.GetPage("PreDefinedAttribute.aspx")
+        Assert.Contains("Please enter the Attribute Value", Msg(s.PostBack("PreDefinedAttribute.aspx", F("Modules", "Asset", "AttributeName", name, "AttributeValue", ""), "SaveRisk")))
+        s.PostBack("PreDefinedAttribute.aspx", F("Modules", "Asset", "AttributeName", name, "AttributeValue", "Blue"), "SaveRisk")
+        s.GetPage("PreDefinedAttribute.aspx")
+        s.PostBack("PreDefinedAttribute.aspx", F("Modules", "Component", "AttributeName", cname, "AttributeValue", "Green"), "SaveRisk")
+        Assert.Equal("Green", Q("select AttributeValue from PreDefinedAttribute where EAModule = 'Component' and AttributeName = @p0", cname))
+
+        ' asset attribute: name and value picked from the lists, saved, selected, deleted after Yes
+        Dim tag = Unique("AA")
+        NewAsset(s, tag)
+        OpenAsset(s, tag)
+        Dim html = s.PostBack("Asset.aspx", Nothing, "Attributes")
+        html = s.PostBack("AssetAttributes.aspx", F("AttributesList", name), eventTarget:="AttributesList")
+        html = s.PostBack("AssetAttributes.aspx", F("ValuesList", OptionValue(html, "ValuesList", "Blue")), eventTarget:="ValuesList")
+        Assert.Equal("Blue", Field(html, "AttributeValue"))
+        html = s.PostBack("AssetAttributes.aspx", Nothing, "SaveAttribute")
+        Dim assetId = Q("select AssetID from Asset where Asset = @p0", tag)
+        Assert.Equal("Blue", Q("select AttributeValue from Attribute where EAModule = 'Asset' and EAModuleID = " & assetId & " and Attribute = @p0", name))
+        html = s.PostBack("AssetAttributes.aspx", Nothing, eventTarget:=RowAction(html, name))
+        s.PostBack("AssetAttributes.aspx", Nothing, "DeleteAttribute")
+        s.PostBack("AssetAttributes.aspx", Nothing, "Yes")
+        Assert.Equal("0", Q("select count(*) from Attribute where EAModule = 'Asset' and EAModuleID = " & assetId))
+
+        ' component attribute: the page checks for a name, then the same
+        Dim id = Unique("CA")
+        NewComponent(s, id)
+        OpenComponent(s, id)
+        html = s.PostBack("Component.aspx", Nothing, "Attributes")
+        Assert.Contains("Please specify an Attribute", Msg(s.PostBack("ComponentAttributes.aspx", Nothing, "SaveAttribute")))
+        html = s.PostBack("ComponentAttributes.aspx", F("Attribute", cname), eventTarget:="Attribute")
+        html = s.PostBack("ComponentAttributes.aspx", F("AttributeValue", OptionValue(html, "AttributeValue", "Green")), eventTarget:="AttributeValue")
+        html = s.PostBack("ComponentAttributes.aspx", Nothing, "SaveAttribute")
+        Dim compId = Q("select ComponentID from Component where Component = @p0", id)
+        Assert.Equal("Green", Q("select AttributeValue from Attribute where EAModule = 'Component' and EAModuleID = " & compId & " and Attribute = @p0", cname))
+        html = s.PostBack("ComponentAttributes.aspx", Nothing, eventTarget:=RowAction(html, cname))
+        s.PostBack("ComponentAttributes.aspx", Nothing, "DeleteAttribute")
+        s.PostBack("ComponentAttributes.aspx", Nothing, "Yes")
+        Assert.Equal("0", Q("select count(*) from Attribute where EAModule = 'Component' and EAModuleID = " & compId))
     End Sub
 
 End Class
