@@ -309,3 +309,21 @@ INSERT INTO CostCategorization (Category, Type)
 SELECT v.c, v.t FROM (VALUES ('Capital', 'Purchase'), ('Capital', 'Lease'), ('Operating', 'Labour'),
     ('Operating', 'Maintenance')) AS v(c, t)
 WHERE NOT EXISTS (SELECT 1 FROM CostCategorization x WHERE x.Category = v.c AND x.Type = v.t);
+
+-- Cost lists of the finance tabs, per module.
+INSERT INTO CostCategorization (Category, Type, EAModule)
+SELECT v.c, v.t, w.m FROM (VALUES ('Capital', 'Purchase'), ('Capital', 'Lease'), ('Operating', 'Labour'),
+    ('Operating', 'Maintenance')) AS v(c, t), (VALUES ('Asset'), ('Component')) AS w(m)
+WHERE NOT EXISTS (SELECT 1 FROM CostCategorization x WHERE x.Category = v.c AND x.Type = v.t AND x.EAModule = w.m);
+INSERT INTO CostCenter (CostCenterCode, CostCenterName, EAModule)
+SELECT v.c, v.n, w.m FROM (VALUES ('CC-100', 'IT Operations'), ('CC-200', 'Facilities')) AS v(c, n), (VALUES ('Asset'), ('Component')) AS w(m)
+WHERE NOT EXISTS (SELECT 1 FROM CostCenter x WHERE x.CostCenterCode = v.c AND x.EAModule = w.m);
+INSERT INTO BudgetCode (BudgetCode, EAModule)
+SELECT v.c, w.m FROM (VALUES ('BUD-100'), ('BUD-200')) AS v(c), (VALUES ('Asset'), ('Component')) AS w(m)
+WHERE NOT EXISTS (SELECT 1 FROM BudgetCode x WHERE x.BudgetCode = v.c AND x.EAModule = w.m);
+INSERT INTO AccountingCode (AccountingCode, EAModule)
+SELECT v.c, w.m FROM (VALUES ('ACC-200'), ('ACC-300')) AS v(c), (VALUES ('Asset'), ('Component')) AS w(m)
+WHERE NOT EXISTS (SELECT 1 FROM AccountingCode x WHERE x.AccountingCode = v.c AND x.EAModule = w.m);
+INSERT INTO CostTerm (CostTerm, EAModule)
+SELECT v.c, w.m FROM (VALUES ('One Time'), ('Monthly'), ('Yearly')) AS v(c), (VALUES ('Asset'), ('Component')) AS w(m)
+WHERE NOT EXISTS (SELECT 1 FROM CostTerm x WHERE x.CostTerm = v.c AND x.EAModule = w.m);

@@ -13,9 +13,9 @@ Partial Class AssetFinance
     ''' </summary>
     Public Function GetServerTime() As System.DateTime
         On Error GoTo ErrorHandler
-        ' When the session value "Tracing" is the string "False", the whole body is skipped. Every
-        ' handler below that uses this check then does nothing.
-        If Session("Tracing") = "False" Then GoTo NoErrorHandler
+        ' The error handler stays armed only when the session value "Tracing" is "False", as on the
+        ' other pages; with tracing on, errors surface.
+        If Session("Tracing") <> "False" Then On Error GoTo 0
 
         Dim oRemoteObject As Object
         Dim returnValue As System.DateTime
@@ -43,7 +43,7 @@ NoErrorHandler:
     End Sub
     Private Sub Yes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Yes.Click
         On Error GoTo ErrorHandler
-        If Session("Tracing") = "False" Then GoTo NoErrorHandler
+        If Session("Tracing") <> "False" Then On Error GoTo 0
 
         'Check to see if still logged in
         If IsNothing(Session("LoggedIn")) Then
@@ -91,7 +91,7 @@ NoErrorHandler:
     End Sub
     Private Sub MainConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainConsole.Click
         On Error GoTo ErrorHandler
-        If Session("Tracing") = "False" Then GoTo NoErrorHandler
+        If Session("Tracing") <> "False" Then On Error GoTo 0
         ' Pending edits are saved before leaving, because the redirect ends this request.
         Call SaveDirtyData()
         Response.Redirect(Session("ConsolePage"))
@@ -101,7 +101,7 @@ NoErrorHandler:
     End Sub
     Private Sub Attributes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Attributes.Click
         On Error GoTo ErrorHandler
-        If Session("Tracing") = "False" Then GoTo NoErrorHandler
+        If Session("Tracing") <> "False" Then On Error GoTo 0
         SaveDirtyData()
         Response.Redirect("AssetAttributes.aspx")
         GoTo NoErrorHandler
@@ -110,7 +110,7 @@ NoErrorHandler:
     End Sub
     Private Sub Audit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Audit.Click
         On Error GoTo ErrorHandler
-        If Session("Tracing") = "False" Then GoTo NoErrorHandler
+        If Session("Tracing") <> "False" Then On Error GoTo 0
         Call SaveDirtyData()
         Response.Redirect("AssetAudit.aspx")
         GoTo NoErrorHandler
@@ -119,7 +119,7 @@ NoErrorHandler:
     End Sub
     Private Sub CreatetNewAsset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CreatetNewAsset.Click
         On Error GoTo ErrorHandler
-        If Session("Tracing") = "False" Then GoTo NoErrorHandler
+        If Session("Tracing") <> "False" Then On Error GoTo 0
         'clear all data so that nothing can be saved
         Call ClearDirtyData()
         ' Clearing the lock and highlight keys keeps the new asset from inheriting the previous
@@ -165,7 +165,7 @@ NoErrorHandler:
         Session.Remove("StartNewComponent")
         Session.Add("StartNewComponent", "True")
         On Error GoTo ErrorHandler
-        If Session("Tracing") = "False" Then GoTo NoErrorHandler
+        If Session("Tracing") <> "False" Then On Error GoTo 0
         Call SaveDirtyData()
         Response.Redirect("Component.aspx")
         GoTo NoErrorHandler
@@ -174,7 +174,7 @@ NoErrorHandler:
     End Sub
     Private Sub CostCenterCode_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CostCenterCode.SelectedIndexChanged
         On Error GoTo ErrorHandler
-        If Session("Tracing") = "False" Then GoTo NoErrorHandler
+        If Session("Tracing") <> "False" Then On Error GoTo 0
 
         'Check to see if still logged in
         If IsNothing(Session("LoggedIn")) Then
@@ -219,7 +219,7 @@ NoErrorHandler:
     End Sub
     Private Sub CostCenterName_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CostCenterName.SelectedIndexChanged
         On Error GoTo ErrorHandler
-        If Session("Tracing") = "False" Then GoTo NoErrorHandler
+        If Session("Tracing") <> "False" Then On Error GoTo 0
 
         'Check to see if still logged in
         If IsNothing(Session("LoggedIn")) Then
@@ -264,7 +264,7 @@ NoErrorHandler:
         Dim rs As New ADODB.Recordset
 
         On Error GoTo ErrorHandler
-        If Session("Tracing") = "False" Then GoTo NoErrorHandler
+        If Session("Tracing") <> "False" Then On Error GoTo 0
 
         'Check to see if still logged in
         If IsNothing(Session("LoggedIn")) Then
@@ -304,7 +304,7 @@ NoErrorHandler:
     End Sub
     Private Sub Schedule_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Schedule.Click
         On Error GoTo ErrorHandler
-        If Session("Tracing") = "False" Then GoTo NoErrorHandler
+        If Session("Tracing") <> "False" Then On Error GoTo 0
         Call SaveDirtyData()
         Response.Redirect("AssetSchedule.aspx")
         GoTo NoErrorHandler

@@ -40,7 +40,7 @@ If Session("Language") <> "English" And Not Me.Page.IsPostBack Then Translate()
 If Session("LoggedIn") Is Nothing Then Response.Redirect("Login.aspx?SessionTimeout=True")
 ' LastPage is replaced only on first load and only when coming from another page. Reloads of this
 ' page keep the original return target.
-If Not Page.IsPostBack And InStr(Request.UrlReferrer.ToString, "AssetFinance.aspx") < 1 Then
+If Not Page.IsPostBack And Request.UrlReferrer IsNot Nothing AndAlso InStr(Request.UrlReferrer.ToString, "AssetFinance.aspx") < 1 Then
     Session.Remove("LastPage")
     Session.Add("LastPage", Request.UrlReferrer.ToString)
 End If

@@ -32,7 +32,7 @@ Partial Public Class ComponentFinances
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
        
-        If (Not Page.IsPostBack And InStr(Request.UrlReferrer.ToString(), "AssetFinance.aspx") <1) Then
+        If (Not Page.IsPostBack And Request.UrlReferrer IsNot Nothing AndAlso InStr(Request.UrlReferrer.ToString(), "AssetFinance.aspx") <1) Then
             Session.Remove("LastPage")
             Session.Add("LastPage", Request.UrlReferrer.ToString())
         End If

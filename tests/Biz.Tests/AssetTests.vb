@@ -236,4 +236,36 @@ Public Class AssetTests
         Assert.Equal("0", Q("select count(*) from Attribute where EAModule = 'Component' and EAModuleID = " & compId))
     End Sub
 
+    <Fact> Public Sub FinanceLinesAreSavedAndDeletedOnAssetAndComponent()
+        Dim s = Admin()
+        Dim tag = Unique("AF"), id = Unique("CF")
+        NewAsset(s, tag)
+        Dim assetId = Q("select AssetID from Asset where Asset = @p0", tag)
+        OpenAsset(s, tag)
+        s.PostBack("Asset.aspx", Nothing, "Financing")
+        ' the cost centre name fills its code; the page checks for a cost centre code
+        Assert.Contains("Please select the Cost Center Code", Msg(s.PostBack("AssetFinance.aspx", F("Description", "Desk"), "SaveFinance")))
+        Dim html = s.PostBack("AssetFinance.aspx", F("CostCenterName", "IT Operations"), eventTarget:="CostCenterName")
+        Assert.Equal("CC-100", Field(html, "CostCenterCode"))
+        html = s.PostBack("AssetFinance.aspx", F("Description", "Desk", "CostAmount", "900", "CostDate", "1/5/2026", "CostCategory", "Capital", "CostType", "Purchase"), "SaveFinance")
+        Assert.Equal("900.00", Q("select CostAmount from Finance where EAModule = 'Asset' and EAModuleID = " & assetId))
+        html = s.PostBack("AssetFinance.aspx", Nothing, eventTarget:=RowAction(html, "Desk"))
+        s.PostBack("AssetFinance.aspx", Nothing, "RemoveFinance")
+        s.PostBack("AssetFinance.aspx", Nothing, "Yes")
+        Assert.Equal("0", Q("select count(*) from Finance where EAModule = 'Asset' and EAModuleID = " & assetId))
+
+        NewComponent(s, id)
+        Dim compId = Q("select ComponentID from Component where Component = @p0", id)
+        OpenComponent(s, id)
+        s.PostBack("Component.aspx", Nothing, "Finances")
+        html = s.PostBack("ComponentFinances.aspx", F("CostCenterName", "IT Operations"), eventTarget:="CostCenterName")
+        Assert.Contains("Cost Date is not a proper date", Msg(s.PostBack("ComponentFinances.aspx", F("Description", "Disk", "CostAmount", "120", "CostDate", "someday"), "SaveFinance")))
+        html = s.PostBack("ComponentFinances.aspx", F("Description", "Disk", "CostAmount", "120", "CostDate", "1/5/2026"), "SaveFinance")
+        Assert.Equal("120.00", Q("select CostAmount from Finance where EAModule = 'Component' and EAModuleID = " & compId))
+        html = s.PostBack("ComponentFinances.aspx", Nothing, eventTarget:=RowAction(html, "Disk"))
+        s.PostBack("ComponentFinances.aspx", Nothing, "RemoveFinance")
+        s.PostBack("ComponentFinances.aspx", Nothing, "Yes")
+        Assert.Equal("0", Q("select count(*) from Finance where EAModule = 'Component' and EAModuleID = " & compId))
+    End Sub
+
 End Class
