@@ -351,7 +351,7 @@ PROC_EXIT:
 ' An error at any step jumps here, so fields before the failing one remain in the session and
 ' fields after it are not written. Resume PROC_EXIT clears the error before leaving.
 PROC_ERR:
-        MsgBox(ErrorToString())
+        ShowMessage(ErrorToString())
         Resume PROC_EXIT
 
     End Sub
@@ -385,7 +385,7 @@ PROC_EXIT:
 ' had completed.
 PROC_ERR:
 
-        MsgBox(ErrorToString())
+        ShowMessage(ErrorToString())
         Resume PROC_EXIT
 
     End Sub

@@ -319,7 +319,7 @@ Partial Public Class AssetSchedule
         ' Assignees are listed by ContactID, which serves as both text and value.
         If AssignedTo.Items.Count < 1 Then
             AssignedTo.Items.Add(" ")
-            objBiz = server.CreateObject("BeldaLia.biz")
+            objBiz = CreateObject("BeldaLia.biz")
             If Session("LoginType") = "Contact" Then
                 objBizRecordset = objBiz.getContactList("ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else

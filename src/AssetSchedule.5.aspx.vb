@@ -99,7 +99,7 @@ PROC_EXIT:
 ' Resume PROC_EXIT clears the error and leaves the routine, so a failure part way through skips
 ' every later step.
 PROC_ERR:
-        MsgBox(Err.Description)
+        ShowMessage(Err.Description)
         Resume PROC_EXIT
 
     End Sub
@@ -140,7 +140,7 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
-        MsgBox(Err.Description)
+        ShowMessage(Err.Description)
         Resume PROC_EXIT
 
     End Sub
@@ -246,7 +246,7 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
-        MsgBox(Err.Description)
+        ShowMessage(Err.Description)
         Resume PROC_EXIT
 
     End Sub
@@ -264,7 +264,7 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
-        MsgBox(Err.Description)
+        ShowMessage(Err.Description)
         Resume PROC_EXIT
 
     End Sub
@@ -283,7 +283,7 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
-        MsgBox(Err.Description)
+        ShowMessage(Err.Description)
         Resume PROC_EXIT
 
     End Sub
@@ -299,7 +299,7 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
-        MsgBox(Err.Description)
+        ShowMessage(Err.Description)
         Resume PROC_EXIT
 
     End Sub
@@ -315,7 +315,7 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
-        MsgBox(Err.Description)
+        ShowMessage(Err.Description)
         Resume PROC_EXIT
 
     End Sub
@@ -331,7 +331,7 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
-        MsgBox(Err.Description)
+        ShowMessage(Err.Description)
         Resume PROC_EXIT
 
     End Sub
@@ -347,7 +347,7 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
-        MsgBox(Err.Description)
+        ShowMessage(Err.Description)
         Resume PROC_EXIT
 
     End Sub
@@ -513,7 +513,7 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
-        MsgBox(Err.Description)
+        ShowMessage(Err.Description)
         Resume PROC_EXIT
 
     End Sub

@@ -268,4 +268,23 @@ Public Class AssetTests
         Assert.Equal("0", Q("select count(*) from Finance where EAModule = 'Component' and EAModuleID = " & compId))
     End Sub
 
+    <Fact> Public Sub ScheduleEntryIsSavedAndDeletedOnAsset()
+        Dim s = Admin()
+        Dim tag = Unique("AS"), name = Unique("Check")
+        NewAsset(s, tag)
+        Dim assetId = Q("select AssetID from Asset where Asset = @p0", tag)
+        OpenAsset(s, tag)
+        s.PostBack("Asset.aspx", Nothing, "Schedule")
+        ' the page checks for a schedule type
+        Assert.Contains("Please select the Schedule Type", Msg(s.PostBack("AssetSchedule.aspx", F("Name", name), "SaveSchedule")))
+        Dim html = s.PostBack("AssetSchedule.aspx", F("Name", name, "Description", "fans", "ScheduledStartDate", "2/1/2026", "ScheduledEndDate", "2/2/2026",
+                                                      "Status", "Scheduled", "ScheduleType", "Recurring", "Frequency", "Monthly", "ScheduleClass", "Maintenance", "Type", "Preventive"), "SaveSchedule")
+        Assert.Equal("Monthly", Q("select Frequency from Schedule where EAModule = 'Asset' and EAModuleID = " & assetId & " and Name = @p0", name))
+        html = s.PostBack("AssetSchedule.aspx", Nothing, eventTarget:=RowAction(html, name))
+        Assert.Equal(name, Field(html, "Name"))
+        s.PostBack("AssetSchedule.aspx", Nothing, "RemoveSchedule")
+        s.PostBack("AssetSchedule.aspx", Nothing, "Yes")
+        Assert.Equal("0", Q("select count(*) from Schedule where EAModule = 'Asset' and EAModuleID = " & assetId))
+    End Sub
+
 End Class
