@@ -513,6 +513,7 @@ err_Handler:
         Response.AddHeader("Content-Disposition", "attachment; filename=""" & AttachmentList.SelectedItem.Text & """")
         Response.Flush()
         Response.WriteFile(strRelativeFilePath)
+        On Error GoTo 0 ' Response.End ends the request by an exception; no handler may swallow it
         Response.End()
 err_Handler:
         If Err.Number <> 0 Then

@@ -628,6 +628,7 @@ Show_error:
         Response.Flush()
 
         Response.WriteFile(Destination)
+        On Error GoTo 0 ' Response.End ends the request by an exception; no handler may swallow it
         Response.End()
 
 Show_error:

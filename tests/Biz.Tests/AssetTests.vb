@@ -97,6 +97,22 @@ Public Class AssetTests
         Return m.Groups(1).Value
     End Function
 
+    ''' <summary>Posts the page's form as last fetched with a file in the FileInput field (multipart, as a browser
+    ''' uploads), through the session's own client.</summary>
+    Private Shared Function Upload(s As WebSession, path As String, html As String, fileName As String, content As String, button As String) As String
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        Dim form As New Net.Http.MultipartFormDataContent()
+        For Each kv In WebSession.FormValues(html)
+            form.Add(New Net.Http.StringContent(kv.Value), kv.Key)
+        Next
+        form.Add(New Net.Http.StringContent(button), button)
+        Dim file As New Net.Http.ByteArrayContent(Text.Encoding.UTF8.GetBytes(content))
+        file.Headers.ContentType = New Net.Http.Headers.MediaTypeHeaderValue("text/plain")
+        file.Headers.ContentDisposition = New Net.Http.Headers.ContentDispositionHeaderValue("form-data") With {.Name = """FileInput""", .FileName = """" & fileName & """"}
+        form.Add(file)
+        Return client.PostAsync(path, form).Result.Content.ReadAsStringAsync().Result
+    End Function
+
     Private Shared Function Enabled(html As String, name As String) As Boolean
         Dim tag = Regex.Match(html, "<input\b[^>]*\bname=""" & name & """[^>]*>").Value
         Return tag <> "" AndAlso Not tag.Contains("disabled")
@@ -285,6 +301,45 @@ Public Class AssetTests
         s.PostBack("AssetSchedule.aspx", Nothing, "RemoveSchedule")
         s.PostBack("AssetSchedule.aspx", Nothing, "Yes")
         Assert.Equal("0", Q("select count(*) from Schedule where EAModule = 'Asset' and EAModuleID = " & assetId))
+    End Sub
+
+    <Fact> Public Sub AttachmentsAreUploadedShownDownloadedAndDeletedOnAssetAndComponent()
+        Dim s = Admin()
+        Dim tag = Unique("AAT"), id = Unique("CAT")
+        NewAsset(s, tag)
+        Dim assetId = Q("select AssetID from Asset where Asset = @p0", tag)
+        OpenAsset(s, tag)
+        Dim html = s.PostBack("Asset.aspx", Nothing, "AssetAttachments")
+        ' the page checks that a file was chosen
+        Assert.Contains("Please select a file to attach", Msg(Upload(s, "AssetAttachments.aspx", html, "", "", "AddAttachment")))
+        html = s.GetPage("AssetAttachments.aspx")
+        html = Upload(s, "AssetAttachments.aspx", html, "asset-note.txt", "asset file", "AddAttachment")
+        Assert.Contains(">asset-note.txt<", html)
+        Assert.Equal("1", Q("select count(*) from Attachments where EAModule = 'Asset' and EAModuleID = " & assetId))
+        html = s.GetPage("AssetAttachments.aspx")
+        Assert.Contains("window.open('/Attachments/Asset" & assetId & "/asset-note.txt')", s.PostBack("AssetAttachments.aspx", F("AttachmentList", "asset-note.txt"), "ShowAttachment"))
+        html = s.GetPage("AssetAttachments.aspx")
+        Assert.Equal("asset file", s.PostBack("AssetAttachments.aspx", F("AttachmentList", "asset-note.txt"), "SaveToDisk"))
+        html = s.GetPage("AssetAttachments.aspx")
+        s.PostBack("AssetAttachments.aspx", F("AttachmentList", "asset-note.txt"), "DeleteAttachment")
+        html = s.PostBack("AssetAttachments.aspx", F("AttachmentList", "asset-note.txt"), "DeleteYes")
+        Assert.DoesNotContain(">asset-note.txt<", html)
+        Assert.Equal("0", Q("select count(*) from Attachments where EAModule = 'Asset' and EAModuleID = " & assetId))
+
+        NewComponent(s, id)
+        Dim compId = Q("select ComponentID from Component where Component = @p0", id)
+        OpenComponent(s, id)
+        html = s.PostBack("Component.aspx", Nothing, "Attachments")
+        html = Upload(s, "ComponentAttachments.aspx", html, "comp-note.txt", "component file", "AddAttachment")
+        Assert.Equal("1", Q("select count(*) from Attachments where EAModule = 'Component' and EAModuleID = " & compId))
+        html = s.GetPage("ComponentAttachments.aspx")
+        Assert.Contains("/Component" & compId & "/comp-note.txt", s.PostBack("ComponentAttachments.aspx", F("AttachmentList", "comp-note.txt"), "ShowAttachment"))
+        html = s.GetPage("ComponentAttachments.aspx")
+        Assert.Equal("component file", s.PostBack("ComponentAttachments.aspx", F("AttachmentList", "comp-note.txt"), "SaveToDisk"))
+        html = s.GetPage("ComponentAttachments.aspx")
+        s.PostBack("ComponentAttachments.aspx", F("AttachmentList", "comp-note.txt"), "DeleteAttachment")
+        s.PostBack("ComponentAttachments.aspx", F("AttachmentList", "comp-note.txt"), "DeleteYes")
+        Assert.Equal("0", Q("select count(*) from Attachments where EAModule = 'Component' and EAModuleID = " & compId))
     End Sub
 
 End Class
