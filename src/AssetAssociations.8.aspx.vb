@@ -88,7 +88,8 @@ PROC_EXIT:
         AssociationType.SelectedIndex = 0
         Status.SelectedIndex = 0
         ClearDirtyData()
-        Response.Redirect("AssetAssociations.aspx")
+        ' False: no ThreadAbortException, which the handler below would resume into this redirect again.
+        Response.Redirect("AssetAssociations.aspx", False)
         Exit Sub
 PROC_ERR:
         Resume PROC_EXIT

@@ -29,15 +29,23 @@ Public Class AssetTests
         Return v
     End Function
 
+    ''' <summary>A session of this part's own administrator (a member of Administrators, English), so that other
+    ''' parts' tests logging admin out or changing its profile do not touch these tests.</summary>
     Private Shared Function Admin() As WebSession
+        WebSession.DbScalar("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language) SELECT 'i9admin', 'Asset Tester', 'i9pw', 'Logged Out', 'English' " &
+                            "WHERE NOT EXISTS (SELECT 1 FROM Agents WHERE AgentID = 'i9admin')")
+        WebSession.DbScalar("UPDATE Agents SET AgentPassword = 'i9pw', Language = 'English', FirstName = 'Asset', LastName = 'Tester', EMailAddress = 'i9admin@localhost', " &
+                            "AgentStatus = 'Available', AssignmentAvailability = 'Available', NotificationMethod = 'E-Mail', ProfileStatus = 'Enabled' WHERE AgentID = 'i9admin'")
+        WebSession.DbScalar("INSERT INTO GroupMembers (GroupID, AgentID) SELECT 1, 'i9admin' WHERE NOT EXISTS (SELECT 1 FROM GroupMembers WHERE GroupID = 1 AND AgentID = 'i9admin')")
         Dim s As New WebSession()
-        s.Login("admin", "admin")
+        s.Login("i9admin", "i9pw")
         Return s
     End Function
 
     ''' <summary>A new asset saved from Asset.aspx with class Hardware/Laptop, status Down/Hardware fault.</summary>
     Private Shared Function NewAsset(s As WebSession, tag As String) As String
         s.GetPage("Asset.aspx")
+        s.PostBack("Asset.aspx", Nothing, "ClearButton")
         s.PostBack("Asset.aspx", F("AssetClass", "Hardware"), eventTarget:="AssetClass")
         s.PostBack("Asset.aspx", F("Status", "Down"), eventTarget:="Status")
         Return s.PostBack("Asset.aspx", F("AssetID", tag, "AssetName", "Test " & tag, "AssetType", "Laptop",
@@ -63,6 +71,7 @@ Public Class AssetTests
     ''' <summary>A new component saved from Component.aspx with class Hardware/Disk, status Down/Hardware fault.</summary>
     Private Shared Function NewComponent(s As WebSession, id As String) As String
         s.GetPage("Component.aspx")
+        s.PostBack("Component.aspx", Nothing, "ClearButton")
         s.PostBack("Component.aspx", F("ComponentClass", "Hardware"), eventTarget:="ComponentClass")
         s.PostBack("Component.aspx", F("Status", "Down"), eventTarget:="Status")
         Return s.PostBack("Component.aspx", F("ComponentID", id, "ComponentName", "Test " & id, "Type", "Disk",
@@ -161,7 +170,7 @@ Public Class AssetTests
 
     <Fact> Public Sub ComponentIsCreatedFoundChangedTemplatedAttachedDetachedAndDeleted()
         Dim s = Admin()
-        Dim id = Unique("CT"), tag = Unique("CA")
+        Dim id = Unique("CT"), tag = Unique("0CA") ' sorts first in the available assets (Asset Asc, 20 a page)
         NewAsset(s, tag)
         ' the page checks for a missing component ID
         s.GetPage("Component.aspx")
@@ -340,6 +349,51 @@ Public Class AssetTests
         s.PostBack("ComponentAttachments.aspx", F("AttachmentList", "comp-note.txt"), "DeleteAttachment")
         s.PostBack("ComponentAttachments.aspx", F("AttachmentList", "comp-note.txt"), "DeleteYes")
         Assert.Equal("0", Q("select count(*) from Attachments where EAModule = 'Component' and EAModuleID = " & compId))
+    End Sub
+
+    <Fact> Public Sub AssociationsAreAddedOpenedAndDeletedOnAssetAndComponent()
+        Dim s = Admin()
+        Dim tag = Unique("AAS"), other = Unique("AAO"), id = Unique("CAS")
+        NewAsset(s, other)
+        NewAsset(s, tag)
+        Dim assetId = Q("select AssetID from Asset where Asset = @p0", tag), otherId = Q("select AssetID from Asset where Asset = @p0", other)
+        OpenAsset(s, tag)
+        s.PostBack("Asset.aspx", Nothing, "Associations")
+        Dim html = s.PostBack("AssetAssociations.aspx", F("EAModule", "Asset"), eventTarget:="EAModule")
+        html = s.PostBack("AssetAssociations.aspx", Nothing, "Search")
+        html = s.PostBack("AssetAssociations.aspx", Nothing, eventTarget:=RowAction(html, "Test " & other, "Datagrid2"))
+        Assert.Equal(tag, Field(html, "AssociatedID"))
+        ' the page checks for an association type
+        Assert.Contains("Please select the Association type", Msg(s.PostBack("AssetAssociations.aspx", F("Status", "Valid"), "AddAssociation")))
+        html = s.PostBack("AssetAssociations.aspx", F("AssociationType", "Depends On", "Status", "Valid", "Description", "uses"), "AddAssociation")
+        Assert.Equal(otherId, Q("select AssociatedEAModuleID from Association where EAModule = 'Asset' and EAModuleID = " & assetId))
+        ' open the linked record
+        Dim links = Regex.Matches(Regex.Match(html, "<table[^>]*id=""DataGrid1"".*?</table>", RegexOptions.Singleline).Value, "__doPostBack\(&#39;(DataGrid1\$ctl\d+\$ctl\d+)&#39;")
+        Dim listPage = html
+        html = s.PostBack("AssetAssociations.aspx", Nothing, eventTarget:=links(links.Count - 2).Groups(1).Value)
+        Assert.Contains("Asset.aspx", s.Url.ToString())
+        Assert.Equal(other, Field(html, "AssetID"))
+        ' delete after Yes
+        OpenAsset(s, tag)
+        html = s.PostBack("Asset.aspx", Nothing, "Associations")
+        html = s.PostBack("AssetAssociations.aspx", Nothing, eventTarget:=RowAction(html, "Test " & other))
+        s.PostBack("AssetAssociations.aspx", Nothing, "DeleteAssociation")
+        s.PostBack("AssetAssociations.aspx", Nothing, "Yes")
+        Assert.Equal("0", Q("select count(*) from Association where EAModule = 'Asset' and EAModuleID = " & assetId))
+
+        NewComponent(s, id)
+        Dim compId = Q("select ComponentID from Component where Component = @p0", id)
+        OpenComponent(s, id)
+        s.PostBack("Component.aspx", Nothing, "Associations")
+        html = s.PostBack("ComponentAssociations.aspx", F("EAModule", "Asset"), eventTarget:="EAModule")
+        html = s.PostBack("ComponentAssociations.aspx", Nothing, "Search")
+        html = s.PostBack("ComponentAssociations.aspx", Nothing, eventTarget:=RowAction(html, "Test " & other, "Datagrid2"))
+        html = s.PostBack("ComponentAssociations.aspx", F("AssociationType", "Depends On", "Status", "Valid", "Description", "sits in"), "AddAssociation")
+        Assert.Equal(otherId, Q("select AssociatedEAModuleID from Association where EAModule = 'Component' and EAModuleID = " & compId))
+        html = s.PostBack("ComponentAssociations.aspx", Nothing, eventTarget:=RowAction(html, "Test " & other))
+        s.PostBack("ComponentAssociations.aspx", Nothing, "DeleteAssociation")
+        s.PostBack("ComponentAssociations.aspx", Nothing, "Yes")
+        Assert.Equal("0", Q("select count(*) from Association where EAModule = 'Component' and EAModuleID = " & compId))
     End Sub
 
 End Class
