@@ -105,7 +105,7 @@ Public Class KnowledgebaseAttachments
         varKBID = Session("RecordLockKBID")
         If Not varKBID Is Nothing And Page.IsPostBack = False Then
             AttachmentLabel.Text = Application.Item(Session("Language") & " Attachments for Knowledgebase") & " " & varKBID
-            objEasy = Server.CreateObject("EasyAccess.biz")
+            objEasy = CreateObject("EasyAccess.biz")
             rsKBEntries = objEasy.getKBEntry(varKBID, Session("LoginType"), Session("LoginID"), Session.SessionID)
             rsKBEntries.Close()
             objEasy = Nothing
@@ -659,6 +659,8 @@ ErrorHandler:
         Response.AddHeader("Content-Disposition", "attachment; filename=""" & KBAttachments.SelectedItem.Text & """")
         Response.Flush()
         Response.WriteFile(templatepath2) 'Use UNC path to get physical location
+        Response.Flush()
+        Response.SuppressContent = True
         Response.End()
 
         If Session("Auditing") = "Enabled" Then

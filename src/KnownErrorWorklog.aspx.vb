@@ -135,7 +135,7 @@ Public Class KnownErrorWorklog
 
             'get saved data
             Dim EasyAccessVB3
-            EasyAccessVB3 = Server.CreateObject("EasyAccess.biz")
+            EasyAccessVB3 = CreateObject("EasyAccess.biz")
 
             RecordSet = EasyAccessVB3.EAGet("KnownErrorWorkLog", "*", "KnownErrorWorkLogID = " & RecordLockKnownErrorWorkLogID, 1, "KnownErrorWorkLogID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -398,7 +398,7 @@ ErrorHandler:
         No.Enabled = False
         ClearDirtyData()
 
-        If Session("RecordLockKnownErrorID") <> "" And Not Session("RecordLockKnownErrorID") Then
+        If CStr(Session("RecordLockKnownErrorID")) <> "" And Not Session("RecordLockKnownErrorID") Then
             Dim TmpRecordLockID = Session("RecordLockKnownErrorID")
             BindData()
         End If
@@ -704,7 +704,7 @@ ErrorHandler:
         Dim DeleteWorklogID As Object = WorklogID.Text
         Dim EasyAccessVB
         Dim DeleteResult
-        EasyAccessVB = Server.CreateObject("EasyAccess.biz")
+        EasyAccessVB = CreateObject("EasyAccess.biz")
         DeleteResult = EasyAccessVB.EADelete("KnownErrorWorkLog", "KnownErrorWorkLogID= " & Val(DeleteWorklogID), Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         EasyAccessVB = Nothing
@@ -929,7 +929,7 @@ ErrorHandler:
 
         ClearDirtyData()
 
-        If Session("RecordLockKnownErrorID") <> "" And Not IsNothing(Session("RecordLockKnownErrorID")) Then
+        If CStr(Session("RecordLockKnownErrorID")) <> "" And Not IsNothing(Session("RecordLockKnownErrorID")) Then
             Dim tmpIncidentID
             tmpIncidentID = Session("RecordLockKnownErrorID")
             BindData()
