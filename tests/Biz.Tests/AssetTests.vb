@@ -396,4 +396,26 @@ Public Class AssetTests
         Assert.Equal("0", Q("select count(*) from Association where EAModule = 'Component' and EAModuleID = " & compId))
     End Sub
 
+    <Fact> Public Sub AuditPagesShowTheChangesAndTheAssetsIncidents()
+        Dim s = Admin()
+        Dim tag = Unique("AAU"), id = Unique("CAU")
+        NewAsset(s, tag)
+        OpenAsset(s, tag)
+        s.PostBack("Asset.aspx", F("Location", "Hall 1"), "SaveAsset")
+        Dim incident = Q("insert into Incident (Summary, Status, Priority, FirstName, LastName, IncidentAssetID) values ('Fan noise ' || @p0, 'Open', 2, 'Ann', 'Lee', @p0) returning IncidentID", tag)
+        Dim html = s.PostBack("Asset.aspx", Nothing, "Audit")
+        html = s.PostBack("AssetAudit.aspx", Nothing, "ShowAuditEntries")
+        Assert.Matches(">Location</a></td><td>i9admin</td><td>(&nbsp;)?</td><td>Hall 1</td>", html)
+        html = s.PostBack("AssetAudit.aspx", Nothing, "ShowAssetIncidents")
+        Assert.Contains("Fan noise " & tag, html)
+        html = s.PostBack("AssetAudit.aspx", Nothing, eventTarget:=RowLink(html, incident))
+        Assert.Contains("Incident.aspx", s.Url.ToString())
+
+        NewComponent(s, id)
+        OpenComponent(s, id)
+        s.PostBack("Component.aspx", F("Location", "Shelf 4"), "SaveComponent")
+        html = s.PostBack("Component.aspx", Nothing, "Audit")
+        Assert.Matches(">Location</a></td><td>i9admin</td><td>(&nbsp;)?</td><td>Shelf 4</td>", html)
+    End Sub
+
 End Class
