@@ -586,7 +586,7 @@ ErrorHandler:
             boundColumn3Heading = Application.Item(Session("Language") & " License Type")
             boundColumn4Heading = Application.Item(Session("Language") & " Add License")
             boundColumn5Heading = Application.Item(Session("Language") & " Add License")
-            MyDataSet = objComponent.EAGet("IndividualLicense", "SoftwareID as C1, LicenseName as C2, LicenseType as C3, 'Add' as C4, 'Add' as C5, IndividualLicenseID as C6", "AssetID = '' or AssetID is Null", 9999, "LicenseName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            MyDataSet = objComponent.EAGet("IndividualLicense", "SoftwareID as C1, LicenseName as C2, LicenseType as C3, 'Add' as C4, 'Add' as C5, IndividualLicenseID as C6", "AssetID is Null", 9999, "LicenseName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
 
         rowcount = MyDataSet.Tables(0).Rows.Count
@@ -950,7 +950,7 @@ ErrorHandler:
             ComponentID = Session("AssetHighlightedComponentID")
             SearchCriteria = "IndividualLicenseID = " & Long.Parse(ComponentID, System.Globalization.CultureInfo.InvariantCulture).ToString(System.Globalization.CultureInfo.InvariantCulture)
             AgentID = Replace(Session("LoginID"), "'", "''") 'because of the single quotes
-            fieldname(0) = "AssetID = ''"
+            fieldname(0) = "AssetID = NULL"
             fieldname(1) = "AssetName = ''"
             objContact = CreateObject("EasyAccess.biz")
             ReturnValue = objContact.EAUpdate(ComponentID, "IndividualLicense", SearchCriteria, AgentID, fieldname, Session("LoginType"), Session("LoginID"), Session.SessionID)

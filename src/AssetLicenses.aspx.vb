@@ -637,7 +637,7 @@ ErrorExit:
             CompIDHeading = Application.Item(Session("Language") & " License Type")
             AddHeading = Application.Item(Session("Language") & " Add License")
             RemoveHeading = Application.Item(Session("Language") & " Add License")
-            MyDataset = MyValue.EAGet("IndividualLicense", "SoftwareID as C1, LicenseName as C2, LicenseType as C3, 'Add' as C4, 'Add' as C5, IndividualLicenseID as C6", "AssetID = '' or AssetID is Null", 9999, "LicenseName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            MyDataset = MyValue.EAGet("IndividualLicense", "SoftwareID as C1, LicenseName as C2, LicenseType as C3, 'Add' as C4, 'Add' as C5, IndividualLicenseID as C6", "AssetID is Null", 9999, "LicenseName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
 
         ' This is the total row count used for the "Of" figure, not the number of rows on this
@@ -999,7 +999,7 @@ ErrorExit:
             Dim SesCriteria As String = "IndividualLicenseID = " & AvailableComponentID
             Dim AgentID As String = Replace(CStr(Session("LoginID")), "'", "''")
 
-            strSQL(0) = "AssetID = ''"
+            strSQL(0) = "AssetID = NULL"
             strSQL(1) = "AssetName = ''"
 
             MyValue = CreateObject("EasyAccess.biz")

@@ -122,6 +122,18 @@ Public Class AssetTests
         Return client.PostAsync(path, form).Result.Content.ReadAsStringAsync().Result
     End Function
 
+    ''' <summary>The postback targets of the links in the grid row that shows text.</summary>
+    Private Shared Function RowLinks(html As String, text As String, Optional grid As String = "DataGrid1") As List(Of String)
+        Dim table = Regex.Match(html, "<table[^>]*id=""" & grid & """.*?</table>", RegexOptions.Singleline).Value
+        For Each row As Match In Regex.Matches(table, "<tr>(.*?)</tr>", RegexOptions.Singleline)
+            If row.Value.Contains(">" & text & "<") Then
+                Return Regex.Matches(row.Value, "__doPostBack\(&#39;(" & grid & "\$ctl\d+\$ctl\d+)&#39;").Cast(Of Match)().Select(Function(m) m.Groups(1).Value).ToList()
+            End If
+        Next
+        Assert.Fail("no row " & text & " in " & grid)
+        Return Nothing
+    End Function
+
     Private Shared Function Enabled(html As String, name As String) As Boolean
         Dim tag = Regex.Match(html, "<input\b[^>]*\bname=""" & name & """[^>]*>").Value
         Return tag <> "" AndAlso Not tag.Contains("disabled")
@@ -416,6 +428,42 @@ Public Class AssetTests
         s.PostBack("Component.aspx", F("Location", "Shelf 4"), "SaveComponent")
         html = s.PostBack("Component.aspx", Nothing, "Audit")
         Assert.Matches(">Location</a></td><td>i9admin</td><td>(&nbsp;)?</td><td>Shelf 4</td>", html)
+    End Sub
+
+    <Fact> Public Sub AssetComponentsAndLicensesShowAttachAndDetach()
+        Dim s = Admin()
+        Dim tag = Unique("ACL"), id = Unique("0CC") ' sorts first in the available lists (20 a page)
+        Dim lic = Unique("0LIC")
+        WebSession.DbScalar("insert into IndividualLicense (SoftwareID, LicenseName, LicenseType) values (1, @p0, 'Per Seat')", lic)
+        NewComponent(s, id)
+        NewAsset(s, tag)
+        Dim assetId = Q("select AssetID from Asset where Asset = @p0", tag)
+        OpenAsset(s, tag)
+        ' components: available ones, attach, the asset's own, detach after Yes
+        s.PostBack("Asset.aspx", Nothing, "Components")
+        Dim html = s.PostBack("AssetComponents.aspx", Nothing, "AvailableComponents")
+        html = s.PostBack("AssetComponents.aspx", Nothing, eventTarget:=RowLinks(html, id)(0))
+        Assert.True(Enabled(html, "AddComponent"))
+        html = s.PostBack("AssetComponents.aspx", Nothing, "AddComponent")
+        Assert.Equal(tag, Q("select ComponentAssetID from Component where Component = @p0", id))
+        html = s.PostBack("AssetComponents.aspx", Nothing, "ShowComponents")
+        html = s.PostBack("AssetComponents.aspx", Nothing, eventTarget:=RowLinks(html, id)(0))
+        s.PostBack("AssetComponents.aspx", Nothing, "RemoveComponent")
+        s.PostBack("AssetComponents.aspx", Nothing, "YesClick")
+        Assert.Equal("", Q("select coalesce(ComponentAssetID, '') from Component where Component = @p0", id))
+        ' licences: available ones, attach, the asset's own, detach after Yes
+        s.PostBack("AssetComponents.aspx", Nothing, "Licenses")
+        html = s.PostBack("AssetLicenses.aspx", Nothing, "ShowAvailableLicenses")
+        html = s.PostBack("AssetLicenses.aspx", Nothing, eventTarget:=RowLinks(html, lic)(0))
+        html = s.PostBack("AssetLicenses.aspx", Nothing, "AddComponent")
+        Assert.Equal(assetId, Q("select AssetID from IndividualLicense where LicenseName = @p0", lic))
+        html = s.PostBack("AssetLicenses.aspx", Nothing, "ShowSoftware")
+        Assert.Contains(">" & lic & "<", html)
+        html = s.PostBack("AssetLicenses.aspx", Nothing, eventTarget:=RowLinks(html, lic)(0))
+        s.PostBack("AssetLicenses.aspx", Nothing, "RemoveComponent")
+        s.PostBack("AssetLicenses.aspx", Nothing, "YesClick")
+        Assert.Equal("", Q("select AssetID from IndividualLicense where LicenseName = @p0", lic))
+        WebSession.DbScalar("delete from IndividualLicense where LicenseName = @p0", lic)
     End Sub
 
 End Class
