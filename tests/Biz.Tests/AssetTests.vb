@@ -466,4 +466,30 @@ Public Class AssetTests
         WebSession.DbScalar("delete from IndividualLicense where LicenseName = @p0", lic)
     End Sub
 
+    <Fact> Public Sub AssetConsoleLinksOpenTheirPages()
+        Dim s = Admin()
+        For Each link In {"Assets|AssetSearch.aspx", "ImageButton2|AssetSearch.aspx", "Components|ComponentSearch.aspx", "ImageButton1|ComponentSearch.aspx",
+                          "ManageSoftware|SoftwareSearch.aspx", "ManageSoftwareImageButton|SoftwareSearch.aspx"}
+            Dim parts = link.Split("|"c)
+            s.GetPage("AssetConsole.aspx")
+            s.PostBack("AssetConsole.aspx", Nothing, parts(0))
+            Assert.EndsWith("/" & parts(1), s.Url.AbsolutePath)
+        Next
+        s.GetPage("AssetConsole.aspx")
+        s.PostBack("AssetConsole.aspx", Nothing, eventTarget:="ChangePassword")
+        Assert.EndsWith("/ChangePassword.aspx", s.Url.AbsolutePath)
+    End Sub
+
+    <Fact> Public Sub PreDefinedCostsListsItsCostItems()
+        Dim s = Admin()
+        Dim item = Unique("Cost")
+        WebSession.DbScalar("insert into PreDefinedCost (Description, CostClass, CostType, CostCategory, CostCenter, UnitType, Rate, Cost, Enabled) values (@p0, 'Hardware', 'Purchase', 'Capital', 'IT', 'Each', 0, 55, 'TRUE')", item)
+        Dim id = Q("select PreDefinedCostID from PreDefinedCost where Description = @p0", item)
+        Dim html = s.GetPage("PreDefinedCosts.aspx")
+        html = s.PostBack("PreDefinedCosts.aspx", Nothing, eventTarget:=RowLink(html, id))
+        Assert.Equal(item, Field(html, "Description"))
+        Assert.Equal("55", Field(html, "Cost"))
+        WebSession.DbScalar("delete from PreDefinedCost where Description = @p0", item)
+    End Sub
+
 End Class
