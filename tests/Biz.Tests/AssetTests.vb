@@ -492,4 +492,93 @@ Public Class AssetTests
         WebSession.DbScalar("delete from PreDefinedCost where Description = @p0", item)
     End Sub
 
+    ' ---- rules the jobs rest on ----
+
+    <Fact> Public Sub AssetRules_DuplicatesDatesSelfLinksTemplatesAndDeleteCascade()
+        Dim s = Admin()
+        Dim tag = Unique("AR"), comp = Unique("ARC"), lic = Unique("ARL")
+        NewAsset(s, tag)
+        Dim assetId = Q("select AssetID from Asset where Asset = @p0", tag)
+        ' a second asset with the same AssetID and a bad date are refused
+        Assert.Contains("already an Asset with the same AssetID", Msg(NewAsset(s, tag)))
+        Assert.Equal("1", Q("select count(*) from Asset where Asset = @p0", tag))
+        s.GetPage("Asset.aspx")
+        s.PostBack("Asset.aspx", Nothing, "ClearButton")
+        Assert.Contains("Received Date is not a proper date", Msg(s.PostBack("Asset.aspx", F("AssetID", Unique("AR2"), "ReceivedDate", "31/31/2026"), "SaveAsset")))
+        ' an asset cannot be associated with itself
+        OpenAsset(s, tag)
+        s.PostBack("Asset.aspx", Nothing, "Associations")
+        Dim html = s.PostBack("AssetAssociations.aspx", F("EAModule", "Asset"), eventTarget:="EAModule")
+        html = s.PostBack("AssetAssociations.aspx", Nothing, "Search")
+        html = s.PostBack("AssetAssociations.aspx", Nothing, eventTarget:=RowAction(html, "Test " & tag, "Datagrid2"))
+        Assert.Contains("cannot Associate an Asset to itself", Msg(s.PostBack("AssetAssociations.aspx", F("AssociationType", "Depends On", "Status", "Valid"), "AddAssociation")))
+        ' a template is not found by the asset search, and its page deletes it after Yes
+        OpenAsset(s, tag)
+        Dim tpl = Unique("ART")
+        html = s.PostBack("Asset.aspx", F("AssetID", tpl, "AssetName", tpl), "SavePreDefinedAsset")
+        s.GetPage("AssetSearch.aspx")
+        Assert.DoesNotContain(">" & tpl & "<", s.PostBack("AssetSearch.aspx", F("AssetID", tpl), "QuickSearch"))
+        html = s.GetPage("PreDefinedAsset.aspx")
+        s.PostBack("PreDefinedAsset.aspx", Nothing, eventTarget:=RowLinks(html, tpl).Last())
+        s.PostBack("PreDefinedAsset.aspx", Nothing, "DeletePreSavedCriteria")
+        s.PostBack("PreDefinedAsset.aspx", Nothing, "Yes")
+        Assert.Equal("0", Q("select count(*) from Asset where Asset = @p0", tpl))
+        ' deleting the asset removes its tab rows and components, unlinks its licences, audits the delete
+        For Each table In {"Attribute", "Finance", "Schedule", "Association", "Attachments"}
+            WebSession.DbScalar("insert into " & table & " (EAModule, EAModuleID) values ('Asset', " & assetId & ")")
+        Next
+        WebSession.DbScalar("insert into Component (Component, ComponentAssetID) values (@p0, @p1)", comp, tag)
+        WebSession.DbScalar("insert into IndividualLicense (LicenseName, AssetID, AssetName) values (@p0, " & assetId & ", @p1)", lic, tag)
+        OpenAsset(s, tag)
+        s.PostBack("Asset.aspx", Nothing, "DeleteAsset")
+        s.PostBack("Asset.aspx", Nothing, "Yes")
+        Assert.Equal("0", Q("select count(*) from Asset where Asset = @p0", tag))
+        For Each table In {"Attribute", "Finance", "Schedule", "Association", "Attachments"}
+            Assert.Equal("0", Q("select count(*) from " & table & " where EAModule = 'Asset' and EAModuleID = " & assetId))
+        Next
+        Assert.Equal("0", Q("select count(*) from Component where Component = @p0", comp))
+        Assert.Equal("", Q("select AssetID from IndividualLicense where LicenseName = @p0", lic))
+        Assert.Equal("1", Q("select count(*) from Audit where EAModule = 'Asset' and ID = " & assetId & " and AuditField = 'Delete Asset'"))
+        WebSession.DbScalar("delete from IndividualLicense where LicenseName = @p0", lic)
+    End Sub
+
+    <Fact> Public Sub ComponentRules_DatesTemplatesAndDeleteCascadeWithItsOwnFolder()
+        Dim s = Admin()
+        Dim id = Unique("CR")
+        NewComponent(s, id)
+        Dim compId = Q("select ComponentID from Component where Component = @p0", id)
+        ' a bad date is refused
+        OpenComponent(s, id)
+        Assert.Contains("Received Date is not a proper date", Msg(s.PostBack("Component.aspx", F("ReceivedDate", "someday"), "SaveComponent")))
+        ' a template is not found by the component search, and its page deletes it after Yes
+        Dim tpl = Unique("CRT")
+        Dim html = s.PostBack("Component.aspx", F("ComponentID", tpl, "ComponentName", tpl, "ReceivedDate", ""), "SavePreDefined")
+        s.GetPage("ComponentSearch.aspx")
+        Assert.DoesNotContain(">" & tpl & "<", s.PostBack("ComponentSearch.aspx", F("ComponentID", tpl), "QuickSearch"))
+        html = s.GetPage("PreDefinedComponent.aspx")
+        s.PostBack("PreDefinedComponent.aspx", Nothing, eventTarget:=RowLinks(html, tpl).Last())
+        s.PostBack("PreDefinedComponent.aspx", Nothing, "DeletePreSavedCriteria")
+        s.PostBack("PreDefinedComponent.aspx", Nothing, "Yes")
+        Assert.Equal("0", Q("select count(*) from Component where Component = @p0", tpl))
+        ' deleting the component removes its tab rows and its own attachment folder, and audits the delete
+        OpenComponent(s, id)
+        html = s.PostBack("Component.aspx", Nothing, "Attachments")
+        Upload(s, "ComponentAttachments.aspx", html, "rule.txt", "x", "AddAttachment")
+        Dim folder = Q("select FileName from Attachments where EAModule = 'Component' and EAModuleID = " & compId).Replace("\", "/")
+        folder = folder.Substring(0, folder.LastIndexOf("/"c))
+        Assert.True(IO.Directory.Exists(folder), folder)
+        For Each table In {"Attribute", "Finance", "Association"}
+            WebSession.DbScalar("insert into " & table & " (EAModule, EAModuleID) values ('Component', " & compId & ")")
+        Next
+        OpenComponent(s, id)
+        s.PostBack("Component.aspx", Nothing, "DeleteComponent")
+        s.PostBack("Component.aspx", Nothing, "Yes")
+        Assert.Equal("0", Q("select count(*) from Component where Component = @p0", id))
+        For Each table In {"Attribute", "Finance", "Association", "Attachments"}
+            Assert.Equal("0", Q("select count(*) from " & table & " where EAModule = 'Component' and EAModuleID = " & compId))
+        Next
+        Assert.False(IO.Directory.Exists(folder), folder)
+        Assert.Equal("1", Q("select count(*) from Audit where EAModule = 'Component' and ID = " & compId & " and AuditField = 'Delete Component'"))
+    End Sub
+
 End Class
