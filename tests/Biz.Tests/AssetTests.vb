@@ -581,4 +581,40 @@ Public Class AssetTests
         Assert.Equal("1", Q("select count(*) from Audit where EAModule = 'Component' and ID = " & compId & " and AuditField = 'Delete Component'"))
     End Sub
 
+    ''' <summary>A company with one business unit, site, organisation and department, named from u.</summary>
+    Private Shared Function NewOrganisation(u As String) As String
+        Dim cid = Q("insert into Company (CompanyName) values ('Co' || @p0) returning CompanyID", u)
+        Dim bid = Q("insert into BusinessUnit (BusinessUnitName, CompanyID, CompanyName) values ('Bu' || @p0, " & cid & ", 'Co' || @p0) returning BusinessUnitID", u)
+        Dim sid = Q("insert into Site (SiteName, CompanyID, CompanyName, BusinessUnitID, BusinessUnitName) values ('Si' || @p0, " & cid & ", 'Co' || @p0, " & bid & ", 'Bu' || @p0) returning SiteID", u)
+        Dim oid = Q("insert into Organization (OrganizationName, CompanyID, CompanyName, BusinessUnitID, BusinessUnitName, SiteID, SiteName) values ('Or' || @p0, " & cid & ", 'Co' || @p0, " & bid & ", 'Bu' || @p0, " & sid & ", 'Si' || @p0) returning OrganizationID", u)
+        Q("insert into Department (DepartmentName, CompanyID, CompanyName, BusinessUnitID, BusinessUnitName, SiteID, SiteName, OrganizationID, OrganizationName) values ('De' || @p0, " & cid & ", 'Co' || @p0, " & bid & ", 'Bu' || @p0, " & sid & ", 'Si' || @p0, " & oid & ", 'Or' || @p0)", u)
+        Return cid
+    End Function
+
+    ''' <summary>Walks page's organisation lists down from the company, each list offering the next level.</summary>
+    Private Shared Function Cascade(s As WebSession, page As String, siteList As String, cid As String, u As String) As String
+        Dim html = s.PostBack(page, F("Company", cid), eventTarget:="Company")
+        html = s.PostBack(page, F("BusinessUnit", OptionValue(html, "BusinessUnit", "Bu" & u)), eventTarget:="BusinessUnit")
+        html = s.PostBack(page, F(siteList, OptionValue(html, siteList, "Si" & u)), eventTarget:=siteList)
+        html = s.PostBack(page, F("Organization", OptionValue(html, "Organization", "Or" & u)), eventTarget:="Organization")
+        Return s.PostBack(page, F("Department", OptionValue(html, "Department", "De" & u)), eventTarget:="Department")
+    End Function
+
+    <Fact> Public Sub OrganisationCascadeIsSavedOnAssetAndComponent()
+        Dim s = Admin()
+        Dim u = DateTime.Now.Ticks.ToString().Substring(9)
+        Dim cid = NewOrganisation(u)
+        Dim tag = Unique("AO"), id = Unique("CO")
+        s.GetPage("Asset.aspx")
+        s.PostBack("Asset.aspx", Nothing, "ClearButton")
+        Cascade(s, "Asset.aspx", "AssetSite", cid, u)
+        s.PostBack("Asset.aspx", F("AssetID", tag), "SaveAsset")
+        Assert.Equal("Co" & u & "|Bu" & u & "|Si" & u & "|Or" & u & "|De" & u, Q("select Company || '|' || BusinessUnit || '|' || Site || '|' || Organization || '|' || Department from Asset where Asset = @p0", tag))
+        s.GetPage("Component.aspx")
+        s.PostBack("Component.aspx", Nothing, "ClearButton")
+        Cascade(s, "Component.aspx", "ComponentSite", cid, u)
+        s.PostBack("Component.aspx", F("ComponentID", id), "SaveComponent")
+        Assert.Equal("Co" & u & "|Bu" & u & "|Si" & u & "|Or" & u & "|De" & u, Q("select Company || '|' || BusinessUnit || '|' || Site || '|' || Organization || '|' || Department from Component where Component = @p0", id))
+    End Sub
+
 End Class
