@@ -69,7 +69,7 @@ ErrorHandler:
     End Function
 
 
-    Private Sub GoBack_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub GoBack_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles GoBack.Click
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
 
         ' Dirty data is saved before the redirect, because Response.Redirect ends the request and
