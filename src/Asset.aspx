@@ -21,9 +21,9 @@
     <div><asp:Label ID="BackupAssetIDLabel" runat="server" /></div>
     <div><asp:Label ID="ReceivedDateLabel" runat="server" /></div>
     <div><asp:Label ID="DeployedDateLabel" runat="server" /></div>
-    <div><asp:Button ID="ClearButton" runat="server" Text="ClearButton" /></div>
-    <div><asp:Button ID="SaveAsset" runat="server" Text="SaveAsset" /></div>
-    <div><asp:Button ID="DeleteAsset" runat="server" Text="DeleteAsset" /></div>
+    <div><asp:Button ID="ClearButton" runat="server" Text="Clear Button" /></div>
+    <div><asp:Button ID="SaveAsset" runat="server" Text="Save Asset" /></div>
+    <div><asp:Button ID="DeleteAsset" runat="server" Text="Delete Asset" /></div>
     <div><asp:TextBox ID="DBID" runat="server" /></div>
     <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
@@ -31,17 +31,17 @@
     <div><asp:Label ID="AssetTrackingLabel" runat="server" /></div>
     <div><asp:TextBox ID="ReceivedDate" runat="server" /></div>
     <div><asp:TextBox ID="DeployedDate" runat="server" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change Settings" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="Components" runat="server" Text="Components" /></div>
     <div><asp:Button ID="Financing" runat="server" Text="Financing" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:DropDownList ID="AssignedTo" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="AssignedToLabel" runat="server" /></div>
     <div><asp:Label ID="GeneralInformationLabel" runat="server" /></div>
-    <div><asp:Button ID="ViewAssigneeProfile" runat="server" Text="ViewAssigneeProfile" /></div>
+    <div><asp:Button ID="ViewAssigneeProfile" runat="server" Text="View Assignee Profile" /></div>
     <div><asp:DropDownList ID="BackupAssetID" runat="server" /></div>
     <div><asp:Label ID="TagNumberLabel" runat="server" /></div>
     <div><asp:TextBox ID="TagNumber" runat="server" /></div>
@@ -71,9 +71,9 @@
     <div><asp:DropDownList ID="Tier3" runat="server" AutoPostBack="True" /></div>
     <div><asp:DropDownList ID="Tier4" runat="server" /></div>
     <div><asp:Label ID="AssetCategorizationLabel" runat="server" /></div>
-    <div><asp:Button ID="AssetAttachments" runat="server" Text="AssetAttachments" /></div>
-    <div><asp:Button ID="SupplierProfile" runat="server" Text="SupplierProfile" /></div>
-    <div><asp:Button ID="MfgProfile" runat="server" Text="MfgProfile" /></div>
+    <div><asp:Button ID="AssetAttachments" runat="server" Text="Asset Attachments" /></div>
+    <div><asp:Button ID="SupplierProfile" runat="server" Text="Supplier Profile" /></div>
+    <div><asp:Button ID="MfgProfile" runat="server" Text="Mfg Profile" /></div>
     <div><asp:Label ID="OwnershipTypeLabel" runat="server" /></div>
     <div><asp:DropDownList ID="OwnershipType" runat="server" /></div>
     <div><asp:TextBox ID="DisposalDate" runat="server" /></div>
@@ -89,11 +89,11 @@
     <div><asp:Label ID="DepartmentLabel" runat="server" /></div>
     <div><asp:DropDownList ID="Organization" runat="server" AutoPostBack="True" /></div>
     <div><asp:DropDownList ID="Department" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Button ID="ViewBusinessUnit" runat="server" Text="ViewBusinessUnit" /></div>
-    <div><asp:Button ID="ViewCompany" runat="server" Text="ViewCompany" /></div>
-    <div><asp:Button ID="ViewSite" runat="server" Text="ViewSite" /></div>
-    <div><asp:Button ID="ViewOrganization" runat="server" Text="ViewOrganization" /></div>
-    <div><asp:Button ID="ViewDepartment" runat="server" Text="ViewDepartment" /></div>
+    <div><asp:Button ID="ViewBusinessUnit" runat="server" Text="View Business Unit" /></div>
+    <div><asp:Button ID="ViewCompany" runat="server" Text="View Company" /></div>
+    <div><asp:Button ID="ViewSite" runat="server" Text="View Site" /></div>
+    <div><asp:Button ID="ViewOrganization" runat="server" Text="View Organization" /></div>
+    <div><asp:Button ID="ViewDepartment" runat="server" Text="View Department" /></div>
     <div><asp:Label ID="AuditDateLabel" runat="server" /></div>
     <div><asp:TextBox ID="AuditDate" runat="server" /></div>
     <div><asp:Label ID="ImpactLabel" runat="server" /></div>
@@ -118,15 +118,15 @@
     <div><asp:TextBox ID="Submitter" runat="server" /></div>
     <div><asp:Label ID="SystemInformationLabel" runat="server" Text="System Information" /></div>
     <div><asp:Label ID="MfgNameLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="CreateNewAsset" /></div>
+    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="Create New Asset" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
     <div><asp:Button ID="Schedule" runat="server" Text="Schedule" /></div>
-    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="AssetConsole" /></div>
+    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="SelectPreDefinedAsset" runat="server" Text="SelectPreDefinedAsset" /></div>
-    <div><asp:Button ID="SavePreDefinedAsset" runat="server" Text="SavePreDefinedAsset" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:LinkButton ID="SelectPreDefinedAsset" runat="server" Text="Select Pre Defined Asset" /></div>
+    <div><asp:Button ID="SavePreDefinedAsset" runat="server" Text="Save Pre Defined Asset" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
     <div><asp:Button ID="Licenses" runat="server" Text="Licenses" /></div>
   </form>
 </body>

@@ -6,15 +6,15 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change Settings" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:Label ID="AssetAttributeLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="GoBack" runat="server" Text="GoBack" /></div>
+    <div><asp:LinkButton ID="GoBack" runat="server" Text="Go Back" /></div>
     <div><asp:Label ID="Label4" runat="server" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
@@ -37,7 +37,7 @@
     <div><asp:Button ID="Components" runat="server" Text="Components" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
-    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="CreateNewAsset" /></div>
+    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="Create New Asset" /></div>
     <div><asp:Label ID="Label7" runat="server" /></div>
     <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /></div>
     <div><asp:Label ID="SubmitDateLabel" runat="server" Text="Submit Date" /></div>
@@ -49,14 +49,14 @@
     <div><asp:TextBox ID="LastModifiedDate" runat="server" /></div>
     <div><asp:Label ID="Label8" runat="server" /></div>
     <div><asp:Label ID="SelectPreDefinedAttributeLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="CreateNewComponent" /></div>
+    <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="Create New Component" /></div>
     <div><asp:Button ID="Schedule" runat="server" Text="Schedule" /></div>
     <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
-    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="AssetConsole" /></div>
+    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><asp:Button ID="ClearAttributes" runat="server" Text="ClearAttributes" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
+    <div><asp:Button ID="ClearAttributes" runat="server" Text="Clear Attributes" /></div>
     <div><asp:Button ID="Licenses" runat="server" Text="Licenses" /></div>
   </form>
 </body>

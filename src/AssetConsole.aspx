@@ -11,20 +11,20 @@
     <div><asp:Label ID="NumFoundLabel2" runat="server" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:Label ID="Label6" runat="server" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change Settings" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
     <div><asp:Label ID="Label9" runat="server" /></div>
-    <div><asp:Button ID="ChangAvailability" runat="server" Text="ChangAvailability" /></div>
-    <div><asp:LinkButton ID="ManagementConsole" runat="server" Text="ManagementConsole" /></div>
+    <div><asp:Button ID="ChangAvailability" runat="server" Text="Change Availability" /></div>
+    <div><asp:LinkButton ID="ManagementConsole" runat="server" Text="Management Console" /></div>
     <div><asp:Button ID="Assets" runat="server" Text="Assets" /></div>
     <div><asp:Button ID="Components" runat="server" Text="Components" /></div>
     <div><asp:Panel ID="Panel21" runat="server"></asp:Panel></div>
     <div><asp:ImageButton ID="ImageButton2" runat="server" AlternateText="ImageButton2" /></div>
     <div><asp:ImageButton ID="ImageButton1" runat="server" AlternateText="ImageButton1" /></div>
-    <div><asp:Button ID="ManageSoftware" runat="server" Text="ManageSoftware" /></div>
+    <div><asp:Button ID="ManageSoftware" runat="server" Text="Manage Software" /></div>
     <div><asp:ImageButton ID="ManageSoftwareImageButton" runat="server" AlternateText="ManageSoftwareImageButton" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
   </form>
 </body>
 </html>

@@ -7,13 +7,13 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="Link Button3" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:Button ID="Components" runat="server" Text="Components" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
-    <div><asp:Button ID="AssetButton" runat="server" Text="AssetButton" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
+    <div><asp:Button ID="AssetButton" runat="server" Text="Asset Button" /></div>
     <div><asp:Label ID="AssetFinanceLabel" runat="server" Text="Asset Finance" /></div>
     <div><asp:Label ID="CostCenterLabel" runat="server" /></div>
     <div><asp:Label ID="BudgetCodeLabel" runat="server" /></div>
@@ -41,19 +41,19 @@
     <div><asp:DropDownList ID="CostType" runat="server" /></div>
     <div><asp:Label ID="GeneralFinancialInformationLabel" runat="server" /></div>
     <div><asp:Label ID="CostInformationLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="FinanceID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
     <div><asp:TextBox ID="DBID" runat="server" /></div>
-    <div><asp:Button ID="SaveFinance" runat="server" Text="SaveFinance" /></div>
+    <div><asp:Button ID="SaveFinance" runat="server" Text="Save Finance" /></div>
     <div><asp:Label ID="AssetFinancingLabel" runat="server" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
-    <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="CreateNewComponent" /></div>
-    <div><asp:LinkButton ID="CreatetNewAsset" runat="server" Text="CreatetNewAsset" /></div>
+    <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="Create New Component" /></div>
+    <div><asp:LinkButton ID="CreatetNewAsset" runat="server" Text="Createt New Asset" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
     <div><asp:TextBox ID="Submitter" runat="server" /></div>
     <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /></div>
@@ -75,14 +75,14 @@
     <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
     <div><asp:DropDownList ID="CostCenterName" runat="server" AutoPostBack="True" /></div>
     <div><span class="cap">CostCenterCode</span> <asp:DropDownList ID="CostCenterCode" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Button ID="ClearFinance" runat="server" Text="ClearFinance" /></div>
+    <div><asp:Button ID="ClearFinance" runat="server" Text="Clear Finance" /></div>
     <div><asp:Button ID="Finance" runat="server" Text="Finance" /></div>
     <div><asp:Button ID="RemoveFinance" runat="server" Text="RemoveFinance" /></div>
     <div><asp:Label ID="SumLabel" runat="server" /></div>
     <div><asp:Button ID="Schedule" runat="server" Text="Schedule" /></div>
-    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="AssetConsole" /></div>
+    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Button ID="Licenses" runat="server" Text="Licenses" /></div>
   </form>

@@ -7,26 +7,26 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:Button ID="Components" runat="server" Text="Components" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
-    <div><asp:Button ID="AssetButton" runat="server" Text="AssetButton" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
+    <div><asp:Button ID="AssetButton" runat="server" Text="Asset Button" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="10" DataKeyField="ScheduleID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
-    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="CreateNewAsset" /></div>
-    <div><asp:LinkButton ID="ChangeMyProfile" runat="server" Text="ChangeMyProfile" /></div>
-    <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="CreateNewComponent" /></div>
+    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="Create New Asset" /></div>
+    <div><asp:LinkButton ID="ChangeMyProfile" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="Create New Component" /></div>
     <div><asp:Button ID="Schedule" runat="server" Text="Schedule" /></div>
     <div><asp:Label ID="AssetScheduleLabel" runat="server" /></div>
     <div><asp:Label ID="ScheduleTypeLabel" runat="server" /></div>
@@ -89,17 +89,17 @@
     <div><asp:Label ID="ScheduledDatesLabel" runat="server" /></div>
     <div><asp:Label ID="ActualDatesLabel" runat="server" /></div>
     <div><asp:Label ID="SystemInformationLabel" runat="server" Text="System Information" /></div>
-    <div><asp:Button ID="SaveSchedule" runat="server" Text="SaveSchedule" /></div>
-    <div><asp:LinkButton ID="CreateNewSchedule" runat="server" Text="CreateNewSchedule" /></div>
-    <div><asp:Button ID="ClearSchedule" runat="server" Text="ClearSchedule" /></div>
-    <div><asp:Button ID="RemoveSchedule" runat="server" Text="RemoveSchedule" /></div>
+    <div><asp:Button ID="SaveSchedule" runat="server" Text="Save Schedule" /></div>
+    <div><asp:LinkButton ID="CreateNewSchedule" runat="server" Text="Create New Schedule" /></div>
+    <div><asp:Button ID="ClearSchedule" runat="server" Text="Clear Schedule" /></div>
+    <div><asp:Button ID="RemoveSchedule" runat="server" Text="Remove Schedule" /></div>
     <div><asp:Label ID="TypeLabel" runat="server" Text="Type" /></div>
     <div><asp:TextBox ID="ScheduledDuration" runat="server" /></div>
     <div><asp:TextBox ID="ActualDuration" runat="server" /></div>
     <div><span class="cap">ScheduleSite</span> <asp:DropDownList ID="ScheduleSite" runat="server" AutoPostBack="True" /></div>
-    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="AssetConsole" /></div>
+    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
     <div><asp:Button ID="Licenses" runat="server" Text="Licenses" /></div>
   </form>
 </body>

@@ -8,20 +8,20 @@
   <form id="Form1" method="post" runat="server">
     <div><asp:TextBox ID="Status" runat="server" /></div>
     <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /></div>
-    <div><asp:Button ID="QuickSearch" runat="server" Text="QuickSearch" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Button ID="QuickSearch" runat="server" Text="Quick Search" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
     <div><asp:Label ID="QuickSearchLabel" runat="server" /></div>
     <div><asp:Label ID="StartDateLabel" runat="server" Text="Start Date" /></div>
     <div><asp:Label ID="EndDateLabel" runat="server" Text="End Date" /></div>
-    <div><asp:Button ID="ClearButton" runat="server" Text="ClearButton" /></div>
+    <div><asp:Button ID="ClearButton" runat="server" Text="Clear Button" /></div>
     <div><asp:Label ID="SortByLabel" runat="server" Text="Sort By" /></div>
     <div><asp:Label ID="SortOrderLabel" runat="server" Text="Sort Order" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
-    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
-    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
+    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="Frequently Asked" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="Site Feedback" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
     <div><asp:Label ID="SupportDateLabel" runat="server" /></div>
     <div><asp:Label ID="DeployedDateLabel" runat="server" /></div>
@@ -39,8 +39,8 @@
     <div><asp:Label ID="AssetIDLabel" runat="server" /></div>
     <div><asp:Label ID="StatusLabel2" runat="server" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:Button ID="SaveCriteria" runat="server" Text="SaveCriteria" /></div>
-    <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="DeletePreSavedCriteria" /></div>
+    <div><asp:Button ID="SaveCriteria" runat="server" Text="Save Criteria" /></div>
+    <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="Delete" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><span class="cap">AssetClass</span> <asp:DropDownList ID="AssetClass" runat="server" /></div>
@@ -49,14 +49,14 @@
     <div><asp:Label ID="TypeLabel" runat="server" /></div>
     <div><asp:TextBox ID="SerialNumber" runat="server" /></div>
     <div><asp:Label ID="SerialNumberLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="PreDefinedAssets" runat="server" Text="PreDefinedAssets" /></div>
+    <div><asp:LinkButton ID="PreDefinedAssets" runat="server" Text="Pre Defined Assets" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
     <div><asp:Label ID="SelectCriteriaLabel" runat="server" /></div>
     <div><asp:Label ID="SearchCriteriaLabel" runat="server" /></div>
     <div><span class="cap">PreSavedCriteria</span> <asp:DropDownList ID="PreSavedCriteria" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change Settings" /></div>
     <div><asp:Button ID="Licenses" runat="server" Text="Licenses" /></div>
     <div><asp:DropDownList ID="SortBy" runat="server" /></div>
     <div><asp:DropDownList ID="SortOrder" runat="server" /></div>
@@ -66,7 +66,7 @@
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="AssetID" OnSortCommand="SortResults" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
-    <div><asp:LinkButton ID="StartNewAsset" runat="server" Text="StartNewAsset" /></div>
+    <div><asp:LinkButton ID="StartNewAsset" runat="server" Text="Start New Asset" /></div>
     <div><asp:Button ID="Asset" runat="server" Text="Asset" /></div>
     <div><asp:Button ID="Components" runat="server" Text="Components" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
@@ -86,8 +86,8 @@
     <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
     <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
-    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="CreateNewAsset" /></div>
-    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="AssetConsole" /></div>
+    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="Create New Asset" /></div>
+    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
     <div><asp:DropDownList ID="Supplier" runat="server" /></div>
     <div><span class="cap">ValuesList</span> <asp:DropDownList ID="ValuesList" runat="server" /></div>
     <div><span class="cap">AttributesList</span> <asp:DropDownList ID="AttributesList" runat="server" AutoPostBack="True" /></div>

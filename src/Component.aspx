@@ -17,12 +17,12 @@
     <div><asp:TextBox ID="LastModifiedDate" runat="server" /></div>
     <div><asp:TextBox ID="DisposalDate" runat="server" /></div>
     <div><asp:TextBox ID="TagNumber" runat="server" /></div>
-    <div><asp:Button ID="ViewAssignedTo" runat="server" Text="ViewAssignedTo" /></div>
-    <div><asp:Button ID="ViewDepartment" runat="server" Text="ViewDepartment" /></div>
-    <div><asp:Button ID="ViewOrganization" runat="server" Text="ViewOrganization" /></div>
-    <div><asp:Button ID="ViewSite" runat="server" Text="ViewSite" /></div>
-    <div><asp:Button ID="ViewBusinessUnit" runat="server" Text="ViewBusinessUnit" /></div>
-    <div><asp:Button ID="ViewCompany" runat="server" Text="ViewCompany" /></div>
+    <div><asp:Button ID="ViewAssignedTo" runat="server" Text="View Assigned To" /></div>
+    <div><asp:Button ID="ViewDepartment" runat="server" Text="View Department" /></div>
+    <div><asp:Button ID="ViewOrganization" runat="server" Text="View Organization" /></div>
+    <div><asp:Button ID="ViewSite" runat="server" Text="View Site" /></div>
+    <div><asp:Button ID="ViewBusinessUnit" runat="server" Text="View Business Unit" /></div>
+    <div><asp:Button ID="ViewCompany" runat="server" Text="View Company" /></div>
     <div><asp:DropDownList ID="MfgName" runat="server" /></div>
     <div><asp:DropDownList ID="SupplierName" runat="server" /></div>
     <div><asp:Label ID="MfgNameLabel" runat="server" /></div>
@@ -31,22 +31,22 @@
     <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
     <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
-    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="CreateNewAsset" /></div>
-    <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="CreateNewComponent" /></div>
+    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="Create New Asset" /></div>
+    <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="Create New Component" /></div>
     <div><asp:Label ID="ComponentsLabel" runat="server" /></div>
-    <div><asp:Button ID="ComponentButton" runat="server" Text="ComponentButton" /></div>
-    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="AssetConsole" /></div>
+    <div><asp:Button ID="ComponentButton" runat="server" Text="Component Button" /></div>
+    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:Button ID="SavePreDefined" runat="server" Text="SavePreDefined" /></div>
-    <div><asp:LinkButton ID="SelectPreDefined" runat="server" Text="SelectPreDefined" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
-    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
-    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:Button ID="SavePreDefined" runat="server" Text="Save Pre Defined" /></div>
+    <div><asp:LinkButton ID="SelectPreDefined" runat="server" Text="Select Pre Defined" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="Site Feedback" /></div>
+    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="Frequently Asked" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change Settings" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:Panel ID="Panel2" runat="server"></asp:Panel></div>
     <div><asp:TextBox ID="ComponentName" runat="server" /></div>
@@ -65,8 +65,8 @@
     <div><asp:TextBox ID="AvailabilityDate" runat="server" /></div>
     <div><asp:Label ID="DateInformationLabel" runat="server" /></div>
     <div><asp:Label ID="DisposalDateLabel" runat="server" /></div>
-    <div><asp:Button ID="MfgProfile" runat="server" Text="MfgProfile" /></div>
-    <div><asp:Button ID="SupplierProfile" runat="server" Text="SupplierProfile" /></div>
+    <div><asp:Button ID="MfgProfile" runat="server" Text="Mfg Profile" /></div>
+    <div><asp:Button ID="SupplierProfile" runat="server" Text="Supplier Profile" /></div>
     <div><asp:Label ID="Tier1Label" runat="server" /></div>
     <div><asp:Label ID="Tier2Label" runat="server" /></div>
     <div><asp:Label ID="Tier3Label" runat="server" /></div>
@@ -122,9 +122,9 @@
     <div><asp:Label ID="CommentLabel" runat="server" /></div>
     <div><asp:Label ID="ReceivedDateLabel" runat="server" /></div>
     <div><asp:Label ID="DeployedDateLabel" runat="server" /></div>
-    <div><asp:Button ID="ClearButton" runat="server" Text="ClearButton" /></div>
-    <div><asp:Button ID="SaveComponent" runat="server" Text="SaveComponent" /></div>
-    <div><asp:Button ID="DeleteComponent" runat="server" Text="DeleteComponent" /></div>
+    <div><asp:Button ID="ClearButton" runat="server" Text="Clear Button" /></div>
+    <div><asp:Button ID="SaveComponent" runat="server" Text="Save Component" /></div>
+    <div><asp:Button ID="DeleteComponent" runat="server" Text="Delete Component" /></div>
     <div><asp:TextBox ID="DBID" runat="server" /></div>
     <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>

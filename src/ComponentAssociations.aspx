@@ -7,11 +7,11 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="Site Feedback" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change Settings" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Label ID="AssociationLabel" runat="server" /></div>
     <div><asp:Button ID="DeleteAssociation" runat="server" Text="DeleteAssociation" /></div>
     <div><asp:Label ID="ModuleLabel" runat="server" /></div>
@@ -20,8 +20,8 @@
     <div><asp:Label ID="CurrentAssocationsLabel" runat="server" /></div>
     <div><asp:Label ID="SearchCriteriatitleLabel" runat="server" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
-    <div><asp:Button ID="AddAssociation" runat="server" Text="AddAssociation" /></div>
-    <div><asp:Button ID="ClearAssociation" runat="server" Text="ClearAssociation" /></div>
+    <div><asp:Button ID="AddAssociation" runat="server" Text="Add Association" /></div>
+    <div><asp:Button ID="ClearAssociation" runat="server" Text="Clear Association" /></div>
     <div><asp:Label ID="AssociationTypeLabel" runat="server" /></div>
     <div><asp:DropDownList ID="AssociationType" runat="server" /></div>
     <div><asp:Label ID="IsAssociatedToLabel" runat="server" /></div>
@@ -44,32 +44,32 @@
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><span class="cap">PreSavedCriteria</span> <asp:DropDownList ID="PreSavedCriteria" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
-    <div><asp:Button ID="SaveCriteria" runat="server" Text="SaveCriteria" /></div>
-    <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="DeletePreSavedCriteria" /></div>
+    <div><asp:Button ID="SaveCriteria" runat="server" Text="Save Criteria" /></div>
+    <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="Delete" /></div>
     <div><asp:DropDownList ID="Status" runat="server" /></div>
     <div><span class="cap">AssociatedID</span> <asp:TextBox ID="AssociatedID" runat="server" /></div>
     <div><span class="cap">AssociationDBID</span> <asp:TextBox ID="AssociationDBID" runat="server" /></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
-    <div><asp:Button ID="DeleteCriteriaNo" runat="server" Text="DeleteCriteriaNo" /></div>
-    <div><asp:Button ID="DeleteCriteriaYes" runat="server" Text="DeleteCriteriaYes" /></div>
+    <div><asp:Button ID="DeleteCriteriaNo" runat="server" Text="No" /></div>
+    <div><asp:Button ID="DeleteCriteriaYes" runat="server" Text="Yes" /></div>
     <div><span class="cap">GlobalCriteria</span> <asp:CheckBox ID="GlobalCriteria" runat="server" /></div>
     <div><asp:Label ID="StatusLabel" runat="server" /></div>
     <div><asp:Label ID="Label4" runat="server" /></div>
     <div><asp:TextBox ID="PrimaryDescription" runat="server" /></div>
     <div><asp:Label ID="PrimaryDescriptionLabel" runat="server" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
     <div><asp:Button ID="Component" runat="server" Text="Component" /></div>
     <div><asp:Button ID="Asset" runat="server" Text="Asset" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
     <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
-    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="CreateNewAsset" /></div>
-    <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="CreateNewComponent" /></div>
-    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="AssetConsole" /></div>
+    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="Create New Asset" /></div>
+    <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="Create New Component" /></div>
+    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
   </form>
 </body>
 </html>

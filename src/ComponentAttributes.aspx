@@ -6,13 +6,13 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="Site Feedback" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change Settings" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:Button ID="Component" runat="server" Text="Component" /></div>
     <div><asp:Button ID="Asset" runat="server" Text="Asset" /></div>
@@ -41,21 +41,21 @@
     <div><asp:TextBox ID="SubmitDate" runat="server" /></div>
     <div><asp:TextBox ID="LastModifiedDate" runat="server" /></div>
     <div><asp:TextBox ID="LastModifiedBy" runat="server" /></div>
-    <div><asp:Button ID="ClearAttribute" runat="server" Text="ClearAttribute" /></div>
+    <div><asp:Button ID="ClearAttribute" runat="server" Text="Clear Attribute" /></div>
     <div><asp:Button ID="SaveAttribute" runat="server" Text="SaveAttribute" /></div>
     <div><asp:Button ID="DeleteAttribute" runat="server" Text="DeleteAttribute" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="AttributeID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="CreateNewAsset" /></div>
-    <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="CreateNewComponent" /></div>
+    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="Create New Asset" /></div>
+    <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="Create New Component" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
     <div><asp:Label ID="ComponentAttributesLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="AssetConsole" /></div>
+    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
   </form>
 </body>
 </html>

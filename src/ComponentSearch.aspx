@@ -8,11 +8,11 @@
   <form id="Form1" method="post" runat="server">
     <div><asp:TextBox ID="Status" runat="server" /></div>
     <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /></div>
-    <div><asp:Button ID="QuickSearch" runat="server" Text="QuickSearch" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Button ID="QuickSearch" runat="server" Text="Quick Search" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
     <div><asp:Label ID="QuickSearchLabel" runat="server" /></div>
     <div><span class="cap">AdvancedSearchCriteria</span> <asp:TextBox ID="AdvancedSearchCriteria" runat="server" /></div>
-    <div><asp:Button ID="ClearButton" runat="server" Text="ClearButton" /></div>
+    <div><asp:Button ID="ClearButton" runat="server" Text="Clear Button" /></div>
     <div><asp:Label ID="SearchCriteriaLabel" runat="server" /></div>
     <div><asp:DropDownList ID="SortBy" runat="server" /></div>
     <div><asp:Label ID="SortByLabel" runat="server" /></div>
@@ -23,8 +23,8 @@
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="ComponentID" OnSortCommand="SortResults" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:TextBox ID="DeployedDate" runat="server" /></div>
     <div><asp:TextBox ID="ReceivedDate" runat="server" /></div>
@@ -51,8 +51,8 @@
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
     <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
-    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="CreateNewAsset" /></div>
-    <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="CreateNewComponent" /></div>
+    <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="Create New Asset" /></div>
+    <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="Create New Component" /></div>
     <div><asp:Label ID="AssetIDLabel" runat="server" /></div>
     <div><asp:Label ID="ImpactLabel" runat="server" /></div>
     <div><asp:DropDownList ID="Impact" runat="server" /></div>
@@ -61,26 +61,26 @@
     <div><asp:DropDownList ID="AssetID" runat="server" /></div>
     <div><asp:Label ID="AvailabilityDateLabel" runat="server" /></div>
     <div><asp:TextBox ID="AvailabilityDate" runat="server" /></div>
-    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="AssetConsole" /></div>
+    <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:DropDownList ID="Supplier" runat="server" /></div>
     <div><span class="cap">PreSavedCriteria</span> <asp:DropDownList ID="PreSavedCriteria" runat="server" /></div>
     <div><asp:Label ID="SelectCriteriaLabel" runat="server" Text="Select Criteria" /></div>
-    <div><asp:Button ID="SaveCriteria" runat="server" Text="SaveCriteria" /></div>
-    <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="DeletePreSavedCriteria" /></div>
+    <div><asp:Button ID="SaveCriteria" runat="server" Text="Save Criteria" /></div>
+    <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="Delete" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><asp:DropDownList ID="Manufacturer" runat="server" /></div>
     <div><asp:Label ID="ManufacturerLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="PreDefinedComponents" runat="server" Text="PreDefinedComponents" /></div>
+    <div><asp:LinkButton ID="PreDefinedComponents" runat="server" Text="Pre Defined Components" /></div>
     <div><span class="cap">ValuesList</span> <asp:DropDownList ID="ValuesList" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
     <div><span class="cap">AttributesList</span> <asp:DropDownList ID="AttributesList" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="SerialNumberLabel" runat="server" Text="Serial Number" /></div>
     <div><asp:TextBox ID="SerialNumber" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change Settings" /></div>
   </form>
 </body>
 </html>

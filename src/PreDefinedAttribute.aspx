@@ -7,28 +7,28 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><asp:Label ID="ChangeSettingsLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:Button ID="SaveRisk" runat="server" Text="SaveRisk" /></div>
-    <div><asp:Button ID="DeleteRisk" runat="server" Text="DeleteRisk" /></div>
-    <div><asp:Button ID="ClearRisk" runat="server" Text="ClearRisk" /></div>
+    <div><asp:Button ID="SaveRisk" runat="server" Text="Save" /></div>
+    <div><asp:Button ID="DeleteRisk" runat="server" Text="Delete" /></div>
+    <div><asp:Button ID="ClearRisk" runat="server" Text="Clear" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
-    <div><asp:Button ID="PreDefinedApprovalsButton" runat="server" Text="PreDefinedApprovalsButton" /></div>
+    <div><asp:Button ID="PreDefinedApprovalsButton" runat="server" Text="Pre Defined Approvals Button" /></div>
     <div><asp:Button ID="Email" runat="server" Text="Email" /></div>
-    <div><asp:Button ID="PreDefinedTasks" runat="server" Text="PreDefinedTasks" /></div>
-    <div><asp:Button ID="RiskLevelButton" runat="server" Text="RiskLevelButton" /></div>
+    <div><asp:Button ID="PreDefinedTasks" runat="server" Text="Pre Defined Tasks" /></div>
+    <div><asp:Button ID="RiskLevelButton" runat="server" Text="Risk Level Button" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="10" DataKeyField="PreDefinedAttributeID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
-    <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="Administrator Console" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><span class="cap">DBID</span> <asp:TextBox ID="DBID" runat="server" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
     <div><asp:Label ID="Attribute" runat="server" /></div>
-    <div><asp:Button ID="PreDefinedAttributebutton" runat="server" Text="PreDefinedAttributebutton" /></div>
+    <div><asp:Button ID="PreDefinedAttributebutton" runat="server" Text="Pre Defined Attributebutton" /></div>
     <div><asp:Label ID="AttributeValueLabel" runat="server" Text="Attribute Value" /></div>
     <div><span class="cap">Modules</span> <asp:DropDownList ID="Modules" runat="server"><asp:ListItem>Asset</asp:ListItem><asp:ListItem>Component</asp:ListItem><asp:ListItem>Software</asp:ListItem><asp:ListItem> </asp:ListItem></asp:DropDownList></div>
     <div><asp:Label ID="ModuleLabel" runat="server" Text="Module" /></div>

@@ -7,35 +7,35 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
-    <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
-    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
-    <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
-    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
-    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="Site Feedback" /></div>
+    <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="Start New Incident" /></div>
+    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="Link Button2" /></div>
+    <div><asp:LinkButton ID="LinkButton1" runat="server" Text="Link Button1" /></div>
+    <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="Frequently Asked" /></div>
+    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="Link Button3" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="GoBack" runat="server" Text="GoBack" /></div>
+    <div><asp:LinkButton ID="GoBack" runat="server" Text="Go Back" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><asp:Label ID="DescriptionLabel" runat="server" Text="Description" /></div>
     <div><asp:TextBox ID="Description" runat="server" /></div>
     <div><asp:Label ID="EnabledLabel" runat="server" Text="Enabled" /></div>
     <div><asp:RadioButtonList ID="Enabled" runat="server" /></div>
-    <div><asp:Button ID="PreDefinedApprovalsButton" runat="server" Text="PreDefinedApprovalsButton" /></div>
+    <div><asp:Button ID="PreDefinedApprovalsButton" runat="server" Text="Pre Defined Approvals Button" /></div>
     <div><asp:Button ID="Email" runat="server" Text="Email" /></div>
     <div><asp:Button ID="Licensing" runat="server" Text="Licensing" /></div>
     <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
-    <div><asp:Button ID="PreDefinedCostsButton" runat="server" Text="PreDefinedCostsButton" /></div>
+    <div><asp:Button ID="PreDefinedCostsButton" runat="server" Text="Pre Defined Costs Button" /></div>
     <div><asp:Label ID="PreDefinedCostsLabel" runat="server" Text="Pre Defined Costs" /></div>
     <div><asp:Label ID="CostCenterLabel" runat="server" Text="Cost Center" /></div>
     <div><asp:TextBox ID="CostCenter" runat="server" /></div>
     <div><asp:Label ID="BudgetCodeLabel" runat="server" Text="Budget Code" /></div>
     <div><asp:TextBox ID="BudgetCode" runat="server" /></div>
     <div><asp:Label ID="AccountingCodeLabel" runat="server" Text="Accounting Code" /></div>
-    <div><asp:Button ID="AddPreDefinedCost" runat="server" Text="AddPreDefinedCost" /></div>
-    <div><asp:Button ID="ClearPreDefinedCost" runat="server" Text="ClearPreDefinedCost" /></div>
-    <div><asp:Button ID="DeletePreDefinedCosts" runat="server" Text="DeletePreDefinedCosts" /></div>
+    <div><asp:Button ID="AddPreDefinedCost" runat="server" Text="Add Pre Defined Cost" /></div>
+    <div><asp:Button ID="ClearPreDefinedCost" runat="server" Text="Clear Pre Defined Cost" /></div>
+    <div><asp:Button ID="DeletePreDefinedCosts" runat="server" Text="Delete Pre Defined Costs" /></div>
     <div><asp:TextBox ID="AccountingCode" runat="server" /></div>
     <div><asp:Label ID="RateLabel" runat="server" Text="Rate" /></div>
     <div><asp:Label ID="CostLabel" runat="server" Text="Cost" /></div>
@@ -53,10 +53,10 @@
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="PreDefinedCostID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
-    <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="Administrator Console" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
   </form>
 </body>
 </html>
