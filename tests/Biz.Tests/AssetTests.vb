@@ -472,6 +472,10 @@ Public Class AssetTests
 
     <Fact> Public Sub AssetConsoleLinksOpenTheirPages()
         Dim s = Admin()
+        ' the main console's Asset Management button opens the asset console
+        s.GetPage("Console.aspx")
+        s.PostBack("Console.aspx", Nothing, "Assets")
+        Assert.EndsWith("/AssetConsole.aspx", s.Url.AbsolutePath)
         For Each link In {"Assets|AssetSearch.aspx", "ImageButton2|AssetSearch.aspx", "Components|ComponentSearch.aspx", "ImageButton1|ComponentSearch.aspx",
                           "ManageSoftware|SoftwareSearch.aspx", "ManageSoftwareImageButton|SoftwareSearch.aspx"}
             Dim parts = link.Split("|"c)
