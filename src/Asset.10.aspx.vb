@@ -22,9 +22,6 @@ Partial Public Class Asset
 
         On Error GoTo PROC_ERR
 
-        ' Only the exact string "False" skips the save, and the comparison is case-sensitive. Any
-        ' other value, or no Tracing key at all, lets every field be written to the session.
-        If Session("Tracing") = "False" Then GoTo PROC_EXIT
 
         Dim Biz As New bizClass
 
@@ -367,10 +364,6 @@ PROC_ERR:
 
         On Error GoTo PROC_ERR
 
-        ' This uses the same Tracing rule as SaveDirtyData, so saved values are cleared only when
-        ' they could have been saved. With Tracing set to "False", whatever is already in the
-        ' session stays.
-        If Session("Tracing") = "False" Then GoTo PROC_EXIT
 
         Dim Biz As New bizClass
 

@@ -16,9 +16,6 @@ Partial Public Class SurveyTemplate
     End Sub
     Private Sub Logout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logout.Click
         On Error GoTo ErrorHandler
-        ' When Tracing is "False", this jumps past the logout, so the session stays open and no
-        ' redirect happens.
-        If Session("Tracing") = "False" Then GoTo ErrorHandler
         Session.Abandon()
         Response.Redirect("Login.aspx")
 ErrorHandler:
