@@ -244,27 +244,6 @@ ErrorHandler:
 ErrorHandler:
     End Sub
 
-    ''' <summary>
-    ''' Escapes the characters that are special inside an LDAP filter value. For example, a*b(c)
-    ''' becomes a\2ab\28c\29.
-    ''' </summary>
-    Private Function EscapeLdapFilterValue(ByVal Value As String) As String
-        Dim sb As New System.Text.StringBuilder()
-        ' Nothing yields an empty string, which turns the filter into a bare prefix wildcard.
-        If Value Is Nothing Then Return ""
-        For Each c As Char In Value
-            Select Case c
-                Case "\"c : sb.Append("\5c")
-                Case "*"c : sb.Append("\2a")
-                Case "("c : sb.Append("\28")
-                Case ")"c : sb.Append("\29")
-                Case ControlChars.NullChar : sb.Append("\00")
-                Case Else : sb.Append(c)
-            End Select
-        Next
-        Return sb.ToString()
-    End Function
-
     Private Sub Tier1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Tier1.SelectedIndexChanged
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         Dim rst As Recordset
