@@ -126,7 +126,7 @@ ErrorHandler:
         'Delete the Associations that have links to the specified Asset
         Dim Biz3
         Biz3 = CreateObject("EasyAccess.biz")
-        AssociatedCriteria = "(EAModule = 'Component' and EAModuleID = " & DBID.Text & ") or (AssociatedEAModule = 'Component' and AssociatedEAModuleID = " & DBID.Text & ")"
+        AssociatedCriteria = "(EAModule = 'Software' and EAModuleID = " & DBID.Text & ") or (AssociatedEAModule = 'Software' and AssociatedEAModuleID = " & DBID.Text & ")"
         AssociatedItemDeleted = Biz3.EADelete("Association", AssociatedCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
         'Clear the business object
         Biz3 = Nothing
@@ -153,16 +153,16 @@ ErrorHandler:
 
         Dim Biz10
         Biz10 = CreateObject("EasyAccess.biz")
-        AssociatedItemDeleted = Biz10.EADelete("Attachments", "EAModule = 'Component' And EAModuleID = " & DBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        AssociatedItemDeleted = Biz10.EADelete("Attachments", "EAModule = 'Software' And EAModuleID = " & DBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
         'Clear the business object
         Biz10 = Nothing
 
         pFolderPath = Session("AttachmentUNC")
         On Error Resume Next
         If Right(pFolderPath, 1) = "\" Then
-            pFolderPath = pFolderPath & "Asset" & DBID.Text
+            pFolderPath = pFolderPath & "Software" & DBID.Text
         Else
-            pFolderPath = pFolderPath & "\" & "Asset" & DBID.Text
+            pFolderPath = pFolderPath & "\" & "Software" & DBID.Text
         End If
         'Kill directory contents
         Kill(pFolderPath & "\*.*")

@@ -155,7 +155,7 @@ Partial Public Class SoftwareAttributes
 L0:
     End Sub
 
-    Private Sub GoBack_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub GoBack_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GoBack.Click
         If Session("Tracing") = "False" Then
             On Error GoTo L0
         End If
