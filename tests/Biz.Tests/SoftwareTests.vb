@@ -1,0 +1,102 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+''' <summary>Software (issue 10): each job from the login page, then the rules they rest on.</summary>
+Public Class SoftwareTests
+
+    Private Shared Function F(ParamArray kv() As String) As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For i = 0 To kv.Length - 2 Step 2 : d(kv(i)) = kv(i + 1) : Next
+        Return d
+    End Function
+
+    Private Shared Function Unique(prefix As String) As String
+        Return prefix & "-" & DateTime.Now.Ticks.ToString().Substring(8)
+    End Function
+
+    Private Shared Function Msg(html As String) As String
+        Return String.Join(" | ", Regex.Matches(html, "MsgBox ""([^""]*)""").Cast(Of Match)().Select(Function(m) m.Groups(1).Value))
+    End Function
+
+    ''' <summary>The first value of a query as text ("" for none).</summary>
+    Private Shared Function Q(sql As String, ParamArray args() As Object) As String
+        Return Convert.ToString(WebSession.DbScalar(sql, args))
+    End Function
+
+    Private Shared Function Field(html As String, name As String) As String
+        Dim v As String = Nothing
+        WebSession.FormValues(html).TryGetValue(name, v)
+        Return v
+    End Function
+
+    Private Shared Function Admin() As WebSession
+        Dim s As New WebSession()
+        s.Login("admin", "admin")
+        Return s
+    End Function
+
+    ''' <summary>The postback target of the grid link whose text is text.</summary>
+    Private Shared Function RowLink(html As String, text As String, Optional grid As String = "DataGrid1") As String
+        Dim m = Regex.Match(html, "__doPostBack\(&#39;(" & grid & "\$ctl\d+\$ctl\d+)&#39;,&#39;&#39;\)""[^>]*>" & Regex.Escape(text) & "</a>")
+        Assert.True(m.Success, "no grid link " & text)
+        Return m.Groups(1).Value
+    End Function
+
+    ''' <summary>A company with two contacts of its own (the vendor lists read Company and Contact).</summary>
+    Private Shared Function NewVendor() As String
+        Dim company = Unique("Vendor")
+        WebSession.DbScalar("insert into Company (CompanyName) values (@p0)", company)
+        WebSession.DbScalar("insert into Contact (ContactID, FirstName, LastName, CompanyName) values (@p0, 'Pat', 'Vendor', @p1), (@p2, 'Sam', 'Vendor', @p1)",
+                            company & "-a", company, company & "-b")
+        Return company
+    End Function
+
+    ''' <summary>A new software product saved from Software.aspx with its vendors; returns its SoftwareID.</summary>
+    Private Shared Function NewSoftware(s As WebSession, name As String, vendor As String) As String
+        s.GetPage("Software.aspx")
+        s.PostBack("Software.aspx", F("Publisher", vendor), eventTarget:="Publisher")
+        s.PostBack("Software.aspx", F("Reseller", vendor), eventTarget:="Reseller")
+        s.PostBack("Software.aspx", F("Support", vendor), eventTarget:="Support")
+        s.PostBack("Software.aspx", F("Status", "Deployed"), eventTarget:="Status")
+        s.PostBack("Software.aspx", F("SoftwareName", name, "StatusReason", "Installed", "Quantity", "5", "Priority", "2",
+                                      "PublisherContact", vendor & "-a", "ResellerContact", vendor & "-b", "SupportContact", vendor & "-a"), "SaveSoftware")
+        Return Q("select SoftwareID from Software where SoftwareName = @p0", name)
+    End Function
+
+    ''' <summary>Finds the software by its name on the search page and opens it.</summary>
+    Private Shared Function OpenSoftware(s As WebSession, id As String, name As String) As String
+        s.GetPage("SoftwareSearch.aspx")
+        Dim html = s.PostBack("SoftwareSearch.aspx", F("AssetID", name), "QuickSearch")
+        Assert.Contains(">" & name & "<", html)
+        Return s.PostBack("SoftwareSearch.aspx", Nothing, eventTarget:=RowLink(html, id))
+    End Function
+
+    <Fact> Public Sub SoftwareIsCreatedFoundChangedAndDeleted()
+        Dim s = Admin()
+        Dim vendor = NewVendor()
+        Dim name = Unique("SW")
+        ' the page checks for a missing name
+        s.GetPage("Software.aspx")
+        Assert.Contains("Please specify the Software Name", Msg(s.PostBack("Software.aspx", F("Description", "no name"), "SaveSoftware")))
+        ' vendor company -> its contacts
+        Dim html = s.GetPage("Software.aspx")
+        html = s.PostBack("Software.aspx", F("Publisher", vendor), eventTarget:="Publisher")
+        Assert.Contains(">" & vendor & "-b<", html)
+        Dim id = NewSoftware(s, name, vendor)
+        Assert.NotEqual("", id)
+        Assert.Equal(vendor & "|" & vendor & "-a|" & vendor & "|" & vendor & "-b|" & vendor & "|" & vendor & "-a|Installed",
+                     Q("select Publisher||'|'||PublisherContact||'|'||Reseller||'|'||ResellerContact||'|'||Support||'|'||SupportContact||'|'||StatusReason from Software where SoftwareID = " & id))
+        ' found by the search, opened, changed
+        html = OpenSoftware(s, id, name)
+        Assert.Equal(name, Field(html, "SoftwareName"))
+        Assert.Equal(id, Field(html, "DBID"))
+        s.PostBack("Software.aspx", F("Description", "changed by test"), "SaveSoftware")
+        Assert.Equal("changed by test", Q("select Description from Software where SoftwareID = " & id))
+        ' deleted only after Yes
+        html = s.PostBack("Software.aspx", Nothing, "DeleteSoftware")
+        Assert.Equal("1", Q("select count(*) from Software where SoftwareID = " & id))
+        s.PostBack("Software.aspx", Nothing, "Yes")
+        Assert.Equal("0", Q("select count(*) from Software where SoftwareID = " & id))
+    End Sub
+
+End Class
