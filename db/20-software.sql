@@ -97,7 +97,7 @@ SELECT v.r, v.s, 'Software' FROM (VALUES ('Awaiting delivery', 'Ordered'), ('Che
 WHERE NOT EXISTS (SELECT 1 FROM StatusReason x WHERE x.Reason = v.r AND x.Status = v.s AND x.EAModule = 'Software');
 
 INSERT INTO Type (Type, Class, EAModule)
-SELECT v.t, v.c, v.m FROM (VALUES ('Per Seat', 'License', 'IndividualLicense'), ('Site', 'License', 'IndividualLicense'),
-    ('Concurrent', 'License', 'IndividualLicense'), ('Application', 'Software', 'Software'),
+SELECT v.t, v.c, v.m FROM (VALUES ('Per Seat', 'License', 'SoftwareLicense'), ('Site', 'License', 'SoftwareLicense'),
+    ('Concurrent', 'License', 'SoftwareLicense'), ('Application', 'Software', 'Software'),
     ('Operating System', 'Software', 'Software')) AS v(t, c, m)
 WHERE NOT EXISTS (SELECT 1 FROM Type x WHERE x.Type = v.t AND x.Class = v.c AND x.EAModule = v.m);

@@ -19,7 +19,7 @@ Partial Public Class SoftwareLicense
         ' Quotes in the asset text are doubled because it is spliced into a quoted filter. The
         ' filter matches the asset's displayed text, not its value, and at most 99999 rows come
         ' back.
-        objRecordSet = objBiz.EAGet("Component", "Component, ComponentID", "ComponentAssetID = '" & Replace(Asset.SelectedItem.Text, "'", "''") & "'", 99999, "ComponentName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+        objRecordSet = objBiz.EAGet("Component", "Component, ComponentID", "ComponentAssetID IN (Select Asset From Asset Where AssetID = " & Val(Asset.SelectedItem.Value) & ")", 99999, "ComponentName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
         '***** 2.2.41 *****
         I = 1

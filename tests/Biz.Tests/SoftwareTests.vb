@@ -99,4 +99,47 @@ Public Class SoftwareTests
         Assert.Equal("0", Q("select count(*) from Software where SoftwareID = " & id))
     End Sub
 
+    ''' <summary>A new software product, opened from the search page (the tabs work on the open record).</summary>
+    Private Shared Function OpenNewSoftware(s As WebSession) As String
+        Dim name = Unique("SW")
+        Dim id = NewSoftware(s, name, NewVendor())
+        OpenSoftware(s, id, name)
+        Return id
+    End Function
+
+    <Fact> Public Sub LicenceIsAddedChangedAssignedAndDeleted()
+        Dim s = Admin()
+        Dim id = OpenNewSoftware(s)
+        Dim tag = Unique("LPC")
+        Dim assetId = Q("insert into Asset (Asset, AssetName) values (@p0, @p1) returning AssetID", tag, "PC " & tag)
+        Dim componentId = Q("insert into Component (Component, ComponentName, ComponentAssetID) values (@p0, @p1, @p2) returning ComponentID", "D" & tag, "Disk " & tag, tag)
+        ' the page checks for a missing licence name
+        Dim html = s.GetPage("SoftwareLicenses.aspx")
+        Assert.Contains(">Site<", html)
+        Assert.Contains("Please specify the License Name", Msg(s.PostBack("SoftwareLicenses.aspx", F("LicenseKey", "K"), "SaveLicense")))
+        html = s.PostBack("SoftwareLicenses.aspx", F("LicenseName", "Seats", "LicenseType", "Site", "LicenseKey", "KEY-1", "Quantity", "3"), "SaveLicense")
+        Dim licence = Q("select IndividualLicenseID from IndividualLicense where SoftwareID = " & id)
+        Assert.Equal("Seats|Site|KEY-1|3", Q("select LicenseName||'|'||LicenseType||'|'||LicenseKey||'|'||Quantity from IndividualLicense where IndividualLicenseID = " & licence))
+        ' selected from the grid and changed
+        html = s.PostBack("SoftwareLicenses.aspx", Nothing, eventTarget:=RowLink(html, licence))
+        Assert.Equal("KEY-1", Field(html, "LicenseKey"))
+        html = s.PostBack("SoftwareLicenses.aspx", F("LicenseKey", "KEY-2"), "SaveLicense")
+        Assert.Equal("KEY-2", Q("select LicenseKey from IndividualLicense where IndividualLicenseID = " & licence))
+        ' assigned to an asset, which lists its components, and to one of them
+        html = s.PostBack("SoftwareLicenses.aspx", Nothing, eventTarget:=RowLink(html, licence))
+        html = s.PostBack("SoftwareLicenses.aspx", F("Asset", assetId), eventTarget:="Asset")
+        Assert.Contains(">D" & tag & "<", html)
+        s.PostBack("SoftwareLicenses.aspx", F("Component", componentId), "SaveLicense")
+        Assert.Equal(assetId & "|PC " & tag & "|" & componentId & "|D" & tag,
+                     Q("select AssetID||'|'||AssetName||'|'||ComponentID||'|'||ComponentName from IndividualLicense where IndividualLicenseID = " & licence))
+        ' deleted only after Yes
+        html = s.PostBack("Software.aspx", Nothing, "DeleteSoftware")
+        ' deleted only after Yes
+        html = s.PostBack("SoftwareLicenses.aspx", Nothing, eventTarget:=RowLink(s.GetPage("SoftwareLicenses.aspx"), licence))
+        s.PostBack("SoftwareLicenses.aspx", Nothing, "RemoveComponent")
+        Assert.Equal("1", Q("select count(*) from IndividualLicense where IndividualLicenseID = " & licence))
+        s.PostBack("SoftwareLicenses.aspx", Nothing, "YesClick")
+        Assert.Equal("0", Q("select count(*) from IndividualLicense where IndividualLicenseID = " & licence))
+    End Sub
+
 End Class
