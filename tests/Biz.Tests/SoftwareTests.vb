@@ -54,6 +54,7 @@ Public Class SoftwareTests
     ''' <summary>A new software product saved from Software.aspx with its vendors; returns its SoftwareID.</summary>
     Private Shared Function NewSoftware(s As WebSession, name As String, vendor As String) As String
         s.GetPage("Software.aspx")
+        s.PostBack("Software.aspx", Nothing, "CreateNewSoftware")
         s.PostBack("Software.aspx", F("Publisher", vendor), eventTarget:="Publisher")
         s.PostBack("Software.aspx", F("Reseller", vendor), eventTarget:="Reseller")
         s.PostBack("Software.aspx", F("Support", vendor), eventTarget:="Support")
@@ -140,6 +141,35 @@ Public Class SoftwareTests
         Assert.Equal("1", Q("select count(*) from IndividualLicense where IndividualLicenseID = " & licence))
         s.PostBack("SoftwareLicenses.aspx", Nothing, "YesClick")
         Assert.Equal("0", Q("select count(*) from IndividualLicense where IndividualLicenseID = " & licence))
+    End Sub
+
+    <Fact> Public Sub AssociationIsAddedOpenedAndDeleted()
+        Dim s = Admin()
+        Dim vendor = NewVendor()
+        Dim otherName = Unique("SWO")
+        Dim other = NewSoftware(s, otherName, vendor)
+        Dim id = OpenNewSoftware(s)
+        Const page = "SoftwareAssociations.aspx"
+        s.GetPage(page)
+        ' the page checks for a missing record id
+        Dim html = s.PostBack(page, F("AssociatedEAModule", "Software", "AssociatedID", other, "EAModuleID", ""), "AddAssociation")
+        Assert.Contains("Please enter the Associated EAModule ID", Msg(html))
+        html = s.PostBack(page, F("AssociatedEAModule", "Software", "AssociatedID", other, "EAModuleID", other,
+                                  "AssociationType", "Related To", "Status", "Valid", "Description", "same suite"), "AddAssociation")
+        Assert.Contains("Displaying 1-1 of 1", html)
+        Assert.Equal("1", Q("select count(*) from Association where EAModule = 'Software' and EAModuleID = " & id & " and AssociatedEAModuleID = " & other))
+        ' deleted only after Yes
+        s.PostBack(page, Nothing, eventTarget:="DataGrid1$ctl02$ctl01")
+        s.PostBack(page, Nothing, "DeleteAssociation")
+        Assert.Equal("1", Q("select count(*) from Association where EAModule = 'Software' and EAModuleID = " & id))
+        s.PostBack(page, Nothing, "Yes")
+        Assert.Equal("0", Q("select count(*) from Association where EAModule = 'Software' and EAModuleID = " & id))
+        ' opened: the linked software shows in the software page
+        s.PostBack(page, F("AssociatedEAModule", "Software", "AssociatedID", other, "EAModuleID", other,
+                           "AssociationType", "Related To", "Status", "Valid"), "AddAssociation")
+        s.PostBack(page, Nothing, eventTarget:="DataGrid1$ctl02$ctl00")
+        Assert.EndsWith("Software.aspx", s.Url.AbsolutePath)
+        Assert.Equal(otherName, Field(s.GetPage("Software.aspx"), "SoftwareName"))
     End Sub
 
 End Class
