@@ -665,6 +665,7 @@ PageError:
 
         Response.Flush()
         Response.WriteFile(objTemp)
+        Response.Flush() : Response.SuppressContent = True
         Response.End()
 
         Exit Sub

@@ -172,4 +172,45 @@ Public Class SoftwareTests
         Assert.Equal(otherName, Field(s.GetPage("Software.aspx"), "SoftwareName"))
     End Sub
 
+    ''' <summary>Posts the page's form as multipart with one file (an empty part when content is Nothing), as a browser does.</summary>
+    Private Shared Function PostFile(s As WebSession, page As String, html As String, button As String, fileName As String, content As String) As String
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        Dim form = WebSession.FormValues(html)
+        form("__EVENTTARGET") = "" : form("__EVENTARGUMENT") = "" : form(button) = button
+        Using body As New Net.Http.MultipartFormDataContent()
+            For Each kv In form : body.Add(New Net.Http.StringContent(kv.Value), kv.Key) : Next
+            Dim file As New Net.Http.ByteArrayContent(Text.Encoding.UTF8.GetBytes(If(content, "")))
+            file.Headers.ContentType = New Net.Http.Headers.MediaTypeHeaderValue("text/plain")
+            file.Headers.ContentDisposition = New Net.Http.Headers.ContentDispositionHeaderValue("form-data") With {
+                .Name = """FileInput""", .FileName = """" & If(content Is Nothing, "", fileName) & """"}
+            body.Add(file)
+            Return client.PostAsync(page, body).Result.Content.ReadAsStringAsync().Result
+        End Using
+    End Function
+
+    <Fact> Public Sub AttachmentIsUploadedShownDownloadedAndDeleted()
+        Dim s = Admin()
+        Dim id = OpenNewSoftware(s)
+        Const page = "SoftwareAttachments.aspx"
+        Dim name = Unique("readme") & ".txt"
+        ' the page checks for a missing file
+        Dim html = PostFile(s, page, s.GetPage(page), "AddAttachment", name, Nothing)
+        Assert.Contains("Please select a file to attach", Msg(html))
+        html = PostFile(s, page, s.GetPage(page), "AddAttachment", name, "install notes")
+        Assert.Contains(">" & name & "<", html)
+        Assert.Equal("1", Q("select count(*) from Attachments where EAModule = 'Software' and EAModuleID = " & id))
+        s.GetPage(page)
+        html = s.PostBack(page, F("AttachmentList", name), "ShowAttachment")
+        Assert.Contains("window.open('", html)
+        Assert.Contains("/Software" & id & "/" & name & "')", html)
+        html = s.PostBack(page, F("AttachmentList", name), "SaveToDisk")
+        Assert.Equal("install notes", html)
+        s.GetPage(page)
+        s.PostBack(page, F("AttachmentList", name), "DeleteAttachment")
+        Assert.Equal("1", Q("select count(*) from Attachments where EAModule = 'Software' and EAModuleID = " & id))
+        html = s.PostBack(page, F("AttachmentList", name), "DeleteYes")
+        Assert.DoesNotContain(">" & name & "<", html)
+        Assert.Equal("0", Q("select count(*) from Attachments where EAModule = 'Software' and EAModuleID = " & id))
+    End Sub
+
 End Class
