@@ -213,4 +213,30 @@ Public Class SoftwareTests
         Assert.Equal("0", Q("select count(*) from Attachments where EAModule = 'Software' and EAModuleID = " & id))
     End Sub
 
+    <Fact> Public Sub AttributeIsSavedChangedAndDeleted()
+        Dim s = Admin()
+        Dim id = OpenNewSoftware(s)
+        Const page = "SoftwareAttributes.aspx"
+        Dim count = "select count(*) from Attribute where EAModule = 'Software' and EAModuleID = " & id
+        s.GetPage(page)
+        ' the page checks for a missing value
+        Dim html = s.PostBack(page, F("Attribute", "Edition", "AttributeValue", ""), "SaveAttribute")
+        Assert.Contains("Please specify an Attribute Value", Msg(html))
+        html = s.PostBack(page, F("Attribute", "Edition", "AttributeValue", "Professional"), "SaveAttribute")
+        Assert.Equal("Professional", Q("select AttributeValue from Attribute where EAModule = 'Software' and EAModuleID = " & id))
+        Dim attr = Q("select AttributeID from Attribute where EAModule = 'Software' and EAModuleID = " & id)
+        ' selected and changed
+        html = s.PostBack(page, Nothing, eventTarget:=RowLink(html, attr))
+        Assert.Equal("Professional", Field(html, "AttributeValue"))
+        s.PostBack(page, F("AttributeValue", "Enterprise"), "SaveAttribute")
+        Assert.Equal("Enterprise", Q("select AttributeValue from Attribute where EAModule = 'Software' and EAModuleID = " & id))
+        Assert.Equal("1", Q(count))
+        ' deleted only after Yes
+        html = s.PostBack(page, Nothing, eventTarget:=RowLink(s.GetPage(page), attr))
+        s.PostBack(page, Nothing, "DeleteAttribute")
+        Assert.Equal("1", Q(count))
+        s.PostBack(page, Nothing, "Yes")
+        Assert.Equal("0", Q(count))
+    End Sub
+
 End Class
