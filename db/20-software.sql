@@ -101,3 +101,22 @@ SELECT v.t, v.c, v.m FROM (VALUES ('Per Seat', 'License', 'SoftwareLicense'), ('
     ('Concurrent', 'License', 'SoftwareLicense'), ('Application', 'Software', 'Software'),
     ('Operating System', 'Software', 'Software')) AS v(t, c, m)
 WHERE NOT EXISTS (SELECT 1 FROM Type x WHERE x.Type = v.t AND x.Class = v.c AND x.EAModule = v.m);
+
+-- The cost lists of the software finance page (EAModule 'Software').
+ALTER TABLE CostCategorization ADD COLUMN IF NOT EXISTS Category varchar(255), ADD COLUMN IF NOT EXISTS Type varchar(255), ADD COLUMN IF NOT EXISTS EAModule varchar(100);
+ALTER TABLE CostCenter ADD COLUMN IF NOT EXISTS CostCenterCode varchar(255), ADD COLUMN IF NOT EXISTS CostCenterName varchar(255), ADD COLUMN IF NOT EXISTS EAModule varchar(100);
+ALTER TABLE BudgetCode ADD COLUMN IF NOT EXISTS BudgetCode varchar(255), ADD COLUMN IF NOT EXISTS EAModule varchar(100);
+ALTER TABLE AccountingCode ADD COLUMN IF NOT EXISTS AccountingCode varchar(255), ADD COLUMN IF NOT EXISTS EAModule varchar(100);
+ALTER TABLE CostTerm ADD COLUMN IF NOT EXISTS CostTerm varchar(255), ADD COLUMN IF NOT EXISTS EAModule varchar(100);
+INSERT INTO CostCategorization (Category, Type, EAModule)
+SELECT v.c, v.t, 'Software' FROM (VALUES ('Licensing', 'Purchase'), ('Licensing', 'Subscription'), ('Support', 'Maintenance')) AS v(c, t)
+WHERE NOT EXISTS (SELECT 1 FROM CostCategorization x WHERE x.Category = v.c AND x.Type = v.t AND x.EAModule = 'Software');
+INSERT INTO CostCenter (CostCenterCode, CostCenterName, EAModule)
+SELECT v.c, v.n, 'Software' FROM (VALUES ('SW-100', 'Software Licensing'), ('SW-200', 'Software Support')) AS v(c, n)
+WHERE NOT EXISTS (SELECT 1 FROM CostCenter x WHERE x.CostCenterCode = v.c AND x.EAModule = 'Software');
+INSERT INTO BudgetCode (BudgetCode, EAModule) SELECT 'BUD-SW', 'Software'
+WHERE NOT EXISTS (SELECT 1 FROM BudgetCode WHERE BudgetCode = 'BUD-SW' AND EAModule = 'Software');
+INSERT INTO AccountingCode (AccountingCode, EAModule) SELECT 'ACC-SW', 'Software'
+WHERE NOT EXISTS (SELECT 1 FROM AccountingCode WHERE AccountingCode = 'ACC-SW' AND EAModule = 'Software');
+INSERT INTO CostTerm (CostTerm, EAModule) SELECT v.t, 'Software' FROM (VALUES ('One-Time'), ('Yearly')) AS v(t)
+WHERE NOT EXISTS (SELECT 1 FROM CostTerm x WHERE x.CostTerm = v.t AND x.EAModule = 'Software');

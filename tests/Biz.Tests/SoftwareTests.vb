@@ -239,4 +239,28 @@ Public Class SoftwareTests
         Assert.Equal("0", Q(count))
     End Sub
 
+    <Fact> Public Sub FinanceLineIsSavedAndDeleted()
+        Dim s = Admin()
+        Dim id = OpenNewSoftware(s)
+        Const page = "SoftwareFinance.aspx"
+        Dim count = "select count(*) from Finance where EAModule = 'Software' and EAModuleID = " & id
+        s.GetPage(page)
+        ' the page checks for a missing cost centre
+        Dim html = s.PostBack(page, F("CostCenterCode", "", "CostAmount", "10"), "SaveFinance")
+        Assert.Contains("Please select a Cost Center Code", Msg(html))
+        html = s.PostBack(page, F("CostCenterCode", "SW-100"), eventTarget:="CostCenterCode")
+        Assert.Contains(">Software Licensing<", html)
+        html = s.PostBack(page, F("CostAmount", "99.50", "Description", "yearly renewal", "CostCategory", "Licensing", "CostDate", "12/1/2026"), "SaveFinance")
+        Assert.Contains("yearly renewal", html)
+        Assert.Equal("99.50|SW-100|Software Licensing", Q("select CostAmount||'|'||CostCenterCode||'|'||CostCenterName from Finance where EAModule = 'Software' and EAModuleID = " & id))
+        ' deleted only after Yes
+        s.PostBack(page, Nothing, eventTarget:="DataGrid1$ctl02$ctl00")
+        s.PostBack(page, Nothing, "RemoveFinance")
+        s.PostBack(page, Nothing, "No")
+        Assert.Equal("1", Q(count))
+        s.PostBack(page, Nothing, "RemoveFinance")
+        s.PostBack(page, Nothing, "Yes")
+        Assert.Equal("0", Q(count))
+    End Sub
+
 End Class
