@@ -31,6 +31,9 @@ Public Class SoftwareTests
 
     Private Shared Function Admin() As WebSession
         Dim s As New WebSession()
+        ' A browser sends the page it came from; the schedule page reads Request.UrlReferrer on first load.
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        client.DefaultRequestHeaders.Referrer = New Uri(WebSession.BaseUrl & "Console.aspx")
         s.Login("admin", "admin")
         Return s
     End Function
@@ -259,6 +262,33 @@ Public Class SoftwareTests
         s.PostBack(page, Nothing, "No")
         Assert.Equal("1", Q(count))
         s.PostBack(page, Nothing, "RemoveFinance")
+        s.PostBack(page, Nothing, "Yes")
+        Assert.Equal("0", Q(count))
+    End Sub
+
+    <Fact> Public Sub ScheduleEntryIsSavedAndDeleted()
+        Dim s = Admin()
+        Dim id = OpenNewSoftware(s)
+        Const page = "SoftwareSchedule.aspx"
+        Dim count = "select count(*) from Schedule where EAModule = 'Software' and EAModuleID = " & id
+        s.GetPage(page)
+        ' the page checks for a missing schedule type
+        Dim html = s.PostBack(page, F("Name", "Upgrade"), "SaveSchedule")
+        Assert.Contains("Please select a Schedule Type", Msg(html))
+        html = s.PostBack(page, F("ScheduleType", "One Time", "Name", "Upgrade", "Description", "to version 2", "ScheduledStartDate", "12/20/2026"), "SaveSchedule")
+        Assert.Equal("Upgrade|to version 2|One Time", Q("select Name||'|'||Description||'|'||ScheduleType from Schedule where EAModule = 'Software' and EAModuleID = " & id))
+        Dim entry = Q("select ScheduleID from Schedule where EAModule = 'Software' and EAModuleID = " & id)
+        ' selected and changed
+        html = s.PostBack(page, Nothing, eventTarget:=RowLink(html, entry))
+        Assert.Equal("to version 2", Field(html, "Description"))
+        html = s.PostBack(page, F("Description", "to version 3"), "SaveSchedule")
+        Assert.Equal("to version 3", Q("select Description from Schedule where ScheduleID = " & entry))
+        ' deleted only after Yes
+        s.PostBack(page, Nothing, eventTarget:=RowLink(s.GetPage(page), entry))
+        s.PostBack(page, Nothing, "RemoveSchedule")
+        s.PostBack(page, Nothing, "No")
+        Assert.Equal("1", Q(count))
+        s.PostBack(page, Nothing, "RemoveSchedule")
         s.PostBack(page, Nothing, "Yes")
         Assert.Equal("0", Q(count))
     End Sub
