@@ -120,3 +120,11 @@ INSERT INTO AccountingCode (AccountingCode, EAModule) SELECT 'ACC-SW', 'Software
 WHERE NOT EXISTS (SELECT 1 FROM AccountingCode WHERE AccountingCode = 'ACC-SW' AND EAModule = 'Software');
 INSERT INTO CostTerm (CostTerm, EAModule) SELECT v.t, 'Software' FROM (VALUES ('One-Time'), ('Yearly')) AS v(t)
 WHERE NOT EXISTS (SELECT 1 FROM CostTerm x WHERE x.CostTerm = v.t AND x.EAModule = 'Software');
+
+-- The audited fields of a software record: with Auditing enabled, EAUpdate writes an Audit row
+-- (EAModule 'Software', ID = SoftwareID) for each of these a save changes; SoftwareAudit.aspx shows them.
+ALTER TABLE AuditFields ADD COLUMN IF NOT EXISTS AuditField varchar(255), ADD COLUMN IF NOT EXISTS EAModule varchar(100);
+ALTER TABLE Audit ADD COLUMN IF NOT EXISTS BeforeValue text, ADD COLUMN IF NOT EXISTS AfterValue text;
+INSERT INTO AuditFields (AuditField, EAModule)
+SELECT v.f, 'Software' FROM (VALUES ('SoftwareName'), ('Description'), ('Status'), ('Priority'), ('Quantity'), ('AssignedTo')) AS v(f)
+WHERE NOT EXISTS (SELECT 1 FROM AuditFields x WHERE x.AuditField = v.f AND x.EAModule = 'Software');

@@ -293,4 +293,18 @@ Public Class SoftwareTests
         Assert.Equal("0", Q(count))
     End Sub
 
+    <Fact> Public Sub AuditPageShowsTheChangesMade()
+        Dim s = Admin()
+        Dim id = OpenNewSoftware(s)
+        Dim html = s.PostBack("Software.aspx", F("Description", "first text"), "SaveSoftware")
+        s.PostBack("Software.aspx", F("Description", "second text", "Priority", "4"), "SaveSoftware")
+        Assert.Equal("2", Q("select count(*) from Audit where EAModule = 'Software' and ID = " & id & " and AuditField = 'Description'"))
+        html = s.GetPage("SoftwareAudit.aspx")
+        Assert.Contains("<td>first text</td><td>second text</td>", html)
+        Assert.Contains(">Priority<", html)
+        Assert.Contains("<td>2</td><td>4</td>", html)
+        ' a session with no software open has no audit trail to show
+        Assert.DoesNotContain("second text", Admin().GetPage("SoftwareAudit.aspx"))
+    End Sub
+
 End Class
