@@ -30,7 +30,7 @@
     <div><span class="cap">SLA</span> <asp:DropDownList ID="SLA" runat="server" /></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
     <div><asp:Label ID="Label6" runat="server" /></div>
-    <div><span class="cap">ExportToApplication</span> <asp:RadioButtonList ID="ExportToApplication" runat="server" /></div>
+    <div><span class="cap">ExportToApplication</span> <asp:RadioButtonList ID="ExportToApplication" runat="server" RepeatDirection="Horizontal"><asp:ListItem Selected="True">Adobe Acrobat (v5+)</asp:ListItem><asp:ListItem>Microsoft Word</asp:ListItem><asp:ListItem>Microsoft Excel</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Button ID="PrintReport" runat="server" Text="PrintReport" /></div>
     <div><asp:LinkButton ID="AssetConsole" runat="server" Text="AssetConsole" /></div>
     <div><asp:Label ID="GeneralInformationLabel" runat="server" Text="General Information" /></div>

@@ -763,7 +763,7 @@ err_Renamed:
 
         ' If the view is none of these, ReportFileName keeps whatever value the session already
         ' held.
-        If Session("SoftwareComplianceDatagridType") = "Entries" Or Session("SoftwareComplianceDatagridType") = "OutstandingEntries" Then
+        If Session("SoftwareComplianceDatagridType") = "Entries" Or Session("SoftwareComplianceDatagridType") = "OutstandingEntries" Or IsNothing(Session("SoftwareComplianceDatagridType")) Then
             Session.Remove("ReportFileName")
             Session.Add("ReportFileName", "SLAStatistic.rpt")
         End If

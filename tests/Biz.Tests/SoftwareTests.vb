@@ -307,4 +307,27 @@ Public Class SoftwareTests
         Assert.DoesNotContain("second text", Admin().GetPage("SoftwareAudit.aspx"))
     End Sub
 
+    <Fact> Public Sub CompliancePageFiltersAndExports()
+        Dim s = Admin()
+        Dim sla = Unique("SWSLA")
+        WebSession.DbScalar("insert into SLA (SLAName, EAModule, Enabled) values (@p0, 'Incident', 'TRUE')", sla)
+        Const page = "SoftwareCompliance.aspx"
+        Dim html = s.GetPage(page)
+        ' the filters: licensed modules, the SLAs, violation or within
+        Assert.Contains(">Incident<", html)
+        Assert.Contains(">" & sla & "<", html)
+        Assert.Contains(">Violation<", html)
+        html = s.PostBack(page, F("EAModule", "Incident", "SLA", sla, "Status", "Violation", "StartDate", "1/1/2026", "EndDate", "12/31/2026"))
+        Assert.Equal("", Msg(html))
+        Assert.Equal("1/1/2026", Field(html, "StartDate"))
+        Assert.Contains("<option selected=""selected"" value=""" & sla & """>", html)
+        ' exported through the report stand-in, as PDF and as a spreadsheet
+        Dim pdf = s.PostBack(page, F("ExportToApplication", "Adobe Acrobat (v5+)"), "PrintReport")
+        Assert.StartsWith("%PDF-", pdf)
+        Assert.Contains("Report: SLAStatistic.rpt", pdf)
+        Assert.Contains("ReportAgentID = admin", pdf)
+        s.GetPage(page)
+        Assert.Contains("Report: SLAStatistic.rpt", s.PostBack(page, F("ExportToApplication", "Microsoft Excel"), "PrintReport"))
+    End Sub
+
 End Class
