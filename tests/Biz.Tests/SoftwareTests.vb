@@ -15,7 +15,12 @@ Public Class SoftwareTests
     End Function
 
     Private Shared Function Msg(html As String) As String
-        Return String.Join(" | ", Regex.Matches(html, "MsgBox ""([^""]*)""").Cast(Of Match)().Select(Function(m) m.Groups(1).Value))
+        Return String.Join(" | ", Regex.Matches(html, "MsgBox\s+""\s*([^""]*)""").Cast(Of Match)().Select(Function(m) m.Groups(1).Value))
+    End Function
+
+    ''' <summary>The messages in lower case (the translations differ in the case of a word).</summary>
+    Private Shared Function LMsg(html As String) As String
+        Return Msg(html).ToLowerInvariant()
     End Function
 
     ''' <summary>The first value of a query as text ("" for none).</summary>
@@ -328,6 +333,78 @@ Public Class SoftwareTests
         Assert.Contains("ReportAgentID = admin", pdf)
         s.GetPage(page)
         Assert.Contains("Report: SLAStatistic.rpt", s.PostBack(page, F("ExportToApplication", "Microsoft Excel"), "PrintReport"))
+    End Sub
+
+    ' ---- rules the jobs rest on ----------------------------------------------------------------
+
+    <Fact> Public Sub SoftwareSaveChecksQuantityAndDates()
+        Dim s = Admin()
+        s.GetPage("Software.aspx")
+        Dim name = Unique("SWR")
+        Assert.Contains("The Quantity is not an Integer", Msg(s.PostBack("Software.aspx", F("SoftwareName", name, "Quantity", "2.5"), "SaveSoftware")))
+        Assert.Contains("The Quantity is not a whole number", Msg(s.PostBack("Software.aspx", F("SoftwareName", name, "Quantity", "two"), "SaveSoftware")))
+        Assert.Contains("the purchase date is not a proper date format", LMsg(s.PostBack("Software.aspx", F("SoftwareName", name, "Quantity", "2", "PurchaseDate", "13/45/2026"), "SaveSoftware")))
+        Assert.Equal("0", Q("select count(*) from Software where SoftwareName = @p0", name))
+    End Sub
+
+    <Fact> Public Sub SoftwareDeleteAsksFirstAndRemovesItsOwnRowsAndFolder()
+        Dim s = Admin()
+        Dim id = OpenNewSoftware(s)
+        Dim other = Q("insert into Component (Component, ComponentName) values ('keep', 'keep') returning ComponentID")
+        ' rows of the software, and rows of a component that happens to have the same id
+        For Each m In {"Software", "Component"}
+            Dim mid = If(m = "Software", id, other)
+            WebSession.DbScalar("insert into Finance (EAModule, EAModuleID, Description) values (@p0, " & mid & ", 'x')", m)
+            WebSession.DbScalar("insert into Attribute (EAModule, EAModuleID, Attribute, AttributeValue) values (@p0, " & mid & ", 'a', 'b')", m)
+            WebSession.DbScalar("insert into Association (EAModule, EAModuleID, AssociatedEAModule, AssociatedEAModuleID) values (@p0, " & mid & ", 'Incident', 1)", m)
+            WebSession.DbScalar("insert into Attachments (EAModule, EAModuleID, FileName) values (@p0, " & mid & ", 'f.txt')", m)
+        Next
+        WebSession.DbScalar("update Association set EAModuleID = " & id & " where EAModule = 'Component' and EAModuleID = " & other)
+        WebSession.DbScalar("update Attachments set EAModuleID = " & id & " where EAModule = 'Component' and EAModuleID = " & other)
+        WebSession.DbScalar("insert into IndividualLicense (SoftwareID, LicenseName) values (" & id & ", 'L')")
+        Dim folder = IO.Path.Combine(Q("select AttachmentUNC from EAConfiguration where ConfigurationID = 1"), "Software" & id)
+        IO.Directory.CreateDirectory(folder)
+        IO.File.WriteAllText(IO.Path.Combine(folder, "f.txt"), "x")
+        ' No keeps it
+        s.PostBack("Software.aspx", Nothing, "DeleteSoftware")
+        s.PostBack("Software.aspx", Nothing, "No")
+        Assert.Equal("1", Q("select count(*) from Software where SoftwareID = " & id))
+        ' Yes removes the record, its licences and tab rows, its folder, and writes the audit row
+        s.PostBack("Software.aspx", Nothing, "DeleteSoftware")
+        s.PostBack("Software.aspx", Nothing, "Yes")
+        Assert.Equal("0", Q("select count(*) from Software where SoftwareID = " & id))
+        Assert.Equal("0", Q("select count(*) from IndividualLicense where SoftwareID = " & id))
+        For Each t In {"Finance", "Attribute", "Association", "Attachments"}
+            Assert.Equal("0", Q("select count(*) from " & t & " where EAModule = 'Software' and EAModuleID = " & id))
+        Next
+        Assert.False(IO.Directory.Exists(folder))
+        Assert.Equal("1", Q("select count(*) from Audit where EAModule = 'Software' and ID = " & id & " and Action = 'Delete'"))
+        ' the component's association and attachment with the same id stay
+        Assert.Equal("1", Q("select count(*) from Association where EAModule = 'Component' and EAModuleID = " & id))
+        Assert.Equal("1", Q("select count(*) from Attachments where EAModule = 'Component' and EAModuleID = " & id))
+        WebSession.DbScalar("delete from Association where EAModule = 'Component' and EAModuleID = " & id)
+        WebSession.DbScalar("delete from Attachments where EAModule = 'Component' and EAModuleID = " & id)
+    End Sub
+
+    <Fact> Public Sub LicenceSaveChecksQuantityCostAndDates()
+        Dim s = Admin()
+        Dim id = OpenNewSoftware(s)
+        s.GetPage("SoftwareLicenses.aspx")
+        Assert.Contains("The Quantity is not an Integer", Msg(s.PostBack("SoftwareLicenses.aspx", F("LicenseName", "L", "Quantity", "1.5"), "SaveLicense")))
+        Assert.Contains("The Cost is not a number", Msg(s.PostBack("SoftwareLicenses.aspx", F("LicenseName", "L", "Quantity", "1", "Cost", "lots"), "SaveLicense")))
+        Assert.Contains("the expiry date is not a proper date format", LMsg(s.PostBack("SoftwareLicenses.aspx", F("LicenseName", "L", "Cost", "", "ExpiryDate", "soon"), "SaveLicense")))
+        Assert.Equal("0", Q("select count(*) from IndividualLicense where SoftwareID = " & id))
+    End Sub
+
+    <Fact> Public Sub SearchChecksDatesAndFindsByNamePrefix()
+        Dim s = Admin()
+        Dim name = Unique("SWS")
+        Dim id = NewSoftware(s, name, NewVendor())
+        s.GetPage("SoftwareSearch.aspx")
+        Assert.Contains("the received date is not a proper date format", LMsg(s.PostBack("SoftwareSearch.aspx", F("AssetID", name, "ReceivedDate", "later"), "QuickSearch")))
+        Dim html = s.PostBack("SoftwareSearch.aspx", F("AssetID", name.Substring(0, name.Length - 2), "ReceivedDate", ""), "QuickSearch")
+        Assert.Contains(">" & name & "<", html)
+        Assert.DoesNotContain(">" & name & "<", s.PostBack("SoftwareSearch.aspx", F("AssetID", "no-such-" & name), "QuickSearch"))
     End Sub
 
 End Class
