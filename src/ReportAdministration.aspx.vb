@@ -307,7 +307,7 @@ PageError:
     'The following functions are extra code inherited from a previous page.
     'They were not relocated so that the *Exit* button would function in the same way in both windows.
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Response.Redirect("AgentLogins.aspx")
     End Sub
     Private Sub Change_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -731,7 +731,7 @@ PageError:
     End Sub
 
     Private Function ReportFilePath(ByVal fileName As String) As String
-        Dim basedir As String = Session("ReportsURL")
+        Dim basedir As String = System.IO.Path.GetFullPath(Session("ReportsURL"))
         If Right(basedir, 1) <> "\" Then basedir = basedir & "\"
         Dim fullbase As String = System.IO.Path.GetFullPath(basedir)
         Dim fullpath As String = System.IO.Path.GetFullPath(basedir & fileName)

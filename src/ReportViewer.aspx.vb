@@ -46,7 +46,7 @@ Public Class _ReportViewer
 
     Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         On Error GoTo Err_Handler
-        If Session("Tracing") = "False" Then GoTo Err_Handler
+        If Session("Tracing") = "False" Then On Error GoTo Err_Handler
 
         ' Set Language
         If Not IsNothing(Session("LCID")) Then
@@ -234,7 +234,7 @@ Err_Handler:
 
     Protected Sub EAModule_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles EAModule.SelectedIndexChanged
         On Error GoTo Err_Handler
-        If Session("Tracing") = "False" Then GoTo Err_Handler
+        If Session("Tracing") = "False" Then On Error GoTo Err_Handler
 
         Dim DataSet1 As New DataSet
         Dim oRow As DataRow
@@ -340,7 +340,7 @@ Err_Handler:
 
     Protected Sub ReportName_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ReportName.SelectedIndexChanged
         On Error GoTo Err_Handler
-        If Session("Tracing") = "False" Then GoTo Err_Handler
+        If Session("Tracing") = "False" Then On Error GoTo Err_Handler
 
         ' Set Dropdown Default Values
         Column1.SelectedIndex = 0
@@ -973,7 +973,7 @@ Err_Handler:
 
     Protected Sub ShowReportButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowReportButton.Click
         On Error GoTo Err_Handler
-        If Session("Tracing") = "False" Then GoTo Err_Handler
+        If Session("Tracing") = "False" Then On Error GoTo Err_Handler
 
         Dim SDataSet As New DataSet
         Dim ColumnDS As New DataSet
@@ -1172,7 +1172,7 @@ Err_Handler:
 
     Protected Sub ClearButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ClearButton.Click
         On Error GoTo Err_Handler
-        If Session("Tracing") = "False" Then GoTo Err_Handler
+        If Session("Tracing") = "False" Then On Error GoTo Err_Handler
 
         Column1.Items.Clear()
         Column2.Items.Clear()
@@ -1241,7 +1241,7 @@ Err_Handler:
 
     Function CheckPermissions(ByVal AgentID As String, ByVal PermissionType As String, ByVal EAModule As String) As Boolean
         On Error GoTo Err_Handler
-        If Session("Tracing") = "False" Then GoTo Err_Handler
+        If Session("Tracing") = "False" Then On Error GoTo Err_Handler
         Dim Oresult As Boolean
         If Session("LoginType") = "LDAP-Agent" Then AgentID = "LDAP-Agent"
         If Session("LoginType") = "LDAP-Contact" Then AgentID = "LDAP-Contact"
@@ -1304,7 +1304,7 @@ Err_Handler:
 
     Protected Sub ShowChart_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowChart.Click
         On Error GoTo Err_Handler
-        If Session("Tracing") = "False" Then GoTo Err_Handler
+        If Session("Tracing") = "False" Then On Error GoTo Err_Handler
 
         Dim SDataSet As New DataSet
         Dim ColumnDS As New DataSet
@@ -1501,7 +1501,7 @@ Err_Handler:
 
     Protected Sub Logout_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Logout.Click
         On Error GoTo Err_Handler
-        If Session("Tracing") = "False" Then GoTo Err_Handler
+        If Session("Tracing") = "False" Then On Error GoTo Err_Handler
 
         ' Redirect User to .Biz Logout Page
         Session.Abandon()

@@ -1,0 +1,50 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Biz._ReportViewer" %>
+<%@ Register TagPrefix="rsweb" Namespace="Microsoft.Reporting.WebForms" Assembly="Biz" %>
+<html>
+<head>
+  <title>ReportViewer</title>
+  <style type="text/css">div { margin: 2px 0; } .cap { font-size: smaller; color: #555; }</style>
+</head>
+<body>
+  <form id="Form1" method="post" runat="server">
+    <div><span class="cap">OrderByOrder</span> <asp:DropDownList ID="OrderByOrder" runat="server" /></div>
+    <div><span class="cap">OrderBy</span> <asp:DropDownList ID="OrderBy" runat="server" /></div>
+    <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">Column1</span> <asp:DropDownList ID="Column1" runat="server" /></div>
+    <div><span class="cap">Column2</span> <asp:DropDownList ID="Column2" runat="server" /></div>
+    <div><span class="cap">Column3</span> <asp:DropDownList ID="Column3" runat="server" /></div>
+    <div><span class="cap">Column4</span> <asp:DropDownList ID="Column4" runat="server" /></div>
+    <div><span class="cap">Column5</span> <asp:DropDownList ID="Column5" runat="server" /></div>
+    <div><span class="cap">Column6</span> <asp:DropDownList ID="Column6" runat="server" /></div>
+    <div><span class="cap">Column7</span> <asp:DropDownList ID="Column7" runat="server" /></div>
+    <div><span class="cap">Column8</span> <asp:DropDownList ID="Column8" runat="server" /></div>
+    <div><span class="cap">Column9</span> <asp:DropDownList ID="Column9" runat="server" /></div>
+    <div><span class="cap">Column10</span> <asp:DropDownList ID="Column10" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><span class="cap">ReportCriteria</span> <asp:DropDownList ID="ReportCriteria" runat="server" /></div>
+    <div><span class="cap">ReportName</span> <asp:DropDownList ID="ReportName" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">GroupBy</span> <asp:DropDownList ID="GroupBy" runat="server" /></div>
+    <div><span class="cap">SDate</span> <asp:TextBox ID="SDate" runat="server" /></div>
+    <div><span class="cap">EDate</span> <asp:TextBox ID="EDate" runat="server" /></div>
+    <div><asp:Label ID="StartDateLabel" runat="server" Text="Start Date" /></div>
+    <div><asp:Label ID="EndDateLabel" runat="server" Text="End Date" /></div>
+    <div><rsweb:ReportViewer ID="ReportViewer1" runat="server" /></div>
+    <div><asp:Button ID="ShowReportButton" runat="server" Text="ShowReportButton" /></div>
+    <div><span class="cap">MaxRecords</span> <asp:DropDownList ID="MaxRecords" runat="server" /></div>
+    <div><asp:Button ID="ClearButton" runat="server" Text="ClearButton" /></div>
+    <div><asp:Button ID="ReportAdministration" runat="server" Text="ReportAdministration" /></div>
+    <div><asp:Button ID="ReportPreview" runat="server" Text="ReportPreview" /></div>
+    <div><asp:Button ID="ReportSelect" runat="server" Text="ReportSelect" /></div>
+    <div><asp:Button ID="ReportConfiguration" runat="server" Text="ReportConfiguration" /></div>
+    <div><asp:Button ID="Button3" runat="server" Text="Button3" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:Button ID="ShowIncidentSummary" runat="server" Text="ShowIncidentSummary" /></div>
+    <div><asp:Button ID="ShowChart" runat="server" Text="ShowChart" /></div>
+    <div><asp:Button ID="ChangeChartType" runat="server" Text="ChangeChartType" /></div>
+    <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
+  </form>
+</body>
+</html>
