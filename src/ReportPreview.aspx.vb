@@ -219,9 +219,9 @@ Public Class ReportPreview
         ' A trailing backslash is ensured before the file name is appended. For example,
         ' "D:\Reports" becomes "D:\Reports\", and "D:\Reports\" is kept as is.
         If Right(Session("ReportsURL"), 1) <> "\" Then
-            Packet2 = Session("ReportsURL") & "\"
+            Packet2 = System.IO.Path.GetFullPath(Session("ReportsURL")) & "\"
         Else
-            Packet2 = Session("ReportsURL")
+            Packet2 = System.IO.Path.GetFullPath(Session("ReportsURL"))
         End If
         'Check for a Report file first.
 

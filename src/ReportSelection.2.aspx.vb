@@ -369,7 +369,7 @@ Partial Public Class ReportSelection
             End If
 
             While Not myRecordset.EOF
-                ReportProjectOwner.Items.Add(myRecordset.Fields("Owner").Value)
+                ReportProjectOwner.Items.Add(myRecordset.Fields("Owner").Value & "")
                 myRecordset.MoveNext()
             End While
 
