@@ -902,6 +902,7 @@ ErrorOccured:
         Else
             Response.WriteFile(exportLocation)
         End If
+        Response.Flush()
 
 
         ' Response.End flushes the buffered output, including the written file, and then raises
