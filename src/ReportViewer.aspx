@@ -24,10 +24,10 @@
     <div><span class="cap">ReportCriteria</span> <asp:DropDownList ID="ReportCriteria" runat="server" /></div>
     <div><span class="cap">ReportName</span> <asp:DropDownList ID="ReportName" runat="server" AutoPostBack="True" /></div>
     <div><span class="cap">GroupBy</span> <asp:DropDownList ID="GroupBy" runat="server" /></div>
-    <div><span class="cap">SDate</span> <asp:TextBox ID="SDate" runat="server" /></div>
-    <div><span class="cap">EDate</span> <asp:TextBox ID="EDate" runat="server" /></div>
-    <div><asp:Label ID="StartDateLabel" runat="server" Text="Start Date" /></div>
-    <div><asp:Label ID="EndDateLabel" runat="server" Text="End Date" /></div>
+    <div><span class="cap">SDate</span> <asp:TextBox ID="SDate" runat="server" Enabled="False" /></div>
+    <div><span class="cap">EDate</span> <asp:TextBox ID="EDate" runat="server" Enabled="False" /></div>
+    <div><asp:Label ID="StartDateLabel" runat="server" Text="Start Date" Enabled="False" /></div>
+    <div><asp:Label ID="EndDateLabel" runat="server" Text="End Date" Enabled="False" /></div>
     <div><rsweb:ReportViewer ID="ReportViewer1" runat="server" /></div>
     <div><asp:Button ID="ShowReportButton" runat="server" Text="ShowReportButton" /></div>
     <div><span class="cap">MaxRecords</span> <asp:DropDownList ID="MaxRecords" runat="server" /></div>
