@@ -25,7 +25,26 @@
     <div><asp:Label ID="Label4" runat="server" /></div>
     <div><asp:Button ID="ReportSelect" runat="server" Text="ReportSelect" /></div>
     <div><asp:Button ID="ReportPreview" runat="server" Text="ReportPreview" /></div>
-    <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True">
+      <asp:ListItem Value=" " Text=" " />
+      <asp:ListItem>Administration</asp:ListItem>
+      <asp:ListItem>Asset</asp:ListItem>
+      <asp:ListItem>Change</asp:ListItem>
+      <asp:ListItem>Company</asp:ListItem>
+      <asp:ListItem>Contact</asp:ListItem>
+      <asp:ListItem>Incident</asp:ListItem>
+      <asp:ListItem>Knowledgebase</asp:ListItem>
+      <asp:ListItem>KnownError</asp:ListItem>
+      <asp:ListItem>Problem</asp:ListItem>
+      <asp:ListItem>Project</asp:ListItem>
+      <asp:ListItem>PurchaseOrder</asp:ListItem>
+      <asp:ListItem>Reporting</asp:ListItem>
+      <asp:ListItem>Requisition</asp:ListItem>
+      <asp:ListItem>SLA</asp:ListItem>
+      <asp:ListItem>Software</asp:ListItem>
+      <asp:ListItem>Task</asp:ListItem>
+      <asp:ListItem>Whiteboard</asp:ListItem>
+    </asp:DropDownList></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
     <div><asp:Button ID="ReportAdministration" runat="server" Text="ReportAdministration" /></div>
     <div><asp:Button ID="ReportConfiguration" runat="server" Text="ReportConfiguration" /></div>

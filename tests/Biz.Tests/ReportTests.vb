@@ -148,8 +148,11 @@ Public Class ReportTests
             Dim html = s.GetPage("ReportSelection.aspx")
             Assert.Contains(Agent, Options(html, "ReportAgentID"))
             Assert.Contains("Administrators", Options(html, "ReportGroupID"))
+            ' A module chosen lists its reports; a report in the grid chosen selects its module and name.
+            html = s.PostBack("ReportSelection.aspx", F("EAModule", "Administration"), Nothing, "EAModule")
+            Assert.Contains(name, Options(html, "ReportList"))
             html = s.PostBack("ReportSelection.aspx", Nothing, Nothing, WebSession.LinkTarget(html, id.ToString()))
-            Assert.Equal("Administration", Selected(html, "EAModule"))
+            Assert.Equal("Administration", Options(html, "EAModule")(0))
             Assert.Equal(name, Selected(html, "ReportList"))
             html = s.PostBack("ReportSelection.aspx", F("ReportStartDate", "", "ReportEndDate", "12/31/2026"), "AgentReport")
             Assert.Equal("Please enter the Report Start Date.", Message(html))
@@ -256,8 +259,11 @@ Public Class ReportTests
         Dim name = "Missing " & Stamp()
         Dim id = CInt(Db("INSERT INTO Report (ReportName, ReportFileName, EAModule, ReportParameters) VALUES (@p0, 'NoSuchFile.rpt', 'Administration', '') RETURNING ReportID", name))
         Try
-            html = s.GetPage("ReportSelection.aspx")
-            s.PostBack("ReportSelection.aspx", Nothing, Nothing, WebSession.LinkTarget(html, id.ToString()))
+            ' Chosen through the module and report lists this time.
+            s.GetPage("ReportSelection.aspx")
+            html = s.PostBack("ReportSelection.aspx", F("EAModule", "Administration"), Nothing, "EAModule")
+            html = s.PostBack("ReportSelection.aspx", F("ReportList", name), Nothing, "ReportList")
+            Assert.Equal(name, Selected(html, "ReportList"))
             html = s.PostBack("ReportSelection.aspx", Nothing, "AgentReport")
             Assert.EndsWith("ReportPreview.aspx", s.Url.AbsolutePath)
             Assert.StartsWith("The Report File could not be located.", Message(html))
