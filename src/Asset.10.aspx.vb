@@ -22,9 +22,6 @@ Partial Public Class Asset
 
         On Error GoTo PROC_ERR
 
-        ' Only the exact string "False" skips the save, and the comparison is case-sensitive. Any
-        ' other value, or no Tracing key at all, lets every field be written to the session.
-        If Session("Tracing") = "False" Then GoTo PROC_EXIT
 
         Dim Biz As New bizClass
 
@@ -351,7 +348,7 @@ PROC_EXIT:
 ' An error at any step jumps here, so fields before the failing one remain in the session and
 ' fields after it are not written. Resume PROC_EXIT clears the error before leaving.
 PROC_ERR:
-        MsgBox(ErrorToString())
+        ShowMessage(ErrorToString())
         Resume PROC_EXIT
 
     End Sub
@@ -367,10 +364,6 @@ PROC_ERR:
 
         On Error GoTo PROC_ERR
 
-        ' This uses the same Tracing rule as SaveDirtyData, so saved values are cleared only when
-        ' they could have been saved. With Tracing set to "False", whatever is already in the
-        ' session stays.
-        If Session("Tracing") = "False" Then GoTo PROC_EXIT
 
         Dim Biz As New bizClass
 
@@ -385,7 +378,7 @@ PROC_EXIT:
 ' had completed.
 PROC_ERR:
 
-        MsgBox(ErrorToString())
+        ShowMessage(ErrorToString())
         Resume PROC_EXIT
 
     End Sub
