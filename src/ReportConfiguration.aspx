@@ -27,7 +27,7 @@
     <div><asp:Label ID="ReportsURLLabel" runat="server" Text="Reports URL" /></div>
     <div><asp:TextBox ID="ReportsURL" runat="server" /></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
-    <div><asp:Button ID="SaveSettings" runat="server" Text="SaveSettings" /></div>
+    <div><asp:Button ID="SaveSettings" runat="server" Text="Save Settings" /></div>
     <div><asp:Label ID="ReportServerLabel" runat="server" Text="Report Server" /></div>
     <div><asp:Label ID="ReportServerHelpLabel" runat="server" Text="Report Server Help" /></div>
     <div><asp:Label ID="ReportLoginIDLabel" runat="server" Text="Report Login ID" /></div>

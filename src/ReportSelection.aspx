@@ -17,7 +17,7 @@
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
-    <div><asp:Button ID="AgentReport" runat="server" Text="AgentReport" /></div>
+    <div><asp:Button ID="AgentReport" runat="server" Text="Preview Report" /></div>
     <div><asp:TextBox ID="ReportStartDate" runat="server" /></div>
     <div><asp:TextBox ID="ReportEndDate" runat="server" /></div>
     <div><asp:Panel ID="Panel3" runat="server"></asp:Panel></div>

@@ -29,9 +29,9 @@
     <div><asp:Label ID="StartDateLabel" runat="server" Text="Start Date" Enabled="False" /></div>
     <div><asp:Label ID="EndDateLabel" runat="server" Text="End Date" Enabled="False" /></div>
     <div><rsweb:ReportViewer ID="ReportViewer1" runat="server" /></div>
-    <div><asp:Button ID="ShowReportButton" runat="server" Text="ShowReportButton" /></div>
+    <div><asp:Button ID="ShowReportButton" runat="server" Text="Show Report" /></div>
     <div><span class="cap">MaxRecords</span> <asp:DropDownList ID="MaxRecords" runat="server" /></div>
-    <div><asp:Button ID="ClearButton" runat="server" Text="ClearButton" /></div>
+    <div><asp:Button ID="ClearButton" runat="server" Text="Clear" /></div>
     <div><asp:Button ID="ReportAdministration" runat="server" Text="ReportAdministration" /></div>
     <div><asp:Button ID="ReportPreview" runat="server" Text="ReportPreview" /></div>
     <div><asp:Button ID="ReportSelect" runat="server" Text="ReportSelect" /></div>
@@ -41,8 +41,8 @@
     <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
-    <div><asp:Button ID="ShowIncidentSummary" runat="server" Text="ShowIncidentSummary" /></div>
-    <div><asp:Button ID="ShowChart" runat="server" Text="ShowChart" /></div>
+    <div><asp:Button ID="ShowIncidentSummary" runat="server" Text="Incident Summary" /></div>
+    <div><asp:Button ID="ShowChart" runat="server" Text="Show Chart" /></div>
     <div><asp:Button ID="ChangeChartType" runat="server" Text="ChangeChartType" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
   </form>
