@@ -179,7 +179,8 @@ Public Class PurchaseOrderTests
         html = s.PostBack(L, F("ItemNumber", "PEN", "PartNumber", "P-1", "Status", "Requested", "QuantityRequested", "3", "ItemCost", "2.5", "Description", "Pens"), "AddLineItem")
         Assert.Equal("7.5", Db("SELECT Amount FROM LineItem WHERE PurchaseOrderID = @p0 AND ItemNumber = 'PEN'", id))
         ' A catalogue item of the supplier, then picked from the catalogue with a quantity.
-        Dim cat = "STAPLER" & Stamp()
+        ' (Named to sort first in the catalogue grid, which shows the supplier's items by item number, 20 a page.)
+        Dim cat = "0STAPLER" & Stamp()
         html = s.PostBack(L, Nothing, "ShowPOLineItems")
         html = s.PostBack(L, F("ItemNumber", cat, "PartNumber", "S-1", "Status", "Catalogue", "QuantityRequested", "1", "ItemCost", "4", "Description", "Stapler"), "AddToCatalogue")
         Assert.Equal("I12 Supplier", Db("SELECT CompanyName FROM LineItem WHERE ItemNumber = @p0 AND LineItemID < 0", cat))
@@ -188,6 +189,7 @@ Public Class PurchaseOrderTests
         Assert.NotEqual("", check)
         html = s.PostBack(L, F(check, "on", qty, "2"), "AddLineItem")
         Assert.Equal("2|8", Db("SELECT concat_ws('|', QuantityRequested, Amount) FROM LineItem WHERE PurchaseOrderID = @p0 AND ItemNumber = @p1", id, cat))
+        Db("DELETE FROM LineItem WHERE ItemNumber = @p0 AND LineItemID < 0 RETURNING 1", cat)
         ' The total follows a changed quantity.
         html = s.PostBack(L, Nothing, "ShowPOLineItems")
         Dim lineId = Db("SELECT LineItemID FROM LineItem WHERE PurchaseOrderID = @p0 AND ItemNumber = @p1", id, cat)
@@ -504,14 +506,15 @@ Public Class PurchaseOrderTests
     <Fact> Public Sub Rule_TheCatalogueViewShowsOnlyTheSuppliersItems()
         Dim s = Login()
         Dim tag = Stamp()
-        Db("INSERT INTO LineItem (LineItemID, CompanyName, ItemNumber, Status, ItemCost) VALUES (-900000000 - @p0, 'I12 Ship Co', @p1, 'Catalogue', 1) RETURNING 1", CInt(tag.Substring(tag.Length - 6)), "OTHER" & tag)
+        Db("INSERT INTO LineItem (LineItemID, CompanyName, ItemNumber, Status, ItemCost) VALUES (-900000000 - @p0, 'I12 Ship Co', @p1, 'Catalogue', 1) RETURNING 1", CInt(tag.Substring(tag.Length - 6)), "0OTHER" & tag)
         Dim id = CreateOrder(s, "PO-C" & tag)
         Dim L = "PurchaseOrderLineItems.aspx"
         s.PostBack("PurchaseOrder.aspx", Nothing, "Schedule")
-        Dim html = s.PostBack(L, F("ItemNumber", "MINE" & tag, "PartNumber", "M", "Status", "Catalogue", "ItemCost", "1", "Description", "Mine"), "AddToCatalogue")
+        Dim html = s.PostBack(L, F("ItemNumber", "0MINE" & tag, "PartNumber", "M", "Status", "Catalogue", "ItemCost", "1", "Description", "Mine"), "AddToCatalogue")
         html = s.PostBack(L, Nothing, "ShowItemCatalogue")
-        Assert.Contains("MINE" & tag, html)
-        Assert.DoesNotContain("OTHER" & tag, html)
+        Assert.Contains("0MINE" & tag, html)
+        Assert.DoesNotContain("0OTHER" & tag, html)
+        Db("DELETE FROM LineItem WHERE ItemNumber IN (@p0, @p1) AND LineItemID < 0 RETURNING 1", "0MINE" & tag, "0OTHER" & tag)
     End Sub
 
 End Class
