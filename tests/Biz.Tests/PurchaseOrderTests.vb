@@ -209,6 +209,14 @@ Public Class PurchaseOrderTests
     End Sub
 
     <Fact> Public Sub Job03_CatalogueItemsFilteredAndAFavouritePicked()
+        CatalogueJob("PurchaseOrder.aspx")
+    End Sub
+
+    <Fact> Public Sub Job12_ServiceRequestOrderCatalogueFilteredAndAFavouritePicked()
+        CatalogueJob("ServiceRequestPurchaseOrder.aspx")
+    End Sub
+
+    Private Shared Sub CatalogueJob(page As String)
         Dim s = Login()
         EnsureCompanies()
         Dim tag = Stamp(), item = "LAMP" & tag, product = "Lamps" & tag
@@ -228,9 +236,9 @@ Public Class PurchaseOrderTests
         html = s.PostBack(C, F("CompanyDropDownList", supplier), Nothing, "CompanyDropDownList")
         Assert.Contains(item, html)
         ' Filtered by product in an order's catalogue view, made a favourite, and picked from the favourites.
-        Dim id = CreateOrder(s, "PO-F" & tag)
-        Dim L = "PurchaseOrderLineItems.aspx"
-        html = s.PostBack("PurchaseOrder.aspx", Nothing, "Schedule")
+        Dim id = CreateOrder(s, "PO-F" & tag, page)
+        Dim L = page.Replace(".aspx", "LineItems.aspx")
+        html = s.PostBack(page, Nothing, "Schedule")
         html = s.PostBack(L, Nothing, "ShowItemCatalogue")
         html = s.PostBack(L, F("ProductDropDown", product), Nothing, "ProductDropDown")
         Assert.Contains(item, html)
