@@ -1,0 +1,370 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+''' <summary>Service requests: templates, the request form, the console, search, worklog and attachments.</summary>
+Public Class ServiceRequestTests
+    Private Shared Function Fields(ParamArray pairs() As String) As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For i = 0 To pairs.Length - 1 Step 2 : d(pairs(i)) = pairs(i + 1) : Next
+        Return d
+    End Function
+
+    Private Shared Function Admin() As WebSession
+        Return SignIn("admin", "admin", "/Console.aspx")
+    End Function
+
+    ''' <summary>A new contact in the Service Requesters group, signed in (lands on the service request console).</summary>
+    Private Shared Function NewContact(ByRef id As String) As WebSession
+        id = "src" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        WebSession.DbScalar("insert into Contact (ContactID, ContactPassword, FirstName, LastName, EMail, Phone, CompanyName) values (@p0, 'pw', 'Pat', 'Requester', 'pat@example.test', '555-0111', 'Acme')", id)
+        WebSession.DbScalar("insert into GroupMembers (GroupID, AgentID) select GroupID, @p0 from Groups where GroupName = 'Service Requesters'", id)
+        Return SignIn(id, "pw", "/ServiceRequestConsole.aspx")
+    End Function
+
+    ''' <summary>
+    ''' Signs in, again up to twice when the login post fails on Mono with "Unable to reset abort because no
+    ''' abort was requested" (an intermittent 500 of the redirect that ends the login; the session is then
+    ''' left without its language).
+    ''' </summary>
+    Private Shared Function SignIn(id As String, password As String, home As String) As WebSession
+        Dim s As WebSession = Nothing
+        For attempt = 1 To 3
+            s = New WebSession()
+            s.Login(id, password)
+            If s.Url.AbsolutePath.EndsWith(home) Then Exit For
+        Next
+        Return s
+    End Function
+
+    ''' <summary>Makes a template of the given type ("Incident", "Change", "Requisition") with custom fields; returns its (negative) ID.</summary>
+    Private Shared Function MakeTemplate(s As WebSession, type As String, summary As String, ParamArray customFields() As String) As Integer
+        s.GetPage("PreDefinedServiceRequest.aspx")
+        s.PostBack("PreDefinedServiceRequest.aspx", Nothing, "StartNewIncident")
+        If type <> "Incident" Then
+            s.PostBack("PreDefinedServiceRequest.aspx", Fields("RequestType", type), Nothing, "RequestType$" & If(type = "Change", "1", "2"))
+        End If
+        s.PostBack("PreDefinedServiceRequest.aspx", Fields("Summary", summary), "SaveIncident")
+        For i = 0 To customFields.Length - 1 Step 2
+            s.PostBack("PreDefinedServiceRequest.aspx", Fields("RequestField", customFields(i), "RequestFieldValue", customFields(i + 1)), "SaveAttribute")
+        Next
+        Return CInt(WebSession.DbScalar("select " & type & "ID from " & type & " where Summary = @p0 and " & type & "ID < 0", summary))
+    End Function
+
+    ' Test templates are removed again: the template list a contact sees is paged.
+    Private Shared Sub DropTemplate(type As String, id As Integer)
+        WebSession.DbScalar("delete from Attribute where EAModuleID = @p0", id)
+        WebSession.DbScalar("delete from " & type & " where " & type & "ID = @p0", id)
+    End Sub
+
+    Private Shared Function CustomFieldCount(type As String, id As Integer) As Long
+        Return CLng(WebSession.DbScalar("select count(*) from Attribute where EAModule = @p0 and EAModuleID = @p1", type, id))
+    End Function
+
+    ''' <summary>Files an incident request from a new template as a new contact; returns the contact's session, ID and the request's ID.</summary>
+    Private Shared Function FileRequest(summary As String, ByRef contact As String, ByRef incident As Integer) As WebSession
+        Dim template = MakeTemplate(Admin(), "Incident", summary, "Laptop model", "")
+        Dim c = NewContact(contact)
+        PickTemplate(c, summary)
+        c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "ThinkPad"), "FinishRequest")
+        DropTemplate("Incident", template)
+        incident = CInt(WebSession.DbScalar("select max(IncidentID) from Incident where ContactID = @p0", contact))
+        Return c
+    End Function
+
+    ''' <summary>
+    ''' Starts a request from the template showing summary on SelectServiceRequest. The list is rebound on the
+    ''' click, so a template another test adds meanwhile can shift the rows: then it is picked again.
+    ''' </summary>
+    Private Shared Function PickTemplate(c As WebSession, summary As String) As String
+        Dim html As String = ""
+        For attempt = 1 To 3
+            html = c.GetPage("SelectServiceRequest.aspx")
+            Assert.Contains(summary, html)
+            Dim row = Regex.Match(html, "<tr[^>]*>(?:(?!</tr>).)*" & Regex.Escape(summary), RegexOptions.Singleline).Value
+            html = c.PostBack("SelectServiceRequest.aspx", Nothing, Nothing, Regex.Match(row, "__doPostBack\(&#39;([^&]+)&#39;").Groups(1).Value)
+            If html.Contains(">" & summary & "<") Or html.Contains("value=""" & summary & """") Then Exit For
+        Next
+        Assert.EndsWith("/ServiceRequest.aspx", c.Url.AbsolutePath)
+        Return html
+    End Function
+
+    ''' <summary>Opens a request from the console's grid.</summary>
+    Private Shared Function OpenFromConsole(c As WebSession, id As Integer) As String
+        Dim html = c.GetPage("ServiceRequestConsole.aspx")
+        Return c.PostBack("ServiceRequestConsole.aspx", Nothing, Nothing, WebSession.LinkTarget(html, CStr(id)))
+    End Function
+
+    <Fact> Public Sub TemplatesAreMadeFoundAndDeleted()
+        Dim s = Admin()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim incident = MakeTemplate(s, "Incident", "New laptop " & tag, "Laptop model", "", "Docking station", "No")
+        Dim change = MakeTemplate(s, "Change", "Firewall rule " & tag, "Port", "")
+        Dim requisition = MakeTemplate(s, "Requisition", "Office chair " & tag)
+        Assert.True(incident < 0 And change < 0 And requisition < 0)
+        Assert.Equal("ServiceRequest", CStr(WebSession.DbScalar("select Inbound from Incident where IncidentID = @p0", incident)))
+        Assert.Equal(2L, CustomFieldCount("Incident", incident))
+        Assert.Equal(1L, CustomFieldCount("Change", change))
+
+        ' A custom field needs a name.
+        Dim html = s.PostBack("PreDefinedServiceRequest.aspx", Fields("RequestField", "", "RequestFieldValue", "x"), "SaveAttribute")
+        Assert.Contains("Please specify a Service Request field.", html)
+
+        ' The template search: a mistaken ID is refused, the right one finds the template.
+        s.GetPage("PreDefinedServiceRequestSearch.aspx")
+        html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Fields("IncidentID", "abc"), "QuickSearch")
+        Assert.Contains("The IncidentID must be Numeric.", html)
+        html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Fields("IncidentID", CStr(-incident)), "QuickSearch")
+        Assert.Contains("Displaying 1-1 of 1", html)
+        html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Nothing, Nothing, WebSession.LinkTarget(html, CStr(incident)))
+        Assert.EndsWith("/PreDefinedServiceRequest.aspx", s.Url.AbsolutePath)
+        Assert.Contains("New laptop " & tag, html)
+
+        ' Deleted after the confirmation.
+        s.PostBack("PreDefinedServiceRequest.aspx", Nothing, "DeleteIncident")
+        s.PostBack("PreDefinedServiceRequest.aspx", Nothing, "YesButton")
+        Assert.Equal(0L, CLng(WebSession.DbScalar("select count(*) from Incident where IncidentID = @p0", incident)))
+        Assert.Equal(0L, CustomFieldCount("Incident", incident))
+        DropTemplate("Change", change)
+        DropTemplate("Requisition", requisition)
+    End Sub
+
+    <Fact> Public Sub AContactFilesARequestFromATemplate()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim template = MakeTemplate(Admin(), "Incident", "Laptop request " & tag, "Laptop model", "", "Docking station", "No")
+        Dim id As String = Nothing
+        Dim c = NewContact(id)
+        Assert.EndsWith("/ServiceRequestConsole.aspx", c.Url.AbsolutePath)
+
+        Dim html = PickTemplate(c, "Laptop request " & tag)
+        Assert.EndsWith("/ServiceRequest.aspx", c.Url.AbsolutePath)
+        Assert.Contains("value=""Laptop model""", html)
+
+        ' First field over Next, second over Previous; a field left empty is refused at submit.
+        c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "ThinkPad"), "NextButton")
+        c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", ""), "PreviousButton")
+        html = c.PostBack("ServiceRequest.aspx", Nothing, "FinishRequest")
+        Assert.Contains("Please enter a value for each Request Field.", html)
+        html = c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "ThinkPad"), "NextButton")
+        html = c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "Yes"), "FinishRequest")
+        Assert.Contains("Your Service Request has been submitted", html)
+        DropTemplate("Incident", template)
+
+        Dim incident = CInt(WebSession.DbScalar("select max(IncidentID) from Incident where ContactID = @p0", id))
+        Assert.Equal("Laptop request " & tag, CStr(WebSession.DbScalar("select Summary from Incident where IncidentID = @p0", incident)))
+        Assert.Equal("ThinkPad", CStr(WebSession.DbScalar("select AttributeValue from Attribute where EAModule = 'Incident' and EAModuleID = @p0 and Attribute = 'Laptop model'", incident)))
+        Assert.Equal("Yes", CStr(WebSession.DbScalar("select AttributeValue from Attribute where EAModule = 'Incident' and EAModuleID = @p0 and Attribute = 'Docking station'", incident)))
+
+        ' The console lists it among my requests.
+        html = c.GetPage("ServiceRequestConsole.aspx")
+        Assert.Contains("Laptop request " & tag, html)
+    End Sub
+    <Fact> Public Sub ARequestIsCopiedModifiedAndPrinted()
+        Dim contact As String = Nothing, incident As Integer
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim c = FileRequest("Monitor request " & tag, contact, incident)
+        Dim html = OpenFromConsole(c, incident)
+        Assert.EndsWith("/ServiceRequest.aspx", c.Url.AbsolutePath)
+        Assert.Contains("Monitor request " & tag, html)
+
+        html = c.PostBack("ServiceRequest.aspx", Nothing, "CopyToNew")
+        Dim copy = CInt(WebSession.DbScalar("select max(IncidentID) from Incident where ContactID = @p0", contact))
+        Assert.True(copy > incident)
+        Assert.Equal(CStr(incident), CStr(WebSession.DbScalar("select Outbound from Incident where IncidentID = @p0", copy)))
+        Assert.Equal("ThinkPad", CStr(WebSession.DbScalar("select AttributeValue from Attribute where EAModule = 'Incident' and EAModuleID = @p0", copy)))
+        Assert.Matches("name=""IncidentID""[^>]*value=""" & copy & """|value=""" & copy & """[^>]*name=""IncidentID""", html)
+
+        ' A summary is required; then the copy is modified in place.
+        html = c.PostBack("ServiceRequest.aspx", Fields("Summary", "", "Phone", ""), "SaveIncident")
+        Assert.Contains("Please enter the Phone Number of the Contact.", html)
+        c.PostBack("ServiceRequest.aspx", Fields("Summary", "Two monitors " & tag, "Phone", "555-0111"), "SaveIncident")
+        Assert.Equal("Two monitors " & tag, CStr(WebSession.DbScalar("select Summary from Incident where IncidentID = @p0", copy)))
+        Assert.Equal(2L, CLng(WebSession.DbScalar("select count(*) from Incident where ContactID = @p0", contact)))
+
+        ' Printed: the report stand-in's PDF names the request.
+        OpenFromConsole(c, incident)
+        html = c.PostBack("ServiceRequest.aspx", Nothing, "PrintIncident")
+        Assert.StartsWith("%PDF", html)
+        Assert.Contains("ReportIncidentID = " & incident, html)
+    End Sub
+    <Fact> Public Sub TheConsoleListsMyRequestsAndApprovalsAreApprovedAndRejected()
+        Dim requester As String = Nothing, incident As Integer
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim c = FileRequest("Desk phone " & tag, requester, incident)
+        Dim html = c.GetPage("ServiceRequestConsole.aspx")
+        Assert.Contains("Desk phone " & tag, html)
+        Assert.DoesNotContain("name=""ApproverRadioButtonList""", html)
+
+        ' An approver: a contact whose group may approve incidents, named on two approvals of the request.
+        Dim approver As String = Nothing
+        Dim a = NewContact(approver)
+        WebSession.DbScalar("insert into Groups (GroupName, GroupStatus) values (@p0, 'Active')", "SR approvers " & tag)
+        WebSession.DbScalar("insert into GroupPermissions (GroupID, PermissionType, EAModule) select GroupID, 'Approval', 'Incident' from Groups where GroupName = @p0", "SR approvers " & tag)
+        WebSession.DbScalar("insert into GroupMembers (GroupID, AgentID) select GroupID, @p1 from Groups where GroupName = @p0", "SR approvers " & tag, approver)
+        For Each comment In {"first " & tag, "second " & tag}
+            WebSession.DbScalar("insert into Approval (EAModule, EAModuleID, ApprovalType, ApproverName, Status, Comments, ApprovalDeadline, CreateDate) values ('Incident', @p0, 'Individual', @p1, 'Pending', @p2, now() + interval '1 day', now())", incident, approver, comment)
+        Next
+
+        html = a.GetPage("ServiceRequestConsole.aspx")
+        Assert.Contains("name=""ApproverRadioButtonList""", html)
+        html = a.PostBack("ServiceRequestConsole.aspx", Fields("ApproverRadioButtonList", "Show my required Approvals"), Nothing, "ApproverRadioButtonList$2")
+        Assert.Contains("first " & tag, html)
+        html = a.PostBack("ServiceRequestConsole.aspx", Nothing, Nothing, RowLink(html, "first " & tag, "Approve?"))
+        Assert.Equal("Approved", CStr(WebSession.DbScalar("select Status from Approval where Comments = @p0", "first " & tag)))
+        Assert.Equal("Pending Approval", CStr(WebSession.DbScalar("select ApprovalStatus from Incident where IncidentID = @p0", incident)))
+        Assert.DoesNotContain("first " & tag, html)
+
+        html = a.PostBack("ServiceRequestConsole.aspx", Nothing, Nothing, RowLink(html, "second " & tag, "Reject?"))
+        Assert.Equal("Rejected", CStr(WebSession.DbScalar("select Status from Approval where Comments = @p0", "second " & tag)))
+        Assert.Equal("Rejected", CStr(WebSession.DbScalar("select ApprovalStatus from Incident where IncidentID = @p0", incident)))
+        Assert.Equal(approver, CStr(WebSession.DbScalar("select DecidedBy from Approval where Comments = @p0", "second " & tag)))
+    End Sub
+
+    ''' <summary>The postback target of the link showing text in the grid row that shows rowText.</summary>
+    Private Shared Function RowLink(html As String, rowText As String, text As String) As String
+        Dim row = Regex.Match(html, "<tr[^>]*>(?:(?!</tr>).)*" & Regex.Escape(rowText) & "(?:(?!</tr>).)*</tr>", RegexOptions.Singleline).Value
+        Return WebSession.LinkTarget(row, text)
+    End Function
+    <Fact> Public Sub TheSearchFindsOpensAndSortsRequests()
+        Dim contact As String = Nothing, incident As Integer
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim c = FileRequest("Printer request " & tag, contact, incident)
+        OpenFromConsole(c, incident)
+        c.PostBack("ServiceRequest.aspx", Nothing, "CopyToNew")
+        Dim copy = CInt(WebSession.DbScalar("select max(IncidentID) from Incident where ContactID = @p0", contact))
+
+        c.GetPage("ServiceRequestSearch.aspx")
+        Dim html = c.PostBack("ServiceRequestSearch.aspx", Fields("IncidentID", "x1"), "QuickSearch")
+        Assert.Contains("The Incident ID must be numeric.", html)
+        html = c.PostBack("ServiceRequestSearch.aspx", Fields("IncidentID", CStr(incident)), "QuickSearch")
+        Assert.Contains("Displaying 1-1 of 1", html)
+        html = c.PostBack("ServiceRequestSearch.aspx", Fields("IncidentID", ""), "QuickSearch")
+        Assert.Contains("Displaying 1-2 of 2", html)
+
+        ' Sorted by the request ID one way, then the other.
+        Dim header = WebSession.LinkTarget(html, "RequestID")
+        Dim order As Func(Of String, Boolean) = Function(h) h.IndexOf(">" & incident & "<") < h.IndexOf(">" & copy & "<")
+        html = c.PostBack("ServiceRequestSearch.aspx", Nothing, Nothing, header)
+        Dim first = order(html)
+        html = c.PostBack("ServiceRequestSearch.aspx", Nothing, Nothing, header)
+        Assert.NotEqual(first, order(html))
+
+        html = c.PostBack("ServiceRequestSearch.aspx", Nothing, Nothing, WebSession.LinkTarget(html, CStr(copy)))
+        Assert.EndsWith("/ServiceRequest.aspx", c.Url.AbsolutePath)
+        Assert.Matches("name=""IncidentID""[^>]*value=""" & copy & """|value=""" & copy & """[^>]*name=""IncidentID""", html)
+    End Sub
+    <Fact> Public Sub AWorklogEntryIsAdded()
+        Dim contact As String = Nothing, incident As Integer
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim c = FileRequest("Keyboard request " & tag, contact, incident)
+        OpenFromConsole(c, incident)
+        c.PostBack("ServiceRequest.aspx", Nothing, "Worklogs")
+        Assert.EndsWith("/ServiceRequestWorklog.aspx", c.Url.AbsolutePath)
+
+        Dim html = c.PostBack("ServiceRequestWorklog.aspx", Fields("FreeTextBox1", "Called back " & tag, "WorklogDuration", "half"), "AddWorklog")
+        Assert.Contains("The Duration is not the correct format.", html)
+        Assert.Equal(0L, CLng(WebSession.DbScalar("select count(*) from IncidentWorkLog where IncidentID = @p0", incident)))
+
+        html = c.PostBack("ServiceRequestWorklog.aspx", Fields("FreeTextBox1", "Called back " & tag, "WorklogDuration", "0.5"), "AddWorklog")
+        Assert.Equal(0.5D, CDec(WebSession.DbScalar("select HoursWorked from IncidentWorkLog where IncidentID = @p0 and Comments = @p1", incident, "Called back " & tag)))
+        Assert.Equal(contact, CStr(WebSession.DbScalar("select Agent from IncidentWorkLog where IncidentID = @p0", incident)))
+        Assert.Contains("Called back " & tag, html)
+        Assert.DoesNotContain("The Duration is not the correct format.", html)
+    End Sub
+    <Fact> Public Sub AFileIsAttachedShownSavedToDiskAndDeleted()
+        Dim contact As String = Nothing, incident As Integer
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim c = FileRequest("Scanner request " & tag, contact, incident)
+        OpenFromConsole(c, incident)
+        Dim html = c.PostBack("ServiceRequest.aspx", Nothing, "Attach")
+        Assert.EndsWith("/ServiceRequestAttachments.aspx", c.Url.AbsolutePath)
+
+        ' No file chosen is refused; then the file is attached and listed.
+        html = Upload(c, html, "", "")
+        Assert.Contains("Please select a file to attach", html)
+        html = Upload(c, html, "quote-" & tag & ".txt", "scanner quote " & tag)
+        Dim name = "quote-" & tag & ".txt"
+        Assert.Contains(">" & name & "<", html)
+        Dim stored = CStr(WebSession.DbScalar("select FileName from Attachments where EAModule = 'Incident' and EAModuleID = @p0", incident))
+        Assert.EndsWith(name, stored)
+
+        c.GetPage("ServiceRequestAttachments.aspx")
+        html = c.PostBack("ServiceRequestAttachments.aspx", Fields("AttachmentList", name), "ShowAttachment")
+        Assert.Contains("/i" & incident & "/" & name, html)
+        html = c.PostBack("ServiceRequestAttachments.aspx", Fields("AttachmentList", name), "SaveAttachmentToDisk")
+        Assert.Contains("scanner quote " & tag, html)
+
+        ' Deleting asks first: nothing selected is refused, then Yes removes the row and the file.
+        html = c.GetPage("ServiceRequestAttachments.aspx")
+        html = c.PostBack("ServiceRequestAttachments.aspx", Fields("AttachmentList", ""), "DeleteAttachment")
+        Assert.Contains("Please select an Attachment to delete.", html)
+        html = c.PostBack("ServiceRequestAttachments.aspx", Fields("AttachmentList", name), "DeleteAttachment")
+        Assert.Contains("name=""DeleteYes""", html)
+        html = c.PostBack("ServiceRequestAttachments.aspx", Fields("AttachmentList", name), "DeleteYes")
+        Assert.Equal(0L, CLng(WebSession.DbScalar("select count(*) from Attachments where EAModule = 'Incident' and EAModuleID = @p0", incident)))
+        Assert.DoesNotContain(">" & name & "<", html)
+    End Sub
+
+    ''' <summary>Posts the attachments form as multipart with a file (WebSession posts url-encoded forms only).</summary>
+    Private Shared Function Upload(s As WebSession, html As String, fileName As String, content As String) As String
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        Dim body As New Net.Http.MultipartFormDataContent()
+        Dim form = WebSession.FormValues(html)
+        form("__EVENTTARGET") = "" : form("__EVENTARGUMENT") = "" : form("AddAttachment") = "AddAttachment"
+        For Each f In form : body.Add(New Net.Http.StringContent(f.Value), f.Key) : Next
+        body.Add(New Net.Http.ByteArrayContent(Text.Encoding.UTF8.GetBytes(content)), "FileInput", If(fileName = "", """""", fileName))
+        Return client.PostAsync("ServiceRequestAttachments.aspx", body).Result.Content.ReadAsStringAsync().Result
+    End Function
+    <Fact> Public Sub ChangeRequestsAreFiledByAContactAndByAnAgent()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim agent = Admin()
+        Dim template = MakeTemplate(agent, "Change", "Firewall change " & tag, "Port", "")
+        Try
+            Dim contact As String = Nothing
+            Dim c = NewContact(contact)
+            Dim html = PickTemplate(c, "Firewall change " & tag)
+            Assert.Contains("value=""Port""", html)
+            html = c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "443"), "FinishRequest")
+            Assert.Contains("Your Service Request has been submitted", html)
+            Dim change = CInt(WebSession.DbScalar("select max(ChangeID) from Change where ContactID = @p0", contact))
+            Assert.Equal("Firewall change " & tag, CStr(WebSession.DbScalar("select Summary from Change where ChangeID = @p0", change)))
+            Assert.Equal("443", CStr(WebSession.DbScalar("select AttributeValue from Attribute where EAModule = 'Change' and EAModuleID = @p0", change)))
+
+            ' An agent files one for a caller: the caller's name is asked for first.
+            html = PickTemplate(agent, "Firewall change " & tag)
+            html = agent.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "8443"), "FinishRequest")
+            Assert.Contains("Please enter the First Name of the Contact.", html)
+            html = agent.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "8443", "FirstName", "Cal", "LastName", "Ler " & tag, "Phone", "555-0122", "EMail", "cal@example.test", "Status", "New"), "FinishRequest")
+            Assert.Contains("Your Service Request has been submitted", html)
+            change = CInt(WebSession.DbScalar("select max(ChangeID) from Change where LastName = @p0", "Ler " & tag))
+            Assert.Equal("8443", CStr(WebSession.DbScalar("select AttributeValue from Attribute where EAModule = 'Change' and EAModuleID = @p0", change)))
+        Finally
+            DropTemplate("Change", template)
+        End Try
+    End Sub
+    ' Rules the jobs rest on: a contact sees only his own requests; an approval decision rolls up to the request.
+    <Fact> Public Sub AContactSeesOnlyHisOwnRequestsAndTheLastApprovalDecidesTheRequest()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim mine As String = Nothing, myIncident As Integer, other As String = Nothing, otherIncident As Integer
+        Dim c = FileRequest("Headset " & tag, mine, myIncident)
+        FileRequest("Webcam " & tag, other, otherIncident)
+
+        Dim html = c.GetPage("ServiceRequestConsole.aspx")
+        Assert.Contains("Headset " & tag, html)
+        Assert.DoesNotContain("Webcam " & tag, html)
+        c.GetPage("ServiceRequestSearch.aspx")
+        html = c.PostBack("ServiceRequestSearch.aspx", Fields("IncidentID", CStr(otherIncident)), "QuickSearch")
+        Assert.DoesNotContain("Webcam " & tag, html)
+
+        ' One approval, approved: the request is Approved.
+        WebSession.DbScalar("insert into Approval (EAModule, EAModuleID, ApprovalType, ApproverName, Status, Comments, ApprovalDeadline, CreateDate) values ('Incident', @p0, 'Individual', 'admin', 'Pending', @p1, now() + interval '1 day', now())", myIncident, "only " & tag)
+        Dim a = Admin()
+        a.GetPage("ServiceRequestConsole.aspx")
+        html = a.PostBack("ServiceRequestConsole.aspx", Fields("ApproverRadioButtonList", "Show my required Approvals"), Nothing, "ApproverRadioButtonList$2")
+        For page = 1 To 20
+            If html.Contains("only " & tag) Then Exit For
+            html = a.PostBack("ServiceRequestConsole.aspx", Nothing, Nothing, WebSession.LinkTarget(html, "&gt;"))
+        Next
+        a.PostBack("ServiceRequestConsole.aspx", Nothing, Nothing, RowLink(html, "only " & tag, "Approve?"))
+        Assert.Equal("Approved", CStr(WebSession.DbScalar("select ApprovalStatus from Incident where IncidentID = @p0", myIncident)))
+    End Sub
+End Class
