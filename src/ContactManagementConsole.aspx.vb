@@ -21,9 +21,6 @@ Public Partial Class ContactManagementConsole
 #End Region
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         On Error GoTo ErrorHandler
-        If Session("Tracing") = "False" Then
-            GoTo EndPoint
-        End If
 
         If Session("LoginType") = "Contact" Or Session("LoginType") = "LDAP-Contact" Then
             Response.Redirect(Session("ConsolePage"))
@@ -130,9 +127,6 @@ ErrorHandler:
 
     Private Sub Logout_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Logout.Click
         On Error GoTo ErrorHandler
-        If Session("Tracing") = "False" Then
-            GoTo EndPoint
-        End If
 
         Dim Result As Object
         Dim WhereClause As String
@@ -160,9 +154,6 @@ EndPoint:
         Dim rstIn As ADODB.Recordset
         Dim AgentID As String
         On Error GoTo ErrorHandler
-        If Session("Tracing") = "False" Then
-            GoTo EndPoint
-        End If
 
         AgentID = Replace(Session("LoginID"), "'", "''")
         Dim EasyAccessBiz As Object
@@ -269,9 +260,6 @@ EndPoint:
     Function CheckPermissions(ByVal AgentID As String, ByVal PermissionType As String, ByVal EAModule As String) As Boolean
         Dim Result As Object
         On Error GoTo ErrORhandler
-        If Session("Tracing") = "False" Then
-            GoTo EndPoint
-        End If
 
         If Session("LoginType") = "LDAP-Agent" Then
             AgentID = "LDAP-Agent"
