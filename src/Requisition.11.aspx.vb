@@ -28,6 +28,23 @@ Partial Public Class Requisition
 ErrorHandler:
     End Sub
 
+    ' ClearRequisition was called (Start New, Delete, Page_Load) but defined nowhere: it releases this
+    ' session's lock and saved fields and empties the form for a new requisition.
+    Sub ClearRequisition()
+        If Session("Tracing") = "False" Then On Error Resume Next
+        ClearDirtyData()
+        Session.Remove("RecordLockRequisitionID")
+        Session.Remove("RecordLockRequisitionIDTryAndGetLock")
+        UnLockIncident()
+        For Each Box As TextBox In New TextBox() {IncidentID, Summary, FirstName, LastName, Phone, EMail, Address, City, Zip, CreateDate, CompletionDate, AssignedDate, Duration, Sequence, Submitter, Ticket, VendorContact, VendorEmail, VendorPhone, LastModifiedBy, LastModifiedDate}
+            Box.Text = ""
+        Next
+        For Each List As DropDownList In New DropDownList() {ContactID, CompanyDropDownList, BusinessUnit, SiteDropDownList, Organization, Department, Priority, Status, StatusReason, SLA, Product, Version, Platform, Database, AssignedToGroup, AssignedTo, ServiceType, Urgency, Impact, ApprovalStatus, Manager, VendorSLA, State, AssetDropDownList}
+            List.ClearSelection()
+        Next
+        IncidentLabel.Text = Application.Item(Session("Language") & " Requisition")
+    End Sub
+
 
     Private Sub Database_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Database.SelectedIndexChanged
 

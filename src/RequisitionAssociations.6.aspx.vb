@@ -4,7 +4,6 @@ Imports System.Data
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
 Imports System.Web.Mail
-Imports System.String
 
 
 Partial Class RequisitionAssociations

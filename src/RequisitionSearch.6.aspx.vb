@@ -196,7 +196,7 @@ EH:
         Exit Sub
 
 EH2:
-        Response.Write(ErrorMessage(Err.Description))
+        Response.Write(Err.Description)
     End Sub
 
     Sub GoneOut()

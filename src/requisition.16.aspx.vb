@@ -9,7 +9,6 @@ Imports Microsoft.VisualBasic
 
 Imports System.Web.UI.HtmlControls
 Imports System.Web.Mail
-Imports System.Web
 Imports FreeTextBoxControls
 Imports ADODB
 Imports System.Math
