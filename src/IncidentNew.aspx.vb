@@ -321,7 +321,7 @@ Partial Public Class Requisition
             'ShowPrefix Bug# 1-2244128211 When selecting Incident Product, select Prefix that Belongs to Company of Contact, Globals/Prefixes of All or Agent.
             productid = ""
             objLookup = CreateObject("BizClass.NET")
-            dsUserList = objLookup.EAGet("Categorizations", "Product", "(EAModule = '" & "Incident" & "' or EAModule = '" & "" & "' or EAModule is Null) And (Company = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "' or (Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))" & " Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            dsUserList = objLookup.EAGet("Categorizations", "Product", "(EAModule = '" & "Requisition" & "' or EAModule = '" & "" & "' or EAModule is Null) And (Company = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "' or (Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))" & " Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             For Each drUser In dsUserList.Tables(0).Rows
 
