@@ -35,9 +35,9 @@
     <div><span class="cap">AssignedToGroup</span> <asp:DropDownList ID="AssignedToGroup" runat="server" AutoPostBack="True" /></div>
     <div><asp:TextBox ID="Submitter" runat="server" /></div>
     <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /></div>
-    <div><asp:Button ID="DeleteRequisition" runat="server" Text="DeleteRequisition" /></div>
-    <div><asp:Button ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
-    <div><asp:Button ID="SaveIncident" runat="server" Text="SaveIncident" /></div>
+    <div><asp:Button ID="DeleteRequisition" runat="server" Text="Delete" /></div>
+    <div><asp:Button ID="StartNewIncident" runat="server" Text="New" /></div>
+    <div><asp:Button ID="SaveIncident" runat="server" Text="Save" /></div>
     <div><asp:Label ID="Assign" runat="server" /></div>
     <div><asp:DropDownList ID="ContactID" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="FirstNameLabel" runat="server" /></div>
@@ -60,8 +60,8 @@
     <div><asp:Label ID="StateLabel" runat="server" /></div>
     <div><asp:Button ID="YesDeleteRequisitionButton" runat="server" Text="YesDeleteRequisitionButton" /></div>
     <div><asp:Button ID="NoDeleteRequisitionButton" runat="server" Text="NoDeleteRequisitionButton" /></div>
-    <div><asp:Button ID="YesButton" runat="server" Text="YesButton" /></div>
-    <div><asp:Button ID="NoButton" runat="server" Text="NoButton" /></div>
+    <div><asp:Button ID="YesButton" runat="server" Text="Yes" Enabled="False" /></div>
+    <div><asp:Button ID="NoButton" runat="server" Text="No" Enabled="False" /></div>
     <div><asp:Label ID="ContactIDLabel" runat="server" /></div>
     <div><asp:Label ID="Assignmentlabel" runat="server" /></div>
     <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
@@ -96,7 +96,7 @@
     <div><asp:LinkButton ID="Knowledgebase" runat="server" Text="Knowledgebase" /></div>
     <div><asp:Button ID="StateZipLookup" runat="server" Text="StateZipLookup" /></div>
     <div><asp:LinkButton ID="EMailContact" runat="server" Text="EMailContact" /></div>
-    <div><asp:Button ID="PrintRequisition" runat="server" Text="PrintRequisition" /></div>
+    <div><asp:Button ID="PrintRequisition" runat="server" Text="Print" /></div>
     <div><CR:CrystalReportViewer ID="CrystalReportViewer1" runat="server" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><asp:Button ID="CreateKB" runat="server" Text="CreateKB" /></div>

@@ -56,7 +56,7 @@
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
-    <div><span class="cap">LogicalOperator</span> <asp:RadioButtonList ID="LogicalOperator" runat="server" /></div>
+    <div><span class="cap">LogicalOperator</span> <asp:RadioButtonList ID="LogicalOperator" runat="server" RepeatDirection="Horizontal"><asp:ListItem Value="And" Selected="True">And</asp:ListItem><asp:ListItem Value="Or">Or</asp:ListItem></asp:RadioButtonList></div>
     <div><span class="cap">NotOperator</span> <asp:CheckBox ID="NotOperator" runat="server" /></div>
     <div><asp:LinkButton ID="Knowledgebase" runat="server" Text="Knowledgebase" /></div>
     <div><span class="cap">PreSavedCriteria</span> <asp:DropDownList ID="PreSavedCriteria" runat="server" /></div>
