@@ -53,9 +53,9 @@
     <div><asp:Label ID="ApproverNameLabel" runat="server" /></div>
     <div><asp:Label ID="ApprovalGroupLabel" runat="server" /></div>
     <div><asp:DropDownList ID="ApprovalGroup" runat="server" /></div>
-    <div><asp:Button ID="DeleteApproval" runat="server" Text="DeleteApproval" /></div>
-    <div><asp:Button ID="SaveApproval" runat="server" Text="SaveApproval" /></div>
-    <div><asp:Button ID="ClearApproval" runat="server" Text="ClearApproval" /></div>
+    <div><asp:Button ID="DeleteApproval" runat="server" Text="Delete" /></div>
+    <div><asp:Button ID="SaveApproval" runat="server" Text="Save" /></div>
+    <div><asp:Button ID="ClearApproval" runat="server" Text="Clear" /></div>
     <div><asp:TextBox ID="ActualApprover" runat="server" /></div>
     <div><asp:Label ID="ActualApproverLabel" runat="server" /></div>
     <div><asp:Label ID="ApprovalInformationLabel" runat="server" /></div>
