@@ -24,10 +24,10 @@
     <div><asp:Button ID="WorklogButton" runat="server" Text="WorklogButton" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
-    <div><asp:Button ID="DeleteWorklog" runat="server" Text="DeleteWorklog" /></div>
+    <div><asp:Button ID="DeleteWorklog" runat="server" Text="Show Detailed POs" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
-    <div><asp:Button ID="ClearWorklog" runat="server" Text="ClearWorklog" /></div>
+    <div><asp:Button ID="ClearWorklog" runat="server" Text="Show POs" /></div>
     <div><asp:Panel ID="Panel9" runat="server"></asp:Panel></div>
     <div><asp:Button ID="CurrentIncidentID" runat="server" Text="CurrentIncidentID" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
@@ -64,7 +64,7 @@
     <div><asp:TextBox ID="KnowledgebaseEntry" runat="server" /></div>
     <div><asp:Label ID="ResolutionDetailsLabel" runat="server" Text="Resolution Details" /></div>
     <div><span class="cap">ResolutionDescription</span> <asp:TextBox ID="ResolutionDescription" runat="server" /></div>
-    <div><asp:Button ID="AddResolution" runat="server" Text="AddResolution" /></div>
+    <div><asp:Button ID="AddResolution" runat="server" Text="Create PO" /></div>
     <div><asp:TextBox ID="DBID" runat="server" /></div>
     <div><asp:Button ID="Incident" runat="server" Text="Incident" /></div>
     <div><asp:LinkButton ID="Priority1Incidents" runat="server" Text="Priority1Incidents" /></div>
