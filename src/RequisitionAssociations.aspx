@@ -18,15 +18,15 @@
     <div><asp:HyperLink ID="HelpLink" runat="server" Text="HelpLink" NavigateUrl="#" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
     <div><asp:Label ID="AssociationLabel" runat="server" /></div>
-    <div><asp:Button ID="DeleteAssociation" runat="server" Text="DeleteAssociation" /></div>
+    <div><asp:Button ID="DeleteAssociation" runat="server" Text="Delete Association" /></div>
     <div><asp:Label ID="ModuleLabel" runat="server" /></div>
     <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="SearchCriteriaLabel" runat="server" /></div>
     <div><asp:Label ID="CurrentAssocationsLabel" runat="server" /></div>
     <div><asp:Label ID="SearchCriteriatitleLabel" runat="server" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
-    <div><asp:Button ID="AddAssociation" runat="server" Text="AddAssociation" /></div>
-    <div><asp:Button ID="ClearAssociation" runat="server" Text="ClearAssociation" /></div>
+    <div><asp:Button ID="AddAssociation" runat="server" Text="Add Association" /></div>
+    <div><asp:Button ID="ClearAssociation" runat="server" Text="Clear Association" /></div>
     <div><asp:Label ID="AssociationTypeLabel" runat="server" /></div>
     <div><asp:DropDownList ID="AssociationType" runat="server" /></div>
     <div><asp:Label ID="IsAssociatedToLabel" runat="server" /></div>
@@ -45,8 +45,8 @@
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><span class="cap">Description</span> <asp:TextBox ID="Description" runat="server" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
-    <div><asp:Button ID="No" runat="server" Text="No" /></div>
-    <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="No" runat="server" Text="No" Enabled="False" /></div>
+    <div><asp:Button ID="Yes" runat="server" Text="Yes" Enabled="False" /></div>
     <div><span class="cap">PreSavedCriteria</span> <asp:DropDownList ID="PreSavedCriteria" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:Button ID="SaveCriteria" runat="server" Text="SaveCriteria" /></div>
