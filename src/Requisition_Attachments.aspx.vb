@@ -661,6 +661,7 @@ Err_Handler:
         Response.AddHeader("Content-Disposition", "attachment; filename=""" & AttachmentList.SelectedItem.Text & """")
         Response.Flush()
         Response.WriteFile(Attachpath)
+        Response.Flush() : Response.SuppressContent = True
         'IMPORTANT!!! END THE RESPONSE WITH THAT LINE
         Response.End()
 
