@@ -172,7 +172,7 @@ Partial Class TimeDayTimer
             EADLL = CreateObject("EasyAccess.biz")
             ' The 25 matches the number of entry rows on the page. Results are ordered by
             ' position.
-            objRS = EADLL.EAGet("DayTimer", "DayTimerEntryPosition, Description, Duration, DayTimerEntryType", "DayTimerDate = ' " & SQLStr & "'", 25, "DayTimerEntryPosition Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            objRS = EADLL.EAGet("DayTimer", "DayTimerEntryPosition, Description, Duration, DayTimerEntryType", "DayTimerDate = ' " & SQLStr & "' And LoginID = '" & Replace(Session("LoginID"), "'", "''") & "'", 25, "DayTimerEntryPosition Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' If the day has no records, every row stays blank and keeps the default type at index
             ' 0.
             If objRS.EOF = False Then
@@ -654,7 +654,7 @@ PageError:
     ''' Inserts one planner row for the session's date and login, and returns what EASave returns.
     ''' It returns 0 if an error is trapped, because that is the function's default Integer value.
     ''' </summary>
-    Function SaveDayTimerEntry(ByVal DayTimerEntryPosition As Integer, ByVal Description, ByVal Duration, ByVal EntryType) As Integer
+    Function SaveDayTimerEntry(ByVal DayTimerEntryPosition As Integer, ByVal Description As Object, ByVal Duration As Object, ByVal EntryType As Object) As Integer
         Dim objRS As Object
         ' Each element holds one "column = value" pair. Only indices 0 to 9 are filled, and the
         ' rest stay Nothing.
