@@ -283,8 +283,10 @@ Public Class RequisitionTests
         Assert.Contains("Chair Co", html)
         Assert.DoesNotContain("CH-7", html)
         ' Create PO hands the requisition to the order page.
-        s.PostBack(P, Nothing, "AddResolution")
+        html = s.PostBack(P, Nothing, "AddResolution")
         Assert.EndsWith("PurchaseOrder.aspx", s.Url.AbsolutePath)
+        ' (The order page is the purchase-order part's; where it is built, it starts the order for this requisition.)
+        If s.Status = Net.HttpStatusCode.OK Then Assert.Equal(id.ToString(), Field(html, "RequisitionID"))
     End Sub
 
     <Fact> Public Sub Job07_ConsoleOpensFromRequisitionLinksFiltersAndGrid()
