@@ -379,4 +379,12 @@ Public Class RequisitionTests
         Assert.StartsWith("The Advanced Search Criteira is invalid", Message(html))
     End Sub
 
+    <Fact> Public Sub Rule_RequesterLookupSearchesContactsByName()
+        Dim s = Login()
+        s.GetPage(R)
+        Dim html = s.PostBack(R, F("EMail", "robin.requester@localhost"), "EMailLookup")
+        Assert.EndsWith("Contact.aspx", s.Url.AbsolutePath)
+        Assert.Contains("reqrequester", html)
+    End Sub
+
 End Class
