@@ -387,4 +387,35 @@ Public Class RequisitionTests
         Assert.Contains("reqrequester", html)
     End Sub
 
+    <Fact> Public Sub Rule_OnlyTheNamedApproverDecides()
+        Dim s = Login()
+        Dim id = CreateRequisition(s, "Guarded chairs " & Stamp())
+        Dim approval = AddApproval(s, "for the tester only")
+        ' A buyer who may work on requisitions but is neither the approver nor an administrator.
+        If Db("SELECT count(*) FROM Groups WHERE GroupName = 'I13Buyers'") = "0" Then
+            Db("INSERT INTO Groups (GroupName, GroupStatus) VALUES ('I13Buyers', 'Active') RETURNING 1")
+        End If
+        Dim group = CInt(Db("SELECT min(GroupID) FROM Groups WHERE GroupName = 'I13Buyers'"))
+        For Each permission In {"Read", "Create", "Modify"}
+            If Db("SELECT count(*) FROM GroupPermissions WHERE GroupID = @p0 AND PermissionType = @p1 AND EAModule = 'Requisition'", group, permission) = "0" Then
+                Db("INSERT INTO GroupPermissions (GroupID, PermissionType, EAModule) VALUES (@p0, @p1, 'Requisition') RETURNING 1", group, permission)
+            End If
+        Next
+        If Db("SELECT count(*) FROM Agents WHERE AgentID = 'i13buyer'") = "0" Then
+            Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) VALUES ('i13buyer', 'Issue 13 buyer', 'i13', 'Logged Out', 'English', 'i13buyer@localhost', 'Available') RETURNING 1")
+        End If
+        Db("UPDATE Agents SET AgentPassword = 'i13', Language = 'English' WHERE AgentID = 'i13buyer' RETURNING 1")
+        If Db("SELECT count(*) FROM GroupMembers WHERE GroupID = @p0 AND AgentID = 'i13buyer'", group) = "0" Then
+            Db("INSERT INTO GroupMembers (GroupID, AgentID) VALUES (@p0, 'i13buyer') RETURNING 1", group)
+        End If
+        Dim b As New WebSession()
+        b.Login("i13buyer", "i13")
+        OpenRequisition(b, id)
+        Dim html = b.GetPage(A)
+        html = b.PostBack(A, Nothing, Nothing, Links(html, "DataGrid1").First(Function(l) l(1) = approval.ToString())(0))
+        html = b.PostBack(A, F("ApprovalStatus", "Approved"), Nothing, "ApprovalStatus")
+        Assert.Equal("You are not the Individual Approver, and hence cannot decide this Approval.", Message(html))
+        Assert.Equal("Pending Approval", Db("SELECT Status FROM Approval WHERE ApprovalID = @p0", approval))
+    End Sub
+
 End Class
