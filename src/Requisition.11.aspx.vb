@@ -40,7 +40,7 @@ ErrorHandler:
             Box.Text = ""
         Next
         For Each List As DropDownList In New DropDownList() {ContactID, CompanyDropDownList, BusinessUnit, SiteDropDownList, Organization, Department, Priority, Status, StatusReason, SLA, Product, Version, Platform, Database, AssignedToGroup, AssignedTo, ServiceType, Urgency, Impact, ApprovalStatus, Manager, VendorSLA, State, AssetDropDownList}
-            List.ClearSelection()
+            If List.Items.Count > 0 Then List.Items(0).Text = " " : List.Items(0).Value = " " : List.SelectedIndex = 0
         Next
         IncidentLabel.Text = Application.Item(Session("Language") & " Requisition")
     End Sub

@@ -418,4 +418,17 @@ Public Class RequisitionTests
         Assert.Equal("Pending Approval", Db("SELECT Status FROM Approval WHERE ApprovalID = @p0", approval))
     End Sub
 
+    <Fact> Public Sub Rule_SearchResultsSortByAColumnHeader()
+        Dim s = Login()
+        Dim tag = Stamp()
+        Dim first = CreateRequisition(s, "Sorted chairs " & tag)
+        Dim second = CreateRequisition(s, "Sorted chairs " & tag & " b")
+        s.GetPage("RequisitionSearch.aspx")
+        Dim html = s.PostBack("RequisitionSearch.aspx", F("AdvancedSearchCriteria", "Summary Like 'Sorted chairs " & tag & "%'"), "QuickSearch")
+        Dim ids = Function(h As String) Links(h, "DataGrid1").Where(Function(l) Regex.IsMatch(l(0), "ctl(0[2-9]|[1-9]\d)\$ctl00$") AndAlso IsNumeric(l(1))).Select(Function(l) l(1)).ToList()
+        Assert.Equal({second.ToString(), first.ToString()}, ids(html))
+        html = s.PostBack("RequisitionSearch.aspx", Nothing, Nothing, Links(html, "DataGrid1").First(Function(l) l(1) = "ID")(0))
+        Assert.Equal({first.ToString(), second.ToString()}, ids(html))
+    End Sub
+
 End Class
