@@ -214,6 +214,7 @@ Public Class ProjectTests
 
     <Fact> Public Sub PlayerCommitteeMemberAndAssetAreAddedAndRemoved()
         Dim s = Login()
+        Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status) SELECT 'i14member', 'Issue 14 member', 'i14', 'Logged Out' WHERE NOT EXISTS (SELECT 1 FROM Agents WHERE AgentID = 'i14member') RETURNING 1")
         Dim name = "PrjR" & Stamp()
         Dim id = CreateProject(s, name)
         Dim asset = "AST" & Stamp()
@@ -226,9 +227,9 @@ Public Class ProjectTests
         Dim player = Db("SELECT ProjectResourceID FROM ProjectResource WHERE ProjectID = @p0 AND ResourceType = 'Project Player' AND ResourceName = @p1", id, Agent)
         Assert.NotEqual("", player)
         Assert.Equal("Developer", Db("SELECT Role FROM ProjectResource WHERE ProjectResourceID = @p0", CInt(player)))
-        ' A committee member.
-        html = s.PostBack("ProjectResources.aspx", F("scAgentList", "admin", "scRole", "Sponsor"), "AddSteeringCommitteeResource")
-        Dim member = Db("SELECT ProjectResourceID FROM ProjectResource WHERE ProjectID = @p0 AND ResourceType = 'Steering Committee' AND ResourceName = 'admin'", id)
+        ' A committee member (an agent of its own: leaving the committee also leaves the committee's group).
+        html = s.PostBack("ProjectResources.aspx", F("scAgentList", "i14member", "scRole", "Sponsor"), "AddSteeringCommitteeResource")
+        Dim member = Db("SELECT ProjectResourceID FROM ProjectResource WHERE ProjectID = @p0 AND ResourceType = 'Steering Committee' AND ResourceName = 'i14member'", id)
         Assert.NotEqual("", member)
         ' An asset.
         html = s.PostBack("ProjectResources.aspx", F("aAsset", asset, "aStandardRate", "10"), "AddAsset")
@@ -241,7 +242,7 @@ Public Class ProjectTests
         html = s.PostBack("ProjectResources.aspx", F(), "RemoveProjectPlayerYes")
         Assert.Equal("0", Db("SELECT count(*) FROM ProjectResource WHERE ProjectResourceID = @p0", CInt(player)))
         html = s.GetPage("ProjectResources.aspx")
-        html = s.PostBack("ProjectResources.aspx", F(), Nothing, WebSession.LinkTarget(html, "admin"))
+        html = s.PostBack("ProjectResources.aspx", F(), Nothing, WebSession.LinkTarget(html, "i14member"))
         s.PostBack("ProjectResources.aspx", F(), "RemoveSteeringCommitteeMember")
         html = s.PostBack("ProjectResources.aspx", F(), "RemoveSteeringCommitteeMemberYes")
         Assert.Equal("0", Db("SELECT count(*) FROM ProjectResource WHERE ProjectResourceID = @p0", CInt(member)))
