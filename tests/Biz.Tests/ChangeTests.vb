@@ -409,6 +409,7 @@ Public Class ChangeTests
         Assert.Equal("0", Scalar("SELECT count(*) FROM Finance WHERE FinanceID = @p0", CInt(financeId)))
 
         ' Impacted area: the harmless mistake (nothing picked), an area saved, then deleted after Yes.
+        WebSession.DbScalar("INSERT INTO Company (CompanyName) SELECT 'Acme Corp' WHERE NOT EXISTS (SELECT 1 FROM Company WHERE CompanyName = 'Acme Corp')")
         page = s.PostBack("ChangeFinance.aspx", Nothing, "ImpactedAreas")
         Assert.EndsWith("/ChangeImpactedAreas.aspx", s.Url.AbsolutePath)
         Assert.Contains("<script language=""vbscript"">MsgBox", s.PostBack("ChangeImpactedAreas.aspx", Fields("Description", "Nothing picked"), "SaveImpactedArea"))

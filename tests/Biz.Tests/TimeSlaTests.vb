@@ -205,8 +205,14 @@ Public Class TimeSlaTests
         Return d
     End Function
 
+    ''' <summary>The company Acme Corp, which the SLA tests pick as provider and receiver.</summary>
+    Private Shared Sub EnsureAcme()
+        WebSession.DbScalar("INSERT INTO Company (CompanyName) SELECT 'Acme Corp' WHERE NOT EXISTS (SELECT 1 FROM Company WHERE CompanyName = 'Acme Corp')")
+    End Sub
+
     ''' <summary>A new SLA through the SLA page with provider and receiver Acme Corp; its ID.</summary>
     Private Shared Function CreateSla(s As WebSession, name As String) As String
+        EnsureAcme()
         Dim html = s.GetPage("SLA.aspx")
         Dim acme = OptionValue(html, "ProviderCompany", "Acme Corp")
         s.PostBack("SLA.aspx", F("ProviderCompany", acme), Nothing, "ProviderCompany")
@@ -218,6 +224,7 @@ Public Class TimeSlaTests
     <Fact> Public Sub Job05_SlaIsCreatedWithHolidaysChangedAndDeleted()
         Dim s = Login()
         Dim name = "SLA " & Stamp()
+        EnsureAcme()
         Dim html = s.GetPage("SLA.aspx")
         Dim acme = OptionValue(html, "ProviderCompany", "Acme Corp")
         s.PostBack("SLA.aspx", F("ProviderCompany", acme), Nothing, "ProviderCompany")
