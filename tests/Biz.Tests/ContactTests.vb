@@ -312,10 +312,10 @@ Public Class ContactTests
         Assert.Contains("filename=""att" & u & ".txt""", mail)
     End Sub
 
-    ' The loopback SMTP server's mailbox: BIZ_MAIL, else var/mail/new of the checkout the tests run from, else /work/main's.
+    ' The loopback SMTP server's mailbox: BIZ_MAIL/new (./test sets BIZ_MAIL to the maildir, var/mail), else var/mail/new of the checkout the tests run from, else /work/main's.
     Private Shared Function MailDir() As String
         Dim d = Environment.GetEnvironmentVariable("BIZ_MAIL")
-        If Not String.IsNullOrEmpty(d) Then Return d
+        If Not String.IsNullOrEmpty(d) Then Return IO.Path.Combine(d, "new")
         Dim dir = New IO.DirectoryInfo(AppContext.BaseDirectory)
         While dir IsNot Nothing
             If IO.Directory.Exists(IO.Path.Combine(dir.FullName, "var", "mail", "new")) Then Return IO.Path.Combine(dir.FullName, "var", "mail", "new")
