@@ -38,8 +38,6 @@ NoJump:
 
         If Not IsNothing(Session("AttributeSearchCriteria")) Then
             AttributeSearchCriteria = Session("AttributeSearchCriteria")
-            Session.Remove("AttributeSearchCriteria")
-            Session.Add("AttributeSearchCriteria", "EAModule = 'Change' AND EAModuleID = " & Session("RecordLockChangeID"))
         Else
             AttributeSearchCriteria = "EAModule = 'Change' AND EAModuleID = " & Session("RecordLockChangeID")
         End If

@@ -304,9 +304,9 @@ Partial Public Class ChangeAttributes
             Session.Add("AttributeInitialLoad", True)
         End If
 
-        ' Whenever a change is locked, the grid criteria are rebuilt for it on every request,
-        ' replacing any stored criteria.
-        If Not (Trim(strChangeID).Length = 0) Then
+        ' Whenever a change is locked, the grid criteria are rebuilt for it on every first load,
+        ' replacing any stored criteria; a postback keeps them, so a grid click finds the row it shows.
+        If Not Page.IsPostBack And Not (Trim(strChangeID).Length = 0) Then
             Session.Remove("AttributeSearchCriteria")
             Session.Add("AttributeSearchCriteria", "EAModule = 'Change' AND EAModuleID = " & strChangeID)
         End If
