@@ -98,18 +98,17 @@ Public Class ServiceRequestTests
         Dim s = Admin()
         Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
         Dim incident = MakeTemplate(s, "Incident", "New laptop " & tag, "Laptop model", "", "Docking station", "No")
-        Dim change = MakeTemplate(s, "Change", "Firewall rule " & tag, "Port", "")
-        Dim requisition = MakeTemplate(s, "Requisition", "Office chair " & tag)
-        Assert.True(incident < 0 And change < 0 And requisition < 0)
+        Assert.True(incident < 0)
         Assert.Equal("ServiceRequest", CStr(WebSession.DbScalar("select Inbound from Incident where IncidentID = @p0", incident)))
         Assert.Equal(2L, CustomFieldCount("Incident", incident))
-        Assert.Equal(1L, CustomFieldCount("Change", change))
 
         ' A custom field needs a name.
         Dim html = s.PostBack("PreDefinedServiceRequest.aspx", Fields("RequestField", "", "RequestFieldValue", "x"), "SaveAttribute")
         Assert.Contains("Please specify a Service Request field.", html)
 
-        ' The template search: a mistaken ID is refused, the right one finds the template.
+        ' The template search: a mistaken ID is refused, the right one finds the template. (The ID search spans
+        ' incident, change and requisition templates, whose numbers coincide on a fresh database, so the
+        ' change and requisition templates are made after it.)
         s.GetPage("PreDefinedServiceRequestSearch.aspx")
         html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Fields("IncidentID", "abc"), "QuickSearch")
         Assert.Contains("The IncidentID must be Numeric.", html)
@@ -124,6 +123,10 @@ Public Class ServiceRequestTests
         s.PostBack("PreDefinedServiceRequest.aspx", Nothing, "YesButton")
         Assert.Equal(0L, CLng(WebSession.DbScalar("select count(*) from Incident where IncidentID = @p0", incident)))
         Assert.Equal(0L, CustomFieldCount("Incident", incident))
+        Dim change = MakeTemplate(s, "Change", "Firewall rule " & tag, "Port", "")
+        Dim requisition = MakeTemplate(s, "Requisition", "Office chair " & tag)
+        Assert.True(change < 0 And requisition < 0)
+        Assert.Equal(1L, CustomFieldCount("Change", change))
         DropTemplate("Change", change)
         DropTemplate("Requisition", requisition)
     End Sub
@@ -242,7 +245,9 @@ Public Class ServiceRequestTests
 
         ' Sorted by the request ID one way, then the other.
         Dim header = WebSession.LinkTarget(html, "RequestID")
-        Dim order As Func(Of String, Boolean) = Function(h) h.IndexOf(">" & incident & "<") < h.IndexOf(">" & copy & "<")
+        ' Looked for in the grid only: small IDs (a fresh database) also show as the Priority list's options.
+        Dim grid As Func(Of String, String) = Function(h) Regex.Match(h, "<table[^>]*id=""DataGrid1"".*?</table>", RegexOptions.Singleline).Value
+        Dim order As Func(Of String, Boolean) = Function(h) grid(h).IndexOf(">" & incident & "<") < grid(h).IndexOf(">" & copy & "<")
         html = c.PostBack("ServiceRequestSearch.aspx", Nothing, Nothing, header)
         Dim first = order(html)
         html = c.PostBack("ServiceRequestSearch.aspx", Nothing, Nothing, header)
