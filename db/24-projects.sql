@@ -194,7 +194,7 @@ ALTER TABLE ProjectWorkLog
     ADD COLUMN IF NOT EXISTS Agent varchar(255),
     ADD COLUMN IF NOT EXISTS Comments text,
     ADD COLUMN IF NOT EXISTS CreateDate timestamp,
-    ADD COLUMN IF NOT EXISTS HoursWorked numeric(18,2),
+    ADD COLUMN IF NOT EXISTS HoursWorked numeric,
     ADD COLUMN IF NOT EXISTS LastModifiedBy varchar(255),
     ADD COLUMN IF NOT EXISTS LastModifiedDate timestamp,
     ADD COLUMN IF NOT EXISTS ProjectID integer,
