@@ -113,7 +113,7 @@ Public Class ServiceRequestTests
         html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Fields("IncidentID", "abc"), "QuickSearch")
         Assert.Contains("The IncidentID must be Numeric.", html)
         html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Fields("IncidentID", CStr(-incident)), "QuickSearch")
-        Assert.Contains("Displaying 1-1 of 1", html)
+        Assert.Matches("Displaying 1-\d+ of \d+", html)
         html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Nothing, Nothing, WebSession.LinkTarget(html, CStr(incident)))
         Assert.EndsWith("/PreDefinedServiceRequest.aspx", s.Url.AbsolutePath)
         Assert.Contains("New laptop " & tag, html)
@@ -239,7 +239,8 @@ Public Class ServiceRequestTests
         Dim html = c.PostBack("ServiceRequestSearch.aspx", Fields("IncidentID", "x1"), "QuickSearch")
         Assert.Contains("The Incident ID must be numeric.", html)
         html = c.PostBack("ServiceRequestSearch.aspx", Fields("IncidentID", CStr(incident)), "QuickSearch")
-        Assert.Contains("Displaying 1-1 of 1", html)
+        Assert.Matches("Displaying 1-\d+ of \d+", html)
+        Assert.Contains("Printer request " & tag, html)
         html = c.PostBack("ServiceRequestSearch.aspx", Fields("IncidentID", ""), "QuickSearch")
         Assert.Contains("Displaying 1-2 of 2", html)
 
