@@ -316,6 +316,14 @@ Public Class SoftwareTests
         Dim s = Admin()
         Dim sla = Unique("SWSLA")
         WebSession.DbScalar("insert into SLA (SLAName, EAModule, Enabled) values (@p0, 'Incident', 'TRUE')", sla)
+        Try
+            ComplianceFiltersAndExports(s, sla)
+        Finally
+            WebSession.DbScalar("delete from SLA where SLAName = @p0", sla)
+        End Try
+    End Sub
+
+    Private Shared Sub ComplianceFiltersAndExports(s As WebSession, sla As String)
         Const page = "SoftwareCompliance.aspx"
         Dim html = s.GetPage(page)
         ' the filters: licensed modules, the SLAs, violation or within

@@ -292,6 +292,10 @@ Public Class TimeSlaTests
             s.GetPage("SLAConsole.aspx")
             Dim html = s.PostBack("SLAConsole.aspx", Nothing, "KnownErrors")
             Dim row = Regex.Match(Grid(html), "<tr>((?:(?!</tr>).)*>" & id & "<(?:(?!</tr>).)*)</tr>", RegexOptions.Singleline).Groups(1).Value
+            Do While row = "" AndAlso WebSession.LinkTarget(Grid(html), "&gt;") <> ""
+                html = s.PostBack("SLAConsole.aspx", Nothing, Nothing, WebSession.LinkTarget(Grid(html), "&gt;"))
+                row = Regex.Match(Grid(html), "<tr>((?:(?!</tr>).)*>" & id & "<(?:(?!</tr>).)*)</tr>", RegexOptions.Singleline).Groups(1).Value
+            Loop
             Assert.Contains(">Incident<", row)
             Assert.Contains(">" & name & "<", row)
             Assert.Contains(">Violation<", row)
