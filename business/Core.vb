@@ -1,6 +1,6 @@
 ' The business layer's core: the classes the pages create by name with CreateObject.
-'   EasyAccess.biz, BeldaLia.biz       : EasyAccessBiz (results as ADODB recordsets)
-'   BizClass.NET, SelriroClass.NET     : BizClassNET (EAGet, EASelect, EASPGet and getAssignToGroup
+'   EasyAccess.biz (and its alias)     : EasyAccessBiz (results as ADODB recordsets)
+'   BizClass.NET (and its alias)       : BizClassNET (EAGet, EASelect, EASPGet and getAssignToGroup
 '                                        results as a System.Data.DataSet)
 '   EasyAccess.bizPermission           : BizPermission (CheckPermissions without the context)
 '   BizDataSet                         : BizDataSet (CheckCriteria)
@@ -644,9 +644,9 @@ Partial Public Class EasyAccessBiz
 
 End Class
 
-''' <summary>BeldaLia.biz: the same engine under the vendor's name.</summary>
+''' <summary>The same engine under the other ProgId the pages use for it.</summary>
 <ProgId("BeldaLia.biz")>
-Public Class BeldaLiaBiz
+Public Class EasyAccessBizAlias
     Inherits EasyAccessBiz
 End Class
 
@@ -662,7 +662,7 @@ Public Class BizClassNET
     End Function
 End Class
 
-''' <summary>SelriroClass.NET: BizClass.NET under the Selriro pages' name.</summary>
+''' <summary>BizClass.NET under the other ProgId the Selriro pages use for it.</summary>
 <ProgId("SelriroClass.NET")>
 Public Class SelriroClassNET
     Inherits BizClassNET

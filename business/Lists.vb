@@ -133,7 +133,7 @@ Partial Public Class EasyAccessBiz
     ''' group was chosen on the page, only rules for that group (or individual rules) apply, and with
     ''' no rule the chosen group is used round robin. Within a group: the available members (logged
     ''' in, unless AssignIfNotLoggedIn is TRUE), least recently assigned first ('Round Robin') or
-    ''' fewest open records first ('Load Balancing'). BeldaLia.biz's requisition form leaves out the
+    ''' fewest open records first ('Load Balancing'). The requisition form's call leaves out the
     ''' module: (RecordID, Group, context).
     ''' </summary>
     Public Function AssignToAgent(ByVal EAModule As Object, ByVal RecordID As Object, ByVal GroupName As Object, ByVal ParamArray Context() As Object) As String
@@ -421,7 +421,7 @@ Partial Public Class EasyAccessBiz
 
     ' UpgradeDB requires "v1.1" or "v2" in it.
     Public Function GetCOMDLLVersion() As String
-        Return "BeldaLia.biz v2.0 (" & GetType(EasyAccessBiz).Assembly.GetName().Version.ToString() & ")"
+        Return "EasyAccess.biz v2.0 (" & GetType(EasyAccessBiz).Assembly.GetName().Version.ToString() & ")"
     End Function
 
     Public Function GetBizClassVersion() As String
