@@ -746,6 +746,8 @@ err_heaven:
             If CheckPermissions(Replace(Session("LoginID"), "'", "''", 1), "Global View", "Change") = True Then
                 TempCriteria1 = "AssignedToGroup in ( Select GroupName from Groups where GroupID in (Select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''", 1) & "'))"
             End If
+            ' A contact's requisition requests are limited to the contact's own too.
+            TempCriteria2 = IIf(Len(TempCriteria2) < 1, "", TempCriteria2 & " And ") & "ContactID = '" & Replace(IIf(IsNothing(Session("LDAPContactCompany")), Session("LoginID"), Session("LDAPContactCompany")), "'", "''", 1) & "'"
         End If
 
         If IsNothing(Session("ServiceRequestSearchSortOrder")) Then

@@ -242,6 +242,7 @@ Public Class ServiceRequestTests
         Assert.Matches("Displaying 1-\d+ of \d+", html)
         Assert.Contains("Printer request " & tag, html)
         html = c.PostBack("ServiceRequestSearch.aspx", Fields("IncidentID", ""), "QuickSearch")
+        Assert.Contains("Displaying 1-2 of 2", html)
         ' Looked for in the grid only: small IDs (a fresh database) also show as the Priority list's options.
         Dim grid As Func(Of String, String) = Function(h) Regex.Match(h, "<table[^>]*id=""DataGrid1"".*?</table>", RegexOptions.Singleline).Value
         Assert.Contains(">" & incident & "<", grid(html))
