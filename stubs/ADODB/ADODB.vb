@@ -293,18 +293,12 @@ Namespace Global.ADODB
                 table.Rows.Add(row)
             Next
             table.AcceptChanges()
-            ' Mono: an LdapConnection left to its finalizer can end the whole process (a NullReferenceException
-            ' in Novell.Directory.Ldap), so the search's connections are closed here and not finalized.
+            ' Mono: closing an LdapConnection, by its finalizer or by Disconnect, aborts its reader thread and can
+            ' end the whole process (Novell.Directory.Ldap), so the search's connections are left for the
+            ' directory server to close and are not finalized.
             For Each holder As Object In New Object() {searcher, entry}
                 Dim field As Reflection.FieldInfo = holder.GetType().GetField("_conn", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                Dim conn As Object = If(field Is Nothing, Nothing, field.GetValue(holder))
-                If conn IsNot Nothing Then
-                    Try
-                        conn.Disconnect()
-                    Catch
-                    End Try
-                    GC.SuppressFinalize(conn)
-                End If
+                If field IsNot Nothing AndAlso field.GetValue(holder) IsNot Nothing Then GC.SuppressFinalize(field.GetValue(holder))
             Next
             Return New Recordset(table)
         End Function
