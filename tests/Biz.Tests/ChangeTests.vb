@@ -387,6 +387,34 @@ Public Class ChangeTests
         Assert.Contains("Environment", audit)
     End Sub
 
+    <Fact> Public Sub APredefinedSetOfRequestFieldsIsAddedToAChange()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Set change"))
+        ' A change request template with a custom field, made on the template page.
+        Dim summary = Unique("Set template")
+        s.GetPage("PreDefinedServiceRequest.aspx")
+        s.PostBack("PreDefinedServiceRequest.aspx", Nothing, "StartNewIncident")
+        s.PostBack("PreDefinedServiceRequest.aspx", Fields("RequestType", "Change"), Nothing, "RequestType$1")
+        s.PostBack("PreDefinedServiceRequest.aspx", Fields("Summary", summary), "SaveIncident")
+        s.PostBack("PreDefinedServiceRequest.aspx", Fields("RequestField", "Rack", "RequestFieldValue", "R12"), "SaveAttribute")
+        Dim template = CInt(WebSession.DbScalar("SELECT ChangeID FROM Change WHERE Summary = @p0 AND ChangeID < 0", summary))
+        Try
+            ' The template picked on the service request page, then the change's Request Fields tab.
+            Dim html = s.GetPage("SelectServiceRequest.aspx")
+            Dim row = Regex.Match(html, "<tr[^>]*>(?:(?!</tr>).)*" & Regex.Escape(summary), RegexOptions.Singleline).Value
+            s.PostBack("SelectServiceRequest.aspx", Nothing, Nothing, Regex.Match(row, "__doPostBack\(&#39;([^&]+)&#39;").Groups(1).Value)
+            Assert.EndsWith("/ServiceRequest.aspx", s.Url.AbsolutePath)
+            OpenChange(s, changeId)
+            s.PostBack("Change.aspx", Nothing, "Attributes")
+            s.PostBack("ChangeAttributes.aspx", Nothing, "AddNewSetOfRequestFields")
+            Assert.Equal("R12", Scalar("SELECT AttributeValue FROM Attribute WHERE EAModule = 'Change' AND EAModuleID = @p0 AND Attribute = 'Rack'", changeId))
+            Assert.Equal("1", Scalar("SELECT count(*) FROM Attribute WHERE EAModule = 'Change' AND EAModuleID = @p0 AND Attribute LIKE '%Next Set of Request Fields%'", changeId))
+        Finally
+            WebSession.DbScalar("DELETE FROM Attribute WHERE EAModule = 'Change' AND EAModuleID = @p0", template)
+            WebSession.DbScalar("DELETE FROM Change WHERE ChangeID = @p0", template)
+        End Try
+    End Sub
+
     <Fact> Public Sub FinanceLinesAndImpactedAreasAreSavedAndDeleted()
         Dim s = LoggedIn()
         Dim changeId = NewChange(s, Unique("Costed change"))
