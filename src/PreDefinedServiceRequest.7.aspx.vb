@@ -128,9 +128,9 @@ ErrorHandler:
                     RequestSQL = Session("AttributeSearchCriteria")
                     Session.Remove("AttributeSearchCriteria")
                     ' This filter limits the grid to attributes of the locked change request.
-                    Session.Add("AttributeSearchCriteria", "EAModule = 'Change' AND EAModuleID = " & Session("RecordLockPreDefinedServiceRequestID"))
+                    Session.Add("AttributeSearchCriteria", "EAModule = '" & Replace(Session("RecordLockPreDefinedServiceRequestType"), " Request", "") & "' AND EAModuleID = " & Session("RecordLockPreDefinedServiceRequestID"))
                 Else
-                    RequestSQL = "EAModule = 'Change' AND EAModuleID = " & Session("RecordLockPreDefinedServiceRequestID")
+                    RequestSQL = "EAModule = '" & Replace(Session("RecordLockPreDefinedServiceRequestType"), " Request", "") & "' AND EAModuleID = " & Session("RecordLockPreDefinedServiceRequestID")
                 End If
             End If
         Else
@@ -259,7 +259,7 @@ ErrorHandler:
         If Session("RecordLockPreDefinedServiceRequestType") = "Incident Request" Then
             UpdateCriteria(2) = "EAModule = 'Incident'"
         Else
-            UpdateCriteria(2) = "EAModule = 'Change'"
+            UpdateCriteria(2) = "EAModule = '" & Replace(Session("RecordLockPreDefinedServiceRequestType"), " Request", "") & "'"
         End If
 
         ' The request ID is concatenated without quotes, so the session value must be numeric.
@@ -279,7 +279,7 @@ ErrorHandler:
                 ' other requests.
                 AttributeRS = Reference.EAGet("Attribute", "*", "Attribute = '" & Replace(Trim(Me.RequestField.Text), "'", "''") & "' and EAModule = 'Incident' and EAModuleID = " & Session("RecordLockPreDefinedServiceRequestID"), 9999, "Attribute Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
-                AttributeRS = Reference.EAGet("Attribute", "*", "Attribute = '" & Replace(Trim(Me.RequestField.Text), "'", "''") & "' and EAModule = 'Change' and EAModuleID = " & Session("RecordLockPreDefinedServiceRequestID"), 9999, "Attribute Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                AttributeRS = Reference.EAGet("Attribute", "*", "Attribute = '" & Replace(Trim(Me.RequestField.Text), "'", "''") & "' and EAModule = '" & Replace(Session("RecordLockPreDefinedServiceRequestType"), " Request", "") & "' and EAModuleID = " & Session("RecordLockPreDefinedServiceRequestID"), 9999, "Attribute Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
 
             ATTRIBUTERecordCount = AttributeRS.RecordCount

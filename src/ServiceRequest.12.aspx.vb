@@ -52,10 +52,10 @@ Partial Class ServiceRequest
                     If Not IsNothing(Session("AttributeSearchCriteria")) Then
                         'Remove the AttributeSearchCriteria if it existS (It will exist by default if we change EAModuleID on the DynamicList page)
                         Session.Remove("AttributeSearchCriteria")
-                        Session.Add("AttributeSearchCriteria", "EAModule = 'Change' AND EAModuleID = " & Session("RecordLockServiceRequestID"))
+                        Session.Add("AttributeSearchCriteria", "EAModule = '" & Replace(Session("RecordLockPreDefinedServiceRequestType"), " Request", "") & "' AND EAModuleID = " & Session("RecordLockServiceRequestID"))
                         SQLString = Session("AttributeSearchCriteria")
                     Else
-                        SQLString = "EAModule = 'Change' AND EAModuleID = " & Session("RecordLockServiceRequestID")
+                        SQLString = "EAModule = '" & Replace(Session("RecordLockPreDefinedServiceRequestType"), " Request", "") & "' AND EAModuleID = " & Session("RecordLockServiceRequestID")
                     End If
                 Else
                     SQLString = "1=2"
@@ -71,8 +71,8 @@ Partial Class ServiceRequest
                 SQLString = "EAModule = 'Incident' AND EAModuleID = 0 and AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             Else 'Assume Request is a  Change Request
                 Session.Remove("AttributeSearchCriteria")
-                Session.Add("AttributeSearchCriteria", "EAModule = 'Change' AND EAModuleID = 0 and AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'")
-                SQLString = "EAModule = 'Change' AND EAModuleID = 0 and AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'" 'Showing all ServiceRequestAttributes for IncidentID = 0 (Default New Incident/Change)
+                Session.Add("AttributeSearchCriteria", "EAModule = '" & Replace(Session("RecordLockPreDefinedServiceRequestType"), " Request", "") & "' AND EAModuleID = 0 and AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'")
+                SQLString = "EAModule = '" & Replace(Session("RecordLockPreDefinedServiceRequestType"), " Request", "") & "' AND EAModuleID = 0 and AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'" 'Showing all ServiceRequestAttributes for IncidentID = 0 (Default New Incident/Change)
             End If
         End If
 

@@ -118,7 +118,6 @@ Partial Public Class ServiceRequest
             SaveAttributeButton.Enabled = True
         End If
         FinishRequest.Enabled = True
-        If Session("RecordLockPreDefinedServiceRequestType") = "Requisition Request" Then FinishRequest.Enabled = False
         LoadToolTip()
         If Session("Language") <> "English" Then Translate()
 ErrorHandler:

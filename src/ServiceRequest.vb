@@ -236,7 +236,7 @@ Partial Public Class ServiceRequest
 
 				RS = objBizCommand.EAGet( _
 				"Attribute", _
-				"*", "EAModule = 'Change' AND EAModuleID = 0 and AgentID = '" & Replace(Session("LoginID"), "'", "''") & "' AND (AttributeValue = Null or AttributeValue = '')", _
+				"*", "EAModule = '" & Replace(Session("RecordLockPreDefinedServiceRequestType"), " Request", "") & "' AND EAModuleID = 0 and AgentID = '" & Replace(Session("LoginID"), "'", "''") & "' AND (AttributeValue = Null or AttributeValue = '')", _
 				99999, _
 				"AttributeID", _
 				 Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -936,6 +936,91 @@ Partial Public Class ServiceRequest
 			Replace(Session("LoginID"), "'", "''") & "' and EAModule = 'Change'", _
 			 Session("LoginType"), Session("LoginID"), Session.SessionID)
 
+			objBizCommand = Nothing
+		End If
+
+		If Session("RecordLockPreDefinedServiceRequestType") = "Requisition Request" Then
+			If (CheckPermissions(Replace(Session("LoginID"), "'", "''"), IIf(Trim(IncidentID.Text) = "", "Create", "Modify"), "Requisition") = False) Then
+				ErrorMessage.Text = "<script language=""vbscript"">MsgBox " & " "" " & Application.Item(Session("Language") & " You do not have permission to Create a Requisition Request.") & " """ & ", vbInformation, """ & Session("MsgBoxTitle") & """" & "</" & "script>"
+				Exit Sub
+			End If
+
+			Dim ColumnValues3(255) As Object
+			If Not IsNothing(ContactID.SelectedItem) Then
+				ColumnValues3(0) = "ContactID = '" & Replace(ContactID.SelectedItem.Value, "'", "''") & "'"
+			Else
+				ColumnValues3(0) = "ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'"
+			End If
+			ColumnValues3(1) = "FirstName = '" & Replace(FirstName.Text, "'", "''") & "'"
+			ColumnValues3(2) = "LastName = '" & Replace(LastName.Text, "'", "''") & "'"
+			ColumnValues3(3) = "Address = '" & Replace(Address.Text, "'", "''") & "'"
+			ColumnValues3(4) = "City = '" & Replace(City.Text, "'", "''") & "'"
+			ColumnValues3(5) = "State = '" & Replace(State.SelectedItem.Text, "'", "''") & "'"
+			ColumnValues3(6) = "Zip = '" & Replace(Zip.Text, "'", "''") & "'"
+			If Not IsNothing(Priority.SelectedItem) Then
+				If Trim(Priority.SelectedItem.Text) <> "" Then ColumnValues3(7) = "Priority = " & CLng(Priority.SelectedItem.Value)
+			End If
+			ColumnValues3(8) = "Status = '" & Replace(Status.SelectedItem.Text, "'", "''") & "'"
+			If Not IsNothing(Product.SelectedItem) Then ColumnValues3(11) = "Product = '" & Replace(Trim(Product.SelectedItem.Text), "'", "''") & "'"
+			If Not IsNothing(Version.SelectedItem) Then ColumnValues3(12) = "Version = '" & Replace(Trim(Version.SelectedItem.Text), "'", "''") & "'"
+			If Not IsNothing(Platform.SelectedItem) Then ColumnValues3(13) = "Platform = '" & Replace(Trim(Platform.SelectedItem.Text), "'", "''") & "'"
+			If Not IsNothing(Database.SelectedItem) Then ColumnValues3(14) = "DB = '" & Replace(Trim(Database.SelectedItem.Text), "'", "''") & "'"
+			ColumnValues3(15) = "Summary = '" & Replace(Summary.Text, "'", "''") & "'"
+			ColumnValues3(17) = "ContactPhone = '" & Replace(Phone.Text, "'", "''") & "'"
+			ColumnValues3(18) = "ContactEMail = '" & Replace(EMail.Text, "'", "''") & "'"
+			If Not IsNothing(AssignedTo.SelectedItem) Then ColumnValues3(19) = "AssignedTo = '" & Replace(Trim(AssignedTo.SelectedItem.Text), "'", "''") & "'"
+			If Not IsNothing(AssignedToGroup.SelectedItem) Then ColumnValues3(20) = "AssignedToGroup = '" & Replace(Trim(AssignedToGroup.SelectedItem.Text), "'", "''") & "'"
+			ColumnValues3(21) = "CompanyName = '" & Replace(Trim(CompanyDropDownList.SelectedItem.Text), "'", "''") & "'"
+			ColumnValues3(22) = "Site = '" & Replace(LDAPSite.Text, "'", "''") & "'"
+			ColumnValues3(23) = "Department = '" & Replace(LDAPDepartment.Text, "'", "''") & "'"
+			ColumnValues3(24) = "BusinessUnit = '" & Replace(BusinessUnit.Text, "'", "''") & "'"
+			ColumnValues3(25) = "Organization = '" & Replace(Organization.Text, "'", "''") & "'"
+			TimeString = Year(Now()) & "-" & Month(Now()) _
+			& "-" & Microsoft.VisualBasic.DateAndTime.Day(Now()) & " " _
+			& Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+			ColumnValues3(47) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
+			ColumnValues3(48) = "LastModifiedDate = '" & Trim(TimeString) & "'"
+			LastModifiedDate = Session("LoginID")
+			If Trim(IncidentID.Text) = "" Then
+				ColumnValues3(16) = "StartDate = '" & Trim(TimeString) & "'"
+				ColumnValues3(45) = "CreateDate = '" & Trim(TimeString) & "'"
+				ColumnValues3(46) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
+
+				objBizCommand = CreateObject("EasyAccess.biz")
+				NewRecordID = objBizCommand.EASave( _
+				"Requisition", "RequisitionID", _
+				ColumnValues3, Session("LoginType"), Session("LoginID"), Session.SessionID)
+				objBizCommand = Nothing
+
+				IncidentID.Text = NewRecordID
+				IncidentLabel.Text = Application.Item(Session("Language") & " Request") & " " & NewRecordID
+			Else
+				AttributeID = "RequisitionID = " & CLng(IncidentID.Text)
+				tmpRecordID = IncidentID.Text
+				objBizCommand = CreateObject("EasyAccess.biz")
+				NewRecordID = objBizCommand.EAUpdate( _
+				tmpRecordID, "Requisition", AttributeID, LastModifiedDate, ColumnValues3, Session("LoginType"), Session("LoginID"), Session.SessionID)
+				objBizCommand = Nothing
+			End If
+
+			Dim RecordID As Object = IncidentID.Text
+			CreateDate = Session("LoginID")
+
+			objBizCommand = CreateObject("EasyAccess.biz")
+			objBizCommand.CheckNotificationCriteria( _
+			RecordID, CreateDate, "Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
+			objBizCommand = Nothing
+
+			objBizCommand = CreateObject("EasyAccess.biz")
+			NewRecordID = objBizCommand.checkPreDefinedApprovals( _
+			RecordID, "Requisition", CreateDate, Session("LoginType"), Session("LoginID"), Session.SessionID)
+			objBizCommand = Nothing
+
+			objBizCommand = CreateObject("BizClass.NET")
+			NewRecordID = objBizCommand.EASQL( _
+			"Update Attribute set EAModuleID = " & CLng(RecordID) & " Where EAModuleID = 0 and AgentID = '" & _
+			Replace(Session("LoginID"), "'", "''") & "' and EAModule = 'Requisition'", _
+			 Session("LoginType"), Session("LoginID"), Session.SessionID)
 			objBizCommand = Nothing
 		End If
 

@@ -349,6 +349,24 @@ Public Class ServiceRequestTests
             DropTemplate("Change", template)
         End Try
     End Sub
+    <Fact> Public Sub ARequisitionRequestIsFiledByAContactWithItsCustomFields()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim template = MakeTemplate(Admin(), "Requisition", "Office chair " & tag, "Chair colour", "")
+        Try
+            Assert.Equal(1L, CustomFieldCount("Requisition", template))
+            Dim contact As String = Nothing
+            Dim c = NewContact(contact)
+            Dim html = PickTemplate(c, "Office chair " & tag)
+            Assert.Contains("value=""Chair colour""", html)
+            html = c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "Blue"), "FinishRequest")
+            Assert.Contains("Your Service Request has been submitted", html)
+            Dim requisition = CInt(WebSession.DbScalar("select max(RequisitionID) from Requisition where ContactID = @p0", contact))
+            Assert.Equal("Office chair " & tag, CStr(WebSession.DbScalar("select Summary from Requisition where RequisitionID = @p0", requisition)))
+            Assert.Equal("Blue", CStr(WebSession.DbScalar("select AttributeValue from Attribute where EAModule = 'Requisition' and EAModuleID = @p0 and Attribute = 'Chair colour'", requisition)))
+        Finally
+            DropTemplate("Requisition", template)
+        End Try
+    End Sub
     ' Rules the jobs rest on: a contact sees only his own requests; an approval decision rolls up to the request.
     <Fact> Public Sub AContactSeesOnlyHisOwnRequestsAndTheLastApprovalDecidesTheRequest()
         Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
