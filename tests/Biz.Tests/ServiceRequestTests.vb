@@ -363,6 +363,10 @@ Public Class ServiceRequestTests
             Dim requisition = CInt(WebSession.DbScalar("select max(RequisitionID) from Requisition where ContactID = @p0", contact))
             Assert.Equal("Office chair " & tag, CStr(WebSession.DbScalar("select Summary from Requisition where RequisitionID = @p0", requisition)))
             Assert.Equal("Blue", CStr(WebSession.DbScalar("select AttributeValue from Attribute where EAModule = 'Requisition' and EAModuleID = @p0 and Attribute = 'Chair colour'", requisition)))
+            ' The console lists it among my requests and opens it.
+            html = OpenFromConsole(c, requisition)
+            Assert.EndsWith("/ServiceRequest.aspx", c.Url.AbsolutePath)
+            Assert.Contains("value=""Office chair " & tag & """", html)
         Finally
             DropTemplate("Requisition", template)
         End Try
