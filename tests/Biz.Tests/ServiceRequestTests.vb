@@ -351,18 +351,20 @@ Public Class ServiceRequestTests
     End Sub
     <Fact> Public Sub ARequisitionRequestIsFiledByAContactWithItsCustomFields()
         Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
-        Dim template = MakeTemplate(Admin(), "Requisition", "Office chair " & tag, "Chair colour", "")
+        Dim template = MakeTemplate(Admin(), "Requisition", "Office chair " & tag, "Chair colour", "", "Armrests", "")
         Try
-            Assert.Equal(1L, CustomFieldCount("Requisition", template))
+            Assert.Equal(2L, CustomFieldCount("Requisition", template))
             Dim contact As String = Nothing
             Dim c = NewContact(contact)
             Dim html = PickTemplate(c, "Office chair " & tag)
             Assert.Contains("value=""Chair colour""", html)
-            html = c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "Blue"), "FinishRequest")
+            c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "Blue"), "NextButton")
+            html = c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "Yes"), "FinishRequest")
             Assert.Contains("Your Service Request has been submitted", html)
             Dim requisition = CInt(WebSession.DbScalar("select max(RequisitionID) from Requisition where ContactID = @p0", contact))
             Assert.Equal("Office chair " & tag, CStr(WebSession.DbScalar("select Summary from Requisition where RequisitionID = @p0", requisition)))
             Assert.Equal("Blue", CStr(WebSession.DbScalar("select AttributeValue from Attribute where EAModule = 'Requisition' and EAModuleID = @p0 and Attribute = 'Chair colour'", requisition)))
+            Assert.Equal("Yes", CStr(WebSession.DbScalar("select AttributeValue from Attribute where EAModule = 'Requisition' and EAModuleID = @p0 and Attribute = 'Armrests'", requisition)))
             ' The console lists it among my requests and opens it.
             html = OpenFromConsole(c, requisition)
             Assert.EndsWith("/ServiceRequest.aspx", c.Url.AbsolutePath)
