@@ -158,7 +158,7 @@ Public Class ProjectTests
         Dim change = Db("INSERT INTO Change (Summary, Tier1, Sequence) VALUES ('linked change', @p0, '5') RETURNING ChangeID", name)
         html = s.GetPage("ProjectItems.aspx")
         Assert.Contains(">linked change<", html)
-        s.PostBack("ProjectItems.aspx", F(), Nothing, WebSession.LinkTarget(html, change))
+        s.PostBack("ProjectItems.aspx", F(), Nothing, WebSession.RowLinkTarget(html, ">linked change<"))
         Assert.EndsWith("/Change.aspx", s.Url.AbsolutePath)
     End Sub
 

@@ -114,7 +114,7 @@ Public Class ServiceRequestTests
         Assert.Contains("The IncidentID must be Numeric.", html)
         html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Fields("IncidentID", CStr(-incident)), "QuickSearch")
         Assert.Matches("Displaying 1-\d+ of \d+", html)
-        html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Nothing, Nothing, WebSession.LinkTarget(html, CStr(incident)))
+        html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Nothing, Nothing, WebSession.RowLinkTarget(html, "New laptop " & tag))
         Assert.EndsWith("/PreDefinedServiceRequest.aspx", s.Url.AbsolutePath)
         Assert.Contains("New laptop " & tag, html)
 

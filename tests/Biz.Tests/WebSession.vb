@@ -93,6 +93,12 @@ Public Class WebSession
         Return Regex.Match(html, "__doPostBack\(&#39;([^&]+)&#39;,&#39;&#39;\)""[^>]*>\s*" & Regex.Escape(text) & "\s*<").Groups(1).Value
     End Function
 
+    ''' <summary>The __doPostBack target of the first link in the grid row that shows text.</summary>
+    Public Shared Function RowLinkTarget(html As String, text As String) As String
+        Dim row = Regex.Match(html, "<tr[^>]*>(?:(?!</tr>).)*" & Regex.Escape(text) & "(?:(?!</tr>).)*</tr>", RegexOptions.Singleline).Value
+        Return Regex.Match(row, "__doPostBack\(&#39;([^&]+)&#39;").Groups(1).Value
+    End Function
+
     Public Shared Function Db() As NpgsqlConnection
         Dim c As New NpgsqlConnection(DbConnection)
         c.Open()
