@@ -375,7 +375,7 @@ Public Class PurchaseOrderTests
         AttachmentsJob("ServiceRequestPurchaseOrder.aspx")
     End Sub
 
-    Private Shared ReadOnly MailDir As String = If(Environment.GetEnvironmentVariable("BIZ_MAIL_DIR"), "/work/main/var/mail/new")
+    Private Shared ReadOnly MailDir As String = IO.Path.Combine(If(Environment.GetEnvironmentVariable("BIZ_MAIL"), "/work/main/var/mail"), "new")
 
     ''' <summary>The mail to the supplier of order number that reached the loopback SMTP server, or "".</summary>
     Private Shared Function MailFor(number As String) As String
