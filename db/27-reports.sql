@@ -16,6 +16,3 @@ INSERT INTO ReportSettings (ReportSettingsID, ReportServerName, ReportDBLoginID,
 VALUES (1, '127.0.0.1', 'biz', '', 'biz', 'Reports')
 ON CONFLICT DO NOTHING;
 
--- The filter lists ReportSelection fills read these columns.
-ALTER TABLE Asset ADD COLUMN IF NOT EXISTS Location varchar(255);
-ALTER TABLE Project ADD COLUMN IF NOT EXISTS Owner varchar(100);
