@@ -290,6 +290,28 @@ Public Class ContactTests
         TabsAddAndDelete(b, "Contact.aspx", "Contact", CInt(id), "SaveAttribute", u)
     End Sub
 
+    ' Job (issue 25): a signed-in contact lists their own open incidents, then only the open priority 1 ones, from their
+    ' profile page's two links (ContactSearch.aspx), and opens one as a request.
+    <Fact> Public Sub ContactListsOwnOpenAndPriority1IncidentsAndOpensOne()
+        Dim u = Unique()
+        Db("insert into Contact (ContactID, ContactPassword, FirstName, LastName) values (@p0, 'pw', 'Ann', @p1) returning 1", "c" & u, "L" & u)
+        For Each row In {({"open", "Open", "3"}), ({"urgent", "Open", "1"}), ({"closed", "Closed", "1"})}
+            Db("insert into Incident (Summary, Status, Priority, ContactID) values (@p0, @p1, @p2, @p3) returning 1", row(0) & " " & u, row(1), CInt(row(2)), "c" & u)
+        Next
+        Dim c As New OrgBrowser()
+        c.Login("c" & u, "pw")
+        c.GetPage("ChangeContactProfile.aspx")
+        Dim html = c.Post("ChangeContactProfile.aspx", target:="LinkButton2")
+        Assert.Equal("/ContactSearch.aspx", c.Url.AbsolutePath)
+        Assert.Contains("open " & u, html) : Assert.Contains("urgent " & u, html) : Assert.DoesNotContain("closed " & u, html)
+        c.GetPage("ChangeContactProfile.aspx")
+        html = c.Post("ChangeContactProfile.aspx", target:="LinkButton1")
+        Assert.Contains("urgent " & u, html) : Assert.DoesNotContain("open " & u, html) : Assert.DoesNotContain("closed " & u, html)
+        c.GridClick("ContactSearch.aspx")
+        Assert.Equal("/ServiceRequest.aspx", c.Url.AbsolutePath)
+        Assert.Equal("urgent " & u, c.Field("ServiceRequest.aspx", "Summary"))
+    End Sub
+
     ' Job: a contact is e-mailed with an attachment from its incident: the mail reaches the loopback
     ' SMTP server and a work-log entry is written. The way in is the Incident page (issue 6).
     <Fact> Public Sub ContactIsEMailedWithAnAttachment()

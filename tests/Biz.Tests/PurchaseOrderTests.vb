@@ -456,6 +456,16 @@ Public Class PurchaseOrderTests
         PreviewPrintMailJob("ServiceRequestPurchaseOrder.aspx")
     End Sub
 
+    ' Job (issue 25): the Preview button of the service-request order's line items shows that order.
+    <Fact> Public Sub Job25_ServiceRequestOrderPreviewShowsTheOpenOrder()
+        Dim s = Login()
+        Dim id = CreateOrder(s, "PO-V" & Stamp(), "ServiceRequestPurchaseOrder.aspx")
+        s.GetPage("ServiceRequestPurchaseOrderLineItems.aspx")
+        Dim html = s.PostBack("ServiceRequestPurchaseOrderLineItems.aspx", Nothing, "PreviewPurchaseOrderButton")
+        Assert.EndsWith("/ServiceRequestPurchaseOrderPreview.aspx", s.Url.AbsolutePath)
+        Assert.Contains("<td>ReportPurchaseOrderID</td><td>" & id & "</td>", html)
+    End Sub
+
     ' ---- Rules the jobs rest on ----
 
     <Fact> Public Sub Rule_OrderNeedsANumberAndAWholeRequisitionID()
