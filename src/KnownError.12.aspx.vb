@@ -110,7 +110,8 @@ ErrorHandler:
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
 
-        If CreateKB.Text <> "Create Knowledge" Then
+        ' Compared in the session language: Translate sets the caption from the same key.
+        If CreateKB.Text <> Application.Item(Session("Language") & " Create Knowledge") Then
             SaveDirtyData()
             Dim objBiz As New bizClass
             objBiz.ClearKnowledgebaseDirtyData()

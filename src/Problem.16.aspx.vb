@@ -16,7 +16,8 @@ Partial Public Class Problem
         Dim objData2() As Object
         Dim objBiz As bizClass
 
-        If CreateKB.Text = "Create Knowledge" Then
+        ' The caption is the translated one (Translate sets it), so it is compared in the session language.
+        If CreateKB.Text = Application.Item(Session("Language") & " Create Knowledge") Then
 
             If Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Create", "Incident") Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox " & """" & Application.Item(Session("Language") & " You do not have permission to create a Knowledgebase Entry.") & """" & ", vbInformation, " & """" & Session("MsgBoxTitle") & """" & "</script>"

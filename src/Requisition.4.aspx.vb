@@ -952,7 +952,8 @@ Partial Public Class Requisition
             SaveIncident.Text = Application.Item(Session("Language") & " Modify")
             DeleteRequisition.Enabled = True
             PrintRequisition.Enabled = True
-            If CreateKB.Text = "Create Knowledge" Then
+            ' Compared in the session language: Translate sets the caption from the same key.
+            If CreateKB.Text = Application.Item(Session("Language") & " Create Knowledge") Then
                 CreateKB.Enabled = True
             End If
             objBizLogicVB = CreateObject("BizClass.NET")
