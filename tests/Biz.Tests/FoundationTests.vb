@@ -102,4 +102,19 @@ Public Class FoundationTests
         Assert.EndsWith("/Login.aspx", s.Url.AbsolutePath)
         WebSession.DbScalar("delete from Agents where AgentID = 'newagent1'")
     End Sub
+
+    <Fact> Public Sub AnAgentSwitchesToFrenchAndBack()
+        WebSession.DbScalar("delete from Agents where AgentID = 'french1'")
+        SaveAgent(Admin(), "french1", "555-0505")
+        Dim s As New WebSession()
+        s.Login("french1", "pw-french1")
+        Dim html = s.PostBack("AgentConsole.aspx", Fields("Language", "Français"), Nothing, "Language$1")
+        Assert.Contains("Démarrer un nouvel incident", html)
+        ' The new agent may not read incidents: the search page says so in French.
+        Assert.Contains("Vous n'avez pas l'autorisation de lire les informations sur les incidents.", s.GetPage("Search.aspx"))
+        html = s.PostBack("AgentConsole.aspx", Fields("Language", "English"), Nothing, "Language$0")
+        Assert.Contains("Start New Incident", html)
+        Assert.DoesNotContain("Démarrer un nouvel incident", html)
+        WebSession.DbScalar("delete from Agents where AgentID = 'french1'")
+    End Sub
 End Class
