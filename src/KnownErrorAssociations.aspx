@@ -30,7 +30,7 @@
     <div><asp:Label ID="AssetIDLabel" runat="server" Text="Asset ID" /></div>
     <div><asp:Label ID="AssociationSummaryLabel" runat="server" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="5" DataKeyField="C3" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
-    <div><asp:DataGrid ID="Datagrid2" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" OnItemCommand="Datagrid2_Click"></asp:DataGrid></div>
+    <div><asp:DataGrid ID="Datagrid2" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="PageLabel2" runat="server" /></div>

@@ -158,15 +158,14 @@ Public Class ChangeTests
     End Sub
 
     ''' <summary>
-    ''' Association add (search the Change module, pick the result; the missing-ID mistake first),
+    ''' Association add (search the Change module, pick the result, which fills the record's own ID),
     ''' open (the linked change) and delete on an associations page; page is where to come back to.
     ''' </summary>
     Private Shared Sub AssociationRoundTrip(s As WebSession, page As String, ownId As Integer, linkedChange As Integer, back As Func(Of String))
         s.PostBack(page, Fields("EAModule", "Change"), eventTarget:="EAModule")
         Dim found = s.PostBack(page, Fields("EAModule", "Change", "SearchCriteria", "ChangeID = " & linkedChange), "Search")
-        s.PostBack(page, Nothing, eventTarget:=LinkTarget(found, CStr(linkedChange)))
-        Assert.Contains("Please enter the Associated", Message(s.PostBack(page, Fields("Status", "Valid", "AssociationType", "Related To"), "AddAssociation")))
-        Dim listed = s.PostBack(page, Fields("Status", "Valid", "AssociationType", "Related To", "AssociatedID", CStr(ownId), "Description", "Same mail cluster"), "AddAssociation")
+        Assert.Equal(CStr(ownId), Field(s.PostBack(page, Nothing, eventTarget:=LinkTarget(found, CStr(linkedChange))), "AssociatedID"))
+        Dim listed = s.PostBack(page, Fields("Status", "Valid", "AssociationType", "Related To", "Description", "Same mail cluster"), "AddAssociation")
         Dim owner = page.Replace("Associations.aspx", "")
         Dim id = Scalar("SELECT AssociationID FROM Association WHERE EAModule = @p0 AND EAModuleID = @p1 AND AssociatedEAModule = 'Change' AND AssociatedEAModuleID = @p2", owner, ownId, linkedChange)
         Assert.NotEqual("", id)

@@ -220,6 +220,24 @@ Public Class ProblemTests
     End Sub
 
 
+    ''' <summary>A pick in the tab's own search fills the record's ID and the picked one's, and Add saves with no typing (issue 26).</summary>
+    <Theory>
+    <InlineData("Problem")>
+    <InlineData("KnownError")>
+    Public Sub Rule_AssociationSearchPickFillsTheIDs(record As String)
+        Dim s = Login()
+        Dim other = CreateProblem(s, "Picked " & Stamp())
+        Dim id = If(record = "Problem", CreateProblem(s, "Picking " & Stamp()), CreateKnownError(s, "Picking " & Stamp()))
+        Dim page = record & "Associations.aspx"
+        s.GetPage(page)
+        s.PostBack(page, F("EAModule", "Problem"), Nothing, "EAModule")
+        Dim html = s.PostBack(page, F("EAModule", "Problem", "SearchCriteria", "ProblemID = " & other), "Search")
+        html = s.PostBack(page, Nothing, Nothing, WebSession.LinkTarget(html, CStr(other)))
+        Assert.Equal(CStr(id), WebSession.FormValues(html)("AssociatedID"))
+        s.PostBack(page, F("AssociationType", "Related To", "Status", "Valid"), "AddAssociation")
+        Assert.Equal("1", Db("SELECT count(*) FROM Association WHERE EAModule = @p0 AND EAModuleID = @p1 AND AssociatedEAModuleID = @p2", record, id, other))
+    End Sub
+
     <Theory>
     <InlineData("Problem")>
     <InlineData("KnownError")>

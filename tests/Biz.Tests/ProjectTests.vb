@@ -301,10 +301,9 @@ Public Class ProjectTests
         s.GetPage(page)
         s.PostBack(page, F("EAModule", "Change"), Nothing, "EAModule")
         Dim found = s.PostBack(page, F("EAModule", "Change", "SearchCriteria", "ChangeID = " & change), "Search")
-        s.PostBack(page, F(), Nothing, WebSession.LinkTarget(found, CStr(change)))
-        ' The harmless mistake: the project's own ID left out.
-        Assert.Contains("Please enter the Associated ProjectID", Message(s.PostBack(page, F("Status", "Valid", "AssociationType", "Related To"), "AddAssociation")))
-        Dim listed = s.PostBack(page, F("Status", "Valid", "AssociationType", "Related To", "AssociatedID", CStr(id), "Description", "needs this change"), "AddAssociation")
+        ' The pick fills the project's own ID.
+        Assert.Equal(CStr(id), WebSession.FormValues(s.PostBack(page, F(), Nothing, WebSession.LinkTarget(found, CStr(change))))("AssociatedID"))
+        Dim listed = s.PostBack(page, F("Status", "Valid", "AssociationType", "Related To", "Description", "needs this change"), "AddAssociation")
         Dim assoc = Db("SELECT AssociationID FROM Association WHERE EAModule = 'Project' AND EAModuleID = @p0 AND AssociatedEAModule = 'Change' AND AssociatedEAModuleID = @p1", id, change)
         Assert.NotEqual("", assoc)
         ' Opened: the linked change comes up.
