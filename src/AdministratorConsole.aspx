@@ -14,7 +14,7 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><asp:Label ID="Label1" runat="server" Text="Administrator Console" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" />
       <asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>

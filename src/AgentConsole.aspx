@@ -15,7 +15,7 @@
   <form id="Form1" method="post" runat="server">
     <div><asp:Label ID="Label1" runat="server" Text="Agent Console" /></div>
     <div><asp:Label ID="Timelabel" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" />
       <asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" />
       <asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" />

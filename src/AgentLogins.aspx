@@ -26,7 +26,7 @@
     <div><asp:Button ID="SystemMessages" runat="server" Text="SystemMessages" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
     <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><span class="cap">dbid</span> <asp:TextBox ID="dbid" runat="server" /></div>
   </form>

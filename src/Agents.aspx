@@ -15,7 +15,7 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><asp:Label ID="Label2" runat="server" Text="Agents" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" />
       <asp:LinkButton ID="AdministratorConsole" runat="server" Text="Administrator Console" />
       <asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" />

@@ -51,7 +51,7 @@
     <div><asp:LinkButton ID="ManagementConsole" runat="server" Text="ManagementConsole" /></div>
     <div><asp:LinkButton ID="AlternateConsole" runat="server" Text="AlternateConsole" /></div>
     <div><asp:LinkButton ID="Linkbutton6" runat="server" Text="Linkbutton6" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="Linkbutton7" runat="server" Text="Linkbutton7" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><rsweb:ReportViewer ID="ReportViewer1" runat="server" /></div>

@@ -32,7 +32,7 @@
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="SaveToDisk" runat="server" Text="Save To Disk" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
     <div><asp:Button ID="Licenses" runat="server" Text="Licenses" /></div>

@@ -28,7 +28,7 @@
     <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="Create New Asset" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
     <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
     <div><asp:Button ID="Licenses" runat="server" Text="Licenses" /></div>
     <div><asp:Button ID="ShowAuditEntries" runat="server" Text="Show Audit Entries" /></div>

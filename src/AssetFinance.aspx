@@ -81,7 +81,7 @@
     <div><asp:Label ID="SumLabel" runat="server" /></div>
     <div><asp:Button ID="Schedule" runat="server" Text="Schedule" /></div>
     <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Button ID="Licenses" runat="server" Text="Licenses" /></div>

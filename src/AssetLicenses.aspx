@@ -35,7 +35,7 @@
     <div><asp:Button ID="Schedule" runat="server" Text="Schedule" /></div>
     <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
     <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="ShowSoftware" runat="server" Text="Show Software" /></div>
     <div><asp:Button ID="ShowComponents" runat="server" Text="Show Components" /></div>
     <div><asp:Button ID="ShowAvailableLicenses" runat="server" Text="Show Available Licenses" /></div>

@@ -98,7 +98,7 @@
     <div><asp:TextBox ID="ActualDuration" runat="server" /></div>
     <div><span class="cap">ScheduleSite</span> <asp:DropDownList ID="ScheduleSite" runat="server" AutoPostBack="True" /></div>
     <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
     <div><asp:Button ID="Licenses" runat="server" Text="Licenses" /></div>
   </form>

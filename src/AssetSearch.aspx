@@ -38,7 +38,7 @@
     <div><asp:Label ID="OwnerLabel" runat="server" /></div>
     <div><asp:Label ID="AssetIDLabel" runat="server" /></div>
     <div><asp:Label ID="StatusLabel2" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="SaveCriteria" runat="server" Text="Save Criteria" /></div>
     <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="Delete" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>

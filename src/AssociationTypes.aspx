@@ -39,7 +39,7 @@
     <div><asp:Button ID="AssociationsTypeButton" runat="server" Text="AssociationsTypeButton" /></div>
     <div><asp:Button ID="StatusButton" runat="server" Text="StatusButton" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>
 </body>

@@ -34,7 +34,7 @@
     <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
     <div><asp:Button ID="ImpactedAreas" runat="server" Text="ImpactedAreas" /></div>
     <div><asp:Button ID="Resolution" runat="server" Text="Resolution" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
     <div><asp:Button ID="Approvals" runat="server" Text="Approvals" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>

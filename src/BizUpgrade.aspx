@@ -6,7 +6,7 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Panel ID="Panel6" runat="server"></asp:Panel></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:Label ID="AboutLabel" runat="server" Text="About" /></div>

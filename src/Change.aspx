@@ -166,7 +166,7 @@
     <div><asp:DropDownList ID="Organization" runat="server" AutoPostBack="True" /></div>
     <div><asp:DropDownList ID="Department" runat="server" AutoPostBack="True" /></div>
     <div><asp:DropDownList ID="Type" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
   </form>
 </body>
 </html>

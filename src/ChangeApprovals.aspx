@@ -71,7 +71,7 @@
     <div><asp:Label ID="ApprovalPhaseLabel" runat="server" Text="Approval Phase" /></div>
     <div><asp:DropDownList ID="Sequence" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" Text="Decision Information" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="ApprovalID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Request Fields" /></div>

@@ -29,7 +29,7 @@
     <div><asp:LinkButton ID="ChangeConsole" runat="server" Text="Change Console" /></div>
     <div><asp:LinkButton ID="CreateNewTask" runat="server" Text="New Task Request" /></div>
     <div><asp:LinkButton ID="CreateNewChange" runat="server" Text="New Change Request" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Request Fields" /></div>
   </form>

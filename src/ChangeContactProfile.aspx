@@ -57,7 +57,7 @@
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><asp:Label ID="LastNameLabel" runat="server" /></div>
     <div><asp:Label ID="RoleLabel" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>
 </body>

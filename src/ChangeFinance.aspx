@@ -83,7 +83,7 @@
     <div><asp:LinkButton ID="ChangeConsole" runat="server" Text="Change Console" /></div>
     <div><asp:LinkButton ID="CreateNewTask" runat="server" Text="Create Task" /></div>
     <div><asp:LinkButton ID="CreatetNewChangeRequest" runat="server" Text="New Change Request" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Request Fields" /></div>

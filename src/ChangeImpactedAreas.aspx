@@ -62,7 +62,7 @@
     <div><asp:LinkButton ID="NewChangeRequest" runat="server" Text="NewChangeRequest" /></div>
     <div><asp:LinkButton ID="MyChangeRequests" runat="server" Text="MyChangeRequests" /></div>
     <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
   </form>

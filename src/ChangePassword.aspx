@@ -6,7 +6,7 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><asp:TextBox ID="OldPassword" runat="server" /></div>
     <div><asp:Label ID="OldPasswordLabel" runat="server" /></div>

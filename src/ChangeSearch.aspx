@@ -41,7 +41,7 @@
     <div><asp:Label ID="Assignmentlabel" runat="server" Text="Assignment" /></div>
     <div><asp:LinkButton ID="ChangeConsole" runat="server" Text="Change Console" /></div>
     <div><asp:LinkButton ID="StartNewChange" runat="server" Text="New Change Request" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
     <div><asp:Label ID="ChangeIDLabel" runat="server" Text="ChangeID" /></div>
     <div><asp:Button ID="ChangeIDLookup" runat="server" Text="ChangeIDLookup" /></div>

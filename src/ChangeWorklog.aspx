@@ -57,7 +57,7 @@
     <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
     <div><asp:TextBox ID="CreateDate" runat="server" /></div>
     <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Request Fields" /></div>
   </form>

@@ -36,7 +36,7 @@
     <div><asp:Label ID="ComponentsLabel" runat="server" /></div>
     <div><asp:Button ID="ComponentButton" runat="server" Text="Component Button" /></div>
     <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="SavePreDefined" runat="server" Text="Save Pre Defined" /></div>
     <div><asp:LinkButton ID="SelectPreDefined" runat="server" Text="Select Pre Defined" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>

@@ -34,7 +34,7 @@
     <div><asp:Button ID="RemoveAsset" runat="server" Text="Remove Asset" /></div>
     <div><asp:Button ID="AddAsset" runat="server" Text="Add Asset" /></div>
     <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
     <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
   </form>

@@ -54,7 +54,7 @@
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
     <div><asp:Label ID="ComponentAttributesLabel" runat="server" /></div>
     <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
   </form>
 </body>

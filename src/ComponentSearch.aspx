@@ -62,7 +62,7 @@
     <div><asp:Label ID="AvailabilityDateLabel" runat="server" /></div>
     <div><asp:TextBox ID="AvailabilityDate" runat="server" /></div>
     <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:DropDownList ID="Supplier" runat="server" /></div>
     <div><span class="cap">PreSavedCriteria</span> <asp:DropDownList ID="PreSavedCriteria" runat="server" /></div>
     <div><asp:Label ID="SelectCriteriaLabel" runat="server" Text="Select Criteria" /></div>

@@ -14,7 +14,7 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><asp:Label ID="Label1" runat="server" Text="Main Console" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <h3>Modules</h3>
     <div><asp:ImageButton ID="ImageButton4" runat="server" AlternateText="Incident Management" />
       <asp:Button ID="HelpDesk" runat="server" Text="Incident Management" /></div>

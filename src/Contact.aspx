@@ -135,7 +135,7 @@
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:Button ID="ClearAttribute" runat="server" Text="ClearAttribute" /></div>
     <div><asp:LinkButton ID="ContactConsole" runat="server" Text="ContactConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="ContactInfoViaLDAP" runat="server" Text="ContactInfoViaLDAP" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>

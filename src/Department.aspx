@@ -76,7 +76,7 @@
     <div><asp:Button ID="ClearAttribute" runat="server" Text="ClearAttribute" /></div>
     <div><asp:Label ID="ValueLabel1" runat="server" /></div>
     <div><asp:LinkButton ID="ContactConsole" runat="server" Text="ContactConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Panel ID="Panel1" runat="server"></asp:Panel></div>
     <div><asp:Label ID="StatusLabel" runat="server" /></div>

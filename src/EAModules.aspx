@@ -40,7 +40,7 @@
     <div><span class="cap">ModuleName</span> <asp:TextBox ID="ModuleName" runat="server" /></div>
     <div><span class="cap">Description</span> <asp:TextBox ID="Description" runat="server" /></div>
     <div><span class="cap">RecordLocking</span> <asp:DropDownList ID="RecordLocking" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:TextBox ID="EAModuleIDColumn" runat="server" /></div>
     <div><asp:Label ID="EAModuleIDColumnLabel" runat="server" Text="EA Module ID Column" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>

@@ -32,7 +32,7 @@
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
     <div><asp:Label ID="EMailContactLabel" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:DataGrid ID="Datagrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="AttachmentID" OnSortCommand="SortResults" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><span class="cap">FileInput</span> <input type="file" id="FileInput" runat="server" /></div>

@@ -6,7 +6,7 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
     <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>

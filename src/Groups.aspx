@@ -80,7 +80,7 @@
     <div><asp:TextBox ID="LastModifiedDate" runat="server" /></div>
     <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /></div>
     <div><asp:TextBox ID="LastModifiedBy" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>

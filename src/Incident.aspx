@@ -153,7 +153,7 @@
     <div><span class="cap">CreateDate</span> <asp:TextBox ID="CreateDate" runat="server" /></div>
     <div><asp:TextBox ID="StartDate" runat="server" /></div>
     <div><asp:Label ID="StartDateLabel2" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Label ID="ResolutionDateLabel" runat="server" /></div>
     <div><asp:TextBox ID="ResolutionDate" runat="server" /></div>
     <div><asp:LinkButton ID="ContactInfoViaLDAP" runat="server" Text="ContactInfoViaLDAP" /></div>

@@ -60,7 +60,7 @@
     <div><asp:Label ID="ApprovalPhaseLabel" runat="server" Text="Approval Phase" /></div>
     <div><asp:DropDownList ID="Sequence" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="10" DataKeyField="ApprovalID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Button ID="Resolution" runat="server" Text="Resolution" /></div>
     <div><asp:Button ID="ImpactedAreas" runat="server" Text="ImpactedAreas" /></div>

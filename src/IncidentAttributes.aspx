@@ -45,7 +45,7 @@
     <div><asp:Label ID="SelectPreDefinedAttributeLabel" runat="server" /></div>
     <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="CreateNewComponent" /></div>
     <div><asp:LinkButton ID="AssetConsole" runat="server" Text="AssetConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
     <div><asp:Button ID="Incident" runat="server" Text="Incident" /></div>
     <div><asp:Button ID="Worklogs" runat="server" Text="Worklogs" /></div>

@@ -63,7 +63,7 @@
     <div><asp:Button ID="IncidentButton" runat="server" Text="IncidentButton" /></div>
     <div><asp:LinkButton ID="MyOpenIncidents" runat="server" Text="MyOpenIncidents" /></div>
     <div><asp:LinkButton ID="NewIncidentRequests" runat="server" Text="NewIncidentRequests" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
     <div><asp:Button ID="Approvals" runat="server" Text="Approvals" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>

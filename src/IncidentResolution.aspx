@@ -65,7 +65,7 @@
     <div><asp:Button ID="Incident" runat="server" Text="Incident" /></div>
     <div><asp:LinkButton ID="Priority1Incidents" runat="server" Text="Priority1Incidents" /></div>
     <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
     <div><asp:Button ID="Approvals" runat="server" Text="Approvals" /></div>
     <div><asp:Button ID="SaveAndResolveIncident" runat="server" Text="SaveAndResolveIncident" /></div>

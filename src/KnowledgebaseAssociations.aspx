@@ -68,7 +68,7 @@
     <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
     <div><asp:Button ID="IncidentSearch" runat="server" Text="IncidentSearch" /></div>
     <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>
 </body>

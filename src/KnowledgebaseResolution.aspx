@@ -29,7 +29,7 @@
     <div><asp:LinkButton ID="GoBack" runat="server" Text="GoBack" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Button ID="KnowledgebaseButton" runat="server" Text="KnowledgebaseButton" /></div>
   </form>

@@ -101,7 +101,7 @@
     <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
     <div><asp:Label ID="ManagerLabel" runat="server" /></div>
     <div><asp:DropDownList ID="Manager" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Literal ID="Literal1" runat="server" /></div>
     <div><asp:Label ID="ClassificationLabel" runat="server" /></div>
     <div><asp:Label ID="AssignedDateLabel" runat="server" /></div>

@@ -69,7 +69,7 @@
     <div><asp:Button ID="KnownErrorButton" runat="server" Text="KnownErrorButton" /></div>
     <div><asp:LinkButton ID="MyKnownErrors" runat="server" Text="MyKnownErrors" /></div>
     <div><asp:LinkButton ID="NewKnownError" runat="server" Text="NewKnownError" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>
 </body>

@@ -63,7 +63,7 @@
     <div><asp:LinkButton ID="MyKnownErrorRequests" runat="server" Text="MyKnownErrorRequests" /></div>
     <div><asp:LinkButton ID="NewKnownErrorRequest" runat="server" Text="NewKnownErrorRequest" /></div>
     <div><span class="cap">KnownErrorDuration</span> <asp:TextBox ID="KnownErrorDuration" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:TextBox ID="ResolutionDate" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>

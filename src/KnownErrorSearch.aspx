@@ -57,7 +57,7 @@
     <div><asp:TextBox ID="KnownErrorID" runat="server" /></div>
     <div><span class="cap">CompanyDropDown</span> <asp:DropDownList ID="CompanyDropDown" runat="server" /></div>
     <div><asp:DropDownList ID="Impact" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:DropDownList ID="AssignedTo" runat="server" /></div>
     <div><asp:DropDownList ID="Priority" runat="server" /></div>
     <div><asp:TextBox ID="Status" runat="server" /></div>

@@ -54,7 +54,7 @@
     <div><asp:Button ID="KnownErrorButton" runat="server" Text="KnownErrorButton" /></div>
     <div><asp:LinkButton ID="MyKnownErrorRequests" runat="server" Text="MyKnownErrorRequests" /></div>
     <div><asp:LinkButton ID="NewKnownErrorRequest" runat="server" Text="NewKnownErrorRequest" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>
 </body>

@@ -80,7 +80,7 @@
     <div><span class="cap">DataSources</span> <asp:DropDownList ID="DataSources" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:Button ID="SaveAgent" runat="server" Text="SaveAgent" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="SelectContactForChange" runat="server" Text="SelectContactForChange" /></div>
     <div><asp:Button ID="SelectContactForTask" runat="server" Text="SelectContactForTask" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>

@@ -39,7 +39,7 @@
     <div><span class="cap">LicenseCount</span> <asp:TextBox ID="LicenseCount" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><span class="cap">dbid</span> <asp:TextBox ID="dbid" runat="server" /></div>
   </form>

@@ -7,7 +7,7 @@
 <div>Login ID <asp:TextBox ID="LoginID" runat="server" /></div>
 <div>Password <asp:TextBox ID="Password" TextMode="Password" runat="server" /></div>
 <div><asp:Button ID="LoginButton" Text="Login" runat="server" /></div>
-<asp:Literal ID="ErrorMessage" runat="server" />
+<asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" />
 </form>
 </body>
 </html>

@@ -43,7 +43,7 @@
     <div><asp:Label ID="Label9" runat="server" /></div>
     <div><asp:Button ID="TimeTracking" runat="server" Text="TimeTracking" /></div>
     <div><asp:LinkButton ID="Monitoring" runat="server" Text="Monitoring" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
     <div><asp:LinkButton ID="Linkbutton3" runat="server" Text="Linkbutton3" /></div>
     <div><asp:LinkButton ID="AlternateConsole" runat="server" Text="AlternateConsole" /></div>

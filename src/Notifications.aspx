@@ -52,7 +52,7 @@
     <div><asp:Label ID="Label2" runat="server" /></div>
     <div><asp:Button ID="AddKeyword" runat="server" Text="AddKeyword" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:TextBox ID="NotificationCriteria" runat="server" /></div>
     <div><span class="cap">FreeTextBox1</span> <FTB:FreeTextBox ID="FreeTextBox1" runat="server" /></div>

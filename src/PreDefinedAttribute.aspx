@@ -23,7 +23,7 @@
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="Administrator Console" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><span class="cap">DBID</span> <asp:TextBox ID="DBID" runat="server" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>

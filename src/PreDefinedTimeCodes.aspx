@@ -51,7 +51,7 @@
     <div><asp:Button ID="Tier3Button" runat="server" Text="Tier3Button" /></div>
     <div><asp:Button ID="Tier4Button" runat="server" Text="Tier4Button" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="TimeCodeID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
   </form>

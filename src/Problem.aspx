@@ -155,7 +155,7 @@
     <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /></div>
     <div><asp:TextBox ID="AssignedDate" runat="server" /></div>
     <div><asp:Button ID="StartNewProblem" runat="server" Text="StartNewProblem" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Label ID="VendorInformationLabel1" runat="server" /></div>
     <div><asp:Label ID="ContactVendorLabel" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>

@@ -31,7 +31,7 @@
     <div><asp:Button ID="Resolution" runat="server" Text="Resolution" /></div>
     <div><asp:LinkButton ID="CreateNewProblem" runat="server" Text="CreateNewProblem" /></div>
     <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="SaveToDisk" runat="server" Text="SaveToDisk" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>

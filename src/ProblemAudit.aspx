@@ -28,7 +28,7 @@
     <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
     <div><asp:LinkButton ID="CreateNewIncident" runat="server" Text="CreateNewIncident" /></div>
     <div><asp:LinkButton ID="CreateNewProblem" runat="server" Text="CreateNewProblem" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>
 </body>

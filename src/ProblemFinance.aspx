@@ -82,7 +82,7 @@
     <div><asp:Button ID="Resolution" runat="server" Text="Resolution" /></div>
     <div><asp:Label ID="ProblemFinanceLabel" runat="server" /></div>
     <div><asp:LinkButton ID="CreateNewProblemRequest" runat="server" Text="CreateNewProblemRequest" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
   </form>

@@ -60,7 +60,7 @@
     <div><asp:LinkButton ID="NewProblemRequests" runat="server" Text="NewProblemRequests" /></div>
     <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:DropDownList ID="Company" runat="server" AutoPostBack="True" /></div>
     <div><span class="cap">ImpactedAreaSite</span> <asp:DropDownList ID="ImpactedAreaSite" runat="server" AutoPostBack="True" /></div>
     <div><asp:DropDownList ID="BusinessUnit" runat="server" AutoPostBack="True" /></div>

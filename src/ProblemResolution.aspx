@@ -66,7 +66,7 @@
     <div><span class="cap">ResolutionDescription</span> <asp:TextBox ID="ResolutionDescription" runat="server" /></div>
     <div><asp:Button ID="AddResolution" runat="server" Text="AddResolution" /></div>
     <div><asp:TextBox ID="DBID" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>
 </body>

@@ -69,7 +69,7 @@
     <div><asp:DropDownList ID="Urgency" runat="server" /></div>
     <div><asp:LinkButton ID="StartNewProblem" runat="server" Text="StartNewProblem" /></div>
     <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
   </form>

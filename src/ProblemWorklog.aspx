@@ -56,7 +56,7 @@
     <div><asp:LinkButton ID="MyOpenIncidents" runat="server" Text="MyOpenIncidents" /></div>
     <div><asp:LinkButton ID="MyProblemRequests" runat="server" Text="MyProblemRequests" /></div>
     <div><asp:LinkButton ID="NewProblemRequest" runat="server" Text="NewProblemRequest" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>
 </body>

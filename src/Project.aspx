@@ -45,7 +45,7 @@
     <div><span class="cap">ProjectType</span> <asp:DropDownList ID="ProjectType" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:Button ID="ViewDepartment" runat="server" Text="ViewDepartment" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Label ID="Label4" runat="server" /></div>
     <div><asp:TextBox ID="Tier1" runat="server" /></div>

@@ -68,7 +68,7 @@
     <div><asp:Panel ID="Panel5" runat="server"></asp:Panel></div>
     <div><asp:Panel ID="Panel6" runat="server"></asp:Panel></div>
     <div><asp:Label ID="Label14" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Label ID="DependencyLabel" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>

@@ -115,7 +115,7 @@
     <div><asp:Button ID="Dependencies" runat="server" Text="Dependencies" /></div>
     <div><asp:Label ID="SelectResourceLabel" runat="server" /></div>
     <div><asp:Label ID="ItemResourceLabel" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>
 </body>

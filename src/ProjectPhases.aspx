@@ -80,7 +80,7 @@
     <div><asp:Label ID="DBIDLabel" runat="server" /></div>
     <div><asp:LinkButton ID="ProjectConsole" runat="server" Text="ProjectConsole" /></div>
     <div><asp:Button ID="Dependencies" runat="server" Text="Dependencies" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><span class="cap">Status</span> <asp:DropDownList ID="Status" runat="server" /></div>
     <div><asp:Label ID="Label23" runat="server" /></div>

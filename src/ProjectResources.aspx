@@ -97,7 +97,7 @@
     <div><asp:Button ID="Worklog" runat="server" Text="Worklog" /></div>
     <div><asp:LinkButton ID="ProjectConsole" runat="server" Text="ProjectConsole" /></div>
     <div><asp:Button ID="Dependencies" runat="server" Text="Dependencies" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>
 </body>

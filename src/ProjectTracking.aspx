@@ -88,7 +88,7 @@
     <div><asp:Label ID="Label29" runat="server" /></div>
     <div><asp:LinkButton ID="ProjectConsole" runat="server" Text="ProjectConsole" /></div>
     <div><asp:Button ID="Dependencies" runat="server" Text="Dependencies" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:Label ID="Label7" runat="server" /></div>

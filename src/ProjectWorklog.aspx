@@ -65,7 +65,7 @@
     <div><span class="cap">Rate</span> <asp:DropDownList ID="Rate" runat="server" /></div>
     <div><asp:LinkButton ID="ProjectConsole" runat="server" Text="ProjectConsole" /></div>
     <div><asp:Button ID="Dependencies" runat="server" Text="Dependencies" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>
 </body>

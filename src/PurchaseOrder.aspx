@@ -93,7 +93,7 @@
     <div><span class="cap">RequisitionID</span> <asp:TextBox ID="RequisitionID" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" Enabled="False" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" Enabled="False" /></div>
     <div><asp:Label ID="SupplierInfoLabel" runat="server" /></div>
     <div><asp:Label ID="SupplierContactInfoLabel" runat="server" Text="Supplier Contact Info" /></div>

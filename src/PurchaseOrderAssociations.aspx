@@ -71,7 +71,7 @@
     <div><asp:Button ID="Change" runat="server" Text="Change" /></div>
     <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
     <div><asp:LinkButton ID="Linkbutton4" runat="server" Text="Linkbutton4" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="PreviewPurchaseOrderButton" runat="server" Text="Preview Purchase Order Button" /></div>
   </form>
 </body>

@@ -72,7 +72,7 @@
     <div><asp:Button ID="Yes" runat="server" Text="Yes" Enabled="False" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" Enabled="False" /></div>
     <div><asp:Button ID="Clear" runat="server" Text="Clear" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="AddasAsset" runat="server" Text="Addas Asset" /></div>
     <div><asp:Button ID="AddToCatalogue" runat="server" Text="Add To Catalogue" /></div>
     <div><asp:Button ID="ShowItemCatalogue" runat="server" Text="Show Item Catalogue" /></div>

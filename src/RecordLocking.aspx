@@ -38,7 +38,7 @@
     <div><asp:Button ID="AllYes" runat="server" Enabled="false" Text="AllYes" /></div>
     <div><asp:Button ID="AllNo" runat="server" Enabled="false" Text="AllNo" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><span class="cap">dbid</span> <asp:TextBox ID="dbid" runat="server" /></div>
   </form>
 </body>

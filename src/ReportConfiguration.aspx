@@ -34,7 +34,7 @@
     <div><asp:Label ID="ReportLoginIDPasswordLabel" runat="server" Text="Report Login ID Password" /></div>
     <div><asp:Label ID="ReportLoginIDHelpLabel" runat="server" Text="Report Login ID Help" /></div>
     <div><asp:Label ID="ReportLoginIDPasswordHelpLabel" runat="server" Text="Report Login ID Password Help" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><span class="cap">PasswordConfirmation</span> <asp:TextBox ID="PasswordConfirmation" runat="server" TextMode="Password" /></div>
     <div><asp:Button ID="Button3" runat="server" Text="Button3" /></div>

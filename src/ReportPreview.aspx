@@ -35,7 +35,7 @@
     <div><asp:Button ID="ShowNextPage" runat="server" Text="Next Page" /></div>
     <div><asp:Button ID="ShowPreviousPage" runat="server" Text="Previous Page" /></div>
     <div><asp:Label ID="PageLabel" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Button ID="Button3" runat="server" Text="Button3" /></div>
   </form>

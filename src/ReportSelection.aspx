@@ -71,7 +71,7 @@
     <div><asp:DropDownList ID="ReportStatus" runat="server" /></div>
     <div><asp:Label ID="ReportPriorityLabel" runat="server" Text="Report Priority" /></div>
     <div><asp:Label ID="ReportStatusLabel" runat="server" Text="Report Status" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:DropDownList ID="ReportTier1" runat="server" AutoPostBack="True" /></div>
     <div><asp:DropDownList ID="ReportTier2" runat="server" AutoPostBack="True" /></div>
     <div><asp:DropDownList ID="ReportTier3" runat="server" AutoPostBack="True" /></div>

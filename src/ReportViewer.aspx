@@ -20,7 +20,7 @@
     <div><span class="cap">Column8</span> <asp:DropDownList ID="Column8" runat="server" /></div>
     <div><span class="cap">Column9</span> <asp:DropDownList ID="Column9" runat="server" /></div>
     <div><span class="cap">Column10</span> <asp:DropDownList ID="Column10" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><span class="cap">ReportCriteria</span> <asp:DropDownList ID="ReportCriteria" runat="server" /></div>
     <div><span class="cap">ReportName</span> <asp:DropDownList ID="ReportName" runat="server" AutoPostBack="True" /></div>
     <div><span class="cap">GroupBy</span> <asp:DropDownList ID="GroupBy" runat="server" /></div>

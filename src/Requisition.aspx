@@ -156,7 +156,7 @@
     <div><asp:DropDownList ID="StatusReason" runat="server" /></div>
     <div><asp:DropDownList ID="ApprovalStatus" runat="server" /></div>
     <div><span class="cap">CreateDate</span> <asp:TextBox ID="CreateDate" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="ImpactedAreas" runat="server" Text="ImpactedAreas" /></div>
     <div><span class="cap">CompletionDate</span> <asp:TextBox ID="CompletionDate" runat="server" /></div>
   </form>

@@ -71,7 +71,7 @@
     <div><asp:Button ID="ImpactedAreas" runat="server" Text="ImpactedAreas" /></div>
     <div><asp:Button ID="Resolution" runat="server" Text="Resolution" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
   </form>
 </body>
 </html>

@@ -32,7 +32,7 @@
     <div><asp:Button ID="Incident" runat="server" Text="Incident" /></div>
     <div><asp:Button ID="AttachmentsButton" runat="server" Text="AttachmentsButton" /></div>
     <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="SaveToDisk" runat="server" Text="SaveToDisk" /></div>
   </form>
 </body>

@@ -69,7 +69,7 @@
     <div><asp:Button ID="Incident" runat="server" Text="Incident" /></div>
     <div><asp:LinkButton ID="Priority1Incidents" runat="server" Text="Priority1Incidents" /></div>
     <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
   </form>
 </body>
 </html>

@@ -70,7 +70,7 @@
     <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
     <div><asp:Button ID="Resolution" runat="server" Text="Resolution" /></div>
     <div><asp:Button ID="ImpactedAreasButton" runat="server" Text="ImpactedAreasButton" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:DropDownList ID="AssignedTo" runat="server" /></div>
   </form>
 </body>

@@ -9,7 +9,7 @@
     <div><asp:Button ID="IncidentButton" runat="server" Text="IncidentButton" /></div>
     <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
     <div><asp:Button ID="AddWorklog" runat="server" Text="AddWorklog" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><span class="cap">WorklogDuration</span> <asp:TextBox ID="WorklogDuration" runat="server" /></div>
     <div><asp:Label ID="DurationLabel1" runat="server" /></div>
     <div><asp:TextBox ID="WorklogDate" runat="server" /></div>

@@ -48,7 +48,7 @@
     <div><asp:Button ID="ProviderDepartmentLookup" runat="server" Text="ProviderDepartmentLookup" /></div>
     <div><asp:Button ID="ProviderOrganizationLookup" runat="server" Text="ProviderOrganizationLookup" /></div>
     <div><asp:LinkButton ID="SLAConsole" runat="server" Text="SLAConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Label ID="HolidayLabel" runat="server" Text="Holiday" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>

@@ -31,7 +31,7 @@
     <div><asp:Button ID="Button9" runat="server" Text="Associations" /></div>
     <div><asp:Button ID="SLAButton" runat="server" Text="SLA" /></div>
     <div><asp:LinkButton ID="SLAConsole" runat="server" Text="SLAConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>
 </body>

@@ -12,7 +12,7 @@
     <div><asp:Button ID="IncidentButton" runat="server" Text="Incident Button" /></div>
     <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="Site Feedback" /></div>
     <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
     <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>

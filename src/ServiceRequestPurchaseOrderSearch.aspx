@@ -61,7 +61,7 @@
     <div><asp:Label ID="RiskLabel" runat="server" Text="Risk" /></div>
     <div><asp:DropDownList ID="Supplier" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="SupplierLabel" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:DropDownList ID="SupplierContact" runat="server" /></div>
     <div><asp:Label ID="SupplierContactLabel" runat="server" /></div>
     <div><asp:DropDownList ID="AttentionTo" runat="server" /></div>

@@ -80,7 +80,7 @@
     <div><asp:Label ID="Label18" runat="server" /></div>
     <div><asp:Label ID="Label19" runat="server" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Label ID="HelpDocumentationURLLabel" runat="server" Text="Help Documentation URL" /></div>
     <div><span class="cap">HelpDocumenationURL</span> <asp:TextBox ID="HelpDocumenationURL" runat="server" /></div>
     <div><asp:Label ID="Label20" runat="server" /></div>

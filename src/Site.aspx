@@ -120,7 +120,7 @@
     <div><asp:Button ID="AttributesButton" runat="server" Text="AttributesButton" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:LinkButton ID="ContactConsole" runat="server" Text="ContactConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><span class="cap">FileInput</span> <input type="file" id="FileInput" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Button ID="ClearAttribute" runat="server" Text="ClearAttribute" /></div>

@@ -142,7 +142,7 @@
     <div><span class="cap">PurchaseDate</span> <asp:TextBox ID="PurchaseDate" runat="server" /></div>
     <div><span class="cap">InstallDate</span> <asp:TextBox ID="InstallDate" runat="server" /></div>
     <div><span class="cap">ExpiryDate</span> <asp:TextBox ID="ExpiryDate" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
   </form>

@@ -69,7 +69,7 @@
     <div><asp:LinkButton ID="CreateNewSoftware" runat="server" Text="CreateNewSoftware" /></div>
     <div><asp:Button ID="Software" runat="server" Text="Software" /></div>
     <div><asp:Label ID="SoftwareIDLabel" runat="server" Text="Software ID" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>
 </body>

@@ -32,7 +32,7 @@
     <div><asp:LinkButton ID="SoftwareConsole" runat="server" Text="SoftwareConsole" /></div>
     <div><asp:LinkButton ID="CreateNewSoftware" runat="server" Text="CreateNewSoftware" /></div>
     <div><asp:Button ID="Softwares" runat="server" Text="Softwares" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="SaveToDisk" runat="server" Text="SaveToDisk" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>

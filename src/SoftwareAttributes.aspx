@@ -54,7 +54,7 @@
     <div><asp:LinkButton ID="CreateNewSoftware" runat="server" Text="CreateNewSoftware" /></div>
     <div><asp:Button ID="Software" runat="server" Text="Software" /></div>
     <div><asp:Label ID="SoftwareAttributeLabel" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Button ID="ClearAttributes" runat="server" Text="ClearAttributes" /></div>
   </form>

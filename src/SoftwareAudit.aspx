@@ -28,7 +28,7 @@
     <div><asp:Button ID="Software" runat="server" Text="Software" /></div>
     <div><asp:LinkButton ID="CreateNewSoftware" runat="server" Text="CreateNewSoftware" /></div>
     <div><asp:Button ID="SoftwareSearch" runat="server" Text="SoftwareSearch" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>
 </body>

@@ -81,7 +81,7 @@
     <div><asp:Button ID="SoftwareButton" runat="server" Text="SoftwareButton" /></div>
     <div><asp:Label ID="SoftwareFinancingLabel" runat="server" /></div>
     <div><asp:LinkButton ID="CreatetNewSoftware" runat="server" Text="CreatetNewSoftware" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
   </form>

@@ -80,7 +80,7 @@
     <div><span class="cap">SoftwareID</span> <asp:TextBox ID="SoftwareID" runat="server" /></div>
     <div><asp:Button ID="SaveLicense" runat="server" Text="SaveLicense" /></div>
     <div><asp:Button ID="Licenses" runat="server" Text="Licenses" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
   </form>

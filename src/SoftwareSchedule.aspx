@@ -98,7 +98,7 @@
     <div><asp:Button ID="SoftwareButton" runat="server" Text="SoftwareButton" /></div>
     <div><asp:Label ID="SoftwareScheduleLabel" runat="server" /></div>
     <div><asp:LinkButton ID="CreateNewSoftware" runat="server" Text="CreateNewSoftware" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>
 </body>

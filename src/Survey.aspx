@@ -92,7 +92,7 @@
     <div><asp:Button ID="SaveSurvey" runat="server" Text="SaveSurvey" /></div>
     <div><span class="cap">Q9Answer1</span> <asp:TextBox ID="Q9Answer1" runat="server" /></div>
     <div><span class="cap">EMailPhone</span> <asp:TextBox ID="EMailPhone" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><span class="cap">Q1Answer1</span> <asp:TextBox ID="Q1Answer1" runat="server" /></div>
     <div><span class="cap">Q1Answer2</span> <asp:TextBox ID="Q1Answer2" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>

@@ -62,7 +62,7 @@
     <div><span class="cap">CheckBox31</span> <asp:CheckBox ID="CheckBox31" runat="server" /></div>
     <div><span class="cap">CheckBox32</span> <asp:CheckBox ID="CheckBox32" runat="server" /></div>
     <div><span class="cap">CheckBox33</span> <asp:CheckBox ID="CheckBox33" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><span class="cap">Q6Answer4</span> <asp:TextBox ID="Q6Answer4" runat="server" /></div>
     <div><span class="cap">Q10Answer3</span> <asp:TextBox ID="Q10Answer3" runat="server" /></div>
     <div><span class="cap">Q10Answer2</span> <asp:TextBox ID="Q10Answer2" runat="server" /></div>

@@ -27,7 +27,7 @@
     <div><asp:Label ID="Label2" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:Button ID="SaveFlashMessage" runat="server" Text="SaveFlashMessage" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Label ID="Label4" runat="server" /></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>

@@ -132,7 +132,7 @@
     <div><asp:Label ID="StartDateLabel" runat="server" /></div>
     <div><asp:DropDownList ID="ChangeRequestID" runat="server" /></div>
     <div><asp:DropDownList ID="StatusReason" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:DropDownList ID="SLA" runat="server" /></div>
     <div><asp:Label ID="SLALabel" runat="server" Text="SLA" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>

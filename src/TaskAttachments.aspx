@@ -29,7 +29,7 @@
     <div><asp:LinkButton ID="CreateNewTask" runat="server" Text="CreateNewTask" /></div>
     <div><asp:LinkButton ID="CreateNewChange" runat="server" Text="CreateNewChange" /></div>
     <div><asp:LinkButton ID="ChangeConsole" runat="server" Text="ChangeConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Button ID="SaveToDisk" runat="server" Text="SaveToDisk" /></div>
   </form>

@@ -63,7 +63,7 @@
     <div><asp:Label ID="ImplementorManagerLabel" runat="server" Text="Implementor Manager" /></div>
     <div><asp:DropDownList ID="ImplementorManager" runat="server" /></div>
     <div><asp:DropDownList ID="Status" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
     <div><asp:Button ID="Worklogs" runat="server" Text="Worklogs" /></div>
   </form>

@@ -29,7 +29,7 @@
     <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
     <div><asp:Button ID="ShowToday" runat="server" Text="Today" /></div>
     <div><asp:Button ID="ShowWeek" runat="server" Text="ShowWeek" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="PrintTimesheet" runat="server" Text="Print Timesheet" /></div>
     <div><asp:Button ID="PrintDetailReport" runat="server" Text="Print Detail Report" /></div>
     <div><CR:CrystalReportViewer ID="CrystalReportViewer1" runat="server" /></div>

@@ -80,7 +80,7 @@
     <div><span class="cap">RequestType</span> <asp:RadioButtonList ID="RequestType" runat="server"><asp:ListItem Selected="True">Incident Request</asp:ListItem><asp:ListItem>Change Request</asp:ListItem></asp:RadioButtonList></div>
     <div><span class="cap">FileInput</span> <input type="file" id="FileInput" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Label ID="DurationLabel" runat="server" Text="Duration" /></div>
   </form>
 </body>

@@ -33,7 +33,7 @@
     <div><asp:Button ID="ClearNo" runat="server" Enabled="false" Text="ClearNo" /></div>
     <div><asp:Button ID="ShowAgents" runat="server" Text="ShowAgents" /></div>
     <div><asp:Button ID="ShowContacts" runat="server" Text="ShowContacts" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Literal ID="Literal1" runat="server" /></div>
     <div><asp:Button ID="DeleteNo" runat="server" Enabled="false" Text="DeleteNo" /></div>

@@ -56,7 +56,7 @@
     <div><asp:LinkButton ID="Priority1Incidents" runat="server" Text="Priority1Incidents" /></div>
     <div><asp:LinkButton ID="MyOpenIncidents" runat="server" Text="MyOpenIncidents" /></div>
     <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="IncidentApprovals" runat="server" Text="IncidentApprovals" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>

@@ -46,7 +46,7 @@
     <div><asp:Button ID="RecordLocking" runat="server" Text="RecordLocking" /></div>
     <div><asp:Button ID="SystemMessages" runat="server" Text="SystemMessages" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="EMailSettingsID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Button ID="SaveSettings" runat="server" Text="SaveSettings" /></div>
     <div><asp:Button ID="No" runat="server" Enabled="false" Text="No" /></div>

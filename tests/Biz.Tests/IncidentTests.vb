@@ -99,6 +99,7 @@ Public Class IncidentTests
         AssertMsgBox(html, "The IncidentID must be Numeric.")
         html = s.PostBack("Search.aspx", Fields("IncidentID", "", "LastName", "Lee" & t), "QuickSearch")
         Assert.Matches(">\s*" & id & "\s*<", html)
+        Assert.DoesNotContain("MsgBox", html) ' the refusal's message is not kept for later postbacks (issue 26)
         html = s.PostBack("Search.aspx", Fields("LastName", "Lee" & t), "ExportToExcel")
         Assert.Contains("<table", html)
         Assert.Matches(">\s*" & id & "\s*<", html)
