@@ -410,7 +410,7 @@ ErrorHandler:
 
         Response.WriteFile(filePath)
 
-        Response.Flush()
+        Response.Flush() : Response.SuppressContent = True
 
         System.IO.File.Delete(filePath)
 

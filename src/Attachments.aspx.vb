@@ -712,6 +712,7 @@ ErrorHandler:
         Response.Flush()
 
         Response.WriteFile(File)
+        Response.Flush() : Response.SuppressContent = True
         Response.End()
 
         If Session("Auditing") = "Enabled" Then

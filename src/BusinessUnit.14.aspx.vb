@@ -205,6 +205,7 @@ errorhandler:
         Response.AddHeader("Content-Disposition", "attachment; filename=" & """" & AttachmentName & """")
         Response.Flush()
         Response.WriteFile(DiskPath)
+        Response.Flush() : Response.SuppressContent = True
 errorhandler:
         If Err.Number Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session.Item("Language") & " Please select an Attachment to Save to Disk. ") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"

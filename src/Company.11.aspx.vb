@@ -131,6 +131,7 @@ L0:
 
         Response.Flush()
         Response.WriteFile(strFilenameUNC)
+        Response.Flush() : Response.SuppressContent = True
 L0:
         If Err.Number <> 0 Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " Please select an Attachment to Save to Disk.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"

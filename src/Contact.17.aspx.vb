@@ -99,6 +99,7 @@ ErrorHandler:
         'Actually write the file to the client
         'Basically Response.BinaryWrite, but the file writes directly to the response stream
         Response.WriteFile(AttachUNC)
+        Response.Flush() : Response.SuppressContent = True
 
 ' A successful download also falls through to here. Err.Number is 0 then, so no message is shown.
 ErrorHandler:

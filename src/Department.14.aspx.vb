@@ -252,6 +252,7 @@ ERROROCCURRED:
         Response.AddHeader("Content-Disposition", "attachment; filename=""" & strFileName & """")
         Response.Flush()
         Response.WriteFile(strPathUNC)
+        Response.Flush() : Response.SuppressContent = True
 
 ERROROCCURRED:
         If Err.Number <> 0 Then

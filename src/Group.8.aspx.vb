@@ -69,6 +69,7 @@ Partial Public Class Group
         Response.Buffer = True
         Response.ContentType = "application/pdf"
         Response.WriteFile(strPath)
+        Response.Flush() : Response.SuppressContent = True
         Response.End()
         System.IO.File.Delete(strPath)
 

@@ -272,6 +272,7 @@ DatabaseSkip:
 
         'load the PDF file we created
         Response.WriteFile(CrystalTempFileNamePath)
+        Response.Flush() : Response.SuppressContent = True
 
         'Response.End raises an exception.  And no place to trap it.
         'close response stream

@@ -237,6 +237,7 @@ PROC_EXIT:
         Response.Buffer = True
         Response.ContentType = "application/pdf"
         Response.WriteFile(strPath)
+        Response.Flush() : Response.SuppressContent = True
         Response.End()
 
         File.Delete(strPath)

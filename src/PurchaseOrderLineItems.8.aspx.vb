@@ -303,6 +303,7 @@ EventHandler: Exit Sub
         Response.Buffer = True
         Response.ContentType = "application/pdf"
         Response.WriteFile(strTempFileName)
+        Response.Flush() : Response.SuppressContent = True
         ' Response.End stops the page here, so nothing after this line in the handler runs.
         Response.End()
 

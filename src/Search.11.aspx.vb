@@ -287,6 +287,7 @@ Partial Public Class Search
         ClearControls(Me.DataGrid1)
         DataGrid1.RenderControl(htmlTextWriter)
         Response.Write(oStringWriter.ToString())
+        Response.Flush() : Response.SuppressContent = True
         Response.End()
 AUDITERROR:
     End Sub

@@ -255,6 +255,7 @@ HandleErr:
             Response.Buffer = True
             Response.ContentType = "application/pdf"
             Response.WriteFile(ExportFileName)
+            Response.Flush() : Response.SuppressContent = True
             Response.End()
 
             'Clean up the temp file

@@ -851,6 +851,7 @@ Cont:
             Response.Flush()
 
             Response.WriteFile(OutputAttachmentPath)
+            Response.Flush() : Response.SuppressContent = True
 
             Response.End()
 
@@ -912,6 +913,7 @@ Cont:
             Response.Flush()
 
             Response.WriteFile(OutputAttachmentPath)
+            Response.Flush() : Response.SuppressContent = True
 
             Response.End()
 

@@ -224,6 +224,7 @@ ErrorHandler:
         Response.ContentType = "application/pdf"
 
         Response.WriteFile(tempFile)
+        Response.Flush() : Response.SuppressContent = True
 
         Response.End()
 

@@ -261,6 +261,7 @@ ErrorHandler:
         Response.AddHeader("Content-Disposition", "attachment; filename=""" & sAttachmentFilename & """")
         Response.Flush()
         Response.WriteFile(sAttachmentFullPathname)
+        Response.Flush() : Response.SuppressContent = True
 
 ErrorHandler:
         If Err.Number <> 0 Then

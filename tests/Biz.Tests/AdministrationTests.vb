@@ -78,8 +78,10 @@ Public Class AdministrationTests
         Assert.Contains("already exists", s.PostBack(P, Fields("SelectModule", "Administration", "SelectPermission", "Delete"), "AddPermissiontoGroup"))
         s.PostBack(P, Fields("GroupPermissions", "Delete - Administration"), "DeletePermissionfromGroup")
         Assert.DoesNotContain("Delete - Administration", Options(s.PostBack(P, Fields("GroupPermissions", "Delete - Administration"), "YesDeletePermission"), "GroupPermissions"))
-        ' The print gives the report stand-in's PDF.
-        Assert.StartsWith("%PDF", s.PostBack(P, Nothing, "PrintGroupInfo"))
+        ' The print gives the report stand-in's PDF, and nothing of the page after it (issue 26).
+        Dim pdf = s.PostBack(P, Nothing, "PrintGroupInfo")
+        Assert.StartsWith("%PDF", pdf)
+        Assert.EndsWith("%%EOF" & vbLf, pdf)
         ' Deleted after the confirmation.
         s.GetPage(P)
         html = Pick(s, P, s.PostBack(P, Fields("GroupName", name, "GroupStatus", " "), "Search"), name)

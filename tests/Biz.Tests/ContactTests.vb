@@ -224,6 +224,8 @@ Public Class ContactTests
         Dim file = (Db("select FileName from Attachments where EAModule = @p0 and EAModuleID = @p1", entity, id))
         Assert.EndsWith("note" & u & ".txt", file)
         b.GridClick(page)
+        Assert.Equal("hello " & u, b.Post(page, button:="SaveToDisk"))
+        b.GetPage(page) : b.Post(page, button:="Attachments") : b.GridClick(page)
         b.Post(page, button:="DeleteAttachment")
         b.Post(page, button:="DeleteYes")
         Assert.Equal("0", Db("select count(*) from Attachments where EAModule = @p0 and EAModuleID = @p1", entity, id))

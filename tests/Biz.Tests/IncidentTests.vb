@@ -201,7 +201,7 @@ Public Class IncidentTests
         Assert.Contains("window.open('", html)
         Assert.Contains("/i" & id & "/" & name, html)
         html = s.PostBack("Attachments.aspx", Fields("AttachmentList", name), "SaveToDisk")
-        Assert.StartsWith("hello " & t, html) ' Mono's Response.End does not always stop the page from rendering after the file
+        Assert.Equal("hello " & t, html)
         s.GetPage("Attachments.aspx")
         s.PostBack("Attachments.aspx", Fields("AttachmentList", name), "DeleteAttachment")
         s.PostBack("Attachments.aspx", Fields("AttachmentList", name), "DeleteYes")

@@ -299,7 +299,7 @@ Public Class ServiceRequestTests
         html = c.PostBack("ServiceRequestAttachments.aspx", Fields("AttachmentList", name), "ShowAttachment")
         Assert.Contains("/i" & incident & "/" & name, html)
         html = c.PostBack("ServiceRequestAttachments.aspx", Fields("AttachmentList", name), "SaveAttachmentToDisk")
-        Assert.Contains("scanner quote " & tag, html)
+        Assert.Equal("scanner quote " & tag, html)
 
         ' Deleting asks first: nothing selected is refused, then Yes removes the row and the file.
         html = c.GetPage("ServiceRequestAttachments.aspx")
