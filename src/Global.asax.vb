@@ -42,8 +42,9 @@ Partial Public Class Global_asax
 
     Sub Application_Error(ByVal sender As Object, ByVal e As EventArgs)
         ' Fires when an error occurs
-
-
+        ' Mono: a page's On Error handler that catches the thread abort of Response.Redirect and raises it
+        ' again (Err.Raise) would turn the redirect into an HTTP 500; the redirect is sent instead.
+        If Response.IsRequestBeingRedirected Then Server.ClearError()
     End Sub
 
     Sub Session_End(ByVal sender As Object, ByVal e As EventArgs)

@@ -266,6 +266,9 @@ Public Class PurchaseOrderTests
         Dim approvalId = CInt(Db("SELECT max(ApprovalID) FROM Approval WHERE EAModule = 'PurchaseOrder' AND EAModuleID = @p0", id))
         Assert.Equal("Individual|" & Agent & "|Pending Approval", Db("SELECT concat_ws('|', ApprovalType, ApproverName, Status) FROM Approval WHERE ApprovalID = @p0", approvalId))
         Assert.Equal("Pending Approval", Db("SELECT ApprovalStatus FROM PurchaseOrder WHERE PurchaseOrderID = @p0", id))
+        ' Clear comes back to the page (issue 26).
+        Assert.Contains(">" & approvalId & "<", s.PostBack(A, Nothing, "ClearApproval"))
+        Assert.Equal(Net.HttpStatusCode.OK, s.Status)
         ' Opened from the grid and decided by its approver.
         html = s.GetPage(A)
         html = s.PostBack(A, Nothing, Nothing, WebSession.LinkTarget(html, approvalId.ToString()))
@@ -275,7 +278,10 @@ Public Class PurchaseOrderTests
         html = s.PostBack(A, F("ApprovalStatus", "Approved"), "SaveApproval")
         Assert.Equal("Approved|" & Agent, Db("SELECT concat_ws('|', Status, DecidedBy) FROM Approval WHERE ApprovalID = @p0", approvalId))
         Assert.Equal("Approved", Db("SELECT ApprovalStatus FROM PurchaseOrder WHERE PurchaseOrderID = @p0", id))
-        ' Deleted after Yes.
+        ' Deleted after Yes, kept after No (issue 26).
+        s.PostBack(A, Nothing, "DeleteApproval")
+        Assert.Contains(">" & approvalId & "<", s.PostBack(A, Nothing, "No"))
+        Assert.Equal(Net.HttpStatusCode.OK, s.Status)
         html = s.PostBack(A, Nothing, "DeleteApproval")
         Assert.DoesNotContain("disabled", Regex.Match(html, "<input[^>]*name=""Yes""[^>]*>").Value)
         html = s.PostBack(A, Nothing, "Yes")
