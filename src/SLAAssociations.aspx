@@ -28,7 +28,7 @@
     <div><asp:Label ID="AssetIDLabel" runat="server" Text="Asset ID" /></div>
     <div><asp:Label ID="AssociationSummaryLabel" runat="server" Text="Association Summary" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="C3" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
-    <div><asp:DataGrid ID="Datagrid2" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" OnItemCommand="Datagrid2_Click"></asp:DataGrid></div>
+    <div><asp:DataGrid ID="Datagrid2" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="PageLabel2" runat="server" /></div>
@@ -61,7 +61,7 @@
     <div><asp:Button ID="Button9" runat="server" Text="Associations" /></div>
     <div><asp:Button ID="Button10" runat="server" Text="Attachments" /></div>
     <div><asp:LinkButton ID="SLAConsole" runat="server" Text="SLAConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>
 </body>

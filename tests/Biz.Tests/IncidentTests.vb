@@ -99,6 +99,7 @@ Public Class IncidentTests
         AssertMsgBox(html, "The IncidentID must be Numeric.")
         html = s.PostBack("Search.aspx", Fields("IncidentID", "", "LastName", "Lee" & t), "QuickSearch")
         Assert.Matches(">\s*" & id & "\s*<", html)
+        Assert.DoesNotContain("MsgBox", html) ' the refusal's message is not kept for later postbacks (issue 26)
         html = s.PostBack("Search.aspx", Fields("LastName", "Lee" & t), "ExportToExcel")
         Assert.Contains("<table", html)
         Assert.Matches(">\s*" & id & "\s*<", html)
@@ -200,7 +201,7 @@ Public Class IncidentTests
         Assert.Contains("window.open('", html)
         Assert.Contains("/i" & id & "/" & name, html)
         html = s.PostBack("Attachments.aspx", Fields("AttachmentList", name), "SaveToDisk")
-        Assert.StartsWith("hello " & t, html) ' Mono's Response.End does not always stop the page from rendering after the file
+        Assert.Equal("hello " & t, html)
         s.GetPage("Attachments.aspx")
         s.PostBack("Attachments.aspx", Fields("AttachmentList", name), "DeleteAttachment")
         s.PostBack("Attachments.aspx", Fields("AttachmentList", name), "DeleteYes")
