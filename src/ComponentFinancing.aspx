@@ -80,7 +80,7 @@
     <div><asp:Label ID="SumLabel" runat="server" /></div>
     <div><asp:Label ID="ComponentFinanceLabel" runat="server" /></div>
     <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
   </form>

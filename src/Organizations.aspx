@@ -79,7 +79,7 @@
     <div><asp:Button ID="AttributesButton" runat="server" Text="AttributesButton" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:LinkButton ID="ContactConsole" runat="server" Text="ContactConsole" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Button ID="ClearAttribute" runat="server" Text="ClearAttribute" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>

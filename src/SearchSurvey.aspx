@@ -37,7 +37,7 @@
     <div><asp:Label ID="Label5" runat="server" /></div>
     <div><span class="cap">StartDate</span> <asp:TextBox ID="StartDate" runat="server" /></div>
     <div><span class="cap">EndDate</span> <asp:TextBox ID="EndDate" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
   </form>
 </body>
 </html>

@@ -31,7 +31,7 @@
     <div><asp:Button ID="ShowNextPage" runat="server" Text="Show Next Page" /></div>
     <div><asp:Button ID="ShowPreviousPage" runat="server" Text="Show Previous Page" /></div>
     <div><asp:Label ID="PageLabel" runat="server" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
     <div><asp:Button ID="Button3" runat="server" Text="Button3" /></div>
     <div><asp:Button ID="EMailSupplierButton" runat="server" Text="EMail Supplier Button" /></div>

@@ -19,7 +19,7 @@
     <div><span class="cap">Agents</span> <asp:DropDownList ID="Agents" runat="server" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><asp:Button ID="ShowToday" runat="server" Text="Today" /></div>
-    <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
+    <div><asp:Literal ID="ErrorMessage" runat="server" EnableViewState="False" /></div>
     <div><asp:Button ID="PrintTimesheet" runat="server" Text="Print Timesheet" /></div>
     <div><asp:Button ID="PrintDetailReport" runat="server" Text="Print Detail Report" /></div>
     <div><CR:CrystalReportViewer ID="CrystalReportViewer1" runat="server" /></div>
