@@ -62,11 +62,11 @@ Public Class TimeSlaTests
     End Sub
 
     ''' <summary>A browser session that came from the console (the calendar keeps its referrer as the last page).</summary>
-    Private Shared Function LoginFromConsole() As WebSession
+    Private Shared Function LoginFromConsole(Optional user As String = "admin", Optional password As String = "admin") As WebSession
         Dim s As New WebSession()
         Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
         client.DefaultRequestHeaders.Referrer = New Uri(WebSession.BaseUrl & "Console.aspx")
-        s.Login("admin", "admin")
+        s.Login(user, password)
         Return s
     End Function
 
@@ -519,6 +519,39 @@ Public Class TimeSlaTests
             Assert.Equal("0", Db("SELECT count(*) FROM Association WHERE EAModule = 'SLA' AND EAModuleID = @p0", CInt(id)))
         Finally
             RemoveSla(name)
+        End Try
+    End Sub
+
+    ''' <summary>Issue 24: a day's total on the calendar opens the entries behind it (planner slots and a work log of
+    ''' an agent of its own, so no other test's hours fall on the day); a day with nothing says so.</summary>
+    <Fact> Public Sub ReportedHoursListTheEntriesBehindTheCalendarsDayTotal()
+        WebSession.DbScalar("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language) SELECT 't24agent', 'Hours Tester', 'pw', 'Logged Out', 'English' " &
+                            "WHERE NOT EXISTS (SELECT 1 FROM Agents WHERE AgentID = 't24agent')")
+        Dim today = DateTime.Today, other = If(today.Day = 1, 2, 1)
+        Try
+            Dim s = LoginFromConsole("t24agent", "pw")
+            Dim html = s.GetPage("TimeCalendar.aspx")
+            Dim c = Cell(html, today.Day)
+            s.PostBack("TimeCalendar.aspx", Nothing, c & "TotalEntries")
+            s.PostBack("TimeDayTimer.aspx", F("D1", "Standup", "Duration1", "0.5", "D2", "Review", "Duration2", "2"), "SaveSchedule")
+            WebSession.DbScalar("INSERT INTO IncidentWorklog (Agent, WorklogDate, HoursWorked, Comments) VALUES ('t24agent', @p0, 1.25, 'Rebooted')", today.AddHours(10))
+            s.GetPage("TimeCalendar.aspx")
+            html = s.PostBack("TimeCalendar.aspx", Nothing, "ShowBillableHours")
+            Assert.EndsWith(":3.75", CellText(html, c & "TotalHours"))
+            html = s.PostBack("TimeCalendar.aspx", Nothing, c & "TotalHours")
+            Assert.EndsWith("TimeReportedHours.aspx", s.Url.AbsolutePath)
+            Dim grid = Regex.Match(html, "<table[^>]*id=""DataGrid1"".*?</table>", RegexOptions.Singleline).Value
+            For Each entry In {"Standup", "Review", "Rebooted"} : Assert.Contains(entry, grid) : Next
+            Assert.EndsWith(": 3.75", CellText(html, "TotalHoursLabel"))
+            ' Back to the calendar, and a day with nothing reported.
+            s.PostBack("TimeReportedHours.aspx", Nothing, "TimeScheduling")
+            html = s.PostBack("TimeCalendar.aspx", Nothing, "ShowBillableHours")
+            html = s.PostBack("TimeCalendar.aspx", Nothing, Cell(html, other) & "TotalHours")
+            Assert.DoesNotContain("id=""DataGrid1""", html)
+            Assert.Contains("No Time Entries found", CellText(html, "NumFoundLabel"))
+        Finally
+            WebSession.DbScalar("DELETE FROM DayTimer WHERE LoginID = 't24agent'")
+            WebSession.DbScalar("DELETE FROM IncidentWorklog WHERE Agent = 't24agent'")
         End Try
     End Sub
 
