@@ -1432,8 +1432,6 @@ ErrorHandler:
         ' Added Error Trapping for the InitialLoad as the Database returns and Error.
         If IsNothing(Session("SoftwareSearchTabCriteria")) = False Then
             WhereClause = Session("SoftwareSearchTabCriteria")
-            Session.Remove("SoftwareSearchTabCriteria")
-            Session.Add("SoftwareSearchTabCriteria", "1=1")
         Else
             WhereClause = "1=3"
         End If

@@ -415,4 +415,13 @@ Public Class SoftwareTests
         Assert.DoesNotContain(">" & name & "<", s.PostBack("SoftwareSearch.aspx", F("AssetID", "no-such-" & name), "QuickSearch"))
     End Sub
 
+    <Fact> Public Sub SearchOpensTheRowClickedNotTheNewest()
+        Dim s = Admin()
+        Dim vendor = NewVendor()
+        Dim name = Unique("QA")
+        Dim id = NewSoftware(s, name, vendor)
+        NewSoftware(s, Unique("SWN"), vendor)
+        Assert.Equal(id, Field(OpenSoftware(s, id, name), "DBID"))
+    End Sub
+
 End Class
