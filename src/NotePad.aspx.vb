@@ -129,8 +129,6 @@ L0:
         Recordset1 = New ADODB.Recordset
         If Not IsNothing(Session("NotepadSearchCriteria")) Then
             SearchClause = Session("NotepadSearchCriteria")
-            Session.Remove("NotepadSearchCriteria")
-            Session.Add("NotepadSearchCriteria", "Agent = 'Global' Or Agent = '" & Replace(Session("LoginID"), "'", "''") & "'")
         Else
             SearchClause = "Agent = 'Global' Or Agent = '" & Replace(Session("LoginID"), "'", "''") & "'"
         End If

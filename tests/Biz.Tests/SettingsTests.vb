@@ -337,6 +337,27 @@ Public Class SettingsTests
         End Try
     End Sub
 
+    <Fact> Public Sub NotepadSearchOpensAndDeletesTheNoteClicked()
+        Dim marker = "Note " & Guid.NewGuid().ToString("N").Substring(0, 10)
+        Try
+            Dim s = Admin()
+            s.GetPage("Notepad.aspx")
+            s.PostBack("Notepad.aspx", Fields("Description", marker & " alpha", "NoteAgent", "admin"), "SaveNotepad")
+            s.PostBack("Notepad.aspx", Nothing, "ClearNote")
+            s.PostBack("Notepad.aspx", Fields("Description", marker & " beta", "NoteAgent", "admin"), "SaveNotepad")
+            s.PostBack("Notepad.aspx", Nothing, "ClearNote")
+            Dim alpha = DbText("SELECT NotepadID FROM Notepad WHERE NoteDescription = @p0", marker & " alpha")
+            Dim html = s.PostBack("Notepad.aspx", Fields("Description", marker & " alpha", "NoteAgent", "admin"), "Search")
+            html = s.PostBack("Notepad.aspx", Nothing, Nothing, LinkTarget(html, alpha))
+            Assert.Equal(alpha, WebSession.FormValues(html)("DBID"))
+            s.PostBack("Notepad.aspx", Nothing, "DeleteNote")
+            s.PostBack("Notepad.aspx", Nothing, "Yes")
+            Assert.Equal("beta", DbText("SELECT string_agg(split_part(NoteDescription, ' ', 3), ',') FROM Notepad WHERE NoteDescription LIKE @p0", marker & "%"))
+        Finally
+            Exec("DELETE FROM Notepad WHERE NoteDescription LIKE @p0", marker & "%")
+        End Try
+    End Sub
+
     ' ---- Help ----
 
     <Fact> Public Sub HelpDocumentIsUploadedViewedSavedToDiskAndDeleted()
