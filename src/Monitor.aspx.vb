@@ -165,8 +165,10 @@ Public Class Monitor
         Dim myReportDocument As New CrystalDecisions.CrystalReports.Engine.ReportDocument
         Dim MyURLTemp As String
 
-        Session.Remove("ReportFileName")
-        Session.Add("ReportFileName", "Monitor.rpt")
+        If Not Page.IsPostBack Then
+            Session.Remove("ReportFileName")
+            Session.Add("ReportFileName", "Monitor.rpt")
+        End If
         Session.Remove("ReportParameters")
 
         If Right(Session("ReportsURL"), 1) <> "\" Then

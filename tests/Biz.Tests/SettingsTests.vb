@@ -404,7 +404,7 @@ Public Class SettingsTests
         Assert.Contains("Report: AgentIncidentCount.rpt", html)
         Dim pdf = s.PostBack("Monitor.aspx", Fields("ExportToApplication", "Adobe Acrobat (v5+)"), "PrintReport")
         Assert.StartsWith("%PDF-", pdf)
-        Assert.Contains("Report: Monitor.rpt", pdf)
+        Assert.Contains("Report: AgentIncidentCount.rpt", pdf)
         Assert.EndsWith("%%EOF" & vbLf, pdf)
     End Sub
 
