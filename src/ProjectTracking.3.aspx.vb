@@ -102,7 +102,7 @@ Partial Public Class ProjectTracking
         myDate = Year(rightnow) & "-" & Month(rightnow) & "-" & Day(rightnow) & " " & Hour(rightnow) & ":" & Minute(rightnow) & ":" & Second(rightnow)
 
         objEasy = CreateObject("EasyAccess.biz")
-        objRS = objEasy.EAGet("ProjectItem", "Count(ProjectItemID) as C1", "ProjectID = " & Session("RecordLockProjectID") & " And (ActualEndDate >= ProposedEndDate) or (ProposedEndDate <= '" & myDate & "')", 9999, "C1 Asc ", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        objRS = objEasy.EAGet("ProjectItem", "Count(ProjectItemID) as C1", "ProjectID = " & Session("RecordLockProjectID") & " And ((ActualEndDate >= ProposedEndDate) or (ProposedEndDate <= '" & myDate & "'))", 9999, "C1 Asc ", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If objRS.EOF = False And Not IsDBNull(objRS.Fields("C1").Value) Then
             NumberOfLateProjectItems.Text = objRS.Fields("C1").Value
         End If
@@ -139,7 +139,7 @@ Partial Public Class ProjectTracking
         myDate = Year(rightnow) & "-" & Month(rightnow) & "-" & Day(rightnow) & " " & Hour(rightnow) & ":" & Minute(rightnow) & ":" & Second(rightnow)
 
         objEasy = CreateObject("EasyAccess.biz")
-        objRS = objEasy.EAGet("Change", "Count(ChangeID) as C1", "Tier1 = '" & Replace(Session("ProjectTier1"), "'", "''") & "' And (ActualEndDate >= PlannedEndDate) or (PlannedEndDate <= '" & myDate & "')", 9999, "C1 Asc ", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        objRS = objEasy.EAGet("Change", "Count(ChangeID) as C1", "Tier1 = '" & Replace(Session("ProjectTier1"), "'", "''") & "' And ((ActualEndDate >= PlannedEndDate) or (PlannedEndDate <= '" & myDate & "'))", 9999, "C1 Asc ", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If objRS.EOF = False And Not IsDBNull(objRS.Fields("C1").Value) Then
             NumberOfLateChangeRequests.Text = objRS.Fields("C1").Value
         End If
@@ -186,7 +186,7 @@ Partial Public Class ProjectTracking
         myDate = Year(rightnow) & "-" & Month(rightnow) & "-" & Day(rightnow) & " " & Hour(rightnow) & ":" & Minute(rightnow) & ":" & Second(rightnow)
 
         objEasy = CreateObject("EasyAccess.biz")
-        objRS = objEasy.EAGet("Task", "Count(TaskID) as C1", "Tier1 = '" & Replace(Session("ProjectTier1"), "'", "''") & "' And (ActualEndDate >= PlannedEndDate) or (PlannedEndDate <= '" & myDate & "')", 9999, "C1 Asc ", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        objRS = objEasy.EAGet("Task", "Count(TaskID) as C1", "Tier1 = '" & Replace(Session("ProjectTier1"), "'", "''") & "' And ((ActualEndDate >= PlannedEndDate) or (PlannedEndDate <= '" & myDate & "'))", 9999, "C1 Asc ", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If objRS.EOF = False And Not IsDBNull(objRS.Fields("C1").Value) Then
             NumberOfLateTasks.Text = objRS.Fields("C1").Value
         End If

@@ -292,6 +292,21 @@ Public Class ProjectTests
         Assert.Equal("0", Db("SELECT count(*) FROM ProjectWorkLog WHERE ProjectWorkLogID = @p0", CInt(entry)))
     End Sub
 
+    <Fact> Public Sub TrackingCountsOnlyTheProjectsOwnLateRows()
+        Dim s = Login()
+        Dim name = "PrjT" & Stamp()
+        Dim id = CreateProject(s, name)
+        Dim other = CInt(Db("INSERT INTO Project (ProjectName, Tier1) VALUES (@p0, @p0) RETURNING ProjectID", name & "-o"))
+        Db("INSERT INTO ProjectItem (ProjectID, ItemName, ProposedEndDate) VALUES (@p0, 'late', '2020-01-15'), (@p1, 'late', '2020-01-15') RETURNING 1", id, other)
+        Db("INSERT INTO Change (Summary, Tier1, PlannedEndDate) VALUES ('late', @p0, '2020-01-15') RETURNING 1", name & "-o")
+        Db("INSERT INTO Task (Summary, Tier1, PlannedEndDate) VALUES ('late', @p0, '2020-01-15') RETURNING 1", name & "-o")
+        OpenProject(s, name)
+        Dim html = s.GetPage("ProjectTracking.aspx")
+        Assert.Contains("value=""1"" name=""NumberOfLateProjectItems""", html)
+        Assert.Contains("value=""0"" name=""NumberOfLateChangeRequests""", html)
+        Assert.Contains("value=""0"" name=""NumberOfLateTasks""", html)
+    End Sub
+
     <Fact> Public Sub AssociationIsAddedOpenedAndDeleted()
         Dim s = Login()
         Dim name = "PrjA" & Stamp()
