@@ -245,7 +245,7 @@ ErrorHandler:
         If e.CommandName = "C1_Click" Then
             RowID = Datagrid4.DataKeys(e.Item.ItemIndex)
 
-            If Session("ProjectConsoleSearchCriteria") = "LateProjects" Then
+            If Session("ProjectConsoleSearchCriteria") = "LateProjects" Or Session("ProjectConsoleSearchCriteria") = "LateProjectItems" Then
                 ClearDirtyData()
                 Session.Remove("HighlightedProjectID")
                 Session.Add("HighlightedProjectID", e.Item.ItemIndex)
@@ -314,6 +314,25 @@ ErrorHandler:
 
             With objBiz
                 rsResult = .EAGet("Project", SearchCriteria, SQLString, 9999, "ProjectID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            End With
+        End If
+
+        ' Late items open their project, as the late projects do.
+        If Session("ProjectConsoleSearchCriteria") = "LateProjectItems" Then
+            SearchCriteria = "ProjectID as C1, ItemName as C2, Status as C3, AssignedTo as C4, ProjectPhase as C5, ActualStartDate as C6, ProposedEndDate as C7 "
+
+            C1 = (Application.Item(Session("Language") & " ProjectID"))
+            C2 = (Application.Item(Session("Language") & " Item Name"))
+            C3 = (Application.Item(Session("Language") & " Status"))
+            C4 = (Application.Item(Session("Language") & " Assigned To"))
+            C5 = (Application.Item(Session("Language") & " Phase"))
+            C6 = (Application.Item(Session("Language") & " Actual Start"))
+            C7 = (Application.Item(Session("Language") & " Proposed End"))
+
+            SQLString = "Status <> 'Rejected' And Status <> 'Completed' And Status <> 'Cancelled' and ActualEndDate is NULL and ProposedEndDate < getdate()"
+
+            With objBiz
+                rsResult = .EAGet("ProjectItem", SearchCriteria, SQLString, 9999, "ProjectID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End With
         End If
 
@@ -398,6 +417,8 @@ ErrorHandler:
         C7Column.DataField = "C7"
         Datagrid4.Columns.Add(C7Column)
 
+        ' A filter just chosen (its page cleared) starts on the first page.
+        If IsNothing(Session("ProjectConsoleDatagridPage")) Then Datagrid4.CurrentPageIndex = 0
         Datagrid4.DataSource = DS.Tables(0)
         Datagrid4.DataBind()
 

@@ -397,6 +397,23 @@ Public Class ProjectTests
         Assert.Contains("value=""" & proposed & """", html)
     End Sub
 
+    <Fact> Public Sub ConsoleListsLateItemsOnTheirFirstPageAndOpensTheirProject()
+        Dim s = Login()
+        Dim name = "PrjLI" & Stamp()
+        Dim id = CreateProject(s, name)
+        Db("INSERT INTO ProjectItem (ProjectID, ItemName, Status, ProposedEndDate) VALUES (@p0, @p1, 'Active', '2020-01-15') RETURNING 1", id, name & " item")
+        Db("INSERT INTO Project (ProjectName, Status) SELECT @p0 || g, 'Proposed' FROM generate_series(1, 11) g RETURNING 1", name & "-")
+        ' Another filter paged on first.
+        Dim html = s.GetPage("ProjectConsole.aspx")
+        html = s.PostBack("ProjectConsole.aspx", F(), "Button3")
+        html = s.PostBack("ProjectConsole.aspx", F(), Nothing, WebSession.LinkTarget(html, "&gt;"))
+        html = s.PostBack("ProjectConsole.aspx", F(), "Button2")
+        Assert.Contains(">" & name & " item<", html)
+        html = s.PostBack("ProjectConsole.aspx", F(), Nothing, WebSession.RowLinkTarget(html, name & " item"))
+        Assert.EndsWith("/Project.aspx", s.Url.AbsolutePath)
+        Assert.Contains("value=""" & name & """", html)
+    End Sub
+
     ' Rules the jobs rest on.
 
     <Fact> Public Sub ProjectRules()
