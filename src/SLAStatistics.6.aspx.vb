@@ -125,16 +125,14 @@ Partial Public Class SLAStatistics
                 Else
                     strSlaMeasurement = " "
                 End If
-                ' The agreement limit is divided by 60 so it is on the same scale as the outage,
-                ' which is also divided by 60 below; for example, a stored 7200 becomes 120.
-                strSlaMeasurement = strSlaMeasurement / 60
+                ' The agreement limit is in minutes, as are the stored and the computed outage.
                 If Not IsDBNull(rsSla.Fields("SLAMeasurement").Value) Then
                     strSLFSlaMeasurement = Replace(rsSla.Fields("SLAMeasurement").Value, "'", "''")
                 Else
                     ' A measurement row with no stored value gets its outage from CalculateOutage
-                    ' over that row's start and end, then divided by 60 to match the limit.
+                    ' over that row's start and end.
                     tempOutage = tempEA.CalculateOutage(strSLFStartDate, strSLFEndDate, strSlaName)
-                    strSLFSlaMeasurement = tempOutage / 60
+                    strSLFSlaMeasurement = tempOutage
                 End If
 
                 If Not IsDBNull(rsSla.Fields("EAModuleID").Value) Then

@@ -129,16 +129,14 @@ Partial Class SLAStatistics
             Else
                 SLAMeasurement = Replace(ReadRS.Fields("SLASLAMeasurement").Value, "'", "''")
             End If
-            ' The agreement's target is divided by 60 before the comparison, e.g. 5400 becomes
-            ' 90.
-            SLAMeasurement = SLAMeasurement / 60
+            ' The agreement's target and the stored measurement are both in minutes, as the
+            ' other views compare them.
 
             If IsDBNull(ReadRS.Fields("SLAMeasurement").Value) = True Then
 
-                ' The outage is only worked out when the measurement has none stored. A
-                ' computed 150 becomes 2.5 after the division by 60.
+                ' The outage is only worked out when the measurement has none stored.
                 OutageMinutes = EasyAccess.CalculateOutage(SoundAlarmStart, SoundAlarmEnd, SLAName)
-                SLAOutage = OutageMinutes / 60
+                SLAOutage = OutageMinutes
             Else
                 SLAOutage = Replace(ReadRS.Fields("SLAMeasurement").Value, "'", "''")
             End If

@@ -335,6 +335,31 @@ Public Class TimeSlaTests
         End Try
     End Sub
 
+    <Fact> Public Sub IncidentClosedWithinItsSlaIsWithinInEveryView()
+        Dim s = LoginFromConsole()
+        Dim name = "SLA" & Stamp()
+        Try
+            CreateSla(s, name) ' 60 minutes
+            Dim id = NewIncident(s, name)
+            ' Its clock started 5 minutes ago; the incident is closed now.
+            Db("UPDATE SLAMeasurement SET SLAStartDate = localtimestamp - interval '5 minutes' WHERE SLAName = @p0 RETURNING 1", name)
+            s.PostBack("Incident.aspx", Nothing, "Resolution")
+            s.PostBack("IncidentResolution.aspx", F("ResolutionDescription", "Done", "RootCause", "User Error"), "AddResolution")
+            s.PostBack("IncidentResolution.aspx", F("ResolutionDescription", "Done"), "SaveAndCloseIncident")
+            Assert.Equal("5", Db("SELECT round(SLAMeasurement) FROM SLAMeasurement WHERE SLAName = @p0 AND SLAEndDate IS NOT NULL", name))
+            s.GetPage("SLAStatistics.aspx")
+            s.PostBack("SLAStatistics.aspx", F("EAModule", "Incident"), Nothing, "EAModule")
+            For Each view In {"ShowCompletedSLAEntries", "ShowSLAEntries"}
+                Dim row = Regex.Match(Grid(s.PostBack("SLAStatistics.aspx", F("EAModule", "Incident", "SLA", name), view)), "<tr>((?:(?!</tr>).)*>" & name & "<(?:(?!</tr>).)*)</tr>", RegexOptions.Singleline).Groups(1).Value
+                Assert.True(row.Contains(">Within<"), view & ": " & row)
+            Next
+            s.PostBack("SLAStatistics.aspx", F("EAModule", "Incident", "SLA", name), "Button1")
+            Assert.Equal("1|0|100", Db("SELECT TotalSLACount || '|' || TotalSLAViolations || '|' || round(SLAPercentage) FROM SLAMetric WHERE SLAName = @p0 AND AgentID = 'admin'", name))
+        Finally
+            RemoveSla(name)
+        End Try
+    End Sub
+
     ''' <summary>Opens the SLA from the SLA page's list, so it is the one its tabs work on.</summary>
     Private Shared Function OpenSla(s As WebSession, id As String) As String
         Dim html = s.GetPage("SLA.aspx")
