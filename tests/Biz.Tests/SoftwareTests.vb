@@ -180,6 +180,17 @@ Public Class SoftwareTests
         Assert.Equal(otherName, Field(s.GetPage("Software.aspx"), "SoftwareName"))
     End Sub
 
+    <Fact> Public Sub AssociationSearchListsSoftware()
+        Dim s = Admin()
+        Dim other = NewSoftware(s, Unique("SWO"), NewVendor())
+        OpenNewSoftware(s)
+        Const page = "SoftwareAssociations.aspx"
+        s.GetPage(page)
+        s.PostBack(page, F("EAModule", "Software"), eventTarget:="EAModule")
+        Dim html = s.PostBack(page, F("EAModule", "Software", "SearchCriteria", "SoftwareID = " & other), "Search")
+        Assert.Matches("__doPostBack\(&#39;Datagrid2\$ctl\d+\$ctl\d+&#39;,&#39;&#39;\)""[^>]*>" & other & "<", html)
+    End Sub
+
     ''' <summary>Posts the page's form as multipart with one file (an empty part when content is Nothing), as a browser does.</summary>
     Private Shared Function PostFile(s As WebSession, page As String, html As String, button As String, fileName As String, content As String) As String
         Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
