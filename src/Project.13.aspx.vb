@@ -142,7 +142,8 @@ Error_Renamed:
         SteeringCommitteeList.SelectedIndex = SteeringCommitteeList.Items.IndexOf(SteeringCommitteeList.Items.FindByValue(NewGroupID))
         ProjectPlayerList.SelectedIndex = ProjectPlayerList.Items.IndexOf(ProjectPlayerList.Items.FindByText(projectplayergroup))
 
-        Committee.Text = ""
+        ' The new group is the chosen committee, so its name is copied into the text box.
+        Committee.Text = SteeringCommitteeList.SelectedItem.Text
         rsSearch.Close()
         biz = Nothing
 

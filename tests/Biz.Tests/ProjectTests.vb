@@ -109,6 +109,17 @@ Public Class ProjectTests
         Assert.Equal("0", Db("SELECT count(*) FROM ProjectWorkLog WHERE ProjectID = @p0", id))
     End Sub
 
+    <Fact> Public Sub SteeringGroupAddedOnThePageIsTheProjectsCommittee()
+        Dim s = Login()
+        Dim name = "PrjSC" & Stamp()
+        s.GetPage("Project.aspx")
+        s.PostBack("Project.aspx", F(), "Clear")
+        s.PostBack("Project.aspx", F("Name", name, "Committee", name & " board"), "AddSteeringCommittee")
+        s.PostBack("Project.aspx", F("Name", name, "Status", "Active"), "Save")
+        Assert.Equal(name & " board", Db("SELECT SteeringCommittee FROM Project WHERE ProjectName = @p0", name))
+        Assert.Equal(name & " board", WebSession.FormValues(OpenProject(s, name))("Committee"))
+    End Sub
+
     <Fact> Public Sub ItemsAreAddedFilteredSortedChangedResourcedAndDeleted()
         Dim s = Login()
         Dim name = "PrjI" & Stamp()
