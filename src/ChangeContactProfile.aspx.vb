@@ -393,7 +393,8 @@ ErrorHandler:
 
         Password.Text = "**********" 'suggestion 'bug - By not clearing it, if the save failed or did not take out password would be blanked out on screen and would look like a fail even though it wouldn't save because of the **'s.
         Session.Remove("Language")
-        If Not IsNothing(SLA.SelectedItem) Then
+        ' A blank language is English, as on the agent's profile page.
+        If Not IsNothing(SLA.SelectedItem) AndAlso Trim(SLA.SelectedItem.Text) <> "" Then
             Session.Add("Language", SLA.SelectedItem.Text)
         Else
             Session.Add("Language", "English")

@@ -355,6 +355,8 @@ Public Class ContactTests
         c.Post("ChangeContactProfile.aspx", F("Email", "new" & u & "@example.test", "City", "Springfield"), "SaveSettings")
         Assert.Equal("new" & u & "@example.test|Springfield", Db("select EMail || '|' || City from Contact where Contact_ID = @p0", CInt(id)))
         Assert.Equal("Springfield", c.Field("ChangeContactProfile.aspx", "City"))
+        ' The language list was saved as shown (blank): the pages still speak English.
+        Assert.Contains("Please enter the E-Mail Address", c.Post("ChangeContactProfile.aspx", F("Email", ""), "SaveSettings"))
     End Sub
 
     ' Job: the contact changes their own password, from their profile page through Change Password (issue 3's page).
