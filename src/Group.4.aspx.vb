@@ -30,7 +30,7 @@ Partial Public Class Group
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""Please enter a Group Name "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If
-        If GroupStatus.SelectedItem.Text = "" Then
+        If Trim(GroupStatus.SelectedItem.Text) = "" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""Please choose a Group Status. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If

@@ -982,7 +982,7 @@ Err_Handler:
         Dim oBizADD As Object
 
         ' Check to see the required at least one Field has been selected in the Report Configuration Menu
-        If Column1.SelectedItem.Text = "" And Column2.SelectedItem.Text = "" And Column3.SelectedItem.Text = "" And Column4.SelectedItem.Text = "" And Column5.SelectedItem.Text = "" And Column6.SelectedItem.Text = "" And Column7.SelectedItem.Text = "" And Column8.SelectedItem.Text = "" And Column9.SelectedItem.Text = "" And Column10.SelectedItem.Text = "" Then
+        If Trim(Column1.SelectedItem.Text) = "" And Trim(Column2.SelectedItem.Text) = "" And Trim(Column3.SelectedItem.Text) = "" And Trim(Column4.SelectedItem.Text) = "" And Trim(Column5.SelectedItem.Text) = "" And Trim(Column6.SelectedItem.Text) = "" And Trim(Column7.SelectedItem.Text) = "" And Trim(Column8.SelectedItem.Text) = "" And Trim(Column9.SelectedItem.Text) = "" And Trim(Column10.SelectedItem.Text) = "" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" Please select at least on Field to include in the report."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If

@@ -58,6 +58,7 @@ Public Class AdministrationTests
         Dim s = Admin(P)
         Dim name = Unique("T3 Group")
         Assert.Contains("Please enter a Group Name", s.PostBack(P, Fields("GroupName", ""), "SaveGroup"))
+        Assert.Contains("Please choose a Group Status", s.PostBack(P, Fields("GroupName", name, "GroupStatus", " "), "SaveGroup"))
         s.PostBack(P, Fields("GroupName", name, "GroupStatus", "Active", "GroupComments", "first"), "SaveGroup")
         Dim id = WebSession.DbScalar("SELECT GroupID FROM Groups WHERE GroupName = @p0", name)
         Assert.NotNull(id)

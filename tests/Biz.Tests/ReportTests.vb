@@ -204,6 +204,7 @@ Public Class ReportTests
             Assert.Contains("Open Problems by Date", Options(html, "ReportName"))
             html = s.PostBack("ReportViewer.aspx", F("EAModule", "Incident"), Nothing, "EAModule")
             Assert.Contains("incidentid", Options(html, "Column1").Select(Function(c) c.ToLower()))
+            Assert.Equal("Please select at least on Field to include in the report.", Message(s.PostBack("ReportViewer.aspx", Nothing, "ShowReportButton")))
             html = s.PostBack("ReportViewer.aspx", F("ReportName", "Open Incidents by Date"), Nothing, "ReportName")
             Assert.Equal("IncidentID", Selected(html, "Column1"))
             Assert.Equal("Status = 'Open'", Selected(html, "ReportCriteria"))
