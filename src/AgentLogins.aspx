@@ -13,7 +13,7 @@
     <div><asp:Button ID="AgentLogin" runat="server" Text="AgentLogin" /></div>
     <div><asp:Button ID="LogAgentOut" runat="server" Text="LogAgentOut" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
-    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="AgentID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="AgentID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
