@@ -109,6 +109,17 @@ Public Class ProjectTests
         Assert.Equal("0", Db("SELECT count(*) FROM ProjectWorkLog WHERE ProjectID = @p0", id))
     End Sub
 
+    <Fact> Public Sub SteeringGroupAddedOnThePageIsTheProjectsCommittee()
+        Dim s = Login()
+        Dim name = "PrjSC" & Stamp()
+        s.GetPage("Project.aspx")
+        s.PostBack("Project.aspx", F(), "Clear")
+        s.PostBack("Project.aspx", F("Name", name, "Committee", name & " board"), "AddSteeringCommittee")
+        s.PostBack("Project.aspx", F("Name", name, "Status", "Active"), "Save")
+        Assert.Equal(name & " board", Db("SELECT SteeringCommittee FROM Project WHERE ProjectName = @p0", name))
+        Assert.Equal(name & " board", WebSession.FormValues(OpenProject(s, name))("Committee"))
+    End Sub
+
     <Fact> Public Sub ItemsAreAddedFilteredSortedChangedResourcedAndDeleted()
         Dim s = Login()
         Dim name = "PrjI" & Stamp()
@@ -292,6 +303,21 @@ Public Class ProjectTests
         Assert.Equal("0", Db("SELECT count(*) FROM ProjectWorkLog WHERE ProjectWorkLogID = @p0", CInt(entry)))
     End Sub
 
+    <Fact> Public Sub TrackingCountsOnlyTheProjectsOwnLateRows()
+        Dim s = Login()
+        Dim name = "PrjT" & Stamp()
+        Dim id = CreateProject(s, name)
+        Dim other = CInt(Db("INSERT INTO Project (ProjectName, Tier1) VALUES (@p0, @p0) RETURNING ProjectID", name & "-o"))
+        Db("INSERT INTO ProjectItem (ProjectID, ItemName, ProposedEndDate) VALUES (@p0, 'late', '2020-01-15'), (@p1, 'late', '2020-01-15') RETURNING 1", id, other)
+        Db("INSERT INTO Change (Summary, Tier1, PlannedEndDate) VALUES ('late', @p0, '2020-01-15') RETURNING 1", name & "-o")
+        Db("INSERT INTO Task (Summary, Tier1, PlannedEndDate) VALUES ('late', @p0, '2020-01-15') RETURNING 1", name & "-o")
+        OpenProject(s, name)
+        Dim html = s.GetPage("ProjectTracking.aspx")
+        Assert.Contains("value=""1"" name=""NumberOfLateProjectItems""", html)
+        Assert.Contains("value=""0"" name=""NumberOfLateChangeRequests""", html)
+        Assert.Contains("value=""0"" name=""NumberOfLateTasks""", html)
+    End Sub
+
     <Fact> Public Sub AssociationIsAddedOpenedAndDeleted()
         Dim s = Login()
         Dim name = "PrjA" & Stamp()
@@ -379,6 +405,23 @@ Public Class ProjectTests
         html = s.PostBack("ProjectConsole.aspx", F(), Nothing, WebSession.LinkTarget(html, CStr(proposedId)))
         Assert.EndsWith("/Project.aspx", s.Url.AbsolutePath)
         Assert.Contains("value=""" & proposed & """", html)
+    End Sub
+
+    <Fact> Public Sub ConsoleListsLateItemsOnTheirFirstPageAndOpensTheirProject()
+        Dim s = Login()
+        Dim name = "PrjLI" & Stamp()
+        Dim id = CreateProject(s, name)
+        Db("INSERT INTO ProjectItem (ProjectID, ItemName, Status, ProposedEndDate) VALUES (@p0, @p1, 'Active', '2020-01-15') RETURNING 1", id, name & " item")
+        Db("INSERT INTO Project (ProjectName, Status) SELECT @p0 || g, 'Proposed' FROM generate_series(1, 11) g RETURNING 1", name & "-")
+        ' Another filter paged on first.
+        Dim html = s.GetPage("ProjectConsole.aspx")
+        html = s.PostBack("ProjectConsole.aspx", F(), "Button3")
+        html = s.PostBack("ProjectConsole.aspx", F(), Nothing, WebSession.LinkTarget(html, "&gt;"))
+        html = s.PostBack("ProjectConsole.aspx", F(), "Button2")
+        Assert.Contains(">" & name & " item<", html)
+        html = s.PostBack("ProjectConsole.aspx", F(), Nothing, WebSession.RowLinkTarget(html, name & " item"))
+        Assert.EndsWith("/Project.aspx", s.Url.AbsolutePath)
+        Assert.Contains("value=""" & name & """", html)
     End Sub
 
     ' Rules the jobs rest on.
