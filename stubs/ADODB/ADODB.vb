@@ -1,7 +1,7 @@
 ' Stand-in for ADO (the ADODB COM library, msado15.dll), which Mono does not have. The business
 ' layer hands the pages its query results as ADODB recordsets; here a Recordset is a cursor over a
 ' System.Data.DataTable, with only the members the pages call. Connection runs the directory
-' searches of the ADSI provider ("ADsDSOObject") through System.DirectoryServices.
+' searches of the ADSI provider ("ADsDSOObject") through OpenLDAP's ldapsearch (Debian ldap-utils).
 
 Namespace Global.ADODB
 
@@ -270,37 +270,65 @@ Namespace Global.ADODB
             If String.Compare(Provider, "ADsDSOObject", True) <> 0 Then Return New Recordset(Global.Biz.SqlServer.Query(commandText))
 
             ' One column per attribute asked for, one row per entry found; first value of each attribute.
+            ' The search runs as an ldapsearch process, which closes its connection when it ends: under Mono,
+            ' System.DirectoryServices leaves Novell LdapConnections whose finalizers can end the whole process.
+            ' "LDAP://host:port/base DN"; a simple bind with "User ID", the password passed on standard input.
             Dim parts() As String = commandText.Split(";"c)
             Dim path As String = parts(0).Trim().TrimStart("<"c).TrimEnd(">"c).Replace("GC://", "LDAP://")
-            Dim ds As Reflection.Assembly = Reflection.Assembly.Load("System.DirectoryServices, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b03f5f7f11d50a3a")
-            Dim entry As Object = Activator.CreateInstance(ds.GetType("System.DirectoryServices.DirectoryEntry"), path, mProperties("User ID"), mProperties("Password"))
-            Dim searcher As Object = Activator.CreateInstance(ds.GetType("System.DirectoryServices.DirectorySearcher"), entry, parts(1).Trim())
-            If parts.Length > 3 AndAlso LCase(Trim(parts(3))) = "onelevel" Then searcher.SearchScope = 1
-            If parts.Length > 3 AndAlso LCase(Trim(parts(3))) = "base" Then searcher.SearchScope = 0
+            If path.Contains("//") Then path = path.Substring(path.IndexOf("//") + 2)
+            Dim base As String = If(path.Contains("/"), Uri.UnescapeDataString(path.Substring(path.IndexOf("/"c) + 1)), "")
+            Dim scope As String = "sub"
+            If parts.Length > 3 AndAlso LCase(Trim(parts(3))) = "onelevel" Then scope = "one"
+            If parts.Length > 3 AndAlso LCase(Trim(parts(3))) = "base" Then scope = "base"
+            Dim user As String = CStr(mProperties("User ID") & "")
+            Dim args As String = "-x -LLL -o ldif-wrap=no -H " & Quote("ldap://" & path.Split("/"c)(0)) & " -b " & Quote(base) & " -s " & scope
+            If user <> "" Then args &= " -D " & Quote(user) & " -y /dev/stdin"
+            args &= " " & Quote(parts(1).Trim())
             Dim table As New DataTable()
             For Each attr As String In parts(2).Split(","c)
                 If Trim(attr) <> "" AndAlso Not table.Columns.Contains(Trim(attr)) Then
                     table.Columns.Add(Trim(attr), GetType(Object))
-                    searcher.PropertiesToLoad.Add(Trim(attr))
+                    args &= " " & Quote(Trim(attr))
                 End If
             Next
-            For Each found As Object In searcher.FindAll()
-                Dim row As DataRow = table.NewRow()
-                For Each column As DataColumn In table.Columns
-                    Dim values As Object = found.Properties(column.ColumnName)
-                    row(column) = If(values IsNot Nothing AndAlso values.Count > 0, values(0), DBNull.Value)
-                Next
-                table.Rows.Add(row)
+            Dim psi As New Diagnostics.ProcessStartInfo("ldapsearch", args)
+            psi.UseShellExecute = False
+            psi.RedirectStandardInput = True
+            psi.RedirectStandardOutput = True
+            psi.RedirectStandardError = True
+            psi.StandardOutputEncoding = Text.Encoding.UTF8
+            Dim output As String
+            Using p As Diagnostics.Process = Diagnostics.Process.Start(psi)
+                If user <> "" Then p.StandardInput.Write(CStr(mProperties("Password") & ""))
+                p.StandardInput.Close()
+                Dim errors As Threading.Tasks.Task(Of String) = p.StandardError.ReadToEndAsync()
+                output = p.StandardOutput.ReadToEnd()
+                p.WaitForExit()
+                ' As System.DirectoryServices did, a time or size limit or a referral ends the results without an error.
+                If Array.IndexOf(New Integer() {0, 3, 4, 10}, p.ExitCode) < 0 Then Throw New InvalidOperationException("ldapsearch: " & Trim(errors.Result))
+            End Using
+            ' LDIF: an entry is "dn: ..." and "attribute: value" lines (":: " base64), entries parted by a blank line.
+            Dim row As DataRow = Nothing
+            For Each line As String In (output & vbLf).Split(ControlChars.Lf)
+                Dim colon As Integer = line.IndexOf(":"c)
+                If line = "" Then
+                    If row IsNot Nothing Then table.Rows.Add(row)
+                    row = Nothing
+                ElseIf line.StartsWith("dn:") Then
+                    row = table.NewRow()
+                ElseIf row IsNot Nothing AndAlso colon > 0 AndAlso table.Columns.Contains(line.Substring(0, colon)) Then
+                    Dim value As String = line.Substring(colon + 1)
+                    If value.StartsWith(":") Then value = Text.Encoding.UTF8.GetString(Convert.FromBase64String(value.Substring(1).Trim())) Else value = value.TrimStart(" "c)
+                    If IsDBNull(row(line.Substring(0, colon))) Then row(line.Substring(0, colon)) = value
+                End If
             Next
             table.AcceptChanges()
-            ' Mono: closing an LdapConnection, by its finalizer or by Disconnect, aborts its reader thread and can
-            ' end the whole process (Novell.Directory.Ldap), so the search's connections are left for the
-            ' directory server to close and are not finalized.
-            For Each holder As Object In New Object() {searcher, entry}
-                Dim field As Reflection.FieldInfo = holder.GetType().GetField("_conn", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                If field IsNot Nothing AndAlso field.GetValue(holder) IsNot Nothing Then GC.SuppressFinalize(field.GetValue(holder))
-            Next
             Return New Recordset(table)
+        End Function
+
+        ' One argument as Mono's Process splits them (the POSIX shell's quoting): in single quotes.
+        Private Shared Function Quote(ByVal value As String) As String
+            Return "'" & value.Replace("'", "'\''") & "'"
         End Function
     End Class
 
