@@ -1285,22 +1285,11 @@ Partial Public Class PreDefinedServiceRequest
 
         End If
 
-        ' Request-field editing stays enabled only when a TryAndGetLock ID is in session and the
-        ' type is not a requisition. In every other case the attribute controls and the Yes/No
+        ' Request-field editing stays enabled only when a TryAndGetLock ID is in session (requisition
+        ' templates keep request fields too). Otherwise the attribute controls and the Yes/No
         ' buttons are disabled.
         If IsNothing(Session("RecordLockPreDefinedServiceRequestIDTryAndGetLock")) = False Then
             CurrentIncidentID = Session("RecordLockPreDefinedServiceRequestIDTryAndGetLock")
-            If Session("RecordLockPreDefinedServiceRequestType") = "Requisition Request" Then
-                RequestFieldsHeaderLabel.Enabled = False
-                RequestFieldLabel.Enabled = False
-                RequestFieldValueLabel.Enabled = False
-                RequestField.Enabled = False
-                RequestFieldValue.Enabled = False
-                SaveAttribute.Enabled = False
-                DeleteAttribute.Enabled = False
-                Yes.Enabled = False
-                No.Enabled = False
-            End If
         Else
             RequestFieldsHeaderLabel.Enabled = False
             RequestFieldLabel.Enabled = False
@@ -1336,19 +1325,15 @@ Partial Public Class PreDefinedServiceRequest
                 DataGrid1.CurrentPageIndex = Session("ServiceRequestAttributesPageIndex")
             End If
 
-            ' The attribute grid is bound and highlighted only for incident and change requests.
-            If Session("RecordLockPreDefinedServiceRequestType") <> "Requisition Request" Then
+            ' The attribute grid is bound and highlighted for every request type.
+            BindData()
 
-                BindData()
-
-                If IsNothing(Session("HighlightedPreDefinedServiceRequestAttributeID")) = False Then
-                    ' The session value is used directly as the grid's row index on the current
-                    ' page. It therefore has to fall within that page's rows.
-                    DataGrid1.SelectedIndex = Session("HighlightedPreDefinedServiceRequestAttributeID")
-                    DataGrid1.SelectedItem.BackColor = Color.LightSteelBlue
-                    DataGrid1.SelectedItem.ForeColor = Color.White
-                End If
-
+            If IsNothing(Session("HighlightedPreDefinedServiceRequestAttributeID")) = False Then
+                ' The session value is used directly as the grid's row index on the current
+                ' page. It therefore has to fall within that page's rows.
+                DataGrid1.SelectedIndex = Session("HighlightedPreDefinedServiceRequestAttributeID")
+                DataGrid1.SelectedItem.BackColor = Color.LightSteelBlue
+                DataGrid1.SelectedItem.ForeColor = Color.White
             End If
 
         End If
