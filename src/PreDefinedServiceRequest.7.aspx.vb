@@ -397,9 +397,8 @@ ErrorHandler:
 
         Session.Remove("RecordLockServiceRequestAttributeIDTryAndGetLock")
 
-        'remove dirty data here
-        Session.Remove("ServiceRequestRequestField")
-        Session.Remove("ServiceRequestRequestFieldValue")
+        'remove dirty data here (all that SaveDirtyData kept, not only the request field)
+        ClearDirtyData()
 
         'reload page to reset everything
 

@@ -155,6 +155,12 @@ LocalError:
         ClearBizClass = New bizClass()
         ClearBizClass.ClearIncidentDirtyData()
         ClearBizClass = Nothing
+        ' The template page's own dirty data too, or it is put back over the template opened next.
+        For Each Key As String In New String() {"Summary", "Priority", "Status", "SLA", "Product", "Version", "Platform", "Database", "AssignedToGroup", "AssignedTo", "Resolution"}
+            Session.Remove("PreDefinedServiceRequest" & Key)
+        Next
+        Session.Remove("ServiceRequestRequestField")
+        Session.Remove("ServiceRequestRequestFieldValue")
 LocalError:
     End Sub
 
