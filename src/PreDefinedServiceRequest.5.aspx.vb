@@ -44,13 +44,15 @@ Partial Class PreDefinedServiceRequest
         End If
 
         'Check record locking 
-        If Session("RecordLockPreDefinedServiceRequestType") = "Change Request" Then
+        If Session("RecordLockPreDefinedServiceRequestType") = "Change Request" Or Session("RecordLockPreDefinedServiceRequestType") = "Requisition Request" Then
             Dim ReturnCode As Boolean
+            Dim Table As String = Replace(Session("RecordLockPreDefinedServiceRequestType"), " Request", "")
 
             Dim oBiz2 = CreateObject("EasyAccess.biz")
             ' Val reads leading digits only, so "12abc" gives 12, and text with no leading number
-            ' gives 0.
-            ReturnCode = oBiz2.EADelete("Change", "ChangeID= " & Val(Me.IncidentID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
+            ' gives 0. The template's request fields go with it.
+            ReturnCode = oBiz2.EADelete(Table, Table & "ID= " & Val(Me.IncidentID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
+            ReturnCode = oBiz2.EADelete("Attribute", "EAModule = '" & Table & "' AND EAModuleID = " & Val(Me.IncidentID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
             oBiz2 = Nothing
         End If
 
