@@ -38,6 +38,7 @@ Partial Public Class ServiceRequest
         Dim AssignmentCountChecked As Boolean
         Dim strAssignedTo As String
         Dim sFieldValue As String
+        Dim wkModule As String = IIf(Session("RecordLockPreDefinedServiceRequestType") = "Change Request", "Change", "Incident") ' a change request is copied as a change
 
         'check permissions        
         If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Create", "Incident") = False And Session("LoginType") <> "LDAP-Contact" Then
@@ -330,8 +331,24 @@ Partial Public Class ServiceRequest
         wkCustFields(36) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
         wkCustFields(37) = "LastModifiedDate = '" & Trim(sFieldValue) & "'"
 
+        If wkModule = "Change" Then
+            ' The Change table's names for these columns, as the page's change save writes them; it has no
+            ' cause type, outbound link or call duration.
+            wkCustFields(6) = Replace(wkCustFields(6), "Zip =", "ZipCode =")
+            wkCustFields(11) = Replace(wkCustFields(11), "Product =", "Tier1 =")
+            wkCustFields(12) = Replace(wkCustFields(12), "Version =", "Tier2 =")
+            wkCustFields(13) = Replace(wkCustFields(13), "Platform =", "Tier3 =")
+            wkCustFields(14) = Replace(wkCustFields(14), "DB =", "Tier4 =")
+            wkCustFields(17) = Replace(wkCustFields(17), "ContactPhone =", "Phone =")
+            wkCustFields(18) = Replace(wkCustFields(18), "ContactEMail =", "EMail =", , , CompareMethod.Text)
+            wkCustFields(23) = Replace(wkCustFields(23), "ResolutionSummary", "CompletionType")
+            wkCustFields(25) = Replace(wkCustFields(25), "IncidentAssetID =", "ChangeAssetID =")
+            wkCustFields(26) = Replace(wkCustFields(26), "CompanyName =", "Company =")
+            wkCustFields(21) = "" : wkCustFields(28) = "" : wkCustFields(34) = ""
+        End If
+
         objADO = CreateObject("EasyAccess.biz")
-        numIncidents = objADO.EASave("Incident", "IncidentID", wkCustFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        numIncidents = objADO.EASave(wkModule, wkModule & "ID", wkCustFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
         objADO = Nothing
 
         IncidentID.Text = numIncidents
@@ -349,16 +366,16 @@ Partial Public Class ServiceRequest
         strLoginID = Session("LoginID")
 
         objADO = CreateObject("EasyAccess.biz")
-        EnableNotification = objADO.CheckNotificationCriteria(wkResolutionID, strLoginID, "Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        EnableNotification = objADO.CheckNotificationCriteria(wkResolutionID, strLoginID, wkModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
         objADO = Nothing
 
         'updating sla information
         objADO = CreateObject("EasyAccess.biz")
-        EscalationActionSuspended = objADO.checkSLA(wkResolutionID, "Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        EscalationActionSuspended = objADO.checkSLA(wkResolutionID, wkModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
         objADO = Nothing
 
         objADO = CreateObject("EasyAccess.biz")
-        EscalationActionSuspended = objADO.checkPreDefinedApprovals(wkResolutionID, "Incident", strLoginID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        EscalationActionSuspended = objADO.checkPreDefinedApprovals(wkResolutionID, wkModule, strLoginID, Session("LoginType"), Session("LoginID"), Session.SessionID)
         objADO = Nothing
 
         If IsNothing(AssignedToGroup.SelectedItem) = False And IsNothing(AssignedToGroup.SelectedItem) = False Then
@@ -367,7 +384,7 @@ Partial Public Class ServiceRequest
                 Dim strAssignedToGroupName As String
                 strAssignedToGroupName = AssignedToGroup.SelectedItem.Text
                 objADO = CreateObject("EasyAccess.biz")
-                strAssignedTo = objADO.AssignToAgent("Incident", wkResolutionID, strAssignedToGroupName, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                strAssignedTo = objADO.AssignToAgent(wkModule, wkResolutionID, strAssignedToGroupName, Session("LoginType"), Session("LoginID"), Session.SessionID)
                 objADO = Nothing
 
             End If
@@ -396,11 +413,11 @@ Partial Public Class ServiceRequest
 
         'get attributes
         objADO = CreateObject("EasyAccess.biz")
-        rstAttribs = objADO.EAGet("Attribute", "*", "EAModule = 'Incident' and EAModuleID = " & Session("PreDefinedServiceRequestID"), 9999, "AttributeID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        rstAttribs = objADO.EAGet("Attribute", "*", "EAModule = '" & wkModule & "' and EAModuleID = " & Session("PreDefinedServiceRequestID"), 9999, "AttributeID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Do While rstAttribs.EOF <> True
             wkCustFields(0) = "Attribute = '" & Replace(rstAttribs.Fields("Attribute").Value, "'", "''") & "'"
             wkCustFields(1) = "AttributeValue = '" & Replace(Trim(rstAttribs.Fields("AttributeValue").Value), "'", "''") & "'"
-            wkCustFields(2) = "EAModule = 'Incident'"
+            wkCustFields(2) = "EAModule = '" & wkModule & "'"
             wkCustFields(3) = "EAModuleID = " & Session("RecordLockServiceRequestID")
             wkCustFields(4) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             If Trim(CStr(Now())).Length > 0 And IsDate(Now()) Then
