@@ -131,6 +131,58 @@ Public Class ServiceRequestTests
         DropTemplate("Requisition", requisition)
     End Sub
 
+    <Fact> Public Sub ARequisitionTemplateListsItsFieldsAndYesDeletesTemplatesWithTheirFields()
+        Dim s = Admin()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim change = MakeTemplate(s, "Change", "Server rack " & tag, "Rack unit", "")
+        s.PostBack("PreDefinedServiceRequest.aspx", Nothing, "DeleteIncident")
+        s.PostBack("PreDefinedServiceRequest.aspx", Nothing, "YesButton")
+        Assert.Equal(0L, CLng(WebSession.DbScalar("select count(*) from Change where ChangeID = @p0", change)))
+        Assert.Equal(0L, CustomFieldCount("Change", change))
+
+        Dim requisition = MakeTemplate(s, "Requisition", "Desk lamp " & tag, "Bulb", "", "Colour", "")
+        Dim html = s.GetPage("PreDefinedServiceRequest.aspx")
+        Assert.Contains(">Bulb<", html)
+        Assert.Contains(">Colour<", html)
+        Assert.DoesNotMatch("name=""SaveAttribute""[^>]*disabled", html)
+        s.PostBack("PreDefinedServiceRequest.aspx", Nothing, "DeleteIncident")
+        s.PostBack("PreDefinedServiceRequest.aspx", Nothing, "YesButton")
+        Assert.Equal(0L, CLng(WebSession.DbScalar("select count(*) from Requisition where RequisitionID = @p0", requisition)))
+        Assert.Equal(0L, CustomFieldCount("Requisition", requisition))
+    End Sub
+
+    ' Saving a field keeps the form in session; a template opened next from the search must not take it.
+    <Fact> Public Sub ATemplateOpenedFromTheSearchKeepsItsOwnSummary()
+        Dim s = Admin()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim first = MakeTemplate(s, "Incident", "Headphones " & tag)
+        Dim second = MakeTemplate(s, "Incident", "Mouse pad " & tag, "Size", "")
+        Try
+            s.GetPage("PreDefinedServiceRequestSearch.aspx")
+            Dim html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Fields("IncidentID", CStr(-first)), "QuickSearch")
+            html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Nothing, Nothing, WebSession.RowLinkTarget(html, "Headphones " & tag))
+            Assert.Contains("value=""Headphones " & tag & """", html)
+            s.PostBack("PreDefinedServiceRequest.aspx", Nothing, "SaveIncident")
+            Assert.Equal("Headphones " & tag, CStr(WebSession.DbScalar("select Summary from Incident where IncidentID = @p0", first)))
+        Finally
+            DropTemplate("Incident", first)
+            DropTemplate("Incident", second)
+        End Try
+    End Sub
+
+    ' A template is its row's ID negated and -1 is EASave's answer for an expired licence: the next Incident,
+    ' Change or Requisition number is never 1 (on a fresh database the first template would be -1).
+    <Fact> Public Sub NoTemplateIsReadAsAnExpiredLicence()
+        Dim s = Admin()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        For Each type In {"Incident", "Change", "Requisition"}
+            Assert.True(CLng(WebSession.DbScalar("select coalesce(last_value + increment_by, start_value) from pg_sequences where schemaname || '.' || sequencename = pg_get_serial_sequence(lower(@p0), lower(@p0) || 'id')", type)) > 1)
+            Dim id = MakeTemplate(s, type, "First " & type & " " & tag)
+            Assert.DoesNotContain("license has expired", s.GetPage("PreDefinedServiceRequest.aspx").ToLower())
+            DropTemplate(type, id)
+        Next
+    End Sub
+
     <Fact> Public Sub AContactFilesARequestFromATemplate()
         Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
         Dim template = MakeTemplate(Admin(), "Incident", "Laptop request " & tag, "Laptop model", "", "Docking station", "No")
@@ -345,6 +397,31 @@ Public Class ServiceRequestTests
             Assert.Contains("Your Service Request has been submitted", html)
             change = CInt(WebSession.DbScalar("select max(ChangeID) from Change where LastName = @p0", "Ler " & tag))
             Assert.Equal("8443", CStr(WebSession.DbScalar("select AttributeValue from Attribute where EAModule = 'Change' and EAModuleID = @p0", change)))
+        Finally
+            DropTemplate("Change", template)
+        End Try
+    End Sub
+    <Fact> Public Sub ACopiedChangeRequestIsANewChangeRequestWithTheSourcesFields()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim template = MakeTemplate(Admin(), "Change", "VPN access " & tag, "Gateway", "")
+        Try
+            Dim contact As String = Nothing
+            Dim c = NewContact(contact)
+            PickTemplate(c, "VPN access " & tag)
+            c.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "vpn1"), "FinishRequest")
+            Dim change = CInt(WebSession.DbScalar("select max(ChangeID) from Change where ContactID = @p0", contact))
+            OpenFromConsole(c, change)
+            Dim html = c.PostBack("ServiceRequest.aspx", Nothing, "CopyToNew")
+            Dim copy = CInt(WebSession.DbScalar("select max(ChangeID) from Change where ContactID = @p0", contact))
+            Assert.True(copy > change)
+            Assert.Equal(0L, CLng(WebSession.DbScalar("select count(*) from Incident where ContactID = @p0", contact)))
+            Assert.Equal("vpn1", CStr(WebSession.DbScalar("select AttributeValue from Attribute where EAModule = 'Change' and EAModuleID = @p0", copy)))
+            Assert.Matches("name=""IncidentID""[^>]*value=""" & copy & """|value=""" & copy & """[^>]*name=""IncidentID""", html)
+
+            ' Modify changes the copy in place.
+            c.PostBack("ServiceRequest.aspx", Fields("Summary", "VPN for two " & tag), "SaveIncident")
+            Assert.Equal("VPN for two " & tag, CStr(WebSession.DbScalar("select Summary from Change where ChangeID = @p0", copy)))
+            Assert.Equal(2L, CLng(WebSession.DbScalar("select count(*) from Change where ContactID = @p0", contact)))
         Finally
             DropTemplate("Change", template)
         End Try
