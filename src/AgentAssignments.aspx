@@ -7,20 +7,14 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><span class="cap">dbid</span> <asp:TextBox ID="dbid" runat="server" /></div>
-    <div><asp:Label ID="AssignmentCriteriaLabel" runat="server" Text="Assignment Criteria" /></div>
-    <div><asp:Label ID="UnAssignmentCriteriaLabel" runat="server" Text="Un Assignment Criteria" /></div>
-    <div><asp:TextBox ID="AssignmentCriteria" runat="server" /></div>
-    <div><asp:TextBox ID="UnAssignmentCriteria" runat="server" /></div>
-    <div><asp:Label ID="AssignmentTypeLabel" runat="server" Text="Assignment Type" /></div>
-    <div><asp:DropDownList ID="AssignmentType" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="AssignIfNotLoggedInLabel" runat="server" Text="Assign If Not Logged In" /></div>
-    <div><asp:DropDownList ID="AssignIfNotLoggedIn" runat="server" /></div>
+    <div><asp:Label ID="AssignmentCriteriaLabel" runat="server" Text="Assignment Criteria" /> <asp:TextBox ID="AssignmentCriteria" runat="server" /></div>
+    <div><asp:Label ID="UnAssignmentCriteriaLabel" runat="server" Text="Un Assignment Criteria" /> <asp:TextBox ID="UnAssignmentCriteria" runat="server" /></div>
+    <div><asp:Label ID="AssignmentTypeLabel" runat="server" Text="Assignment Type" /> <asp:DropDownList ID="AssignmentType" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="AssignIfNotLoggedInLabel" runat="server" Text="Assign If Not Logged In" /> <asp:DropDownList ID="AssignIfNotLoggedIn" runat="server" /></div>
     <div><asp:Label ID="AssignToGroupLabel" runat="server" /></div>
-    <div><asp:DropDownList ID="AssignToGroup" runat="server" /></div>
-    <div><asp:Label ID="AssignmentIDLabel" runat="server" Text="Assignment ID" /></div>
-    <div><asp:TextBox ID="AssignmentID" runat="server" /></div>
-    <div><asp:Label ID="EnabledLabel" runat="server" Text="Enabled" /></div>
-    <div><asp:RadioButtonList ID="Enabled" runat="server" RepeatDirection="Horizontal"><asp:ListItem>TRUE</asp:ListItem><asp:ListItem>FALSE</asp:ListItem></asp:RadioButtonList></div>
+    <div><span class="cap">Assign To Group</span> <asp:DropDownList ID="AssignToGroup" runat="server" /></div>
+    <div><asp:Label ID="AssignmentIDLabel" runat="server" Text="Assignment ID" /> <asp:TextBox ID="AssignmentID" runat="server" /></div>
+    <div><asp:Label ID="EnabledLabel" runat="server" Text="Enabled" /> <asp:RadioButtonList ID="Enabled" runat="server" RepeatDirection="Horizontal"><asp:ListItem>TRUE</asp:ListItem><asp:ListItem>FALSE</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Button ID="ClearAgentAssignmentInfo" runat="server" Text="ClearAgentAssignmentInfo" /></div>
     <div><asp:Button ID="SaveAgentAssignment" runat="server" Text="SaveAgentAssignment" /></div>
     <div><asp:Button ID="DeleteAgentAssignment" runat="server" Text="DeleteAgentAssignment" /></div>
@@ -50,7 +44,7 @@
     <div><asp:Button ID="Groups" runat="server" Text="Groups" /></div>
     <div><asp:Button ID="Agent" runat="server" Text="Agent" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
-    <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" /></div>
+    <div><span class="cap">EA Module</span> <asp:DropDownList ID="EAModule" runat="server" /></div>
     <div><asp:Label ID="Label8" runat="server" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>

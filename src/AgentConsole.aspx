@@ -13,7 +13,7 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Label ID="Label1" runat="server" Text="Agent Console" /></div>
+    <div><asp:Label ID="Label1" runat="server" Text="Agent Console for" /></div>
     <div><asp:Label ID="Timelabel" runat="server" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" />

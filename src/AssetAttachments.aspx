@@ -6,24 +6,23 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server" enctype="multipart/form-data">
-    <div><span class="cap">AttachmentList</span> <asp:ListBox ID="AttachmentList" runat="server" /></div>
+    <div><asp:Label ID="AttachmentLabel" runat="server" Text="Asset Attachments" /> <asp:ListBox ID="AttachmentList" runat="server" /></div>
     <div><asp:Button ID="AddAttachment" runat="server" Text="Add Attachment" /></div>
     <div><asp:Button ID="ShowAttachment" runat="server" Text="Show Attachment" /></div>
     <div><asp:Button ID="DeleteAttachment" runat="server" Text="Delete Attachment" /></div>
     <div><asp:Button ID="DeleteYes" runat="server" Text="Yes" /></div>
-    <div><span class="cap">FileInput</span> <input type="file" id="FileInput" runat="server" /></div>
+    <div><span class="cap">File Input</span> <input type="file" id="FileInput" runat="server" /></div>
     <div><asp:Button ID="DeleteNo" runat="server" Text="No" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change Settings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:Label ID="AttachmentLabel" runat="server" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Panel ID="Panel9" runat="server"></asp:Panel></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:Button ID="Components" runat="server" Text="Components" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
-    <div><asp:Button ID="Assets" runat="server" Text="Assets" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search" /></div>
+    <div><asp:Button ID="Assets" runat="server" Text="Asset" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
     <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="Create New Component" /></div>
     <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="Create New Asset" /></div>
@@ -34,7 +33,7 @@
     <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:Button ID="SaveToDisk" runat="server" Text="Save To Disk" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
     <div><asp:Button ID="Licenses" runat="server" Text="Licenses" /></div>
   </form>
 </body>

@@ -6,17 +6,17 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Label ID="AuditLabel" runat="server" /></div>
+    <div><asp:Label ID="AuditLabel" runat="server" Text="Asset Audit" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change Settings" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Panel ID="Panel9" runat="server"></asp:Panel></div>
-    <div><asp:Button ID="AssetSearch" runat="server" Text="Asset Search" /></div>
+    <div><asp:Button ID="AssetSearch" runat="server" Text="Search" /></div>
     <div><asp:Button ID="Asset" runat="server" Text="Asset" /></div>
     <div><asp:Button ID="Components" runat="server" Text="Components" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
@@ -24,12 +24,12 @@
     <div><asp:Button ID="Schedule" runat="server" Text="Schedule" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
-    <div><asp:LinkButton ID="CreateNewComponents" runat="server" Text="Create New Components" /></div>
+    <div><asp:LinkButton ID="CreateNewComponents" runat="server" Text="Create New Component" /></div>
     <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="Create New Asset" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
     <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
     <div><asp:Button ID="Licenses" runat="server" Text="Licenses" /></div>
     <div><asp:Button ID="ShowAuditEntries" runat="server" Text="Show Audit Entries" /></div>
     <div><asp:Button ID="ShowAssetIncidents" runat="server" Text="Show Asset Incidents" /></div>

@@ -23,10 +23,9 @@
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="AssociationTypeID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
-    <div><asp:Label ID="PrimaryAssociationLabel" runat="server" Text="Primary Association" /></div>
-    <div><asp:TextBox ID="PrimaryAssociation" runat="server" /></div>
-    <div><span class="cap">SecondaryAssociationType</span> <asp:TextBox ID="SecondaryAssociationType" runat="server" /></div>
-    <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" /></div>
+    <div><asp:Label ID="PrimaryAssociationLabel" runat="server" Text="Primary Association" /> <asp:TextBox ID="PrimaryAssociation" runat="server" /></div>
+    <div><span class="cap">Secondary Association Type</span> <asp:TextBox ID="SecondaryAssociationType" runat="server" /></div>
+    <div><span class="cap">EA Module</span> <asp:DropDownList ID="EAModule" runat="server" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><span class="cap">Status</span> <asp:DropDownList ID="Status" runat="server" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
@@ -34,8 +33,7 @@
     <div><asp:Button ID="DeleteAssociationType" runat="server" Text="DeleteAssociationType" /></div>
     <div><asp:Button ID="Clear" runat="server" Text="Clear" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
-    <div><asp:TextBox ID="DBID" runat="server" /></div>
-    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
+    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /> <asp:TextBox ID="DBID" runat="server" /></div>
     <div><asp:Button ID="AssociationsTypeButton" runat="server" Text="AssociationsTypeButton" /></div>
     <div><asp:Button ID="StatusButton" runat="server" Text="StatusButton" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>

@@ -6,36 +6,36 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server" enctype="multipart/form-data">
-    <div><span class="cap">AttachmentList</span> <asp:ListBox ID="AttachmentList" runat="server" /></div>
-    <div><asp:Button ID="AddAttachment" runat="server" Text="AddAttachment" /></div>
-    <div><asp:Button ID="ShowAttachment" runat="server" Text="ShowAttachment" /></div>
-    <div><asp:Button ID="DeleteAttachment" runat="server" Text="DeleteAttachment" /></div>
-    <div><asp:Button ID="DeleteYes" runat="server" Text="DeleteYes" /></div>
-    <div><span class="cap">FileInput</span> <input type="file" id="FileInput" runat="server" /></div>
-    <div><asp:Button ID="DeleteNo" runat="server" Text="DeleteNo" /></div>
+    <div><span class="cap">Attachment</span> <asp:ListBox ID="AttachmentList" runat="server" /></div>
+    <div><asp:Button ID="AddAttachment" runat="server" Text="Add Attachment" /></div>
+    <div><asp:Button ID="ShowAttachment" runat="server" Text="Show Attachment" /></div>
+    <div><asp:Button ID="DeleteAttachment" runat="server" Text="Delete Attachment" /></div>
+    <div><asp:Button ID="DeleteYes" runat="server" Text="Yes" /></div>
+    <div><span class="cap">File Input</span> <input type="file" id="FileInput" runat="server" /></div>
+    <div><asp:Button ID="DeleteNo" runat="server" Text="No" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:Label ID="AttachmentLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Panel ID="Panel9" runat="server"></asp:Panel></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
-    <div><asp:Button ID="ImpactedAreas" runat="server" Text="ImpactedAreas" /></div>
+    <div><asp:Button ID="ImpactedAreas" runat="server" Text="Impacted Areas" /></div>
     <div><asp:Button ID="Worklogs" runat="server" Text="Worklogs" /></div>
     <div><asp:Button ID="Resolution" runat="server" Text="Resolution" /></div>
-    <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
+    <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="Incident Console" /></div>
     <div><asp:Button ID="Incident" runat="server" Text="Incident" /></div>
-    <div><asp:Button ID="AttachmentsButton" runat="server" Text="AttachmentsButton" /></div>
-    <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
+    <div><asp:Button ID="AttachmentsButton" runat="server" Text="Attachments" /></div>
+    <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="Start New Incident" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:Button ID="SaveToDisk" runat="server" Text="SaveToDisk" /></div>
-    <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
+    <div><asp:Button ID="SaveToDisk" runat="server" Text="Save To Disk" /></div>
+    <div><asp:Button ID="Attributes" runat="server" Text="Request Fields" /></div>
     <div><asp:Button ID="Approvals" runat="server" Text="Approvals" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
   </form>
 </body>
 </html>

@@ -7,10 +7,9 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><asp:Button ID="DeleteAuditField" runat="server" Text="DeleteAuditField" /></div>
-    <div><asp:Label ID="SelectFieldToAuditLabel" runat="server" Text="Select Field To Audit" /></div>
     <div><asp:Button ID="SelectFieldToAuditButton" runat="server" Text="SelectFieldToAuditButton" /></div>
     <div><asp:Label ID="AuditHelpLabel" runat="server" Text="Audit Help" /></div>
-    <div><asp:DropDownList ID="SelectFieldtoAudit" runat="server" /></div>
+    <div><asp:Label ID="SelectFieldToAuditLabel" runat="server" Text="Select Field To Audit" /> <asp:DropDownList ID="SelectFieldtoAudit" runat="server" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
     <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
@@ -29,7 +28,7 @@
     <div><asp:Button ID="Categorizations" runat="server" Text="Categorizations" /></div>
     <div><asp:Button ID="Groups" runat="server" Text="Groups" /></div>
     <div><asp:Button ID="Agent" runat="server" Text="Agent" /></div>
-    <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">EA Module</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="FieldAuditID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>

@@ -9,9 +9,8 @@
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:Panel ID="Panel6" runat="server"></asp:Panel></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:Label ID="AboutLabel" runat="server" Text="About" /></div>
     <div><asp:Panel ID="Panel1" runat="server"></asp:Panel></div>
-    <div><span class="cap">AboutBox</span> <asp:TextBox ID="AboutBox" runat="server" /></div>
+    <div><asp:Label ID="AboutLabel" runat="server" Text="About" /> <asp:TextBox ID="AboutBox" runat="server" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
     <div><asp:Label ID="HeaderLabel" runat="server" /></div>
     <div><asp:Button ID="UpgradeDatabase" runat="server" Text="UpgradeDatabase" /></div>

@@ -6,32 +6,26 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:TextBox ID="dbid" runat="server" /></div>
-    <div><asp:Label ID="ProductLabel" runat="server" Text="Product" /></div>
-    <div><asp:Label ID="DatabaseLabel" runat="server" Text="Database" /></div>
-    <div><asp:Label ID="CompanyLabel" runat="server" Text="Company" /></div>
+    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /> <asp:TextBox ID="dbid" runat="server" /></div>
     <div><asp:Label ID="CategoryHelpInfo" runat="server" /></div>
     <div><asp:Button ID="ClearCategorizationInfo" runat="server" Text="ClearCategorizationInfo" /></div>
     <div><asp:Button ID="SaveCategorization" runat="server" Text="SaveCategorization" /></div>
     <div><asp:Button ID="DeleteCategorization" runat="server" Text="DeleteCategorization" /></div>
-    <div><asp:Label ID="VersionLabel" runat="server" Text="Version" /></div>
-    <div><asp:Label ID="PlatformLabel" runat="server" Text="Platform" /></div>
-    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
-    <div><span class="cap">ProductDropDown</span> <asp:DropDownList ID="ProductDropDown" runat="server" AutoPostBack="True" /></div>
-    <div><span class="cap">VersionDropDown</span> <asp:DropDownList ID="VersionDropDown" runat="server" AutoPostBack="True" /></div>
-    <div><span class="cap">PlatformDropDown</span> <asp:DropDownList ID="PlatformDropDown" runat="server" AutoPostBack="True" /></div>
-    <div><span class="cap">DatabaseDropDown</span> <asp:DropDownList ID="DatabaseDropDown" runat="server" AutoPostBack="True" /></div>
-    <div><span class="cap">CompanyDropDown</span> <asp:DropDownList ID="CompanyDropDown" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">Product</span> <asp:DropDownList ID="ProductDropDown" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">Version</span> <asp:DropDownList ID="VersionDropDown" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">Platform</span> <asp:DropDownList ID="PlatformDropDown" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">Database</span> <asp:DropDownList ID="DatabaseDropDown" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">Company</span> <asp:DropDownList ID="CompanyDropDown" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
-    <div><asp:TextBox ID="Product" runat="server" /></div>
-    <div><asp:TextBox ID="Version" runat="server" /></div>
+    <div><asp:Label ID="ProductLabel" runat="server" Text="Product" /> <asp:TextBox ID="Product" runat="server" /></div>
+    <div><asp:Label ID="VersionLabel" runat="server" Text="Version" /> <asp:TextBox ID="Version" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
-    <div><asp:TextBox ID="Platform" runat="server" /></div>
-    <div><asp:TextBox ID="Database" runat="server" /></div>
-    <div><asp:TextBox ID="Company" runat="server" /></div>
+    <div><asp:Label ID="PlatformLabel" runat="server" Text="Platform" /> <asp:TextBox ID="Platform" runat="server" /></div>
+    <div><asp:Label ID="DatabaseLabel" runat="server" Text="Database" /> <asp:TextBox ID="Database" runat="server" /></div>
+    <div><asp:Label ID="CompanyLabel" runat="server" Text="Company" /> <asp:TextBox ID="Company" runat="server" /></div>
     <div><asp:Label ID="Label4" runat="server" /></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
     <div><asp:Label ID="Label6" runat="server" /></div>
@@ -58,7 +52,7 @@
     <div><asp:Button ID="Agent" runat="server" Text="Agent" /></div>
     <div><asp:Button ID="ShowGroups" runat="server" Text="ShowGroups" /></div>
     <div><asp:Button ID="ShowCompany" runat="server" Text="ShowCompany" /></div>
-    <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">EA Module</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="Label8" runat="server" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>

@@ -25,26 +25,18 @@
     <div><asp:Button ID="SaveApproval" runat="server" Text="Save" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:Button ID="DeleteApproval" runat="server" Text="Delete" /></div>
-    <div><asp:DropDownList ID="ApprovalGroup" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="ApprovalGroupLabel" runat="server" Text="Approval Group" /></div>
-    <div><asp:Label ID="ApproverNameLabel" runat="server" Text="Approver Name" /></div>
-    <div><asp:DropDownList ID="ApproverName" runat="server" AutoPostBack="True" /></div>
-    <div><asp:DropDownList ID="RejectionReason" runat="server" /></div>
-    <div><asp:Label ID="RejectionReasonLabel" runat="server" Text="Rejection Reason" /></div>
-    <div><asp:Label ID="SequenceLabel" runat="server" Text="Sequence" /></div>
-    <div><asp:Label ID="ApprovalStatusLabel" runat="server" Text="Approval Status" /></div>
-    <div><asp:Label ID="CommentsLabel" runat="server" Text="Description" /></div>
-    <div><asp:TextBox ID="Comments" runat="server" /></div>
+    <div><asp:Label ID="ApprovalGroupLabel" runat="server" Text="Approval Group" /> <asp:DropDownList ID="ApprovalGroup" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="ApproverNameLabel" runat="server" Text="Approver Name" /> <asp:DropDownList ID="ApproverName" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="RejectionReasonLabel" runat="server" Text="Rejection Reason" /> <asp:DropDownList ID="RejectionReason" runat="server" /></div>
+    <div><asp:Label ID="CommentsLabel" runat="server" Text="Description" /> <asp:TextBox ID="Comments" runat="server" /></div>
     <div><asp:LinkButton ID="ChangeProfile" runat="server" Text="Change My Profile" /></div>
-    <div><asp:DropDownList ID="ApprovalStatus" runat="server" AutoPostBack="True" /></div>
-    <div><span class="cap">ApprovalDeadline</span> <asp:TextBox ID="ApprovalDeadline" runat="server" /></div>
-    <div><asp:Label ID="Label1" runat="server" Text="Deadline" /></div>
-    <div><span class="cap">DecisionDate</span> <asp:TextBox ID="DecisionDate" runat="server" /></div>
+    <div><asp:Label ID="ApprovalStatusLabel" runat="server" Text="Approval Status" /> <asp:DropDownList ID="ApprovalStatus" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="Label1" runat="server" Text="Deadline" /> <asp:TextBox ID="ApprovalDeadline" runat="server" /></div>
+    <div><span class="cap">Decision Date</span> <asp:TextBox ID="DecisionDate" runat="server" /></div>
     <div><asp:Label ID="Label2" runat="server" Text="Descision Date" /></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" Text="No Approvals for this Change Request" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
-    <div><asp:TextBox ID="ActualApprover" runat="server" /></div>
-    <div><asp:Label ID="ActualApproverLabel" runat="server" Text="Decision Maker" /></div>
+    <div><asp:Label ID="ActualApproverLabel" runat="server" Text="Decision Maker" /> <asp:TextBox ID="ActualApprover" runat="server" /></div>
     <div><asp:Label ID="AprovalInformationLabel" runat="server" Text="Approval Information" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
@@ -54,22 +46,16 @@
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:Label ID="SystemInformationLabel" runat="server" Text="System Information" /></div>
-    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
-    <div><asp:TextBox ID="DBID" runat="server" /></div>
-    <div><asp:Label ID="CreateDateLabel" runat="server" Text="Create Date" /></div>
-    <div><asp:TextBox ID="CreateDate" runat="server" /></div>
-    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /></div>
-    <div><asp:TextBox ID="Submitter" runat="server" /></div>
-    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /></div>
-    <div><asp:TextBox ID="LastModifiedDate" runat="server" /></div>
-    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /></div>
-    <div><asp:TextBox ID="LastModifiedBy" runat="server" /></div>
-    <div><span class="cap">GroupApproval</span> <asp:CheckBox ID="GroupApproval" runat="server" Text="Group Approval" AutoPostBack="True" /></div>
-    <div><span class="cap">IndividualApprover</span> <asp:CheckBox ID="IndividualApprover" runat="server" Text="Individual Approval" AutoPostBack="True" /></div>
+    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /> <asp:TextBox ID="DBID" runat="server" /></div>
+    <div><asp:Label ID="CreateDateLabel" runat="server" Text="Create Date" /> <asp:TextBox ID="CreateDate" runat="server" /></div>
+    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /> <asp:TextBox ID="Submitter" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /> <asp:TextBox ID="LastModifiedDate" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /> <asp:TextBox ID="LastModifiedBy" runat="server" /></div>
+    <div><span class="cap">Group Approval</span> <asp:CheckBox ID="GroupApproval" runat="server" Text="Group Approval" AutoPostBack="True" /></div>
+    <div><span class="cap">Individual Approver</span> <asp:CheckBox ID="IndividualApprover" runat="server" Text="Individual Approval" AutoPostBack="True" /></div>
     <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
-    <div><asp:DropDownList ID="ApprovalPhase" runat="server" /></div>
-    <div><asp:Label ID="ApprovalPhaseLabel" runat="server" Text="Approval Phase" /></div>
-    <div><asp:DropDownList ID="Sequence" runat="server" /></div>
+    <div><asp:Label ID="ApprovalPhaseLabel" runat="server" Text="Approval Phase" /> <asp:DropDownList ID="ApprovalPhase" runat="server" /></div>
+    <div><asp:Label ID="SequenceLabel" runat="server" Text="Sequence" /> <asp:DropDownList ID="Sequence" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" Text="Decision Information" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="ApprovalID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>

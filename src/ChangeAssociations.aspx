@@ -16,15 +16,13 @@
     <div><asp:Label ID="AssociationLabel" runat="server" Text="Change Associations" /></div>
     <div><asp:Button ID="DeleteAssociation" runat="server" Text="Delete Association" /></div>
     <div><asp:Label ID="ModuleLabel" runat="server" Text="Module" /></div>
-    <div><asp:Label ID="SearchCriteriaLabel" runat="server" Text="Search Criteria" /></div>
     <div><asp:Label ID="CurrentAssocationsLabel" runat="server" Text="Current Associations" /></div>
     <div><asp:Label ID="SearchCriteriatitleLabel" runat="server" Text="Search Criteria" /></div>
     <div><asp:Button ID="AddAssociation" runat="server" Text="Add Association" /></div>
     <div><asp:Button ID="ClearAssociation" runat="server" Text="Clear" /></div>
-    <div><asp:Label ID="AssociationTypeLabel" runat="server" Text="Association Type" /></div>
-    <div><asp:DropDownList ID="AssociationType" runat="server" /></div>
+    <div><asp:Label ID="AssociationTypeLabel" runat="server" Text="Association Type" /> <asp:DropDownList ID="AssociationType" runat="server" /></div>
     <div><asp:Label ID="IsAssociatedToLabel" runat="server" Text="Associated To" /></div>
-    <div><span class="cap">EAModuleID</span> <asp:TextBox ID="EAModuleID" runat="server" /></div>
+    <div><span class="cap">EA Module ID</span> <asp:TextBox ID="EAModuleID" runat="server" /></div>
     <div><asp:Label ID="AssetIDLabel" runat="server" Text="Asset ID" /></div>
     <div><asp:Label ID="AssociationSummaryLabel" runat="server" Text="Details" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="5" DataKeyField="C3" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
@@ -33,21 +31,19 @@
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="PageLabel2" runat="server" /></div>
     <div><asp:Label ID="NumFoundLabel2" runat="server" Text="No Records found that meet this criteria" /></div>
-    <div><span class="cap">AssociatedEAModule</span> <asp:DropDownList ID="AssociatedEAModule" runat="server" /></div>
-    <div><span class="cap">AssociatedDescription</span> <asp:TextBox ID="AssociatedDescription" runat="server" /></div>
+    <div><span class="cap">Associated EA Module</span> <asp:DropDownList ID="AssociatedEAModule" runat="server" /></div>
+    <div><span class="cap">Associated Description</span> <asp:TextBox ID="AssociatedDescription" runat="server" /></div>
     <div><asp:Label ID="Label1" runat="server" Text="Item Description" /></div>
-    <div><span class="cap">Description</span> <asp:TextBox ID="Description" runat="server" /></div>
+    <div><asp:Label ID="PrimaryDescriptionLabel" runat="server" Text="Description" /> <asp:TextBox ID="Description" runat="server" /></div>
     <div><asp:Label ID="Label2" runat="server" Text="Association Summary" /></div>
     <div><asp:Label ID="Label3" runat="server" Text="Select Criteria" /></div>
     <div><asp:Button ID="SaveCriteria" runat="server" Text="Save Criteria" /></div>
-    <div><asp:DropDownList ID="Status" runat="server" /></div>
-    <div><span class="cap">AssociatedID</span> <asp:TextBox ID="AssociatedID" runat="server" /></div>
-    <div><span class="cap">AssociationDBID</span> <asp:TextBox ID="AssociationDBID" runat="server" /></div>
+    <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /> <asp:DropDownList ID="Status" runat="server" /></div>
+    <div><span class="cap">Associated ID</span> <asp:TextBox ID="AssociatedID" runat="server" /></div>
+    <div><span class="cap">Association DBID</span> <asp:TextBox ID="AssociationDBID" runat="server" /></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
-    <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /></div>
     <div><asp:Label ID="Label4" runat="server" Text="ID" /></div>
-    <div><asp:TextBox ID="PrimaryDescription" runat="server" /></div>
-    <div><asp:Label ID="PrimaryDescriptionLabel" runat="server" Text="Description" /></div>
+    <div><span class="cap">Primary Description</span> <asp:TextBox ID="PrimaryDescription" runat="server" /></div>
     <div><asp:Button ID="TasksButton" runat="server" Text="Tasks" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:Button ID="ApprovalsButton" runat="server" Text="Approvals" /></div>
@@ -64,16 +60,16 @@
     <div><asp:LinkButton ID="MyChangeRequests" runat="server" Text="My Change Requests" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Request Fields" /></div>
-    <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">EA Module</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
-    <div><asp:TextBox ID="SearchCriteria" runat="server" /></div>
+    <div><asp:Label ID="SearchCriteriaLabel" runat="server" Text="Search Criteria" /> <asp:TextBox ID="SearchCriteria" runat="server" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
-    <div><span class="cap">PreSavedCriteria</span> <asp:DropDownList ID="PreSavedCriteria" runat="server" /></div>
+    <div><span class="cap">Pre Saved Criteria</span> <asp:DropDownList ID="PreSavedCriteria" runat="server" /></div>
     <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="Delete Criteria" /></div>
     <div><asp:Button ID="DeleteCriteriaNo" runat="server" Text="DeleteCriteriaNo" /></div>
     <div><asp:Button ID="DeleteCriteriaYes" runat="server" Text="DeleteCriteriaYes" /></div>
-    <div><span class="cap">GlobalCriteria</span> <asp:CheckBox ID="GlobalCriteria" runat="server" Text="Global Criteria" /></div>
+    <div><span class="cap">Global Criteria</span> <asp:CheckBox ID="GlobalCriteria" runat="server" Text="Global Criteria" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
   </form>
 </body>

@@ -6,18 +6,17 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server" enctype="multipart/form-data">
-    <div><span class="cap">AttachmentList</span> <asp:ListBox ID="AttachmentList" runat="server" /></div>
+    <div><asp:Label ID="AttachmentLabel" runat="server" Text="Change Attachments" /> <asp:ListBox ID="AttachmentList" runat="server" /></div>
     <div><asp:Button ID="AddAttachment" runat="server" Text="Add Attachment" /></div>
     <div><asp:Button ID="ShowAttachment" runat="server" Text="Show Attachment" /></div>
     <div><asp:Button ID="DeleteAttachment" runat="server" Text="Delete Attachment" /></div>
     <div><asp:Button ID="DeleteYes" runat="server" Text="Yes" /></div>
-    <div><span class="cap">FileInput</span> <input type="file" id="FileInput" runat="server" /></div>
+    <div><span class="cap">File Input</span> <input type="file" id="FileInput" runat="server" /></div>
     <div><asp:Button ID="DeleteNo" runat="server" Text="No" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
     <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:Label ID="AttachmentLabel" runat="server" Text="Change Attachments" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Panel ID="Panel9" runat="server"></asp:Panel></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>

@@ -14,17 +14,13 @@
     <div><asp:Label ID="AssetAttributeLabel" runat="server" Text="Change Attributes" /></div>
     <div><asp:LinkButton ID="GoBack" runat="server" Text="GoBack" /></div>
     <div><asp:Label ID="Label4" runat="server" Text="Create New Attribute" /></div>
-    <div><asp:Label ID="Label2" runat="server" Text="Attribute Value" /></div>
-    <div><asp:Label ID="Label3" runat="server" Text="Attribute Value" /></div>
-    <div><asp:Label ID="Label5" runat="server" Text="Attribute" /></div>
-    <div><asp:Label ID="Label6" runat="server" Text="Attribute" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="AttributeID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
-    <div><span class="cap">AttributesList</span> <asp:DropDownList ID="AttributesList" runat="server" AutoPostBack="True" /></div>
-    <div><span class="cap">ValuesList</span> <asp:DropDownList ID="ValuesList" runat="server" AutoPostBack="True" /></div>
-    <div><span class="cap">Attribute</span> <asp:TextBox ID="Attribute" runat="server" /></div>
-    <div><span class="cap">AttributeValueTextBox</span> <asp:TextBox ID="AttributeValueTextBox" runat="server" /></div>
+    <div><asp:Label ID="Label6" runat="server" Text="Attribute" /> <asp:DropDownList ID="AttributesList" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="Label3" runat="server" Text="Attribute Value" /> <asp:DropDownList ID="ValuesList" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="Label5" runat="server" Text="Attribute" /> <asp:TextBox ID="Attribute" runat="server" /></div>
+    <div><asp:Label ID="Label2" runat="server" Text="Attribute Value" /> <asp:TextBox ID="AttributeValueTextBox" runat="server" /></div>
     <div><asp:Button ID="SaveAttribute" runat="server" Text="Save" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
@@ -33,14 +29,10 @@
     <div><span class="cap">DBID</span> <asp:TextBox ID="DBID" runat="server" /></div>
     <div><asp:LinkButton ID="CreateNewAsset" runat="server" Text="CreateNewAsset" /></div>
     <div><asp:Label ID="Label7" runat="server" /></div>
-    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /></div>
-    <div><asp:Label ID="SubmitDateLabel" runat="server" Text="Submit Date" /></div>
-    <div><asp:TextBox ID="Submitter" runat="server" /></div>
-    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /></div>
-    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /></div>
-    <div><asp:TextBox ID="SubmitDate" runat="server" /></div>
-    <div><asp:TextBox ID="LastModifiedBy" runat="server" /></div>
-    <div><asp:TextBox ID="LastModifiedDate" runat="server" /></div>
+    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /> <asp:TextBox ID="Submitter" runat="server" /></div>
+    <div><asp:Label ID="SubmitDateLabel" runat="server" Text="Submit Date" /> <asp:TextBox ID="SubmitDate" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /> <asp:TextBox ID="LastModifiedBy" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /> <asp:TextBox ID="LastModifiedDate" runat="server" /></div>
     <div><asp:Label ID="Label8" runat="server" /></div>
     <div><asp:Label ID="SelectPreDefinedAttributeLabel" runat="server" Text="Select PreDefined Attribute" /></div>
     <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="CreateNewComponent" /></div>

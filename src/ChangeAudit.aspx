@@ -27,7 +27,7 @@
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
     <div><asp:Button ID="Worklogs" runat="server" Text="Worklogs" /></div>
     <div><asp:LinkButton ID="ChangeConsole" runat="server" Text="Change Console" /></div>
-    <div><asp:LinkButton ID="CreateNewTask" runat="server" Text="New Task Request" /></div>
+    <div><asp:LinkButton ID="CreateNewTask" runat="server" Text="Create Task" /></div>
     <div><asp:LinkButton ID="CreateNewChange" runat="server" Text="New Change Request" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>

@@ -6,16 +6,11 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /></div>
     <div><asp:Button ID="QuickSearch" runat="server" Text="Search" /></div>
     <div><asp:Button ID="SearchButton" runat="server" Text="Search" /></div>
     <div><asp:Label ID="QuickSearchLabel" runat="server" Text="Change Search" /></div>
-    <div><asp:Label ID="StartDateLabel" runat="server" Text="Start Date" /></div>
-    <div><asp:Label ID="EndDateLabel" runat="server" Text="End Date" /></div>
+    <div><asp:Label ID="EndDateLabel" runat="server" Text="Completion Date" /></div>
     <div><asp:Button ID="ClearButton" runat="server" Text="Clear" /></div>
-    <div><asp:Label ID="SearchCriteriaLabel" runat="server" Text="Search Criteria" /></div>
-    <div><asp:Label ID="SortByLabel" runat="server" Text="Sort By" /></div>
-    <div><asp:Label ID="SortOrderLabel" runat="server" Text="Sort Order" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
@@ -26,37 +21,22 @@
     <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Label ID="Categorizationlabel" runat="server" Text="Categorization" /></div>
-    <div><asp:Label ID="DatabaseLabel" runat="server" Text="Tier 4" /></div>
-    <div><asp:Label ID="Platformlabel" runat="server" Text="Tier 3" /></div>
-    <div><asp:Label ID="VersionLabel" runat="server" Text="Tier 2" /></div>
-    <div><asp:Label ID="ProductLabel" runat="server" Text="Tier 1" /></div>
-    <div><asp:Label ID="SLALabel" runat="server" Text="SLA" /></div>
     <div><asp:Label ID="ClassificationLabel" runat="server" Text="Classification" /></div>
-    <div><asp:Label ID="ImpactLabel" runat="server" Text="Impact" /></div>
-    <div><asp:Label ID="RiskLabel" runat="server" Text="Risk" /></div>
-    <div><asp:Label ID="PriorityLabel" runat="server" Text="Priority" /></div>
-    <div><asp:Label ID="ChangeManagerLabel" runat="server" Text="Change Manager" /></div>
-    <div><asp:Label ID="AssignedToLabel" runat="server" Text="Assigned To" /></div>
-    <div><asp:Label ID="Assign" runat="server" Text="Assigned To Group" /></div>
     <div><asp:Label ID="Assignmentlabel" runat="server" Text="Assignment" /></div>
     <div><asp:LinkButton ID="ChangeConsole" runat="server" Text="Change Console" /></div>
     <div><asp:LinkButton ID="StartNewChange" runat="server" Text="New Change Request" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
-    <div><asp:Label ID="ChangeIDLabel" runat="server" Text="ChangeID" /></div>
     <div><asp:Button ID="ChangeIDLookup" runat="server" Text="ChangeIDLookup" /></div>
-    <div><span class="cap">ValuesList</span> <asp:DropDownList ID="ValuesList" runat="server" /></div>
+    <div><asp:Label ID="FieldValueLabel" runat="server" Text="Field Value" /> <asp:DropDownList ID="ValuesList" runat="server" /></div>
     <div><asp:Label ID="RequestFieldLabel" runat="server" Text="Request Field" /></div>
-    <div><asp:Label ID="FieldValueLabel" runat="server" Text="Field Value" /></div>
-    <div><asp:Label ID="StatusLabel1" runat="server" Text="Status" /></div>
-    <div><asp:Label ID="ContactLabel" runat="server" Text="Contact" /></div>
-    <div><asp:TextBox ID="Status" runat="server" /></div>
-    <div><span class="cap">AdvancedSearchCriteria</span> <asp:TextBox ID="AdvancedSearchCriteria" runat="server" /></div>
-    <div><asp:DropDownList ID="SortBy" runat="server" /></div>
-    <div><asp:DropDownList ID="SortOrder" runat="server" /></div>
-    <div><span class="cap">SaveSrchCheckBox</span> <asp:CheckBox ID="SaveSrchCheckBox" runat="server" /></div>
-    <div><span class="cap">EDate</span> <asp:TextBox ID="EDate" runat="server" /></div>
-    <div><span class="cap">SDate</span> <asp:TextBox ID="SDate" runat="server" /></div>
+    <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /> <asp:TextBox ID="Status" runat="server" /></div>
+    <div><asp:Label ID="SearchCriteriaLabel" runat="server" Text="Search Criteria" /> <asp:TextBox ID="AdvancedSearchCriteria" runat="server" /></div>
+    <div><asp:Label ID="SortByLabel" runat="server" Text="Sort By" /> <asp:DropDownList ID="SortBy" runat="server" /></div>
+    <div><asp:Label ID="SortOrderLabel" runat="server" Text="Sort Order" /> <asp:DropDownList ID="SortOrder" runat="server" /></div>
+    <div><span class="cap">Save Srch</span> <asp:CheckBox ID="SaveSrchCheckBox" runat="server" /></div>
+    <div><span class="cap">E Date</span> <asp:TextBox ID="EDate" runat="server" /></div>
+    <div><asp:Label ID="StartDateLabel" runat="server" Text="Start Date" /> <asp:TextBox ID="SDate" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" Text="Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry." /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="ChangeID" OnSortCommand="SortResults" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
@@ -64,27 +44,27 @@
     <div><asp:Button ID="Approvals" runat="server" Text="Approvals" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:Button ID="Tasks" runat="server" Text="Tasks" /></div>
-    <div><asp:DropDownList ID="Database" runat="server" /></div>
-    <div><asp:DropDownList ID="Platform" runat="server" AutoPostBack="True" /></div>
-    <div><asp:DropDownList ID="Version" runat="server" AutoPostBack="True" /></div>
-    <div><asp:DropDownList ID="Product" runat="server" AutoPostBack="True" /></div>
-    <div><asp:DropDownList ID="SLA" runat="server" /></div>
-    <div><asp:DropDownList ID="Impact" runat="server" /></div>
-    <div><asp:DropDownList ID="Risk" runat="server" /></div>
-    <div><asp:DropDownList ID="Priority" runat="server" /></div>
-    <div><asp:DropDownList ID="ChangeManager" runat="server" /></div>
-    <div><asp:DropDownList ID="AssignedTo" runat="server" /></div>
-    <div><span class="cap">AssignedToGroup</span> <asp:DropDownList ID="AssignedToGroup" runat="server" /></div>
+    <div><asp:Label ID="DatabaseLabel" runat="server" Text="Tier 4" /> <asp:DropDownList ID="Database" runat="server" /></div>
+    <div><asp:Label ID="Platformlabel" runat="server" Text="Tier 3" /> <asp:DropDownList ID="Platform" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="VersionLabel" runat="server" Text="Tier 2" /> <asp:DropDownList ID="Version" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="ProductLabel" runat="server" Text="Tier 1" /> <asp:DropDownList ID="Product" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="SLALabel" runat="server" Text="SLA" /> <asp:DropDownList ID="SLA" runat="server" /></div>
+    <div><asp:Label ID="ImpactLabel" runat="server" Text="Impact" /> <asp:DropDownList ID="Impact" runat="server" /></div>
+    <div><asp:Label ID="RiskLabel" runat="server" Text="Risk" /> <asp:DropDownList ID="Risk" runat="server" /></div>
+    <div><asp:Label ID="PriorityLabel" runat="server" Text="Priority" /> <asp:DropDownList ID="Priority" runat="server" /></div>
+    <div><asp:Label ID="ChangeManagerLabel" runat="server" Text="Change Manager" /> <asp:DropDownList ID="ChangeManager" runat="server" /></div>
+    <div><asp:Label ID="AssignedToLabel" runat="server" Text="Assigned To" /> <asp:DropDownList ID="AssignedTo" runat="server" /></div>
+    <div><asp:Label ID="Assign" runat="server" Text="Assigned To Group" /> <asp:DropDownList ID="AssignedToGroup" runat="server" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
     <div><asp:Button ID="Worklogs" runat="server" Text="Worklogs" /></div>
     <div><asp:Button ID="ImpactedAreas" runat="server" Text="Impacted Areas" /></div>
-    <div><asp:TextBox ID="ChangeID" runat="server" /></div>
+    <div><asp:Label ID="ChangeIDLabel" runat="server" Text="ChangeID" /> <asp:TextBox ID="ChangeID" runat="server" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Request Fields" /></div>
-    <div><span class="cap">AttributesList</span> <asp:DropDownList ID="AttributesList" runat="server" AutoPostBack="True" /></div>
-    <div><span class="cap">ContactName</span> <asp:DropDownList ID="ContactName" runat="server" /></div>
-    <div><span class="cap">StatusDropDownList</span> <asp:DropDownList ID="StatusDropDownList" runat="server" /></div>
+    <div><span class="cap">Attributes</span> <asp:DropDownList ID="AttributesList" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="ContactLabel" runat="server" Text="Contact" /> <asp:DropDownList ID="ContactName" runat="server" /></div>
+    <div><asp:Label ID="StatusLabel1" runat="server" Text="Status" /> <asp:DropDownList ID="StatusDropDownList" runat="server" /></div>
   </form>
 </body>
 </html>

@@ -14,30 +14,30 @@
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="True"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" Text="Num Found" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
-    <div><span class="cap">IncidentRadioButton</span> <asp:RadioButtonList ID="IncidentRadioButton" runat="server" /></div>
+    <div><span class="cap">Incident</span> <asp:RadioButtonList ID="IncidentRadioButton" runat="server" /></div>
     <div><asp:Button ID="Refresh" runat="server" Text="Refresh" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:Button ID="Button2" runat="server" Text="Button2" /></div>
     <div><asp:Button ID="Button11" runat="server" Text="Button11" /></div>
     <div><asp:Panel ID="Panel8" runat="server"></asp:Panel></div>
     <div><asp:Label ID="Label7" runat="server" /></div>
-    <div><span class="cap">IncidentList</span> <asp:DropDownList ID="IncidentList" runat="server" /></div>
+    <div><span class="cap">Incident</span> <asp:DropDownList ID="IncidentList" runat="server" /></div>
     <div><asp:Label ID="Label12" runat="server" /></div>
     <div><asp:Label ID="Label13" runat="server" /></div>
-    <div><span class="cap">ChangeList</span> <asp:DropDownList ID="ChangeList" runat="server" /></div>
+    <div><span class="cap">Change</span> <asp:DropDownList ID="ChangeList" runat="server" /></div>
     <div><asp:Label ID="Label14" runat="server" /></div>
-    <div><span class="cap">AssetList</span> <asp:DropDownList ID="AssetList" runat="server" /></div>
+    <div><span class="cap">Asset</span> <asp:DropDownList ID="AssetList" runat="server" /></div>
     <div><asp:Label ID="Label15" runat="server" /></div>
-    <div><span class="cap">ContactList</span> <asp:DropDownList ID="ContactList" runat="server" /></div>
+    <div><span class="cap">Contact</span> <asp:DropDownList ID="ContactList" runat="server" /></div>
     <div><asp:Label ID="Label16" runat="server" /></div>
-    <div><span class="cap">ConfigurationList</span> <asp:DropDownList ID="ConfigurationList" runat="server" /></div>
+    <div><span class="cap">Configuration</span> <asp:DropDownList ID="ConfigurationList" runat="server" /></div>
     <div><asp:Label ID="Label17" runat="server" /></div>
-    <div><span class="cap">AdministrationList</span> <asp:DropDownList ID="AdministrationList" runat="server" /></div>
+    <div><span class="cap">Administration</span> <asp:DropDownList ID="AdministrationList" runat="server" /></div>
     <div><asp:Label ID="Label18" runat="server" /></div>
-    <div><span class="cap">RelatedFunctionsList</span> <asp:DropDownList ID="RelatedFunctionsList" runat="server" /></div>
+    <div><span class="cap">Related Functions</span> <asp:DropDownList ID="RelatedFunctionsList" runat="server" /></div>
     <div><asp:Label ID="Label19" runat="server" /></div>
-    <div><span class="cap">UtilityList</span> <asp:DropDownList ID="UtilityList" runat="server" /></div>
-    <div><span class="cap">PreDefinedList</span> <asp:DropDownList ID="PreDefinedList" runat="server" /></div>
+    <div><span class="cap">Utility</span> <asp:DropDownList ID="UtilityList" runat="server" /></div>
+    <div><span class="cap">Pre Defined</span> <asp:DropDownList ID="PreDefinedList" runat="server" /></div>
     <div><asp:Label ID="Label20" runat="server" /></div>
     <div><asp:Label ID="Label9" runat="server" /></div>
     <div><asp:Panel ID="Panel13" runat="server"></asp:Panel></div>

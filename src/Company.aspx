@@ -6,134 +6,109 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server" enctype="multipart/form-data">
-    <div><asp:TextBox ID="Name" runat="server" /></div>
-    <div><asp:TextBox ID="Address" runat="server" /></div>
-    <div><asp:TextBox ID="City" runat="server" /></div>
-    <div><span class="cap">Phone</span> <asp:TextBox ID="Phone" runat="server" /></div>
-    <div><asp:DropDownList ID="Status" runat="server" /></div>
-    <div><span class="cap">State</span> <asp:DropDownList ID="State" runat="server" /></div>
-    <div><asp:TextBox ID="Fax" runat="server" /></div>
-    <div><asp:DropDownList ID="Category" runat="server" /></div>
-    <div><asp:TextBox ID="Country" runat="server" /></div>
-    <div><asp:TextBox ID="Website" runat="server" /></div>
-    <div><asp:DropDownList ID="Connectivity" runat="server" /></div>
-    <div><asp:TextBox ID="Zip" runat="server" /></div>
-    <div><asp:TextBox ID="Vendor" runat="server" /></div>
-    <div><asp:DropDownList ID="SLA" runat="server" /></div>
-    <div><span class="cap">Comment</span> <asp:TextBox ID="Comment" runat="server" /></div>
-    <div><asp:Button ID="ClearCompanyInfo" runat="server" Text="ClearCompanyInfo" /></div>
-    <div><asp:Button ID="SaveCompany" runat="server" Text="SaveCompany" /></div>
-    <div><asp:Button ID="SearchCompany" runat="server" Text="SearchCompany" /></div>
-    <div><asp:Button ID="DeleteCompany" runat="server" Text="DeleteCompany" /></div>
-    <div><asp:TextBox ID="DBID" runat="server" /></div>
-    <div><asp:Label ID="DBIDLabel" runat="server" /></div>
-    <div><asp:Label ID="NameLabel" runat="server" /></div>
-    <div><asp:Label ID="AddressLabel" runat="server" /></div>
-    <div><asp:Label ID="CityLabel" runat="server" /></div>
-    <div><asp:Label ID="StateProvLabel" runat="server" /></div>
-    <div><asp:Label ID="CountryLabel" runat="server" /></div>
-    <div><asp:Label ID="ZipLabel" runat="server" /></div>
-    <div><asp:Label ID="NotesLabel" runat="server" /></div>
-    <div><asp:Label ID="Label3" runat="server" /></div>
-    <div><asp:Label ID="FaxLabel" runat="server" /></div>
-    <div><asp:Label ID="WebsiteLabel" runat="server" /></div>
-    <div><asp:Label ID="VendorLabel" runat="server" /></div>
-    <div><asp:Label ID="StatusLabel" runat="server" /></div>
-    <div><asp:Label ID="CategoryLabel" runat="server" /></div>
-    <div><asp:Label ID="ConnectivityLabel" runat="server" /></div>
-    <div><asp:Label ID="SLALabel" runat="server" /></div>
+    <div><asp:Label ID="NameLabel" runat="server" Text="Name" /> <asp:TextBox ID="Name" runat="server" /></div>
+    <div><asp:Label ID="AddressLabel" runat="server" Text="Address" /> <asp:TextBox ID="Address" runat="server" /></div>
+    <div><asp:Label ID="CityLabel" runat="server" Text="City" /> <asp:TextBox ID="City" runat="server" /></div>
+    <div><asp:Label ID="Label3" runat="server" Text="Phone" /> <asp:TextBox ID="Phone" runat="server" /></div>
+    <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /> <asp:DropDownList ID="Status" runat="server" /></div>
+    <div><asp:Label ID="StateProvLabel" runat="server" Text="State" /> <asp:DropDownList ID="State" runat="server" /></div>
+    <div><asp:Label ID="FaxLabel" runat="server" Text="Fax" /> <asp:TextBox ID="Fax" runat="server" /></div>
+    <div><asp:Label ID="CategoryLabel" runat="server" Text="Category" /> <asp:DropDownList ID="Category" runat="server" /></div>
+    <div><asp:Label ID="CountryLabel" runat="server" Text="Country" /> <asp:TextBox ID="Country" runat="server" /></div>
+    <div><asp:Label ID="WebsiteLabel" runat="server" Text="Website" /> <asp:TextBox ID="Website" runat="server" /></div>
+    <div><asp:Label ID="ConnectivityLabel" runat="server" Text="Connectivity" /> <asp:DropDownList ID="Connectivity" runat="server" /></div>
+    <div><asp:Label ID="ZipLabel" runat="server" Text="Zip" /> <asp:TextBox ID="Zip" runat="server" /></div>
+    <div><asp:Label ID="VendorLabel" runat="server" Text="Vendor" /> <asp:TextBox ID="Vendor" runat="server" /></div>
+    <div><asp:Label ID="SLALabel" runat="server" Text="SLA" /> <asp:DropDownList ID="SLA" runat="server" /></div>
+    <div><asp:Label ID="AttachmentComment" runat="server" Text="Comments" /> <asp:TextBox ID="Comment" runat="server" /></div>
+    <div><asp:Button ID="ClearCompanyInfo" runat="server" Text="Clear" /></div>
+    <div><asp:Button ID="SaveCompany" runat="server" Text="Save" /></div>
+    <div><asp:Button ID="SearchCompany" runat="server" Text="Search" /></div>
+    <div><asp:Button ID="DeleteCompany" runat="server" Text="Delete" /></div>
+    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /> <asp:TextBox ID="DBID" runat="server" /></div>
+    <div><asp:Label ID="NotesLabel" runat="server" Text="Notes" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="C1" OnSortCommand="SortResults" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
-    <div><asp:Label ID="Label1" runat="server" /></div>
+    <div><asp:Label ID="Label1" runat="server" Text="Company Information" /></div>
     <div><asp:Panel ID="Panel2" runat="server"></asp:Panel></div>
-    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
-    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="Start New Incident" /></div>
+    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="My Open Incidents" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:LinkButton ID="LinkButton4" runat="server" Text="LinkButton4" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
-    <div><asp:LinkButton ID="GoBackButton" runat="server" Text="GoBackButton" /></div>
-    <div><asp:Button ID="Department" runat="server" Text="Department" /></div>
-    <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
-    <div><asp:Button ID="Organization" runat="server" Text="Organization" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
+    <div><asp:LinkButton ID="GoBackButton" runat="server" Text="Go Back" /></div>
+    <div><asp:Button ID="Department" runat="server" Text="Departments" /></div>
+    <div><asp:Button ID="Button1" runat="server" Text="Contacts" /></div>
+    <div><asp:Button ID="Organization" runat="server" Text="Organizations" /></div>
     <div><asp:Button ID="Sites" runat="server" Text="Sites" /></div>
-    <div><asp:Button ID="BusinessUnit" runat="server" Text="BusinessUnit" /></div>
-    <div><asp:Button ID="CompanyButton" runat="server" Text="CompanyButton" /></div>
-    <div><span class="cap">BusinessUnitDropdown</span> <asp:DropDownList ID="BusinessUnitDropdown" runat="server" /></div>
-    <div><asp:Label ID="Label2" runat="server" /></div>
-    <div><asp:Label ID="Label4" runat="server" /></div>
-    <div><span class="cap">OrganizationDropDown</span> <asp:DropDownList ID="OrganizationDropDown" runat="server" /></div>
-    <div><span class="cap">DepartmentDropDown</span> <asp:DropDownList ID="DepartmentDropDown" runat="server" /></div>
-    <div><span class="cap">ContactDropDown</span> <asp:DropDownList ID="ContactDropDown" runat="server" /></div>
-    <div><asp:Label ID="Label5" runat="server" /></div>
-    <div><asp:Label ID="Label6" runat="server" /></div>
-    <div><asp:Label ID="Label7" runat="server" /></div>
+    <div><asp:Button ID="BusinessUnit" runat="server" Text="Business Units" /></div>
+    <div><asp:Button ID="CompanyButton" runat="server" Text="Company" /></div>
+    <div><asp:Label ID="Label2" runat="server" Text="Business Units" /> <asp:DropDownList ID="BusinessUnitDropdown" runat="server" /></div>
+    <div><asp:Label ID="Label7" runat="server" Text="Organizations" /> <asp:DropDownList ID="OrganizationDropDown" runat="server" /></div>
+    <div><asp:Label ID="Label5" runat="server" Text="Departments" /> <asp:DropDownList ID="DepartmentDropDown" runat="server" /></div>
+    <div><asp:Label ID="Label6" runat="server" Text="Contacts" /> <asp:DropDownList ID="ContactDropDown" runat="server" /></div>
     <div><asp:Button ID="SiteLookUp" runat="server" Text="SiteLookUp" /></div>
     <div><asp:Button ID="DepartmentLookUp" runat="server" Text="DepartmentLookUp" /></div>
     <div><asp:Button ID="ContactLookUp" runat="server" Text="ContactLookUp" /></div>
-    <div><span class="cap">SiteDropDown</span> <asp:DropDownList ID="SiteDropDown" runat="server" /></div>
+    <div><asp:Label ID="Label4" runat="server" Text="Sites" /> <asp:DropDownList ID="SiteDropDown" runat="server" /></div>
     <div><asp:Button ID="BusinessUnitLookUp" runat="server" Text="BusinessUnitLookUp" /></div>
     <div><asp:Button ID="OrganizationLookUp" runat="server" Text="OrganizationLookUp" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:Label ID="IdentificationLabel" runat="server" /></div>
-    <div><asp:Label ID="Label8" runat="server" /></div>
-    <div><asp:Label ID="Label9" runat="server" /></div>
-    <div><span class="cap">ValuesList</span> <asp:DropDownList ID="ValuesList" runat="server" AutoPostBack="True" /></div>
-    <div><span class="cap">AttributeValue</span> <asp:TextBox ID="AttributeValue" runat="server" /></div>
-    <div><asp:Label ID="SelectPreDefinedAttributeLabel" runat="server" /></div>
+    <div><asp:Label ID="IdentificationLabel" runat="server" Text="Identification" /></div>
+    <div><asp:Label ID="Label8" runat="server" Text="Location" /></div>
+    <div><asp:Label ID="Label9" runat="server" Text="Specifics" /></div>
+    <div><span class="cap">Values</span> <asp:DropDownList ID="ValuesList" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">Attribute Value</span> <asp:TextBox ID="AttributeValue" runat="server" /></div>
+    <div><asp:Label ID="SelectPreDefinedAttributeLabel" runat="server" Text="Select Existing Attribute" /></div>
     <div><span class="cap">Attribute</span> <asp:TextBox ID="Attribute" runat="server" /></div>
-    <div><span class="cap">AttributesList</span> <asp:DropDownList ID="AttributesList" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Button ID="DeleteAttribute" runat="server" Text="DeleteAttribute" /></div>
-    <div><asp:Button ID="SaveAttribute" runat="server" Text="SaveAttribute" /></div>
-    <div><asp:Button ID="AddAttachment" runat="server" Text="AddAttachment" /></div>
-    <div><asp:Button ID="DeleteAttachment" runat="server" Text="DeleteAttachment" /></div>
+    <div><span class="cap">Attributes</span> <asp:DropDownList ID="AttributesList" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Button ID="DeleteAttribute" runat="server" Text="Delete Attribute" /></div>
+    <div><asp:Button ID="SaveAttribute" runat="server" Text="Save Attribute" /></div>
+    <div><asp:Button ID="AddAttachment" runat="server" Text="Add Attachment" /></div>
+    <div><asp:Button ID="DeleteAttachment" runat="server" Text="Delete Attachment" /></div>
     <div><asp:Button ID="DeleteYes" runat="server" Text="DeleteYes" /></div>
     <div><asp:Button ID="DeleteNo" runat="server" Text="DeleteNo" /></div>
-    <div><span class="cap">FileInput</span> <input type="file" id="FileInput" runat="server" /></div>
-    <div><asp:Label ID="Label16" runat="server" /></div>
-    <div><asp:Label ID="Label18" runat="server" /></div>
-    <div><asp:Label ID="Label19" runat="server" /></div>
-    <div><asp:Label ID="Label20" runat="server" /></div>
-    <div><span class="cap">StartDate</span> <asp:TextBox ID="StartDate" runat="server" /></div>
-    <div><span class="cap">EndDate</span> <asp:TextBox ID="EndDate" runat="server" /></div>
-    <div><span class="cap">RenewalDate</span> <asp:TextBox ID="RenewalDate" runat="server" /></div>
-    <div><span class="cap">ExpiryDate</span> <asp:TextBox ID="ExpiryDate" runat="server" /></div>
-    <div><asp:Label ID="Label21" runat="server" /></div>
-    <div><asp:LinkButton ID="ShowProjects" runat="server" Text="ShowProjects" /></div>
-    <div><asp:LinkButton ID="ShowAttachments" runat="server" Text="ShowAttachments" /></div>
-    <div><asp:LinkButton ID="ShowCategorizations" runat="server" Text="ShowCategorizations" /></div>
-    <div><asp:LinkButton ID="ShowAssets" runat="server" Text="ShowAssets" /></div>
-    <div><asp:LinkButton ID="ShowAttributes" runat="server" Text="ShowAttributes" /></div>
-    <div><asp:LinkButton ID="ShowJournalEntries" runat="server" Text="ShowJournalEntries" /></div>
-    <div><asp:LinkButton ID="ShowAudit" runat="server" Text="ShowAudit" /></div>
-    <div><asp:LinkButton ID="ShowChangeRequests" runat="server" Text="ShowChangeRequests" /></div>
-    <div><asp:LinkButton ID="ShowOpenIncidents" runat="server" Text="ShowOpenIncidents" /></div>
-    <div><span class="cap">AttachmentComments</span> <asp:TextBox ID="AttachmentComments" runat="server" /></div>
-    <div><asp:Label ID="AttachmentComment" runat="server" /></div>
-    <div><asp:Button ID="ShowAttachment" runat="server" Text="ShowAttachment" /></div>
+    <div><span class="cap">File Input</span> <input type="file" id="FileInput" runat="server" /></div>
+    <div><asp:Label ID="Label16" runat="server" Text="StartDate" /> <asp:TextBox ID="StartDate" runat="server" /></div>
+    <div><asp:Label ID="Label19" runat="server" Text="EndDate" /> <asp:TextBox ID="EndDate" runat="server" /></div>
+    <div><asp:Label ID="Label20" runat="server" Text="Renewal Date" /> <asp:TextBox ID="RenewalDate" runat="server" /></div>
+    <div><asp:Label ID="Label18" runat="server" Text="Expiry Date" /> <asp:TextBox ID="ExpiryDate" runat="server" /></div>
+    <div><asp:Label ID="Label21" runat="server" Text="Company Dates" /></div>
+    <div><asp:LinkButton ID="ShowProjects" runat="server" Text="Show Projects" /></div>
+    <div><asp:LinkButton ID="ShowAttachments" runat="server" Text="Show Attachments" /></div>
+    <div><asp:LinkButton ID="ShowCategorizations" runat="server" Text="Show Categorizations" /></div>
+    <div><asp:LinkButton ID="ShowAssets" runat="server" Text="Show Assets" /></div>
+    <div><asp:LinkButton ID="ShowAttributes" runat="server" Text="Show Attributes" /></div>
+    <div><asp:LinkButton ID="ShowJournalEntries" runat="server" Text="Show Journal Entries" /></div>
+    <div><asp:LinkButton ID="ShowAudit" runat="server" Text="Show Audit" /></div>
+    <div><asp:LinkButton ID="ShowChangeRequests" runat="server" Text="Show Change Requests" /></div>
+    <div><asp:LinkButton ID="ShowOpenIncidents" runat="server" Text="Show Open Incidents" /></div>
+    <div><span class="cap">Attachment Comments</span> <asp:TextBox ID="AttachmentComments" runat="server" /></div>
+    <div><asp:Button ID="ShowAttachment" runat="server" Text="Show Attachment" /></div>
     <div><asp:Button ID="SaveToDisk" runat="server" Text="SaveToDisk" /></div>
-    <div><asp:Button ID="ClearAttribute" runat="server" Text="ClearAttribute" /></div>
-    <div><asp:Button ID="DeleteAttributeYes" runat="server" Text="DeleteAttributeYes" /></div>
-    <div><asp:Button ID="DeleteAttributeNo" runat="server" Text="DeleteAttributeNo" /></div>
-    <div><asp:Button ID="SaveJournal" runat="server" Text="SaveJournal" /></div>
-    <div><span class="cap">JournalEntry</span> <asp:TextBox ID="JournalEntry" runat="server" /></div>
-    <div><asp:Button ID="DeleteJournalEntryNo" runat="server" Text="DeleteJournalEntryNo" /></div>
-    <div><asp:Button ID="DeleteJournalEntryYes" runat="server" Text="DeleteJournalEntryYes" /></div>
-    <div><asp:Button ID="DeleteJournalEntry" runat="server" Text="DeleteJournalEntry" /></div>
-    <div><asp:LinkButton ID="ShowAssociations" runat="server" Text="ShowAssociations" /></div>
-    <div><asp:Label ID="OrLabel" runat="server" /></div>
-    <div><asp:Label ID="CreateNewAttributeLabel" runat="server" /></div>
-    <div><asp:Button ID="JournalEntriesButton" runat="server" Text="JournalEntriesButton" /></div>
-    <div><asp:Button ID="AttributesButton" runat="server" Text="AttributesButton" /></div>
+    <div><asp:Button ID="ClearAttribute" runat="server" Text="Clear" /></div>
+    <div><asp:Button ID="DeleteAttributeYes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="DeleteAttributeNo" runat="server" Text="No" /></div>
+    <div><asp:Button ID="SaveJournal" runat="server" Text="Save Journal Entry" /></div>
+    <div><span class="cap">Journal Entry</span> <asp:TextBox ID="JournalEntry" runat="server" /></div>
+    <div><asp:Button ID="DeleteJournalEntryNo" runat="server" Text="No" /></div>
+    <div><asp:Button ID="DeleteJournalEntryYes" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="DeleteJournalEntry" runat="server" Text="Delete Entry" /></div>
+    <div><asp:LinkButton ID="ShowAssociations" runat="server" Text="Show Associations" /></div>
+    <div><asp:Label ID="OrLabel" runat="server" Text="Or" /></div>
+    <div><asp:Label ID="CreateNewAttributeLabel" runat="server" Text="Create New Attribute" /></div>
+    <div><asp:Button ID="JournalEntriesButton" runat="server" Text="Journal Entries" /></div>
+    <div><asp:Button ID="AttributesButton" runat="server" Text="Attributes" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:Label ID="ValueLabel1" runat="server" /></div>
-    <div><asp:LinkButton ID="ContactConsole" runat="server" Text="ContactConsole" /></div>
+    <div><asp:LinkButton ID="ContactConsole" runat="server" Text="Contact Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
     <div><asp:Label ID="ValueLabel2" runat="server" /></div>
   </form>
 </body>

@@ -6,11 +6,11 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="Site Feedback" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change Settings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
@@ -20,30 +20,21 @@
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
     <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
-    <div><asp:Label ID="Label6" runat="server" /></div>
-    <div><asp:Label ID="SelectPredefinedAttributeLabel" runat="server" /></div>
-    <div><asp:Label ID="AttributeLabel" runat="server" /></div>
-    <div><span class="cap">Attribute</span> <asp:DropDownList ID="Attribute" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="AttributeValueLabel" runat="server" /></div>
-    <div><asp:DropDownList ID="AttributeValue" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="CreateNewAttributeLabel" runat="server" /></div>
-    <div><asp:Label ID="NewAttributeLabel" runat="server" /></div>
-    <div><asp:TextBox ID="NewAttribute" runat="server" /></div>
+    <div><asp:Label ID="SelectPredefinedAttributeLabel" runat="server" Text="Select Predefined Attributes" /></div>
+    <div><asp:Label ID="AttributeLabel" runat="server" Text="Attribute" /> <asp:DropDownList ID="Attribute" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="AttributeValueLabel" runat="server" Text="Attribute Value" /> <asp:DropDownList ID="AttributeValue" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="CreateNewAttributeLabel" runat="server" Text="Create New Attribute" /></div>
+    <div><asp:Label ID="NewAttributeLabel" runat="server" Text="Attribute" /> <asp:TextBox ID="NewAttribute" runat="server" /></div>
     <div><asp:Label ID="SystemInformationLabel" runat="server" Text="System Information" /></div>
-    <div><span class="cap">NewAttributeValue</span> <asp:TextBox ID="NewAttributeValue" runat="server" /></div>
-    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
-    <div><asp:TextBox ID="DBID" runat="server" /></div>
-    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /></div>
-    <div><asp:Label ID="SubmitDateLabel" runat="server" Text="Submit Date" /></div>
-    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /></div>
-    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /></div>
-    <div><asp:TextBox ID="Submitter" runat="server" /></div>
-    <div><asp:TextBox ID="SubmitDate" runat="server" /></div>
-    <div><asp:TextBox ID="LastModifiedDate" runat="server" /></div>
-    <div><asp:TextBox ID="LastModifiedBy" runat="server" /></div>
-    <div><asp:Button ID="ClearAttribute" runat="server" Text="Clear Attribute" /></div>
-    <div><asp:Button ID="SaveAttribute" runat="server" Text="SaveAttribute" /></div>
-    <div><asp:Button ID="DeleteAttribute" runat="server" Text="DeleteAttribute" /></div>
+    <div><asp:Label ID="Label6" runat="server" Text="Attribute Value" /> <asp:TextBox ID="NewAttributeValue" runat="server" /></div>
+    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /> <asp:TextBox ID="DBID" runat="server" /></div>
+    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /> <asp:TextBox ID="Submitter" runat="server" /></div>
+    <div><asp:Label ID="SubmitDateLabel" runat="server" Text="Submit Date" /> <asp:TextBox ID="SubmitDate" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /> <asp:TextBox ID="LastModifiedDate" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /> <asp:TextBox ID="LastModifiedBy" runat="server" /></div>
+    <div><asp:Button ID="ClearAttribute" runat="server" Text="Clear" /></div>
+    <div><asp:Button ID="SaveAttribute" runat="server" Text="Save" /></div>
+    <div><asp:Button ID="DeleteAttribute" runat="server" Text="Delete" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="AttributeID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
@@ -52,10 +43,10 @@
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
-    <div><asp:Label ID="ComponentAttributesLabel" runat="server" /></div>
+    <div><asp:Label ID="ComponentAttributesLabel" runat="server" Text="Component Attributes" /></div>
     <div><asp:LinkButton ID="AssetConsole" runat="server" Text="Asset Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
   </form>
 </body>
 </html>

@@ -6,19 +6,19 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Label ID="Label1" runat="server" /></div>
+    <div><asp:Label ID="Label1" runat="server" Text="Contact Management Console" /></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" Text="Num Found" /></div>
     <div><asp:Label ID="NumFoundLabel2" runat="server" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:Label ID="Label6" runat="server" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
-    <div><asp:Label ID="Label9" runat="server" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
+    <div><asp:Label ID="Label9" runat="server" Text="Late Breaking News" /></div>
     <div><asp:Button ID="ChangAvailability" runat="server" Text="ChangAvailability" /></div>
-    <div><asp:LinkButton ID="ManagementConsole" runat="server" Text="ManagementConsole" /></div>
+    <div><asp:LinkButton ID="ManagementConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="Company" runat="server" Text="Company" /></div>
-    <div><asp:Button ID="BusinessUnit" runat="server" Text="BusinessUnit" /></div>
-    <div><asp:Button ID="Organizations" runat="server" Text="Organizations" /></div>
+    <div><asp:Button ID="BusinessUnit" runat="server" Text="Business Unit" /></div>
+    <div><asp:Button ID="Organizations" runat="server" Text="Organization" /></div>
     <div><asp:Button ID="Sites" runat="server" Text="Sites" /></div>
     <div><asp:Button ID="Departments" runat="server" Text="Departments" /></div>
     <div><asp:Button ID="Contact" runat="server" Text="Contact" /></div>
@@ -30,7 +30,7 @@
     <div><asp:ImageButton ID="Imagebutton5" runat="server" AlternateText="Imagebutton5" /></div>
     <div><asp:ImageButton ID="Imagebutton6" runat="server" AlternateText="Imagebutton6" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
   </form>
 </body>
 </html>

@@ -31,20 +31,18 @@
     <div><asp:Button ID="DeleteAssociationType" runat="server" Text="DeleteAssociationType" /></div>
     <div><asp:Button ID="Clear" runat="server" Text="Clear" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
-    <div><asp:TextBox ID="DBID" runat="server" /></div>
-    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
+    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /> <asp:TextBox ID="DBID" runat="server" /></div>
     <div><asp:Button ID="AssociationsTypeButton" runat="server" Text="AssociationsTypeButton" /></div>
     <div><asp:Button ID="StatusButton" runat="server" Text="StatusButton" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><span class="cap">ModuleName</span> <asp:TextBox ID="ModuleName" runat="server" /></div>
+    <div><span class="cap">Module Name</span> <asp:TextBox ID="ModuleName" runat="server" /></div>
     <div><span class="cap">Description</span> <asp:TextBox ID="Description" runat="server" /></div>
-    <div><span class="cap">RecordLocking</span> <asp:DropDownList ID="RecordLocking" runat="server" /></div>
+    <div><span class="cap">Record Locking</span> <asp:DropDownList ID="RecordLocking" runat="server" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:TextBox ID="EAModuleIDColumn" runat="server" /></div>
-    <div><asp:Label ID="EAModuleIDColumnLabel" runat="server" Text="EA Module ID Column" /></div>
+    <div><asp:Label ID="EAModuleIDColumnLabel" runat="server" Text="EA Module ID Column" /> <asp:TextBox ID="EAModuleIDColumn" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
-    <div><span class="cap">RecordLockErrorMessage</span> <asp:TextBox ID="RecordLockErrorMessage" runat="server" /></div>
+    <div><span class="cap">Record Lock Error Message</span> <asp:TextBox ID="RecordLockErrorMessage" runat="server" /></div>
   </form>
 </body>
 </html>

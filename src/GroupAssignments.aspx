@@ -6,18 +6,12 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Label ID="AssignmentIDLabel" runat="server" Text="Assignment ID" /></div>
-    <div><asp:TextBox ID="AssignmentID" runat="server" /></div>
-    <div><asp:Label ID="AssignToGroupLabel" runat="server" Text="Assign To Group" /></div>
-    <div><asp:DropDownList ID="AssignToGroup" runat="server" /></div>
-    <div><asp:Label ID="ProductLabel" runat="server" Text="Product" /></div>
-    <div><asp:DropDownList ID="Product" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="VersionLabel" runat="server" Text="Version" /></div>
-    <div><asp:DropDownList ID="Version" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="PlatformLabel" runat="server" Text="Platform" /></div>
-    <div><asp:DropDownList ID="Platform" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="DatabaseLabel" runat="server" Text="Database" /></div>
-    <div><asp:DropDownList ID="Database" runat="server" /></div>
+    <div><asp:Label ID="AssignmentIDLabel" runat="server" Text="Assignment ID" /> <asp:TextBox ID="AssignmentID" runat="server" /></div>
+    <div><asp:Label ID="AssignToGroupLabel" runat="server" Text="Assign To Group" /> <asp:DropDownList ID="AssignToGroup" runat="server" /></div>
+    <div><asp:Label ID="ProductLabel" runat="server" Text="Product" /> <asp:DropDownList ID="Product" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="VersionLabel" runat="server" Text="Version" /> <asp:DropDownList ID="Version" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="PlatformLabel" runat="server" Text="Platform" /> <asp:DropDownList ID="Platform" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="DatabaseLabel" runat="server" Text="Database" /> <asp:DropDownList ID="Database" runat="server" /></div>
     <div><asp:Label ID="GroupAssignmentHelp" runat="server" /></div>
     <div><asp:Button ID="ClearGroupAssignmentInfo" runat="server" Text="ClearGroupAssignmentInfo" /></div>
     <div><asp:Button ID="SaveGroupAssignment" runat="server" Text="SaveGroupAssignment" /></div>
@@ -47,7 +41,7 @@
     <div><asp:Button ID="Groups" runat="server" Text="Groups" /></div>
     <div><asp:Button ID="Agent" runat="server" Text="Agent" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
-    <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">EA Module</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="Label8" runat="server" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>

@@ -7,29 +7,22 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:TextBox ID="dbid" runat="server" /></div>
-    <div><asp:Label ID="SelectAgentLabel" runat="server" Text="Select Agent" /></div>
-    <div><asp:DropDownList ID="SelectAgent" runat="server" /></div>
-    <div><asp:Label ID="GroupNameLabel" runat="server" Text="Group Name" /></div>
-    <div><asp:TextBox ID="GroupName" runat="server" /></div>
-    <div><asp:Label ID="GroupStatusLabel" runat="server" Text="Group Status" /></div>
-    <div><asp:DropDownList ID="GroupStatus" runat="server" /></div>
-    <div><asp:Label ID="GroupCommentsLabel" runat="server" Text="Group Comments" /></div>
-    <div><asp:Label ID="GroupPermissionsLabel" runat="server" Text="Group Permissions" /></div>
-    <div><asp:DropDownList ID="GroupPermissions" runat="server" /></div>
-    <div><asp:Label ID="GroupMembersLabel" runat="server" Text="Group Members" /></div>
-    <div><asp:DropDownList ID="GroupMembers" runat="server" /></div>
+    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /> <asp:TextBox ID="dbid" runat="server" /></div>
+    <div><asp:Label ID="SelectAgentLabel" runat="server" Text="Select Agent" /> <asp:DropDownList ID="SelectAgent" runat="server" /></div>
+    <div><asp:Label ID="GroupNameLabel" runat="server" Text="Group Name" /> <asp:TextBox ID="GroupName" runat="server" /></div>
+    <div><asp:Label ID="GroupStatusLabel" runat="server" Text="Group Status" /> <asp:DropDownList ID="GroupStatus" runat="server" /></div>
+    <div><asp:Label ID="GroupPermissionsLabel" runat="server" Text="Group Permissions" /> <asp:DropDownList ID="GroupPermissions" runat="server" /></div>
+    <div><asp:Label ID="GroupMembersLabel" runat="server" Text="Group Members" /> <asp:DropDownList ID="GroupMembers" runat="server" /></div>
     <div><asp:Button ID="AddAgenttoGroup" runat="server" Text="AddAgenttoGroup" /></div>
     <div><asp:Button ID="DeleteAgentFromGroup" runat="server" Text="DeleteAgentFromGroup" /></div>
-    <div><asp:Label ID="SelectModuleLabel" runat="server" Text="Select Module" /></div>
-    <div><asp:DropDownList ID="SelectModule" runat="server" /></div>
-    <div><span class="cap">SelectPermission</span> <asp:DropDownList ID="SelectPermission" runat="server" /></div>
+    <div><asp:Label ID="SelectModuleLabel" runat="server" Text="Select Module" /> <asp:DropDownList ID="SelectModule" runat="server" /></div>
+    <div><span class="cap">Select Permission</span> <asp:DropDownList ID="SelectPermission" runat="server" /></div>
     <div><asp:Button ID="AddPermissiontoGroup" runat="server" Text="AddPermissiontoGroup" /></div>
     <div><asp:Button ID="DeletePermissionfromGroup" runat="server" Text="DeletePermissionfromGroup" /></div>
     <div><asp:Button ID="ClearGroupInfo" runat="server" Text="ClearGroupInfo" /></div>
     <div><asp:Button ID="SaveGroup" runat="server" Text="SaveGroup" /></div>
     <div><asp:Button ID="DeleteGroup" runat="server" Text="DeleteGroup" /></div>
-    <div><asp:TextBox ID="GroupComments" runat="server" /></div>
+    <div><asp:Label ID="GroupCommentsLabel" runat="server" Text="Group Comments" /> <asp:TextBox ID="GroupComments" runat="server" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><asp:Button ID="Yesdeleteagent" runat="server" Text="Yesdeleteagent" /></div>
@@ -41,7 +34,6 @@
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="HelpLabel" runat="server" Text="Help" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
-    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
     <div><asp:Label ID="GroupMemberLabel" runat="server" Text="Group Member" /></div>
     <div><asp:Label ID="GroupPermLabel" runat="server" Text="Group Perm" /></div>
     <div><asp:Label ID="GroupInformationLabel" runat="server" Text="Group Information" /></div>
@@ -65,21 +57,15 @@
     <div><asp:Button ID="PrintGroupInfo" runat="server" Text="PrintGroupInfo" /></div>
     <div><CR:CrystalReportViewer ID="CrystalReportViewer1" runat="server" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
-    <div><asp:DropDownList ID="GroupManager" runat="server" /></div>
-    <div><asp:Label ID="GroupManagerLabel" runat="server" Text="Group Manager" /></div>
-    <div><asp:Label ID="GroupLeadLabel" runat="server" Text="Group Lead" /></div>
-    <div><asp:DropDownList ID="GroupLead" runat="server" /></div>
+    <div><asp:Label ID="GroupManagerLabel" runat="server" Text="Group Manager" /> <asp:DropDownList ID="GroupManager" runat="server" /></div>
+    <div><asp:Label ID="GroupLeadLabel" runat="server" Text="Group Lead" /> <asp:DropDownList ID="GroupLead" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
     <div><asp:Label ID="SystemInformationLabel" runat="server" Text="System Information" /></div>
-    <div><asp:Label ID="CreateDateLabel" runat="server" Text="Create Date" /></div>
-    <div><asp:TextBox ID="CreateDate" runat="server" /></div>
-    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /></div>
-    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /></div>
-    <div><asp:TextBox ID="Submitter" runat="server" /></div>
-    <div><asp:TextBox ID="LastModifiedDate" runat="server" /></div>
-    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /></div>
-    <div><asp:TextBox ID="LastModifiedBy" runat="server" /></div>
+    <div><asp:Label ID="CreateDateLabel" runat="server" Text="Create Date" /> <asp:TextBox ID="CreateDate" runat="server" /></div>
+    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /> <asp:TextBox ID="Submitter" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /> <asp:TextBox ID="LastModifiedDate" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /> <asp:TextBox ID="LastModifiedBy" runat="server" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>

@@ -7,55 +7,49 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><asp:Button ID="IncidentButton" runat="server" Text="IncidentButton" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
-    <div><asp:Button ID="AddWorklog" runat="server" Text="AddWorklog" /></div>
-    <div><span class="cap">WorklogDuration</span> <asp:TextBox ID="WorklogDuration" runat="server" /></div>
-    <div><asp:Label ID="DurationLabel1" runat="server" /></div>
-    <div><asp:TextBox ID="WorklogDate" runat="server" /></div>
-    <div><asp:Label ID="WorkLogDateLabel" runat="server" /></div>
-    <div><asp:Label ID="CommentLabel" runat="server" /></div>
-    <div><span class="cap">WorklogEntry</span> <asp:TextBox ID="WorklogEntry" runat="server" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search" /></div>
+    <div><asp:Button ID="AddWorklog" runat="server" Text="Save" /></div>
+    <div><asp:Label ID="DurationLabel1" runat="server" Text="Duration" /> <asp:TextBox ID="WorklogDuration" runat="server" /></div>
+    <div><asp:Label ID="WorkLogDateLabel" runat="server" Text="Date" /> <asp:TextBox ID="WorklogDate" runat="server" /></div>
+    <div><asp:Label ID="CommentLabel" runat="server" Text="Comment" /></div>
+    <div><span class="cap">Worklog Entry</span> <asp:TextBox ID="WorklogEntry" runat="server" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:Label ID="WorklogLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="WorklogButton" runat="server" Text="WorklogButton" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="KnownErrorWorkLogID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
-    <div><asp:Button ID="DeleteWorklog" runat="server" Text="DeleteWorklog" /></div>
+    <div><asp:Button ID="DeleteWorklog" runat="server" Text="Delete" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
-    <div><span class="cap">WorklogID</span> <asp:TextBox ID="WorklogID" runat="server" /></div>
-    <div><asp:Button ID="ClearWorklog" runat="server" Text="ClearWorklog" /></div>
+    <div><span class="cap">Worklog ID</span> <asp:TextBox ID="WorklogID" runat="server" /></div>
+    <div><asp:Button ID="ClearWorklog" runat="server" Text="Clear" /></div>
     <div><asp:Panel ID="Panel9" runat="server"></asp:Panel></div>
     <div><asp:Button ID="CurrentIncidentID" runat="server" Text="CurrentIncidentID" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:Button ID="Worklogs" runat="server" Text="Worklogs" /></div>
-    <div><asp:Button ID="AuditButton" runat="server" Text="AuditButton" /></div>
-    <div><asp:Button ID="AttachmentsButton" runat="server" Text="AttachmentsButton" /></div>
+    <div><asp:Button ID="AuditButton" runat="server" Text="Audit" /></div>
+    <div><asp:Button ID="AttachmentsButton" runat="server" Text="Attachments" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
-    <div><asp:Label ID="CreateDateLabel" runat="server" Text="Create Date" /></div>
-    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /></div>
-    <div><asp:TextBox ID="Submitter" runat="server" /></div>
-    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /></div>
-    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /></div>
-    <div><asp:TextBox ID="LastModifiedDate" runat="server" /></div>
-    <div><asp:TextBox ID="LastModifiedBy" runat="server" /></div>
+    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /> <asp:TextBox ID="Submitter" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /> <asp:TextBox ID="LastModifiedDate" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /> <asp:TextBox ID="LastModifiedBy" runat="server" /></div>
     <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
-    <div><asp:TextBox ID="CreateDate" runat="server" /></div>
-    <div><asp:Button ID="ResolutionButton" runat="server" Text="ResolutionButton" /></div>
-    <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
-    <div><asp:LinkButton ID="MyOpenIncidents" runat="server" Text="MyOpenIncidents" /></div>
-    <div><asp:Button ID="KnownErrorButton" runat="server" Text="KnownErrorButton" /></div>
-    <div><asp:LinkButton ID="MyKnownErrorRequests" runat="server" Text="MyKnownErrorRequests" /></div>
-    <div><asp:LinkButton ID="NewKnownErrorRequest" runat="server" Text="NewKnownErrorRequest" /></div>
+    <div><asp:Label ID="CreateDateLabel" runat="server" Text="Create Date" /> <asp:TextBox ID="CreateDate" runat="server" /></div>
+    <div><asp:Button ID="ResolutionButton" runat="server" Text="Resolution" /></div>
+    <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="Incident Console" /></div>
+    <div><asp:LinkButton ID="MyOpenIncidents" runat="server" Text="My Open Incidents" /></div>
+    <div><asp:Button ID="KnownErrorButton" runat="server" Text="Known Error" /></div>
+    <div><asp:LinkButton ID="MyKnownErrorRequests" runat="server" Text="My Known Errors" /></div>
+    <div><asp:LinkButton ID="NewKnownErrorRequest" runat="server" Text="New Known Error" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
   </form>
 </body>
 </html>

@@ -6,48 +6,35 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:TextBox ID="ContactID" runat="server" /></div>
-    <div><asp:TextBox ID="FirstName" runat="server" /></div>
-    <div><span class="cap">LastName</span> <asp:TextBox ID="LastName" runat="server" /></div>
-    <div><asp:TextBox ID="Address" runat="server" /></div>
-    <div><asp:TextBox ID="City" runat="server" /></div>
+    <div><asp:Label ID="ContactIDLabel" runat="server" Text="Contact ID" /> <asp:TextBox ID="ContactID" runat="server" /></div>
+    <div><asp:Label ID="FirstNameLabel" runat="server" Text="First Name" /> <asp:TextBox ID="FirstName" runat="server" /></div>
+    <div><span class="cap">Last Name</span> <asp:TextBox ID="LastName" runat="server" /></div>
+    <div><asp:Label ID="AddressLabel" runat="server" Text="Address" /> <asp:TextBox ID="Address" runat="server" /></div>
+    <div><asp:Label ID="CityLabel" runat="server" Text="City" /> <asp:TextBox ID="City" runat="server" /></div>
     <div><span class="cap">State</span> <asp:DropDownList ID="State" runat="server" /></div>
-    <div><asp:TextBox ID="Country" runat="server" /></div>
-    <div><asp:TextBox ID="ZIP" runat="server" /></div>
-    <div><asp:TextBox ID="Phone" runat="server" /></div>
-    <div><asp:TextBox ID="Fax" runat="server" /></div>
-    <div><asp:TextBox ID="Email" runat="server" /></div>
-    <div><asp:TextBox ID="Pager" runat="server" /></div>
-    <div><asp:TextBox ID="Workstation" runat="server" /></div>
-    <div><asp:TextBox ID="Password" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="CountryLabel" runat="server" Text="Country" /> <asp:TextBox ID="Country" runat="server" /></div>
+    <div><asp:Label ID="ZipLabel" runat="server" Text="Zip" /> <asp:TextBox ID="ZIP" runat="server" /></div>
+    <div><asp:Label ID="PhoneLabel" runat="server" Text="Phone" /> <asp:TextBox ID="Phone" runat="server" /></div>
+    <div><asp:Label ID="FaxLabel" runat="server" Text="Fax" /> <asp:TextBox ID="Fax" runat="server" /></div>
+    <div><asp:Label ID="EMailLabel" runat="server" Text="E Mail" /> <asp:TextBox ID="Email" runat="server" /></div>
+    <div><asp:Label ID="PagerLabel" runat="server" Text="Pager" /> <asp:TextBox ID="Pager" runat="server" /></div>
+    <div><span class="cap">Workstation</span> <asp:TextBox ID="Workstation" runat="server" /></div>
+    <div><asp:Label ID="PasswordLabel" runat="server" Text="Password" /> <asp:TextBox ID="Password" runat="server" AutoPostBack="True" /></div>
     <div><span class="cap">Role</span> <asp:TextBox ID="Role" runat="server" /></div>
-    <div><asp:TextBox ID="Title" runat="server" /></div>
+    <div><asp:Label ID="TitleLabel" runat="server" Text="Title" /> <asp:TextBox ID="Title" runat="server" /></div>
     <div><span class="cap">SLA</span> <asp:DropDownList ID="SLA" runat="server" /></div>
     <div><asp:Button ID="SaveContactButton" runat="server" Text="SaveContactButton" /></div>
     <div><asp:Button ID="DeleteContactButton" runat="server" Text="DeleteContactButton" /></div>
     <div><asp:Button ID="SearchContactButton" runat="server" Text="SearchContactButton" /></div>
     <div><asp:Button ID="ClearContactButton" runat="server" Text="ClearContactButton" /></div>
-    <div><asp:TextBox ID="Notes" runat="server" /></div>
+    <div><span class="cap">Notes</span> <asp:TextBox ID="Notes" runat="server" /></div>
     <div><asp:Label ID="Noteslabel" runat="server" /></div>
-    <div><asp:TextBox ID="DBID" runat="server" /></div>
-    <div><asp:Label ID="ContactIDLabel" runat="server" Text="Contact ID" /></div>
-    <div><asp:Label ID="CompanyLabel" runat="server" Text="Company" /></div>
-    <div><span class="cap">CompanyDropDown</span> <asp:DropDownList ID="CompanyDropDown" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="FirstNameLabel" runat="server" Text="First Name" /></div>
+    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /> <asp:TextBox ID="DBID" runat="server" /></div>
+    <div><span class="cap">Company</span> <asp:DropDownList ID="CompanyDropDown" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="LastNameLabe" runat="server" /></div>
-    <div><asp:Label ID="AddressLabel" runat="server" Text="Address" /></div>
-    <div><asp:Label ID="CityLabel" runat="server" Text="City" /></div>
     <div><asp:Label ID="StateProvLabel" runat="server" Text="State Prov" /></div>
-    <div><asp:Label ID="CountryLabel" runat="server" Text="Country" /></div>
-    <div><asp:Label ID="ZipLabel" runat="server" Text="Zip" /></div>
-    <div><asp:Label ID="PhoneLabel" runat="server" Text="Phone" /></div>
-    <div><asp:Label ID="FaxLabel" runat="server" Text="Fax" /></div>
-    <div><asp:Label ID="EMailLabel" runat="server" Text="E Mail" /></div>
-    <div><asp:Label ID="PagerLabel" runat="server" Text="Pager" /></div>
     <div><asp:Label ID="Workstationlabel" runat="server" /></div>
-    <div><asp:Label ID="PasswordLabel" runat="server" Text="Password" /></div>
     <div><asp:Label ID="RoleLbel" runat="server" /></div>
-    <div><asp:Label ID="TitleLabel" runat="server" Text="Title" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
@@ -66,25 +53,20 @@
     <div><asp:LinkButton ID="GoBack" runat="server" Text="GoBack" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
     <div><asp:Button ID="CompanyLookup" runat="server" Text="CompanyLookup" /></div>
-    <div><asp:Label ID="DepartmentLabel" runat="server" Text="Department" /></div>
-    <div><asp:TextBox ID="Department" runat="server" /></div>
-    <div><asp:Label ID="OfficeLabel" runat="server" Text="Office" /></div>
-    <div><asp:TextBox ID="Office" runat="server" /></div>
-    <div><asp:Label ID="TraderIDLabel" runat="server" Text="Trader ID" /></div>
-    <div><asp:TextBox ID="TraderID" runat="server" /></div>
+    <div><asp:Label ID="DepartmentLabel" runat="server" Text="Department" /> <asp:TextBox ID="Department" runat="server" /></div>
+    <div><asp:Label ID="OfficeLabel" runat="server" Text="Office" /> <asp:TextBox ID="Office" runat="server" /></div>
+    <div><asp:Label ID="TraderIDLabel" runat="server" Text="Trader ID" /> <asp:TextBox ID="TraderID" runat="server" /></div>
     <div><asp:Label ID="AliasLabel" runat="server" Text="Alias" /></div>
     <div><span class="cap">Aliasfield</span> <asp:TextBox ID="Aliasfield" runat="server" /></div>
-    <div><asp:Label ID="MachineLabel" runat="server" Text="Machine" /></div>
-    <div><asp:DropDownList ID="Machine" runat="server" /></div>
-    <div><asp:TextBox ID="Company" runat="server" /></div>
-    <div><span class="cap">DataSources</span> <asp:DropDownList ID="DataSources" runat="server" /></div>
+    <div><asp:Label ID="MachineLabel" runat="server" Text="Machine" /> <asp:DropDownList ID="Machine" runat="server" /></div>
+    <div><asp:Label ID="CompanyLabel" runat="server" Text="Company" /> <asp:TextBox ID="Company" runat="server" /></div>
+    <div><span class="cap">Data Sources</span> <asp:DropDownList ID="DataSources" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:Button ID="SaveAgent" runat="server" Text="SaveAgent" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:Button ID="SelectContactForChange" runat="server" Text="SelectContactForChange" /></div>
     <div><asp:Button ID="SelectContactForTask" runat="server" Text="SelectContactForTask" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
   </form>
 </body>
 </html>

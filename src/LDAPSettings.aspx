@@ -27,14 +27,14 @@
     <div><asp:Label ID="ReportServerHelpLabel" runat="server" Text="Report Server Help" /></div>
     <div><asp:Label ID="ReportLoginIDPasswordLabel" runat="server" Text="Report Login ID Password" /></div>
     <div><asp:Label ID="ReportLoginIDPasswordHelpLabel" runat="server" Text="Report Login ID Password Help" /></div>
-    <div><span class="cap">LDAPServer</span> <asp:TextBox ID="LDAPServer" runat="server" /></div>
-    <div><span class="cap">LDAPUser</span> <asp:TextBox ID="LDAPUser" runat="server" /></div>
-    <div><span class="cap">LDAPUserPassword</span> <asp:TextBox ID="LDAPUserPassword" runat="server" TextMode="Password" /></div>
+    <div><span class="cap">LDAP Server</span> <asp:TextBox ID="LDAPServer" runat="server" /></div>
+    <div><span class="cap">LDAP User</span> <asp:TextBox ID="LDAPUser" runat="server" /></div>
+    <div><span class="cap">LDAP User Password</span> <asp:TextBox ID="LDAPUserPassword" runat="server" TextMode="Password" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="LDAPTarget" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Button ID="Clear" runat="server" Text="Clear" /></div>
-    <div><span class="cap">ConfirmationPassword</span> <asp:TextBox ID="ConfirmationPassword" runat="server" TextMode="Password" /></div>
+    <div><span class="cap">Confirmation Password</span> <asp:TextBox ID="ConfirmationPassword" runat="server" TextMode="Password" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
     <div><span class="cap">Description</span> <asp:TextBox ID="Description" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>

@@ -22,7 +22,7 @@
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
     <div><asp:Button ID="PrintReport" runat="server" Text="PrintReport" /></div>
     <div><asp:Panel ID="Panel4" runat="server"></asp:Panel></div>
-    <div><span class="cap">ExportToApplication</span> <asp:RadioButtonList ID="ExportToApplication" runat="server"><asp:ListItem Selected="True">Adobe Acrobat (v5+)</asp:ListItem><asp:ListItem>Microsoft Word</asp:ListItem></asp:RadioButtonList></div>
+    <div><span class="cap">Export To Application</span> <asp:RadioButtonList ID="ExportToApplication" runat="server"><asp:ListItem Selected="True">Adobe Acrobat (v5+)</asp:ListItem><asp:ListItem>Microsoft Word</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
     <div><asp:Label ID="TotalNewIncidents" runat="server" /></div>
     <div><asp:Label ID="TotalClosedIncidents" runat="server" /></div>

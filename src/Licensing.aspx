@@ -6,14 +6,10 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Label ID="InstallTimeLabel" runat="server" Text="Install Time" /></div>
-    <div><asp:TextBox ID="InstallTime" runat="server" ReadOnly="true" /></div>
-    <div><asp:Label ID="ComputerNameLabel" runat="server" Text="Computer Name" /></div>
-    <div><asp:TextBox ID="ComputerName" runat="server" ReadOnly="true" /></div>
-    <div><asp:Label ID="EAKeyLabel" runat="server" Text="EA Key" /></div>
-    <div><asp:TextBox ID="EAKey" runat="server" ReadOnly="true" /></div>
-    <div><asp:Label ID="LicenseLabel" runat="server" Text="License" /></div>
-    <div><asp:TextBox ID="License" runat="server" /></div>
+    <div><asp:Label ID="InstallTimeLabel" runat="server" Text="Install Time" /> <asp:TextBox ID="InstallTime" runat="server" ReadOnly="true" /></div>
+    <div><asp:Label ID="ComputerNameLabel" runat="server" Text="Computer Name" /> <asp:TextBox ID="ComputerName" runat="server" ReadOnly="true" /></div>
+    <div><asp:Label ID="EAKeyLabel" runat="server" Text="EA Key" /> <asp:TextBox ID="EAKey" runat="server" ReadOnly="true" /></div>
+    <div><asp:Label ID="LicenseLabel" runat="server" Text="License" /> <asp:TextBox ID="License" runat="server" /></div>
     <div><asp:Button ID="SaveLicense" runat="server" Text="SaveLicense" /></div>
     <div><asp:Label ID="LicenseHelpLabel" runat="server" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
@@ -34,9 +30,9 @@
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="C1" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
-    <div><span class="cap">EAModule</span> <asp:TextBox ID="EAModule" runat="server" ReadOnly="true" /></div>
+    <div><span class="cap">EA Module</span> <asp:TextBox ID="EAModule" runat="server" ReadOnly="true" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
-    <div><span class="cap">LicenseCount</span> <asp:TextBox ID="LicenseCount" runat="server" /></div>
+    <div><span class="cap">License Count</span> <asp:TextBox ID="LicenseCount" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>

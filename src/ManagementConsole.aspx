@@ -18,10 +18,10 @@
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
     <div><asp:DataGrid ID="Datagrid2" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="True"></asp:DataGrid></div>
-    <div><span class="cap">IncidentRadioButton</span> <asp:RadioButtonList ID="IncidentRadioButton" runat="server" AutoPostBack="True"><asp:ListItem Selected="True">Show All Open Incidents</asp:ListItem><asp:ListItem>Show Open Incidents for Group</asp:ListItem><asp:ListItem>Show Open Incidents for Agent</asp:ListItem></asp:RadioButtonList></div>
+    <div><span class="cap">Incident</span> <asp:RadioButtonList ID="IncidentRadioButton" runat="server" AutoPostBack="True"><asp:ListItem Selected="True">Show All Open Incidents</asp:ListItem><asp:ListItem>Show Open Incidents for Group</asp:ListItem><asp:ListItem>Show Open Incidents for Agent</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Label ID="NumFoundLabel2" runat="server" /></div>
     <div><asp:Label ID="PageLabel2" runat="server" /></div>
-    <div><span class="cap">ChangeRadioButton</span> <asp:RadioButtonList ID="ChangeRadioButton" runat="server" /></div>
+    <div><span class="cap">Change</span> <asp:RadioButtonList ID="ChangeRadioButton" runat="server" /></div>
     <div><asp:Button ID="Refresh" runat="server" Text="Refresh" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:Button ID="Button11" runat="server" Text="Button11" /></div>
@@ -36,9 +36,9 @@
     <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
     <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
     <div><asp:Button ID="Whiteboard" runat="server" Text="Whiteboard" /></div>
-    <div><span class="cap">AssignedToGroup</span> <asp:DropDownList ID="AssignedToGroup" runat="server" AutoPostBack="True" /></div>
-    <div><span class="cap">AssignedTo</span> <asp:DropDownList ID="AssignedTo" runat="server" AutoPostBack="True" /></div>
-    <div><span class="cap">SLAName</span> <asp:DropDownList ID="SLAName" runat="server" /></div>
+    <div><span class="cap">Assigned To Group</span> <asp:DropDownList ID="AssignedToGroup" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">Assigned To</span> <asp:DropDownList ID="AssignedTo" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">SLA Name</span> <asp:DropDownList ID="SLAName" runat="server" /></div>
     <div><asp:Label ID="TimeLabel" runat="server" /></div>
     <div><asp:Label ID="Label9" runat="server" /></div>
     <div><asp:Button ID="TimeTracking" runat="server" Text="TimeTracking" /></div>

@@ -19,7 +19,7 @@
     <div><asp:Button ID="AgentReport" runat="server" Text="AgentReport" /></div>
     <div><asp:Button ID="PrintReport" runat="server" Text="PrintReport" /></div>
     <div><asp:Panel ID="Panel4" runat="server"></asp:Panel></div>
-    <div><span class="cap">ExportToApplication</span> <asp:RadioButtonList ID="ExportToApplication" runat="server"><asp:ListItem Selected="True">Adobe Acrobat (v5+)</asp:ListItem><asp:ListItem>Microsoft Word</asp:ListItem></asp:RadioButtonList></div>
+    <div><span class="cap">Export To Application</span> <asp:RadioButtonList ID="ExportToApplication" runat="server"><asp:ListItem Selected="True">Adobe Acrobat (v5+)</asp:ListItem><asp:ListItem>Microsoft Word</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
     <div><asp:Button ID="ReportConfiguration" runat="server" Text="ReportConfiguration" /></div>
     <div><asp:Button ID="ReportAdministration" runat="server" Text="ReportAdministration" /></div>

@@ -6,8 +6,7 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Label ID="EnabledLabel" runat="server" Text="Enabled" /></div>
-    <div><asp:RadioButtonList ID="Enabled" runat="server"><asp:ListItem Value="Y">Yes</asp:ListItem><asp:ListItem Value="N">No</asp:ListItem></asp:RadioButtonList></div>
+    <div><asp:Label ID="EnabledLabel" runat="server" Text="Enabled" /> <asp:RadioButtonList ID="Enabled" runat="server"><asp:ListItem Value="Y">Yes</asp:ListItem><asp:ListItem Value="N">No</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="NotepadID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
@@ -26,12 +25,12 @@
     <div><asp:Label ID="ReminderDateLabel" runat="server" Text="Reminder Date" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
-    <div><span class="cap">NoteValue</span> <asp:TextBox ID="NoteValue" runat="server" /></div>
+    <div><span class="cap">Note Value</span> <asp:TextBox ID="NoteValue" runat="server" /></div>
     <div><asp:Label ID="Label4" runat="server" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
     <div><span class="cap">Description</span> <asp:TextBox ID="Description" runat="server" /></div>
-    <div><span class="cap">NoteDate</span> <asp:TextBox ID="NoteDate" runat="server" /></div>
-    <div><span class="cap">NoteAgent</span> <asp:DropDownList ID="NoteAgent" runat="server" /></div>
+    <div><span class="cap">Note Date</span> <asp:TextBox ID="NoteDate" runat="server" /></div>
+    <div><span class="cap">Note Agent</span> <asp:DropDownList ID="NoteAgent" runat="server" /></div>
     <div><asp:Button ID="SaveNotepad" runat="server" Text="SaveNotepad" /></div>
     <div><span class="cap">DBID</span> <asp:TextBox ID="DBID" runat="server" /></div>
     <div><asp:Button ID="DeleteNote" runat="server" Text="DeleteNote" /></div>

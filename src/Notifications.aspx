@@ -8,19 +8,12 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><span class="cap">dbid</span> <asp:TextBox ID="dbid" runat="server" /></div>
-    <div><asp:Label ID="NotificationCriteriaLabel" runat="server" Text="Notification Criteria" /></div>
-    <div><asp:Label ID="NotifyWhomLabel" runat="server" Text="Notify Whom" /></div>
-    <div><asp:TextBox ID="NotifyWhom" runat="server" /></div>
-    <div><asp:Label ID="EmailSubjectLabel" runat="server" Text="Email Subject" /></div>
-    <div><asp:TextBox ID="EmailSubject" runat="server" /></div>
-    <div><asp:Label ID="EmailBodyLabel" runat="server" Text="Email Body" /></div>
-    <div><asp:TextBox ID="EmailBody" runat="server" /></div>
-    <div><asp:Label ID="CommentLabel" runat="server" Text="Comment" /></div>
-    <div><asp:TextBox ID="Comment" runat="server" /></div>
-    <div><asp:Label ID="ModuleLabel" runat="server" Text="Module" /></div>
-    <div><span class="cap">Modules</span> <asp:DropDownList ID="Modules" runat="server" /></div>
-    <div><asp:Label ID="EnabledLabel" runat="server" Text="Enabled" /></div>
-    <div><asp:RadioButtonList ID="Enabled" runat="server" RepeatDirection="Horizontal"><asp:ListItem>TRUE</asp:ListItem><asp:ListItem>FALSE</asp:ListItem></asp:RadioButtonList></div>
+    <div><asp:Label ID="NotifyWhomLabel" runat="server" Text="Notify Whom" /> <asp:TextBox ID="NotifyWhom" runat="server" /></div>
+    <div><asp:Label ID="EmailSubjectLabel" runat="server" Text="Email Subject" /> <asp:TextBox ID="EmailSubject" runat="server" /></div>
+    <div><asp:Label ID="EmailBodyLabel" runat="server" Text="Email Body" /> <asp:TextBox ID="EmailBody" runat="server" /></div>
+    <div><asp:Label ID="CommentLabel" runat="server" Text="Comment" /> <asp:TextBox ID="Comment" runat="server" /></div>
+    <div><asp:Label ID="ModuleLabel" runat="server" Text="Module" /> <asp:DropDownList ID="Modules" runat="server" /></div>
+    <div><asp:Label ID="EnabledLabel" runat="server" Text="Enabled" /> <asp:RadioButtonList ID="Enabled" runat="server" RepeatDirection="Horizontal"><asp:ListItem>TRUE</asp:ListItem><asp:ListItem>FALSE</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Label ID="NotificationsHelp" runat="server" /></div>
     <div><asp:Button ID="ClearNotificationInfo" runat="server" Text="ClearNotificationInfo" /></div>
     <div><asp:Button ID="SaveNotification" runat="server" Text="SaveNotification" /></div>
@@ -54,8 +47,8 @@
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><asp:TextBox ID="NotificationCriteria" runat="server" /></div>
-    <div><span class="cap">FreeTextBox1</span> <FTB:FreeTextBox ID="FreeTextBox1" runat="server" /></div>
+    <div><asp:Label ID="NotificationCriteriaLabel" runat="server" Text="Notification Criteria" /> <asp:TextBox ID="NotificationCriteria" runat="server" /></div>
+    <div><span class="cap">Free Text Box 1</span> <FTB:FreeTextBox ID="FreeTextBox1" runat="server" /></div>
   </form>
 </body>
 </html>

@@ -6,16 +6,15 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:TextBox ID="Status" runat="server" /></div>
-    <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
-    <div><asp:Label ID="QuickSearchLabel" runat="server" /></div>
-    <div><asp:Button ID="ClearButton" runat="server" Text="Clear Button" /></div>
+    <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /> <asp:TextBox ID="Status" runat="server" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search" /></div>
+    <div><asp:Label ID="QuickSearchLabel" runat="server" Text="Asset Search" /></div>
+    <div><asp:Button ID="ClearButton" runat="server" Text="Clear" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="AssetID" OnSortCommand="SortResults" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="Frequently Asked" /></div>
     <div><asp:LinkButton ID="StartNewAsset" runat="server" Text="Start New Asset" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
@@ -33,8 +32,8 @@
     <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="Delete" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change Settings" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
     <div><asp:Button ID="Licenses" runat="server" Text="Licenses" /></div>
   </form>
 </body>

@@ -18,38 +18,27 @@
     <div><asp:LinkButton ID="GoBack" runat="server" Text="Go Back" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
-    <div><asp:Label ID="DescriptionLabel" runat="server" Text="Description" /></div>
-    <div><asp:TextBox ID="Description" runat="server" /></div>
-    <div><asp:Label ID="EnabledLabel" runat="server" Text="Enabled" /></div>
-    <div><asp:RadioButtonList ID="Enabled" runat="server" /></div>
+    <div><asp:Label ID="DescriptionLabel" runat="server" Text="Description" /> <asp:TextBox ID="Description" runat="server" /></div>
+    <div><asp:Label ID="EnabledLabel" runat="server" Text="Enabled" /> <asp:RadioButtonList ID="Enabled" runat="server" /></div>
     <div><asp:Button ID="PreDefinedApprovalsButton" runat="server" Text="Pre Defined Approvals Button" /></div>
     <div><asp:Button ID="Email" runat="server" Text="Email" /></div>
     <div><asp:Button ID="Licensing" runat="server" Text="Licensing" /></div>
     <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
     <div><asp:Button ID="PreDefinedCostsButton" runat="server" Text="Pre Defined Costs Button" /></div>
     <div><asp:Label ID="PreDefinedCostsLabel" runat="server" Text="Pre Defined Costs" /></div>
-    <div><asp:Label ID="CostCenterLabel" runat="server" Text="Cost Center" /></div>
-    <div><asp:TextBox ID="CostCenter" runat="server" /></div>
-    <div><asp:Label ID="BudgetCodeLabel" runat="server" Text="Budget Code" /></div>
-    <div><asp:TextBox ID="BudgetCode" runat="server" /></div>
-    <div><asp:Label ID="AccountingCodeLabel" runat="server" Text="Accounting Code" /></div>
+    <div><asp:Label ID="CostCenterLabel" runat="server" Text="Cost Center" /> <asp:TextBox ID="CostCenter" runat="server" /></div>
+    <div><asp:Label ID="BudgetCodeLabel" runat="server" Text="Budget Code" /> <asp:TextBox ID="BudgetCode" runat="server" /></div>
     <div><asp:Button ID="AddPreDefinedCost" runat="server" Text="Add Pre Defined Cost" /></div>
     <div><asp:Button ID="ClearPreDefinedCost" runat="server" Text="Clear Pre Defined Cost" /></div>
     <div><asp:Button ID="DeletePreDefinedCosts" runat="server" Text="Delete Pre Defined Costs" /></div>
-    <div><asp:TextBox ID="AccountingCode" runat="server" /></div>
-    <div><asp:Label ID="RateLabel" runat="server" Text="Rate" /></div>
-    <div><asp:Label ID="CostLabel" runat="server" Text="Cost" /></div>
-    <div><asp:Label ID="CostTypeLabel" runat="server" Text="Cost Type" /></div>
-    <div><asp:Label ID="UnitTypeLabel" runat="server" Text="Unit Type" /></div>
+    <div><asp:Label ID="AccountingCodeLabel" runat="server" Text="Accounting Code" /> <asp:TextBox ID="AccountingCode" runat="server" /></div>
     <div><asp:Label ID="CostInformationLabel" runat="server" Text="Cost Information" /></div>
-    <div><asp:TextBox ID="CostType" runat="server" /></div>
-    <div><asp:TextBox ID="UnitType" runat="server" /></div>
-    <div><asp:TextBox ID="Rate" runat="server" /></div>
-    <div><asp:TextBox ID="Cost" runat="server" /></div>
-    <div><asp:Label ID="CostCategoryLabel" runat="server" Text="Cost Category" /></div>
-    <div><asp:Label ID="CostClassLabel" runat="server" Text="Cost Class" /></div>
-    <div><asp:TextBox ID="CostCategory" runat="server" /></div>
-    <div><asp:TextBox ID="CostClass" runat="server" /></div>
+    <div><asp:Label ID="CostTypeLabel" runat="server" Text="Cost Type" /> <asp:TextBox ID="CostType" runat="server" /></div>
+    <div><asp:Label ID="UnitTypeLabel" runat="server" Text="Unit Type" /> <asp:TextBox ID="UnitType" runat="server" /></div>
+    <div><asp:Label ID="RateLabel" runat="server" Text="Rate" /> <asp:TextBox ID="Rate" runat="server" /></div>
+    <div><asp:Label ID="CostLabel" runat="server" Text="Cost" /> <asp:TextBox ID="Cost" runat="server" /></div>
+    <div><asp:Label ID="CostCategoryLabel" runat="server" Text="Cost Category" /> <asp:TextBox ID="CostCategory" runat="server" /></div>
+    <div><asp:Label ID="CostClassLabel" runat="server" Text="Cost Class" /> <asp:TextBox ID="CostClass" runat="server" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="PreDefinedCostID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>

@@ -17,10 +17,8 @@
     <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:LinkButton ID="GoBack" runat="server" Text="GoBack" /></div>
-    <div><asp:Label ID="RiskLevelCriteriaLabel" runat="server" Text="Risk Level Criteria" /></div>
-    <div><asp:TextBox ID="RiskLevelCriteria" runat="server" /></div>
-    <div><asp:Label ID="LeadTimeLabel" runat="server" Text="Lead Time" /></div>
-    <div><asp:TextBox ID="LeadTime" runat="server" /></div>
+    <div><asp:Label ID="RiskLevelCriteriaLabel" runat="server" Text="Risk Level Criteria" /> <asp:TextBox ID="RiskLevelCriteria" runat="server" /></div>
+    <div><asp:Label ID="LeadTimeLabel" runat="server" Text="Lead Time" /> <asp:TextBox ID="LeadTime" runat="server" /></div>
     <div><asp:Label ID="MinutesLabel" runat="server" Text="Minutes" /></div>
     <div><asp:Label ID="LeadTimeHelpLabel" runat="server" Text="Lead Time is used to determine the Planned Start Date based on the Business Hours indicated by the Change Request SLA" /></div>
     <div><asp:Button ID="SaveRisk" runat="server" Text="Save" /></div>
@@ -39,8 +37,7 @@
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="Administrator Console" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><span class="cap">DBID</span> <asp:TextBox ID="DBID" runat="server" /></div>
-    <div><asp:Label ID="Label1" runat="server" Text="DBID" /></div>
+    <div><asp:Label ID="Label1" runat="server" Text="DBID" /> <asp:TextBox ID="DBID" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
   </form>
 </body>

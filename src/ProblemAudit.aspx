@@ -8,10 +8,10 @@
   <form id="Form1" method="post" runat="server">
     <div><asp:Label ID="AuditLabel" runat="server" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="AuditField" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
@@ -20,16 +20,16 @@
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
-    <div><asp:Button ID="ImpactedAreas" runat="server" Text="ImpactedAreas" /></div>
+    <div><asp:Button ID="ImpactedAreas" runat="server" Text="Impacted Areas" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
     <div><asp:Button ID="Worklogs" runat="server" Text="Worklogs" /></div>
     <div><asp:Button ID="Problem" runat="server" Text="Problem" /></div>
     <div><asp:Button ID="Resolution" runat="server" Text="Resolution" /></div>
-    <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
-    <div><asp:LinkButton ID="CreateNewIncident" runat="server" Text="CreateNewIncident" /></div>
-    <div><asp:LinkButton ID="CreateNewProblem" runat="server" Text="CreateNewProblem" /></div>
+    <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="Incident Console" /></div>
+    <div><asp:LinkButton ID="CreateNewIncident" runat="server" Text="New Incident Request" /></div>
+    <div><asp:LinkButton ID="CreateNewProblem" runat="server" Text="New Problem Request" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
   </form>
 </body>
 </html>

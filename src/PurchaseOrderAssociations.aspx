@@ -9,68 +9,64 @@
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="Site Feedback" /></div>
     <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
-    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
-    <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
+    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="My Purchase Orders" /></div>
+    <div><asp:LinkButton ID="LinkButton1" runat="server" Text="My Pending POs" /></div>
     <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="Frequently Asked" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change Settings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change Password" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Label ID="AssociationLabel" runat="server" /></div>
     <div><asp:Button ID="DeleteAssociation" runat="server" Text="Delete Association" /></div>
-    <div><asp:Label ID="ModuleLabel" runat="server" /></div>
-    <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="SearchCriteriaLabel" runat="server" /></div>
-    <div><asp:Label ID="CurrentAssocationsLabel" runat="server" /></div>
-    <div><asp:Label ID="SearchCriteriatitleLabel" runat="server" /></div>
+    <div><asp:Label ID="ModuleLabel" runat="server" Text="Module" /></div>
+    <div><span class="cap">EA Module</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="CurrentAssocationsLabel" runat="server" Text="Current Associations" /></div>
+    <div><asp:Label ID="SearchCriteriatitleLabel" runat="server" Text="Search Criteria" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
     <div><asp:Button ID="AddAssociation" runat="server" Text="Add Association" /></div>
-    <div><asp:Button ID="ClearAssociation" runat="server" Text="Clear Association" /></div>
-    <div><asp:Label ID="AssociationTypeLabel" runat="server" /></div>
-    <div><asp:DropDownList ID="AssociationType" runat="server" /></div>
-    <div><asp:Label ID="IsAssociatedToLabel" runat="server" /></div>
-    <div><span class="cap">EAModuleID</span> <asp:TextBox ID="EAModuleID" runat="server" /></div>
+    <div><asp:Button ID="ClearAssociation" runat="server" Text="Clear" /></div>
+    <div><asp:Label ID="AssociationTypeLabel" runat="server" Text="Association Type" /> <asp:DropDownList ID="AssociationType" runat="server" /></div>
+    <div><asp:Label ID="IsAssociatedToLabel" runat="server" Text="Associated To" /></div>
+    <div><span class="cap">EA Module ID</span> <asp:TextBox ID="EAModuleID" runat="server" /></div>
     <div><asp:Label ID="AssetIDLabel" runat="server" Text="Asset ID" /></div>
-    <div><asp:Label ID="AssociationSummaryLabel" runat="server" /></div>
+    <div><asp:Label ID="AssociationSummaryLabel" runat="server" Text="Details" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="C3" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:DataGrid ID="Datagrid2" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="PageLabel2" runat="server" /></div>
     <div><asp:Label ID="NumFoundLabel2" runat="server" /></div>
-    <div><asp:TextBox ID="SearchCriteria" runat="server" /></div>
-    <div><span class="cap">AssociatedEAModule</span> <asp:DropDownList ID="AssociatedEAModule" runat="server" /></div>
-    <div><span class="cap">AssociatedDescription</span> <asp:TextBox ID="AssociatedDescription" runat="server" /></div>
-    <div><asp:Label ID="Label1" runat="server" /></div>
-    <div><span class="cap">Description</span> <asp:TextBox ID="Description" runat="server" /></div>
-    <div><asp:Label ID="Label2" runat="server" /></div>
+    <div><asp:Label ID="SearchCriteriaLabel" runat="server" Text="Search Criteria" /> <asp:TextBox ID="SearchCriteria" runat="server" /></div>
+    <div><span class="cap">Associated EA Module</span> <asp:DropDownList ID="AssociatedEAModule" runat="server" /></div>
+    <div><span class="cap">Associated Description</span> <asp:TextBox ID="AssociatedDescription" runat="server" /></div>
+    <div><asp:Label ID="Label1" runat="server" Text="Item Description" /></div>
+    <div><asp:Label ID="PrimaryDescriptionLabel" runat="server" Text="Description" /> <asp:TextBox ID="Description" runat="server" /></div>
+    <div><asp:Label ID="Label2" runat="server" Text="Association Summary" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" Enabled="False" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" Enabled="False" /></div>
-    <div><span class="cap">PreSavedCriteria</span> <asp:DropDownList ID="PreSavedCriteria" runat="server" /></div>
-    <div><asp:Label ID="Label3" runat="server" /></div>
+    <div><span class="cap">Pre Saved Criteria</span> <asp:DropDownList ID="PreSavedCriteria" runat="server" /></div>
+    <div><asp:Label ID="Label3" runat="server" Text="Select Criteria" /></div>
     <div><asp:Button ID="SaveCriteria" runat="server" Text="Save Criteria" /></div>
-    <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="Delete Pre Saved Criteria" /></div>
-    <div><asp:DropDownList ID="Status" runat="server" /></div>
-    <div><span class="cap">AssociatedID</span> <asp:TextBox ID="AssociatedID" runat="server" /></div>
-    <div><span class="cap">AssociationDBID</span> <asp:TextBox ID="AssociationDBID" runat="server" /></div>
+    <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="Delete Criteria" /></div>
+    <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /> <asp:DropDownList ID="Status" runat="server" /></div>
+    <div><span class="cap">Associated ID</span> <asp:TextBox ID="AssociatedID" runat="server" /></div>
+    <div><span class="cap">Association DBID</span> <asp:TextBox ID="AssociationDBID" runat="server" /></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
-    <div><asp:Button ID="DeleteCriteriaNo" runat="server" Text="Delete Criteria No" /></div>
-    <div><asp:Button ID="DeleteCriteriaYes" runat="server" Text="Delete Criteria Yes" /></div>
-    <div><span class="cap">GlobalCriteria</span> <asp:CheckBox ID="GlobalCriteria" runat="server" /></div>
-    <div><asp:Label ID="StatusLabel" runat="server" /></div>
+    <div><asp:Button ID="DeleteCriteriaNo" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="DeleteCriteriaYes" runat="server" Text="No" /></div>
+    <div><span class="cap">Global Criteria</span> <asp:CheckBox ID="GlobalCriteria" runat="server" /></div>
     <div><asp:Label ID="Label4" runat="server" /></div>
-    <div><asp:TextBox ID="PrimaryDescription" runat="server" /></div>
-    <div><asp:Label ID="PrimaryDescriptionLabel" runat="server" /></div>
+    <div><span class="cap">Primary Description</span> <asp:TextBox ID="PrimaryDescription" runat="server" /></div>
     <div><asp:Button ID="Costs" runat="server" Text="Costs" /></div>
     <div><asp:Button ID="Tasks" runat="server" Text="Tasks" /></div>
-    <div><asp:Button ID="Whiteboard" runat="server" Text="Whiteboard" /></div>
+    <div><asp:Button ID="Whiteboard" runat="server" Text="Attachments" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:Button ID="Approvals" runat="server" Text="Approvals" /></div>
-    <div><asp:Button ID="Schedule" runat="server" Text="Schedule" /></div>
-    <div><asp:Button ID="Change" runat="server" Text="Change" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="Search Button" /></div>
-    <div><asp:LinkButton ID="Linkbutton4" runat="server" Text="Linkbutton4" /></div>
+    <div><asp:Button ID="Schedule" runat="server" Text="Line Items" /></div>
+    <div><asp:Button ID="Change" runat="server" Text="Purchase Orders" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search" /></div>
+    <div><asp:LinkButton ID="Linkbutton4" runat="server" Text="Requisition Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:Button ID="PreviewPurchaseOrderButton" runat="server" Text="Preview Purchase Order Button" /></div>
   </form>

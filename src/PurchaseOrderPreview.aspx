@@ -21,19 +21,19 @@
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="Site Feedback" /></div>
     <div><asp:Button ID="AgentReport" runat="server" Text="Agent Report" /></div>
     <div><asp:Button ID="PrintReport" runat="server" Text="Print Report" /></div>
-    <div><span class="cap">ExportToApplication</span> <asp:RadioButtonList ID="ExportToApplication" runat="server"><asp:ListItem Selected="True">Adobe Acrobat (v5+)</asp:ListItem><asp:ListItem>Microsoft Word</asp:ListItem><asp:ListItem>Microsoft Excel</asp:ListItem></asp:RadioButtonList></div>
+    <div><span class="cap">Export To Application</span> <asp:RadioButtonList ID="ExportToApplication" runat="server"><asp:ListItem Selected="True">Adobe Acrobat (v5+)</asp:ListItem><asp:ListItem>Microsoft Word</asp:ListItem><asp:ListItem>Microsoft Excel</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
     <div><asp:Button ID="ReportConfiguration" runat="server" Text="Report Configuration" /></div>
     <div><asp:Button ID="ReportAdministration" runat="server" Text="Report Administration" /></div>
-    <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
-    <div><asp:Button ID="ReportSelect" runat="server" Text="Report Select" /></div>
+    <div><asp:Button ID="Button1" runat="server" Text="Line Item" /></div>
+    <div><asp:Button ID="ReportSelect" runat="server" Text="PurchaseOrder" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><asp:Button ID="ShowNextPage" runat="server" Text="Show Next Page" /></div>
     <div><asp:Button ID="ShowPreviousPage" runat="server" Text="Show Previous Page" /></div>
     <div><asp:Label ID="PageLabel" runat="server" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help Link" /></div>
-    <div><asp:Button ID="Button3" runat="server" Text="Button3" /></div>
+    <div><asp:Button ID="Button3" runat="server" Text="Search" /></div>
     <div><asp:Button ID="EMailSupplierButton" runat="server" Text="EMail Supplier Button" /></div>
     <div><asp:LinkButton ID="RequisitionConsole" runat="server" Text="Requisition Console" /></div>
     <div><asp:Button ID="Approvals" runat="server" Text="Approvals" /></div>

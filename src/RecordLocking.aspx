@@ -10,9 +10,8 @@
     <div><asp:Button ID="DeleteRecordLock" runat="server" Text="DeleteRecordLock" /></div>
     <div><asp:Label ID="MinutesLabel" runat="server" Text="Minutes" /></div>
     <div><asp:Button ID="SaveRecordLockConfig" runat="server" Text="SaveRecordLockConfig" /></div>
-    <div><asp:Label ID="RecordLockingEnabledLabel" runat="server" Text="Record Locking Enabled" /></div>
     <div><asp:Label ID="RecordlockTimeoutLabel" runat="server" Text="Recordlock Timeout" /></div>
-    <div><span class="cap">RecordLockTimeoutInterval</span> <asp:TextBox ID="RecordLockTimeoutInterval" runat="server" /></div>
+    <div><span class="cap">Record Lock Timeout Interval</span> <asp:TextBox ID="RecordLockTimeoutInterval" runat="server" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="EAModuleID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
@@ -34,7 +33,7 @@
     <div><asp:Button ID="Licensing" runat="server" Text="Licensing" /></div>
     <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
     <div><asp:Button ID="SystemMessages" runat="server" Text="SystemMessages" /></div>
-    <div><asp:RadioButtonList ID="RecordLockingEnabled" runat="server"><asp:ListItem>Yes</asp:ListItem><asp:ListItem>No</asp:ListItem></asp:RadioButtonList></div>
+    <div><asp:Label ID="RecordLockingEnabledLabel" runat="server" Text="Record Locking Enabled" /> <asp:RadioButtonList ID="RecordLockingEnabled" runat="server"><asp:ListItem>Yes</asp:ListItem><asp:ListItem>No</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Button ID="AllYes" runat="server" Enabled="false" Text="AllYes" /></div>
     <div><asp:Button ID="AllNo" runat="server" Enabled="false" Text="AllNo" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>

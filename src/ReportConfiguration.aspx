@@ -21,22 +21,18 @@
     <div><asp:Button ID="ReportPreview" runat="server" Text="ReportPreview" /></div>
     <div><asp:Button ID="ReportConfig" runat="server" Text="ReportConfig" /></div>
     <div><asp:Button ID="ReportAdministration" runat="server" Text="ReportAdministration" /></div>
-    <div><span class="cap">ReportDBLoginIDPassword</span> <asp:TextBox ID="ReportDBLoginIDPassword" runat="server" TextMode="Password" /></div>
-    <div><span class="cap">ReportDBLoginID</span> <asp:TextBox ID="ReportDBLoginID" runat="server" /></div>
-    <div><span class="cap">ReportServerName</span> <asp:TextBox ID="ReportServerName" runat="server" /></div>
-    <div><asp:Label ID="ReportsURLLabel" runat="server" Text="Reports URL" /></div>
-    <div><asp:TextBox ID="ReportsURL" runat="server" /></div>
+    <div><asp:Label ID="ReportLoginIDPasswordLabel" runat="server" Text="Report Login ID Password" /> <asp:TextBox ID="ReportDBLoginIDPassword" runat="server" TextMode="Password" /></div>
+    <div><asp:Label ID="ReportLoginIDLabel" runat="server" Text="Report Login ID" /> <asp:TextBox ID="ReportDBLoginID" runat="server" /></div>
+    <div><asp:Label ID="ReportServerLabel" runat="server" Text="Report Server" /> <asp:TextBox ID="ReportServerName" runat="server" /></div>
+    <div><asp:Label ID="ReportsURLLabel" runat="server" Text="Reports URL" /> <asp:TextBox ID="ReportsURL" runat="server" /></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
     <div><asp:Button ID="SaveSettings" runat="server" Text="Save Settings" /></div>
-    <div><asp:Label ID="ReportServerLabel" runat="server" Text="Report Server" /></div>
     <div><asp:Label ID="ReportServerHelpLabel" runat="server" Text="Report Server Help" /></div>
-    <div><asp:Label ID="ReportLoginIDLabel" runat="server" Text="Report Login ID" /></div>
-    <div><asp:Label ID="ReportLoginIDPasswordLabel" runat="server" Text="Report Login ID Password" /></div>
     <div><asp:Label ID="ReportLoginIDHelpLabel" runat="server" Text="Report Login ID Help" /></div>
     <div><asp:Label ID="ReportLoginIDPasswordHelpLabel" runat="server" Text="Report Login ID Password Help" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><span class="cap">PasswordConfirmation</span> <asp:TextBox ID="PasswordConfirmation" runat="server" TextMode="Password" /></div>
+    <div><span class="cap">Password Confirmation</span> <asp:TextBox ID="PasswordConfirmation" runat="server" TextMode="Password" /></div>
     <div><asp:Button ID="Button3" runat="server" Text="Button3" /></div>
   </form>
 </body>

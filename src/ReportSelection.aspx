@@ -18,10 +18,10 @@
     <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
     <div><asp:Button ID="AgentReport" runat="server" Text="Preview Report" /></div>
-    <div><asp:TextBox ID="ReportStartDate" runat="server" /></div>
-    <div><asp:TextBox ID="ReportEndDate" runat="server" /></div>
+    <div><asp:Label ID="ReportStartDateLabel" runat="server" Text="Report Start Date" /> <asp:TextBox ID="ReportStartDate" runat="server" /></div>
+    <div><asp:Label ID="ReportEndDateLabel" runat="server" Text="Report End Date" /> <asp:TextBox ID="ReportEndDate" runat="server" /></div>
     <div><asp:Panel ID="Panel3" runat="server"></asp:Panel></div>
-    <div><span class="cap">ReportList</span> <asp:DropDownList ID="ReportList" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">Report</span> <asp:DropDownList ID="ReportList" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="Label4" runat="server" /></div>
     <div><asp:Button ID="ReportSelect" runat="server" Text="ReportSelect" /></div>
     <div><asp:Button ID="ReportPreview" runat="server" Text="ReportPreview" /></div>
@@ -53,54 +53,30 @@
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="ReportID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
-    <div><asp:Label ID="ReportComponentIDLabel" runat="server" Text="Report Component ID" /></div>
-    <div><asp:Label ID="ReportAssetIDLabel" runat="server" Text="Report Asset ID" /></div>
-    <div><asp:DropDownList ID="ReportCompanyID" runat="server" /></div>
-    <div><asp:Label ID="ReportCompanyIDLabel" runat="server" Text="Report Company ID" /></div>
-    <div><asp:DropDownList ID="ReportAssetID" runat="server" /></div>
-    <div><asp:DropDownList ID="ReportComponentID" runat="server" /></div>
-    <div><asp:DropDownList ID="ReportContactID" runat="server" /></div>
-    <div><asp:Label ID="ReportContactIDLabel" runat="server" Text="Report Contact ID" /></div>
-    <div><asp:Label ID="ReportStartDateLabel" runat="server" Text="Report Start Date" /></div>
-    <div><asp:Label ID="ReportEndDateLabel" runat="server" Text="Report End Date" /></div>
-    <div><asp:DropDownList ID="ReportAgentID" runat="server" /></div>
-    <div><asp:Label ID="ReportAgentIDLabel" runat="server" Text="Report Agent ID" /></div>
-    <div><asp:DropDownList ID="ReportGroupID" runat="server" /></div>
-    <div><asp:Label ID="ReportGroupIDLabel" runat="server" Text="Report Group ID" /></div>
-    <div><asp:DropDownList ID="ReportPriority" runat="server" /></div>
-    <div><asp:DropDownList ID="ReportStatus" runat="server" /></div>
-    <div><asp:Label ID="ReportPriorityLabel" runat="server" Text="Report Priority" /></div>
-    <div><asp:Label ID="ReportStatusLabel" runat="server" Text="Report Status" /></div>
+    <div><asp:Label ID="ReportCompanyIDLabel" runat="server" Text="Report Company ID" /> <asp:DropDownList ID="ReportCompanyID" runat="server" /></div>
+    <div><asp:Label ID="ReportAssetIDLabel" runat="server" Text="Report Asset ID" /> <asp:DropDownList ID="ReportAssetID" runat="server" /></div>
+    <div><asp:Label ID="ReportComponentIDLabel" runat="server" Text="Report Component ID" /> <asp:DropDownList ID="ReportComponentID" runat="server" /></div>
+    <div><asp:Label ID="ReportContactIDLabel" runat="server" Text="Report Contact ID" /> <asp:DropDownList ID="ReportContactID" runat="server" /></div>
+    <div><asp:Label ID="ReportAgentIDLabel" runat="server" Text="Report Agent ID" /> <asp:DropDownList ID="ReportAgentID" runat="server" /></div>
+    <div><asp:Label ID="ReportGroupIDLabel" runat="server" Text="Report Group ID" /> <asp:DropDownList ID="ReportGroupID" runat="server" /></div>
+    <div><asp:Label ID="ReportPriorityLabel" runat="server" Text="Report Priority" /> <asp:DropDownList ID="ReportPriority" runat="server" /></div>
+    <div><asp:Label ID="ReportStatusLabel" runat="server" Text="Report Status" /> <asp:DropDownList ID="ReportStatus" runat="server" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:DropDownList ID="ReportTier1" runat="server" AutoPostBack="True" /></div>
-    <div><asp:DropDownList ID="ReportTier2" runat="server" AutoPostBack="True" /></div>
-    <div><asp:DropDownList ID="ReportTier3" runat="server" AutoPostBack="True" /></div>
-    <div><asp:DropDownList ID="ReportTier4" runat="server" /></div>
-    <div><asp:Label ID="ReportTier1Label" runat="server" Text="Report Tier1" /></div>
-    <div><asp:Label ID="ReportTier2Label" runat="server" Text="Report Tier2" /></div>
-    <div><asp:Label ID="ReportTier3Label" runat="server" Text="Report Tier3" /></div>
-    <div><asp:Label ID="ReportTier4Label" runat="server" Text="Report Tier4" /></div>
-    <div><asp:DropDownList ID="ReportProjectName" runat="server" /></div>
-    <div><asp:Label ID="ReportProjectNameLabel" runat="server" Text="Report Project Name" /></div>
-    <div><asp:TextBox ID="ReportChangeID" runat="server" /></div>
-    <div><asp:TextBox ID="ReportTaskID" runat="server" /></div>
-    <div><asp:DropDownList ID="ReportImplementorGroup" runat="server" /></div>
-    <div><asp:DropDownList ID="ReportImplementor" runat="server" /></div>
-    <div><asp:Label ID="ReportImplementorGroupLabel" runat="server" Text="Report Implementor Group" /></div>
-    <div><asp:Label ID="ReportChangeIDLabel" runat="server" Text="Report Change ID" /></div>
-    <div><asp:Label ID="ReportTaskIDLabel" runat="server" Text="Report Task ID" /></div>
-    <div><asp:Label ID="ReportImplementorLabel" runat="server" Text="Report Implementor" /></div>
-    <div><asp:TextBox ID="ReportKnownErrorID" runat="server" /></div>
-    <div><asp:Label ID="ReportKnownErrorIDLabel" runat="server" Text="Report Known Error ID" /></div>
-    <div><asp:TextBox ID="ReportProblemID" runat="server" /></div>
-    <div><asp:Label ID="ReportProblemIDLabel" runat="server" Text="Report Problem ID" /></div>
-    <div><asp:Label ID="ReportProjectItemLabel" runat="server" Text="Report Project Item" /></div>
-    <div><asp:DropDownList ID="ReportProjectItem" runat="server" /></div>
-    <div><span class="cap">Location</span> <asp:DropDownList ID="Location" runat="server" /></div>
-    <div><asp:Label ID="ReportLocationLabel" runat="server" Text="Report Location" /></div>
+    <div><asp:Label ID="ReportTier1Label" runat="server" Text="Report Tier1" /> <asp:DropDownList ID="ReportTier1" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="ReportTier2Label" runat="server" Text="Report Tier2" /> <asp:DropDownList ID="ReportTier2" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="ReportTier3Label" runat="server" Text="Report Tier3" /> <asp:DropDownList ID="ReportTier3" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="ReportTier4Label" runat="server" Text="Report Tier4" /> <asp:DropDownList ID="ReportTier4" runat="server" /></div>
+    <div><asp:Label ID="ReportProjectNameLabel" runat="server" Text="Report Project Name" /> <asp:DropDownList ID="ReportProjectName" runat="server" /></div>
+    <div><asp:Label ID="ReportChangeIDLabel" runat="server" Text="Report Change ID" /> <asp:TextBox ID="ReportChangeID" runat="server" /></div>
+    <div><asp:Label ID="ReportTaskIDLabel" runat="server" Text="Report Task ID" /> <asp:TextBox ID="ReportTaskID" runat="server" /></div>
+    <div><asp:Label ID="ReportImplementorGroupLabel" runat="server" Text="Report Implementor Group" /> <asp:DropDownList ID="ReportImplementorGroup" runat="server" /></div>
+    <div><asp:Label ID="ReportImplementorLabel" runat="server" Text="Report Implementor" /> <asp:DropDownList ID="ReportImplementor" runat="server" /></div>
+    <div><asp:Label ID="ReportKnownErrorIDLabel" runat="server" Text="Report Known Error ID" /> <asp:TextBox ID="ReportKnownErrorID" runat="server" /></div>
+    <div><asp:Label ID="ReportProblemIDLabel" runat="server" Text="Report Problem ID" /> <asp:TextBox ID="ReportProblemID" runat="server" /></div>
+    <div><asp:Label ID="ReportProjectItemLabel" runat="server" Text="Report Project Item" /> <asp:DropDownList ID="ReportProjectItem" runat="server" /></div>
+    <div><asp:Label ID="ReportLocationLabel" runat="server" Text="Report Location" /> <asp:DropDownList ID="Location" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><asp:Label ID="ReportProjectOwnerLabel" runat="server" Text="Report Project Owner" /></div>
-    <div><asp:DropDownList ID="ReportProjectOwner" runat="server" /></div>
+    <div><asp:Label ID="ReportProjectOwnerLabel" runat="server" Text="Report Project Owner" /> <asp:DropDownList ID="ReportProjectOwner" runat="server" /></div>
     <div><asp:Button ID="Button3" runat="server" Text="Button3" /></div>
   </form>
 </body>

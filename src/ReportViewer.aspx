@@ -7,30 +7,28 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><span class="cap">OrderByOrder</span> <asp:DropDownList ID="OrderByOrder" runat="server" /></div>
-    <div><span class="cap">OrderBy</span> <asp:DropDownList ID="OrderBy" runat="server" /></div>
-    <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
-    <div><span class="cap">Column1</span> <asp:DropDownList ID="Column1" runat="server" /></div>
-    <div><span class="cap">Column2</span> <asp:DropDownList ID="Column2" runat="server" /></div>
-    <div><span class="cap">Column3</span> <asp:DropDownList ID="Column3" runat="server" /></div>
-    <div><span class="cap">Column4</span> <asp:DropDownList ID="Column4" runat="server" /></div>
-    <div><span class="cap">Column5</span> <asp:DropDownList ID="Column5" runat="server" /></div>
-    <div><span class="cap">Column6</span> <asp:DropDownList ID="Column6" runat="server" /></div>
-    <div><span class="cap">Column7</span> <asp:DropDownList ID="Column7" runat="server" /></div>
-    <div><span class="cap">Column8</span> <asp:DropDownList ID="Column8" runat="server" /></div>
-    <div><span class="cap">Column9</span> <asp:DropDownList ID="Column9" runat="server" /></div>
-    <div><span class="cap">Column10</span> <asp:DropDownList ID="Column10" runat="server" /></div>
+    <div><span class="cap">Order By Order</span> <asp:DropDownList ID="OrderByOrder" runat="server" /></div>
+    <div><span class="cap">Order By</span> <asp:DropDownList ID="OrderBy" runat="server" /></div>
+    <div><span class="cap">EA Module</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">Column 1</span> <asp:DropDownList ID="Column1" runat="server" /></div>
+    <div><span class="cap">Column 2</span> <asp:DropDownList ID="Column2" runat="server" /></div>
+    <div><span class="cap">Column 3</span> <asp:DropDownList ID="Column3" runat="server" /></div>
+    <div><span class="cap">Column 4</span> <asp:DropDownList ID="Column4" runat="server" /></div>
+    <div><span class="cap">Column 5</span> <asp:DropDownList ID="Column5" runat="server" /></div>
+    <div><span class="cap">Column 6</span> <asp:DropDownList ID="Column6" runat="server" /></div>
+    <div><span class="cap">Column 7</span> <asp:DropDownList ID="Column7" runat="server" /></div>
+    <div><span class="cap">Column 8</span> <asp:DropDownList ID="Column8" runat="server" /></div>
+    <div><span class="cap">Column 9</span> <asp:DropDownList ID="Column9" runat="server" /></div>
+    <div><span class="cap">Column 10</span> <asp:DropDownList ID="Column10" runat="server" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><span class="cap">ReportCriteria</span> <asp:DropDownList ID="ReportCriteria" runat="server" /></div>
-    <div><span class="cap">ReportName</span> <asp:DropDownList ID="ReportName" runat="server" AutoPostBack="True" /></div>
-    <div><span class="cap">GroupBy</span> <asp:DropDownList ID="GroupBy" runat="server" /></div>
-    <div><span class="cap">SDate</span> <asp:TextBox ID="SDate" runat="server" Enabled="False" /></div>
-    <div><span class="cap">EDate</span> <asp:TextBox ID="EDate" runat="server" Enabled="False" /></div>
-    <div><asp:Label ID="StartDateLabel" runat="server" Text="Start Date" Enabled="False" /></div>
-    <div><asp:Label ID="EndDateLabel" runat="server" Text="End Date" Enabled="False" /></div>
+    <div><span class="cap">Report Criteria</span> <asp:DropDownList ID="ReportCriteria" runat="server" /></div>
+    <div><span class="cap">Report Name</span> <asp:DropDownList ID="ReportName" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">Group By</span> <asp:DropDownList ID="GroupBy" runat="server" /></div>
+    <div><asp:Label ID="StartDateLabel" runat="server" Text="Start Date" Enabled="False" /> <asp:TextBox ID="SDate" runat="server" Enabled="False" /></div>
+    <div><asp:Label ID="EndDateLabel" runat="server" Text="End Date" Enabled="False" /> <asp:TextBox ID="EDate" runat="server" Enabled="False" /></div>
     <div><rsweb:ReportViewer ID="ReportViewer1" runat="server" /></div>
     <div><asp:Button ID="ShowReportButton" runat="server" Text="Show Report" /></div>
-    <div><span class="cap">MaxRecords</span> <asp:DropDownList ID="MaxRecords" runat="server" /></div>
+    <div><span class="cap">Max Records</span> <asp:DropDownList ID="MaxRecords" runat="server" /></div>
     <div><asp:Button ID="ClearButton" runat="server" Text="Clear" /></div>
     <div><asp:Button ID="ReportAdministration" runat="server" Text="ReportAdministration" /></div>
     <div><asp:Button ID="ReportPreview" runat="server" Text="ReportPreview" /></div>

@@ -8,68 +8,64 @@
   <form id="Form1" method="post" runat="server">
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
-    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
-    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
-    <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
+    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="Start New Requisition" /></div>
+    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="My Requisitions" /></div>
+    <div><asp:LinkButton ID="LinkButton1" runat="server" Text="My Pending Requisitions" /></div>
     <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:HyperLink ID="HelpLink" runat="server" Text="HelpLink" NavigateUrl="#" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:HyperLink ID="HelpLink" runat="server" Text="Help" NavigateUrl="#" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Label ID="AssociationLabel" runat="server" /></div>
     <div><asp:Button ID="DeleteAssociation" runat="server" Text="Delete Association" /></div>
-    <div><asp:Label ID="ModuleLabel" runat="server" /></div>
-    <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="SearchCriteriaLabel" runat="server" /></div>
-    <div><asp:Label ID="CurrentAssocationsLabel" runat="server" /></div>
-    <div><asp:Label ID="SearchCriteriatitleLabel" runat="server" /></div>
+    <div><asp:Label ID="ModuleLabel" runat="server" Text="Module" /></div>
+    <div><span class="cap">EA Module</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="CurrentAssocationsLabel" runat="server" Text="Current Associations" /></div>
+    <div><asp:Label ID="SearchCriteriatitleLabel" runat="server" Text="Search Criteria" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
     <div><asp:Button ID="AddAssociation" runat="server" Text="Add Association" /></div>
-    <div><asp:Button ID="ClearAssociation" runat="server" Text="Clear Association" /></div>
-    <div><asp:Label ID="AssociationTypeLabel" runat="server" /></div>
-    <div><asp:DropDownList ID="AssociationType" runat="server" /></div>
-    <div><asp:Label ID="IsAssociatedToLabel" runat="server" /></div>
-    <div><span class="cap">EAModuleID</span> <asp:TextBox ID="EAModuleID" runat="server" /></div>
+    <div><asp:Button ID="ClearAssociation" runat="server" Text="Clear" /></div>
+    <div><asp:Label ID="AssociationTypeLabel" runat="server" Text="Association Type" /> <asp:DropDownList ID="AssociationType" runat="server" /></div>
+    <div><asp:Label ID="IsAssociatedToLabel" runat="server" Text="Associated To" /></div>
+    <div><span class="cap">EA Module ID</span> <asp:TextBox ID="EAModuleID" runat="server" /></div>
     <div><asp:Label ID="AssetIDLabel" runat="server" Text="Asset ID" /></div>
-    <div><asp:Label ID="AssociationSummaryLabel" runat="server" /></div>
+    <div><asp:Label ID="AssociationSummaryLabel" runat="server" Text="Details" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="C3" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:DataGrid ID="Datagrid2" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" OnItemCommand="Datagrid2_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="PageLabel2" runat="server" /></div>
     <div><asp:Label ID="NumFoundLabel2" runat="server" /></div>
-    <div><asp:TextBox ID="SearchCriteria" runat="server" /></div>
-    <div><span class="cap">AssociatedEAModule</span> <asp:DropDownList ID="AssociatedEAModule" runat="server" /></div>
-    <div><span class="cap">AssociatedDescription</span> <asp:TextBox ID="AssociatedDescription" runat="server" /></div>
-    <div><asp:Label ID="Label1" runat="server" /></div>
-    <div><span class="cap">Description</span> <asp:TextBox ID="Description" runat="server" /></div>
-    <div><asp:Label ID="Label2" runat="server" /></div>
+    <div><asp:Label ID="SearchCriteriaLabel" runat="server" Text="Search Criteria" /> <asp:TextBox ID="SearchCriteria" runat="server" /></div>
+    <div><span class="cap">Associated EA Module</span> <asp:DropDownList ID="AssociatedEAModule" runat="server" /></div>
+    <div><span class="cap">Associated Description</span> <asp:TextBox ID="AssociatedDescription" runat="server" /></div>
+    <div><asp:Label ID="Label1" runat="server" Text="Item Description" /></div>
+    <div><asp:Label ID="PrimaryDescriptionLabel" runat="server" Text="Description" /> <asp:TextBox ID="Description" runat="server" /></div>
+    <div><asp:Label ID="Label2" runat="server" Text="Association Summary" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" Enabled="False" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" Enabled="False" /></div>
-    <div><span class="cap">PreSavedCriteria</span> <asp:DropDownList ID="PreSavedCriteria" runat="server" /></div>
-    <div><asp:Label ID="Label3" runat="server" /></div>
-    <div><asp:Button ID="SaveCriteria" runat="server" Text="SaveCriteria" /></div>
-    <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="DeletePreSavedCriteria" /></div>
-    <div><asp:DropDownList ID="Status" runat="server" /></div>
-    <div><span class="cap">AssociatedID</span> <asp:TextBox ID="AssociatedID" runat="server" /></div>
-    <div><span class="cap">AssociationDBID</span> <asp:TextBox ID="AssociationDBID" runat="server" /></div>
+    <div><span class="cap">Pre Saved Criteria</span> <asp:DropDownList ID="PreSavedCriteria" runat="server" /></div>
+    <div><asp:Label ID="Label3" runat="server" Text="Select Criteria" /></div>
+    <div><asp:Button ID="SaveCriteria" runat="server" Text="Save Criteria" /></div>
+    <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="Delete Criteria" /></div>
+    <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /> <asp:DropDownList ID="Status" runat="server" /></div>
+    <div><span class="cap">Associated ID</span> <asp:TextBox ID="AssociatedID" runat="server" /></div>
+    <div><span class="cap">Association DBID</span> <asp:TextBox ID="AssociationDBID" runat="server" /></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
-    <div><asp:Button ID="DeleteCriteriaNo" runat="server" Text="DeleteCriteriaNo" /></div>
-    <div><asp:Button ID="DeleteCriteriaYes" runat="server" Text="DeleteCriteriaYes" /></div>
-    <div><span class="cap">GlobalCriteria</span> <asp:CheckBox ID="GlobalCriteria" runat="server" /></div>
-    <div><asp:Label ID="StatusLabel" runat="server" /></div>
+    <div><asp:Button ID="DeleteCriteriaNo" runat="server" Text="Yes" /></div>
+    <div><asp:Button ID="DeleteCriteriaYes" runat="server" Text="No" /></div>
+    <div><span class="cap">Global Criteria</span> <asp:CheckBox ID="GlobalCriteria" runat="server" /></div>
     <div><asp:Label ID="Label4" runat="server" /></div>
-    <div><asp:TextBox ID="PrimaryDescription" runat="server" /></div>
-    <div><asp:Label ID="PrimaryDescriptionLabel" runat="server" /></div>
+    <div><span class="cap">Primary Description</span> <asp:TextBox ID="PrimaryDescription" runat="server" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
-    <div><asp:Button ID="Attach" runat="server" Text="Attach" /></div>
+    <div><asp:Button ID="Attach" runat="server" Text="Attachments" /></div>
     <div><asp:Button ID="Worklogs" runat="server" Text="Worklogs" /></div>
-    <div><asp:Button ID="IncidentButton" runat="server" Text="IncidentButton" /></div>
-    <div><asp:Button ID="IncidentSearch" runat="server" Text="IncidentSearch" /></div>
-    <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="IncidentConsole" /></div>
-    <div><asp:Button ID="ImpactedAreas" runat="server" Text="ImpactedAreas" /></div>
-    <div><asp:Button ID="Resolution" runat="server" Text="Resolution" /></div>
+    <div><asp:Button ID="IncidentButton" runat="server" Text="Requisition" /></div>
+    <div><asp:Button ID="IncidentSearch" runat="server" Text="Search" /></div>
+    <div><asp:LinkButton ID="IncidentConsole" runat="server" Text="Requisition Console" /></div>
+    <div><asp:Button ID="ImpactedAreas" runat="server" Text="Purchase Orders" /></div>
+    <div><asp:Button ID="Resolution" runat="server" Text="Approvals" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
   </form>

@@ -7,24 +7,22 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Label ID="AssociationLabel" runat="server" /></div>
     <div><asp:Button ID="DeleteAssociation" runat="server" Text="Delete Association" /></div>
-    <div><asp:Label ID="ModuleLabel" runat="server" /></div>
-    <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="SearchCriteriaLabel" runat="server" /></div>
+    <div><asp:Label ID="ModuleLabel" runat="server" Text="Module" /></div>
+    <div><span class="cap">EA Module</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="CurrentAssocationsLabel" runat="server" Text="Current Assocations" /></div>
-    <div><asp:Label ID="SearchCriteriatitleLabel" runat="server" /></div>
+    <div><asp:Label ID="SearchCriteriatitleLabel" runat="server" Text="Search Criteria" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
     <div><asp:Button ID="AddAssociation" runat="server" Text="Add Association" /></div>
     <div><asp:Button ID="ClearAssociation" runat="server" Text="Clear" /></div>
-    <div><asp:Label ID="AssociationTypeLabel" runat="server" /></div>
-    <div><asp:DropDownList ID="AssociationType" runat="server" /></div>
-    <div><asp:Label ID="IsAssociatedToLabel" runat="server" /></div>
-    <div><span class="cap">EAModuleID</span> <asp:TextBox ID="EAModuleID" runat="server" /></div>
+    <div><asp:Label ID="AssociationTypeLabel" runat="server" Text="Association Type" /> <asp:DropDownList ID="AssociationType" runat="server" /></div>
+    <div><asp:Label ID="IsAssociatedToLabel" runat="server" Text="Associated To" /></div>
+    <div><span class="cap">EA Module ID</span> <asp:TextBox ID="EAModuleID" runat="server" /></div>
     <div><asp:Label ID="AssetIDLabel" runat="server" Text="Asset ID" /></div>
     <div><asp:Label ID="AssociationSummaryLabel" runat="server" Text="Association Summary" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="C3" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
@@ -33,36 +31,34 @@
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="PageLabel2" runat="server" /></div>
     <div><asp:Label ID="NumFoundLabel2" runat="server" /></div>
-    <div><asp:TextBox ID="SearchCriteria" runat="server" /></div>
-    <div><span class="cap">AssociatedEAModule</span> <asp:DropDownList ID="AssociatedEAModule" runat="server" /></div>
-    <div><span class="cap">AssociatedDescription</span> <asp:TextBox ID="AssociatedDescription" runat="server" /></div>
-    <div><asp:Label ID="Label1" runat="server" /></div>
-    <div><span class="cap">Description</span> <asp:TextBox ID="Description" runat="server" /></div>
-    <div><asp:Label ID="Label2" runat="server" /></div>
+    <div><asp:Label ID="SearchCriteriaLabel" runat="server" Text="Search Criteria" /> <asp:TextBox ID="SearchCriteria" runat="server" /></div>
+    <div><span class="cap">Associated EA Module</span> <asp:DropDownList ID="AssociatedEAModule" runat="server" /></div>
+    <div><span class="cap">Associated Description</span> <asp:TextBox ID="AssociatedDescription" runat="server" /></div>
+    <div><asp:Label ID="Label1" runat="server" Text="Item Description" /></div>
+    <div><asp:Label ID="PrimaryDescriptionLabel" runat="server" Text="Description" /> <asp:TextBox ID="Description" runat="server" /></div>
+    <div><asp:Label ID="Label2" runat="server" Text="Association Summary" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
-    <div><span class="cap">PreSavedCriteria</span> <asp:DropDownList ID="PreSavedCriteria" runat="server" /></div>
-    <div><asp:Label ID="Label3" runat="server" /></div>
-    <div><asp:Button ID="SaveCriteria" runat="server" Text="SaveCriteria" /></div>
-    <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="DeletePreSavedCriteria" /></div>
-    <div><asp:DropDownList ID="Status" runat="server" /></div>
-    <div><span class="cap">AssociatedID</span> <asp:TextBox ID="AssociatedID" runat="server" /></div>
-    <div><span class="cap">AssociationDBID</span> <asp:TextBox ID="AssociationDBID" runat="server" /></div>
+    <div><span class="cap">Pre Saved Criteria</span> <asp:DropDownList ID="PreSavedCriteria" runat="server" /></div>
+    <div><asp:Label ID="Label3" runat="server" Text="Select Criteria" /></div>
+    <div><asp:Button ID="SaveCriteria" runat="server" Text="Save Criteria" /></div>
+    <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="Delete Criteria" /></div>
+    <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /> <asp:DropDownList ID="Status" runat="server" /></div>
+    <div><span class="cap">Associated ID</span> <asp:TextBox ID="AssociatedID" runat="server" /></div>
+    <div><span class="cap">Association DBID</span> <asp:TextBox ID="AssociationDBID" runat="server" /></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
     <div><asp:Button ID="DeleteCriteriaNo" runat="server" Text="DeleteCriteriaNo" /></div>
     <div><asp:Button ID="DeleteCriteriaYes" runat="server" Text="DeleteCriteriaYes" /></div>
-    <div><span class="cap">GlobalCriteria</span> <asp:CheckBox ID="GlobalCriteria" runat="server" /></div>
-    <div><asp:Label ID="StatusLabel" runat="server" /></div>
-    <div><asp:Label ID="Label4" runat="server" /></div>
-    <div><asp:TextBox ID="PrimaryDescription" runat="server" /></div>
-    <div><asp:Label ID="PrimaryDescriptionLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="CreateNewAssociation" runat="server" Text="CreateNewAssociation" /></div>
-    <div><asp:Button ID="SLAButton" runat="server" Text="SLA" /></div>
-    <div><asp:Button ID="Button9" runat="server" Text="Associations" /></div>
-    <div><asp:Button ID="Button10" runat="server" Text="Attachments" /></div>
-    <div><asp:LinkButton ID="SLAConsole" runat="server" Text="SLAConsole" /></div>
+    <div><span class="cap">Global Criteria</span> <asp:CheckBox ID="GlobalCriteria" runat="server" Text="Global Criteria" /></div>
+    <div><asp:Label ID="Label4" runat="server" Text="ID" /></div>
+    <div><span class="cap">Primary Description</span> <asp:TextBox ID="PrimaryDescription" runat="server" /></div>
+    <div><asp:LinkButton ID="CreateNewAssociation" runat="server" Text="Create New Association" /></div>
+    <div><asp:Button ID="SLAButton" runat="server" Text="Service Level Agreements" /></div>
+    <div><asp:Button ID="Button9" runat="server" Text="SLA Associations" /></div>
+    <div><asp:Button ID="Button10" runat="server" Text="SLA Attachments" /></div>
+    <div><asp:LinkButton ID="SLAConsole" runat="server" Text="Service Level Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
   </form>
 </body>
 </html>

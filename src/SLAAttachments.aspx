@@ -6,33 +6,33 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server" enctype="multipart/form-data">
-    <div><span class="cap">AttachmentList</span> <asp:ListBox ID="AttachmentList" runat="server" /></div>
+    <div><span class="cap">Attachment</span> <asp:ListBox ID="AttachmentList" runat="server" /></div>
     <div><asp:Button ID="AddAttachment" runat="server" Text="Add Attachment" /></div>
     <div><asp:Button ID="ShowAttachment" runat="server" Text="Show Attachment" /></div>
     <div><asp:Button ID="DeleteAttachment" runat="server" Text="Delete Attachment" /></div>
     <div><asp:Button ID="DeleteYes" runat="server" Text="Yes" /></div>
-    <div><span class="cap">FileInput</span> <input type="file" id="FileInput" runat="server" /></div>
+    <div><span class="cap">File Input</span> <input type="file" id="FileInput" runat="server" /></div>
     <div><asp:Button ID="DeleteNo" runat="server" Text="No" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
-    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
-    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
-    <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
+    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="Start New Incident" /></div>
+    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="My Open Incidents" /></div>
+    <div><asp:LinkButton ID="LinkButton1" runat="server" Text="Priority 1 Incidents" /></div>
     <div><asp:LinkButton ID="FrequentlyAsked" runat="server" Text="FrequentlyAsked" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:Label ID="AttachmentLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:LinkButton ID="Knowledgebase" runat="server" Text="Knowledgebase" /></div>
     <div><asp:Panel ID="Panel9" runat="server"></asp:Panel></div>
-    <div><asp:Button ID="SaveToDisk" runat="server" Text="Save to Disk" /></div>
-    <div><asp:Button ID="Button3" runat="server" Text="Button3" /></div>
-    <div><asp:Button ID="Button9" runat="server" Text="Associations" /></div>
-    <div><asp:Button ID="SLAButton" runat="server" Text="SLA" /></div>
-    <div><asp:LinkButton ID="SLAConsole" runat="server" Text="SLAConsole" /></div>
+    <div><asp:Button ID="SaveToDisk" runat="server" Text="Save To Disk" /></div>
+    <div><asp:Button ID="Button3" runat="server" Text="SLA Attachments" /></div>
+    <div><asp:Button ID="Button9" runat="server" Text="SLA Associations" /></div>
+    <div><asp:Button ID="SLAButton" runat="server" Text="Service Level Agreements" /></div>
+    <div><asp:LinkButton ID="SLAConsole" runat="server" Text="Service Level Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
   </form>
 </body>
 </html>

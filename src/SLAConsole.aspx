@@ -6,21 +6,21 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Label ID="Label1" runat="server" /></div>
-    <div><asp:Button ID="HelpDesk" runat="server" Text="SLA Setup" /></div>
+    <div><asp:Label ID="Label1" runat="server" Text="Service Level Agreement Console" /></div>
+    <div><asp:Button ID="HelpDesk" runat="server" Text="Manage SLA's" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:Label ID="Label6" runat="server" /></div>
-    <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
-    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
-    <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><asp:Label ID="Label9" runat="server" /></div>
-    <div><asp:LinkButton ID="QuickTicket" runat="server" Text="QuickTicket" /></div>
-    <div><asp:LinkButton ID="ManagementConsole" runat="server" Text="ManagementConsole" /></div>
-    <div><asp:LinkButton ID="Linkbutton6" runat="server" Text="Linkbutton6" /></div>
-    <div><asp:Button ID="Problems" runat="server" Text="SLA Statistics" /></div>
+    <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="Start New Incident" /></div>
+    <div><asp:LinkButton ID="LinkButton2" runat="server" Text="My Open Incidents" /></div>
+    <div><asp:LinkButton ID="LinkButton1" runat="server" Text="Priority 1 Incidents" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
+    <div><asp:Label ID="Label9" runat="server" Text="Late Breaking News..." /></div>
+    <div><asp:LinkButton ID="QuickTicket" runat="server" Text="Start Quick Ticket" /></div>
+    <div><asp:LinkButton ID="ManagementConsole" runat="server" Text="Main Console" /></div>
+    <div><asp:LinkButton ID="Linkbutton6" runat="server" Text="Search Incidents" /></div>
+    <div><asp:Button ID="Problems" runat="server" Text="SLA Metrics" /></div>
     <div><asp:Button ID="KnownErrors" runat="server" Text="Current SLA Violations" /></div>
     <div><asp:Panel ID="Panel21" runat="server"></asp:Panel></div>
     <div><asp:ImageButton ID="ImageButton4" runat="server" AlternateText="ImageButton4" /></div>

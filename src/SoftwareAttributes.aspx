@@ -6,57 +6,49 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:LinkButton ID="GoBack" runat="server" Text="GoBack" /></div>
-    <div><asp:Label ID="Label4" runat="server" /></div>
-    <div><asp:Label ID="Label2" runat="server" /></div>
-    <div><asp:Label ID="Label3" runat="server" /></div>
-    <div><asp:Label ID="Label5" runat="server" /></div>
-    <div><asp:Label ID="Label6" runat="server" /></div>
+    <div><asp:Label ID="Label4" runat="server" Text="Create New Attribute" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="AttributeID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
-    <div><span class="cap">AttributesList</span> <asp:DropDownList ID="AttributesList" runat="server" AutoPostBack="True" /></div>
-    <div><span class="cap">ValuesList</span> <asp:DropDownList ID="ValuesList" runat="server" AutoPostBack="True" /></div>
-    <div><span class="cap">Attribute</span> <asp:TextBox ID="Attribute" runat="server" /></div>
-    <div><span class="cap">AttributeValue</span> <asp:TextBox ID="AttributeValue" runat="server" /></div>
-    <div><asp:Button ID="SaveAttribute" runat="server" Text="SaveAttribute" /></div>
+    <div><asp:Label ID="Label6" runat="server" Text="Attribute" /> <asp:DropDownList ID="AttributesList" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="Label3" runat="server" Text="Attribute Value" /> <asp:DropDownList ID="ValuesList" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="Label5" runat="server" Text="Attribute" /> <asp:TextBox ID="Attribute" runat="server" /></div>
+    <div><asp:Label ID="Label2" runat="server" Text="Attribute Value" /> <asp:TextBox ID="AttributeValue" runat="server" /></div>
+    <div><asp:Button ID="SaveAttribute" runat="server" Text="Save" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
-    <div><asp:Button ID="DeleteAttribute" runat="server" Text="DeleteAttribute" /></div>
+    <div><asp:Button ID="DeleteAttribute" runat="server" Text="Delete" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
     <div><span class="cap">DBID</span> <asp:TextBox ID="DBID" runat="server" /></div>
-    <div><asp:Button ID="Components" runat="server" Text="Components" /></div>
+    <div><asp:Button ID="Components" runat="server" Text="Licenses" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
     <div><asp:Label ID="Label7" runat="server" /></div>
-    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /></div>
-    <div><asp:Label ID="SubmitDateLabel" runat="server" Text="Submit Date" /></div>
-    <div><asp:TextBox ID="Submitter" runat="server" /></div>
-    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /></div>
-    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /></div>
-    <div><asp:TextBox ID="SubmitDate" runat="server" /></div>
-    <div><asp:TextBox ID="LastModifiedBy" runat="server" /></div>
-    <div><asp:TextBox ID="LastModifiedDate" runat="server" /></div>
+    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /> <asp:TextBox ID="Submitter" runat="server" /></div>
+    <div><asp:Label ID="SubmitDateLabel" runat="server" Text="Submit Date" /> <asp:TextBox ID="SubmitDate" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /> <asp:TextBox ID="LastModifiedBy" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /> <asp:TextBox ID="LastModifiedDate" runat="server" /></div>
     <div><asp:Label ID="Label8" runat="server" /></div>
-    <div><asp:Label ID="SelectPreDefinedAttributeLabel" runat="server" /></div>
+    <div><asp:Label ID="SelectPreDefinedAttributeLabel" runat="server" Text="Select PreDefined Attributes" /></div>
     <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="CreateNewComponent" /></div>
     <div><asp:Button ID="Schedule" runat="server" Text="Schedule" /></div>
     <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
-    <div><asp:LinkButton ID="SoftwareConsole" runat="server" Text="SoftwareConsole" /></div>
-    <div><asp:LinkButton ID="CreateNewSoftware" runat="server" Text="CreateNewSoftware" /></div>
+    <div><asp:LinkButton ID="SoftwareConsole" runat="server" Text="Asset Console" /></div>
+    <div><asp:LinkButton ID="CreateNewSoftware" runat="server" Text="Create New Software" /></div>
     <div><asp:Button ID="Software" runat="server" Text="Software" /></div>
-    <div><asp:Label ID="SoftwareAttributeLabel" runat="server" /></div>
+    <div><asp:Label ID="SoftwareAttributeLabel" runat="server" Text="Software Attribute" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><asp:Button ID="ClearAttributes" runat="server" Text="ClearAttributes" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
+    <div><asp:Button ID="ClearAttributes" runat="server" Text="Clear" /></div>
   </form>
 </body>
 </html>

@@ -20,17 +20,16 @@
     <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
-    <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" /></div>
-    <div><asp:Label ID="StartDateLabel" runat="server" Text="Start Date" /></div>
-    <div><asp:TextBox ID="StartDate" runat="server" /></div>
+    <div><span class="cap">EA Module</span> <asp:DropDownList ID="EAModule" runat="server" /></div>
+    <div><asp:Label ID="StartDateLabel" runat="server" Text="Start Date" /> <asp:TextBox ID="StartDate" runat="server" /></div>
     <div><span class="cap">Status</span> <asp:DropDownList ID="Status" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
-    <div><span class="cap">EndDate</span> <asp:TextBox ID="EndDate" runat="server" /></div>
+    <div><span class="cap">End Date</span> <asp:TextBox ID="EndDate" runat="server" /></div>
     <div><asp:Label ID="Label4" runat="server" /></div>
     <div><span class="cap">SLA</span> <asp:DropDownList ID="SLA" runat="server" /></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
     <div><asp:Label ID="Label6" runat="server" /></div>
-    <div><span class="cap">ExportToApplication</span> <asp:RadioButtonList ID="ExportToApplication" runat="server" RepeatDirection="Horizontal"><asp:ListItem Selected="True">Adobe Acrobat (v5+)</asp:ListItem><asp:ListItem>Microsoft Word</asp:ListItem><asp:ListItem>Microsoft Excel</asp:ListItem></asp:RadioButtonList></div>
+    <div><span class="cap">Export To Application</span> <asp:RadioButtonList ID="ExportToApplication" runat="server" RepeatDirection="Horizontal"><asp:ListItem Selected="True">Adobe Acrobat (v5+)</asp:ListItem><asp:ListItem>Microsoft Word</asp:ListItem><asp:ListItem>Microsoft Excel</asp:ListItem></asp:RadioButtonList></div>
     <div><asp:Button ID="PrintReport" runat="server" Text="PrintReport" /></div>
     <div><asp:LinkButton ID="AssetConsole" runat="server" Text="AssetConsole" /></div>
     <div><asp:Label ID="GeneralInformationLabel" runat="server" Text="General Information" /></div>

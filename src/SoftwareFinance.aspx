@@ -7,82 +7,60 @@
 <body>
   <form id="Form1" method="post" runat="server">
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
-    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="LinkButton3" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="LinkButton3" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
-    <div><asp:Button ID="Components" runat="server" Text="Components" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Button ID="Components" runat="server" Text="Licenses" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search" /></div>
     <div><asp:Label ID="SoftwareFinanceLabel" runat="server" Text="Software Finance" /></div>
-    <div><asp:Label ID="CostCenterLabel" runat="server" /></div>
-    <div><asp:Label ID="BudgetCodeLabel" runat="server" /></div>
-    <div><asp:Label ID="AccountingCodeLabel" runat="server" /></div>
-    <div><asp:TextBox ID="PONumber" runat="server" /></div>
-    <div><asp:Label ID="PurchaseDateLabel" runat="server" /></div>
-    <div><asp:Label ID="InvoiceNumberLabel" runat="server" /></div>
-    <div><asp:Label ID="UnitPriceLabel" runat="server" /></div>
-    <div><asp:Label ID="SalesTaxLabel" runat="server" /></div>
-    <div><asp:TextBox ID="PurchaseDate" runat="server" /></div>
-    <div><asp:TextBox ID="InvoiceNumber" runat="server" /></div>
-    <div><asp:TextBox ID="UnitPrice" runat="server" /></div>
-    <div><asp:TextBox ID="SalesTax" runat="server" /></div>
-    <div><asp:TextBox ID="Currency" runat="server" /></div>
-    <div><asp:DropDownList ID="BudgetCode" runat="server" /></div>
-    <div><asp:DropDownList ID="AccountingCode" runat="server" /></div>
-    <div><asp:Label ID="PONumberLabel" runat="server" /></div>
-    <div><asp:Label ID="CostLabel" runat="server" /></div>
-    <div><asp:Label ID="CurrencyLabel" runat="server" /></div>
-    <div><asp:Label ID="DescriptionLabel" runat="server" /></div>
-    <div><asp:TextBox ID="Description" runat="server" /></div>
-    <div><asp:Label ID="CostCategoryLabel" runat="server" /></div>
-    <div><asp:DropDownList ID="CostCategory" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="CostTypeLabel" runat="server" /></div>
-    <div><asp:DropDownList ID="CostType" runat="server" /></div>
-    <div><asp:Label ID="GeneralFinancialInformationLabel" runat="server" /></div>
-    <div><asp:Label ID="CostInformationLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:Label ID="PONumberLabel" runat="server" Text="PO#" /> <asp:TextBox ID="PONumber" runat="server" /></div>
+    <div><asp:Label ID="PurchaseDateLabel" runat="server" Text="Purchase Date" /> <asp:TextBox ID="PurchaseDate" runat="server" /></div>
+    <div><asp:Label ID="InvoiceNumberLabel" runat="server" Text="Invoice #" /> <asp:TextBox ID="InvoiceNumber" runat="server" /></div>
+    <div><asp:Label ID="UnitPriceLabel" runat="server" Text="Unit Price" /> <asp:TextBox ID="UnitPrice" runat="server" /></div>
+    <div><asp:Label ID="SalesTaxLabel" runat="server" Text="Sales Tax" /> <asp:TextBox ID="SalesTax" runat="server" /></div>
+    <div><asp:Label ID="CurrencyLabel" runat="server" Text="Currency" /> <asp:TextBox ID="Currency" runat="server" /></div>
+    <div><asp:Label ID="BudgetCodeLabel" runat="server" Text="Budget Code" /> <asp:DropDownList ID="BudgetCode" runat="server" /></div>
+    <div><asp:Label ID="AccountingCodeLabel" runat="server" Text="Accounting Code" /> <asp:DropDownList ID="AccountingCode" runat="server" /></div>
+    <div><asp:Label ID="DescriptionLabel" runat="server" Text="Description" /> <asp:TextBox ID="Description" runat="server" /></div>
+    <div><asp:Label ID="CostCategoryLabel" runat="server" Text="Cost Category" /> <asp:DropDownList ID="CostCategory" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="CostTypeLabel" runat="server" Text="Cost Type" /> <asp:DropDownList ID="CostType" runat="server" /></div>
+    <div><asp:Label ID="GeneralFinancialInformationLabel" runat="server" Text="General Financial Information" /></div>
+    <div><asp:Label ID="CostInformationLabel" runat="server" Text="Cost Information" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="10" DataKeyField="FinanceID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
-    <div><asp:TextBox ID="DBID" runat="server" /></div>
-    <div><asp:Button ID="SaveFinance" runat="server" Text="SaveFinance" /></div>
+    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /> <asp:TextBox ID="DBID" runat="server" /></div>
+    <div><asp:Button ID="SaveFinance" runat="server" Text="Save" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
     <div><asp:LinkButton ID="CreateNewComponent" runat="server" Text="CreateNewComponent" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
-    <div><asp:TextBox ID="Submitter" runat="server" /></div>
-    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /></div>
-    <div><asp:Label ID="SubmitDateLabel" runat="server" Text="Submit Date" /></div>
-    <div><asp:TextBox ID="SubmitDate" runat="server" /></div>
-    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /></div>
-    <div><asp:TextBox ID="LastModifiedBy" runat="server" /></div>
-    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /></div>
-    <div><asp:TextBox ID="LastModifiedDate" runat="server" /></div>
-    <div><asp:Label ID="ProjectNumberLabel" runat="server" /></div>
-    <div><asp:TextBox ID="ProjectNumber" runat="server" /></div>
-    <div><span class="cap">CostAmount</span> <asp:TextBox ID="CostAmount" runat="server" /></div>
-    <div><asp:TextBox ID="CostDate" runat="server" /></div>
-    <div><asp:Label ID="CostDateLabel" runat="server" /></div>
-    <div><asp:Label ID="CostTermLabel" runat="server" /></div>
-    <div><asp:DropDownList ID="CostTerm" runat="server" /></div>
-    <div><asp:Label ID="CostCenterNameLabel" runat="server" /></div>
+    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /> <asp:TextBox ID="Submitter" runat="server" /></div>
+    <div><asp:Label ID="SubmitDateLabel" runat="server" Text="Submit Date" /> <asp:TextBox ID="SubmitDate" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /> <asp:TextBox ID="LastModifiedBy" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /> <asp:TextBox ID="LastModifiedDate" runat="server" /></div>
+    <div><asp:Label ID="ProjectNumberLabel" runat="server" Text="Project #" /> <asp:TextBox ID="ProjectNumber" runat="server" /></div>
+    <div><asp:Label ID="CostLabel" runat="server" Text="Cost Amount" /> <asp:TextBox ID="CostAmount" runat="server" /></div>
+    <div><asp:Label ID="CostDateLabel" runat="server" Text="Cost Date" /> <asp:TextBox ID="CostDate" runat="server" /></div>
+    <div><asp:Label ID="CostTermLabel" runat="server" Text="Cost Term" /> <asp:DropDownList ID="CostTerm" runat="server" /></div>
     <div><asp:Label ID="SystemInformationLabel" runat="server" Text="System Information" /></div>
-    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
-    <div><asp:DropDownList ID="CostCenterName" runat="server" AutoPostBack="True" /></div>
-    <div><span class="cap">CostCenterCode</span> <asp:DropDownList ID="CostCenterCode" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Button ID="ClearFinance" runat="server" Text="ClearFinance" /></div>
-    <div><asp:Button ID="Finance" runat="server" Text="Finance" /></div>
-    <div><asp:Button ID="RemoveFinance" runat="server" Text="RemoveFinance" /></div>
+    <div><asp:Label ID="CostCenterNameLabel" runat="server" Text="Cost Center Name" /> <asp:DropDownList ID="CostCenterName" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="CostCenterLabel" runat="server" Text="Cost Center Code" /> <asp:DropDownList ID="CostCenterCode" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Button ID="ClearFinance" runat="server" Text="Clear" /></div>
+    <div><asp:Button ID="Finance" runat="server" Text="Finances" /></div>
+    <div><asp:Button ID="RemoveFinance" runat="server" Text="Delete" /></div>
     <div><asp:Label ID="SumLabel" runat="server" /></div>
     <div><asp:Button ID="Schedule" runat="server" Text="Schedule" /></div>
-    <div><asp:LinkButton ID="SoftwareConsole" runat="server" Text="SoftwareConsole" /></div>
-    <div><asp:Button ID="SoftwareButton" runat="server" Text="SoftwareButton" /></div>
-    <div><asp:Label ID="SoftwareFinancingLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="CreatetNewSoftware" runat="server" Text="CreatetNewSoftware" /></div>
+    <div><asp:LinkButton ID="SoftwareConsole" runat="server" Text="Asset Console" /></div>
+    <div><asp:Button ID="SoftwareButton" runat="server" Text="Software" /></div>
+    <div><asp:Label ID="SoftwareFinancingLabel" runat="server" Text="Software Finances" /></div>
+    <div><asp:LinkButton ID="CreatetNewSoftware" runat="server" Text="Create New Software" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
   </form>
 </body>

@@ -21,22 +21,18 @@
     <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" PageSize="20" DataKeyField="StatusID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
-    <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" /></div>
+    <div><span class="cap">EA Module</span> <asp:DropDownList ID="EAModule" runat="server" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
-    <div><asp:DropDownList ID="Status" runat="server" /></div>
+    <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /> <asp:DropDownList ID="Status" runat="server" /></div>
     <div><asp:Button ID="Clear" runat="server" Text="Clear" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
-    <div><asp:TextBox ID="DBID" runat="server" /></div>
-    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
+    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /> <asp:TextBox ID="DBID" runat="server" /></div>
     <div><asp:Button ID="AssociationsTypeButton" runat="server" Text="AssociationsTypeButton" /></div>
-    <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /></div>
     <div><asp:Button ID="StatusButton" runat="server" Text="StatusButton" /></div>
     <div><asp:Button ID="Save" runat="server" Text="Save" /></div>
     <div><asp:Button ID="Delete" runat="server" Text="Delete" /></div>
-    <div><asp:Label ID="StatusFieldLabel" runat="server" Text="Status Field" /></div>
-    <div><asp:TextBox ID="StatusField" runat="server" /></div>
-    <div><asp:Label ID="StatusValueLabel" runat="server" Text="Status Value" /></div>
-    <div><asp:TextBox ID="StatusValue" runat="server" /></div>
+    <div><asp:Label ID="StatusFieldLabel" runat="server" Text="Status Field" /> <asp:TextBox ID="StatusField" runat="server" /></div>
+    <div><asp:Label ID="StatusValueLabel" runat="server" Text="Status Value" /> <asp:TextBox ID="StatusValue" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
   </form>
 </body>

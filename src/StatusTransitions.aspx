@@ -23,19 +23,18 @@
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Label ID="PrimaryAssociationLabel" runat="server" Text="Primary Association" /></div>
-    <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
+    <div><span class="cap">EA Module</span> <asp:DropDownList ID="EAModule" runat="server" AutoPostBack="True" /></div>
     <div><asp:Label ID="Label1" runat="server" /></div>
     <div><asp:Button ID="SaveAssociationType" runat="server" Text="SaveAssociationType" /></div>
     <div><asp:Button ID="DeleteAssociationType" runat="server" Text="DeleteAssociationType" /></div>
     <div><asp:Button ID="Clear" runat="server" Text="Clear" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
-    <div><asp:TextBox ID="DBID" runat="server" /></div>
-    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
+    <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /> <asp:TextBox ID="DBID" runat="server" /></div>
     <div><asp:Button ID="AssociationsTypeButton" runat="server" Text="AssociationsTypeButton" /></div>
     <div><asp:Button ID="StatusButton" runat="server" Text="StatusButton" /></div>
     <div><asp:Label ID="StatusTransistionsLabel" runat="server" Text="Status Transistions" /></div>
-    <div><span class="cap">FromStatus</span> <asp:DropDownList ID="FromStatus" runat="server" /></div>
-    <div><span class="cap">ToStatus</span> <asp:DropDownList ID="ToStatus" runat="server" /></div>
+    <div><span class="cap">From Status</span> <asp:DropDownList ID="FromStatus" runat="server" /></div>
+    <div><span class="cap">To Status</span> <asp:DropDownList ID="ToStatus" runat="server" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
     <div><asp:Button ID="EnableTransitions" runat="server" Text="EnableTransitions" /></div>

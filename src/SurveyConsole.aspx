@@ -6,21 +6,21 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:Label ID="Label1" runat="server" /></div>
-    <div><asp:Button ID="HelpDesk" runat="server" Text="HelpDesk" /></div>
+    <div><asp:Label ID="Label1" runat="server" Text="Survey Console" /></div>
+    <div><asp:Button ID="HelpDesk" runat="server" Text="Customize the Survey" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:Label ID="Label6" runat="server" /></div>
     <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>
     <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
     <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
-    <div><asp:Label ID="Label9" runat="server" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
+    <div><asp:Label ID="Label9" runat="server" Text="Late Breaking News..." /></div>
     <div><asp:LinkButton ID="QuickTicket" runat="server" Text="QuickTicket" /></div>
-    <div><asp:LinkButton ID="ManagementConsole" runat="server" Text="ManagementConsole" /></div>
+    <div><asp:LinkButton ID="ManagementConsole" runat="server" Text="Main Console" /></div>
     <div><asp:LinkButton ID="Linkbutton6" runat="server" Text="Linkbutton6" /></div>
-    <div><asp:Button ID="Problems" runat="server" Text="Problems" /></div>
-    <div><asp:Button ID="KnownErrors" runat="server" Text="KnownErrors" /></div>
+    <div><asp:Button ID="Problems" runat="server" Text="Manage Survey Responses" /></div>
+    <div><asp:Button ID="KnownErrors" runat="server" Text="Current Low-Score Surveys" /></div>
     <div><asp:Panel ID="Panel21" runat="server"></asp:Panel></div>
     <div><asp:ImageButton ID="ImageButton4" runat="server" AlternateText="ImageButton4" /></div>
     <div><asp:ImageButton ID="ImageButton1" runat="server" AlternateText="ImageButton1" /></div>
@@ -30,8 +30,8 @@
     <div><asp:Label ID="PageLabel1" runat="server" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:ImageButton ID="SurveyImageButton" runat="server" AlternateText="SurveyImageButton" /></div>
-    <div><asp:Button ID="Survey" runat="server" Text="Survey" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:Button ID="Survey" runat="server" Text="Submit a Survey" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
   </form>
 </body>
 </html>

@@ -8,118 +8,110 @@
   <form id="Form1" method="post" runat="server">
     <div><asp:LinkButton ID="LinkButton2" runat="server" Text="LinkButton2" /></div>
     <div><asp:LinkButton ID="LinkButton1" runat="server" Text="LinkButton1" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Label ID="Question10" runat="server" /></div>
     <div><asp:Label ID="Question9" runat="server" /></div>
     <div><asp:Label ID="Question8" runat="server" /></div>
     <div><asp:Label ID="Question7" runat="server" /></div>
     <div><asp:Label ID="Question6" runat="server" /></div>
     <div><asp:Label ID="Question5" runat="server" /></div>
-    <div><span class="cap">EAModule</span> <asp:DropDownList ID="EAModule" runat="server" /></div>
-    <div><span class="cap">EAModuleID</span> <asp:TextBox ID="EAModuleID" runat="server" /></div>
+    <div><span class="cap">EA Module</span> <asp:DropDownList ID="EAModule" runat="server" /></div>
+    <div><span class="cap">EA Module ID</span> <asp:TextBox ID="EAModuleID" runat="server" /></div>
     <div><asp:Label ID="Question3" runat="server" /></div>
     <div><asp:Label ID="Question11" runat="server" /></div>
     <div><asp:Label ID="Question4" runat="server" /></div>
     <div><asp:Label ID="Question2" runat="server" /></div>
     <div><asp:Label ID="Question1" runat="server" /></div>
-    <div><span class="cap">Q2C1</span> <asp:CheckBox ID="Q2C1" runat="server" /></div>
-    <div><span class="cap">Q2C5</span> <asp:CheckBox ID="Q2C5" runat="server" /></div>
-    <div><span class="cap">Q2C4</span> <asp:CheckBox ID="Q2C4" runat="server" /></div>
-    <div><span class="cap">Q2C3</span> <asp:CheckBox ID="Q2C3" runat="server" /></div>
-    <div><span class="cap">Q2C2</span> <asp:CheckBox ID="Q2C2" runat="server" /></div>
-    <div><span class="cap">Q2Answer1</span> <asp:TextBox ID="Q2Answer1" runat="server" /></div>
-    <div><span class="cap">Q2Answer4</span> <asp:TextBox ID="Q2Answer4" runat="server" /></div>
-    <div><span class="cap">Q2Answer3</span> <asp:TextBox ID="Q2Answer3" runat="server" /></div>
-    <div><span class="cap">Q2Answer2</span> <asp:TextBox ID="Q2Answer2" runat="server" /></div>
-    <div><span class="cap">Q2Answer5</span> <asp:TextBox ID="Q2Answer5" runat="server" /></div>
-    <div><span class="cap">Q3C2</span> <asp:CheckBox ID="Q3C2" runat="server" /></div>
-    <div><span class="cap">Q3C3</span> <asp:CheckBox ID="Q3C3" runat="server" /></div>
-    <div><span class="cap">Q3C1</span> <asp:CheckBox ID="Q3C1" runat="server" /></div>
-    <div><span class="cap">Q3Answer3</span> <asp:TextBox ID="Q3Answer3" runat="server" /></div>
-    <div><span class="cap">Q3Answer2</span> <asp:TextBox ID="Q3Answer2" runat="server" /></div>
-    <div><span class="cap">Q3C5</span> <asp:CheckBox ID="Q3C5" runat="server" /></div>
-    <div><span class="cap">Q3C4</span> <asp:CheckBox ID="Q3C4" runat="server" /></div>
-    <div><span class="cap">Q3Answer1</span> <asp:TextBox ID="Q3Answer1" runat="server" /></div>
-    <div><span class="cap">Q3Answer5</span> <asp:TextBox ID="Q3Answer5" runat="server" /></div>
-    <div><span class="cap">Q3Answer4</span> <asp:TextBox ID="Q3Answer4" runat="server" /></div>
-    <div><span class="cap">Q4C2</span> <asp:CheckBox ID="Q4C2" runat="server" /></div>
-    <div><span class="cap">Q4C3</span> <asp:CheckBox ID="Q4C3" runat="server" /></div>
-    <div><span class="cap">Q4C4</span> <asp:CheckBox ID="Q4C4" runat="server" /></div>
-    <div><span class="cap">Q4C5</span> <asp:CheckBox ID="Q4C5" runat="server" /></div>
-    <div><span class="cap">Q4C1</span> <asp:CheckBox ID="Q4C1" runat="server" /></div>
-    <div><span class="cap">Q5C1</span> <asp:CheckBox ID="Q5C1" runat="server" /></div>
-    <div><span class="cap">Q5C4</span> <asp:CheckBox ID="Q5C4" runat="server" /></div>
-    <div><span class="cap">Q5C3</span> <asp:CheckBox ID="Q5C3" runat="server" /></div>
-    <div><span class="cap">Q5C2</span> <asp:CheckBox ID="Q5C2" runat="server" /></div>
-    <div><span class="cap">Q6C2</span> <asp:CheckBox ID="Q6C2" runat="server" /></div>
-    <div><span class="cap">Q6C1</span> <asp:CheckBox ID="Q6C1" runat="server" /></div>
-    <div><span class="cap">Q6C3</span> <asp:CheckBox ID="Q6C3" runat="server" /></div>
-    <div><span class="cap">Q8C1</span> <asp:CheckBox ID="Q8C1" runat="server" /></div>
-    <div><span class="cap">Q7C2</span> <asp:CheckBox ID="Q7C2" runat="server" /></div>
-    <div><span class="cap">Q7C1</span> <asp:CheckBox ID="Q7C1" runat="server" /></div>
-    <div><span class="cap">Q6C4</span> <asp:CheckBox ID="Q6C4" runat="server" /></div>
-    <div><span class="cap">Q8C2</span> <asp:CheckBox ID="Q8C2" runat="server" /></div>
-    <div><span class="cap">Q7C4</span> <asp:CheckBox ID="Q7C4" runat="server" /></div>
-    <div><span class="cap">Q7C3</span> <asp:CheckBox ID="Q7C3" runat="server" /></div>
-    <div><span class="cap">Q8C4</span> <asp:CheckBox ID="Q8C4" runat="server" /></div>
-    <div><span class="cap">Q8C3</span> <asp:CheckBox ID="Q8C3" runat="server" /></div>
-    <div><span class="cap">Q5Answer1</span> <asp:TextBox ID="Q5Answer1" runat="server" /></div>
-    <div><span class="cap">Q5Answer2</span> <asp:TextBox ID="Q5Answer2" runat="server" /></div>
-    <div><span class="cap">Q5Answer3</span> <asp:TextBox ID="Q5Answer3" runat="server" /></div>
-    <div><span class="cap">Q5Answer4</span> <asp:TextBox ID="Q5Answer4" runat="server" /></div>
-    <div><span class="cap">Q6Answer4</span> <asp:TextBox ID="Q6Answer4" runat="server" /></div>
-    <div><span class="cap">Q7Answer1</span> <asp:TextBox ID="Q7Answer1" runat="server" /></div>
-    <div><span class="cap">Q7Answer2</span> <asp:TextBox ID="Q7Answer2" runat="server" /></div>
-    <div><span class="cap">Q6Answer3</span> <asp:TextBox ID="Q6Answer3" runat="server" /></div>
-    <div><span class="cap">Q6Answer1</span> <asp:TextBox ID="Q6Answer1" runat="server" /></div>
-    <div><span class="cap">Q6Answer2</span> <asp:TextBox ID="Q6Answer2" runat="server" /></div>
-    <div><span class="cap">Q8Answer1</span> <asp:TextBox ID="Q8Answer1" runat="server" /></div>
-    <div><span class="cap">Q8Answer2</span> <asp:TextBox ID="Q8Answer2" runat="server" /></div>
-    <div><span class="cap">Q8Answer4</span> <asp:TextBox ID="Q8Answer4" runat="server" /></div>
-    <div><span class="cap">Q8Answer3</span> <asp:TextBox ID="Q8Answer3" runat="server" /></div>
-    <div><span class="cap">Q7Answer4</span> <asp:TextBox ID="Q7Answer4" runat="server" /></div>
-    <div><span class="cap">Q10C1</span> <asp:CheckBox ID="Q10C1" runat="server" /></div>
-    <div><span class="cap">Q10C2</span> <asp:CheckBox ID="Q10C2" runat="server" /></div>
-    <div><span class="cap">Q10C3</span> <asp:CheckBox ID="Q10C3" runat="server" /></div>
-    <div><span class="cap">Q10Answer1</span> <asp:TextBox ID="Q10Answer1" runat="server" /></div>
-    <div><span class="cap">Q10Answer2</span> <asp:TextBox ID="Q10Answer2" runat="server" /></div>
-    <div><span class="cap">Q10Answer3</span> <asp:TextBox ID="Q10Answer3" runat="server" /></div>
-    <div><span class="cap">Q4Answer3</span> <asp:TextBox ID="Q4Answer3" runat="server" /></div>
-    <div><span class="cap">Q4Answer2</span> <asp:TextBox ID="Q4Answer2" runat="server" /></div>
-    <div><span class="cap">Q4Answer5</span> <asp:TextBox ID="Q4Answer5" runat="server" /></div>
-    <div><span class="cap">Q4Answer4</span> <asp:TextBox ID="Q4Answer4" runat="server" /></div>
-    <div><span class="cap">Q4Answer1</span> <asp:TextBox ID="Q4Answer1" runat="server" /></div>
-    <div><asp:Button ID="SaveSurvey" runat="server" Text="SaveSurvey" /></div>
-    <div><span class="cap">Q9Answer1</span> <asp:TextBox ID="Q9Answer1" runat="server" /></div>
-    <div><asp:Button ID="Button1" runat="server" Text="Button1" /></div>
-    <div><asp:Button ID="Button2" runat="server" Text="Button2" /></div>
-    <div><asp:Label ID="Label1" runat="server" /></div>
+    <div><span class="cap">Q 2 C 1</span> <asp:CheckBox ID="Q2C1" runat="server" /></div>
+    <div><span class="cap">Q 2 C 5</span> <asp:CheckBox ID="Q2C5" runat="server" /></div>
+    <div><span class="cap">Q 2 C 4</span> <asp:CheckBox ID="Q2C4" runat="server" /></div>
+    <div><span class="cap">Q 2 C 3</span> <asp:CheckBox ID="Q2C3" runat="server" /></div>
+    <div><span class="cap">Q 2 C 2</span> <asp:CheckBox ID="Q2C2" runat="server" /></div>
+    <div><span class="cap">Q 2 Answer 1</span> <asp:TextBox ID="Q2Answer1" runat="server" /></div>
+    <div><span class="cap">Q 2 Answer 4</span> <asp:TextBox ID="Q2Answer4" runat="server" /></div>
+    <div><span class="cap">Q 2 Answer 3</span> <asp:TextBox ID="Q2Answer3" runat="server" /></div>
+    <div><span class="cap">Q 2 Answer 2</span> <asp:TextBox ID="Q2Answer2" runat="server" /></div>
+    <div><span class="cap">Q 2 Answer 5</span> <asp:TextBox ID="Q2Answer5" runat="server" /></div>
+    <div><span class="cap">Q 3 C 2</span> <asp:CheckBox ID="Q3C2" runat="server" /></div>
+    <div><span class="cap">Q 3 C 3</span> <asp:CheckBox ID="Q3C3" runat="server" /></div>
+    <div><span class="cap">Q 3 C 1</span> <asp:CheckBox ID="Q3C1" runat="server" /></div>
+    <div><span class="cap">Q 3 Answer 3</span> <asp:TextBox ID="Q3Answer3" runat="server" /></div>
+    <div><span class="cap">Q 3 Answer 2</span> <asp:TextBox ID="Q3Answer2" runat="server" /></div>
+    <div><span class="cap">Q 3 C 5</span> <asp:CheckBox ID="Q3C5" runat="server" /></div>
+    <div><span class="cap">Q 3 C 4</span> <asp:CheckBox ID="Q3C4" runat="server" /></div>
+    <div><span class="cap">Q 3 Answer 1</span> <asp:TextBox ID="Q3Answer1" runat="server" /></div>
+    <div><span class="cap">Q 3 Answer 5</span> <asp:TextBox ID="Q3Answer5" runat="server" /></div>
+    <div><span class="cap">Q 3 Answer 4</span> <asp:TextBox ID="Q3Answer4" runat="server" /></div>
+    <div><span class="cap">Q 4 C 2</span> <asp:CheckBox ID="Q4C2" runat="server" /></div>
+    <div><span class="cap">Q 4 C 3</span> <asp:CheckBox ID="Q4C3" runat="server" /></div>
+    <div><span class="cap">Q 4 C 4</span> <asp:CheckBox ID="Q4C4" runat="server" /></div>
+    <div><span class="cap">Q 4 C 5</span> <asp:CheckBox ID="Q4C5" runat="server" /></div>
+    <div><span class="cap">Q 4 C 1</span> <asp:CheckBox ID="Q4C1" runat="server" /></div>
+    <div><span class="cap">Q 5 C 1</span> <asp:CheckBox ID="Q5C1" runat="server" /></div>
+    <div><span class="cap">Q 5 C 4</span> <asp:CheckBox ID="Q5C4" runat="server" /></div>
+    <div><span class="cap">Q 5 C 3</span> <asp:CheckBox ID="Q5C3" runat="server" /></div>
+    <div><span class="cap">Q 5 C 2</span> <asp:CheckBox ID="Q5C2" runat="server" /></div>
+    <div><span class="cap">Q 6 C 2</span> <asp:CheckBox ID="Q6C2" runat="server" /></div>
+    <div><span class="cap">Q 6 C 1</span> <asp:CheckBox ID="Q6C1" runat="server" /></div>
+    <div><span class="cap">Q 6 C 3</span> <asp:CheckBox ID="Q6C3" runat="server" /></div>
+    <div><span class="cap">Q 8 C 1</span> <asp:CheckBox ID="Q8C1" runat="server" /></div>
+    <div><span class="cap">Q 7 C 2</span> <asp:CheckBox ID="Q7C2" runat="server" /></div>
+    <div><span class="cap">Q 7 C 1</span> <asp:CheckBox ID="Q7C1" runat="server" /></div>
+    <div><span class="cap">Q 6 C 4</span> <asp:CheckBox ID="Q6C4" runat="server" /></div>
+    <div><span class="cap">Q 8 C 2</span> <asp:CheckBox ID="Q8C2" runat="server" /></div>
+    <div><span class="cap">Q 7 C 4</span> <asp:CheckBox ID="Q7C4" runat="server" /></div>
+    <div><span class="cap">Q 7 C 3</span> <asp:CheckBox ID="Q7C3" runat="server" /></div>
+    <div><span class="cap">Q 8 C 4</span> <asp:CheckBox ID="Q8C4" runat="server" /></div>
+    <div><span class="cap">Q 8 C 3</span> <asp:CheckBox ID="Q8C3" runat="server" /></div>
+    <div><span class="cap">Q 5 Answer 1</span> <asp:TextBox ID="Q5Answer1" runat="server" /></div>
+    <div><span class="cap">Q 5 Answer 2</span> <asp:TextBox ID="Q5Answer2" runat="server" /></div>
+    <div><span class="cap">Q 5 Answer 3</span> <asp:TextBox ID="Q5Answer3" runat="server" /></div>
+    <div><span class="cap">Q 5 Answer 4</span> <asp:TextBox ID="Q5Answer4" runat="server" /></div>
+    <div><span class="cap">Q 6 Answer 4</span> <asp:TextBox ID="Q6Answer4" runat="server" /></div>
+    <div><span class="cap">Q 7 Answer 1</span> <asp:TextBox ID="Q7Answer1" runat="server" /></div>
+    <div><span class="cap">Q 7 Answer 2</span> <asp:TextBox ID="Q7Answer2" runat="server" /></div>
+    <div><span class="cap">Q 6 Answer 3</span> <asp:TextBox ID="Q6Answer3" runat="server" /></div>
+    <div><span class="cap">Q 6 Answer 1</span> <asp:TextBox ID="Q6Answer1" runat="server" /></div>
+    <div><span class="cap">Q 6 Answer 2</span> <asp:TextBox ID="Q6Answer2" runat="server" /></div>
+    <div><span class="cap">Q 8 Answer 1</span> <asp:TextBox ID="Q8Answer1" runat="server" /></div>
+    <div><span class="cap">Q 8 Answer 2</span> <asp:TextBox ID="Q8Answer2" runat="server" /></div>
+    <div><span class="cap">Q 8 Answer 4</span> <asp:TextBox ID="Q8Answer4" runat="server" /></div>
+    <div><span class="cap">Q 8 Answer 3</span> <asp:TextBox ID="Q8Answer3" runat="server" /></div>
+    <div><span class="cap">Q 7 Answer 4</span> <asp:TextBox ID="Q7Answer4" runat="server" /></div>
+    <div><span class="cap">Q 10 C 1</span> <asp:CheckBox ID="Q10C1" runat="server" /></div>
+    <div><span class="cap">Q 10 C 2</span> <asp:CheckBox ID="Q10C2" runat="server" /></div>
+    <div><span class="cap">Q 10 C 3</span> <asp:CheckBox ID="Q10C3" runat="server" /></div>
+    <div><span class="cap">Q 10 Answer 1</span> <asp:TextBox ID="Q10Answer1" runat="server" /></div>
+    <div><span class="cap">Q 10 Answer 2</span> <asp:TextBox ID="Q10Answer2" runat="server" /></div>
+    <div><span class="cap">Q 10 Answer 3</span> <asp:TextBox ID="Q10Answer3" runat="server" /></div>
+    <div><span class="cap">Q 4 Answer 3</span> <asp:TextBox ID="Q4Answer3" runat="server" /></div>
+    <div><span class="cap">Q 4 Answer 2</span> <asp:TextBox ID="Q4Answer2" runat="server" /></div>
+    <div><span class="cap">Q 4 Answer 5</span> <asp:TextBox ID="Q4Answer5" runat="server" /></div>
+    <div><span class="cap">Q 4 Answer 4</span> <asp:TextBox ID="Q4Answer4" runat="server" /></div>
+    <div><span class="cap">Q 4 Answer 1</span> <asp:TextBox ID="Q4Answer1" runat="server" /></div>
+    <div><asp:Button ID="SaveSurvey" runat="server" Text="Update Survey" /></div>
+    <div><span class="cap">Q 9 Answer 1</span> <asp:TextBox ID="Q9Answer1" runat="server" /></div>
+    <div><asp:Button ID="Button1" runat="server" Text="Survey Response Search" /></div>
+    <div><asp:Button ID="Button2" runat="server" Text="Survey Response" /></div>
     <div><asp:Label ID="HeaderLabel" runat="server" /></div>
-    <div><asp:TextBox ID="Submitter" runat="server" /></div>
-    <div><asp:Label ID="SubmitterLabel" runat="server" /></div>
-    <div><asp:TextBox ID="SurveyDate" runat="server" /></div>
-    <div><asp:Label ID="SurveyDateLabel" runat="server" /></div>
+    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /> <asp:TextBox ID="Submitter" runat="server" /></div>
+    <div><asp:Label ID="SurveyDateLabel" runat="server" Text="Survey Date" /> <asp:TextBox ID="SurveyDate" runat="server" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
-    <div><span class="cap">MaximumScore</span> <asp:TextBox ID="MaximumScore" runat="server" /></div>
-    <div><asp:DropDownList ID="AssignedToGroup" runat="server" AutoPostBack="True" /></div>
-    <div><asp:Label ID="AssignedToGroupLabel" runat="server" /></div>
-    <div><asp:Label ID="AssignedToLabel" runat="server" /></div>
-    <div><asp:DropDownList ID="AssignedTo" runat="server" /></div>
-    <div><asp:DropDownList ID="SurveyStatus" runat="server" /></div>
-    <div><asp:Label ID="SurveyStatusLabel" runat="server" /></div>
-    <div><asp:TextBox ID="ResponseScore" runat="server" /></div>
-    <div><asp:Label ID="ResponseScoreLabel" runat="server" /></div>
-    <div><asp:TextBox ID="ResponsePercentage" runat="server" /></div>
-    <div><asp:Label ID="ResponsePercentageLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="Linkbutton3" runat="server" Text="Linkbutton3" /></div>
-    <div><span class="cap">EMailPhone</span> <asp:TextBox ID="EMailPhone" runat="server" /></div>
-    <div><span class="cap">Q1Answer1</span> <asp:TextBox ID="Q1Answer1" runat="server" /></div>
-    <div><span class="cap">Q1Answer2</span> <asp:TextBox ID="Q1Answer2" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><span class="cap">Q7Answer3</span> <asp:TextBox ID="Q7Answer3" runat="server" /></div>
+    <div><asp:Label ID="Label1" runat="server" Text="Maximum Survey Score" /> <asp:TextBox ID="MaximumScore" runat="server" /></div>
+    <div><asp:Label ID="AssignedToGroupLabel" runat="server" Text="Assigned to group" /> <asp:DropDownList ID="AssignedToGroup" runat="server" AutoPostBack="True" /></div>
+    <div><asp:Label ID="AssignedToLabel" runat="server" Text="Assigned To" /> <asp:DropDownList ID="AssignedTo" runat="server" /></div>
+    <div><asp:Label ID="SurveyStatusLabel" runat="server" Text="Status" /> <asp:DropDownList ID="SurveyStatus" runat="server" /></div>
+    <div><asp:Label ID="ResponseScoreLabel" runat="server" Text="Response Score" /> <asp:TextBox ID="ResponseScore" runat="server" /></div>
+    <div><asp:Label ID="ResponsePercentageLabel" runat="server" Text="Response Percentage" /> <asp:TextBox ID="ResponsePercentage" runat="server" /></div>
+    <div><asp:LinkButton ID="Linkbutton3" runat="server" Text="Survey Console" /></div>
+    <div><span class="cap">E-mail Phone</span> <asp:TextBox ID="EMailPhone" runat="server" /></div>
+    <div><span class="cap">Q 1 Answer 1</span> <asp:TextBox ID="Q1Answer1" runat="server" /></div>
+    <div><span class="cap">Q 1 Answer 2</span> <asp:TextBox ID="Q1Answer2" runat="server" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
+    <div><span class="cap">Q 7 Answer 3</span> <asp:TextBox ID="Q7Answer3" runat="server" /></div>
   </form>
 </body>
 </html>

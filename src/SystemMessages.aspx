@@ -22,8 +22,8 @@
     <div><asp:Button ID="SystemMessages" runat="server" Text="SystemMessages" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
     <div><asp:LinkButton ID="AdministratorConsole" runat="server" Text="AdministratorConsole" /></div>
-    <div><span class="cap">TopFlashMessage</span> <asp:TextBox ID="TopFlashMessage" runat="server" /></div>
-    <div><span class="cap">BottomFlashMessage</span> <asp:TextBox ID="BottomFlashMessage" runat="server" /></div>
+    <div><span class="cap">Top Flash Message</span> <asp:TextBox ID="TopFlashMessage" runat="server" /></div>
+    <div><span class="cap">Bottom Flash Message</span> <asp:TextBox ID="BottomFlashMessage" runat="server" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
     <div><asp:Label ID="Label3" runat="server" /></div>
     <div><asp:Button ID="SaveFlashMessage" runat="server" Text="SaveFlashMessage" /></div>

@@ -6,32 +6,31 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server" enctype="multipart/form-data">
-    <div><span class="cap">AttachmentList</span> <asp:ListBox ID="AttachmentList" runat="server" /></div>
-    <div><asp:Button ID="AddAttachment" runat="server" Text="AddAttachment" /></div>
-    <div><asp:Button ID="ShowAttachment" runat="server" Text="ShowAttachment" /></div>
-    <div><asp:Button ID="DeleteAttachment" runat="server" Text="DeleteAttachment" /></div>
-    <div><asp:Button ID="DeleteYes" runat="server" Text="DeleteYes" /></div>
-    <div><span class="cap">FileInput</span> <input type="file" id="FileInput" runat="server" /></div>
-    <div><asp:Button ID="DeleteNo" runat="server" Text="DeleteNo" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
+    <div><asp:Label ID="AttachmentLabel" runat="server" Text="Task Attachments" /> <asp:ListBox ID="AttachmentList" runat="server" /></div>
+    <div><asp:Button ID="AddAttachment" runat="server" Text="Add Attachment" /></div>
+    <div><asp:Button ID="ShowAttachment" runat="server" Text="Show Attachment" /></div>
+    <div><asp:Button ID="DeleteAttachment" runat="server" Text="Delete Attachment" /></div>
+    <div><asp:Button ID="DeleteYes" runat="server" Text="Yes" /></div>
+    <div><span class="cap">File Input</span> <input type="file" id="FileInput" runat="server" /></div>
+    <div><asp:Button ID="DeleteNo" runat="server" Text="No" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:Label ID="AttachmentLabel" runat="server" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Panel ID="Panel9" runat="server"></asp:Panel></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search" /></div>
     <div><asp:Button ID="Audit" runat="server" Text="Audit" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
     <div><asp:Button ID="Change" runat="server" Text="Change" /></div>
     <div><asp:Button ID="Task" runat="server" Text="Task" /></div>
     <div><asp:Button ID="Worklogs" runat="server" Text="Worklogs" /></div>
-    <div><asp:LinkButton ID="CreateNewTask" runat="server" Text="CreateNewTask" /></div>
-    <div><asp:LinkButton ID="CreateNewChange" runat="server" Text="CreateNewChange" /></div>
-    <div><asp:LinkButton ID="ChangeConsole" runat="server" Text="ChangeConsole" /></div>
+    <div><asp:LinkButton ID="CreateNewTask" runat="server" Text="New Task Request" /></div>
+    <div><asp:LinkButton ID="CreateNewChange" runat="server" Text="New Change Request" /></div>
+    <div><asp:LinkButton ID="ChangeConsole" runat="server" Text="Change Console" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
-    <div><asp:Button ID="SaveToDisk" runat="server" Text="SaveToDisk" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
+    <div><asp:Button ID="SaveToDisk" runat="server" Text="Save To Disk" /></div>
   </form>
 </body>
 </html>

@@ -9,12 +9,10 @@
     <div><asp:Button ID="IncidentButton" runat="server" Text="IncidentButton" /></div>
     <div><asp:Button ID="SearchButton" runat="server" Text="Search" /></div>
     <div><asp:Button ID="AddWorklog" runat="server" Text="Save" /></div>
-    <div><span class="cap">WorklogDuration</span> <asp:TextBox ID="WorklogDuration" runat="server" /></div>
-    <div><asp:Label ID="DurationLabel1" runat="server" Text="Duration" /></div>
-    <div><asp:TextBox ID="WorklogDate" runat="server" /></div>
-    <div><asp:Label ID="WorkLogDateLabel" runat="server" Text="Date" /></div>
+    <div><asp:Label ID="DurationLabel1" runat="server" Text="Duration" /> <asp:TextBox ID="WorklogDuration" runat="server" /></div>
+    <div><asp:Label ID="WorkLogDateLabel" runat="server" Text="Date" /> <asp:TextBox ID="WorklogDate" runat="server" /></div>
     <div><asp:Label ID="CommentLabel" runat="server" Text="Comments" /></div>
-    <div><span class="cap">WorklogEntry</span> <asp:TextBox ID="WorklogEntry" runat="server" /></div>
+    <div><span class="cap">Worklog Entry</span> <asp:TextBox ID="WorklogEntry" runat="server" /></div>
     <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
     <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
@@ -29,7 +27,7 @@
     <div><asp:Button ID="DeleteWorklog" runat="server" Text="Delete" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
-    <div><span class="cap">WorklogID</span> <asp:TextBox ID="WorklogID" runat="server" /></div>
+    <div><span class="cap">Worklog ID</span> <asp:TextBox ID="WorklogID" runat="server" /></div>
     <div><asp:Button ID="ClearWorklog" runat="server" Text="Clear" /></div>
     <div><asp:Panel ID="Panel9" runat="server"></asp:Panel></div>
     <div><asp:Button ID="CurrentIncidentID" runat="server" Text="CurrentIncidentID" /></div>
@@ -44,15 +42,11 @@
     <div><asp:LinkButton ID="MyPendingApprovals" runat="server" Text="MyPendingApprovals" /></div>
     <div><asp:LinkButton ID="MyChangeRequests" runat="server" Text="My Change Requests" /></div>
     <div><asp:Label ID="Label2" runat="server" /></div>
-    <div><asp:Label ID="CreateDateLabel" runat="server" Text="Create Date" /></div>
-    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /></div>
-    <div><asp:TextBox ID="Submitter" runat="server" /></div>
-    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /></div>
-    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /></div>
-    <div><asp:TextBox ID="LastModifiedDate" runat="server" /></div>
-    <div><asp:TextBox ID="LastModifiedBy" runat="server" /></div>
+    <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /> <asp:TextBox ID="Submitter" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /> <asp:TextBox ID="LastModifiedDate" runat="server" /></div>
+    <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /> <asp:TextBox ID="LastModifiedBy" runat="server" /></div>
     <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /></div>
-    <div><asp:TextBox ID="CreateDate" runat="server" /></div>
+    <div><asp:Label ID="CreateDateLabel" runat="server" Text="Create Date" /> <asp:TextBox ID="CreateDate" runat="server" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
   </form>

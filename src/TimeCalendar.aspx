@@ -7,31 +7,29 @@
 </head>
 <body>
   <form id="Form1" method="post" runat="server">
-    <div><asp:TextBox ID="Status" runat="server" /></div>
-    <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /></div>
-    <div><asp:Button ID="ShowChangeSchedule" runat="server" Text="Change Schedule" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
+    <div><asp:Label ID="StatusLabel" runat="server" Text="Status" /> <asp:TextBox ID="Status" runat="server" /></div>
+    <div><asp:Button ID="ShowChangeSchedule" runat="server" Text="Show Change Schedule" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search" /></div>
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
-    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="ChangePassword" /></div>
-    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="ChangeSettings" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
-    <div><asp:Button ID="Change" runat="server" Text="Change" /></div>
-    <div><span class="cap">Agents</span> <asp:DropDownList ID="Agents" runat="server" /></div>
-    <div><asp:Label ID="Label1" runat="server" /></div>
-    <div><asp:Button ID="ShowToday" runat="server" Text="Today" /></div>
+    <div><asp:LinkButton ID="ChangePassword" runat="server" Text="Change My Password" /></div>
+    <div><asp:LinkButton ID="ChangeSettings" runat="server" Text="Change My Profile" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
+    <div><asp:Button ID="Change" runat="server" Text="Reported Hours" /></div>
+    <div><asp:Label ID="Label1" runat="server" Text="Select Agent" /> <asp:DropDownList ID="Agents" runat="server" /></div>
+    <div><asp:Button ID="ShowToday" runat="server" Text="Show my Hours Today" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:Button ID="PrintTimesheet" runat="server" Text="Print Timesheet" /></div>
-    <div><asp:Button ID="PrintDetailReport" runat="server" Text="Print Detail Report" /></div>
+    <div><asp:Button ID="PrintTimesheet" runat="server" Text="Print Monthly Timesheet" /></div>
+    <div><asp:Button ID="PrintDetailReport" runat="server" Text="Print My Schedule" /></div>
     <div><CR:CrystalReportViewer ID="CrystalReportViewer1" runat="server" /></div>
-    <div><asp:Button ID="NextMonth" runat="server" Text="Next Month" /></div>
-    <div><asp:Button ID="PreviousMonth" runat="server" Text="Previous Month" /></div>
-    <div><asp:Button ID="DayTimer" runat="server" Text="DayTimer" /></div>
-    <div><asp:Button ID="Button2" runat="server" Text="Button2" /></div>
-    <div><asp:Button ID="ShowBillableHours" runat="server" Text="Hours" /></div>
-    <div><asp:Button ID="ShowDayTimerCount" runat="server" Text="Day Timer" /></div>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:Button ID="NextMonth" runat="server" Text="Next Month -&gt;" /></div>
+    <div><asp:Button ID="PreviousMonth" runat="server" Text="&lt;- Previous Month" /></div>
+    <div><asp:Button ID="DayTimer" runat="server" Text="Day Timer" /></div>
+    <div><asp:Button ID="Button2" runat="server" Text="Calendar" /></div>
+    <div><asp:Button ID="ShowBillableHours" runat="server" Text="Show All Reported Hours" /></div>
+    <div><asp:Button ID="ShowDayTimerCount" runat="server" Text="Show Day Timer Count" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
     <div><asp:LinkButton ID="BackToChange" runat="server" Text="BackToChange" /></div>
-    <div><asp:Button ID="ShowMySchedule" runat="server" Text="My Schedule" /></div>
+    <div><asp:Button ID="ShowMySchedule" runat="server" Text="Show My Schedule" /></div>
     <div><asp:Label ID="MonthLabel" runat="server" /></div>
     <table border="1" cellspacing="0" style="border-collapse:collapse">
       <tr><th><asp:Label ID="Sunday" runat="server" Text="Sunday" /></th><th><asp:Label ID="Monday" runat="server" Text="Monday" /></th><th><asp:Label ID="Tuesday" runat="server" Text="Tuesday" /></th><th><asp:Label ID="Wednesday" runat="server" Text="Wednesday" /></th><th><asp:Label ID="Thursday" runat="server" Text="Thursday" /></th><th><asp:Label ID="Friday" runat="server" Text="Friday" /></th><th><asp:Label ID="Saturday" runat="server" Text="Saturday" /></th></tr>

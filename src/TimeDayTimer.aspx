@@ -9,20 +9,20 @@
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:Button ID="Yes" runat="server" Text="Yes" /></div>
     <div><asp:Button ID="No" runat="server" Text="No" /></div>
-    <div><asp:LinkButton ID="MainConsole" runat="server" Text="MainConsole" /></div>
+    <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="SaveSchedule" runat="server" Text="Save" /></div>
     <div><asp:Button ID="ClearSchedule" runat="server" Text="ClearSchedule" /></div>
     <div><asp:Button ID="RemoveSchedule" runat="server" Text="RemoveSchedule" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
-    <div><asp:Button ID="Change" runat="server" Text="Change" /></div>
-    <div><asp:Button ID="SearchButton" runat="server" Text="SearchButton" /></div>
-    <div><asp:Label ID="Label3" runat="server" /></div>
+    <div><asp:Button ID="Change" runat="server" Text="Reported Hours" /></div>
+    <div><asp:Button ID="SearchButton" runat="server" Text="Search" /></div>
+    <div><asp:Label ID="Label3" runat="server" Text="Time" /></div>
     <div><asp:Label ID="Label15" runat="server" /></div>
-    <div><asp:Button ID="DayTimer" runat="server" Text="DayTimer" /></div>
-    <div><asp:Button ID="Button2" runat="server" Text="Month View" /></div>
-    <div><span class="cap">Calendar1</span> <asp:Calendar ID="Calendar1" runat="server" /></div>
-    <div><asp:Button ID="NextDay" runat="server" Text="NextDay" /></div>
-    <div><asp:Button ID="PreviousDay" runat="server" Text="PreviousDay" /></div>
+    <div><asp:Button ID="DayTimer" runat="server" Text="Day Timer" /></div>
+    <div><asp:Button ID="Button2" runat="server" Text="Calendar" /></div>
+    <div><span class="cap">Calendar 1</span> <asp:Calendar ID="Calendar1" runat="server" /></div>
+    <div><asp:Button ID="NextDay" runat="server" Text="Next" /></div>
+    <div><asp:Button ID="PreviousDay" runat="server" Text="Previous" /></div>
     <div><asp:Label ID="DayTimerLabel" runat="server" /></div>
     <table>
       <tr><th></th><th><asp:Label ID="DescriptionLabel" runat="server" Text="Description" /></th><th><asp:Label ID="ScheduledDurationLabel" runat="server" Text="Duration" /></th><th><asp:Label ID="ScheduleTypeLabel" runat="server" Text="Schedule Type" /></th></tr>
@@ -52,7 +52,7 @@
       <tr><td><asp:Label ID="T24" runat="server" /></td><td><asp:TextBox ID="D24" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration24" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType24" runat="server" /></td></tr>
       <tr><td><asp:Label ID="T25" runat="server" /></td><td><asp:TextBox ID="D25" runat="server" Columns="50" /></td><td><asp:TextBox ID="Duration25" runat="server" Columns="6" /></td><td><asp:DropDownList ID="EntryType25" runat="server" /></td></tr>
     </table>
-    <div><asp:LinkButton ID="HelpLink" runat="server" Text="HelpLink" /></div>
+    <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
   </form>
 </body>
 </html>

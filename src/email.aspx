@@ -8,29 +8,21 @@
   <form id="Form1" method="post" runat="server">
     <div><span class="cap">dbid</span> <asp:TextBox ID="dbid" runat="server" /></div>
     <div><asp:Label ID="EmailServerSetttingsLabel" runat="server" Text="Email Server Setttings" /></div>
-    <div><asp:Label ID="OperatingSystemLabel" runat="server" Text="Operating System" /></div>
-    <div><asp:Label ID="DeliveryMethodLabel" runat="server" Text="Delivery Method" /></div>
-    <div><asp:DropDownList ID="OperatingSystem" runat="server" /></div>
-    <div><asp:DropDownList ID="DeliveryMethod" runat="server" /></div>
+    <div><asp:Label ID="OperatingSystemLabel" runat="server" Text="Operating System" /> <asp:DropDownList ID="OperatingSystem" runat="server" /></div>
+    <div><asp:Label ID="DeliveryMethodLabel" runat="server" Text="Delivery Method" /> <asp:DropDownList ID="DeliveryMethod" runat="server" /></div>
     <div><asp:Label ID="OperatingSystemHelpLabel" runat="server" Text="Operating System Help" /></div>
     <div><asp:Label ID="DeliveryMethodHelpLabel" runat="server" Text="Delivery Method Help" /></div>
-    <div><asp:Label ID="SMTPServerLabel" runat="server" Text="SMTP Server" /></div>
-    <div><asp:TextBox ID="SMTPServer" runat="server" /></div>
+    <div><asp:Label ID="SMTPServerLabel" runat="server" Text="SMTP Server" /> <asp:TextBox ID="SMTPServer" runat="server" /></div>
     <div><asp:Label ID="SMTPServerHelpLabel" runat="server" Text="SMTP Server Help" /></div>
-    <div><asp:Label ID="PickupDirectoryLabel" runat="server" Text="Pickup Directory" /></div>
-    <div><asp:TextBox ID="PickupDirectory" runat="server" /></div>
+    <div><asp:Label ID="PickupDirectoryLabel" runat="server" Text="Pickup Directory" /> <asp:TextBox ID="PickupDirectory" runat="server" /></div>
     <div><asp:Label ID="PickupDirectoryHelpLabel" runat="server" Text="Pickup Directory Help" /></div>
-    <div><asp:Label ID="FromEmailAddressLabel" runat="server" Text="From Email Address" /></div>
-    <div><asp:TextBox ID="FromEmailAddress" runat="server" /></div>
+    <div><asp:Label ID="FromEmailAddressLabel" runat="server" Text="From Email Address" /> <asp:TextBox ID="FromEmailAddress" runat="server" /></div>
     <div><asp:Label ID="EMailAddressHelpLabel" runat="server" Text="E Mail Address Help" /></div>
-    <div><asp:Label ID="PollingIntervalLabel" runat="server" Text="Polling Interval" /></div>
-    <div><asp:TextBox ID="PollingInterval" runat="server" /></div>
+    <div><asp:Label ID="PollingIntervalLabel" runat="server" Text="Polling Interval" /> <asp:TextBox ID="PollingInterval" runat="server" /></div>
     <div><asp:Label ID="PollingIntervalHelpLabel" runat="server" Text="Polling Interval Help" /></div>
-    <div><asp:Label ID="EmailSubmissionLabel" runat="server" Text="Email Submission" /></div>
-    <div><asp:DropDownList ID="EmailSubmission" runat="server" /></div>
+    <div><asp:Label ID="EmailSubmissionLabel" runat="server" Text="Email Submission" /> <asp:DropDownList ID="EmailSubmission" runat="server" /></div>
     <div><asp:Label ID="EmailSubmissionHelpLabel" runat="server" Text="Email Submission Help" /></div>
-    <div><asp:TextBox ID="AdminEMail" runat="server" /></div>
-    <div><asp:Label ID="AdminEMailLabel" runat="server" Text="Admin E Mail" /></div>
+    <div><asp:Label ID="AdminEMailLabel" runat="server" Text="Admin E Mail" /> <asp:TextBox ID="AdminEMail" runat="server" /></div>
     <div><asp:LinkButton ID="About" runat="server" Text="About" /></div>
     <div><asp:LinkButton ID="SiteFeedback" runat="server" Text="SiteFeedback" /></div>
     <div><asp:LinkButton ID="StartNewIncident" runat="server" Text="StartNewIncident" /></div>

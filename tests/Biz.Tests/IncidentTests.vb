@@ -90,6 +90,13 @@ Public Class IncidentTests
         Assert.Equal(group & "|admin|" & contact, CStr(Db("SELECT AssignedToGroup || '|' || AssignedTo || '|' || ContactID FROM Incident WHERE Summary = @p0", "Printer on fire " & t)))
     End Sub
 
+    ' Issue 22: in English the page captions each field beside it, and its buttons say what they do.
+    <Fact> Public Sub IncidentPageShowsItsEnglishCaptions()
+        Dim html = LoggedIn().GetPage("Incident.aspx")
+        Assert.Matches(">First Name</span>\s*<input[^>]*name=""FirstName""", html)
+        Assert.Matches("<input[^>]*name=""SaveIncident""[^>]*value=""Save Incident""", html)
+    End Sub
+
     ' Job: the incident is found again by the search, by its ID, and exported.
     <Fact> Public Sub IncidentIsFoundByTheSearchByIdAndExported()
         Dim s = LoggedIn(), t = Tag()
