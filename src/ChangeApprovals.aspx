@@ -51,7 +51,7 @@
     <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /> <asp:TextBox ID="Submitter" runat="server" /></div>
     <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /> <asp:TextBox ID="LastModifiedDate" runat="server" /></div>
     <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /> <asp:TextBox ID="LastModifiedBy" runat="server" /></div>
-    <div><span class="cap">Group Approval</span> <asp:CheckBox ID="GroupApproval" runat="server" Text="Group Approval" AutoPostBack="True" /></div>
+    <div><asp:CheckBox ID="GroupApproval" runat="server" Text="Group Approval" AutoPostBack="True" /></div>
     <div><span class="cap">Individual Approver</span> <asp:CheckBox ID="IndividualApprover" runat="server" Text="Individual Approval" AutoPostBack="True" /></div>
     <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
     <div><asp:Label ID="ApprovalPhaseLabel" runat="server" Text="Approval Phase" /> <asp:DropDownList ID="ApprovalPhase" runat="server" /></div>

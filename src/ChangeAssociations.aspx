@@ -69,7 +69,7 @@
     <div><asp:Button ID="DeletePreSavedCriteria" runat="server" Text="Delete Criteria" /></div>
     <div><asp:Button ID="DeleteCriteriaNo" runat="server" Text="DeleteCriteriaNo" /></div>
     <div><asp:Button ID="DeleteCriteriaYes" runat="server" Text="DeleteCriteriaYes" /></div>
-    <div><span class="cap">Global Criteria</span> <asp:CheckBox ID="GlobalCriteria" runat="server" Text="Global Criteria" /></div>
+    <div><asp:CheckBox ID="GlobalCriteria" runat="server" Text="Global Criteria" /></div>
     <div><asp:Literal ID="ErrorMessage" runat="server" /></div>
   </form>
 </body>

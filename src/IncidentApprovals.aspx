@@ -41,7 +41,7 @@
     <div><asp:Label ID="SubmitterLabel" runat="server" Text="Submitter" /> <asp:TextBox ID="Submitter" runat="server" /></div>
     <div><asp:Label ID="LastModifiedDateLabel" runat="server" Text="Last Modified Date" /> <asp:TextBox ID="LastModifiedDate" runat="server" /></div>
     <div><asp:Label ID="LastModifiedByLabel" runat="server" Text="Last Modified By" /> <asp:TextBox ID="LastModifiedBy" runat="server" /></div>
-    <div><span class="cap">Group Approval</span> <asp:CheckBox ID="GroupApproval" runat="server" AutoPostBack="True" Text="Group Approval" /></div>
+    <div><asp:CheckBox ID="GroupApproval" runat="server" AutoPostBack="True" Text="Group Approval" /></div>
     <div><span class="cap">Individual Approver</span> <asp:CheckBox ID="IndividualApprover" runat="server" AutoPostBack="True" Text="Individual Approval" /></div>
     <div><asp:Label ID="ApprovalPhaseLabel" runat="server" Text="Approval Phase" /> <asp:DropDownList ID="ApprovalPhase" runat="server" /></div>
     <div><asp:Label ID="SequenceLabel" runat="server" Text="Sequence" /> <asp:DropDownList ID="Sequence" runat="server" /></div>

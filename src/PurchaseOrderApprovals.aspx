@@ -54,8 +54,8 @@
     <div><asp:Button ID="SaveApproval" runat="server" Text="Save" /></div>
     <div><asp:Button ID="ClearApproval" runat="server" Text="Clear" /></div>
     <div><asp:Label ID="ApprovalInformationLabel" runat="server" Text="Approval Information" /></div>
-    <div><span class="cap">Individual Approver</span> <asp:CheckBox ID="IndividualApproverRadioButton" runat="server" AutoPostBack="True" Text="Individual Approver" /></div>
-    <div><span class="cap">Group Approval</span> <asp:CheckBox ID="GroupApprovalRadioButton" runat="server" AutoPostBack="True" Text="Group Approval" /></div>
+    <div><asp:CheckBox ID="IndividualApproverRadioButton" runat="server" AutoPostBack="True" Text="Individual Approver" /></div>
+    <div><asp:CheckBox ID="GroupApprovalRadioButton" runat="server" AutoPostBack="True" Text="Group Approval" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
   </form>
 </body>

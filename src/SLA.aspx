@@ -54,13 +54,13 @@
     <div><asp:Button ID="Logout" runat="server" Text="Logout" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="SLAButton" runat="server" Text="Service Level Agreements" /></div>
-    <div><span class="cap">Monday</span> <asp:CheckBox ID="Monday" runat="server" Text="Monday" /></div>
-    <div><span class="cap">Tuesday</span> <asp:CheckBox ID="Tuesday" runat="server" Text="Tuesday" /></div>
-    <div><span class="cap">Wednesday</span> <asp:CheckBox ID="Wednesday" runat="server" Text="Wednesday" /></div>
-    <div><span class="cap">Thursday</span> <asp:CheckBox ID="Thursday" runat="server" Text="Thursday" /></div>
-    <div><span class="cap">Friday</span> <asp:CheckBox ID="Friday" runat="server" Text="Friday" /></div>
-    <div><span class="cap">Saturday</span> <asp:CheckBox ID="Saturday" runat="server" Text="Saturday" /></div>
-    <div><span class="cap">Sunday</span> <asp:CheckBox ID="Sunday" runat="server" Text="Sunday" /></div>
+    <div><asp:CheckBox ID="Monday" runat="server" Text="Monday" /></div>
+    <div><asp:CheckBox ID="Tuesday" runat="server" Text="Tuesday" /></div>
+    <div><asp:CheckBox ID="Wednesday" runat="server" Text="Wednesday" /></div>
+    <div><asp:CheckBox ID="Thursday" runat="server" Text="Thursday" /></div>
+    <div><asp:CheckBox ID="Friday" runat="server" Text="Friday" /></div>
+    <div><asp:CheckBox ID="Saturday" runat="server" Text="Saturday" /></div>
+    <div><asp:CheckBox ID="Sunday" runat="server" Text="Sunday" /></div>
     <div><asp:Button ID="CompanyLookUp" runat="server" Text="CompanyLookUp" /></div>
     <div><asp:Label ID="Label12" runat="server" Text="Company" /></div>
     <div><asp:Label ID="Label11" runat="server" Text="Site" /></div>

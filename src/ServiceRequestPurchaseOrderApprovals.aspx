@@ -53,8 +53,8 @@
     <div><asp:Label ID="ApprovalInformationLabel" runat="server" Text="Approval Information" /></div>
     <div><asp:Label ID="SLALabel" runat="server" Text="SLA" /> <asp:DropDownList ID="SLA" runat="server" /></div>
     <div><asp:Label ID="CommentsLabel" runat="server" Text="Description" /> <asp:TextBox ID="Comments" runat="server" /></div>
-    <div><span class="cap">Individual Approver</span> <asp:CheckBox ID="IndividualApproverRadioButton" runat="server" Text="Individual Approver" /></div>
-    <div><span class="cap">Group Approval</span> <asp:CheckBox ID="GroupApprovalRadioButton" runat="server" Text="Group Approval" /></div>
+    <div><asp:CheckBox ID="IndividualApproverRadioButton" runat="server" Text="Individual Approver" /></div>
+    <div><asp:CheckBox ID="GroupApprovalRadioButton" runat="server" Text="Group Approval" /></div>
     <div><span class="cap">DBID</span> <asp:TextBox ID="DBID" runat="server" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
   </form>

@@ -49,7 +49,7 @@
     <div><asp:Label ID="Label5" runat="server" /></div>
     <div><asp:Button ID="DeleteCriteriaNo" runat="server" Text="No" /></div>
     <div><asp:Button ID="DeleteCriteriaYes" runat="server" Text="Yes" /></div>
-    <div><span class="cap">Global Criteria</span> <asp:CheckBox ID="GlobalCriteria" runat="server" Text="Global Criteria" /></div>
+    <div><asp:CheckBox ID="GlobalCriteria" runat="server" Text="Global Criteria" /></div>
     <div><asp:Button ID="Components" runat="server" Text="Licenses" /></div>
     <div><asp:Button ID="Attributes" runat="server" Text="Attributes" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>

@@ -53,7 +53,7 @@
     <div><asp:Label ID="Label5" runat="server" /></div>
     <div><asp:Button ID="DeleteCriteriaNo" runat="server" Text="No" /></div>
     <div><asp:Button ID="DeleteCriteriaYes" runat="server" Text="Yes" /></div>
-    <div><span class="cap">Global Criteria</span> <asp:CheckBox ID="GlobalCriteria" runat="server" Text="Global Criteria" /></div>
+    <div><asp:CheckBox ID="GlobalCriteria" runat="server" Text="Global Criteria" /></div>
     <div><asp:Label ID="Label4" runat="server" Text="ID" /></div>
     <div><span class="cap">Primary Description</span> <asp:TextBox ID="PrimaryDescription" runat="server" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
