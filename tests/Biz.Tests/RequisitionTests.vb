@@ -184,11 +184,11 @@ Public Class RequisitionTests
         s.PostBack(P, F("EAModule", "Company"), Nothing, "EAModule")
         Dim html = s.PostBack(P, F("EAModule", "Company", "SearchCriteria", "CompanyName = 'Requisition Supplies'"), "Search")
         html = s.PostBack(P, Nothing, Nothing, Links(html, "Datagrid2").First(Function(l) l(1) = company)(0))
-        Assert.Equal(company, Field(html, "EAModuleID"))
+        Assert.Equal(company & "|" & id, Field(html, "EAModuleID") & "|" & Field(html, "AssociatedID"))
         ' The mistake: no association type.
-        html = s.PostBack(P, F("AssociationType", "", "Status", "Valid", "AssociatedID", id.ToString()), "AddAssociation")
+        html = s.PostBack(P, F("AssociationType", "", "Status", "Valid"), "AddAssociation")
         Assert.StartsWith("Please select the Association", Message(html))
-        s.PostBack(P, F("AssociationType", "Causes", "Status", "Valid", "AssociatedID", id.ToString()), "AddAssociation")
+        s.PostBack(P, F("AssociationType", "Causes", "Status", "Valid"), "AddAssociation")
         Dim association = CInt(Db("SELECT max(AssociationID) FROM Association WHERE EAModule = 'Requisition' AND EAModuleID = @p0 AND AssociatedEAModule = 'Company' AND AssociatedEAModuleID = @p1", id, CInt(company)))
         ' Opened: the associated company.
         html = s.GetPage(P)
