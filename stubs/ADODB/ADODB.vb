@@ -9,6 +9,7 @@ Namespace Global.ADODB
         Private mTable As DataTable
         Private mPosition As Integer
         Private mSort As String = ""
+        Private mState As ObjectStateEnum
 
         ' An empty, closed recordset.
         Public Sub New()
@@ -17,6 +18,7 @@ Namespace Global.ADODB
 
         Friend Sub New(ByVal table As DataTable)
             mTable = table
+            mState = ObjectStateEnum.adStateOpen
         End Sub
 
         Friend ReadOnly Property Table() As DataTable
@@ -81,6 +83,12 @@ Namespace Global.ADODB
 
         Public Property ActiveConnection() As Object
 
+        Public ReadOnly Property State() As ObjectStateEnum
+            Get
+                Return mState
+            End Get
+        End Property
+
         Public Sub MoveNext()
             If mPosition < mTable.Rows.Count Then mPosition += 1
         End Sub
@@ -92,8 +100,14 @@ Namespace Global.ADODB
         Public Sub Close()
             mTable = New DataTable()
             mPosition = 0
+            mState = ObjectStateEnum.adStateClosed
         End Sub
     End Class
+
+    Public Enum ObjectStateEnum
+        adStateClosed = 0
+        adStateOpen = 1
+    End Enum
 
     Public Class RecordsetClass
         Inherits Recordset
