@@ -96,9 +96,9 @@ ErrorHandler:
         End If
 
         Session.Remove("Priority1Redirect")
-        Session.Add("Priority1Redirect", "True")
+        Session.Add("Priority1Redirect", "False")
         Session.Remove("OpenIncidentRedirect")
-        Session.Add("OpenIncidentRedirect", "False")
+        Session.Add("OpenIncidentRedirect", "True")
         ' Contact and LDAP-Contact logins go to the contact pages, and every other login type goes
         ' to the agent pages.
         If Session("LoginType") = "Contact" Or Session("LoginType") = "LDAP-Contact" Then
