@@ -96,7 +96,7 @@ Public Class AdministratorConsole
         End If
         Do While MessageRec.EOF = False
             If Len(WhiteBoardMessage) < 1 Then
-                WhiteBoardMessage = MessageRec.Fields("Message").Value
+                WhiteBoardMessage = "" & MessageRec.Fields("Message").Value
             Else
                 ' Later messages are appended after a row of dots. For messages A and B this gives
                 ' "A", the dots, then "B", all on one scrolling line.
@@ -112,7 +112,7 @@ Public Class AdministratorConsole
         ' written ahead of the form output. Hovering sets the scroll amount to 0 to pause it, and
         ' leaving resumes it at 4.
         MarqueeStyleSheet = "<html><MARQUEE onMouseover=""this.scrollAmount=0"" onMouseout=""this.scrollAmount=4"" style=""FONT-SIZE: 8pt; Z-INDEX: 165; TOP: 367px; " & _
-                                " LEFT: 40px; WIDTH: 720px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px; scrollAmount=""1"" scrollDelay=""150"" direction=""left"" behavior=""scroll"" loop=""1"" height=""10""><b>" & Server.HtmlEncode(WhiteBoardMessage) & "</b></MARQUEE></html>"
+                                " LEFT: 40px; WIDTH: 720px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px;"" scrollAmount=""1"" scrollDelay=""150"" direction=""left"" behavior=""scroll"" loop=""1"" height=""10""><b>" & Server.HtmlEncode(WhiteBoardMessage) & "</b></MARQUEE></html>"
         Response.Write(MarqueeStyleSheet)
 
         '---------------------------------------------------
@@ -241,9 +241,9 @@ NoTrace:
             If AgentRec.EOF = True Then
                 StillLoggedIn = False
             Else
-                ' This branch compares the status directly with "Logged Out". There is no separate
-                ' null test as in the agent branch below.
-                If AgentRec.Fields("Status").Value = "Logged Out" Then
+                ' This branch compares the status with "Logged Out". Unlike the agent branch
+                ' below, a null status here is not treated as logged out.
+                If Not IsDBNull(AgentRec.Fields("Status").Value) AndAlso AgentRec.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True
