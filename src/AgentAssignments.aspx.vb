@@ -130,7 +130,6 @@ Public Class AgentAssignment
                 If rs.EOF = True Then
                     rs.Close()
                     Obj = Nothing
-                    Exit Sub
                 Else
                     rs.Sort = "GroupName ASC"
                     rs.MoveFirst()
@@ -186,6 +185,7 @@ Public Class AgentAssignment
                             If rs2.EOF = True Then
                                 rs2.Close()
                                 Obj2 = Nothing
+                                rs3.Close()
                                 Exit Sub
                             Else
                                 rs2.Sort = "AgentID ASC"
@@ -224,9 +224,9 @@ Public Class AgentAssignment
                     EAModule.SelectedItem.Text = rs3.Fields("EAModule").Value
                 End If
 
-                rs3.Close()
-                Obj = Nothing
             End If
+            rs3.Close()
+            Obj = Nothing
         End If
 
         If IsNothing(Session("AgentAssignmentsPageIndex")) = False Then
@@ -409,6 +409,7 @@ ErrorHandler:
 
     Private Sub SaveAgentAssignment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveAgentAssignment.Click
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
+        If Session("IsAdmin") = False Then Exit Sub
 
         If IsNothing(EAModule.SelectedItem) Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""Please select the Module "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
@@ -510,8 +511,10 @@ ErrorHandler:
         DeleteAgentAssignment.Text = "Delete Agent Assignment"
         No.Enabled = False
         Yes.Enabled = False
+        Exit Sub
 
 ErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Agent Assignment could not be saved.  "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ClearAgentAssignmentInfo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearAgentAssignmentInfo.Click
@@ -555,6 +558,7 @@ ErrorHandler:
 
     Private Sub Yes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Yes.Click
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
+        If Session("IsAdmin") = False Then Exit Sub
 
         Dim vOK As Object
         Dim lAssignmentID As Long
@@ -669,7 +673,7 @@ ErrorHandler:
             If rs.EOF Then
                 StillLoggedIn = False 'User just got kicked off
             Else
-                If rs.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rs.Fields("Status").Value) AndAlso rs.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True 'User is still logged in
