@@ -53,8 +53,7 @@ Partial Public Class AgentConsole
                     If IsManagement() = True Then
                         Session.Add("IsAdmin", False)
                         Session.Add("ConsolePage", "AlternateManagementConsole.aspx")
-                    End If
-                    If Session("LoginType") = "Contact" Or Session("LoginType") = "LDAP-Contact" Then
+                    ElseIf Session("LoginType") = "Contact" Or Session("LoginType") = "LDAP-Contact" Then
                         Session.Add("ConsolePage", "ServiceRequestConsole.aspx")
                     Else
                         Session.Add("ConsolePage", "AgentConsole.aspx")
@@ -106,7 +105,7 @@ Partial Public Class AgentConsole
         End If
         While Not WhiteBoardRecordset.EOF
             If Len(BroadcastMessages) < 1 Then
-                BroadcastMessages = Server.HtmlEncode(CStr(WhiteBoardRecordset.Fields("Message").Value))
+                BroadcastMessages = Server.HtmlEncode(CStr("" & WhiteBoardRecordset.Fields("Message").Value))
             Else
                 BroadcastMessages = BroadcastMessages & "..............." & Server.HtmlEncode(CStr("" & WhiteBoardRecordset.Fields("Message").Value))
             End If
@@ -117,7 +116,7 @@ Partial Public Class AgentConsole
         WhiteBoardScroll = "<html><MARQUEE onMouseover=""this.scrollAmount=0"" onMouseout=""this.scrollAmount=4"" " & _
             "style=""FONT-SIZE: 8pt; Z-INDEX: 165; TOP: 519px;  " & _
             "LEFT: 40px; WIDTH: 710px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absol" & _
-            "ute; HEIGHT: 10px; scrollAmount=""1"" scrollDelay=""150"" direction=""left"" behavior=""scroll""" & _
+            "ute; HEIGHT: 10px;"" scrollAmount=""1"" scrollDelay=""150"" direction=""left"" behavior=""scroll""" & _
             " loop=""1"" height=""10""><b>" & BroadcastMessages & "</b></MARQUEE></html>"
         Response.Write(WhiteBoardScroll)
 
@@ -151,7 +150,7 @@ Partial Public Class AgentConsole
 
         If Me.Page.IsPostBack = False Then LoadToolTips()
         If Session("Language") <> "English" And Me.Page.IsPostBack = False Then Translate()
-        If Session("Spanish") = True Then Language.Items.Add("Español")
+        If Session("Spanish") = True And Me.Page.IsPostBack = False Then Language.Items.Add("Español")
 
         If Me.Page.IsPostBack = False Then
             If Session("Language") = "English" Then
