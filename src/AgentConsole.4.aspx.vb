@@ -91,7 +91,7 @@ Partial Public Class AgentConsole
         ' expression not listed for the criteria leaves no number stored.
         If Session("ConsoleSearchCriteria") = "AllActivities" Then
             If Session("AgentConsoleSortColumn") = "C1" Then
-                Session.Add("AgentConsoleColumnNumber", 0)
+                Session.Add("AgentConsoleSortColumnNumber", 0)
             End If
             If Session("AgentConsoleSortColumn") = "C3" Then
                 Session.Add("AgentConsoleSortColumnNumber", 1)
@@ -115,7 +115,7 @@ Partial Public Class AgentConsole
 
         If Session("ConsoleSearchCriteria") = "My Groups Open Incidents" Or Session("ConsoleSearchCriteria") = "Incidents" Then
             If Session("AgentConsoleSortColumn") = "C1" Then
-                Session.Add("AgentConsoleColumnNumber", 0)
+                Session.Add("AgentConsoleSortColumnNumber", 0)
             End If
             If Session("AgentConsoleSortColumn") = "C8" Then
                 Session.Add("AgentConsoleSortColumnNumber", 1)
@@ -152,7 +152,7 @@ Partial Public Class AgentConsole
 
         If Session("ConsoleSearchCriteria") = "UnAssigned Activities" Then
             If Session("AgentConsoleSortColumn") = "C1" Then
-                Session.Add("AgentConsoleColumnNumber", 0)
+                Session.Add("AgentConsoleSortColumnNumber", 0)
             End If
             If Session("AgentConsoleSortColumn") = "C3" Then
                 Session.Add("AgentConsoleSortColumnNumber", 1)
