@@ -92,6 +92,8 @@ ErrorTrap:
             ' The agent highlight is cleared because the agent grid will list a different group's
             ' members.
             Session.Remove("HighlightedAgentID") 'These lines of code keep track of the group the user selects from the Datagrid and highlights it. Highlighting is how the user knows which Group they have selected.
+            Session.Remove("AgentLookupDatagrid2PageIndex")
+            Session.Remove("RecordLockAgentID")
             Session.Remove("HighlightedGroupName")
             Session.Add("HighlightedGroupName", SelectedGroupName)
             Session.Remove("HighlightedGroupID")
@@ -212,7 +214,7 @@ ErrorTrap:
             rs = BizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & ThisLoginID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rs.EOF Then
                 StillLoggedIn = False
-            ElseIf rs.Fields("Status").Value = "Logged Out" Then
+            ElseIf Not IsDBNull(rs.Fields("Status").Value) AndAlso rs.Fields("Status").Value = "Logged Out" Then
                 StillLoggedIn = False
             Else
                 StillLoggedIn = True
@@ -272,6 +274,7 @@ ErrorTrap:
         Datagrid2.CurrentPageIndex = e.NewPageIndex 'The new page we are requesting
         Session.Remove("AgentLookupDatagrid2PageIndex") 'This code keeps track of the page number if the user navigates away from this page and comes back.
         Session.Add("AgentLookupDatagrid2PageIndex", Datagrid2.CurrentPageIndex)
+        Session.Remove("HighlightedAgentID")
         Call BindData2() 'Rebind to show the requested page
     End Sub
     Public Sub Datagrid2_Click(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs)
@@ -352,10 +355,10 @@ ErrorTrap:
         Datagrid2.DataSource = ds.Tables(0)
         Datagrid2.DataBind()
         If Datagrid2.Items.Count = 0 Then
-            PageLabel1.Visible = False
+            PageLabel2.Visible = False
             Datagrid2.Visible = False
             If Left(Session("gbl_SearchCriteriaString"), 3) = "1=2" Then
-                NumFoundLabel.Text = ""
+                NumfoundLabel2.Text = ""
             Else
                 NumfoundLabel2.Text = "No Agents belong to this Group."
                 NumfoundLabel2.ForeColor = System.Drawing.Color.White
@@ -363,8 +366,8 @@ ErrorTrap:
         Else
             ' "+" is evaluated before "&", so index 0 of 3 pages reads "Viewing Page 1 of 3".
             PageLabel2.Text = "Viewing Page " & Datagrid2.CurrentPageIndex + 1 & " of " & Datagrid2.PageCount
-            PageLabel1.Visible = True
-            PageLabel1.ForeColor = System.Drawing.Color.White
+            PageLabel2.Visible = True
+            PageLabel2.ForeColor = System.Drawing.Color.White
             Datagrid2.Visible = True
             FirstRecord = ((Datagrid2.CurrentPageIndex + 1) * 40) - 39
             LastRecord = FirstRecord + Datagrid2.Items.Count - 1
