@@ -605,11 +605,13 @@ Partial Public Class Agents
             'dispose the object before repopulating
             dsDS.Dispose()
             objBiz = Nothing
-            ' The stored unit goes first; names from the query follow.
+            ' The stored unit goes first, then the blank; names from the query follow.
             BusinessUnit.Items.Clear()
             If Not rsAgents.Fields("BusinessUnit").Value Is DBNull.Value Then
                 BusinessUnit.Items.Add(New ListItem(rsAgents.Fields("BusinessUnit").Value, rsAgents.Fields("BusinessUnit").Value))
             End If
+            ' The blank follows the stored unit, so it is the selected item when the agent has none.
+            BusinessUnit.Items.Add(New ListItem("", ""))
             ' SelectedItem is the first item. That is the stored company, or the blank when the
             ' agent has none, which limits units to those without a company.
             If Not IsNothing(Company.SelectedItem) Then
@@ -623,16 +625,13 @@ Partial Public Class Agents
             dsDS = objBiz.EAGet("BusinessUnit", "BusinessUnitName", strWhereClause, _
                 99999, "BusinessUnitName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each dr In dsDS.Tables(0).Rows
-                If Not IsDBNull(dr("BusinessUnitName").ToString()) Then
+                If Not IsDBNull(dr("BusinessUnitName")) Then
                     BusinessUnit.Items.Add(New ListItem(dr("BusinessUnitName").ToString(), dr("BusinessUnitName").ToString()))
                 End If
             Next
             'dispose the object before repopulating
             dsDS.Dispose()
             objBiz = Nothing
-            ' The blank unit is appended last. When the agent has no stored unit, the first unit
-            ' from the query becomes the selected item and narrows the site query below.
-            BusinessUnit.Items.Add(New ListItem("", ""))
             SiteDropDown.Items.Clear()
             If Not rsAgents.Fields("Site").Value Is DBNull.Value Then
                 SiteDropDown.Items.Add(New ListItem(rsAgents.Fields("Site").Value, rsAgents.Fields("Site").Value))
@@ -653,7 +652,7 @@ Partial Public Class Agents
             dsDS = objBiz.EAGet("Site", "SiteName", strWhereClause, _
                 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each dr In dsDS.Tables(0).Rows
-                If Not IsDBNull(dr("SiteName").ToString()) And Not IsDBNull(dr("SiteName").ToString()) Then
+                If Not IsDBNull(dr("SiteName")) And Not IsDBNull(dr("SiteName")) Then
                     SiteDropDown.Items.Add(New ListItem(dr("SiteName").ToString(), dr("SiteName").ToString()))
                 End If
             Next
@@ -679,7 +678,7 @@ Partial Public Class Agents
                 dsDS = objBiz.EAGet("Organization", "OrganizationName", strWhereClause, _
                     99999, "OrganizationName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each dr In dsDS.Tables(0).Rows
-                    If Not IsDBNull(dr("OrganizationName").ToString()) Then
+                    If Not IsDBNull(dr("OrganizationName")) Then
                         Organization.Items.Add(New ListItem(dr("OrganizationName").ToString(), dr("OrganizationName").ToString()))
                     End If
                 Next
@@ -707,7 +706,7 @@ Partial Public Class Agents
                 dsDS = objBiz.EAGet("Department", "DepartmentName", strWhereClause, _
                     99999, "DepartmentName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each dr In dsDS.Tables(0).Rows
-                    If Not IsDBNull(dr("DepartmentName").ToString()) Then
+                    If Not IsDBNull(dr("DepartmentName")) Then
                         Department.Items.Add(New ListItem(dr("DepartmentName").ToString(), dr("DepartmentName").ToString()))
                     End If
                 Next
