@@ -74,6 +74,12 @@ Partial Public Class Agents
         Response.Redirect("Agents.aspx")
 
 ErrorHandler:
+        DeleteAgent.Text = "Delete Agent"
+        Yes.Enabled = False
+        No.Enabled = False
+        DeleteAgent.Enabled = True
+        NumFoundLabel.Text = "Unable to delete agent"
+        NumFoundLabel.ForeColor = Color.White
 
     End Sub
 
@@ -211,9 +217,14 @@ ErrorHandler:
 
         objDS.Dispose()
         obj = Nothing
+        Exit Sub
 
         'this comes back here if an error occured
 ErrorHandler:
+        DataGrid1.Visible = False
+        PageLabel1.Visible = False
+        NumFoundLabel.Text = "Unable to retrieve Agents"
+        NumFoundLabel.ForeColor = Color.White
 
 
         Exit Sub
@@ -375,7 +386,7 @@ ErrorHandler:
 
         'Export the Agent Information Report into PDF format
 
-        filePath = Environ("Temp") & "\" & "CrystalReportTempFile.pdf"
+        filePath = Environ("Temp") & "\" & "CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
 
         myDiskOptions = New CrystalDecisions.Shared.DiskFileDestinationOptions()
 
@@ -401,6 +412,9 @@ ErrorHandler:
         myReportDocument.SetParameterValue("ReportAgentID", myReportParameterDiscreteValue)
 
         myReportDocument.Export()
+        myReportDocument.Close()
+        myReportDocument.Dispose()
+        myReportDocument = Nothing
 
         Response.Clear()
 
@@ -418,6 +432,15 @@ ErrorHandler:
 
         'this comes back here if an error occured
 ErrorHandler:
+        If Not IsNothing(myReportDocument) Then
+            myReportDocument.Close()
+            myReportDocument.Dispose()
+        End If
+        If Not IsNothing(filePath) AndAlso System.IO.File.Exists(filePath) Then
+            System.IO.File.Delete(filePath)
+        End If
+        NumFoundLabel.Text = "Unable to print agent information"
+        NumFoundLabel.ForeColor = Color.White
 
         Exit Sub
 
