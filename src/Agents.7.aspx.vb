@@ -54,7 +54,7 @@ Partial Public Class Agents
         End With
         If DS.Tables(0).Rows.Count >= 1 Then
             For Each DR In DS.Tables(0).Rows
-                If IsDBNull(DR("BusinessUnitName").ToString) = False Then
+                If IsDBNull(DR("BusinessUnitName")) = False Then
                     x = x + 1
                     BusinessUnit.Items.Add(DR("BusinessUnitName").ToString)
                     BusinessUnit.Items(x).Text = DR("BusinessUnitName").ToString
@@ -88,7 +88,7 @@ Partial Public Class Agents
 
         If DS.Tables(0).Rows.Count > 0 Then
             For Each DR In DS.Tables(0).Rows
-                If IsDBNull(DR("SiteName").ToString) = False Then
+                If IsDBNull(DR("SiteName")) = False Then
                     x = x + 1
                     SiteDropDown.Items.Add(DR("SiteName").ToString)
                     SiteDropDown.Items(x).Text = DR("SiteName").ToString
@@ -124,7 +124,7 @@ Partial Public Class Agents
 
         If DS.Tables(0).Rows.Count > 0 Then
             For Each DR In DS.Tables(0).Rows
-                If IsDBNull(DR("OrganizationName").ToString) = False Then
+                If IsDBNull(DR("OrganizationName")) = False Then
                     x = x + 1
                     Organization.Items.Add(DR("OrganizationName").ToString)
                     Organization.Items(x).Text = DR("OrganizationName").ToString
@@ -160,7 +160,7 @@ Partial Public Class Agents
 
         If DS.Tables(0).Rows.Count > 0 Then
             For Each DR In DS.Tables(0).Rows
-                If IsDBNull(DR("DepartmentName").ToString) = False Then
+                If IsDBNull(DR("DepartmentName")) = False Then
                     x = x + 1
                     Department.Items.Add(DR("DepartmentName").ToString)
                     Department.Items(x).Text = DR("DepartmentName").ToString
@@ -240,7 +240,7 @@ ErrorTrap:
             DS = .EAGet("Site", "SiteName", SQLWhere, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End With
         For Each DR In DS.Tables(0).Rows
-            If IsDBNull(DR("SiteName").ToString) = False Then
+            If IsDBNull(DR("SiteName")) = False Then
                 x = x + 1
                 SiteDropDown.Items.Add(DR("SiteName").ToString)
                 SiteDropDown.Items(x).Text = DR("SiteName").ToString
@@ -256,7 +256,7 @@ ErrorTrap:
             DS = .EAGet("Organization", "OrganizationID, OrganizationName", SQLWhere, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End With
         For Each DR In DS.Tables(0).Rows
-            If IsDBNull(DR("OrganizationName").ToString) = False Then
+            If IsDBNull(DR("OrganizationName")) = False Then
                 x = x + 1
                 Organization.Items.Add(DR("OrganizationName").ToString)
                 Organization.Items(x).Text = DR("OrganizationName").ToString
@@ -274,7 +274,7 @@ ErrorTrap:
             DS = .EAGet("Department", "DepartmentID, DepartmentName", SQLWhere, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End With
         For Each DR In DS.Tables(0).Rows
-            If IsDBNull(DR("DepartmentName").ToString) = False Then
+            If IsDBNull(DR("DepartmentName")) = False Then
                 x = x + 1
                 Department.Items.Add(DR("DepartmentName").ToString)
                 Department.Items(x).Text = DR("DepartmentName").ToString
