@@ -55,7 +55,7 @@ Partial Public Class Agents
         cn = CreateObject("BizClass.NET")
         dataset1 = cn.EAGet("Organization", "OrganizationID, OrganizationName", WhereClause, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each datarows In dataset1.Tables(0).Rows
-            If Not IsDBNull(datarows("OrganizationName").ToString()) Then
+            If Not IsDBNull(datarows("OrganizationName")) Then
                 ' i counts the items added after the blank entry, so Items.Item(i) is always the
                 ' item just added.
                 i = i + 1
@@ -77,7 +77,7 @@ Partial Public Class Agents
         ' unit and site, not by organization.
         dataset1 = cn.EAGet("Department", "DepartmentID, DepartmentName", WhereClause, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each datarows In dataset1.Tables(0).Rows
-            If Not IsDBNull(datarows("DepartmentName").ToString()) Then
+            If Not IsDBNull(datarows("DepartmentName")) Then
                 i = i + 1
                 Department.Items.Add(datarows("DepartmentName").ToString())
                 Department.Items.Item(i).Text = datarows("DepartmentName").ToString()
@@ -145,7 +145,7 @@ ErrorHandler:
         cn = CreateObject("BizClass.NET")
         dataset1 = cn.EAGet("Department", "DepartmentID, DepartmentName", WhereClause, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each datarows In dataset1.Tables(0).Rows
-            If Not IsDBNull(datarows("DepartmentName").ToString()) Then
+            If Not IsDBNull(datarows("DepartmentName")) Then
                 i = i + 1
                 Department.Items.Add(datarows("DepartmentName").ToString())
                 Department.Items.Item(i).Text = datarows("DepartmentName").ToString()
