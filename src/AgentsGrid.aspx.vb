@@ -13,8 +13,8 @@ Partial Public Class Agents
     Private Sub Search_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Search.Click
         Dim MyFilter As String
         ' Errors are trapped only when the session's Tracing value is the string "False".
-        ' Otherwise a runtime error is left untrapped. The handler label has no statements, so a
-        ' trapped error ends the sub with whatever session changes were already made.
+        ' Otherwise a runtime error is left untrapped. The handler shows the error text as a
+        ' message, and session changes already made are kept.
         If Session("Tracing") = "False" Then On Error GoTo MyErrorHandler
         ' A blank start date skips validation. An invalid one shows the message and exits before
         ' any filter is built, so the previous criteria, page index and highlighted agent stay in
@@ -468,8 +468,9 @@ Partial Public Class Agents
         ' This exit keeps a successful run from falling through into the error handler label.
         Exit Sub
 
-' Trapped errors land here and the sub ends with no message shown.
+' Trapped errors land here and the error text is shown as a message.
 MyErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Err.Description, """", """"""), vbCrLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
 
     End Sub
