@@ -68,8 +68,7 @@ Partial Class AlternateManagementConsole
                     If IsManagement() = True Then
                         Session.Add("IsAdmin", False)
                         Session.Add("ConsolePage", "AlternateManagementConsole.aspx")
-                    End If
-                    If Session("LoginType") = "Contact" Or Session("LoginType") = "LDAP-Contact" Then
+                    ElseIf Session("LoginType") = "Contact" Or Session("LoginType") = "LDAP-Contact" Then
                         Session.Add("ConsolePage", "ServiceRequestConsole.aspx")
                     Else
                         Session.Add("ConsolePage", "AgentConsole.aspx")
@@ -108,16 +107,16 @@ Partial Class AlternateManagementConsole
         ' make a message all move together with the following codes
         While Not Rst.EOF
             If Len(WhiteboardMessage) < 1 Then
-                WhiteboardMessage = Rst.Fields("Message").Value
+                WhiteboardMessage = Server.HtmlEncode(Convert.ToString(Rst.Fields("Message").Value))
             Else
-                WhiteboardMessage = WhiteboardMessage & "..............." & Rst.Fields("Message").Value
+                WhiteboardMessage = WhiteboardMessage & "..............." & Server.HtmlEncode(Convert.ToString(Rst.Fields("Message").Value))
             End If
             Rst.MoveNext()
         End While
         Rst.Close()
         DbC = Nothing
 
-        Message = "<html><MARQUEE onMouseover=""this.scrollAmount=0"" onMouseout=""this.scrollAmount=4"" style=""FONT-SIZE: 8pt; Z-INDEX: 165; TOP: 214px;  LEFT: 40px; WIDTH: 715px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px; scrollAmount=""1""; scrollDelay=""150"" direction=""left"" behavior=""scroll"" loop=""1"" height=""10""><b>" & WhiteboardMessage & "</b></MARQUEE></html>"
+        Message = "<html><MARQUEE onMouseover=""this.scrollAmount=0"" onMouseout=""this.scrollAmount=4"" style=""FONT-SIZE: 8pt; Z-INDEX: 165; TOP: 214px;  LEFT: 40px; WIDTH: 715px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px;"" scrollAmount=""1"" scrollDelay=""150"" direction=""left"" behavior=""scroll"" loop=""1"" height=""10""><b>" & WhiteboardMessage & "</b></MARQUEE></html>"
         Response.Write(Message)
 
         If Session("LoggedIn") Is Nothing Then
@@ -245,12 +244,13 @@ Partial Class AlternateManagementConsole
         Label1.Text = "Overview Of Group " & Session("AlternateManagementReportGroupID")
         Dim EAObj4 As Object
         EAObj4 = CreateObject("EasyAccess.biz")
-        Rst = EAObj4.EAGet("Incident", "IncidentID", "IncidentID > 0 And AssignedToGroup = '" & Replace(Session("AlternateManagementReportGroupID"), "'", "''") & "' And StartDate > '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " 00:00:01' and StartDate < '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " 23:59:59'", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim dtNow As Date = Now()
+        Rst = EAObj4.EAGet("Incident", "IncidentID", "IncidentID > 0 And AssignedToGroup = '" & Replace(Session("AlternateManagementReportGroupID"), "'", "''") & "' And StartDate > '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:01' and StartDate < '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 23:59:59'", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         TotalNewIncidents.Text = "Today's Total New Incidents for " & Session("AlternateManagementReportGroupID") & " : " & Rst.RecordCount
         Rst.Close()
         EAObj4 = Nothing
         EAObj4 = CreateObject("EasyAccess.biz")
-        Rst = EAObj4.EAGet("Incident", "IncidentID", "IncidentID > 0 And AssignedToGroup = '" & Replace(Session("AlternateManagementReportGroupID"), "'", "''") & "' And ResolutionDate > '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " 00:00:01' and ResolutionDate < '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " 23:59:59'", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Rst = EAObj4.EAGet("Incident", "IncidentID", "IncidentID > 0 And AssignedToGroup = '" & Replace(Session("AlternateManagementReportGroupID"), "'", "''") & "' And ResolutionDate > '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:01' and ResolutionDate < '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 23:59:59'", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         TotalClosedIncidents.Text = "Today's Total Closed Incidents by " & Session("AlternateManagementReportGroupID") & " : " & Rst.RecordCount
         Rst.Close()
         EAObj4 = Nothing
@@ -376,21 +376,27 @@ ErrHandler:
             If Rst.EOF Then
                 StillLoggedIn = False
             Else
-                If Rst.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(Rst.Fields("Status").Value) AndAlso Rst.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True
                 End If
             End If
+            Rst.Close()
+            EAObj = Nothing
             Exit Function
         End If
         Rst.MoveFirst()
         If IsDBNull(Rst.Fields("Status").Value) Then
             StillLoggedIn = False
+            Rst.Close()
+            EAObj = Nothing
             Exit Function
         End If
         If Rst.Fields("Status").Value = "Logged Out" Then
             StillLoggedIn = False
+            Rst.Close()
+            EAObj = Nothing
             Exit Function
         End If
         StillLoggedIn = True
@@ -623,7 +629,7 @@ ErrHandler: '   User pressed Cancel button
             ColTitle6 = "Status"
             ColTitle7 = "Assigned To"
             SortBy = "IncidentID Desc"
-            TestSQL = "IncidentID > 0 And Status <> 'Approved' And Status <> 'Resolved' And AssignedTo = '" & Replace(AssignedTo.SelectedItem.Text, "'", "''") & "'"
+            TestSQL = "IncidentID > 0 And Status <> 'Closed' And Status <> 'Resolved' And AssignedTo = '" & Replace(AssignedTo.SelectedItem.Text, "'", "''") & "'"
             DatagridIncidents = db.EAGet("Incident", QueryString, TestSQL, 9999, _
                                          SortBy)
             'datagrid1 specific
@@ -952,7 +958,8 @@ ErrHandler:
         Dim db 'As Object
 
         db = CreateObject("BizClass.NET")
-        SQL = "IncidentID > 0 And AssignedToGroup = '" & Replace(Session("AlternateManagementReportGroupID"), "'", "''") & "' and (Status <> 'Closed' and Status <> 'Resolved') and Not IncidentID in (Select IncidentID from Incidentworklog where WorklogDate > '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & "')"
+        Dim dtNow As Date = Now()
+        SQL = "IncidentID > 0 And AssignedToGroup = '" & Replace(Session("AlternateManagementReportGroupID"), "'", "''") & "' and (Status <> 'Closed' and Status <> 'Resolved') and Not IncidentID in (Select IncidentID from Incidentworklog where WorklogDate > '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & "')"
         DatagridIncidents = db.EAGet("Incident", "IncidentID, Priority, AssignedTo, FirstName + ' ' + LastName as ContactName", SQL, 99999, "IncidentID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Num_Found_datagrid3 = DatagridIncidents.Tables(0).Rows.Count
         Datagrid2.Columns.Clear()
