@@ -157,6 +157,9 @@ PageError:
 
 			rstResults.Close()
 			objBusinessUnit = Nothing
+		Else
+			Session.Remove("BusinessUnitSearchCriteria")
+			Session.Remove("RecordLockBusinessUnitID")
 		End If
 
 
@@ -236,6 +239,9 @@ PageError:
 
 			rstResults.Close()
 			objSite = Nothing
+		Else
+			Session.Remove("SiteSearchCriteria")
+			Session.Remove("RecordLockSiteID")
 		End If
 
 
