@@ -77,8 +77,11 @@ Partial Public Class Asset
         Session.Add("DepartmentInitialLoad", False)
         SaveDirtyData()
         Response.Redirect("Department.aspx")
+        Exit Sub
 
 GeneralError:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " "), "<", " ") & _
+            """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class
