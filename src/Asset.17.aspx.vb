@@ -35,6 +35,9 @@ Partial Public Class Asset
         Department.Items.Clear()
         Department.Items.Add(" ")
         Department.Items(0).Text = " "
+        If Not IsNothing(AssignedTo.SelectedItem) Then
+            strCurrent = AssignedTo.SelectedItem.Text
+        End If
         AssignedTo.Items.Clear()
         AssignedTo.Items.Add(" ")
         AssignedTo.Items(0).Text = " "
@@ -122,7 +125,7 @@ Partial Public Class Asset
             End If
             Do While Not oRst.EOF
                 If Not IsDBNull(oRst.Fields("ContactID").Value) Then
-                    If Not strContact = oRst.Fields("ContactID").Value Then
+                    If Not strContact = oRst.Fields("ContactID").Value AndAlso CType(oRst.Fields("ContactID").Value, String) <> strCurrent Then
                         AssignedTo.Items.Add(oRst.Fields("ContactID").Value)
                     End If
                     strContact = oRst.Fields("ContactID").Value
