@@ -79,7 +79,7 @@ Partial Public Class Asset
         If Not (IsNothing(Department.SelectedItem)) Then
 
             ' Remember existing selection if any
-            If (Not IsNothing(AssignedTo.SelectedItem.Text)) AndAlso (Trim(AssignedTo.SelectedItem.Text) <> "") Then
+            If (Not IsNothing(AssignedTo.SelectedItem)) AndAlso (Trim(AssignedTo.SelectedItem.Text) <> "") Then
                 ' The current assignee is kept so that rebuilding the list does not lose the
                 ' user's choice.
                 AssignedToSave = AssignedTo.SelectedItem.Text
@@ -89,7 +89,7 @@ Partial Public Class Asset
             ' Add back existing selection if any
             If Trim(AssignedToSave) <> "" Then
                 ' Added first so it becomes the selected entry after the clear. The query below
-                ' may add the same contact again further down.
+                ' skips this contact so it is not listed twice.
                 AssignedTo.Items.Add(AssignedToSave)
             End If
 
@@ -111,7 +111,7 @@ Partial Public Class Asset
                     ' Since some other column like locations or divisions produces duplicate rows in the recordset
                     ' to avoid the user assigning to multiple instances of the same person, suppress consecutive duplicates
 
-                    If LastContactID <> objAssignedTo.Fields("ContactID").Value Then
+                    If LastContactID <> objAssignedTo.Fields("ContactID").Value AndAlso CType(objAssignedTo.Fields("ContactID").Value, String) <> AssignedToSave Then
                         AssignedTo.Items.Add(objAssignedTo.Fields("ContactID").Value)
                     End If
 
