@@ -130,9 +130,9 @@ Partial Public Class Asset
                             End If
                             rs2.MoveNext()
                         Loop Until rs2.EOF = True
-                        rs2.Close()
-                        objSecurity = Nothing
                     End If
+                    rs2.Close()
+                    objSecurity = Nothing
                 End If
             End If
             ' Fully unattached sites are offered only when company and business unit are both
