@@ -279,21 +279,21 @@ NoErrorHandler:
             iCostType = 0
             oRemoteObject = CreateObject("EasyAccess.biz")
             rs = oRemoteObject.EAGet("CostCategorization", "Type", "Category = '" & Replace(passedChildText, "'", "''") & "'", 9999, "Type  Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+            CostType.Items.Clear()
+            CostType.Items.Add("")
             If Not rs.EOF Then
                 rs.MoveFirst()
                 While Not rs.EOF
                     If Not IsDBNull(rs.Fields("Type").Value) Then
-                        ' Types are appended to whatever CostType already holds, so selecting
-                        ' another category adds its types after the earlier ones.
+                        ' CostType is cleared above, so it holds only the types of the
+                        ' selected category.
                         CostType.Items.Add(New ListItem(rs.Fields("Type").Value, rs.Fields("Type").Value))
                         iCostType = iCostType + 1
                     End If
                     rs.MoveNext()
                 End While
             End If
-            ' This selects the first item in the list, which may be left from an earlier category.
-            ' If the list is empty, this raises an error, and the error handler ends the method
-            ' silently.
+            ' This selects the blank first entry, as the page load leaves the list.
             CostType.SelectedIndex = 0
             rs.Close()
             oRemoteObject = Nothing
