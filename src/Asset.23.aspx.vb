@@ -245,7 +245,8 @@ Partial Class AssetSchedule
 
             sNewText = ""
 
-            sNewText = CStr(DateAndTime.Year(Now)) & "-" & CStr(DateAndTime.Month(Now)) & "-" & CStr(DateAndTime.Day(Now)) & " " & CStr(DateAndTime.Hour(Now)) & ":" & CStr(DateAndTime.Minute(Now)) & ":" & CStr(DateAndTime.Second(Now))
+            Dim dtNow As Date = Now
+            sNewText = CStr(DateAndTime.Year(dtNow)) & "-" & CStr(DateAndTime.Month(dtNow)) & "-" & CStr(DateAndTime.Day(dtNow)) & " " & CStr(DateAndTime.Hour(dtNow)) & ":" & CStr(DateAndTime.Minute(dtNow)) & ":" & CStr(DateAndTime.Second(dtNow))
             sRecords(26) = "LastModifiedDate = '" & Trim(sNewText) & "'"
 
 
@@ -261,7 +262,7 @@ Partial Class AssetSchedule
                 End If
 
                 sNewText = ""
-                sNewText = CStr(DateAndTime.Year(Now)) & "-" & CStr(DateAndTime.Month(Now)) & "-" & CStr(DateAndTime.Day(Now)) & " " & CStr(DateAndTime.Hour(Now)) & ":" & CStr(DateAndTime.Minute(Now)) & ":" & CStr(DateAndTime.Second(Now))
+                sNewText = CStr(DateAndTime.Year(dtNow)) & "-" & CStr(DateAndTime.Month(dtNow)) & "-" & CStr(DateAndTime.Day(dtNow)) & " " & CStr(DateAndTime.Hour(dtNow)) & ":" & CStr(DateAndTime.Minute(dtNow)) & ":" & CStr(DateAndTime.Second(dtNow))
                 sRecords(30) = "CreateDate = '" & Trim(sNewText) & "'"
 
 
@@ -309,7 +310,10 @@ Partial Class AssetSchedule
 
         End If
 
+        Exit Sub
+
 CatchException:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Err.Description, """", """"""), vbCrLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
