@@ -208,6 +208,7 @@ Partial Public Class Asset
             vNewValues(20) = "Ownership = ''"
         End If
         Dim sNewValue As String
+        Dim dNow As Date = Now()
         If (Not Trim(ReceivedDate.Text).Length = 0) And IsDate(ReceivedDate.Text) Then
             sNewValue = Year(CDate(ReceivedDate.Text)) & "-" & Month(CDate(ReceivedDate.Text)) & "-" & Day(CDate(ReceivedDate.Text)) & " " & Hour(CDate(ReceivedDate.Text)) & ":" & Minute(CDate(ReceivedDate.Text)) & ":" & Second(CDate(ReceivedDate.Text))
             vNewValues(21) = "ReceivedDate = '" & Trim(sNewValue) & "'"
@@ -265,7 +266,7 @@ Partial Public Class Asset
         If DBID.Text = "" Then
             If (Not Trim(Now()).Length = 0) And IsDate(Now()) Then
                 sNewValue = ""
-                sNewValue = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+                sNewValue = Year(dNow) & "-" & Month(dNow) & "-" & Day(dNow) & " " & Hour(dNow) & ":" & Minute(dNow) & ":" & Second(dNow)
                 vNewValues(31) = "CreateDate = '" & Trim(sNewValue) & "'"
             Else
                 vNewValues(31) = "CreateDate = NULL"
@@ -273,7 +274,7 @@ Partial Public Class Asset
         End If
         If (Not Trim(Now()).Length = 0) And IsDate(Now()) Then
             sNewValue = ""
-            sNewValue = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+            sNewValue = Year(dNow) & "-" & Month(dNow) & "-" & Day(dNow) & " " & Hour(dNow) & ":" & Minute(dNow) & ":" & Second(dNow)
             vNewValues(32) = "LastModifiedDate = '" & Trim(sNewValue) & "'"
         Else
             vNewValues(32) = "LastModifiedDate = NULL"
@@ -395,6 +396,7 @@ Partial Public Class Asset
         Response.Redirect("Asset.aspx")
         Exit Sub
 ErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session.Item("MsgBoxTitle") & """</script>"
         Exit Sub
     End Sub
 End Class
