@@ -131,7 +131,7 @@ Partial Public Class Asset
             ' Single quotes in LoginID are doubled so the ID stays inside its SQL string literal.
             ' Only categories for the Asset module, with no company or a company group the user
             ' belongs to, are returned.
-            c = ea.EAGet("Categorizations", "Product", "(EAModule = 'Asset' or EAModule is Null or EAModule = '') and (Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            c = ea.EAGet("Categorizations", "Product", "(EAModule = 'Asset' or EAModule is Null or EAModule = '') and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Dim tempRS As Recordset
             tempRS = c
 
@@ -149,6 +149,7 @@ Partial Public Class Asset
         End If
 
         Dim CompanyListItem As ListItem
+        Company.Items.Clear()
         CompanyListItem = New ListItem("", "")
         Company.Items.Add(CompanyListItem)
 
@@ -156,8 +157,8 @@ Partial Public Class Asset
         bb = CreateObject("EasyAccess.biz")
 
         Dim bc As Object
-        ' Company is not cleared first, so each call appends another blank entry and another copy
-        ' of the companies.
+        ' Company is cleared first, so each call leaves one blank entry and one copy of the
+        ' companies.
         bc = bb.EAget("Company", "CompanyID, CompanyName", "1=1", 99999, "CompanyName", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Dim bRS As Recordset
         bRS = bc
