@@ -130,10 +130,8 @@ Partial Public Class AssetAssociations
         ' Applied after the list is rebuilt, or the rebuild would discard it.
         If Not IsNothing(Session("AssetPreSavedCriteria")) Then
             If PreSavedCriteria.Items.Count > 0 Then
-                ' The blank first entry is selected and relabelled with the stored name; its value
-                ' stays blank.
-                PreSavedCriteria.SelectedIndex = 0
-                PreSavedCriteria.SelectedItem.Text = Session("AssetPreSavedCriteria")
+                ' The entry whose text matches the stored name is selected, keeping its ID as value.
+                PreSavedCriteria.SelectedIndex = PreSavedCriteria.Items.IndexOf(PreSavedCriteria.Items.FindByText(Session("AssetPreSavedCriteria")))
             End If
         End If
 
