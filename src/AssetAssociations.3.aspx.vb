@@ -143,7 +143,7 @@ Partial Public Class AssetAssociations
                     If Not IsDBNull(MyRecordset.Fields("Status").Value) Then Status.SelectedIndex = Status.Items.IndexOf(Status.Items.FindByText(MyRecordset.Fields("Status").Value))
 
                 Else
-                    If Not IsDBNull(MyRecordset.Fields("AssociatedEAModuleID").Value) Then AssociatedID.Text = MyRecordset.Fields("AssociatedEAModuleID").Value
+                    If Not IsDBNull(MyRecordset.Fields("EAModuleID").Value) Then AssociatedID.Text = MyRecordset.Fields("EAModuleID").Value
                     If Not IsDBNull(MyRecordset.Fields("AssociatedEAModule").Value) Then AssociatedEAModule.SelectedIndex = AssociatedEAModule.Items.IndexOf(AssociatedEAModule.Items.FindByText(MyRecordset.Fields("AssociatedEAModule").Value))
                     If Not IsDBNull(MyRecordset.Fields("SecondaryDescription").Value) Then AssociatedDescription.Text = MyRecordset.Fields("SecondaryDescription").Value
 
