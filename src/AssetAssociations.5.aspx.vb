@@ -576,6 +576,11 @@ Partial Public Class AssetAssociations
             bndColumn4.DataField = "C4"
             Datagrid2.Columns.Add(bndColumn4)
 
+            'When flipping back and forth between tabs, verify that the same page of the datagrid is redisplayed...
+            If Not IsNothing(Session("AssetAssociationsDatagrid2PageIndex")) Then
+                Datagrid2.CurrentPageIndex = Session("AssetAssociationsDatagrid2PageIndex")
+            End If
+
             'Populate the datagrid
             Datagrid2.DataSource = dtsGrid.Tables(0)
             Datagrid2.DataBind()
@@ -593,7 +598,7 @@ Partial Public Class AssetAssociations
                     NumFoundLabel2.ForeColor = Color.White
                 End If
             Else
-                PageLabel2.Text = Application.Item(Session("Language") & " Viewing Page") & " " & DataGrid1.CurrentPageIndex + 1 & " " & Application.Item(Session("Language") & " Of") & " " & DataGrid1.PageCount
+                PageLabel2.Text = Application.Item(Session("Language") & " Viewing Page") & " " & Datagrid2.CurrentPageIndex + 1 & " " & Application.Item(Session("Language") & " Of") & " " & Datagrid2.PageCount
                 PageLabel2.Visible = True
                 PageLabel2.ForeColor = Color.White
                 Datagrid2.Visible = True
@@ -611,11 +616,6 @@ Partial Public Class AssetAssociations
             oObject = Nothing
         End If
 
-        'When flipping back and forth between tabs, verify that the same page of the datagrid is redisplayed...
-        If Not IsNothing(Session("AssetAssociationsDatagrid2PageIndex")) Then
-            Datagrid2.CurrentPageIndex = Session("AssetAssociationsDatagrid2PageIndex")
-        End If
-
         If Not IsNothing(Session("AssetHighlightedModuleAssociationID")) Then
 
             Datagrid2.SelectedIndex = Session("AssetHighlightedModuleAssociationID")
@@ -628,6 +628,7 @@ Partial Public Class AssetAssociations
         Exit Sub
 
 ErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
