@@ -63,13 +63,14 @@ Partial Public Class AssetAssociations
             Clause(1) = "SecondaryAssociationType = ''"
         End If
 
-        CreateDate = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+        Dim dtNow As Date = Now()
+        CreateDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
         Clause(2) = "EAModuleID = " & Session("RecordLockAssetID")
         Clause(3) = "EAModule = 'Asset'"
-        Clause(4) = "SecondaryDescription = '" & Left(Replace(AssociatedDescription.Text, "'", "''"), 50) & "'"
+        Clause(4) = "SecondaryDescription = '" & Replace(Left(AssociatedDescription.Text, 50), "'", "''") & "'"
         Clause(5) = "AssociatedEAModuleID = " & EAModuleID.Text
         Clause(6) = "AssociatedEAModule = '" & Replace(AssociatedEAModule.SelectedItem.Text, "'", "''") & "'"
-        Clause(7) = "PrimaryDescription = '" & Left(Replace(PrimaryDescription.Text, "'", "''"), 50) & "'"
+        Clause(7) = "PrimaryDescription = '" & Replace(Left(PrimaryDescription.Text, 50), "'", "''") & "'"
         Clause(8) = "Status = '" & Replace(Status.SelectedItem.Text, "'", "''") & "'"
         Clause(9) = "Description = '" & Replace(Description.Text, "'", "''") & "'"
 
@@ -102,7 +103,7 @@ Partial Public Class AssetAssociations
             'This is a brand new insert
             Clause(10) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
             CreateDate = ""
-            CreateDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+            CreateDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             Clause(11) = "CreateDate = '" & Trim(CreateDate) & "'"
             EASaveBiz = CreateObject("EasyAccess.biz")
             nextID = EASaveBiz.EASave("Association", "AssociationID", Clause, Session("LoginType"), Session("LoginID"), Session.SessionID)
