@@ -68,7 +68,7 @@ PROC_EXIT:
         Session.Remove("AssetHighlightedModuleAssociationID")
         Session.Remove("AssetAssociationSearchCriteria")
         Session.Remove("AssetAssociationsPageIndex")
-        Session.Remove("IncidentAssociationOrder")
+        Session.Remove("AssetAssociationOrder")
         AssociationDBID.Text = ""
         DeleteAssociation.Text = Application.Item(Session("Language") & " Delete Association")
         DeleteAssociation.Enabled = True
