@@ -107,8 +107,8 @@ Partial Public Class AssetAssociations
 
         DeletePreSavedCriteria.Enabled = True
         DeletePreSavedCriteria.Text = Application(Session("Language") & " Delete Criteria")
-        Yes.Enabled = False
-        No.Enabled = False
+        DeleteCriteriaYes.Enabled = False
+        DeleteCriteriaNo.Enabled = False
 
 RDData_Exit:
         Exit Sub
@@ -163,7 +163,7 @@ RDData_Exit:
 
         objComp = CreateObject("EasyAccess.biz", "")
         OK = objComp.EADelete("SearchCriteria", _
-                              "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "' And Criteria = '" & Trim(Replace(PreSavedCriteria.SelectedItem.Text, "'", "''")) & "'", _
+                              "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "' And CriteriaID = " & criteriaid & " And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Trim(Replace(PreSavedCriteria.SelectedItem.Text, "'", "''")) & "'", _
                              Session("LoginType"), _
                              Session("LoginID"), _
                              Session.SessionID _
@@ -191,6 +191,11 @@ RDData_Exit:
         End While
         rs.Close()
         objComp2 = Nothing
+
+        DeletePreSavedCriteria.Enabled = True
+        DeletePreSavedCriteria.Text = Application(Session("Language") & " Delete Criteria")
+        DeleteCriteriaYes.Enabled = False
+        DeleteCriteriaNo.Enabled = False
 
 
 RDData_Exit:
