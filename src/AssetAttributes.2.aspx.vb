@@ -15,7 +15,7 @@ Partial Class AssetAttributes
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         If Session("Tracing") = "False" Then
             ' Errors jump to HandleExceptions only when tracing is off. With tracing on they
-            ' propagate, and with it off any failure silently skips the rest of the load.
+            ' propagate, and with it off any failure skips the rest of the load and shows its message.
             On Error GoTo HandleExceptions
         End If
 
@@ -123,12 +123,12 @@ Partial Class AssetAttributes
                 If Not IsDBNull(RS.Fields("Submitter").Value) Then
                     Submitter.Text = RS.Fields("Submitter").Value
                 End If
-                RS.Close()
-                BizEasyAccess = Nothing
                 ' The button caption comes from application text keyed by language, for example
                 ' "English Modify".
                 SaveAttribute.Text = Application.Item(Session("Language") & " Modify")
             End If
+            RS.Close()
+            BizEasyAccess = Nothing
         End If
 
 
@@ -291,8 +291,11 @@ Partial Class AssetAttributes
             BizClass6 = Nothing
         End If
 
-' Both a handled error and normal completion end here with nothing further done.
+        Exit Sub
+
+' A handled error ends here and its description is shown on the page.
 HandleExceptions:
+        ErrorMessage.Text = Err.Description
 
     End Sub
 
