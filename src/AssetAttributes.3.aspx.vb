@@ -189,6 +189,8 @@ ErrorHandler:
             RS = ObjectBiz.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & LoginID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If RS.EOF = True Then
                 StillLoggedIn = False
+            ElseIf IsDBNull(RS.Fields("Status").Value) Then
+                StillLoggedIn = False
             ElseIf RS.Fields("Status").Value = "Logged Out" Then
                 StillLoggedIn = False
             Else
