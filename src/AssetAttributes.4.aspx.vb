@@ -61,13 +61,14 @@ Partial Public Class AssetAttributes
             DBID.Text = ""
             AttributeValue.Text = ""
             Attribute.Text = ""
-            SaveAttribute.Text = Application.Item(Session("Language") & " Modify")
+            SaveAttribute.Text = Application.Item(Session("Language") & " Save")
             ValuesList.Items.Clear()
             ' Clear_Info writes Items(0) of this list, so it must keep at least one entry.
             ValuesList.Items.Add("")
         End If
 
 ErrorHandler:
+        If Not rst Is Nothing AndAlso rst.State <> ADODB.ObjectStateEnum.adStateClosed Then rst.Close()
     End Sub
 
     Private Sub ValuesList_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ValuesList.SelectedIndexChanged
@@ -228,8 +229,8 @@ ErrorHandler:
 
 
         ' The 20 here and in the count below must match the grid's page size. With fewer rows than
-        ' one page, a stored page index could point past the last page, so it is reset.
-        If intCount < 20 Then
+        ' one page, or when a stored page index points past the last page, it is reset.
+        If intCount < 20 Or DataGrid1.CurrentPageIndex * 20 >= intCount Then
             DataGrid1.CurrentPageIndex = 0
         End If
         DataGrid1.DataSource = dsLocal.Tables(0)
