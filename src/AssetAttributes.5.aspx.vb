@@ -54,6 +54,8 @@ Partial Class AssetAttributes
 
             If varCount > 0 Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " This Attribute already exists.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+                rstParameterCheck.Close()
+                Instance = Nothing
                 Exit Sub
             Else
                 rstParameterCheck.Close()
@@ -63,7 +65,8 @@ Partial Class AssetAttributes
             If DBID.Text = "" Then
                 If Trim(CStr(Date.Now)).Length <> 0 And IsDate(Date.Now) Then
                     Dim SQLStatementDate As String = ""
-                    SQLStatementDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+                    Dim dtNow As Date = Date.Now
+                    SQLStatementDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                     Fields(5) = "CreateDate = '" & Trim(CStr(SQLStatementDate)) & "'"
                 Else
                     Fields(5) = "CreateDate = NULL"
@@ -72,7 +75,8 @@ Partial Class AssetAttributes
 
             If Trim(CStr(Date.Now)).Length <> 0 And IsDate(Date.Now) Then
                 Dim SQLStatementDate As String = ""
-                SQLStatementDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+                Dim dtNow As Date = Date.Now
+                SQLStatementDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 Fields(6) = "LastModifiedDate = '" & Trim(CStr(SQLStatementDate)) & "'"
             Else
                 Fields(6) = "LastModifiedDate = NULL"
@@ -120,8 +124,10 @@ Partial Class AssetAttributes
         Session.Add("RecordLockAssetAttributeIDTryAndGetLock", DBID.Text)
 
         Response.Redirect("assetattributes.aspx")
+        Exit Sub
 
 SaveAttribute_Click_Error:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 
