@@ -42,7 +42,8 @@ Partial Public Class AssetAttributes
 
         If Trim(Date.Now).Length <> 0 And IsDate(Date.Now) Then  'If the content of string expression is recognized as a date, this function returns True; otherwise, it returns False. If the expression refers to a variable, the variable is recognized as a date only if it has been previously defined as a date.
             tempDate = ""
-            tempDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+            Dim dtNow As Date = Date.Now
+            tempDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             Criteria(4) = "LastModifiedDate = '" & Trim(tempDate) & "'"
         Else
             Criteria(4) = "LastModifiedDate = NULL"
@@ -228,8 +229,8 @@ ErrorHandler: Exit Sub
         AttributeOBJ.Close()
 
         EasyAccess = Nothing
-        Clear_Info()
         ClearDirtyData()
+        Clear_Info()
 
         BindData()
         SaveAttribute.Text = Application(Session("Language") & " Save") 'NOTRANS
@@ -264,6 +265,8 @@ ErrorHandler: Exit Sub
         End If
         If Criteria = "" Then
             Criteria = "EAModule = 'Asset' AND EAModuleID = " & Session("RecordlockAssetID")
+        Else
+            Criteria = "EAModule = 'Asset' AND EAModuleID = " & Session("RecordlockAssetID") & CriteriaJoin & Criteria
         End If
 
         Session.Remove("AttributeSearchCriteria")
