@@ -362,6 +362,7 @@ ErrorHandler:
             ' BindData can run twice in one request, once from Page_Load and again from a paging
             ' or view-switch handler. Clearing first keeps the added columns from doubling up.
             DataGrid1.Columns.Clear()
+            DataGrid1.DataKeyField = "AuditID"
             Dim AuditField As New System.Web.UI.WebControls.ButtonColumn
             AuditField.HeaderText = Application("Item")(Session("Language") & " Field")
             AuditField.DataTextField = "AuditField"
@@ -471,9 +472,9 @@ ErrorHandler:
             Summary.DataField = "C5"
             DataGrid1.Columns.Add(Summary)
             ' The grid throws if CurrentPageIndex is at or past PageCount. A page index left over
-            ' from a longer audit list would break a short incident list, so twenty rows or fewer
-            ' (a single page) always start at page 0.
-            If RowCount <= 20 Then
+            ' from a longer audit list would break a shorter incident list, so twenty rows or fewer
+            ' (a single page), or a page index past the last page, start at page 0.
+            If RowCount <= 20 OrElse DataGrid1.CurrentPageIndex * 20 >= RowCount Then
                 DataGrid1.CurrentPageIndex = 0
             End If
             HtmlEncodeTextColumns(dsData.Tables(0))
