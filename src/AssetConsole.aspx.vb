@@ -169,6 +169,12 @@ Public Class AssetConsole
         RS2 = New ADODB.Recordset
         Exit Sub
 ErrorHandler:
+        If Session("LoggedIn") Is Nothing Then
+            Response.Redirect("Login.aspx?SessionTimeout=True")
+        End If
+        If StillLoggedIn() = False Then
+            Response.Redirect("Login.aspx")
+        End If
 
     End Sub
 
