@@ -29,10 +29,11 @@ Partial Public Class AssetFinance
             Session.Add("AssetID", Session("RecordLockAssetID"))
         End If
 
-        ' Trim(...).Length is used as a condition, so any nonzero length counts as True. A field
-        ' that is empty or holds only spaces is skipped, and whatever value the session already
-        ' had for it stays in place.
-        If Trim(PONumber.Text).Length Then
+        ' The PO number is always saved, so emptying the field replaces the earlier value. For the
+        ' other fields Trim(...).Length is used as a condition, so any nonzero length counts as True.
+        ' A field that is empty or holds only spaces is skipped, and whatever value the session
+        ' already had for it stays in place.
+        If Not IsNothing(PONumber.Text) Then
             Session.Remove("AssetFinance_PONumber")
             ' Removing before adding leaves exactly one value under the key, the text as typed and
             ' untrimmed.
@@ -191,7 +192,8 @@ Partial Public Class AssetFinance
         Session.Remove("AssetFinance_CostDate")
         Session.Remove("AssetFinance_CostCenterName_Text")
         Session.Remove("AssetFinance_CostCenterName_Value")
-        Session.Remove("AssetFinance_CostTerm")
+        Session.Remove("AssetFinance_CostTerm_Text")
+        Session.Remove("AssetFinance_CostTerm_Value")
         Session.Remove("AssetFinance_LastModifiedDate")
         Session.Remove("AssetFinance_LastModifiedBy")
         Session.Remove("AssetFinance_Submitter")
@@ -279,7 +281,7 @@ Partial Public Class AssetFinance
         End If
 
         If Not IsNothing(Session("AssetFinance_CostTerm_Value")) Then
-            CostTerm.SelectedItem.Text = Session("AssetFinance_CostTerm")
+            CostTerm.SelectedIndex = CostTerm.Items.IndexOf(CostTerm.Items.FindByValue(Session("AssetFinance_CostTerm_Value")))
         End If
 
         If Not IsNothing(Session("AssetFinance_CostAmount")) Then
