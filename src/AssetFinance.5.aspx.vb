@@ -162,8 +162,10 @@ Partial Class AssetFinance
         Session.Add("AssetFinanceSearchCriteria", strCriteria)
 
         BindData()
+        Exit Sub
 
 ErrorOccured:
+        ClientScript.RegisterStartupScript(Me.GetType(), "AssetFinanceSearchError", "alert('The search could not be completed.');", True)
     End Sub
 
 End Class
