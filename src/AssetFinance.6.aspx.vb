@@ -24,7 +24,7 @@ Partial Public Class AssetFinance
         Dim sMessagePassed As String
 
         ' Errors jump to ExpectedError only when tracing is off. Then any failure ends the handler
-        ' silently, skipping the later steps. With tracing on, errors surface normally.
+        ' with a message box, skipping the later steps. With tracing on, errors surface normally.
         If Session("Tracing") = "False" Then On Error GoTo ExpectedError
 
         ' *** Are you logged in ***
@@ -168,7 +168,7 @@ Partial Public Class AssetFinance
             ' The value goes into the SQL unquoted. A decimal comma is turned into a point, so
             ' "12,50" is stored as 12.50. Text that IsNumeric rejects is stored as NULL rather
             ' than reported.
-            objData(10) = "UnitPrice = " & Replace(Trim(UnitPrice.Text), ",", ".")
+            objData(10) = "UnitPrice = " & CDec(Trim(UnitPrice.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             ' *** Unit Price Field Empty ***
             objData(10) = "UnitPrice = NULL"
@@ -176,7 +176,7 @@ Partial Public Class AssetFinance
 
         ' *** Sales Tax Field ***
         If Not Trim(SalesTax.Text).Length = 0 And IsNumeric(Trim(SalesTax.Text)) Then
-            objData(11) = "SalesTax = " & Replace(Trim(SalesTax.Text), ",", ".")
+            objData(11) = "SalesTax = " & CDec(Trim(SalesTax.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             ' *** Sales Tax Field Empty ***
             objData(11) = "SalesTax = NULL"
@@ -185,7 +185,7 @@ Partial Public Class AssetFinance
 
         ' *** CostAmount Field ***
         If Not Trim(CostAmount.Text).Length = 0 And IsNumeric(Trim(CostAmount.Text)) Then
-            objData(12) = "CostAmount = " & Replace(Trim(CostAmount.Text), ",", ".")
+            objData(12) = "CostAmount = " & CDec(Trim(CostAmount.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             ' *** CostAmount Field Empty ***
             objData(12) = "CostAmount = NULL"
@@ -242,7 +242,8 @@ Partial Public Class AssetFinance
         ' *** Format Last Modified Date ***
         strDate1 = ""
         ' Same unpadded layout as the other dates, taken from the server clock.
-        strDate1 = Year(Date.Now()) & "-" & Month(Date.Now()) & "-" & Day(Date.Now()) & " " & Hour(Date.Now()) & ":" & Minute(Date.Now()) & ":" & Second(Date.Now())
+        Dim dtNow As Date = Date.Now()
+        strDate1 = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
         objData(19) = "LastModifiedDate = '" & Trim(strDate1) & "'"
 
@@ -263,7 +264,7 @@ Partial Public Class AssetFinance
 
                 ' *** Format Create Date ***
                 strDate = ""
-                strDate = Year(Date.Now()) & "-" & Month(Date.Now()) & "-" & Day(Date.Now()) & " " & Hour(Date.Now()) & ":" & Minute(Date.Now()) & ":" & Second(Date.Now())
+                strDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
                 objData(21) = "CreateDate = '" & Trim(strDate) & "'"
             Else
@@ -338,8 +339,9 @@ Partial Public Class AssetFinance
         ' the save again.
         Response.Redirect("AssetFinance.aspx")
 
-' Target of On Error when tracing is off. Nothing runs after it.
+' Target of On Error when tracing is off. It shows the error text and ends the handler.
 ExpectedError:
+        If Err.Number <> 0 Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
 
     End Sub
 
