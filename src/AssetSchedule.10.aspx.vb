@@ -23,7 +23,7 @@ Partial Public Class AssetSchedule
 
     End Sub
     Private Sub Tier1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Tier1.SelectedIndexChanged
-        ' Errors jump to the empty Err_Handler only when tracing is off. The handler then just
+        ' Errors jump to Err_Handler only when tracing is off. The handler closes the recordset,
         ' returns and leaves the lists as they are. With tracing on, errors are raised as usual.
         If Session("Tracing") = "False" Then On Error GoTo Err_Handler
         'Redirect if session has timed out
@@ -81,6 +81,8 @@ Partial Public Class AssetSchedule
 Err_Handler_Exit:
         Exit Sub
 Err_Handler:
+        If Not objList Is Nothing AndAlso objList.State <> 0 Then objList.Close()
+        objDBCall = Nothing
     End Sub
 
     Private Sub Tier2_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Tier2.SelectedIndexChanged
@@ -138,7 +140,7 @@ Err_Handler:
             ' This branch keeps the company and group filter, unlike the query used when a version
             ' is chosen.
             If Not IsNothing(Company.SelectedItem) Then
-                objList = objDBCall.EAGet("Categorizations", "Platform", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) and Product = '" & Replace(Tier1.SelectedItem.Text, "'", "''") & "' And (Company = '" & Trim(Replace(Company.SelectedItem.Text, "'", "''")) & "' or Company is NULL or Company = '') or (Product = '" & Replace(Tier1.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Tier2.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(CType(Session("LoginID"), String), "'", "''") & "')))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                objList = objDBCall.EAGet("Categorizations", "Platform", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) and Product = '" & Replace(Tier1.SelectedItem.Text, "'", "''") & "' And (Company = '" & Trim(Replace(Company.SelectedItem.Text, "'", "''")) & "' or Company is NULL or Company = '') or (Product = '" & Replace(Tier1.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(CType(Session("LoginID"), String), "'", "''") & "')))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
                 objList = objDBCall.EAGet("Categorizations", "Platform", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) and Product = '" & Replace(Tier1.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Tier1.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(CType(Session("LoginID"), String), "'", "''") & "')))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
