@@ -156,6 +156,8 @@ Partial Public Class AssetSchedule
                                     Rs.MoveNext()
                                 Loop
                             End If
+                            Rs.Close()
+                            objScreen = Nothing
                         End If
                     End If
                     Organization.Items.Clear()
