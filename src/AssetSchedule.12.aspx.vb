@@ -7,7 +7,7 @@ Partial Public Class AssetSchedule
 
 
     Private Sub BusinessUnit_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles BusinessUnit.SelectedIndexChanged
-        ' The empty ErrorHandler is used only when Session("Tracing") is "False". A failure
+        ' The ErrorHandler is used only when Session("Tracing") is "False". A failure
         ' there ends the handler quietly, with the lists left as far as they were filled. Any
         ' other Tracing value lets the error surface.
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
@@ -83,7 +83,8 @@ Partial Public Class AssetSchedule
 
 
 ErrorHandler:
-
+        If Not rst Is Nothing AndAlso rst.State <> 0 Then rst.Close()
+        rstCount = Nothing
     End Sub
 
     Private Sub ScheduleSite_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ScheduleSite.SelectedIndexChanged
@@ -133,7 +134,8 @@ ErrorHandler:
 
 
 ErrorHandler:
-
+        If Not rst Is Nothing AndAlso rst.State <> 0 Then rst.Close()
+        rstCount = Nothing
     End Sub
 
     Private Sub Organization_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Organization.SelectedIndexChanged
@@ -181,7 +183,8 @@ ErrorHandler:
 
 
 ErrorHandler:
-
+        If Not rst Is Nothing AndAlso rst.State <> 0 Then rst.Close()
+        rstCount = Nothing
     End Sub
 
     Private Sub Department_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Department.SelectedIndexChanged
@@ -242,7 +245,8 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-
+        If Not rst Is Nothing AndAlso rst.State <> 0 Then rst.Close()
+        rstCount = Nothing
     End Sub
 
 End Class
