@@ -186,6 +186,8 @@ Partial Public Class AssetSchedule
         End If
         If strSearchCriteria = "" Then
             strSearchCriteria = "EAModule = 'Asset' and EAModuleID = " & Session.Item("RecordLockAssetID")
+        Else
+            strSearchCriteria = "EAModule = 'Asset' and EAModuleID = " & Session.Item("RecordLockAssetID") & strPrefix & "(" & strSearchCriteria & ")"
         End If
         Session.Remove("AssetScheduleSearchCriteria")
         Session.Add("AssetScheduleSearchCriteria", strSearchCriteria)
@@ -195,6 +197,8 @@ Partial Public Class AssetSchedule
         Exit Sub
 
         Err_Renamed:
+        Response.Write("The search could not be completed.")
+        Resume Exit_Renamed
 
     End Sub
 
