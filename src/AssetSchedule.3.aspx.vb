@@ -162,7 +162,7 @@ Partial Public Class AssetSchedule
             ' Group by clause, so each product is listed once.
             objBiz = CreateObject("BeldaLia.biz")
             'Determine Category dropdown list items taken from categorizations where equal to the current company
-            objBizRecordset = objBiz.EAGet("Categorizations", "Product", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) and (Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            objBizRecordset = objBiz.EAGet("Categorizations", "Product", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If objBizRecordset.EOF = False Then
                 objBizRecordset.MoveFirst()
                 Do While objBizRecordset.EOF = False
@@ -174,12 +174,12 @@ Partial Public Class AssetSchedule
             objBiz = Nothing
         End If
 
-        ' These blank entries are added on every request, before the schedule load below. They
+        ' These blank entries are added whenever a list is empty, before the schedule load below. They
         ' give Tier2 to Tier4 an index 0, so SelectedItem is not Nothing when its text is
         ' overwritten with the stored tier.
-        Tier2.Items.Add("")
-        Tier3.Items.Add("")
-        Tier4.Items.Add("")
+        If Tier2.Items.Count < 1 Then Tier2.Items.Add("")
+        If Tier3.Items.Count < 1 Then Tier3.Items.Add("")
+        If Tier4.Items.Count < 1 Then Tier4.Items.Add("")
 
         If Company.Items.Count < 1 Then
             Company.Items.Add(New ListItem("", ""))
@@ -433,13 +433,13 @@ Partial Public Class AssetSchedule
                     Me.ScheduleClass.SelectedIndex = 0
                     Me.ScheduleClass.SelectedItem.Text = objBizRecordset.Fields("Class").Value
                 End If
-                If Not IsDBNull(objBizRecordset.Fields("Type").Value) Then
+                If Not IsDBNull(objBizRecordset.Fields("ScheduleType").Value) Then
                     If Me.ScheduleType.Items.Count = 0 Then
                         Me.ScheduleType.Items.Add("")
                         Me.ScheduleType.Items.Add("")
                     End If
                     Me.ScheduleType.SelectedIndex = 0
-                    Me.ScheduleType.SelectedItem.Text = objBizRecordset.Fields("Type").Value
+                    Me.ScheduleType.SelectedItem.Text = objBizRecordset.Fields("ScheduleType").Value
                 End If
                 If Not IsDBNull(objBizRecordset.Fields("Frequency").Value) Then
                     If Me.Frequency.Items.Count = 0 Then
@@ -488,7 +488,7 @@ Partial Public Class AssetSchedule
 
                 SM = CreateObject("BeldaLia.biz")
                 RS2 = SM.EASelect("Select DISTINCT Platform FROM Categorizations " & _
-                "WHERE (EAModule = 'Schedule' or " & _
+                "WHERE (EAModule = 'Asset' or " & _
                 "EAModule = '' or " & _
                 "EAModule is Null) AND Version = '" & Replace(Trim(Tier2.SelectedItem.Text), "'", "''") & "' " & _
                 "ORDER BY Platform", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -506,7 +506,7 @@ Partial Public Class AssetSchedule
 
                 SM = CreateObject("BeldaLia.biz")
                 RS2 = SM.EASelect("Select DISTINCT DB FROM Categorizations " & _
-                "WHERE (EAModule = 'Schedule' or " & _
+                "WHERE (EAModule = 'Asset' or " & _
                 "EAModule = '' or " & _
                 "EAModule is Null) AND Platform = '" & Replace(Trim(Tier3.SelectedItem.Text), "'", "''") & "' " & _
                 "ORDER BY DB", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -705,6 +705,9 @@ Partial Public Class AssetSchedule
                     BizObject = Nothing
                 End If
 
+                objBizRecordset.Close()
+                objBiz = Nothing
+            Else
                 objBizRecordset.Close()
                 objBiz = Nothing
             End If
