@@ -50,7 +50,7 @@ Partial Class AssetSchedule
             Frequency.SelectedIndex = Frequency.Items.IndexOf(Frequency.Items.FindByValue(Session("AssetSchedule_ScheduleFrequency_Value")))
         End If
 
-        If IsNothing(Session("AssetSchedulePeriod")) = False Then
+        If IsNothing(Session("AssetSchedule_Period")) = False Then
             Period.Text = Session("AssetSchedule_Period")
         End If
 
@@ -82,8 +82,8 @@ Partial Class AssetSchedule
             ScheduledEndDate.Text = Session("AssetSchedule_ScheduleEndDate")
         End If
 
-        If IsNothing(Session("AssetSchedule_ScheduleDuration")) = False Then
-            ScheduledDuration.Text = Session("AssetSchedule_Duration")
+        If IsNothing(Session("AssetSchedule_ScheduledDuration")) = False Then
+            ScheduledDuration.Text = Session("AssetSchedule_ScheduledDuration")
         End If
 
         If IsNothing(Session("AssetSchedule_ActualStartDate")) = False Then
@@ -95,7 +95,7 @@ Partial Class AssetSchedule
         End If
 
         If IsNothing(Session("AssetSchedule_ActualDuration")) = False Then
-            ActualDuration.Text = Session("AssetSchedule_Duration")
+            ActualDuration.Text = Session("AssetSchedule_ActualDuration")
         End If
 
         If IsNothing(Session("AssetSchedule_DBID")) = False Then
