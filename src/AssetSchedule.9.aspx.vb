@@ -181,10 +181,10 @@ L0:
         If Session("Tracing") = "False" Then
             On Error GoTo L0
         End If
-        Clear_Info()
         ' Nothing is saved here. Pending form data is discarded, and the button reverts from any
         ' update caption to Save.
         ClearDirtyData()
+        Clear_Info()
         SaveSchedule.Text = Application(Session("Language") & " Save")
 L0:
     End Sub
