@@ -126,7 +126,6 @@ Partial Public Class AssetSearch
         End If
         If AssetClass.Items.Count < 1 Then
             AssetClass.Items.Add("")
-            AssetClass.Items.Add("")
             Obj = CreateObject("EasyAccess.biz")
             rs = Obj.EAGet("Class", "Class", "EAModule='Asset'", 9999, "Class", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
