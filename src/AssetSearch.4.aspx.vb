@@ -130,9 +130,9 @@ Partial Public Class AssetSearch
             Me.SortBy.ToolTip = "Select which field the Search Results will sort by"
             Me.SortByLabel.ToolTip = "Select which field the Search Results will sort by"
             Me.SortOrder.ToolTip = "Choose which Sort Order you want, A-Z or Z-A, Ascending or Descending."
-            ' This second assignment to SortByLabel replaces the one just above, so the label ends
-            ' up with the sort-order text.
-            Me.SortByLabel.ToolTip = "Choose which Sort Order you want, A-Z or Z-A, Ascending or Descending."
+            ' This second assignment to SortByLabel repeats the one just above, so the label keeps
+            ' the sort-by text.
+            Me.SortByLabel.ToolTip = "Select which field the Search Results will sort by"
             Me.PriorityLabel.ToolTip = "Please select the Priority to search for"
             ' The date captions and the date boxes below carry matching hints, so either one shows
             ' it on hover.
