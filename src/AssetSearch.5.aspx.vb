@@ -59,9 +59,9 @@ Partial Public Class AssetSearch
         End If
         If Not IsNothing(AdvancedSearchCriteria.Text) And Not Trim(AdvancedSearchCriteria.Text) = "" Then
             If Len(strCriteria) < 1 Then
-                strCriteria = AdvancedSearchCriteria.Text
+                strCriteria = "(" & AdvancedSearchCriteria.Text & ")"
             Else
-                strCriteria = strCriteria & " " & strAND & " " & AdvancedSearchCriteria.Text
+                strCriteria = strCriteria & " " & strAND & " (" & AdvancedSearchCriteria.Text & ")"
             End If
         End If
 
@@ -77,9 +77,9 @@ Partial Public Class AssetSearch
         End If
         If Not IsNothing(PreSavedCriteria.SelectedItem.Text) And Not Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
             If Len(strCriteria) < 1 Then
-                strCriteria = PreSavedCriteria.SelectedItem.Text
+                strCriteria = "(" & PreSavedCriteria.SelectedItem.Text & ")"
             Else
-                strCriteria = strCriteria & " " & strAND & " " & PreSavedCriteria.SelectedItem.Text
+                strCriteria = strCriteria & " " & strAND & " (" & PreSavedCriteria.SelectedItem.Text & ")"
             End If
         End If
 
@@ -205,9 +205,9 @@ Partial Public Class AssetSearch
         End If
         If Trim(AdvancedSearchCriteria.Text).Length <> 0 Then
             If strCriteria = "" Then
-                strCriteria = Trim(AdvancedSearchCriteria.Text)
+                strCriteria = "(" & Trim(AdvancedSearchCriteria.Text) & ")"
             Else
-                strCriteria = strCriteria & strAND & Trim(AdvancedSearchCriteria.Text)
+                strCriteria = strCriteria & strAND & "(" & Trim(AdvancedSearchCriteria.Text) & ")"
             End If
         End If
         If Not IsNothing(AttributesList.SelectedItem) Then
