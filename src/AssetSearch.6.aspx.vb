@@ -302,8 +302,8 @@ EH:
             Attachments.Enabled = False
 
         End If
-        ' This block runs after the permission checks, so its setting of Attributes and
-        ' Attachments replaces theirs. When an asset is locked, both buttons end up enabled.
+        ' This block runs after the permission checks. When an asset is locked, Attributes and
+        ' Attachments are enabled only if the matching permission is held.
         If Session("RecordLockAssetID") Is Nothing Then
             'turn off the buttons 
 
@@ -320,11 +320,11 @@ EH:
             'turn them ON
 
             Components.Enabled = True
-            Attributes.Enabled = True
+            Attributes.Enabled = CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Asset")
             Finances.Enabled = True
             Schedule.Enabled = True
             Associations.Enabled = True
-            Attachments.Enabled = True
+            Attachments.Enabled = CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Whiteboard")
             Audit.Enabled = True
             Licenses.Enabled = True
 
@@ -428,9 +428,8 @@ EH:
                 'If the app timestamp is greater then the search results timestamp
                 'refresh and throw an error.  This will guarantee the highlighted row
                 'corresponds to the dritty data
-                If DateDiff(DateInterval.Second, dblAssetDBTimestamp, Session("AssetSearchResultsTimestamp")) < 0 Then
+                If DateDiff(DateInterval.Second, dblAssetDBTimestamp, Session("AssetSearchResultsTimestamp")) < 0 AndAlso Not CurrentSession.Equals(Application("AssetSubmitterSessionID")) Then
                     ' The session recorded as the last submitter skips this refresh.
-                    If Not CurrentSession.Equals(Application("AssetSubmitterSessionID")) Then
                         BindData()
                         ' The results time is reset after rebinding, so the user's next click
                         ' passes the staleness check.
@@ -440,7 +439,6 @@ EH:
                         ' the English text. A missing key leaves the label empty.
                         NumFoundLabel.Text = Application.Item(Session("Language") & " Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry.")
                         Exit Sub
-                    End If
                 Else
                     'Get the primary key for the selceted item.
                     'set the value to session("RecordLockTicketID") to maintain state for the other pages
