@@ -19,7 +19,7 @@ Partial Class AssetSearch
         End If
 
         Dim Where As String
-        If IsNothing(Session("AssetSearchTabCriteria")) = False Then
+        If IsNothing(Session("AssetSearchTabCriteria")) = False AndAlso Trim(Session("AssetSearchTabCriteria")) <> "" Then
             Where = Session("AssetSearchTabCriteria")
         Else
             Where = "1=2"
@@ -93,6 +93,11 @@ Partial Class AssetSearch
         Column9.SortExpression = "SerialNumber"
         DataGrid1.Columns.Add(Column9)
 
+        'Maintain datagrid page
+        If IsNothing(Session("AssetSearchDatagridPage")) = False Then
+            DataGrid1.CurrentPageIndex = Session("AssetSearchDatagridPage")
+        End If
+
         If MyRowCount < 20 Then
             DataGrid1.CurrentPageIndex = 0
         End If
@@ -128,11 +133,6 @@ Partial Class AssetSearch
 
         myData.Dispose()
         myBizObject = Nothing
-
-        'Maintain datagrid page
-        If IsNothing(Session("AssetSearchDatagridPage")) = False Then
-            DataGrid1.CurrentPageIndex = Session("AssetSearchDatagridPage")
-        End If
 
         DataGrid1.Columns(Session("AssetSearchSortColumnNumber")).HeaderStyle.BackColor = System.Drawing.Color.Gainsboro
         DataGrid1.Columns(Session("AssetSearchSortColumnNumber")).ItemStyle.BackColor = System.Drawing.Color.Gainsboro
