@@ -183,8 +183,7 @@ ErrorHandler:
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         If IsNothing(Session("AssetSearch_AssetID")) = False Then AssetID.Text = Session("AssetSearch_AssetID")
         If IsNothing(Session("AssetSearch_Location")) = False Then
-            Location.SelectedIndex = 0
-            Location.SelectedItem.Text = Session("AssetSearch_Location")
+            Location.SelectedIndex = Location.Items.IndexOf(Location.Items.FindByText(Session("AssetSearch_Location")))
         End If
         If IsNothing(Session("AssetSearch_ReceivedDate")) = False Then ReceivedDate.Text = Session("AssetSearch_ReceivedDate")
         If IsNothing(Session("AssetSearch_DeployedDate")) = False Then DeployedDate.Text = Session("AssetSearch_DeployedDate")
@@ -193,7 +192,7 @@ ErrorHandler:
         If IsNothing(Session("AssetSearch_EDate")) = False Then EDate.Text = Session("AssetSearch_EDate")
         If IsNothing(Session("AssetSearch_AdvancedSearchCriteria")) = False Then AdvancedSearchCriteria.Text = Session("AssetSearch_AdvancedSearchCriteria")
         ' Supplier and Location are restored by text rather than by value.
-        If IsNothing(Session("AssetSearch_Supplier")) = False Then Supplier.SelectedItem.Text = Session("AssetSearch_Supplier")
+        If IsNothing(Session("AssetSearch_Supplier")) = False Then Supplier.SelectedIndex = Supplier.Items.IndexOf(Supplier.Items.FindByText(Session("AssetSearch_Supplier")))
         If IsNothing(Session("AssetSearch_AssetName")) = False Then AssetName.Text = Session("AssetSearch_AssetName")
         If IsNothing(Session("AssetSearch_DBID")) = False Then DBID.Text = Session("AssetSearch_DBID")
 
@@ -379,14 +378,15 @@ ErrorHandler:
                 Loop
             End If
             ' Close is only reached when no error occurs. An error in the loop jumps past it to
-            ' ErrorHandler.
+            ' ErrorHandler, which closes the recordset if it is still open.
             objRst.Close()
             objAction = Nothing
 
         End If
 
 ErrorHandler:
-        'error: do not need to do anything
+        'error: close the recordset if it is still open
+        If Not objRst Is Nothing AndAlso objRst.State = ObjectStateEnum.adStateOpen Then objRst.Close()
     End Sub
 
 
