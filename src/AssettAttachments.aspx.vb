@@ -258,6 +258,10 @@ err_Handler:
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " Please select a file to attach by clicking on the Browse button.") & """, vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
             Exit Sub
         End If
+        If IsBlockedAttachment(strName) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
         strPath = Server.MapPath(".")
         strPathInfo = Session("AttachmentUNC") & "\Asset" & RecordLockAssetID & "\" & strName
         If System.IO.File.Exists(strPathInfo) Then
@@ -367,6 +371,7 @@ err_Handler:
         Loop
         objRs.Close()
         objAttachment = Nothing
+err_Handler:
         DeleteAttachment.Text = Application(Session("Language") & " Delete Attachment")
         DeleteAttachment.Enabled = True
         DeleteYes.Enabled = False
@@ -374,7 +379,6 @@ err_Handler:
         If Err.Number <> 0 Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " Please select an Attachment to delete.") & """, vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
         End If
-err_Handler:
     End Sub
     Private Sub Logout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logout.Click
         If Session("Tracing") = "False" Then On Error GoTo err_Handler
@@ -532,7 +536,7 @@ err_Handler:
         strName = Session("AttachmentSelected")
         strFile = Session("AttachmentURL") & "/Asset" & Session("RecordLockAssetID") & "/" & AttachmentList.SelectedItem.Value
         Response.Write("<script language='JavaScript'>" & vbLf)
-        Response.Write("window.open('" + strFile + "')" & vbLf)
+        Response.Write("window.open('" + System.Web.HttpUtility.JavaScriptStringEncode(strFile) + "')" & vbLf)
         Response.Write("</script>" & vbLf)
         If Err.Number <> 0 Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " Please select an Attachment to display.") & """, vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
@@ -548,4 +552,10 @@ err_Handler:
     Protected Sub Licenses_Click(sender As Object, e As EventArgs) Handles Licenses.Click
         Response.Redirect("AssetLicenses.aspx")
     End Sub
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
+    End Function
 End Class
