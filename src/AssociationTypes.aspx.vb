@@ -110,6 +110,7 @@ Partial Class AssociationTypes
         End If
         Exit Sub
 PageError:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""An error occurred while loading Association Types.  "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
         Exit Sub
     End Sub
 
@@ -271,9 +272,9 @@ PageError:
         PrimaryAssociation.Text = ""
         SecondaryAssociationType.Text = ""
         Status.SelectedIndex = 0
-        Status.SelectedItem.Text = ""
+        Status.SelectedItem.Text = " "
         EAModule.SelectedIndex = 0
-        EAModule.SelectedItem.Text = ""
+        EAModule.SelectedItem.Text = " "
         DBID.Text = ""
         Session.Remove("HighlightedAssociationTypeID")
         Session.Remove("RecordLockAssociationTypeID")
@@ -343,6 +344,7 @@ PageError:
         No.Enabled = False
         Exit Sub
 PageError:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Association Type could not be saved.  "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
         Exit Sub
     End Sub
 
@@ -372,9 +374,9 @@ PageError:
         PrimaryAssociation.Text = ""
         SecondaryAssociationType.Text = ""
         Status.SelectedIndex = 0
-        Status.SelectedItem.Text = ""
+        Status.SelectedItem.Text = " "
         EAModule.SelectedIndex = 0
-        EAModule.SelectedItem.Text = ""
+        EAModule.SelectedItem.Text = " "
         DBID.Text = ""
         Session.Remove("HighlightedAssociationTypeID")
         Session.Remove("RecordLockAssociationTypeID")
