@@ -327,8 +327,8 @@ Partial Public Class ChangeAssociations
 					End If
 				Else
 
-					If Not IsDBNull(oRs.Fields("AssociatedEAModuleID").Value) Then
-						AssociatedID.Text = oRs.Fields("AssociatedEAModuleID").Value
+					If Not IsDBNull(oRs.Fields("EAModuleID").Value) Then
+						AssociatedID.Text = oRs.Fields("EAModuleID").Value
 					End If
 
 					If Not IsDBNull(oRs.Fields("AssociatedEAModule").Value) Then
