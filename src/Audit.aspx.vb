@@ -80,10 +80,12 @@ Public Class Audit
             End If
         End If
 
-        ' Page_Load runs before any postback click handler, so every request starts as a field
-        ' audit. The Show...Audit handlers change the type afterwards and bind again, and their
+        ' A first request starts as a field audit, and postbacks keep the type last chosen.
+        ' The Show...Audit handlers change the type afterwards and bind again, and their
         ' bind is the one that renders.
-        Session.Add("AuditType", "Field")
+        If Not IsPostBack Then
+            Session.Add("AuditType", "Field")
+        End If
 
         ' Translate literals if necessary
         If Session("Language") <> "English" Then
@@ -379,7 +381,7 @@ ErrorHandler:
 
     ''' <summary>
     ''' BindData reads AuditType as last stored in Session. On a page-change postback that is the
-    ''' "Field" value Page_Load has just written.
+    ''' audit type last chosen.
     ''' </summary>
     Private Sub DataGrid1_Paged(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DataGrid1.PageIndexChanged
         ' The grid only moves to the new page when it is rebound after the index is set.
@@ -644,7 +646,7 @@ ErrorHandler:
     End Sub
 
     ''' <summary>
-    ''' Runs after Page_Load has already bound the field audit. On this postback the grid is bound
+    ''' Runs after Page_Load has already bound the grid. On this postback the grid is bound
     ''' twice, and the second bind is what renders.
     ''' </summary>
     Private Sub ShowFieldAudit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowFieldAudit.Click
@@ -654,6 +656,7 @@ ErrorHandler:
 
         Session.Remove("AuditType")
         Session.Add("AuditType", "Field")
+        DataGrid1.CurrentPageIndex = 0
         BindData()
 ErrorHandler:
     End Sub
@@ -665,12 +668,14 @@ ErrorHandler:
     Private Sub ShowNotificationAudit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowNotificationAudit.Click
         Session.Remove("AuditType")
         Session.Add("AuditType", "Notification")
+        DataGrid1.CurrentPageIndex = 0
         BindData()
     End Sub
 
     Private Sub ShowEscalationAudit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowEscalationAudit.Click
         Session.Remove("AuditType")
         Session.Add("AuditType", "Escalation")
+        DataGrid1.CurrentPageIndex = 0
         BindData()
     End Sub
 
