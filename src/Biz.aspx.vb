@@ -53,7 +53,7 @@ Partial Public Class Agents
 
         'assigned incedents
         If IsNothing(AssignmentCount) = False And AssignmentCount.Text <> "" Then
-            If IsNumeric(AssignmentCount.Text) = False Then
+            If IsNumeric(AssignmentCount.Text) = False OrElse CDbl(AssignmentCount.Text) < 0 OrElse CDbl(AssignmentCount.Text) <> Int(CDbl(AssignmentCount.Text)) Then
                 ErrorMessage.Text = "<script language=" & """" & "vbscript" & """" & ">MsgBox " & """" & "Please enter a numeric value for the Assignment count. Please ues a non-negative whole number.   " & """" & ", vbInformation, " & """" & Session("MsgBoxTitle") & """" & "</script>"
                 Exit Sub
             End If
@@ -76,7 +76,7 @@ Partial Public Class Agents
 
             'if the agent id already exists... cancel the save
             If LoginExists = True Then
-                ErrorMessage.Text = "<script language=" & """" & "vbscript" & """" & ">MsgBox " & """" & "There is already an Agent LoginID of " & LoginID.Text & ". Please specify a unique LoginID.  " & """" & ", vbInformation, " & """" & Session("MsgBoxTitle") & """" & "</script>"
+                ErrorMessage.Text = "<script language=" & """" & "vbscript" & """" & ">MsgBox " & """" & "There is already an Agent LoginID of " & Server.HtmlEncode(Replace(Replace(LoginID.Text, vbCr, " "), vbLf, " ")) & ". Please specify a unique LoginID.  " & """" & ", vbInformation, " & """" & Session("MsgBoxTitle") & """" & "</script>"
                 Exit Sub
             End If
 
@@ -517,10 +517,12 @@ Partial Public Class Agents
             If Trim(DefaultLanguage.SelectedItem.Text) <> "" Then
                 Args(43) = "Language = '" & Replace(DefaultLanguage.SelectedItem.Text, "'", "''") & "'"
 
-                Session.Remove("Language")
+                If LoginID.Text = Session("LoginID") Then
+                    Session.Remove("Language")
 
-                'set the language for the webpage!
-                Session.Add("Language", DefaultLanguage.SelectedItem.Text)
+                    'set the language for the webpage!
+                    Session.Add("Language", DefaultLanguage.SelectedItem.Text)
+                End If
             Else
                 Args(43) = "Language = ''"
             End If
@@ -558,15 +560,16 @@ Partial Public Class Agents
             Dim CurrentDateTime As String
 
             'CreateDate 
+            Dim dtNow As Date = Now()
             If Trim(Now().ToString).Length <> 0 And IsDate(Now()) = True Then
                 Dim TempStartDate As String = ""
-                TempStartDate = Microsoft.VisualBasic.DateAndTime.Year(Now()) & "-" & Microsoft.VisualBasic.DateAndTime.Month(Now()) & "-" & Microsoft.VisualBasic.DateAndTime.Day(Now()) & " " & Microsoft.VisualBasic.DateAndTime.Hour(Now()) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(Now()) & ":" & Microsoft.VisualBasic.DateAndTime.Second(Now())
+                TempStartDate = Microsoft.VisualBasic.DateAndTime.Year(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Month(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & Microsoft.VisualBasic.DateAndTime.Hour(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Second(dtNow)
                 Args(46) = "CreateDate = '" & Trim(TempStartDate) & "'"
             End If
 
             'Submitter
             CurrentDateTime = ""
-            CurrentDateTime = Microsoft.VisualBasic.DateAndTime.Year(Now()) & "-" & Microsoft.VisualBasic.DateAndTime.Month(Now()) & "-" & Microsoft.VisualBasic.DateAndTime.Day(Now()) & " " & Microsoft.VisualBasic.DateAndTime.Hour(Now()) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(Now()) & ":" & Microsoft.VisualBasic.DateAndTime.Second(Now())
+            CurrentDateTime = Microsoft.VisualBasic.DateAndTime.Year(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Month(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & Microsoft.VisualBasic.DateAndTime.Hour(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Second(dtNow)
             Args(47) = "Submitter = '" & Session("LoginID") & "'"
 
             'LastModifiedBy
@@ -590,7 +593,8 @@ Partial Public Class Agents
 
             'LastModifiedBy
             Dim CurrentDateTime As String
-            CurrentDateTime = Microsoft.VisualBasic.DateAndTime.Year(Now()) & "-" & Microsoft.VisualBasic.DateAndTime.Month(Now()) & "-" & Microsoft.VisualBasic.DateAndTime.Day(Now()) & " " & Microsoft.VisualBasic.DateAndTime.Hour(Now()) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(Now()) & ":" & Microsoft.VisualBasic.DateAndTime.Second(Now())
+            Dim dtNow As Date = Now()
+            CurrentDateTime = Microsoft.VisualBasic.DateAndTime.Year(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Month(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & Microsoft.VisualBasic.DateAndTime.Hour(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Second(dtNow)
             Args(48) = "LastModifiedBy = '" & Session("LoginID") & "'"
 
             'LastModifiedDate
