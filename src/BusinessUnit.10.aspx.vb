@@ -124,7 +124,7 @@ Partial Public Class BusinessUnit
             If SQLString = "" Then
                 SQLString = "Category Like '" & Replace(Trim(Category.SelectedItem.Text), "'", "''") & "%'"
             Else
-                SQLString = SQLString & AndString & "Category Like '" & Replace(Trim(Category.SelectedItem.Value), "'", "''") & "%'"
+                SQLString = SQLString & AndString & "Category Like '" & Replace(Trim(Category.SelectedItem.Text), "'", "''") & "%'"
             End If
         End If
 
@@ -133,7 +133,7 @@ Partial Public Class BusinessUnit
             If SQLString = "" Then
                 SQLString = "Connectivity Like '" & Replace(Trim(Connectivity.SelectedItem.Text), "'", "''") & "%'"
             Else
-                SQLString = SQLString & AndString & "Connectivity Like '" & Replace(Trim(Connectivity.SelectedItem.Value), "'", "''") & "%'"
+                SQLString = SQLString & AndString & "Connectivity Like '" & Replace(Trim(Connectivity.SelectedItem.Text), "'", "''") & "%'"
             End If
         End If
 
