@@ -394,7 +394,7 @@ ErrorHandler:
 
       If Not (IsNothing(SiteDropDown.SelectedItem)) Then
          Session.Remove("BusinessUnitSitesDropDownID")
-         Session.Add("BusinessUnitDropDownID", SiteDropDown.SelectedItem.Value)
+         Session.Add("BusinessUnitSitesDropDownID", SiteDropDown.SelectedItem.Value)
       End If
 
       If Not (IsNothing(DepartmentDropDown.SelectedItem)) Then
