@@ -20,9 +20,9 @@ Partial Class BusinessUnit
             AttributeValue.Text = Session("BusinessUnitAttributeValue")
         End If
         If Not IsNothing(Session("BusinessUnitAttributesList")) Then
-            ' No index is set here, so this renames whichever item is currently selected instead
-            ' of selecting a matching item.
-            AttributesList.SelectedItem.Text = Session("BusinessUnitAttributesList")
+            ' Selects the item whose text matches the saved value. The selection is cleared when
+            ' no item matches.
+            AttributesList.SelectedIndex = AttributesList.Items.IndexOf(AttributesList.Items.FindByText(Session("BusinessUnitAttributesList")))
         End If
         If Not IsNothing(Session("BusinessUnitAttribute")) Then
             Attribute.Text = Session("BusinessUnitAttribute")
