@@ -45,6 +45,10 @@ Partial Public Class BusinessUnit
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session.Item("Language") & " Please select a file to attach by clicking the Browse button.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If
+        If IsBlockedAttachment(Str) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
         FileIn = Server.MapPath(".")
         FileNm = Session.Item("AttachmentUNC") & "\BusinessUnit" & Session("RecordLockBusinessUnitID") & "\" & Str
         If File.Exists(FileNm) Then
@@ -56,7 +60,8 @@ Partial Public Class BusinessUnit
         End If
         FileInput.PostedFile.SaveAs(FileNm)
         ReDim CriteriaArray(2555)
-        NowStr = Year(Date.Now()) & "-" & Month(Date.Now()) & "-" & Day(Date.Now()) & " " & Hour(Date.Now()) & ":" & Minute(Date.Now()) & ":" & Second(Date.Now())
+        Dim UploadTime As Date = Date.Now()
+        NowStr = Year(UploadTime) & "-" & Month(UploadTime) & "-" & Day(UploadTime) & " " & Hour(UploadTime) & ":" & Minute(UploadTime) & ":" & Second(UploadTime)
         CriteriaArray(0) = "EAModule = 'BusinessUnit'"
         CriteriaArray(1) = "EAModuleID = " & Session("RecordLockBusinessUnitID")
         CriteriaArray(2) = "FileName = '" & Replace(FileNm, "'", "''") & "'"
@@ -153,10 +158,10 @@ errorhandler:
         Session.Remove("HighlightedBusinessUnitDatagridID")
         Session.Remove("BusinessUnitPageIndex")
         BindData(Session.Item("BusinessUnitDatagridType"))
+errorhandler:
         If Err.Number Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session.Item("Language") & " Please select an Attachment to delete. ") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
         End If
-errorhandler:
     End Sub
 
     Private Sub DeleteAttachment_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeleteAttachment.Click
@@ -230,8 +235,8 @@ errorhandler:
         Dim WebPath As String
         WebPath = Session.Item("AttachmentURL") & "/BusinessUnit" & Session("RecordLockBusinessUnitID") & "/" & AttachmentName
         Response.Write("<script language='JavaScript'>" & vbLf)
-        Response.Write("window.open('" & WebPath & "')" & vbLf)
-        Response.Write(", vbInformation, """ & Session("MsgBoxTitle") & """</script>" & vbLf)
+        Response.Write("window.open('" & System.Web.HttpUtility.JavaScriptStringEncode(WebPath) & "')" & vbLf)
+        Response.Write("</script>" & vbLf)
 errorhandler:
         If Err.Number Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session.Item("Language") & " Please select an Attachment to display.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
@@ -264,4 +269,10 @@ errorhandler:
         End If
 errorhandler:
     End Sub
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
+    End Function
 End Class
