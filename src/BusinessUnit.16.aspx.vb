@@ -64,6 +64,8 @@ Partial Public Class BusinessUnit
             Chr(34) & "</" & _
             "script>"
 
+            rsRecs.Close()
+            EAObject = Nothing
             Exit Sub
 
         End If
@@ -73,7 +75,8 @@ Partial Public Class BusinessUnit
 
         If Trim(Date.Now()).Length() And IsDate(Date.Now()) Then
             Dim StringDateWithTimeToMinutes As String = ""
-            StringDateWithTimeToMinutes = Year(Date.Now()) & "-" & Month(Date.Now()) & "-" & Day(Date.Now()) & " " & Hour(Date.Now()) & ":" & Minute(Date.Now()) & ":" & Second(Date.Now())
+            Dim dtNow As Date = Date.Now()
+            StringDateWithTimeToMinutes = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             EARequest(5) = "CreateDate = '" & Trim(StringDateWithTimeToMinutes) & "'"
         Else
             EARequest(5) = "CreateDate = NULL"
@@ -81,7 +84,8 @@ Partial Public Class BusinessUnit
 
         If Trim(Date.Now()).Length() And IsDate(Date.Now()) Then
             Dim StringDateWithTimeToMinutes As String = ""
-            StringDateWithTimeToMinutes = Year(Date.Now()) & "-" & Month(Date.Now()) & "-" & Day(Date.Now()) & " " & Hour(Date.Now()) & ":" & Minute(Date.Now()) & ":" & Second(Date.Now())
+            Dim dtNow As Date = Date.Now()
+            StringDateWithTimeToMinutes = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             EARequest(6) = "LastModifiedDate = '" & Trim(StringDateWithTimeToMinutes) & "'"
         Else
             EARequest(6) = "LastModifiedDate = NULL"
@@ -157,6 +161,15 @@ Partial Public Class BusinessUnit
         Exit Sub
 
 PROC_ERR:
+
+        ErrorMessage.Text = "<script language=" & _
+        Chr(34) & "vbscript" & _
+        Chr(34) & ">MsgBox  " & _
+        Chr(34) & " " & Replace(Replace(Replace(Replace(Err.Description, Chr(34), "'"), vbCr, " "), vbLf, " "), "<", " ") & _
+        " " & Chr(34) & ", vbCritical, " & _
+        Chr(34) & Session("MsgBoxTitle") & _
+        Chr(34) & "</" & _
+        "script>"
 
     End Sub
 
