@@ -9,9 +9,9 @@ Partial Public Class BusinessUnit
 
     Private Sub SaveBusinessUnit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SaveBusinessUnit.Click
 
-        ' Error trapping is on unless Session("Tracing") is "False". ErrorLabel only ends the sub,
-        ' so with trapping on, any runtime error abandons the save without a message. With
-        ' trapping off, the error propagates to the page.
+        ' Error trapping is on unless Session("Tracing") is "False". ErrorLabel shows the error
+        ' text in a message box and ends the sub. With trapping off, the error propagates to the
+        ' page.
         If Session("Tracing") = "False" Then
             'Do not turn on error
         Else
@@ -262,7 +262,8 @@ Partial Public Class BusinessUnit
         End If
 
         'Be sure to add a line for every new metadata field
-        DateAdded = CStr(Year(Now)) + "-" + CStr(Month(Now)) + "-" + CStr(Microsoft.VisualBasic.DateAndTime.Day(Now)) + " 12:00:00"
+        Dim dtNow As Date = Now
+        DateAdded = CStr(Year(dtNow)) + "-" + CStr(Month(dtNow)) + "-" + CStr(Microsoft.VisualBasic.DateAndTime.Day(dtNow)) + " 12:00:00"
 
 
         'SUCCESS - ALL VALIDATION CHECKS WERE PASSED
@@ -331,28 +332,28 @@ Partial Public Class BusinessUnit
             objBiz = CreateObject("EasyAccess.biz")
             ' The record is updated under the trimmed, quote-doubled login as the creator ID.
             RecordID = objBiz.EAUpdate(numBusinessUnitID, "BusinessUnit", strBusinessUnitID, strCreatorID, arrFields, Session("LoginType"), Session("LoginID"), Session.SessionID())
-            ' This copies Name.Text as typed, untrimmed, into Site, Organization, Department and
-            ' Contact, while arrFields(0) stores the trimmed name. The session copy is refreshed
+            ' This copies the trimmed name into Site, Organization, Department and
+            ' Contact, matching what arrFields(0) stores. The session copy is refreshed
             ' afterwards, so a repeat save with the same name does not copy again.
-            If Session("OriginalBusinessUnitName") <> Name.Text Then
+            If Session("OriginalBusinessUnitName") <> Trim(Name.Text) Then
 
                 objBiz = CreateObject("EasyAccess.biz")
-                RecordID = objBiz.EASQL("Update Site Set BusinessUnitName = '" & Replace(Name.Text, "'", "''") & "' Where BusinessUnitID = " & numBusinessUnitID, Session("LoginType"), Session("LoginID"), Session.SessionID())
+                RecordID = objBiz.EASQL("Update Site Set BusinessUnitName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where BusinessUnitID = " & numBusinessUnitID, Session("LoginType"), Session("LoginID"), Session.SessionID())
                 'Change all related BusinessUnitName values on other cards linked to this record. 
 
                 objBiz = Nothing
                 objBiz = CreateObject("EasyAccess.biz")
-                RecordID = objBiz.EASQL("Update Organization Set BusinessUnitName = '" & Replace(Name.Text, "'", "''") & "' Where BusinessUnitID = " & numBusinessUnitID, Session("LoginType"), Session("LoginID"), Session.SessionID())
+                RecordID = objBiz.EASQL("Update Organization Set BusinessUnitName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where BusinessUnitID = " & numBusinessUnitID, Session("LoginType"), Session("LoginID"), Session.SessionID())
                 'Change all related BusinessUnitName values on other cards linked to this record. 
 
                 objBiz = Nothing
                 objBiz = CreateObject("EasyAccess.biz")
-                RecordID = objBiz.EASQL("Update Department Set BusinessUnitName = '" & Replace(Name.Text, "'", "''") & "' Where BusinessUnitID = " & numBusinessUnitID, Session("LoginType"), Session("LoginID"), Session.SessionID())
+                RecordID = objBiz.EASQL("Update Department Set BusinessUnitName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where BusinessUnitID = " & numBusinessUnitID, Session("LoginType"), Session("LoginID"), Session.SessionID())
                 'Change all related BusinessUnitName values on other cards linked to this record.
 
                 objBiz = Nothing
                 objBiz = CreateObject("EasyAccess.biz")
-                RecordID = objBiz.EASQL("Update Contact Set BusinessUnitName = '" & Replace(Name.Text, "'", "''") & "' Where BusinessUnitID = " & numBusinessUnitID, Session("LoginType"), Session("LoginID"), Session.SessionID())
+                RecordID = objBiz.EASQL("Update Contact Set BusinessUnitName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where BusinessUnitID = " & numBusinessUnitID, Session("LoginType"), Session("LoginID"), Session.SessionID())
                 'Change all related BusinessUnitName values on other cards linked to this record
 
 
@@ -360,7 +361,7 @@ Partial Public Class BusinessUnit
                 ' The session copy now holds the new name, so it serves as the baseline for the
                 ' next comparison.
                 Session.Remove("OriginalBusinessUnitName")
-                Session.Add("OriginalBusinessUnitName", Name.Text)
+                Session.Add("OriginalBusinessUnitName", Trim(Name.Text))
 
             End If
         End If
@@ -401,6 +402,7 @@ Partial Public Class BusinessUnit
         Exit Sub
 
 ErrorLabel:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
