@@ -97,7 +97,7 @@ ErrorHandler:
 
         'Delete Associations
         CriteriaString = "(EAModule = 'BusinessUnit' and EAModuleID = " & DBID.Text & ") or " & _
-                         "(AssociatedEAModule = 'Company' and AssociatedEAModuleID = " & DBID.Text & ")"
+                         "(AssociatedEAModule = 'BusinessUnit' and AssociatedEAModuleID = " & DBID.Text & ")"
         ClientBusinessObject = CreateObject("EasyAccess.biz")
         SQLStatement = ClientBusinessObject.EADelete("Association", CriteriaString, Session("LoginType"), Session("LoginID"), Session.SessionID)
         ClientBusinessObject = Nothing
@@ -118,8 +118,9 @@ ErrorHandler:
             CriteriaArray(2) = "AgentID = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'"
             CriteriaArray(3) = "Action = 'Delete'"
             CriteriaArray(4) = "EAModule = 'Business Unit'"
+            Dim dtNow As Date = Now()
             ' Parts are not zero-padded: month 3, day 5 at 9:07:03 gives "-3-5 9:7:3".
-            CriteriaArray(5) = "AuditDate = '" & CStr(DateAndTime.Year(Now())) & "-" & CStr(DateAndTime.Month(Now())) & "-" & CStr(DateAndTime.Day(Now())) & " " & CStr(DateAndTime.Hour(Now())) & ":" & CStr(DateAndTime.Minute(Now())) & ":" & CStr(DateAndTime.Second(Now())) & "'"
+            CriteriaArray(5) = "AuditDate = '" & CStr(DateAndTime.Year(dtNow)) & "-" & CStr(DateAndTime.Month(dtNow)) & "-" & CStr(DateAndTime.Day(dtNow)) & " " & CStr(DateAndTime.Hour(dtNow)) & ":" & CStr(DateAndTime.Minute(dtNow)) & ":" & CStr(DateAndTime.Second(dtNow)) & "'"
 
             ClientBusinessObject = CreateObject("EasyAccess.biz")
             SQLStatement = ClientBusinessObject.EASave("Audit", "AuditID", CriteriaArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
