@@ -34,6 +34,7 @@ Partial Class BusinessUnit
         If BusinessUnitDatagridType = "Clear" Then
             DataGrid1.Dispose()
             DataGrid1.DataSource = Nothing
+            DataGrid1.Visible = False
             Exit Sub
         End If
 
@@ -291,6 +292,17 @@ Partial Class BusinessUnit
         Dim RowCount
         RowCount = ds.Tables(0).Rows.Count
 
+        'Get the page index which was stored in the session
+        Dim PageNumber
+        If Not IsNothing(Session("BusinessUnitPageIndex")) Then
+
+            PageNumber = Session("BusinessUnitPageIndex")
+
+            'Go back to the page index which the user was on
+            DataGrid1.CurrentPageIndex = PageNumber
+
+        End If
+
         'If the number of rows retrieved is 20 or less then reset back to the first page
         If RowCount <= 20 Then
             DataGrid1.CurrentPageIndex = 0
@@ -395,17 +407,6 @@ Partial Class BusinessUnit
 
         'Dispose of the dll
         BizObject = Nothing
-
-        'Get the page index which was stored in the session
-        Dim PageNumber
-        If Not IsNothing(Session("BusinessUnitPageIndex")) Then
-
-            PageNumber = Session("BusinessUnitPageIndex")
-
-            'Go back to the page index which the user was on
-            DataGrid1.CurrentPageIndex = PageNumber
-
-        End If
 
         'Highlight the last column sorted
         DataGrid1.Columns(Session("BusinessUnitSearchSortColumnNumber")).HeaderStyle.BackColor = System.Drawing.Color.Gainsboro
