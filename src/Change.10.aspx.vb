@@ -226,6 +226,7 @@ Partial Class Change
             ContactID.Items.Add(" ")
 
             ' *** Do Contact Lookup with external DLL ***
+            strLastProduct = ""
             biz = CreateObject("EasyAccess.biz")
             ' Contacts are filtered by company name only, not by the accumulated hierarchy filter.
             Rstemp = biz.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
