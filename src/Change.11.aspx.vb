@@ -40,6 +40,7 @@ Partial Public Class Change
         'This is here in case they get an unknown ID from the URL.
         If DataResultsSet.EOF = True Then
             ' No matching contact leaves every field and list exactly as it was.
+            DataResultsSet.Close()
             Exit Sub
         End If
 
@@ -220,9 +221,9 @@ Partial Public Class Change
                     If Not IsDBNull(DataResultsSet2.Fields("SiteName").Value) Then SiteDropDown.Items.Add(New ListItem(DataResultsSet2.Fields("SiteName").Value, DataResultsSet2.Fields("SiteName").Value))
                     DataResultsSet2.MoveNext()
                 Loop
-                DataResultsSet2.Close()
-                EAObject2 = Nothing
             End If
+            DataResultsSet2.Close()
+            EAObject2 = Nothing
         End If
 
         ' Sites tied to neither a company nor a business unit, offered only when both are blank.
