@@ -122,7 +122,7 @@ WrapItUp:
             oAssignedGroup = CreateObject("BizClass.NET")
             ' Single quotes are doubled so that item text can sit inside the quoted filter
             ' literals.
-            DS = oAssignedGroup.EAGet("GroupAssignments", "GroupName", "EAModule = 'Change' and AssignProduct = '" & Trim(Replace(Product.SelectedItem.Text, "'", "''")) & "' and AssignVersion = '" & Trim(Replace(Version.SelectedItem.Text, "'", "''")) & "' and AssignPlatform = '" & Trim(Replace(Platform.SelectedItem.Text, "'", "''")) & "' and AssignDatabase = '" & Trim(Replace(Database.SelectedItem.Text, "'", "''")) & "'", 200, "GroupName", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+            DS = oAssignedGroup.EAGet("GroupAssignments", "GroupName", "EAModule = 'Change' and AssignProduct = '" & Trim(Replace(Parameters(0), "'", "''")) & "' and AssignVersion = '" & Trim(Replace(Parameters(1), "'", "''")) & "' and AssignPlatform = '" & Trim(Replace(Parameters(2), "'", "''")) & "' and AssignDatabase = '" & Trim(Replace(Parameters(3), "'", "''")) & "'", 200, "GroupName", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
             If DS.Tables(0).Rows.Count = 1 Then
                 dr = DS.Tables(0).Rows(0)
@@ -143,7 +143,7 @@ WrapItUp:
                 If Trim(AssignedToGroup.SelectedItem.Text) <> "" Then
                     oAssignedGroup = CreateObject("EasyAccess.biz")
                     rs = oAssignedGroup.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Text, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
-                    If AssignedToGroup.Items.Item(0).Text <> " " Then
+                    If AssignedTo.Items.Count > 0 AndAlso AssignedTo.Items.Item(0).Text <> " " Then
                         OldAgent = AssignedTo.Items(0).Text
                     Else
                         OldAgent = ""
