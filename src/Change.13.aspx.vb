@@ -49,10 +49,13 @@ Partial Class Change
         NewID = ParsedChangeID
         'Delete record
         RS = CreateObject("EasyAccess.biz")
-        ' Each result overwrites blnResults and is never checked, so a failed delete does not stop
-        ' the later steps.
+        ' Each result overwrites blnResults. Only this first result is checked, so a failed later
+        ' delete does not stop the later steps.
         blnResults = RS.EADelete("Change", "ChangeID= " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
         RS = Nothing
+        If blnResults = False Then
+            Exit Sub
+        End If
 
         'Delete associated impacted area records
         RS = CreateObject("EasyAccess.biz")
@@ -90,7 +93,8 @@ Partial Class Change
             SearchArray(3) = "Action = 'Delete'"
             SearchArray(4) = "EAModule = 'Change'"
             ' Date parts are not zero-padded, so a time of 9:07:02 is written as 9:7:2.
-            SearchArray(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+            Dim dtAuditNow As Date = Now()
+            SearchArray(5) = "AuditDate = '" & Year(dtAuditNow) & "-" & Month(dtAuditNow) & "-" & Day(dtAuditNow) & " " & Hour(dtAuditNow) & ":" & Minute(dtAuditNow) & ":" & Second(dtAuditNow) & "'"
             RS = CreateObject("EasyAccess.biz")
             blnResults = RS.EASave("Audit", "AuditID", SearchArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
             RS = Nothing
@@ -128,6 +132,11 @@ Partial Class Change
             ' With no linked tasks, MoveFirst raises an error. The Resume Next above skips it, and
             ' the loop sees EOF straight away.
             .MoveFirst()
+            If Session("Tracing") = "False" Then
+                On Error GoTo PROC_ERR
+            Else
+                On Error GoTo 0
+            End If
             Do While Not .EOF
                 ' Task rows with a null or non-numeric TaskID are skipped, leaving their records
                 ' in place.
@@ -179,6 +188,13 @@ Partial Class Change
                         Else
                             strAttachmentUNC = strAttachmentUNC & "\Task" & CStr(NewTaskID)
                         End If
+                        Kill(strAttachmentUNC & "\*.*")
+                        RmDir(strAttachmentUNC)
+                        If Session("Tracing") = "False" Then
+                            On Error GoTo PROC_ERR
+                        Else
+                            On Error GoTo 0
+                        End If
                         'End delete attachments
                         'End of the deletes
 
@@ -190,7 +206,8 @@ Partial Class Change
                             SearchArray(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
                             SearchArray(3) = "Action = 'Delete'"
                             SearchArray(4) = "EAModule = 'Task'"
-                            SearchArray(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+                            Dim dtAuditNow As Date = Now()
+                            SearchArray(5) = "AuditDate = '" & Year(dtAuditNow) & "-" & Month(dtAuditNow) & "-" & Day(dtAuditNow) & " " & Hour(dtAuditNow) & ":" & Minute(dtAuditNow) & ":" & Second(dtAuditNow) & "'"
                             RS = CreateObject("EasyAccess.biz")
                             blnResults = RS.EASave("Audit", "AuditID", SearchArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
                             RS = Nothing
