@@ -153,9 +153,16 @@ Partial Public Class Change
         'Load SLAs
         objBiz = CreateObject("EasyAccess.biz")
         rs = objBiz.getSLAShortList("Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        SLA.Items.Add(" ")
         If rs.EOF <> True Then
             rs.MoveFirst()
         End If
+        Do While rs.EOF <> True
+            If IsDBNull(rs.Fields("SLAName").Value) <> True Then
+                SLA.Items.Add(rs.Fields("SLAName").Value)
+            End If
+            rs.MoveNext()
+        Loop
         rs.Close()
         objBiz = Nothing
 
