@@ -8,8 +8,8 @@ Partial Public Class Change
     Private Sub SaveChange_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveChange.Click
 
         ' The handler is installed only when tracing is not "False"-free. With tracing "False",
-        ' any runtime error jumps to the empty label at the end, and the save stops with no
-        ' message. Otherwise, errors propagate.
+        ' any runtime error jumps to the handler at the end, and the save stops with the error
+        ' text shown in a message box. Otherwise, errors propagate.
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
 
         If Session("LoggedIn") Is Nothing Then
@@ -835,13 +835,15 @@ Partial Public Class Change
 
         ' Only new records get CreateDate and Submitter. Both paths refresh LastModifiedBy and
         ' LastModifiedDate.
+        Dim SaveTime As Date = Now()
+
         If Trim(ChangeID.Text) = "" Then
 
             If Trim(Now()).Length <> 0 And IsDate(Now()) Then
 
                 QueryString = ""
 
-                QueryString = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+                QueryString = Year(SaveTime) & "-" & Month(SaveTime) & "-" & Day(SaveTime) & " " & Hour(SaveTime) & ":" & Minute(SaveTime) & ":" & Second(SaveTime)
 
                 fieldlist(45) = "CreateDate = '" & Trim(QueryString) & "'"
 
@@ -849,7 +851,7 @@ Partial Public Class Change
 
             QueryString = ""
 
-            QueryString = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+            QueryString = Year(SaveTime) & "-" & Month(SaveTime) & "-" & Day(SaveTime) & " " & Hour(SaveTime) & ":" & Minute(SaveTime) & ":" & Second(SaveTime)
 
             fieldlist(46) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
 
@@ -861,7 +863,7 @@ Partial Public Class Change
 
             QueryString = ""
 
-            QueryString = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+            QueryString = Year(SaveTime) & "-" & Month(SaveTime) & "-" & Day(SaveTime) & " " & Hour(SaveTime) & ":" & Minute(SaveTime) & ":" & Second(SaveTime)
 
             fieldlist(47) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
 
@@ -1039,7 +1041,11 @@ Partial Public Class Change
         ' above. The control changes made here apply only to this response.
         Response.Redirect("Change.aspx")
 
+        Exit Sub
+
 ErrorHandler:
+
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Err.Description, """", """"""), vbCrLf, " ") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
 
 
     End Sub
