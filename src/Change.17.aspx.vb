@@ -230,6 +230,7 @@ PROC_EXIT:
 
 PROC_ERR:
         'H33
+        Call LogError("Biz.Change.BusinessUnit_SelectedIndexChanged", Err.Description, Err.Number)
         GoTo PROC_EXIT
 
     End Sub
