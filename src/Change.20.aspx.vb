@@ -382,6 +382,10 @@ SetErrorHandler:
 
                 'SCR 28000 remove direct call to changemanager and issue resulting out in notation.
                 If CurrentSession.Equals(Application("ChangeSubmitterSessionID")) Then
+                    'The last change came from this session, so the results are current for this user.
+                    Session.Remove("ChangeSearchResultsTimestamp")
+                    Session.Add("ChangeSearchResultsTimestamp", Now)
+                    DataGrid1_Click(sender, e)
                 Else
                     'Reload the datagrid with fresh data
                     BindData()
