@@ -598,7 +598,7 @@ Partial Public Class Change
                     If Product.Items.Count < 1 Then
                         Product.Items.Add("")
                         objAttributeClass = CreateObject("EasyAccess.biz")
-                        objRecordset2 = objAttributeClass.EAGet("Categorizations", "Product", "(EAModule = 'Change' or EAModule is Null or EAModule = '') and (Company is NULL or Company = '' or Company = '" & Replace(CompanyDropDownList.SelectedItem.Value, "'", "''") & "') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        objRecordset2 = objAttributeClass.EAGet("Categorizations", "Product", "(EAModule = 'Change' or EAModule is Null or EAModule = '') and (Company is NULL or Company = '' or Company = '" & Replace(CompanyDropDownList.SelectedItem.Value, "'", "''") & "' or Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                         If Not objRecordset2.EOF Then
                             objRecordset2.MoveFirst()
                             Do While Not objRecordset2.EOF
@@ -1009,7 +1009,7 @@ Partial Public Class Change
                     ' whose status is 'Available'. The stored agent is kept at index 0 and skipped
                     ' in the loop, so it is not listed twice even when it is unavailable or
                     ' outside the group.
-                    If AssignedToGroup.SelectedItem.Text <> "" Then
+                    If Trim(AssignedToGroup.SelectedItem.Text) <> "" Then
                         If Not IsDBNull(objRecordset.Fields("AssignedTo").Value) Then
                             AssignedTo.Items.Item(0).Text = objRecordset.Fields("AssignedTo").Value
                         End If
@@ -1108,7 +1108,7 @@ Partial Public Class Change
                     Else
                         Platform.Items.Add(" ")
                     End If
-                    If Not IsDBNull(objRecordset.Fields("Tier4").Value) And Product.SelectedItem.Text <> " " And Version.SelectedItem.Text <> "  " And Platform.SelectedItem.Text <> " " Then
+                    If Not IsDBNull(objRecordset.Fields("Tier4").Value) And Product.SelectedItem.Text <> " " And Version.SelectedItem.Text <> " " And Platform.SelectedItem.Text <> " " Then
                         Database.Items.Clear()
                         Database.Items.Add(objRecordset.Fields("Tier4").Value)
                         Database.Items.Add(" ")
