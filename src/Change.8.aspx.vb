@@ -39,9 +39,13 @@ Partial Public Class Change
                 settingsRS = agntObj.EAGet("Categorizations", "Platform", "Product = '" + Replace(Product.SelectedItem.Text, "'", "''") + "' and Version = '" + Replace(Version.SelectedItem.Text, "'", "''") + "' and (Company = '' or Company is Null) and (EAModule='Change' or EAModule = '' or EAModule is Null)  Group by Platform", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
 
-            ' When no platform matches, the method returns before clearing anything. The Platform,
-            ' Database and group lists keep their old items.
+            ' When no platform matches, the Platform and Database lists are reset to a blank entry
+            ' and the method returns. The group lists keep their old items.
             If settingsRS.EOF Then
+                Platform.Items.Clear()
+                Platform.Items.Add(" ")
+                Database.Items.Clear()
+                Database.Items.Add(" ")
                 settingsRS.Close()
                 agntObj = Nothing
                 Exit Sub
