@@ -113,6 +113,11 @@ Partial Public Class ChangeApprovals
         End If
         Exit Sub
 ErrorHandler:
+        Call LogError("Biz.ChangeApprovals.BindData", Err.Description, Err.Number)
+        DataGrid1.Visible = False
+        PageLabel1.Visible = False
+        NumFoundLabel.Text = "Unable to load approvals."
+        NumFoundLabel.ForeColor = Color.White
     End Sub
 
     Private Sub Approve_Click(sender As System.Object, e As System.EventArgs)
@@ -130,7 +135,8 @@ ErrorHandler:
         Dim EAReturn
         Dim EADate As String ' var for System Date and Time.
         EADate = ""
-        EADate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Microsoft.VisualBasic.DateAndTime.Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+        Dim dtNow As Date = Date.Now
+        EADate = Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
         EAField(0) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
         EAField(1) = "LastModifiedDate = '" & Trim(EADate) & "'"
@@ -149,6 +155,9 @@ ErrorHandler:
         DecisionDate.Text = Trim(EADate)
         Exit Sub
 ErrorHandler:
+        Call LogError("Biz.ChangeApprovals.Approve_Click", Err.Description, Err.Number)
+        NumFoundLabel.Text = "The approval was not saved."
+        NumFoundLabel.ForeColor = Color.White
     End Sub
 
 End Class
