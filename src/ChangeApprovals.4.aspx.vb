@@ -147,7 +147,7 @@ Partial Public Class ChangeApprovals
 
         If DBID.Text = "" Then
 
-            If Trim(Date.Now).Length = True And IsDate(Date.Now) = True Then
+            If Trim(Date.Now).Length > 0 And IsDate(Date.Now) = True Then
                 Dim sDate As String = "" & Year(Date.Now) & "-" & _
                       Month(Date.Now) & "-" & _
                        Day(Date.Now) & " " & _
@@ -287,6 +287,9 @@ Partial Public Class ChangeApprovals
         Response.Redirect("ChangeApprovals.aspx")
 
 ErrorHandler:
+        If Err.Number <> 0 Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
+        End If
     End Sub
 
 End Class
