@@ -137,12 +137,12 @@ L0:
             Session.Remove("ChangeApprovalsApproverName")
             Session.Add("ChangeApprovalsApproverName", ApproverName.SelectedItem.Text)
         End If
-        If Not IsNothing(IndividualApprover.Checked) Then
-            Session.Remove("ChangeApprovals.IndividualApproverRadioButton")
+        Session.Remove("ChangeApprovals.IndividualApproverRadioButton")
+        If IndividualApprover.Checked Then
             Session.Add("ChangeApprovals.IndividualApproverRadioButton", "Checked")
         End If
-        If Not IsNothing(GroupApproval.Checked) Then
-            Session.Remove("ChangeApprovals.GroupApprovalRadioButton")
+        Session.Remove("ChangeApprovals.GroupApprovalRadioButton")
+        If GroupApproval.Checked Then
             Session.Add("ChangeApprovals.GroupApprovalRadioButton", "Checked")
         End If
         If Not IsNothing(ApprovalStatus.SelectedItem) Then
