@@ -45,7 +45,8 @@ Partial Public Class ChangeApprovals
         '---------------------
         'Dirty Trick to avoid white in date-time stamp
         MyDateTime = ""
-        MyDateTime = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+        Dim dtNow As Date = Now
+        MyDateTime = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
         '----------------------
         MyValueKeysArray(0) = "LastModifiedBy = '" & Session("LoginID") & "'"
         MyValueKeysArray(1) = "LastModifiedDate = '" & Trim(MyDateTime) & "'"
@@ -176,7 +177,7 @@ PROC_ERR:
 
                     '-----------------------
                     ApprovalStatus.SelectedIndex = 0
-                    ApprovalStatus.SelectedItem.Text = Session("ChangeApprovalOriginalStatus")
+                    ApprovalStatus.SelectedIndex = ApprovalStatus.Items.IndexOf(ApprovalStatus.Items.FindByText(CStr(Session("ChangeApprovalOriginalStatus"))))
 
                     ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " You are not the Individual Approver, and hence cannot decide this Approval.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                     Exit Sub
@@ -197,7 +198,7 @@ PROC_ERR:
                         If (result = False) Then
                             '-----------------------
                             ApprovalStatus.SelectedIndex = 0
-                            ApprovalStatus.SelectedItem.Text = Session("ChangeApprovalOriginalStatus")
+                            ApprovalStatus.SelectedIndex = ApprovalStatus.Items.IndexOf(ApprovalStatus.Items.FindByText(CStr(Session("ChangeApprovalOriginalStatus"))))
                             '-----------------------
                             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " You are not in the Approval Group, and hence cannot decide this Approval.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                             Exit Sub
