@@ -498,11 +498,11 @@ Partial Public Class ChangeAssociations
                 PageLabel2.Visible = False
 
                 Datagrid2.Visible = False
-                If Left(Session("gbl_SearchCriteriaString"), 3) = "1=2" Then
+                If Left(Session("ChangeAssociationSearchCriteria"), 3) = "1=2" Then
                     NumFoundLabel2.Text = ""
                 Else
                     NumFoundLabel2.Text = Application.Item(Session("Language") & " No Records found that meet this criteria")
-                    NumFoundLabel.ForeColor = Drawing.Color.White
+                    NumFoundLabel2.ForeColor = Drawing.Color.White
                 End If
             Else
                 PageLabel2.Text = Application.Item(Session("Language") & " Viewing Page") & " " & CStr(Datagrid2.CurrentPageIndex + 1) & " " & Application.Item(Session("Language") & " Of") & " " & CStr(Datagrid2.PageCount)
