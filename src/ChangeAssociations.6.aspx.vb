@@ -99,7 +99,9 @@ Partial Public Class ChangeAssociations
         EAModuleID.Enabled = False
         AssociatedEAModule.Enabled = False
         BindData()
+        Exit Sub
 Err_Handler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """" & "</" & "script>"
     End Sub
 
 End Class
