@@ -96,7 +96,8 @@ Partial Public Class ChangeAssociations
             ParametersArray(1) = "SecondaryAssociationType = ''"
         End If
 
-        ChangeDate = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+        Dim dtNow As Date = Now()
+        ChangeDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
         ParametersArray(2) = "EAModuleID = " & Session.Item("RecordLockChangeID")
         ParametersArray(3) = "EAModule = 'Change'"
@@ -191,6 +192,9 @@ Partial Public Class ChangeAssociations
         Response.Redirect("ChangeAssociations.aspx")
 
 NextStep:
+        If Err.Number <> 0 Then
+            ErrorMessage.Text = ("<script language=""vbscript"">MsgBox  "" " & "The Association could not be saved. Please try again." & " "", vbCritical, """ & Session.Item("MsgBoxTitle") & """</script>")
+        End If
 
     End Sub
 
