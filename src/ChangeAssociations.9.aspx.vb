@@ -31,7 +31,7 @@ Partial Public Class ChangeAssociations
     Sub SaveDirtyData()
         If Session("Tracing") = "False" Then On Error GoTo L0
 
-        If Not IsNothing(AssociatedEAModule.SelectedItem.Text) Then
+        If Not IsNothing(AssociatedEAModule.SelectedItem) Then
             Session.Remove("ChangeAssociatedEAModule")
             Session.Add("ChangeAssociatedEAModule", AssociatedEAModule.SelectedItem.Text)
         End If
@@ -43,11 +43,11 @@ Partial Public Class ChangeAssociations
             Session.Remove("ChangeAssociatedItem")
             Session.Add("ChangeAssociatedItem", AssociatedDescription.Text)
         End If
-        If Not IsNothing(AssociationType.SelectedItem.Text) Then
+        If Not IsNothing(AssociationType.SelectedItem) Then
             Session.Remove("ChangeAssociatedType")
             Session.Add("ChangeAssociatedType", AssociationType.SelectedItem.Text)
         End If
-        If Not IsNothing(Status.SelectedItem.Text) Then
+        If Not IsNothing(Status.SelectedItem) Then
             Session.Remove("ChangeAssociatedStatus")
             Session.Add("ChangeAssociatedStatus", Status.SelectedItem.Text)
         End If
@@ -59,7 +59,7 @@ Partial Public Class ChangeAssociations
             Session.Remove("ChangePrimaryDescription")
             Session.Add("ChangePrimaryDescription", PrimaryDescription.Text)
         End If
-        If Not IsNothing(EAModule.SelectedItem.Text) Then
+        If Not IsNothing(EAModule.SelectedItem) Then
             Session.Remove("ChangeEAModule")
             Session.Add("ChangeEAModule", EAModule.SelectedItem.Text)
         End If
@@ -143,8 +143,7 @@ L0:
 
         If Not IsNothing(Session("ChangePreSavedCriteria")) Then
             If PreSavedCriteria.Items.Count > 0 Then
-                PreSavedCriteria.SelectedIndex = 0
-                PreSavedCriteria.SelectedItem.Text = CType(Session("ChangePreSavedCriteria"), String)
+                PreSavedCriteria.SelectedIndex = PreSavedCriteria.Items.IndexOf(PreSavedCriteria.Items.FindByText(CType(Session("ChangePreSavedCriteria"), String)))
             End If
         End If
 
@@ -261,7 +260,7 @@ L0:
         SaveDirtyData()
 
         Session.Remove("MyPendingApprovals")
-        Session.Add("MyPendingApprovalst", "True")
+        Session.Add("MyPendingApprovals", "True")
 
         Response.Redirect("ChangeSearch.aspx")
 L0:
