@@ -61,7 +61,8 @@ Partial Public Class ChangeAttributes
                 'Build created info
                 If Not Trim(Date.Now).Length = 0 And IsDate(Date.Now) Then
                     Tnow = ""
-                    Tnow = CStr(Year(Date.Now)) & "-" & CStr(Month(Date.Now)) & "-" & CStr(Day(Date.Now)) & " " & CStr(Hour(Date.Now)) & ":" & CStr(Minute(Date.Now)) & ":" & CStr(Second(Date.Now))
+                    Dim dtNow As Date = Date.Now
+                    Tnow = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
                     EAValues(5) = "CreateDate = '" & Trim(Tnow) & "'"
                 Else
                     EAValues(5) = "CreateDate = NULL"
@@ -70,7 +71,8 @@ Partial Public Class ChangeAttributes
 
             If Not Trim(Date.Now).Length = 0 And IsDate(Date.Now) Then
                 Tnow = ""
-                Tnow = CStr(Year(Date.Now)) & "-" & CStr(Month(Date.Now)) & "-" & CStr(Day(Date.Now)) & " " & CStr(Hour(Date.Now)) & ":" & CStr(Minute(Date.Now)) & ":" & CStr(Second(Date.Now))
+                Dim dtNow As Date = Date.Now
+                Tnow = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
                 EAValues(6) = "LastModifiedDate = '" & Trim(Tnow) & "'"
             Else
                 EAValues(6) = "LastModifiedDate = NULL"
@@ -104,7 +106,8 @@ Partial Public Class ChangeAttributes
                 EAValues1(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 EAValues1(3) = "Action = 'Create'"
                 EAValues1(4) = "EAModule = 'Change'"
-                EAValues1(5) = "AuditDate = '" & CStr(Year(Now)) & "-" & CStr(Month(Now)) & "-" & CStr(Day(Now)) & " " & CStr(Hour(Now)) & ":" & CStr(Minute(Now)) & ":" & CStr(Second(Now)) & "'"
+                Dim dtNow As Date = Now
+                EAValues1(5) = "AuditDate = '" & CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow)) & "'"
                 EAValues1(6) = "BeforeValue = '" & Replace(Session("ChangeAttributeBeforeValue"), "'", "''") & "'"
                 EAValues1(7) = "AfterValue = '" & Replace(AttributeValueTextBox.Text, "'", "''") & "'"
                 ChangeID = CreateObject("BizClass.NET")
@@ -116,6 +119,9 @@ Partial Public Class ChangeAttributes
             Criteria = "AttributeID = " & CLng(DBID.Text)
             LoginID = Session("LoginID")
             TheID = DBID.Text
+            Dim dtNow As Date = Now
+            EAValues(6) = "LastModifiedDate = '" & CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow)) & "'"
+            EAValues(8) = "LastModifiedBy = '" & Trim(Replace(Session("LoginID"), "'", "''")) & "'"
             ChangeID = CreateObject("BizClass.NET")
             ChangesID = ChangeID.EAUpdate(TheID, "Attribute", Criteria, LoginID, EAValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
             ChangeID = Nothing
@@ -126,7 +132,7 @@ Partial Public Class ChangeAttributes
                 EAValuesA(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 EAValuesA(3) = "Action = 'Modify'"
                 EAValuesA(4) = "EAModule = 'Change'"
-                EAValuesA(5) = "AuditDate = '" & CStr(Year(Now)) & "-" & CStr(Month(Now)) & "-" & CStr(Day(Now)) & " " & CStr(Hour(Now)) & ":" & CStr(Minute(Now)) & ":" & CStr(Second(Now)) & "'"
+                EAValuesA(5) = "AuditDate = '" & CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow)) & "'"
                 EAValuesA(6) = "BeforeValue = '" & Replace(Session("ChangeAttributeBeforeValue"), "'", "''") & "'"
                 EAValuesA(7) = "AfterValue = '" & Replace(AttributeValueTextBox.Text, "'", "''") & "'"
                 ChangeID = CreateObject("BizClass.NET")
@@ -140,12 +146,14 @@ Partial Public Class ChangeAttributes
         Response.Redirect("ChangeAttributes.aspx")
 
 ErrorHandler:
+        If Err.Number <> 0 Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Attribute could not be saved."", vbCritical, """ & Session("MsgBoxTitle") & """" & "</script>"
     End Sub
     Protected Sub TasksButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TasksButton.Click
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         SaveDirtyData()
         Response.Redirect("ChangeTasks.aspx")
 ErrorHandler:
+        If Err.Number <> 0 Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The changes could not be saved."", vbCritical, """ & Session("MsgBoxTitle") & """" & "</script>"
     End Sub
     Protected Sub Attributes_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Attributes.Click
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
