@@ -166,12 +166,12 @@ Partial Public Class ChangeAttributes
             CO = CreateObject("BizClass.NET")
             ds = CO.EAGet("ImpactedArea", "ImpactedAreaID", "EAModule = 'Change' and EAModuleID = " & Session("RecordLockChangeID"), 999, "ImpactedAreaID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If ds.Tables(0).Rows.Count > 0 Then
-                Approvals.ForeColor = Color.DarkBlue
-                Approvals.Font.Bold = True
+                ImpactedAreas.ForeColor = Color.DarkBlue
+                ImpactedAreas.Font.Bold = True
                 If ds.Tables(0).Rows.Count = 1 Then
-                    Approvals.Text = ds.Tables(0).Rows.Count & " " & Application(Session("Language") & " Impacted Area")
+                    ImpactedAreas.Text = ds.Tables(0).Rows.Count & " " & Application(Session("Language") & " Impacted Area")
                 Else
-                    Approvals.Text = ds.Tables(0).Rows.Count & " " & Application(Session("Language") & " Impacted Areas")
+                    ImpactedAreas.Text = ds.Tables(0).Rows.Count & " " & Application(Session("Language") & " Impacted Areas")
                 End If
             End If
             ds.Dispose()
