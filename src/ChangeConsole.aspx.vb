@@ -28,7 +28,7 @@ Public Class ChangeConsole
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
-        If Session("Tracing") = "True" Then
+        If Session("Tracing") = "False" Then
             On Error GoTo ErrorHandler
         End If
 
@@ -65,7 +65,7 @@ Public Class ChangeConsole
         End If
         Do While Not yRS.EOF
             If Len(marqueeString) < 1 Then
-                marqueeString = Server.HtmlEncode(CStr(yRS.Fields("Message").Value))
+                marqueeString = Server.HtmlEncode(CStr(yRS.Fields("Message").Value & ""))
             Else
                 marqueeString = marqueeString & "..............." & Server.HtmlEncode(CStr(yRS.Fields("Message").Value & ""))
             End If
@@ -74,7 +74,7 @@ Public Class ChangeConsole
         yRS.Close()
         objService = Nothing
         script = "<html>" & _
-        "<MARQUEE onMouseover=""this.scrollAmount=0"" onMouseout=""this.scrollAmount=4"" style=""FONT-SIZE: 8pt; Z-INDEX: 165; TOP: 293px;  LEFT: 40px; WIDTH: 700px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px; scrollAmount=""1"" scrollDelay=""150"" direction=""left"" behavior=""scroll"" loop=""1"" height=""10""><b>" & marqueeString & "</b></MARQUEE>" & _
+        "<MARQUEE onMouseover=""this.scrollAmount=0"" onMouseout=""this.scrollAmount=4"" style=""FONT-SIZE: 8pt; Z-INDEX: 165; TOP: 293px;  LEFT: 40px; WIDTH: 700px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px;"" scrollAmount=""1"" scrollDelay=""150"" direction=""left"" behavior=""scroll"" loop=""1"" height=""10""><b>" & marqueeString & "</b></MARQUEE>" & _
         "</html>"
         Response.Write(script)
 
@@ -178,6 +178,7 @@ ErrorHandler:
         readRS.Close()
         objService = Nothing
 ErrorHandler:
+        If Not readRS Is Nothing AndAlso readRS.State = ADODB.ObjectStateEnum.adStateOpen Then readRS.Close()
     End Function
 
     Private Sub Change_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -250,7 +251,7 @@ ErrorHandler:
         LastDBTimeStamp = CType(Application("ChangeDBTimestamp"), DateTime)
 
         If CType(e.CommandName, String) = "C1_Click" Then
-            If DateDiff(DateInterval.Second, LastDBTimeStamp, CType(Session("ChangeSearchResultsTimestamp"), DateTime)) < 0 Then
+            If DateDiff(DateInterval.Second, LastDBTimeStamp, CType(Session("ChangeSearchResultsTimestamp"), DateTime)) < 0 AndAlso Not CurrentSession.Equals(Application("ChangeSubmitterSessionID")) Then
                 'LET's check that this is NOT the same window that submitted this change!!
                 If Not CurrentSession.Equals(Application("ChangeSubmitterSessionID")) Then
                     BindData()
@@ -286,7 +287,8 @@ ErrorHandler:
                 Dim CurrentDate As String
                 ApprovalID = e.Item.Cells(6).Text
                 ChangeID = e.Item.Cells(1).Text
-                CurrentDate = CStr(Year(Date.Now)) & "-" & CStr(Month(Date.Now)) & "-" & CStr(Day(Date.Now)) & " " & CStr(Hour(Date.Now)) & ":" & CStr(Minute(Date.Now)) & ":" & CStr(Second(Date.Now))
+                Dim dtNow As Date = Date.Now
+                CurrentDate = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
                 Approver = CreateObject("BizClass.NET")
                 UpdateRSObject = Approver.EASQL("Update Approval set Status = 'Approved', DecisionDate = '" & CurrentDate & "', DecidedBy = '" & Replace(CType(Session("LoginID"), String), "'", "''") & "', LastModifiedBy = '" & Replace(CType(Session("LoginID"), String), "'", "''") & "', LastModifiedDate = '" & CurrentDate & "' where ApprovalID = " & ApprovalID, Session("LoginType"), Session("LoginID"), Session.SessionID)
                 Approver = Nothing
@@ -363,7 +365,8 @@ ErrorHandler:
                 Dim ApprovalID As Integer
                 ApprovalID = e.Item.Cells(6).Text
 
-                Dim CurrentDate As String = CStr(Year(Date.Now)) & "-" & CStr(Month(Date.Now)) & "-" & CStr(Day(Date.Now)) & " " & CStr(Hour(Date.Now)) & ":" & CStr(Minute(Date.Now)) & ":" & CStr(Second(Date.Now))
+                Dim dtNow As Date = Date.Now
+                Dim CurrentDate As String = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
                 Dim UpdateRSObject As Object
                 Dim objService As Object
                 Dim objEntries As Object
@@ -462,7 +465,7 @@ ErrorHandler:
             Session.Add("ChangeConsoleSortColumn", "C6")
         End If
         If IsNothing(Session("ChangeConsoleSortColumnNumber")) Then
-            Session.Add("ChangeConsoleSortColumnNumber", 0)
+            Session.Add("ChangeConsoleSortColumnNumber", 6)
         End If
         Dim objEntries As Object = CreateObject("BizClass.NET")
 
@@ -615,7 +618,7 @@ ErrorHandler:
         Session.Remove("ChangeConsoleSearchCriteria")
         Session.Add("ChangeConsoleSearchCriteria", "Approvals")
         BindData()
-        If Not Page.IsPostBack Then
+        If Page.IsPostBack Then
             Session.Remove("ChangeSearchResultsTimestamp")
             Session.Add("ChangeSearchResultsTimestamp", Now)
         End If
@@ -626,7 +629,7 @@ ErrorHandler:
         Session.Remove("ChangeConsoleSearchCriteria")
         Session.Add("ChangeConsoleSearchCriteria", "Approvals")
         BindData()
-        If Not Page.IsPostBack Then
+        If Page.IsPostBack Then
             Session.Remove("ChangeSearchResultsTimestamp")
             Session.Add("ChangeSearchResultsTimestamp", Now)
         End If
@@ -664,7 +667,7 @@ ErrorHandler:
         Session.Remove("ChangeConsoleSearchCriteria")
         Session.Add("ChangeConsoleSearchCriteria", "Approvals")
         BindData()
-        If Not Page.IsPostBack Then
+        If Page.IsPostBack Then
             Session.Remove("ChangeSearchResultsTimestamp")
             Session.Add("ChangeSearchResultsTimestamp", Now)
         End If
