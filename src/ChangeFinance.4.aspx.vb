@@ -48,7 +48,7 @@ PopupErr1:
             If tempMyRst.EOF Then
                 tempStillLoggedIn = False
             Else
-                If tempMyRst.Fields.Item("Status").Value = "Logged Out" Then
+                If IsDBNull(tempMyRst.Fields.Item("Status").Value) OrElse tempMyRst.Fields.Item("Status").Value = "Logged Out" Then
                     tempStillLoggedIn = False
                 Else
                     tempStillLoggedIn = True
@@ -122,7 +122,8 @@ PopupErr1:
         Dim mySumObj As Object
         myObj = CreateObject("EasyAccess.biz")
         If Session("ShowInDatagrid") = "Available Finances" Then
-            myRst = myObj.EAGet("Finance", "*", "FinanceID = '' or FinanceID is Null", 9999, "FinanceID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            Criteria = "FinanceID = '' or FinanceID is Null"
+            myRst = myObj.EAGet("Finance", "*", Criteria, 9999, "FinanceID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Else
             myRst = myObj.EAGet("Finance", "*", Criteria, 9999, "FinanceID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
