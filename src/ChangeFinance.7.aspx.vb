@@ -136,17 +136,17 @@ Partial Public Class ChangeFinance
             Input(9) = "CostType = '" & Replace(Trim(CostType.SelectedItem.Value), "'", "''") & "'"
         End If
         If Trim(UnitPrice.Text).Length <> 0 And IsNumeric(Trim(UnitPrice.Text)) Then
-            Input(10) = "UnitPrice = " & Replace(Trim(UnitPrice.Text), ",", ".")
+            Input(10) = "UnitPrice = " & CDec(Trim(UnitPrice.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             Input(10) = "UnitPrice = NULL"
         End If
         If Trim(SalesTax.Text).Length <> 0 And IsNumeric(Trim(SalesTax.Text)) Then
-            Input(11) = "SalesTax = " & Replace(Trim(SalesTax.Text), ",", ".")
+            Input(11) = "SalesTax = " & CDec(Trim(SalesTax.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             Input(11) = "SalesTax = NULL"
         End If
         If Trim(CostAmount.Text).Length <> 0 And IsNumeric(Trim(CostAmount.Text)) Then
-            Input(12) = "CostAmount = " & Replace(Trim(CostAmount.Text), ",", ".")
+            Input(12) = "CostAmount = " & CDec(Trim(CostAmount.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             Input(12) = "CostAmount = NULL"
         End If
@@ -177,7 +177,8 @@ Partial Public Class ChangeFinance
 
 
         cWorkDate = ""
-        cWorkDate = CStr(Year(Date.Now)) & "-" & CStr(Month(Date.Now)) & "-" & CStr(Day(Date.Now)) & " " & CStr(Hour(Date.Now)) & ":" & CStr(Minute(Date.Now)) & ":" & CStr(Second(Date.Now))
+        Dim dtNow As Date = Date.Now
+        cWorkDate = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
         Input(19) = "LastModifiedDate = '" & Trim(cWorkDate) & "'"
         If Trim(Session("LoginID")).Length <> 0 Then
             Input(20) = "LastModifiedBy = '" & Trim(Replace(Session("LoginID"), "'", "''")) & "'"
@@ -186,7 +187,7 @@ Partial Public Class ChangeFinance
 
             If Trim(CStr(Date.Now)).Length <> 0 And (IsDate(Date.Now)) Then
                 cWorkDate = ""
-                cWorkDate = CStr(Year(Date.Now)) & "-" & CStr(Month(Date.Now)) & "-" & CStr(Day(Date.Now)) & " " & CStr(Hour(Date.Now)) & ":" & CStr(Minute(Date.Now)) & ":" & CStr(Second(Date.Now))
+                cWorkDate = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
                 Input(21) = "CreateDate = '" & Trim(cWorkDate) & "'"
             Else
                 Input(21) = "CreateDate = NULL"
@@ -224,7 +225,9 @@ Partial Public Class ChangeFinance
         Session.Remove("RecordLockChangeFinanceID")
         Session.Add("RecordLockChangeFinanceID", DBID.Text)
         Response.Redirect("ChangeFinance.aspx")
+        Exit Sub
 PageError:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class
