@@ -197,6 +197,7 @@ Err_Renamed:
 
 
 Err_Renamed:
+        If Not myaccess Is Nothing AndAlso myaccess.State <> ADODB.ObjectStateEnum.adStateClosed Then myaccess.Close()
 
     End Sub
 
@@ -263,6 +264,8 @@ Err_Renamed:
             count = 0
             MyBiz = CreateObject("EasyAccess.biz")
             myaccess = MyBiz.EAGet("CostCategorization", "Type", "Category = '" + Replace(mysql, "'", "''") + "'", 9999, "Type  Asc", Session("LoginType"), Session("LoginID"), CStr(Session.SessionID))
+            CostType.Items.Clear()
+            CostType.Items.Add("")
             If myaccess.EOF = False Then
                 myaccess.MoveFirst()
                 Do While myaccess.EOF = False
