@@ -44,7 +44,7 @@ Partial Public Class ChangeFinance
 
         ' The page remembers where it was reached from on first load only. Reloads of this page
         ' itself are skipped, so LastPage keeps pointing outside ChangeFinance.aspx.
-        If Not Page.IsPostBack And InStr(Request.UrlReferrer.ToString, "ChangeFinance.aspx") < 1 Then
+        If Not Page.IsPostBack AndAlso Not IsNothing(Request.UrlReferrer) AndAlso InStr(Request.UrlReferrer.ToString, "ChangeFinance.aspx") < 1 Then
             Session.Remove("LastPage")
             Session.Add("LastPage", Request.UrlReferrer.ToString)
         End If
@@ -259,9 +259,7 @@ Partial Public Class ChangeFinance
                 If Not IsDBNull(oRs.Fields("SalesTax").Value) Then SalesTax.Text = oRs.Fields("SalesTax").Value
                 If Not IsDBNull(oRs.Fields("CostAmount").Value) Then CostAmount.Text = oRs.Fields("CostAmount").Value
                 If Not IsDBNull(oRs.Fields("Currency").Value) Then Currency.Text = oRs.Fields("Currency").Value
-                ' The stored term replaces the text of the first (blank) item rather than
-                ' selecting a matching entry.
-                If Not IsDBNull(oRs.Fields("CostTerm").Value) Then CostTerm.Items(0).Text = oRs.Fields("CostTerm").Value
+                If Not IsDBNull(oRs.Fields("CostTerm").Value) Then CostTerm.SelectedIndex = CostTerm.Items.IndexOf(CostTerm.Items.FindByValue(oRs.Fields("CostTerm").Value))
                 If Not IsDBNull(oRs.Fields("CostDate").Value) Then CostDate.Text = oRs.Fields("CostDate").Value
                 If Not IsDBNull(oRs.Fields("CostCenterName").Value) Then CostCenterName.SelectedIndex = CostCenterName.Items.IndexOf(CostCenterName.Items.FindByValue(oRs.Fields("CostCenterName").Value))
 
