@@ -124,6 +124,8 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
+        ErrorMessage.Text = "<script language=" & Chr(34) & "vbscript" & Chr(34) & ">" & _
+            "MsgBox  " & Chr(34) & " " & Replace(Replace(Replace(Err.Description, Chr(34), "'"), vbCr, " "), vbLf, " ") & " " & Chr(34) & ", vbCritical, " & Chr(34) & Session("MsgBoxTitle") & Chr(34) & "</script>"
         If Session("Tracing") = "True" Then
             Call LogError("Biz.ChangeImpactedAreas.Yes_Click", Err.Description, Err.Number)
             Resume PROC_EXIT
@@ -279,7 +281,7 @@ PROC_ERR:
             NewRecord = BizObject.EASave("ImpactedArea", "ImpactedAreaID", aryNames, Session("LoginType"), Session("LoginID"), Session.SessionID)
             BizObject = Nothing
             DBID.Text = NewRecord
-            ImpactedAreasLabel.Text = Application("Item")(Session("Language") & " Impacted Area") & " " & NewRecord & Application("Item")(Session("Language") & " for Change") & " " & Session("RecordLockChangeID")
+            ImpactedAreasLabel.Text = Application("Item")(Session("Language") & " Impacted Area") & " " & NewRecord & " " & Application("Item")(Session("Language") & " for Change") & " " & Session("RecordLockChangeID")
             ' The new ID becomes the session lock, so the next Save on this record updates it and
             ' a Delete confirmation matches it.
             Session.Add("RecordLockChangeImpactedAreaID", NewRecord)
@@ -302,6 +304,8 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
+        ErrorMessage.Text = "<script language=" & Chr(34) & "vbscript" & Chr(34) & ">" & _
+            "MsgBox  " & Chr(34) & " " & Replace(Replace(Replace(Err.Description, Chr(34), "'"), vbCr, " "), vbLf, " ") & " " & Chr(34) & ", vbCritical, " & Chr(34) & Session("MsgBoxTitle") & Chr(34) & "</script>"
         If Session("Tracing") = "True" Then
             Call LogError("Biz.ChangeImpactedAreas.SaveImpactedArea_Click", Err.Description, Err.Number)
             Resume PROC_EXIT
