@@ -36,9 +36,9 @@ Partial Class ChangeImpactedAreas
 
         If Page.IsPostBack = False Then
             Session.Remove("LastPage")
-            ' This expects a referrer on first load. With none, UrlReferrer is Nothing and
-            ' ToString raises.
-            Session.Add("LastPage", Request.UrlReferrer.ToString)
+            ' This stores the referrer on first load. With none, UrlReferrer is Nothing and
+            ' LastPage is left unset.
+            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString)
         End If
 
         If Page.IsPostBack = False Then
@@ -367,6 +367,8 @@ Partial Class ChangeImpactedAreas
             If IsDBNull(rs("Submitter").Value) = False Then Submitter.Text = rs("Submitter").Value
 
             If IsDBNull(rs("ImpactedAreaID").Value) = False Then DBID.Text = rs("ImpactedAreaID").Value
+            rs.Close()
+            bizObject = Nothing
 
             SaveImpactedArea.Text = Application(Session("Language") & " Modify")
             DeleteImpactedArea.Enabled = True
