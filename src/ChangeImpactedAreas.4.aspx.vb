@@ -180,7 +180,6 @@ Partial Public Class ChangeImpactedAreas
             End If
             rs.Close()
             obj = Nothing
-            Organization.Items.Add(New ListItem("", ""))
         End If
 
         If Not IsNothing(Session("ChangeImpactedAreaDepartment")) AndAlso ((Trim(Session("ChangeImpactedAreaDepartment")) <> Trim(Department.SelectedItem.Text)) Or Trim(Session("ChangeImpactedAreaDepartment")) = "") Then
