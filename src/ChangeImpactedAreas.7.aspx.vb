@@ -9,8 +9,8 @@ Partial Public Class ChangeImpactedAreas
     Inherits System.Web.UI.Page
 
     Private Sub BusinessUnit_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BusinessUnit.SelectedIndexChanged
-        ' Errors are trapped only when the session flag Tracing is "False". The handler label just
-        ' ends the sub, so a failed query leaves the lists partly refilled and shows no message.
+        ' Errors are trapped only when the session flag Tracing is "False". The handler label closes
+        ' any open recordset and ends the sub, so a failed query leaves the lists partly refilled and shows no message.
         ' With any other value the error propagates.
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         'check we are still logged in
@@ -126,6 +126,8 @@ Partial Public Class ChangeImpactedAreas
         MyOb = Nothing
         Exit Sub
 ErrorHandler:
+        If Not MyRS Is Nothing AndAlso (MyRS.State And ObjectStateEnum.adStateOpen) <> 0 Then MyRS.Close()
+        MyOb = Nothing
     End Sub
 
     Private Sub ImpactedAreaSite_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImpactedAreaSite.SelectedIndexChanged
@@ -211,6 +213,8 @@ ErrorHandler:
         MyOb = Nothing
         Exit Sub
 ErrorHandler:
+        If Not MyRS Is Nothing AndAlso (MyRS.State And ObjectStateEnum.adStateOpen) <> 0 Then MyRS.Close()
+        MyOb = Nothing
     End Sub
     Private Sub Organization_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Organization.SelectedIndexChanged
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
@@ -271,6 +275,8 @@ ErrorHandler:
         MyOb = Nothing
         Exit Sub
 ErrorHandler:
+        If Not MyRS Is Nothing AndAlso (MyRS.State And ObjectStateEnum.adStateOpen) <> 0 Then MyRS.Close()
+        MyOb = Nothing
     End Sub
     Private Sub LinkButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
@@ -282,6 +288,7 @@ ErrorHandler:
         Response.Redirect("ChangeSearch.aspx")
         Exit Sub
 ErrorHandler:
+        Throw Err.GetException()
     End Sub
 
 End Class
