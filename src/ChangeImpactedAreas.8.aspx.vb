@@ -38,6 +38,7 @@ errHandler:
 
         Response.Redirect("ChangeAttributes.aspx")
 errHandler:
+        If Err.Number <> 0 Then Throw Err.GetException()
     End Sub
 
 
