@@ -272,6 +272,7 @@ EndMe:
         End If
 
 EndMe:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " There was an error changing the password. It was not changed.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub Logout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logout.Click
