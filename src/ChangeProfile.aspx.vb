@@ -426,9 +426,11 @@ ErrorHandler:
         LoginObject = Nothing
 
         Response.Redirect("ChangeProfile.aspx")
+        Exit Sub
 
 ErrorHandler:
 
+        ErrorMessage.Text = "<script language=" & Chr(34) & "vbscript" & Chr(34) & ">MsgBox " & Chr(34) & "Your profile could not be saved." & Chr(34) & ", vbInformation, " & Chr(34) & Session("MsgBoxTitle") & Chr(34) & "</script>"
         Exit Sub
 
     End Sub
