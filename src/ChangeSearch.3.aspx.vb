@@ -345,8 +345,8 @@ Partial Public Class ChangeSearch
         Else
             'First time in, Check to see if person was here before
             If Session("GoneOut") = "True" Then
-                Priority.SelectedItem.Text = Session("Priority")
-                AssignedTo.SelectedItem.Text = Session("AssignedTo")
+                Priority.SelectedIndex = Priority.Items.IndexOf(Priority.Items.FindByText(Session("Priority")))
+                AssignedTo.SelectedIndex = AssignedTo.Items.IndexOf(AssignedTo.Items.FindByText(Session("AssignedTo")))
                 SDate.Text = Session("SDate")
                 EDate.Text = Session("EDate")
                 AdvancedSearchCriteria.Text = Session("Advanced")
@@ -357,10 +357,10 @@ Partial Public Class ChangeSearch
                 If Not oCookie Is Nothing Then
                     SaveSrchCheckBox.Checked = True
                     If Not oCookie.Values("Priority") Is Nothing And Trim(oCookie.Values("Priority")) <> "" Then
-                        Priority.SelectedItem.Text = oCookie.Values("Priority")
+                        Priority.SelectedIndex = Priority.Items.IndexOf(Priority.Items.FindByText(oCookie.Values("Priority")))
                     End If
                     If Not oCookie.Values("AssignedTo") Is Nothing And Trim(oCookie.Values("AssignedTo")) <> "" Then
-                        AssignedTo.SelectedItem.Text = oCookie.Values("AssignedTo")
+                        AssignedTo.SelectedIndex = AssignedTo.Items.IndexOf(AssignedTo.Items.FindByText(oCookie.Values("AssignedTo")))
                     End If
                     If Not oCookie.Values("SDate") Is Nothing And Trim(oCookie.Values("SDate")) <> "" Then
                         SDate.Text = oCookie.Values("SDate")
@@ -406,8 +406,11 @@ Partial Public Class ChangeSearch
                 sSearchCriteria = "ContactID = '" & Replace(Session("LoginID"), "'", "''") & "' And (Status <> 'Closed' and Status <> 'Resolved') And Priority = 1"
             End If
 
-            Session.Remove("Priority1Redirect")
-            Session.Add("Priority1Redirect", "False")
+            Session.Remove("gbl_ChangeSearchCriteriaString")
+            Session.Add("gbl_ChangeSearchCriteriaString", sSearchCriteria)
+
+            Session.Remove("ApprovalRedirect")
+            Session.Add("ApprovalRedirect", "False")
         End If
 
         Session.Remove("GoneOut")
@@ -580,8 +583,9 @@ Partial Public Class ChangeSearch
             End If
         End If
 
+        Exit Sub
 PageError:
-
+        ErrorMessage.Text = Err.Description
     End Sub
 
 
