@@ -264,7 +264,9 @@ Partial Class ChangeSearch
         Session.Add("ChangeSearchDatagridPage", 0)
         DataGrid1.CurrentPageIndex = 0
         BindData()
+        Exit Sub
 Err_Handler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  """ & "The search could not be completed. Please check the search values and try again. " & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Sub PopulateTable()
