@@ -101,6 +101,9 @@ Partial Class ChangeSearch
         Col9.DataField = "Summary"
         DataGrid1.Columns.Add(Col9)
         DataGrid1.DataSource = ds.Tables(0)
+        If Not IsNothing(Session("ChangeSearchDatagridPage")) Then
+            DataGrid1.CurrentPageIndex = Session("ChangeSearchDatagridPage")
+        End If
         DataGrid1.DataBind()
         If DataGrid1.Items.Count = 0 Then
             PageLabel1.Visible = False
@@ -124,9 +127,6 @@ Partial Class ChangeSearch
         End If
         ds.Dispose()
         D = Nothing
-        If Not IsNothing(Session("ChangeSearchDatagridPage")) Then
-            DataGrid1.CurrentPageIndex = Session("ChangeSearchDatagridPage")
-        End If
         DataGrid1.Columns(Session("ChangeSearchSortColumnNumber")).HeaderStyle.BackColor = Drawing.Color.Gainsboro()
         DataGrid1.Columns(Session("ChangeSearchSortColumnNumber")).ItemStyle.BackColor = Drawing.Color.Gainsboro()
         For B = 0 To (DataGrid1.Items.Count - 1) 'Turn High Priority change requests red
@@ -235,6 +235,9 @@ ErrHandler:
 
         Exit Function
 ErrHandler:
+        If Not Rs Is Nothing Then
+            If Rs.State = ADODB.ObjectStateEnum.adStateOpen Then Rs.Close()
+        End If
         Exit Function
     End Function
     Private Sub ChangePassword_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChangePassword.Click
