@@ -4,8 +4,8 @@ Partial Class ChangeSearch
     Inherits System.Web.UI.Page
 
     Private Sub Tasks_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Tasks.Click
-        ' With Tracing set to "False", any runtime error jumps to the empty handler below and is
-        ' silently swallowed; with any other value, errors propagate. Every handler on this page
+        ' With Tracing set to "False", any runtime error jumps to the handler below, which shows
+        ' the user a message; with any other value, errors propagate. Every handler on this page
         ' follows this pattern.
         If Session("Tracing") = "False" Then
             On Error GoTo ErrorHandler
@@ -19,7 +19,7 @@ Partial Class ChangeSearch
         Exit Sub
 
 ErrorHandler:
-
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub Associations_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Associations.Click
@@ -31,7 +31,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub 'Associations_Click
 
     Private Sub ChangeConsole_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChangeConsole.Click
@@ -44,7 +44,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ImpactedAreas_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ImpactedAreas.Click
@@ -58,7 +58,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub 'ImpactedAreas_Click
 
     Private Sub Worklogs_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Worklogs.Click
@@ -72,7 +72,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub Finances_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Finances.Click
@@ -85,7 +85,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub Attachments_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Attachments.Click
@@ -97,7 +97,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub Audit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Audit.Click
@@ -109,7 +109,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub Product_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Product.SelectedIndexChanged
@@ -316,7 +316,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-
+        Err.Raise(Err.Number, Err.Source, Err.Description)
     End Sub
 
     Private Sub LinkButton2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LinkButton2.Click
@@ -380,6 +380,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Protected Sub AttributesList_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles AttributesList.SelectedIndexChanged
