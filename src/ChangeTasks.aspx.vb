@@ -45,7 +45,9 @@ Public Class ChangeTasks
         'First, lets see where they came from so we can hand it back to them later
         If Page.IsPostBack = False Then
             Session.Remove("LastPage")
-            Session.Add("LastPage", Request.UrlReferrer.ToString)
+            If Not IsNothing(Request.UrlReferrer) Then
+                Session.Add("LastPage", Request.UrlReferrer.ToString)
+            End If
         End If
 
         If Page.IsPostBack = False Then
@@ -70,7 +72,7 @@ Public Class ChangeTasks
 
         BindData()
 
-        If Not IsNothing(Session("HighlightedChangeTask")) Then
+        If Not IsNothing(Session("HighlightedChangeTask")) AndAlso CInt(Session("HighlightedChangeTask")) < DataGrid1.Items.Count Then
             DataGrid1.SelectedIndex = Session("HighlightedChangeTask")
             DataGrid1.SelectedItem.BackColor = Color.Gray
             DataGrid1.SelectedItem.ForeColor = Color.White
