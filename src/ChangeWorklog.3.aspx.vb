@@ -20,8 +20,8 @@ Partial Class ChangeWorklog
 
         'put user code to initialize the page here
         If Session("Tracing") = "False" Then
-            ' Only when Tracing is "False" do errors jump to PageError and end the load with no
-            ' message. Otherwise they surface as normal page errors.
+            ' Only when Tracing is "False" do errors jump to PageError and end the load with the
+            ' error text shown. Otherwise they surface as normal page errors.
             On Error GoTo PageError
         End If
 
@@ -367,9 +367,11 @@ Partial Class ChangeWorklog
                 objBizBDO = Nothing
 
         End Select
+        Exit Sub
 
 ' Errors trapped above land here, and the rest of the load is skipped.
 PageError:
+        ErrorMessage.Text = Server.HtmlEncode(Err.Description)
 
     End Sub
 
