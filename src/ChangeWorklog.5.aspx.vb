@@ -65,23 +65,25 @@ Partial Class ChangeWorklog
                 saveString(3) = "WorkLogDate = '" & sDateString & "'"
                 saveString(4) = "Agent = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 If WorklogID.Text = "" Then
+                    Dim dtNow As Date = Date.Now
                     If Not Trim(CStr(Date.Now)).Length = 0 And IsDate(Date.Now) Then
                         Dim temp As String = ""
-                        temp &= Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now)
-                        temp &= " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+                        temp &= Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow)
+                        temp &= " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                         saveString(5) = "CreateDate = '" & Trim(temp) & "'"
                     End If
 
                     Dim temp2 As String = ""
-                    temp2 &= Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now)
-                    temp2 &= " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+                    temp2 &= Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow)
+                    temp2 &= " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                     saveString(6) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
                     saveString(7) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
                     saveString(8) = "LastModifiedDate = '" & Trim(temp2) & "'"
                 Else
                     Dim temp As String = ""
-                    temp &= Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now)
-                    temp &= " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+                    Dim dtNow As Date = Date.Now
+                    temp &= Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow)
+                    temp &= " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                     saveString(7) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
                     saveString(8) = "LastModifiedDate = '" & Trim(temp) & "'"
                 End If
@@ -163,6 +165,7 @@ Partial Class ChangeWorklog
     Exit Sub
 
 Errorhandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" The Worklog could not be saved. Please try again. "", vbExclamation, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
@@ -186,6 +189,7 @@ Errorhandler:
             obiz = Nothing
            Exit Function
 Errorhandler:
+        Err.Raise(Err.Number, Err.Source, Err.Description)
     End Function
     Private Sub MainConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainConsole.Click
         If Session("Tracing") = "False" Then On Error GoTo Errorhandler
