@@ -13,7 +13,7 @@ Partial Public Class Change
     ''' Session key is present; a missing key leaves the control untouched.
     ''' </summary>
     Public Sub RestoreDirtyData()
-        Dim strWhereCriteria As String
+        Dim strWhereCriteria As String, strCompanyText As String
         ' Error trapping is on only when Session("Tracing") is exactly "False"; a missing or other
         ' value lets errors surface. With trapping on, the first error jumps to GetOutProcedure
         ' and every later field and list in this method is left as it was.
@@ -96,7 +96,7 @@ Partial Public Class Change
                 AssetDropDownList.Items.Add(" ")
             End If
             AssetDropDownList.SelectedIndex = 0
-            AssetDropDownList.SelectedItem.Text = Session("AssetCompanyDropDownList")
+            AssetDropDownList.SelectedItem.Text = Session("ChangeAssetDropDownList")
         End If
 
         'Add Address
@@ -229,6 +229,7 @@ Partial Public Class Change
                 CompanyDropDownList.Items.Add(" ")
             End If
             CompanyDropDownList.SelectedIndex = 0
+            strCompanyText = CompanyDropDownList.SelectedItem.Text
             CompanyDropDownList.SelectedItem.Text = Session("ChangeCompanyDropDownList")
         End If
 
@@ -328,7 +329,7 @@ Partial Public Class Change
 
         'Add ActualStartDate
         If Not IsNothing(Session("ChangeActualStartDate")) Then
-            ActualEndDate.Text = Session("ChangeActualEndDate")
+            ActualStartDate.Text = Session("ChangeActualStartDate")
         End If
 
         'Add ActualDuration
@@ -347,12 +348,12 @@ Partial Public Class Change
         End If
 
         'Add LastModifiedDate
-        If Not IsNothing(Session("LastModifiedDate")) Then
+        If Not IsNothing(Session("ChangeLastModifiedDate")) Then
             LastModifiedDate.Text = Session("ChangeLastModifiedDate")
         End If
 
         'Add LastModifiedBy
-        If Not IsNothing(Session("LastModifiedBy")) Then
+        If Not IsNothing(Session("ChangeLastModifiedBy")) Then
             LastModifiedBy.Text = Session("ChangeLastModifiedBy")
         End If
 
@@ -361,9 +362,9 @@ Partial Public Class Change
 
         'CompanyDropDownList
         If Not IsNothing(Session("ChangeCompanyDropDownList")) Then
-            ' The company list is rebuilt only when the saved name differs from the text now shown
-            ' as selected.
-            If Session("ChangeCompanyDropDownList") <> CompanyDropDownList.SelectedItem.Text Then 'Checking the Mark Action
+            ' The company list is rebuilt only when the saved name differs from the text that was
+            ' selected before the restore above.
+            If Session("ChangeCompanyDropDownList") <> strCompanyText Then 'Checking the Mark Action
                 CompanyDropDownList.Items.Clear()
                 If Not IsNothing(Session("ChangeCompanyDropDownList")) Then
                     ' The saved name goes in first so it sits at index 0 and stays the selected
@@ -506,7 +507,6 @@ Partial Public Class Change
                 End If
                 EASRecordset.Close()
                 EASObject = Nothing
-                Organization.Items.Add(New ListItem("", ""))
             End If
         End If
 
