@@ -287,6 +287,10 @@ Err_Handler:
         End While
         ' Also strips any remaining directory part, such as one written with forward slashes.
         SlashPos = Path.GetFileName(SlashPos)
+        If IsBlockedAttachment(SlashPos) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
         LocalName = Server.MapPath(".")
         FileName = Session("AttachmentUNC") & "\Company" & Session("RecordLockCompanyID") & "\" & SlashPos
 
@@ -313,16 +317,17 @@ Err_Handler:
             ' Each company gets its own folder the first time it receives an attachment.
             Directory.CreateDirectory(Session("AttachmentUNC") & "\Company" & Session("RecordLockCompanyID"))
         End If
-        ' The file is written before the attachment record is saved. If EASave then fails, the
-        ' file stays on disk, and a retry with the same name is refused by the exists check.
+        ' The file is written before the attachment record is saved. If EASave then raises an
+        ' error, the file is removed so that a retry with the same name can succeed.
         FileInput.PostedFile.SaveAs(FileName)
 
         ' Only indexes 0 to 5 are filled below. The rest stay Nothing.
         Dim FieldValues(2555) As Object
 
         Dim theDate As String
+        Dim dtNow As Date = Date.Now
         ' Parts are not zero-padded, so 9 hours, 5 minutes and 2 seconds gives "9:5:2".
-        theDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Microsoft.VisualBasic.DateAndTime.Day(Date.Now) & " " & Microsoft.VisualBasic.DateAndTime.Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+        theDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & Microsoft.VisualBasic.DateAndTime.Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
         ' Each entry is a "column = value" fragment. Text values are wrapped in single quotes,
         ' with embedded quotes doubled.
@@ -338,7 +343,7 @@ Err_Handler:
         Dim objCOMObject As Object
         objCOMObject = CreateObject("EasyAccess.biz")
 
-        Ret = objCOMObject.EASave("Attachments", "AttachmentID", FieldValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Ret = SaveAttachmentRecord(objCOMObject, FieldValues, FileName)
 
         'Now Tidy Up our system resources
         objCOMObject = Nothing
@@ -403,5 +408,21 @@ Err_Handler:
         FromAddress = "Easy Access Application System Services"
         Send_Error(errorNumber, errorDescription, ErrorLocation, Recipients, FromAddress)
     End Sub
+
+    ' Saves the attachment record. If the save raises an error, the file just written is removed.
+    Private Function SaveAttachmentRecord(ByVal objCOMObject As Object, ByVal FieldValues() As Object, ByVal FileName As String) As Object
+        Try
+            Return objCOMObject.EASave("Attachments", "AttachmentID", FieldValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Catch
+            File.Delete(FileName)
+            Throw
+        End Try
+    End Function
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
+    End Function
 
 End Class
