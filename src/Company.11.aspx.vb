@@ -161,7 +161,7 @@ L0:
         strLink = Session("AttachmentURL") & "/Company" & Session("RecordLockCompanyID") & "/" & Filename
         Response.Write("<script language='JavaScript'>" & vbLf)
         Response.Write("window.open(" & "'" & System.Web.HttpUtility.JavaScriptStringEncode(strLink) & "'" & ")" & vbLf)
-        Response.Write(", vbInformation, """ & Session("MsgBoxTitle") & """</script>" & vbLf)
+        Response.Write("</script>" & vbLf)
 
 L0:
         If Err.Number <> 0 Then
@@ -223,6 +223,7 @@ L0:
         Result = rs.RecordCount
         If Result > 0 Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " This Attribute already exists for this Company. Please specify a unique Attribute.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            rs.Close()
             Exit Sub
         End If
 
@@ -231,7 +232,8 @@ L0:
 
         If Not Trim(CStr(Now())).Length = 0 And IsDate(Now()) Then
             strDateTime = ""
-            strDateTime = CStr(Year(Now())) & "-" & CStr(Month(Now())) & "-" & CStr(Day(Now())) & " " & CStr(Hour(Now())) & ":" & CStr(Minute(Now())) & ":" & CStr(Second(Now()))
+            Dim dtNow As Date = Now()
+            strDateTime = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
 
             NewData(5) = "CreateDate = '" & Trim(strDateTime) & "'"
         Else
@@ -240,7 +242,8 @@ L0:
 
         If Not Trim(CStr(Now())).Length = 0 And IsDate(Now()) Then
             strDateTime = ""
-            strDateTime = CStr(Year(Now())) & "-" & CStr(Month(Now())) & "-" & CStr(Day(Now())) & " " & CStr(Hour(Now())) & ":" & CStr(Minute(Now())) & ":" & CStr(Second(Now()))
+            Dim dtNow As Date = Now()
+            strDateTime = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
 
             NewData(6) = "LastModifiedDate = '" & Trim(strDateTime) & "'"
         Else
@@ -326,6 +329,9 @@ L0:
 
         BindData(Session("CompanyDatagridType"))
 L0:
+        If Err.Number <> 0 Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Err.Description, """", """""") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        End If
     End Sub
 
 
