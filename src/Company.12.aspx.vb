@@ -132,7 +132,8 @@ PROC_ERR:
         If Trim(JournalEntry.Text) <> "" Then
             Dim objBiz As Object
             Dim Criteria(255) As Object
-            Dim DateString As String = CStr(Year(Date.Now)) & "-" & CStr(Month(Date.Now)) & "-" & CStr(Day(Date.Now)) & " " & CStr(Hour(Date.Now)) & ":" & CStr(Minute(Date.Now)) & ":" & CStr(Second(Date.Now))
+            Dim journalNow As Date = Date.Now
+            Dim DateString As String = CStr(Year(journalNow)) & "-" & CStr(Month(journalNow)) & "-" & CStr(Day(journalNow)) & " " & CStr(Hour(journalNow)) & ":" & CStr(Minute(journalNow)) & ":" & CStr(Second(journalNow))
 
             Dim Ret As Object
 
@@ -211,6 +212,7 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """" & "</script>"
         Resume PROC_EXIT
     End Sub
 
