@@ -180,7 +180,8 @@ Partial Public Class Company
             Values(18) = "ExpiryDate = '" & CurrentDate & "'"
         End If
 
-        CurrentDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " 12:00:00"
+        Dim dtNow As Date = Date.Now
+        CurrentDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 12:00:00"
         If Trim(DBID.Text).Length = 0 Then
             Values(19) = "LastModifiedDate = '" & CurrentDate & "'"
             Values(20) = "CreateDate = '" & CurrentDate & "'"
@@ -236,24 +237,24 @@ Partial Public Class Company
             'It is true this could have been done with joins but since the Company Name is normalized it would have not given the
             'total solution
             ' If no company name changes are made then assume this is ok and do nothing
-            If Session("OriginalCompanyName") <> Name.Text Then
+            If Session("OriginalCompanyName") <> Trim(Name.Text) Then
                 EASelas = CreateObject("EasyAccess.biz")
-                Result = EASelas.EASQL("Update BusinessUnit Set CompanyName = '" & Replace(Name.Text, "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                Result = EASelas.EASQL("Update BusinessUnit Set CompanyName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
                 EASelas = Nothing
                 EASelas = CreateObject("EasyAccess.biz")
-                Result = EASelas.EASQL("Update Site Set CompanyName = '" & Replace(Name.Text, "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                Result = EASelas.EASQL("Update Site Set CompanyName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
                 EASelas = Nothing
                 EASelas = CreateObject("EasyAccess.biz")
-                Result = EASelas.EASQL("Update Organization Set CompanyName = '" & Replace(Name.Text, "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                Result = EASelas.EASQL("Update Organization Set CompanyName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
                 EASelas = Nothing
                 EASelas = CreateObject("EasyAccess.biz")
-                Result = EASelas.EASQL("Update Department Set CompanyName = '" & Replace(Name.Text, "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                Result = EASelas.EASQL("Update Department Set CompanyName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
                 EASelas = Nothing
                 EASelas = CreateObject("EasyAccess.biz")
-                Result = EASelas.EASQL("Update Contact Set CompanyName = '" & Replace(Name.Text, "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                Result = EASelas.EASQL("Update Contact Set CompanyName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
                 EASelas = Nothing
                 Session.Remove("OriginalCompanyName")
-                Session.Add("OriginalCompanyName", Name.Text)
+                Session.Add("OriginalCompanyName", Trim(Name.Text))
             End If
         End If
         RecordID = DBID.Text
@@ -270,7 +271,9 @@ Partial Public Class Company
         EASelas = Nothing
 
         BindData(Session("CompanyDatagridType"))
+        Exit Sub
 ErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Err.Description, """", "'"), vbCrLf, " ") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class
