@@ -203,6 +203,8 @@ Partial Class Company
 
         Me.DataGrid1.Columns.Add(ColumnBound5)
 
+        If Not IsNothing(Session("CompanyPageIndex")) Then Me.DataGrid1.CurrentPageIndex = Session("CompanyPageIndex")
+        If Me.DataGrid1.CurrentPageIndex * Me.DataGrid1.PageSize >= RowTotal Then Me.DataGrid1.CurrentPageIndex = 0
         If RowTotal <= 20 Then Me.DataGrid1.CurrentPageIndex = 0
         Me.DataGrid1.DataSource = DataSet.Tables(0)
         Me.DataGrid1.DataBind()
@@ -229,12 +231,16 @@ Partial Class Company
         DatabaseAdapter.Dispose()
         ObjectCompany = Nothing
 
-        If Not IsNothing(Session("CompanyPageIndex")) Then Me.DataGrid1.CurrentPageIndex = Session("CompanyPageIndex")
-
         Me.DataGrid1.Columns.Item(Session("CompanySearchSortColumnNumber")).HeaderStyle.BackColor = System.Drawing.Color.Gainsboro
         Me.DataGrid1.Columns.Item(Session("CompanySearchSortColumnNumber")).ItemStyle.BackColor = System.Drawing.Color.Gainsboro
 
+        Exit Sub
+
 ErrorHandler:
+        Trace.Warn("Company", "BindData " & CompanyDatagridType & ": " & Err.Description)
+        Me.DataGrid1.Visible = False
+        Me.PageLabel1.Visible = False
+        Me.NumFoundLabel.Text = ""
 
     End Sub
 
