@@ -5,9 +5,8 @@ Partial Public Class Company
     Inherits System.Web.UI.Page
 
     Private Sub SearchCompany_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SearchCompany.Click
-        ' With Tracing set to "False", any runtime error jumps to error_, which does nothing, so a
-        ' failed search leaves the page unchanged and shows no message. Any other value, or no
-        ' value, lets the error surface.
+        ' With Tracing set to "False", any runtime error jumps to error_, which shows the error
+        ' text in ErrorMessage. Any other value, or no value, lets the error surface.
         If Session("Tracing") = "False" Then
             On Error GoTo error_
         End If
@@ -214,6 +213,7 @@ Partial Public Class Company
         ' Keeps normal flow out of the error_ label.
         Exit Sub
 error_:
+        ErrorMessage.Text = Server.HtmlEncode(Err.Description)
 
     End Sub
 
@@ -418,6 +418,7 @@ error_:
         Exit Sub
 
 error_:
+        ErrorMessage.Text = Server.HtmlEncode(Err.Description)
 
     End Sub
 
