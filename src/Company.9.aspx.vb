@@ -464,8 +464,8 @@ NoTrace:
         End If
 
         If IsNothing(Session("CompanyStatus")) = False Then
-            Status.SelectedItem.Text = CType(Session("CompanyStatus"), String)
             Status.SelectedIndex = 0
+            Status.SelectedItem.Text = CType(Session("CompanyStatus"), String)
         End If
 
         If IsNothing(Session("CompanyCategory")) = False Then
