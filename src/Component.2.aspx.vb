@@ -5,7 +5,7 @@ Partial Class c
     Private Sub SaveComponent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveComponent.Click
         If Session("Tracing") = "False" Then
             ' When tracing is off, any runtime error in this handler jumps to L0 and the handler
-            ' ends with no message shown. When tracing is on, errors propagate instead.
+            ' ends by showing the error description. When tracing is on, errors propagate instead.
             On Error GoTo L0
         End If
         ' This runs before any validation, so it happens even when the checks below reject the
@@ -270,7 +270,8 @@ Partial Class c
             ' insert, CreateDate and LastModifiedDate get the same timestamp.
             If DBID.Text = "" Then
                 ReceivedDateSQL = ""
-                ReceivedDateSQL = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                Dim dtNow As Date = Now
+                ReceivedDateSQL = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 tmpArray(38) = "CreateDate = '" & Trim(ReceivedDateSQL) & "'"
                 tmpArray(39) = "LastModifiedDate = '" & Trim(ReceivedDateSQL) & "'"
                 ' Submitter and LastModifiedBy are set only when the session has a non-blank
@@ -306,7 +307,8 @@ Partial Class c
                 tmpObject = Nothing
             Else
                 ReceivedDateSQL = ""
-                ReceivedDateSQL = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                Dim dtNow As Date = Now
+                ReceivedDateSQL = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 tmpArray(39) = "LastModifiedDate = '" & Trim(ReceivedDateSQL) & "'"
                 If Trim(CStr(Session("LoginID"))).Length Then
                     tmpArray(41) = "LastModifiedBy = '" & Trim(Replace(CStr(Session("LoginID")), "'", "''")) & "'"
@@ -355,8 +357,11 @@ Partial Class c
             ' is not rebuilt from the posted values.
             Response.Redirect("Component.aspx")
         End If
-' This is the error target. Reaching it leaves the page without any confirmation or error text.
+        Exit Sub
+' This is the error target. Reaching it shows the error description in a message box.
 L0:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """" + _
+        ", vbCritical, """ & Session("MsgBoxTitle") & """" + "</script>"
     End Sub
 
 End Class
