@@ -21,7 +21,8 @@ Partial Public Class c
         ClearDirtyData()
 
         'reload page
-        Response.Redirect("Component.aspx")
+        Response.Redirect("Component.aspx", False)
+        Context.ApplicationInstance.CompleteRequest()
         ' Exit Sub keeps the normal path from falling into the error logging below.
         Exit Sub
 
