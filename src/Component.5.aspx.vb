@@ -86,9 +86,9 @@ Partial Public Class c
             Tier3.Items(0).Text = CStr(Session("Component_Tier3_Text"))
             Tier3.Items(0).Value = CStr(Session("Component_Tier3_Value"))
         End If
-        If Not IsNothing(Session("Component_Tier4_Text")) And Not IsNothing(Session("Component_Tier4_Text")) Then
+        If Not IsNothing(Session("Component_Tier4_Text")) And Not IsNothing(Session("Component_Tier4_Value")) Then
             Tier4.Items(0).Text = CStr(Session("Component_Tier4_Text"))
-            Tier4.Items(0).Value = CStr(Session("Component_Tier4_Text"))
+            Tier4.Items(0).Value = CStr(Session("Component_Tier4_Value"))
         End If
         If Not IsNothing(Session("Component_Company_Text")) And Not IsNothing(Session("Component_Company_Value")) Then
             Me.Company.Items(0).Text = CStr(Session("Component_Company_Text"))
@@ -114,15 +114,15 @@ Partial Public Class c
             AssignedTo.Items(0).Text = CStr(Session("Component_AssignedTo_Text"))
             AssignedTo.Items(0).Value = CStr(Session("Component_AssignedTo_Value"))
         End If
-        If Not IsNothing(Session("Asset_ID_Text")) And Not IsNothing(Session("Asset_ID_Value")) Then
+        If Not IsNothing(Session("Component_AssetID_Text")) And Not IsNothing(Session("Component_AssetID_Value")) Then
             AssetID.Items(0).Text = CStr(Session("Component_AssetID_Text"))
             AssetID.Items(0).Value = CStr(Session("Component_AssetID_Value"))
         End If
-        If Not IsNothing(Session("Component__Priority")) And Not IsNothing(Session("Component_Priority_Value")) Then
+        If Not IsNothing(Session("Component_Priority_Text")) And Not IsNothing(Session("Component_Priority_Value")) Then
             Priority.Items(0).Text = CStr(Session("Component_Priority_Text"))
             Priority.Items(0).Value = CStr(Session("Component_Priority_Value"))
         End If
-        If Not IsNothing(Session("Component__Impact")) And Not IsNothing(Session("Component_Impact_Value")) Then
+        If Not IsNothing(Session("Component_Impact_Text")) And Not IsNothing(Session("Component_Impact_Value")) Then
             Impact.Items(0).Text = CStr(Session("Component_Impact_Text"))
             Impact.Items(0).Value = CStr(Session("Component_Impact_Value"))
         End If
@@ -445,9 +445,9 @@ Partial Public Class c
                     x = Nothing
                 End If
                 ' Discards every organization row added above and leaves only the blank entry
-                ' whenever the site has no value and either the business unit has no value or the
-                ' company has one.
-                If (Me.BusinessUnit.SelectedItem.Value = "" Or Me.Company.SelectedItem.Value <> "") And ComponentSite.SelectedItem.Value = "" Then
+                ' whenever the site has no value and either the business unit or the company has
+                ' one.
+                If (Me.BusinessUnit.SelectedItem.Value <> "" Or Me.Company.SelectedItem.Value <> "") And ComponentSite.SelectedItem.Value = "" Then
                     Organization.Items.Clear()
                     Organization.Items.Add(New ListItem("", ""))
                 End If
@@ -522,8 +522,11 @@ Partial Public Class c
             End If
         End If
 
-' The error handler and normal completion both end here, with nothing undone or logged.
+' The error handler and normal completion both end here. An open recordset is closed, and
+' nothing else is undone or logged.
 TryCatch:
+        If Not IsNothing(rs) AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
+        x = Nothing
 
     End Sub
 
