@@ -172,9 +172,10 @@ Partial Public Class c
         ' Exit Sub keeps the normal path from falling through into Err_Handler.
         Exit Sub
 
-' With the handler installed, an error jumps here and the sub ends without any message. If
-' SaveDirtyData fails, the redirect is never reached and the user stays on this page.
+' With the handler installed, an error jumps here and is passed on to the page's normal error
+' handling. If SaveDirtyData fails, the redirect is never reached.
 Err_Handler:
+        Throw Err.GetException()
     End Sub
 
     ''' <summary>
@@ -196,8 +197,9 @@ Err_Handler:
         ' Exit Sub keeps the normal path out of Err_Handler.
         Exit Sub
 
-' A trapped error ends the sub silently. If the failure came before the redirect, the page is
-' shown again as it was.
+' A trapped error is passed on to the page's normal error handling. If the failure came before
+' the redirect, the redirect is not reached.
 Err_Handler:
+        Throw Err.GetException()
     End Sub
 End Class
