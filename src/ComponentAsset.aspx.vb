@@ -541,6 +541,8 @@ NoTrace:
                                          Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If records.EOF Then
                 StillLoggedIn = False
+            ElseIf IsDBNull(records("Status").Value) Then
+                StillLoggedIn = False
             Else
                 If records("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
