@@ -186,9 +186,12 @@ Partial Public Class ComponentAssociations
             ' This runs last on first load, after any locked record has filled the form.
             RestoreDirtyData()
         End If
+        Exit Sub
 
 Err_Handler:
-        ' Both the normal flow and an error jump end here, so nothing after an error is run.
+        ' Only an error jump ends here; the message is shown and any open recordset is closed.
+        ErrorMessage.Text = Err.Description
+        If Not IsNothing(rs) AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
         Exit Sub 'avoid bad data when an error occurs
 
     End Sub
