@@ -294,7 +294,7 @@ Partial Class ComponentAssociations
                 NumFoundLabel.Text = ""
             Else
                 NumFoundLabel.Text = Application.Item(Session("Language") & " No Search Results")
-                NumFoundLabel2.ForeColor = Color.White
+                NumFoundLabel.ForeColor = Color.White
             End If
         Else
 
@@ -312,10 +312,14 @@ Partial Class ComponentAssociations
             NumFoundLabel.ForeColor = Color.White
         End If
 
-        adapter.Dispose()
-        obj = Nothing
-
 ExitHere:
+        If Not results Is Nothing AndAlso results.State <> ADODB.ObjectStateEnum.adStateClosed Then
+            results.Close()
+        End If
+        If Not adapter Is Nothing Then
+            adapter.Dispose()
+        End If
+        obj = Nothing
         Exit Sub
 Err_Renamed:
         GoTo ExitHere
