@@ -56,13 +56,14 @@ Partial Public Class ComponentAssociations
             EABody(0) = "PrimaryAssociationType = ''"
             EABody(1) = "SecondaryAssociationType = ''"
         End If
-        CreateDate = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now())
+        Dim dtNow As Date = Now()
+        CreateDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
         EABody(2) = "EAModuleID = " & Session("RecordLockComponentID")
         EABody(3) = "EAModule = 'Component'"
-        EABody(4) = "SecondaryDescription = '" & Left(Replace(AssociatedDescription.Text, "'", "''"), 50) & "'"
+        EABody(4) = "SecondaryDescription = '" & Replace(Left(AssociatedDescription.Text, 50), "'", "''") & "'"
         EABody(5) = "AssociatedEAModuleID = " & EAModuleID.Text
         EABody(6) = "AssociatedEAModule = '" & Replace(AssociatedEAModule.SelectedItem.Text, "'", "''") & "'"
-        EABody(7) = "PrimaryDescription = '" & Left(Replace(PrimaryDescription.Text, "'", "''"), 50) & "'"
+        EABody(7) = "PrimaryDescription = '" & Replace(Left(PrimaryDescription.Text, 50), "'", "''") & "'"
         EABody(8) = "Status = '" & Replace(Status.SelectedItem.Text, "'", "''") & "'"
         EABody(9) = "Description = '" & Replace(Description.Text, "'", "''") & "'"
 
@@ -94,7 +95,7 @@ Partial Public Class ComponentAssociations
             EASmartGet = Nothing
             EABody(10) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
             CreateDate = ""
-            CreateDate = Year(System.DateTime.Now) & "-" & Month(System.DateTime.Now) & "-" & Day(System.DateTime.Now) & " " & Hour(System.DateTime.Now) & ":" & Minute(System.DateTime.Now) & ":" & Second(System.DateTime.Now)
+            CreateDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             EABody(11) = "CreateDate = '" & Trim(CreateDate) & "'"
             EASmartSave = CreateObject("EasyAccess.biz")
             EAReturnValues = EASmartSave.EASave("Association", "AssociationID", EABody, Session("LoginType"), Session("LoginID"), Session.SessionID)
