@@ -130,6 +130,9 @@ Partial Public Class ComponentAssociations
 
         Exit Sub
         ErrorHandler:
+        Dim DeleteFailedMessage As Object = Application.Item(Session.Item("Language") & " The Association could not be deleted.")
+        If IsNothing(DeleteFailedMessage) Then DeleteFailedMessage = "The Association could not be deleted."
+        ErrorMessage.Text = ("<script language=""vbscript"">MsgBox """ & DeleteFailedMessage & """, vbInformation, """ & Session.Item("MsgBoxTitle") & """</script>")
         Exit Sub
     End Sub
 
