@@ -127,6 +127,12 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
+        If Not recSearchCriteria Is Nothing AndAlso recSearchCriteria.State = ADODB.ObjectStateEnum.adStateOpen Then recSearchCriteria.Close()
+        DeletePreSavedCriteria.Enabled = True
+        DeletePreSavedCriteria.Text = Application(Session("Language") & " Delete Criteria")
+        Yes.Enabled = False
+        No.Enabled = False
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""An error occurred while saving the Search Criteria."", vbExclamation, """ & Session("MsgBoxTitle") & """" & "</script>"
         Exit Sub
 
     End Sub
@@ -177,7 +183,7 @@ PROC_ERR:
             strAgentId = Session("LoginID")
 
             objEAHelper = CreateObject("EasyAccess.biz")
-            strResult = objEAHelper.EADelete("SearchCriteria", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And Criteria = '" & Trim(Replace(PreSavedCriteria.SelectedItem.Text, "'", "''")) & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            strResult = objEAHelper.EADelete("SearchCriteria", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And CriteriaID = " & lngSearchId, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             objEAHelper = Nothing
             '************************************
@@ -220,6 +226,12 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
+        If Not recSearchCriteria Is Nothing AndAlso recSearchCriteria.State = ADODB.ObjectStateEnum.adStateOpen Then recSearchCriteria.Close()
+        DeletePreSavedCriteria.Enabled = True
+        DeletePreSavedCriteria.Text = Application(Session("Language") & " Delete Criteria")
+        DeleteCriteriaNo.Enabled = False
+        DeleteCriteriaYes.Enabled = False
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""An error occurred while deleting the Search Criteria."", vbExclamation, """ & Session("MsgBoxTitle") & """" & "</script>"
         Exit Sub
     End Sub
     Private Sub DeleteCriteriaNo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeleteCriteriaNo.Click
