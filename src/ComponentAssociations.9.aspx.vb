@@ -162,7 +162,7 @@ Partial Class ComponentAssociations
             rs = udtGetCriteria.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             PreSavedCriteria.Items.Clear()
             ' The blank first entry means no saved criteria are picked by default. Restoring the
-            ' saved name later reuses this entry.
+            ' saved name later falls back to this entry when no item matches it.
             PreSavedCriteria.Items.Add(" ")
             ' MoveFirst is skipped on an empty recordset, which has no first row to move to.
             If Not rs.EOF Then
@@ -188,10 +188,14 @@ Partial Class ComponentAssociations
         ' only when the load above was skipped.
         If Not IsNothing(Session("ComponentPreSavedCriteria")) Then
             If PreSavedCriteria.Items.Count > 0 Then
-                PreSavedCriteria.SelectedIndex = 0
-                ' This selects the blank first item and overwrites its display text with the saved
-                ' criteria name. Its value stays " ", so the restored entry carries no CriteriaID.
-                PreSavedCriteria.SelectedItem.Text = Session("ComponentPreSavedCriteria")
+                ' This selects the item whose text matches the saved criteria name, so its
+                ' CriteriaID comes with it. If none matches, the blank first item is selected.
+                Dim objSavedCriteria As ListItem = PreSavedCriteria.Items.FindByText(Session("ComponentPreSavedCriteria"))
+                If Not IsNothing(objSavedCriteria) Then
+                    PreSavedCriteria.SelectedIndex = PreSavedCriteria.Items.IndexOf(objSavedCriteria)
+                Else
+                    PreSavedCriteria.SelectedIndex = 0
+                End If
             End If
         End If
 
