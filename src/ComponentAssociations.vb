@@ -614,7 +614,7 @@ Partial Class ComponentAssociations
                 PageLabel2.Visible = False
                 Datagrid2.Visible = False
 
-                If Left(Session("gbl_SearchCriteriaString"), 3) = "1=2" Then
+                If Left(Session("ComponentAssociationSearchCriteria"), 3) = "1=2" Then
                     NumFoundLabel2.Text = ""
                 Else
                     NumFoundLabel2.Text = Application.Item(Session("Language") & " No Search Results")
@@ -623,7 +623,7 @@ Partial Class ComponentAssociations
 
             Else
 
-                PageLabel2.Text = Application.Item(Session("Language") & " Viewing Page") & " " & DataGrid1.CurrentPageIndex + 1 & " " & Application.Item(Session("Language") & " Of") & " " & DataGrid1.PageCount
+                PageLabel2.Text = Application.Item(Session("Language") & " Viewing Page") & " " & Datagrid2.CurrentPageIndex + 1 & " " & Application.Item(Session("Language") & " Of") & " " & Datagrid2.PageCount
                 PageLabel2.Visible = True
                 PageLabel2.ForeColor = Color.White
                 Datagrid2.Visible = True
@@ -639,6 +639,10 @@ Partial Class ComponentAssociations
             End If
 
             oAdapter.Dispose()
+            If thisRecordset.State = ADODB.ObjectStateEnum.adStateOpen Then
+                thisRecordset.Close()
+            End If
+            thisRecordset = Nothing
             obj = Nothing
 
         End If
@@ -652,8 +656,10 @@ Partial Class ComponentAssociations
         If Not IsNothing(Session("ComponentHighlightedModuleAssociationID")) Then
 
             Datagrid2.SelectedIndex = Session("ComponentHighlightedModuleAssociationID")
-            Datagrid2.SelectedItem.BackColor = Color.Gray
-            Datagrid2.SelectedItem.ForeColor = Color.White
+            If Not IsNothing(Datagrid2.SelectedItem) Then
+                Datagrid2.SelectedItem.BackColor = Color.Gray
+                Datagrid2.SelectedItem.ForeColor = Color.White
+            End If
         End If
 
 Skip:
