@@ -202,6 +202,11 @@ Show_error:
             Filename = Mid(Filename, CurrentChar + 1)
         End While
 
+        If IsBlockedAttachment(Filename) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
+
         SitePath = Server.MapPath(".")
 
         CheckAttachmentPath(Session("AttachmentUNC") & "\Component" & ComponentID, Filename)
@@ -276,6 +281,7 @@ Show_error:
         Exit Sub
 
 Show_error:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbExclamation, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
@@ -381,11 +387,10 @@ Show_error:
         DeleteYes.Enabled = False
         DeleteNo.Enabled = False
 
+Show_error:
         If Err.Number Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application("Item")(Session("Language") & " Please select an Attachment to delete.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
         End If
-
-Show_error:
 
     End Sub
 
@@ -413,6 +418,7 @@ Show_error:
         Return ServerTime
 
 Show_error:
+        Return Now()
 
     End Function
 
@@ -653,7 +659,7 @@ Show_error:
             Exit Sub
         Else
             Destination = Session("AttachmentSelected")
-            URL = Session("AttachmentURL") & "/Component" & Session("RecordLockComponentID") & "/" & AttachmentList.SelectedItem.Value
+            URL = Session("AttachmentURL") & "/Component" & Session("RecordLockComponentID") & "/" & Replace(Uri.EscapeDataString(AttachmentList.SelectedItem.Value), "'", "%27")
             Response.Write("<script language='JavaScript'>" & vbLf)
             Response.Write("window.open('" & URL & "')" & vbLf)
             Response.Write("</script>" & vbLf)
@@ -669,6 +675,12 @@ Show_error:
     Private Sub HelpLink_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpLink.Click
         Response.Redirect("HelpConsole.aspx")
     End Sub
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
+    End Function
 
     Private Sub CheckAttachmentPath(ByVal Folder As String, ByVal Name As String)
         Dim BaseFolder As String = System.IO.Path.GetFullPath(Folder).TrimEnd(System.IO.Path.DirectorySeparatorChar, System.IO.Path.AltDirectorySeparatorChar) & System.IO.Path.DirectorySeparatorChar
