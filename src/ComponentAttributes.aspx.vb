@@ -94,11 +94,11 @@ Public Class ComponentAttributes
                 If Not IsDBNull(Data.Fields("LastModifiedBy").Value) Then LastModifiedBy.Text = Data.Fields("LastModifiedBy").Value
                 If Not IsDBNull(Data.Fields("LastModifiedDate").Value) Then LastModifiedDate.Text = Data.Fields("LastModifiedDate").Value
                 If Not IsDBNull(Data.Fields("Submitter").Value) Then Submitter.Text = Data.Fields("Submitter").Value
-                Data.Close()
-                NewComponentAttributesRecord = Nothing
 
                 SaveAttribute.Text = Application.Item(Session("Language") & " Modify")
             End If
+            Data.Close()
+            NewComponentAttributesRecord = Nothing
 
         End If
 
@@ -556,6 +556,7 @@ Error_Redirect:
             recordCount = Data.RecordCount
             If recordCount > 0 Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " The Attribute already exists for this Component. Please specify a unique Attribute.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+                Data.Close()
                 Exit Sub
             End If
             Data.Close()
@@ -564,7 +565,8 @@ Error_Redirect:
             If DBID.Text = "" Then
                 If Not Trim(CStr(System.DateTime.Now)).Length = 0 And IsDate(System.DateTime.Now) Then
                     Dim tempStr2 As String = ""
-                    tempStr2 = Year(System.DateTime.Now) & "-" & Month(System.DateTime.Now) & "-" & Day(System.DateTime.Now) & " " & Hour(System.DateTime.Now) & ":" & Minute(System.DateTime.Now) & ":" & Second(System.DateTime.Now)
+                    Dim dtNow As Date = System.DateTime.Now
+                    tempStr2 = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
                     fieldList(5) = "CreateDate = '" & Trim(tempStr2) & "'"
                 Else
@@ -574,7 +576,8 @@ Error_Redirect:
 
             If Not Trim(CStr(System.DateTime.Now)).Length = 0 And IsDate(System.DateTime.Now) Then
                 Dim tempStr As String = ""
-                tempStr = Year(System.DateTime.Now) & "-" & Month(System.DateTime.Now) & "-" & Day(System.DateTime.Now) & " " & Hour(System.DateTime.Now) & ":" & Minute(System.DateTime.Now) & ":" & Second(System.DateTime.Now)
+                Dim dtNow As Date = System.DateTime.Now
+                tempStr = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 fieldList(6) = "LastModifiedDate = '" & Trim(tempStr) & "'"
             Else
                 fieldList(6) = "LastModifiedDate = NULL"
@@ -913,8 +916,8 @@ Error_Redirect:
         Data.Close()
         A = Nothing
 
-        Clear_Info()
         ClearDirtyData()
+        Clear_Info()
         BindData()
         SaveAttribute.Text = Application.Item(Session("Language") & " Save")
 
@@ -936,7 +939,7 @@ Error_Redirect:
         Dim strSearchCriteria As String
         Dim strOperator As String
 
-        strSearchCriteria = ""
+        strSearchCriteria = "EAModule = 'Component' AND EAModuleID = " & Session("RecordLockComponentID")
         strOperator = " And "
 
         If Not Trim(NewAttribute.Text).Length = 0 Then
