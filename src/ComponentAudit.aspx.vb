@@ -293,6 +293,8 @@ ErrorTrap:
 ' Keeps the normal path from running into the error label.
 Exit Sub
 ErrorTrap:
+        NumFoundLabel.Text = Server.HtmlEncode(Err.Description)
+        NumFoundLabel.ForeColor = Color.White
     End Sub
 
     ''' <summary>
