@@ -105,11 +105,13 @@ ErrorHandler:
 
             ' Unassigned entries are those with an empty or null FinanceID. At most 9999 rows are
             ' returned.
-            rsTemp = myObject.EAGet("Finance", "*", "FinanceID = '' or FinanceID is Null", 9999, "FinanceID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            strSearchCriteria = "FinanceID = '' or FinanceID is Null"
+            rsTemp = myObject.EAGet("Finance", "*", strSearchCriteria, 9999, "FinanceID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Else
             ' EAModuleID is compared unquoted, so the session component ID is expected to be
             ' numeric.
-            rsTemp = myObject.EAGet("Finance", "*", "EAModule = 'Component' and EAModuleID = " & Session("RecordLockComponentID"), 9999, "FinanceID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            strSearchCriteria = "EAModule = 'Component' and EAModuleID = " & Session("RecordLockComponentID")
+            rsTemp = myObject.EAGet("Finance", "*", strSearchCriteria, 9999, "FinanceID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
 
         Dim RecordCount As Object
@@ -117,8 +119,7 @@ ErrorHandler:
 
         If RecordCount > 0 Then
             EAObjectSum = CreateObject("EasyAccess.biz")
-            ' The total uses the session search criteria, not the filter that selected the grid
-            ' rows, so it can cover a different set of rows.
+            ' The total uses the same filter that selected the grid rows.
             rsTemp3 = EAObjectSum.eaget("Finance", "sum(CostAmount) as C1", strSearchCriteria, 9999, "sum(CostAmount)", Session("LoginType"), Session("LoginID"), Session.SessionID)
             SumLabel.Text = "Total Cost is " & rsTemp3.Fields("C1").Value
             rsTemp3.Close()
@@ -177,9 +178,9 @@ ErrorHandler:
         DataGrid1.Columns.Add(Column6)
 
         ' Page size is assumed to be 10 here and in the range below. With fewer than 10 rows there
-        ' is only one page, so a page index kept from an earlier bind is reset to avoid pointing
+        ' is only one page. A page index kept from an earlier bind is reset when it would point
         ' past the last page.
-        If RecordCount < 10 Then
+        If RecordCount < 10 Or DataGrid1.CurrentPageIndex * 10 >= RecordCount Then
             DataGrid1.CurrentPageIndex = 0
         End If
 
