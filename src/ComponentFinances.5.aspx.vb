@@ -52,31 +52,41 @@ Private Sub SaveDirtyData()
     If Trim(PONumber.Text).Length <> 0 Then
         Session.Remove("ComponentFinance_PONumber")
         Session.Add("ComponentFinance_PONumber", PONumber.Text)
+    Else
+        Session.Remove("ComponentFinance_PONumber")
     End If
 
     If Trim(PurchaseDate.Text).Length <> 0 Then
         Session.Remove("ComponentFinance_PurchaseDate")
         Session.Add("ComponentFinance_PurchaseDate", PurchaseDate.Text)
+    Else
+        Session.Remove("ComponentFinance_PurchaseDate")
     End If
 
     If Trim(CostDate.Text).Length <> 0 Then
         Session.Remove("ComponentFinance_CostDate")
         Session.Add("ComponentFinance_CostDate", CostDate.Text)
+    Else
+        Session.Remove("ComponentFinance_CostDate")
     End If
 
     If Trim(ProjectNumber.Text).Length <> 0 Then
         Session.Remove("ComponentFinance_PRNumber")
         Session.Add("ComponentFinance_PRNumber", ProjectNumber.Text)
+    Else
+        Session.Remove("ComponentFinance_PRNumber")
     End If
 
     If Trim(InvoiceNumber.Text).Length <> 0 Then
         Session.Remove("ComponentFinance_InvoiceNumber")
         Session.Add("ComponentFinance_InvoiceNumber", InvoiceNumber.Text)
+    Else
+        Session.Remove("ComponentFinance_InvoiceNumber")
     End If
 
-    ' SelectedItem is Nothing when a list has no items, so this line throws. With tracing off,
-    ' that skips all the fields below it.
-    If Trim(CostCategory.SelectedItem.Text).Length <> 0 Then
+    ' SelectedItem is Nothing when a list has no items, so that case is checked before the
+    ' text is read.
+    If Not IsNothing(CostCategory.SelectedItem) AndAlso Trim(CostCategory.SelectedItem.Text).Length <> 0 Then
         Session.Remove("ComponentFinance_CostCategory_Text")
         ' Both the text and the value are saved, but RestoreDirtyData selects by value only. The
         ' value is the one that must stay stable.
@@ -85,7 +95,7 @@ Private Sub SaveDirtyData()
         Session.Add("ComponentFinance_CostCategory_Value", CostCategory.SelectedItem.Value)
     End If
 
-    If Trim(CostTerm.SelectedItem.Text).Length <> 0 Then
+    If Not IsNothing(CostTerm.SelectedItem) AndAlso Trim(CostTerm.SelectedItem.Text).Length <> 0 Then
         Session.Remove("ComponentFinance_CostTerm_Text")
         Session.Add("ComponentFinance_CostTerm_Text", CostTerm.SelectedItem.Text)
         Session.Remove("ComponentFinance_CostTerm_Value")
@@ -95,30 +105,32 @@ Private Sub SaveDirtyData()
     If Trim(Description.Text).Length <> 0 Then
         Session.Remove("ComponentFinance_Description")
         Session.Add("ComponentFinance_Description", Description.Text)
+    Else
+        Session.Remove("ComponentFinance_Description")
     End If
 
-    If Trim(CostCenterCode.SelectedItem.Text).Length <> 0 Then
+    If Not IsNothing(CostCenterCode.SelectedItem) AndAlso Trim(CostCenterCode.SelectedItem.Text).Length <> 0 Then
         Session.Remove("ComponentFinance_CostCenterCode_Text")
         Session.Add("ComponentFinance_CostCenterCode_Text", CostCenterCode.SelectedItem.Text)
         Session.Remove("ComponentFinance_CostCenterCode_Value")
         Session.Add("ComponentFinance_CostCenterCode_Value", CostCenterCode.SelectedItem.Value)
     End If
 
-    If Trim(BudgetCode.SelectedItem.Text).Length <> 0 Then
+    If Not IsNothing(BudgetCode.SelectedItem) AndAlso Trim(BudgetCode.SelectedItem.Text).Length <> 0 Then
         Session.Remove("ComponentFinance_BudgetCode_Text")
         Session.Add("ComponentFinance_BudgetCode_Text", BudgetCode.SelectedItem.Text)
         Session.Remove("ComponentFinance_BudgetCode_Value")
         Session.Add("ComponentFinance_BudgetCode_Value", BudgetCode.SelectedItem.Value)
     End If
 
-    If Trim(AccountingCode.SelectedItem.Text).Length <> 0 Then
+    If Not IsNothing(AccountingCode.SelectedItem) AndAlso Trim(AccountingCode.SelectedItem.Text).Length <> 0 Then
         Session.Remove("ComponentFinance_AccountingCode_Text")
         Session.Add("ComponentFinance_AccountingCode_Text", AccountingCode.SelectedItem.Text)
         Session.Remove("ComponentFinance_AccountingCode_Value")
         Session.Add("ComponentFinance_AccountingCode_Value", AccountingCode.SelectedItem.Value)
     End If
 
-    If Trim(CostType.SelectedItem.Text).Length <> 0 Then
+    If Not IsNothing(CostType.SelectedItem) AndAlso Trim(CostType.SelectedItem.Text).Length <> 0 Then
         Session.Remove("ComponentFinance_CostType_Text")
         Session.Add("ComponentFinance_CostType_Text", CostType.SelectedItem.Text)
         Session.Remove("ComponentFinance_CostType_Value")
@@ -128,24 +140,32 @@ Private Sub SaveDirtyData()
     If Trim(UnitPrice.Text).Length <> 0 Then
         Session.Remove("ComponentFinance_UnitPrice")
         Session.Add("ComponentFinance_UnitPrice", UnitPrice.Text)
+    Else
+        Session.Remove("ComponentFinance_UnitPrice")
     End If
 
     If Trim(SalesTax.Text).Length <> 0 Then
         Session.Remove("ComponentFinance_SalesTax")
         Session.Add("ComponentFinance_SalesTax", SalesTax.Text)
+    Else
+        Session.Remove("ComponentFinance_SalesTax")
     End If
 
     If Trim(CostAmount.Text).Length <> 0 Then
         Session.Remove("ComponentFinance_CostAmount")
         Session.Add("ComponentFinance_CostAmount", CostAmount.Text)
+    Else
+        Session.Remove("ComponentFinance_CostAmount")
     End If
 
     If Trim(Currency.Text).Length <> 0 Then
         Session.Remove("ComponentFinance_Currency")
         Session.Add("ComponentFinance_Currency", Currency.Text)
+    Else
+        Session.Remove("ComponentFinance_Currency")
     End If
 
-    If Trim(CostCenterName.SelectedItem.Text).Length <> 0 Then
+    If Not IsNothing(CostCenterName.SelectedItem) AndAlso Trim(CostCenterName.SelectedItem.Text).Length <> 0 Then
         Session.Remove("ComponentFinance_CostCenterName_Text")
         Session.Add("ComponentFinance_CostCenterName_Text", CostCenterName.SelectedItem.Text)
         Session.Remove("ComponentFinance_CostCenterName_Value")
