@@ -169,11 +169,14 @@ Partial Public Class ComponentFinances
         Session.Add("ComponentFinanceSearchCriteria", strWhere)
 
         BindData()
+        Exit Sub
 
         '************************************************************************************************************************************
         '*  Code that should run under error condition
         '************************************************************************************************************************************
 OnSearchError:
+        Trace.Warn("Search", Err.Description)
+        ClientScript.RegisterStartupScript(Me.GetType(), "SearchError", "alert('The search could not be completed. Please try again.');", True)
     End Sub
 
 End Class
