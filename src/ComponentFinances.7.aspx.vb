@@ -118,21 +118,21 @@ Partial Public Class ComponentFinances
 
         ''UnitPrice-Numeric
         If Not Trim(UnitPrice.Text).Length = 0 And IsNumeric(Trim(UnitPrice.Text)) Then
-            FinanceValues(10) = "UnitPrice = " & Replace(Trim(UnitPrice.Text), ",", ".")
+            FinanceValues(10) = "UnitPrice = " & CDec(Trim(UnitPrice.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             FinanceValues(10) = "UnitPrice = " & "NULL"
         End If
 
         ''SalesTax-Numeric
         If Not Trim(SalesTax.Text).Length = 0 And IsNumeric(Trim(SalesTax.Text)) Then
-            FinanceValues(11) = "SalesTax = " & Replace(Trim(SalesTax.Text), ",", ".")
+            FinanceValues(11) = "SalesTax = " & CDec(Trim(SalesTax.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             FinanceValues(11) = "SalesTax = " & "NULL"
         End If
 
         ''CostAmount-Numeric
         If Not Trim(CostAmount.Text).Length = 0 And IsNumeric(Trim(CostAmount.Text)) Then
-            FinanceValues(12) = "CostAmount = " & Replace(Trim(CostAmount.Text), ",", ".")
+            FinanceValues(12) = "CostAmount = " & CDec(Trim(CostAmount.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             FinanceValues(12) = "CostAmount = " & "NULL"
         End If
@@ -176,7 +176,8 @@ Partial Public Class ComponentFinances
         Dim dd1 As String
 
         dd1 = ""
-        dd1 = CStr(Year(Date.Now)) & "-" & CStr(Month(Date.Now)) & "-" & CStr(Day(Date.Now)) & " " & CStr(Hour(Date.Now)) & ":" & CStr(Minute(Date.Now)) & ":" & CStr(Second(Date.Now))
+        Dim dtNow As Date = Date.Now
+        dd1 = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
         FinanceValues(19) = "LastModifiedDate = '" & Trim(dd1) & "'"
         If Not Trim(Session("LoginID")).Length = 0 Then
             FinanceValues(20) = "LastModifiedBy = '" & Trim(Replace(Session("LoginID"), "'", "''")) & "'"
@@ -188,7 +189,7 @@ Partial Public Class ComponentFinances
             If Not Trim(Date.Now).Length = 0 And IsDate(Date.Now) Then
                 Dim DateString As String
                 DateString = ""
-                DateString = CStr(Year(Date.Now)) & "-" & CStr(Month(Date.Now)) & "-" & CStr(Day(Date.Now)) & " " & CStr(Hour(Date.Now)) & ":" & CStr(Minute(Date.Now)) & ":" & CStr(Second(Date.Now))
+                DateString = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
                 FinanceValues(21) = "CreateDate = '" & Trim(DateString) & "'"
             Else
                 FinanceValues(21) = "CreateDate = " & "NULL"
@@ -240,6 +241,7 @@ Partial Public Class ComponentFinances
         Response.Redirect("ComponentFinances.aspx")
         Exit Sub
 TracingHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Err.Description, """", "'"), vbCrLf, " ") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
