@@ -248,6 +248,8 @@ InternalError:
             obj = CreateObject("EasyAccess.biz")
             rsResults = obj.EAGet("CostCategorization", "Type", "Category = '" & Replace(displayitem, "'", "''") & "'", 9999, "Type  Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             obj = Nothing
+            CostType.Items.Clear()
+            CostType.Items.Add("")
 
             If Not rsResults.EOF Then
                 rsResults.MoveFirst()
