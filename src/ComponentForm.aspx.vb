@@ -68,6 +68,7 @@ Partial Public Class c
 ' Reached both on normal completion and on a trapped error. An error partway through the loop
 ' leaves Tier3 partly filled and skips the focus change.
 ErrorHandler:
+        If Not rsEA Is Nothing AndAlso (rsEA.State And ObjectStateEnum.adStateOpen) <> 0 Then rsEA.Close()
     End Sub
 
     Private Sub Tier3_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Tier3.SelectedIndexChanged
@@ -105,6 +106,7 @@ ErrorHandler:
         SetFocus(Tier4)
 
 ErrorHandler:
+        If Not rsEA Is Nothing AndAlso (rsEA.State And ObjectStateEnum.adStateOpen) <> 0 Then rsEA.Close()
     End Sub
 
     ''' <summary>
