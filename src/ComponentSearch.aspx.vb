@@ -223,6 +223,7 @@ Partial Public Class ComponentSearch
                         c.Values.Remove("Priority")
                     Else
                         c.Values.Set("Priority", Priority.SelectedItem.Value)
+                    End If
                         If IsNothing(StatusDropDownList.SelectedItem.Value) = True Or Trim(StatusDropDownList.SelectedItem.Value) = "" Then
                             c.Values.Remove("Status")
                         Else
@@ -237,15 +238,14 @@ Partial Public Class ComponentSearch
                         c.Values.Set("SortOrder", SortOrder.SelectedIndex)
                         c.Expires = DateTime.MaxValue
                         Response.Cookies.Set(c)
-                    End If
-                    If Not c Is Nothing Then
+                    If Not c Is Nothing And SaveSrchCheckBox.Checked = False Then
                         c.Expires = Now()
                         Response.Cookies.Set(c)
                     End If
                 End If
             Else
                 If Session("GoneOut") = "True" Then
-                    Priority.SelectedItem.Text = Session("Priority")
+                    Priority.SelectedIndex = Priority.Items.IndexOf(Priority.Items.FindByValue(Session("Priority")))
                     AdvancedSearchCriteria.Text = Session("Advanced")
                     SortBy.SelectedIndex = Session("SortBy")
                     SortOrder.SelectedIndex = Session("SortOrder")
@@ -254,10 +254,10 @@ Partial Public Class ComponentSearch
                 ElseIf Not c Is Nothing Then
                     SaveSrchCheckBox.Checked = True
                     If c.Values("Priority") <> Nothing And Trim(c.Values("Priority")) <> "" Then
-                        Priority.SelectedItem.Text = c.Values("Priority")
+                        Priority.SelectedIndex = Priority.Items.IndexOf(Priority.Items.FindByValue(c.Values("Priority")))
                     End If
                     If c.Values("Status") <> Nothing And Trim(c.Values("Status")) <> "" Then
-                        StatusDropDownList.SelectedItem.Text = c.Values("Status")
+                        StatusDropDownList.SelectedIndex = StatusDropDownList.Items.IndexOf(StatusDropDownList.Items.FindByValue(c.Values("Status")))
                     End If
                     If c.Values("AdvCriteria") <> Nothing And Trim(c.Values("AdvCriteria")) <> "" Then
                         AdvancedSearchCriteria.Text = c.Values("AdvCriteria")
@@ -289,9 +289,9 @@ Partial Public Class ComponentSearch
 
         If IsNothing(AdvancedSearchCriteria.Text) = False And Trim(AdvancedSearchCriteria.Text) <> "" Then
             If Len(EASrchWhere) < 1 Then
-                EASrchWhere = AdvancedSearchCriteria.Text
+                EASrchWhere = "(" & AdvancedSearchCriteria.Text & ")"
             Else
-                EASrchWhere = EASrchWhere & " And " & AdvancedSearchCriteria.Text
+                EASrchWhere = EASrchWhere & " And (" & AdvancedSearchCriteria.Text & ")"
             End If
         End If
 
@@ -494,17 +494,17 @@ ErrorHandler:
 
         If Trim(AdvancedSearchCriteria.Text).Length <> 0 Then
             If theComponentValue = "" Then
-                theComponentValue = Trim(AdvancedSearchCriteria.Text)
+                theComponentValue = "(" & Trim(AdvancedSearchCriteria.Text) & ")"
             Else
-                theComponentValue = theComponentValue & [Operator] & Trim(AdvancedSearchCriteria.Text)
+                theComponentValue = theComponentValue & [Operator] & "(" & Trim(AdvancedSearchCriteria.Text) & ")"
             End If
         End If
 
         If IsNothing(PreSavedCriteria.SelectedItem.Text) = False And Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
             If Len(theComponentValue) < 1 Then
-                theComponentValue = PreSavedCriteria.SelectedItem.Text
+                theComponentValue = "(" & PreSavedCriteria.SelectedItem.Text & ")"
             Else
-                theComponentValue = theComponentValue & " " & [Operator] & " " & PreSavedCriteria.SelectedItem.Text
+                theComponentValue = theComponentValue & " " & [Operator] & " (" & PreSavedCriteria.SelectedItem.Text & ")"
             End If
         End If
 
@@ -538,7 +538,7 @@ ErrorHandler:
             If theComponentValue = "" Then
                 theComponentValue = "ReceivedDate = '" & strDateValue & "'"
             Else
-                theComponentValue = theComponentValue + [Operator] & "ReceivedDate Like '" & strDateValue & "'"
+                theComponentValue = theComponentValue + [Operator] & "ReceivedDate = '" & strDateValue & "'"
             End If
         End If
 
@@ -548,7 +548,7 @@ ErrorHandler:
             If theComponentValue = "" Then
                 theComponentValue = "DeployedDate = '" & strDateValue & "'"
             Else
-                theComponentValue = theComponentValue + [Operator] & "DeployedDate Like '" & strDateValue & "'"
+                theComponentValue = theComponentValue + [Operator] & "DeployedDate = '" & strDateValue & "'"
             End If
         End If
 
@@ -558,14 +558,14 @@ ErrorHandler:
             If theComponentValue = "" Then
                 theComponentValue = "AvailabilityDate = '" & strDateValue & "'"
             Else
-                theComponentValue = theComponentValue + [Operator] & "AvailabilityDate Like '" & strDateValue & "'"
+                theComponentValue = theComponentValue + [Operator] & "AvailabilityDate = '" & strDateValue & "'"
             End If
         End If
         If Trim(AdvancedSearchCriteria.Text).Length <> 0 Then
             If theComponentValue = "" Then
-                theComponentValue = Trim(AdvancedSearchCriteria.Text)
+                theComponentValue = "(" & Trim(AdvancedSearchCriteria.Text) & ")"
             Else
-                theComponentValue = theComponentValue & [Operator] & Trim(AdvancedSearchCriteria.Text)
+                theComponentValue = theComponentValue & [Operator] & "(" & Trim(AdvancedSearchCriteria.Text) & ")"
             End If
         End If
 
@@ -862,14 +862,12 @@ ErrorHandler:
     Public Sub DataGrid1_Click(ByVal sender As Object, ByVal e As DataGridCommandEventArgs)
         Dim dbTimestamp As DateTime = Application("ComponentDBTimestamp")
         If e.CommandName = "ComponentID_Click" Then
-            If DateDiff(DateInterval.Second, dbTimestamp, Session("ComponentSearchResultsTimestamp")) < 0 Then
-                If CurrentSession.Equals(Application("ComponentSubmitterSessionID")) = False Then
+            If DateDiff(DateInterval.Second, dbTimestamp, Session("ComponentSearchResultsTimestamp")) < 0 AndAlso CurrentSession.Equals(Application("ComponentSubmitterSessionID")) = False Then
                     BindData()
                     Session.Remove("ComponentSearchResultsTimestamp")
                     Session.Add("ComponentSearchResultsTimestamp", Now())
                     NumFoundLabel.Text = Application(Session("Language") & " Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry.")
                     Exit Sub
-                End If
             Else
                 Dim Biz As New BizClass
                 Biz.ClearComponentDirtyData()
