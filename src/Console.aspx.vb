@@ -51,8 +51,7 @@ Public Class Console
                     If IsManagement() = True Then
                         Session.Add("IsAdmin", False)
                         Session.Add("ConsolePage", "AlternateManagementConsole.aspx")
-                    End If
-                    If Session("LoginType") = "Contact" Or Session("LoginType") = "LDAP-Contact" Then
+                    ElseIf Session("LoginType") = "Contact" Or Session("LoginType") = "LDAP-Contact" Then
                         Session.Add("ConsolePage", "ServiceRequestConsole.aspx")
                     Else
                         Session.Add("ConsolePage", "AgentConsole.aspx")
@@ -90,7 +89,7 @@ Public Class Console
         End While
         RS2.Close()
         oBiz2 = Nothing
-        Dim Marquee As String = "<html><MARQUEE onMouseover=""this.scrollAmount=0"" onMouseout=""this.scrollAmount=4"" style=""FONT-SIZE: 8pt; Z-INDEX: 165; TOP: 475px;  LEFT: 40px; WIDTH: 720px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px; scrollAmount=""1"" scrollDelay=""150"" direction=""left"" behavior=""scroll"" loop=""1"" height=""10""><b>" & str & "</b></MARQUEE></html>"
+        Dim Marquee As String = "<html><MARQUEE onMouseover=""this.scrollAmount=0"" onMouseout=""this.scrollAmount=4"" style=""FONT-SIZE: 8pt; Z-INDEX: 165; TOP: 475px;  LEFT: 40px; WIDTH: 720px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px;"" scrollAmount=""1"" scrollDelay=""150"" direction=""left"" behavior=""scroll"" loop=""1"" height=""10""><b>" & str & "</b></MARQUEE></html>"
         Response.Write(Marquee)
         Label1.Text = "Main Console"
         If Page.IsPostBack = False Then
@@ -99,7 +98,7 @@ Public Class Console
         If Session("Language") <> "English" Then
             Translate()
         End If
-        If Session("Spanish") = True Then
+        If Page.IsPostBack = False AndAlso Session("Spanish") = True Then
             Language.Items.Add("Español")
         End If
         If Page.IsPostBack = False Then
@@ -151,7 +150,7 @@ Err:
             If RS.EOF = True Then
                 StillLoggedIn = False
             Else
-                If RS.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(RS.Fields("Status").Value) AndAlso RS.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True
