@@ -225,6 +225,10 @@ Partial Class Contact
 		End If
 		DataGrid1.Columns.Add(BoundColumn4)
 
+		' Set the current page
+		If Not IsNothing(Session("ContactPageIndex")) Then
+			DataGrid1.CurrentPageIndex = Session("ContactPageIndex")
+		End If
 		If TotalRecords < 20 Then
 			DataGrid1.CurrentPageIndex = 0
 		End If
@@ -244,18 +248,24 @@ Partial Class Contact
 			NumFoundLabel.Text = Application("Item")(Session("Language") & " Displaying") & " " & PageLowerBound & "-" & PageUpperBound & " " & Application("Item")(Session("Language") & " Of") & " " & TotalRecords
 			NumFoundLabel.ForeColor = System.Drawing.Color.White
 		End If
-		SearchDatagridAdapter.Dispose()
-		Biz = Nothing
 
-		' Set the current page
-		If Not IsNothing(Session("ContactPageIndex")) Then
-			DataGrid1.CurrentPageIndex = Session("ContactPageIndex")
-		End If
 		' Change backcolor of column used for sorting to Gainsboro
 		DataGrid1.Columns(Session("ContactSearchSortColumnNumber")).HeaderStyle.BackColor = System.Drawing.Color.Gainsboro
 		DataGrid1.Columns(Session("ContactSearchSortColumnNumber")).ItemStyle.BackColor = System.Drawing.Color.Gainsboro
 
 PROC_ERR:
+		If Not SearchDatagridAdapter Is Nothing Then
+			SearchDatagridAdapter.Dispose()
+		End If
+		If Not SearchDatagridTable Is Nothing Then
+			If SearchDatagridTable.State <> 0 Then
+				SearchDatagridTable.Close()
+			End If
+			SearchDatagridTable = Nothing
+		End If
+		If Not Biz Is Nothing Then
+			Biz = Nothing
+		End If
 
 	End Sub
 
