@@ -212,9 +212,9 @@ Partial Class Contact
                 If Not IsDBNull(rs.Fields("PCode").Value) Then
                     ZIP.Text = rs.Fields("PCode").Value
                 End If
-                rs.Close()
-                easyAccess = Nothing
             End If
+            rs.Close()
+            easyAccess = Nothing
         End If
 ' Error target for the trap set at the top. Reaching it simply ends the handler.
 L0:
