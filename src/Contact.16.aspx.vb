@@ -214,6 +214,9 @@ Partial Public Class Contact
         Session.Remove("OriginalContactID")
 ERROR_HANDLER:
         'exit sub
+        If Err.Number <> 0 Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
+        End If
 
     End Sub
 
@@ -246,13 +249,18 @@ ERROR_HANDLER:
         End If
 
         filename = FileInput.PostedFile.FileName
-        strsource = filename
+        strsource = Replace(filename, "/", "\")
         intcount = 1
         While intcount <> 0
             intcount = InStr(strsource, "\")
             strsource = Mid(strsource, intcount + 1)
         End While
         'strsource contains the original name of the file
+
+        If IsBlockedAttachment(strsource) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
 
         'this places the newly uploaded file into a directory specific to the Contact DBID given to the record
         'this is the correct location of where the file will be accessed for deleting or copying the file
@@ -274,7 +282,8 @@ ERROR_HANDLER:
         'save file in the Contact directory
         FileInput.PostedFile.SaveAs(filename)
 
-        vDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+        Dim dtNow As Date = Now
+        vDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
         vField(0) = "EAModule = 'Contact'"
         vField(1) = "EAModuleID = " & Session("RecordLockContactID")
@@ -337,6 +346,9 @@ ERROR_HANDLER:
 
 ERROR_HANDLER:
         'exit sub
+        If Err.Number <> 0 Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
+        End If
     End Sub
 
     Private Sub DeleteNo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteNo.Click
@@ -424,5 +436,11 @@ ERROR_HANDLER:
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " Please select an Attachment to delete.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
         End If
     End Sub
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
+    End Function
 
 End Class
