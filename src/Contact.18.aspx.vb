@@ -87,7 +87,8 @@ NextStep:
       End If
       ' Parts are not zero-padded, so 9 minutes 5 seconds becomes "9:5". The same string is used
       ' for JournalEntryDate, CreateDate and LastModifiedDate.
-      journalEntryDate = CStr(Year(Date.Now)) & "-" & CStr(Month(Date.Now)) & "-" & CStr(Day(Date.Now)) & " " & CStr(Hour(Date.Now)) & ":" & CStr(Minute(Date.Now)) & ":" & CStr(Second(Date.Now))
+      Dim journalNow As Date = Date.Now
+      journalEntryDate = CStr(Year(journalNow)) & "-" & CStr(Month(journalNow)) & "-" & CStr(Day(journalNow)) & " " & CStr(Hour(journalNow)) & ":" & CStr(Minute(journalNow)) & ":" & CStr(Second(journalNow))
       If Trim(JournalEntry.Text) <> "" Then
          Dim values(255)
          values(0) = "EAModuleID = " & Session("RecordLockContactID")
