@@ -84,7 +84,7 @@ Partial Class ComingSoon
         ' Message text is HTML-encoded, so markup in a broadcast shows as text; hovering stops the
         ' scroll and leaving resumes it at 4.
         Link = "<html>" &
-             "<MARQUEE onMouseover=""this.scrollAmount=0"" onMouseout=""this.scrollAmount=4"" style=""FONT-SIZE: 8pt; Z-INDEX: 165; TOP: 374px;  LEFT: 40px; WIDTH: 743px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px; scrollAmount=""1"" scrollDelay=""150"" direction=""left"" behavior=""scroll"" loop=""1"" height=""10""><b>" & Server.HtmlEncode(BannerString) & "</b></MARQUEE>" & "</html>"
+             "<MARQUEE onMouseover=""this.scrollAmount=0"" onMouseout=""this.scrollAmount=4"" style=""FONT-SIZE: 8pt; Z-INDEX: 165; TOP: 374px;  LEFT: 40px; WIDTH: 743px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px;"" scrollAmount=""1"" scrollDelay=""150"" direction=""left"" behavior=""scroll"" loop=""1"" height=""10""><b>" & Server.HtmlEncode(BannerString) & "</b></MARQUEE>" & "</html>"
         ' Written during Load, so the banner precedes the page's own rendered output.
         Response.Write(Link)
 
