@@ -114,7 +114,7 @@ Partial Class ServiceRequestConsole
         Loop
         cn.Close()
         bizObj = Nothing
-        Result = "<html><MARQUEE onMouseover=""this.scrollAmount=0"" onMouseout=""this.scrollAmount=4"" style=""FONT-SIZE: 8pt; Z-INDEX: 165; TOP: 361px;  LEFT: 40px; WIDTH: 713px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px; scrollAmount=""1"" scrollDelay=""150"" direction=""left"" behavior=""scroll"" loop=""1"" height=""10""><b>" & Marquee & "</b></MARQUEE></html>"
+        Result = "<html><MARQUEE onMouseover=""this.scrollAmount=0"" onMouseout=""this.scrollAmount=4"" style=""FONT-SIZE: 8pt; Z-INDEX: 165; TOP: 361px;  LEFT: 40px; WIDTH: 713px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px;"" scrollAmount=""1"" scrollDelay=""150"" direction=""left"" behavior=""scroll"" loop=""1"" height=""10""><b>" & Marquee & "</b></MARQUEE></html>"
         Response.Write(Result)
         If IsNothing(Session("GoToPage")) = False Then
             Dim strGoTo As String
