@@ -75,7 +75,7 @@ Public Class IncidentConsole : Inherits System.Web.UI.Page
         TempObject47 = Nothing
         ' Message text is HTML-encoded before it goes into the markup. The marquee is written
         ' straight to the response, ahead of the page's own output.
-        dvtMarquee = "<html><MARQUEE onMouseover=""this.scrollAmount=0"" onMouseout=""this.scrollAmount=4"" style=""FONT-SIZE: 8pt; Z-INDEX: 165; TOP: 367px;  LEFT: 40px; WIDTH: 720px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px; scrollAmount=""1""; scrollDelay=""150"" direction=""left"" behavior=""scroll"" loop=""1"" height=""10""><b>" & Server.HtmlEncode(str03) & "</b></MARQUEE></html>"
+        dvtMarquee = "<html><MARQUEE onMouseover=""this.scrollAmount=0"" onMouseout=""this.scrollAmount=4"" style=""FONT-SIZE: 8pt; Z-INDEX: 165; TOP: 367px;  LEFT: 40px; WIDTH: 720px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px;"" scrollAmount=""1"" scrollDelay=""150"" direction=""left"" behavior=""scroll"" loop=""1"" height=""10""><b>" & Server.HtmlEncode(str03) & "</b></MARQUEE></html>"
         Response.Write(dvtMarquee)
 
         'If NOT logged in, then redirect to the Login Page
