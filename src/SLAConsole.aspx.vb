@@ -128,7 +128,7 @@ Public Class SLAConsole
         Dim MarqueeText As String
         ' Hovering sets scrollAmount to 0, which pauses the ticker; leaving the ticker sets it
         ' back to 4.
-        MarqueeText = "<html><MARQUEE onMouseover=""this.scrollAmount=0"" onMouseout=""this.scrollAmount=4"" style=""FONT-SIZE: 8pt; Z-INDEX: 165; TOP: 303px;  LEFT: 40px; WIDTH: 720px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px; scrollAmount=""1"" scrollDelay=""150"" direction=""left"" behavior=""scroll"" loop=""1"" height=""10""><b>" & MarqueeMessages & "</b></MARQUEE></html>"
+        MarqueeText = "<html><MARQUEE onMouseover=""this.scrollAmount=0"" onMouseout=""this.scrollAmount=4"" style=""FONT-SIZE: 8pt; Z-INDEX: 165; TOP: 303px;  LEFT: 40px; WIDTH: 720px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px;"" scrollAmount=""1"" scrollDelay=""150"" direction=""left"" behavior=""scroll"" loop=""1"" height=""10""><b>" & MarqueeMessages & "</b></MARQUEE></html>"
         Response.Write(MarqueeText)
 
         If Session("LoggedIn") Is Nothing Then
