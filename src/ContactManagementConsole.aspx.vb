@@ -68,8 +68,8 @@ Public Partial Class ContactManagementConsole
           "<MARQUEE onMouseover=" & Chr(34) & "this.scrollAmount=0" & Chr(34) & " " & _
         "onMouseout=" & Chr(34) & "this.scrollAmount=4" & Chr(34) & " " & _
         "style=" & Chr(34) & "FONT-SIZE: 8pt; Z-INDEX: 165; TOP: 288px; " & _
-        " LEFT: 40px; WIDTH: 720px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px; " & _
-        "scrollAmount=" & Chr(34) & "1" & Chr(34) & "; " & _
+        " LEFT: 40px; WIDTH: 720px; COLOR: darkblue; FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px;" & Chr(34) & " " & _
+        "scrollAmount=" & Chr(34) & "1" & Chr(34) & " " & _
         "scrollDelay=" & Chr(34) & "150" & Chr(34) & " " & _
         "direction=" & Chr(34) & "left" & Chr(34) & " " & _
         "behavior=" & Chr(34) & "scroll" & Chr(34) & " " & _
