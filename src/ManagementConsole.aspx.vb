@@ -127,7 +127,7 @@ Public Class ManagementAdminConsole
 
         ' font formatting for IE and Netscape compatibility
         strCode = strCode & "style=""FONT-SIZE: 8pt; Z-INDEX: 165; TOP: 340px;  LEFT: 40px; WIDTH: 722px; COLOR: darkblue; "
-        strCode = strCode & "FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px; scrollAmount=""1""; "
+        strCode = strCode & "FONT-FAMILY: Microsoft Sans Serif; POSITION: absolute; HEIGHT: 10px;"" scrollAmount=""1"" "
         strCode = strCode & "scrollDelay=""150"" direction=""left"" behavior=""scroll"" loop=""1"" "
         strCode = strCode & "height=""10""><b>" & str & "</b></MARQUEE></html>"
         Response.Write(strCode)
