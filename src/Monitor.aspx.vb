@@ -261,8 +261,8 @@ Public Class Monitor
                  "COLOR: darkblue; " & _
                  "FONT-FAMILY: Microsoft Sans Serif; " & _
                  "POSITION: absolute; " & _
-                 "HEIGHT: 10px; " & _
-                 "scrollAmount=""1""; " & _
+                 "HEIGHT: 10px;"" " & _
+                 "scrollAmount=""1"" " & _
                  "scrollDelay=""150"" " & _
                  "direction=""left"" " & _
                  "behavior=""scroll"" " & _
