@@ -70,9 +70,7 @@ Public Class ManagementAdminConsole
                     If IsManagement() = True Then
                         Session.Add("IsAdmin", False)
                         Session.Add("ConsolePage", "AlternateManagementConsole.aspx")
-                    End If
-
-                    If Session("LoginType") = "Contact" Or Session("LoginType") = "LDAP-Contact" Then
+                    ElseIf Session("LoginType") = "Contact" Or Session("LoginType") = "LDAP-Contact" Then
                         Session.Add("ConsolePage", "ServiceRequestConsole.aspx")
                     Else
                         Session.Add("ConsolePage", "AgentConsole.aspx")
