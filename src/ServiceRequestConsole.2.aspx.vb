@@ -77,7 +77,7 @@ Partial Class ServiceRequestConsole
         If Session("Language") <> "English" Then
             Translate()
         End If
-        If Session("Spanish") = True Then
+        If Page.IsPostBack = False AndAlso Session("Spanish") = True Then
             Language.Items.Add("Español")
 
         End If
