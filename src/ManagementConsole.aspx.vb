@@ -111,7 +111,7 @@ Public Class ManagementAdminConsole
 
         Do Until rs.EOF = True
             If Len(str) < 1 Then
-                str = Server.HtmlEncode(rs.Fields("Message").Value)
+                str = Server.HtmlEncode("" & rs.Fields("Message").Value)
             Else
                 str = str & "..............." & Server.HtmlEncode("" & rs.Fields("Message").Value)
             End If
