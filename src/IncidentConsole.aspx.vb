@@ -65,7 +65,7 @@ Public Class IncidentConsole : Inherits System.Web.UI.Page
             ' The first message has no separator in front; each later one is joined with a row of
             ' dots.
             If Len(str03) < 1 Then
-                str03 = rs03.Fields("Message").Value
+                str03 = "" & rs03.Fields("Message").Value
             Else
                 str03 = str03 & "..............." & rs03.Fields("Message").Value
             End If
