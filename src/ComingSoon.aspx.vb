@@ -71,7 +71,7 @@ Partial Class ComingSoon
             ' Only the first message goes in without a leading separator, e.g. "A" and "B" become
             ' "A...............B".
             If Len(BannerString) < 1 Then
-                BannerString = UserDS.Fields("Message").Value
+                BannerString = "" & UserDS.Fields("Message").Value
             Else
                 BannerString = BannerString & "..............." & UserDS.Fields("Message").Value
             End If
