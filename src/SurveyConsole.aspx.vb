@@ -107,7 +107,7 @@ Public Class SurveyConsole
             ' Len of an unassigned string is 0, so the first message goes in without a leading
             ' separator.
             If Len(TextMessage) < 1 Then
-                TextMessage = v432Recordset.Fields("Message").Value
+                TextMessage = "" & v432Recordset.Fields("Message").Value
             Else
                 TextMessage = TextMessage & "..............." & v432Recordset.Fields("Message").Value
             End If
