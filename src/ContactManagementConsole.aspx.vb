@@ -52,7 +52,7 @@ Public Partial Class ContactManagementConsole
 
         While rstIn.EOF = False
             If Len(BoardMessage) < 1 Then
-                BoardMessage = rstIn.Fields("Message").Value
+                BoardMessage = "" & rstIn.Fields("Message").Value
             Else
                 BoardMessage = BoardMessage & "..............." & rstIn.Fields("Message").Value
             End If
