@@ -115,9 +115,9 @@ Public Class SLAConsole
             If Len(MarqueeMessages) < 1 Then
                 ' Each message is HTML-encoded because the ticker is written straight into the
                 ' response as raw markup.
-                MarqueeMessages = Server.HtmlEncode(rs.Fields("Message").Value)
+                MarqueeMessages = Server.HtmlEncode("" & rs.Fields("Message").Value)
             Else
-                MarqueeMessages = MarqueeMessages & "..............." & Server.HtmlEncode(rs.Fields("Message").Value)
+                MarqueeMessages = MarqueeMessages & "..............." & Server.HtmlEncode("" & rs.Fields("Message").Value)
             End If
             rs.MoveNext()
         End While
