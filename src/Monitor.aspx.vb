@@ -237,9 +237,9 @@ Public Class Monitor
 
         Do While MyRecordset.EOF = False
             If Len(MyMessage) < 1 Then
-                MyMessage = Server.HtmlEncode(MyRecordset.Fields("Message").Value)
+                MyMessage = Server.HtmlEncode("" & MyRecordset.Fields("Message").Value)
             Else
-                MyMessage = MyMessage & "..............." & Server.HtmlEncode(MyRecordset.Fields("Message").Value)
+                MyMessage = MyMessage & "..............." & Server.HtmlEncode("" & MyRecordset.Fields("Message").Value)
             End If
             MyRecordset.MoveNext()
         Loop
