@@ -73,9 +73,9 @@ Public Class HelpConsole
 
             While objADODBRecordset.EOF = False
                 If Len(Output) < 1 Then
-                    Output = Server.HtmlEncode(CStr(objADODBRecordset.Fields("Message").Value))
+                    Output = Server.HtmlEncode(CStr("" & objADODBRecordset.Fields("Message").Value))
                 Else
-                    Output = Output & "..............." & Server.HtmlEncode(CStr(objADODBRecordset.Fields("Message").Value))
+                    Output = Output & "..............." & Server.HtmlEncode(CStr("" & objADODBRecordset.Fields("Message").Value))
                 End If
                 objADODBRecordset.MoveNext()
             End While
