@@ -542,7 +542,7 @@ ErrorHandler:
             Col6Heading = "Assigned To Group"
             Col7Heading = "Assigned To"
 
-            SearchCriteriaString = "Status <> 'Approved' And Status <> 'Resolved' And AssignedTo = '" & _
+            SearchCriteriaString = "Status <> 'Closed' And Status <> 'Resolved' And AssignedTo = '" & _
                                     Replace(AssignedTo.SelectedItem.Text, "'", "''") & "'"
 
             ds = oBiz.EAGet("Incident", SQLSelect, SearchCriteriaString & " And IncidentID > 0" _
