@@ -63,10 +63,11 @@ Public Class KnownErrorAudit
                 Session.LCID = Session("LCID")
             End If
         End If
-        ' This runs on every request, postbacks included. Page_Load runs before any click or
-        ' paging handler, so those handlers always start with AuditType set to Field. Session.Add
-        ' overwrites an existing key.
-        Session.Add("AuditType", "Field")
+        ' A first request starts as a field audit, and postbacks keep the type last chosen.
+        ' Session.Add overwrites an existing key.
+        If Not IsPostBack Then
+            Session.Add("AuditType", "Field")
+        End If
         ' Caption keys have the form "<Language> <English text>". If no known error is locked, the
         ' label shows the caption alone, since concatenating Nothing adds nothing.
         Me.AuditLabel.Text = Application.Item(Session("Language") & " Audit Information for Known Error") & " " & Session("RecordLockKnownErrorID")
@@ -568,22 +569,25 @@ PageError:
     Private Sub ShowFieldAudit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowFieldAudit.Click
         Session.Remove("AuditType")
         Session.Add("AuditType", "Field")
-        ' Page_Load has already bound the field audit on this postback. This second bind replaces
+        ' Page_Load has already bound the grid on this postback. This second bind replaces
         ' the grid with the chosen audit type.
+        DataGrid1.CurrentPageIndex = 0
         BindData()
     End Sub
 
     Private Sub ShowNotificationAudit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowNotificationAudit.Click
         Session.Remove("AuditType")
         Session.Add("AuditType", "Notification")
-        ' Rebinds after Page_Load's field audit bind, as in the field audit handler.
+        ' Rebinds after Page_Load's bind, as in the field audit handler.
+        DataGrid1.CurrentPageIndex = 0
         BindData()
     End Sub
 
     Private Sub ShowEscalationAudit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowEscalationAudit.Click
         Session.Remove("AuditType")
         Session.Add("AuditType", "Escalation")
-        ' Rebinds after Page_Load's field audit bind, as in the field audit handler.
+        ' Rebinds after Page_Load's bind, as in the field audit handler.
+        DataGrid1.CurrentPageIndex = 0
         BindData()
     End Sub
 
