@@ -114,10 +114,10 @@ MyError:
         End If
 
         Session.Remove("Priority1Redirect")
-        Session.Add("Priority1Redirect", "True")
+        Session.Add("Priority1Redirect", "False")
 
         Session.Remove("OpenIncidentRedirect")
-        Session.Add("OpenIncidentRedirect", "False")
+        Session.Add("OpenIncidentRedirect", "True")
 
         ' Contact and LDAP-Contact logins go to the contact pages. Every other login type goes to
         ' the agent pages.
