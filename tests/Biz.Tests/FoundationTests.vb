@@ -58,6 +58,24 @@ Public Class FoundationTests
         Assert.Equal(0L, CLng(WebSession.DbScalar("select count(*) from Agents where AgentID = 'lifecycle1'")))
     End Sub
 
+    ' An agent with no business unit (as the built-in admin) keeps none when opened and saved, though units without a company exist.
+    <Fact> Public Sub AnAgentWithNoBusinessUnitIsSavedWithNone()
+        Dim s = Admin()
+        WebSession.DbScalar("delete from Agents where AgentID = 'nounit1'")
+        WebSession.DbScalar("insert into BusinessUnit (BusinessUnitName) values ('T1 Unit Without Company')")
+        Try
+            SaveAgent(s, "nounit1", "555-0301")
+            WebSession.DbScalar("update Agents set BusinessUnit = null where AgentID = 'nounit1'")
+            Dim html = s.PostBack("Agents.aspx", Fields("LoginID", "nounit1"), "Search")
+            s.PostBack("Agents.aspx", Nothing, Nothing, WebSession.LinkTarget(html, "nounit1"))
+            s.PostBack("Agents.aspx", Fields("Phone", "555-0302"), "SaveAgent")
+            Assert.Equal("555-0302|", CStr(WebSession.DbScalar("select PhoneNumber || '|' || coalesce(BusinessUnit, '') from Agents where AgentID = 'nounit1'")))
+        Finally
+            WebSession.DbScalar("delete from BusinessUnit where BusinessUnitName = 'T1 Unit Without Company'")
+            WebSession.DbScalar("delete from Agents where AgentID = 'nounit1'")
+        End Try
+    End Sub
+
     <Fact> Public Sub SavingWithAnEmptyLoginIDGetsThePagesMessage()
         Dim s = Admin()
         Dim before = WebSession.DbScalar("select count(*) from Agents")

@@ -232,6 +232,20 @@ Public Class SettingsTests
         Assert.Equal(HttpStatusCode.OK, s.Status)
     End Sub
 
+    ' About's My Open Incidents link lists the user's own open incidents, not the priority 1 ones.
+    <Fact> Public Sub AboutsMyOpenIncidentsListsTheUsersOpenIncidents()
+        Dim id = NewIncident()
+        Try
+            Dim s = Admin()
+            s.GetPage("About.aspx")
+            Dim html = s.PostBack("About.aspx", Nothing, Nothing, "LinkButton2")
+            Assert.EndsWith("/Search.aspx", s.Url.AbsolutePath)
+            Assert.Contains(">" & id & "<", Grid(html, "DataGrid1"))
+        Finally
+            Exec("DELETE FROM Incident WHERE IncidentID = " & id)
+        End Try
+    End Sub
+
     ' ---- The user's own pages ----
 
     <Fact> Public Sub PasswordIsChangedAndTheNewOneSignsIn()
@@ -458,6 +472,22 @@ Public Class SettingsTests
                 Assert.Contains(">" & id & "<", Grid(html, "DataGrid1"))
                 s.PostBack(page, Nothing, Nothing, LinkTarget(Grid(html, "DataGrid1"), id))
                 Assert.EndsWith("/Incident.aspx", s.Url.AbsolutePath)
+            Next
+        Finally
+            Exec("DELETE FROM Incident WHERE IncidentID = " & id)
+        End Try
+    End Sub
+
+    ' An agent's open incidents on the management consoles leave out the closed ones.
+    <Fact> Public Sub ManagementConsolesLeaveAnAgentsClosedIncidentsOut()
+        Dim id = NewIncident()
+        Try
+            Exec("UPDATE Incident SET Status = 'Closed' WHERE IncidentID = " & id)
+            For Each page In {"ManagementConsole.aspx", "AlternateManagementConsole.aspx"}
+                Dim s = Admin()
+                s.GetPage(page)
+                s.PostBack(page, Fields("IncidentRadioButton", "Show Open Incidents for Agent"), Nothing, "IncidentRadioButton$2")
+                Assert.DoesNotContain(">" & id & "<", Grid(s.PostBack(page, Fields("AssignedTo", "admin"), Nothing, "AssignedTo"), "DataGrid1"))
             Next
         Finally
             Exec("DELETE FROM Incident WHERE IncidentID = " & id)
