@@ -179,8 +179,8 @@ Partial Public Class Asset
             Do While Not rs.EOF
                 If Not IsDBNull(rs.Fields("ContactID").Value) Then
                     ' Only the previous row is compared, which removes repeats because of the
-                    ' ordering; a contact matching the kept assignee is still listed again.
-                    If ContactID <> rs.Fields("ContactID").Value Then
+                    ' ordering; a contact matching the kept assignee is skipped.
+                    If ContactID <> rs.Fields("ContactID").Value AndAlso CType(rs.Fields("ContactID").Value, String) <> SavingAssignedTo Then
                         AssignedTo.Items.Add(rs.Fields("ContactID").Value)
                     End If
                     ContactID = rs.Fields("ContactID").Value
