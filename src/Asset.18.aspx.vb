@@ -133,7 +133,7 @@ Partial Public Class Asset
                 If Not IsDBNull(rs.Fields("ContactID").Value) Then
                     ' Rows come sorted by ContactID, so duplicates sit next to each other and
                     ' comparing with the previous ID is enough to skip them.
-                    If LastContactID <> rs.Fields("ContactID").Value Then
+                    If LastContactID <> rs.Fields("ContactID").Value AndAlso CType(rs.Fields("ContactID").Value, String) <> AssignedTo_Text Then
                         AssignedTo.Items.Add(rs.Fields.Item("ContactID").Value)
                     End If
                     LastContactID = rs.Fields.Item("ContactID").Value
@@ -241,7 +241,7 @@ BarErrorHandler:
             End If
             Do While Not rs.EOF
                 If Not IsDBNull(rs.Fields("ContactID").Value) Then
-                    If LastContactID <> rs.Fields("ContactID").Value Then
+                    If LastContactID <> rs.Fields("ContactID").Value AndAlso CType(rs.Fields("ContactID").Value, String) <> AssignedTo_Text Then
                         AssignedTo.Items.Add(rs.Fields.Item("ContactID").Value)
                     End If
                     LastContactID = rs.Fields.Item("ContactID").Value
