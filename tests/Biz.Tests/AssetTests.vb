@@ -273,6 +273,19 @@ Public Class AssetTests
         Assert.Equal("0", Q("select count(*) from Attribute where EAModule = 'Component' and EAModuleID = " & compId))
     End Sub
 
+    <Fact> Public Sub AttributeSearchListsOnlyThisAssetsAttributes()
+        Dim s = Admin()
+        Dim tag = Unique("AAS"), name = Unique("Find")
+        NewAsset(s, tag)
+        Dim assetId = Q("select AssetID from Asset where Asset = @p0", tag)
+        Q("insert into Attribute (EAModule, EAModuleID, Attribute, AttributeValue) values ('Asset', " & assetId & ", @p0 || 'own', 'x'), ('Component', 0, @p0 || 'other', 'y')", name)
+        OpenAsset(s, tag)
+        s.PostBack("Asset.aspx", Nothing, "Attributes")
+        Dim html = s.PostBack("AssetAttributes.aspx", F("Attribute", name), "Search")
+        Assert.Contains(name & "own", html)
+        Assert.DoesNotContain(name & "other", html)
+    End Sub
+
     <Fact> Public Sub FinanceLinesAreSavedAndDeletedOnAssetAndComponent()
         Dim s = Admin()
         Dim tag = Unique("AF"), id = Unique("CF")
@@ -432,6 +445,17 @@ Public Class AssetTests
         s.PostBack("Component.aspx", F("Location", "Shelf 4"), "SaveComponent")
         html = s.PostBack("Component.aspx", Nothing, "Audit")
         Assert.Matches(">Location</a></td><td>i9admin</td><td>(&nbsp;)?</td><td>Shelf 4</td>", html)
+    End Sub
+
+    <Fact> Public Sub AuditEntriesShowAgainAfterTheAssetsIncidents()
+        Dim s = Admin()
+        Dim tag = Unique("AAV")
+        NewAsset(s, tag)
+        OpenAsset(s, tag)
+        s.PostBack("Asset.aspx", F("Location", "Hall 2"), "SaveAsset")
+        s.PostBack("Asset.aspx", Nothing, "Audit")
+        s.PostBack("AssetAudit.aspx", Nothing, "ShowAssetIncidents")
+        Assert.Matches(">Location</a></td><td>i9admin</td><td>(&nbsp;)?</td><td>Hall 2</td>", s.PostBack("AssetAudit.aspx", Nothing, "ShowAuditEntries"))
     End Sub
 
     <Fact> Public Sub AssetComponentsAndLicensesShowAttachAndDetach()
@@ -623,6 +647,20 @@ Public Class AssetTests
         Cascade(s, "Component.aspx", "ComponentSite", cid, u)
         s.PostBack("Component.aspx", F("ComponentID", id), "SaveComponent")
         Assert.Equal("Co" & u & "|Bu" & u & "|Si" & u & "|Or" & u & "|De" & u, Q("select Company || '|' || BusinessUnit || '|' || Site || '|' || Organization || '|' || Department from Component where Component = @p0", id))
+    End Sub
+
+    <Fact> Public Sub ChosenAssigneeIsKeptWhenTheBusinessUnitChanges()
+        Dim s = Admin()
+        Dim u = DateTime.Now.Ticks.ToString().Substring(9)
+        Dim cid = NewOrganisation(u), tag = Unique("AB")
+        Q("insert into Contact (ContactID, CompanyName) values ('Ct' || @p0, 'Co' || @p0)", u)
+        s.GetPage("Asset.aspx")
+        s.PostBack("Asset.aspx", Nothing, "ClearButton")
+        s.PostBack("Asset.aspx", F("Company", cid), eventTarget:="Company")
+        Dim html = s.PostBack("Asset.aspx", F("AssignedTo", "Ct" & u), eventTarget:="AssignedTo")
+        s.PostBack("Asset.aspx", F("BusinessUnit", OptionValue(html, "BusinessUnit", "Bu" & u)), eventTarget:="BusinessUnit")
+        s.PostBack("Asset.aspx", F("AssetID", tag), "SaveAsset")
+        Assert.Equal("Ct" & u, Q("select Owner from Asset where Asset = @p0", tag))
     End Sub
 
 End Class
