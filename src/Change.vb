@@ -93,6 +93,9 @@ Partial Public Class Change
             ' The recordset is closed before the component reference is dropped.
             rsObject.Close()
             MyComponent = Nothing
+        Else
+            Session.Remove("SiteSearchCriteria")
+            Session.Remove("RecordLockSiteID")
         End If
         ' This is set and the redirect happens even when the lookup above was skipped.
         Session.Remove("SiteInitialLoad") 'multiplepages
