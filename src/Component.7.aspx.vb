@@ -248,6 +248,9 @@ End Sub
             End If
             rstTemp.Close()
             objGeneral = Nothing
+        Else
+            Session.Remove("BusinessUnitSearchCriteria")
+            Session.Remove("RecordLockBusinessUnitID")
         End If
 
         Session.Remove("BusinessUnitInitialLoad")
@@ -292,6 +295,9 @@ ErrorHandler:
             End If
             rstTemp.Close()
             objGeneral = Nothing
+        Else
+            Session.Remove("SiteSearchCriteria")
+            Session.Remove("RecordLockSiteID")
         End If
 
         Session.Remove("SiteInitialLoad")
