@@ -180,6 +180,9 @@ PROC_ERR:
             recBizList.Close()
 
             objBizObject = Nothing
+        Else
+            Session.Remove("BusinessUnitSearchCriteria")
+            Session.Remove("RecordLockBusinessUnitID")
         End If
 
         ' Set even when no record was found or no unit was selected.
@@ -281,6 +284,9 @@ PROC_ERR:
             recBizList.Close()
 
             objBizObject = Nothing
+        Else
+            Session.Remove("SiteSearchCriteria")
+            Session.Remove("RecordLockSiteID")
         End If
 
         ' Set whether or not a site was found.
