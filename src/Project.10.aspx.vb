@@ -52,6 +52,9 @@ Partial Public Class Project
             End If
 
             rsTemp.Close()
+        Else
+            Session.Remove("BusinessUnitSearchCriteria")
+            Session.Remove("RecordLockBusinessUnitID")
         End If
 
         Session.Remove("BusinessUnitInitialLoad")
@@ -118,6 +121,9 @@ RedirectError:
             End If
 
             rsTemp.Close()
+        Else
+            Session.Remove("SiteSearchCriteria")
+            Session.Remove("RecordLockSiteID")
         End If
 
         Session.Remove("SiteInitialLoad")
