@@ -218,6 +218,9 @@ ErrorHandler:
             End If
             Results.Close()
             objService = Nothing
+        Else
+            Session.Remove("BusinessUnitSearchCriteria")
+            Session.Remove("RecordLockBusinessUnitID")
         End If
         'this is NOT the inital load of the page
         Session.Remove("BusinessUnitInitialLoad")
@@ -253,6 +256,9 @@ ErrorHandler:
             End If
             Results.Close()
             objService = Nothing
+        Else
+            Session.Remove("SiteSearchCriteria")
+            Session.Remove("RecordLockSiteID")
         End If
         'this is NOT the inital load of the page
         Session.Remove("SiteInitialLoad")
