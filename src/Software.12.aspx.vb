@@ -258,6 +258,9 @@ ErrorHandler:
             ' opened.
             rs.Close()
             objContact = Nothing
+        Else
+            Session.Remove("BusinessUnitSearchCriteria")
+            Session.Remove("RecordLockBusinessUnitID")
         End If
 
         Session.Remove("BusinessUnitInitialLoad")
