@@ -36,6 +36,9 @@ Partial Public Class Software
             End If
             rs.Close()
             EasyAccess = Nothing
+        Else
+            Session.Remove("SiteSearchCriteria")
+            Session.Remove("RecordLockSiteID")
         End If
 
         Session.Remove("SiteInitialLoad")
