@@ -51,10 +51,11 @@ Partial Class ChangeAttributes
                 sDateTimeStamp = ""
                 ' The parts are not zero-padded, so a month of 3 is written as "3" rather than
                 ' "03".
-                sDateTimeStamp = Year(Date.Now()) & "-" & Month(Date.Now()) & "-" & _
-                    Microsoft.VisualBasic.DateAndTime.Day(Date.Now()) & " " & _
-                    Hour(Date.Now()) & ":" & Minute(Date.Now()) & ":" & _
-                    Second(Date.Now())
+                Dim dtNow As Date = Date.Now()
+                sDateTimeStamp = Year(dtNow) & "-" & Month(dtNow) & "-" & _
+                    Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & _
+                    Hour(dtNow) & ":" & Minute(dtNow) & ":" & _
+                    Second(dtNow)
 
                 sControlArray(6) = "LastModifiedDate = '" & Trim(sDateTimeStamp) & "'"
             Else
@@ -106,10 +107,11 @@ Partial Class ChangeAttributes
 
                 If Not Trim(Date.Now()).Length = 0 And IsDate(Date.Now()) Then
                     sDateTimeStamp = ""
-                    sDateTimeStamp = Year(Date.Now()) & "-" & Month(Date.Now()) & "-" & _
-                        Microsoft.VisualBasic.DateAndTime.Day(Date.Now()) & " " & _
-                        Hour(Date.Now()) & ":" & Minute(Date.Now()) & ":" & _
-                        Second(Date.Now())
+                    Dim dtNow As Date = Date.Now()
+                    sDateTimeStamp = Year(dtNow) & "-" & Month(dtNow) & "-" & _
+                        Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & _
+                        Hour(dtNow) & ":" & Minute(dtNow) & ":" & _
+                        Second(dtNow)
 
                     sControlArray(6) = "LastModifiedDate = '" & Trim(sDateTimeStamp) & "'"
                 Else
