@@ -253,6 +253,17 @@ Public Class AdministrationTests
         Assert.True(N("SELECT count(*) FROM AssociationType WHERE AssociationTypeID = @p0", CInt(id)) = 0, "association type deleted")
     End Sub
 
+    <Fact> Public Sub AssociationTypeClearedAfterLoadingAsksForTheModule()
+        Const P = "AssociationTypes.aspx"
+        Dim name = Unique("AAT4")
+        Dim s = Admin(P)
+        s.PostBack(P, Fields("PrimaryAssociation", name, "SecondaryAssociationType", "Child", "EAModule", "Incident", "Status", "Valid"), "SaveAssociationType")
+        Pick(s, P, s.GetPage(P), Q("SELECT AssociationTypeID FROM AssociationType WHERE PrimaryAssociationType = @p0", name))
+        s.PostBack(P, Nothing, "Clear")
+        Assert.Contains("Please select the EAModule", s.PostBack(P, Fields("PrimaryAssociation", name & "b", "SecondaryAssociationType", "Kid"), "SaveAssociationType"))
+        Assert.True(N("SELECT count(*) FROM AssociationType WHERE PrimaryAssociationType = @p0", name & "b") = 0, "nothing saved without a module")
+    End Sub
+
     <Fact> Public Sub ModuleIsSavedChangedAndDeleted()
         Const P = "EAModules.aspx"
         Dim name = "AAT3Mod" & DateTime.Now.Ticks.ToString().Substring(10)

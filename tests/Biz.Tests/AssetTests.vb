@@ -337,6 +337,21 @@ Public Class AssetTests
         Assert.Equal("0", Q("select count(*) from Schedule where EAModule = 'Asset' and EAModuleID = " & assetId))
     End Sub
 
+    <Fact> Public Sub ScheduleSearchOnAnAssetFindsOnlyThatAssetsSchedules()
+        Dim s As WebSession = Nothing
+        Dim tag = Unique("ASS"), other = Unique("ASO"), name = Unique("Sweep")
+        For Each t In {other, tag}
+            s = Admin()
+            NewAsset(s, t)
+            OpenAsset(s, t)
+            s.PostBack("Asset.aspx", Nothing, "Schedule")
+            s.PostBack("AssetSchedule.aspx", F("Name", name & t, "Status", "Scheduled", "ScheduleType", "Recurring"), "SaveSchedule")
+        Next
+        Dim html = s.PostBack("AssetSchedule.aspx", F("Name", name), "Search")
+        Assert.Contains(">" & name & tag & "<", html)
+        Assert.DoesNotContain(name & other, html)
+    End Sub
+
     <Fact> Public Sub AttachmentsAreUploadedShownDownloadedAndDeletedOnAssetAndComponent()
         Dim s = Admin()
         Dim tag = Unique("AAT"), id = Unique("CAT")
@@ -423,6 +438,23 @@ Public Class AssetTests
         s.PostBack("ComponentAssociations.aspx", Nothing, "DeleteAssociation")
         s.PostBack("ComponentAssociations.aspx", Nothing, "Yes")
         Assert.Equal("0", Q("select count(*) from Association where EAModule = 'Component' and EAModuleID = " & compId))
+    End Sub
+
+    <Fact> Public Sub OpenedAssociationShowsTheAssetAndTheLinkedRecordIDs()
+        Dim s = Admin()
+        Dim tag = Unique("AAS"), other = Unique("AAO")
+        NewAsset(s, other)
+        NewAsset(s, tag)
+        Dim assetId = Q("select AssetID from Asset where Asset = @p0", tag), otherId = Q("select AssetID from Asset where Asset = @p0", other)
+        OpenAsset(s, tag)
+        s.PostBack("Asset.aspx", Nothing, "Associations")
+        s.PostBack("AssetAssociations.aspx", F("EAModule", "Asset"), eventTarget:="EAModule")
+        Dim html = s.PostBack("AssetAssociations.aspx", Nothing, "Search")
+        s.PostBack("AssetAssociations.aspx", Nothing, eventTarget:=RowAction(html, "Test " & other, "Datagrid2"))
+        html = s.PostBack("AssetAssociations.aspx", F("AssociationType", "Depends On", "Status", "Valid"), "AddAssociation")
+        html = s.PostBack("AssetAssociations.aspx", Nothing, eventTarget:=RowAction(html, "Test " & other))
+        Assert.Equal(assetId, Field(html, "AssociatedID"))
+        Assert.Contains("value=""" & otherId & """", Regex.Match(html, "<input[^>]*name=""EAModuleID""[^>]*>").Value)
     End Sub
 
     <Fact> Public Sub AuditPagesShowTheChangesAndTheAssetsIncidents()
