@@ -62,7 +62,7 @@ PROC_ERR:
         Session.Remove("SLAHighlightedModuleAssociationID")
         Session.Remove("SLAAssociationSearchCriteria")
         Session.Remove("SLAAssociationsPageIndex")
-        Session.Remove("IncidentAssociationOrder")
+        Session.Remove("SLAAssociationOrder")
         AssociationDBID.Text = ""
         DeleteAssociation.Text = Application.Item(Session("Language") & " Delete Association")
         DeleteAssociation.Enabled = True
