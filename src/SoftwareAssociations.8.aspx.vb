@@ -73,7 +73,7 @@ ErrorHandler:
         Session.Remove("SoftwareHighlightedModuleAssociationID")
         Session.Remove("SoftwareAssociationSearchCriteria")
         Session.Remove("SoftwareAssociationsPageIndex")
-        Session.Remove("IncidentAssociationOrder")
+        Session.Remove("SoftwareAssociationOrder")
         AssociationDBID.Text = ""
         DeleteAssociation.Text = Application(Session("Language") & Chr(32) & "Delete Association")
         DeleteAssociation.Enabled = True
