@@ -36,8 +36,8 @@ Partial Class Contact
         Response = App.EADelete("Attribute", strCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         App = Nothing
         ' This matches rows owned by this record and also rows that point at it under
-        ' AssociatedEAModule 'Company'.
-        strCriteria = "(EAModule = 'Contact' and EAModuleID = " & DBID.Text & ") or (AssociatedEAModule = 'Company' and AssociatedEAModuleID = " & DBID.Text & ")"
+        ' AssociatedEAModule 'Contact'.
+        strCriteria = "(EAModule = 'Contact' and EAModuleID = " & DBID.Text & ") or (AssociatedEAModule = 'Contact' and AssociatedEAModuleID = " & DBID.Text & ")"
         App = CreateObject("EasyAccess.biz")
         Response = App.EADelete("Association", strCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         App = Nothing
