@@ -62,7 +62,7 @@ ErrorHandler:
         ReturnValue = objEasyAccess.EADelete("Attribute", Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
         objEasyAccess = Nothing
 
-        Criteria = "(EAModule = 'Department' and EAModuleID = " & DBID.Text & ") or (AssociatedEAModule = 'Company' and AssociatedEAModuleID = " & DBID.Text & ")"
+        Criteria = "(EAModule = 'Department' and EAModuleID = " & DBID.Text & ") or (AssociatedEAModule = 'Department' and AssociatedEAModuleID = " & DBID.Text & ")"
         objEasyAccess = CreateObject("EasyAccess.biz")
         ReturnValue = objEasyAccess.EADelete("Association", Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
         objEasyAccess = Nothing
