@@ -76,7 +76,7 @@ ErrorHandler:
         myResult = objBizObject.EADelete("Attribute", Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
         objBizObject = Nothing
 
-        Criteria = "(EAModule = 'Organization' and EAModuleID = " & DBID.Text & ") or (AssociatedEAModule = 'Company' and AssociatedEAModuleID = " & DBID.Text & ")"
+        Criteria = "(EAModule = 'Organization' and EAModuleID = " & DBID.Text & ") or (AssociatedEAModule = 'Organization' and AssociatedEAModuleID = " & DBID.Text & ")"
         objBizObject = CreateObject("EasyAccess.biz")
         myResult = objBizObject.EADelete("Association", Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
         objBizObject = Nothing
