@@ -80,9 +80,8 @@ EndProc:
         IsError = objTemp.EADelete("Attribute", SQLTemp, Session("LoginType"), Session("LoginID"), Session.SessionID)
         objTemp = Nothing
 
-        ' Rows where the site is the associated side are matched under the module name 'Company',
-        ' not 'Site'.
-        SQLTemp = "(EAModule = 'Site' and EAModuleID = " & DBID.Text & ") or (AssociatedEAModule = 'Company' and AssociatedEAModuleID = " & DBID.Text & ")"
+        ' Rows where the site is the associated side are matched under the module name 'Site'.
+        SQLTemp = "(EAModule = 'Site' and EAModuleID = " & DBID.Text & ") or (AssociatedEAModule = 'Site' and AssociatedEAModuleID = " & DBID.Text & ")"
         objTemp = CreateObject("EasyAccess.biz")
         IsError = objTemp.EADelete("Association", SQLTemp, Session("LoginType"), Session("LoginID"), Session.SessionID)
         objTemp = Nothing
