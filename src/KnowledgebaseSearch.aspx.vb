@@ -291,9 +291,9 @@ Public Class KnowledgebaseSearch
         'Note that this is always stored in the KBAdvanced VR so we can get it every time a page comes in
         If Not IsNothing(AdvancedSearchCriteria.Text) And (Trim(AdvancedSearchCriteria.Text) <> "") Then
             If Len(SQLWhere) < 1 Then
-                SQLWhere = AdvancedSearchCriteria.Text
+                SQLWhere = "(" & AdvancedSearchCriteria.Text & ")"
             Else
-                SQLWhere = SQLWhere & " And " & AdvancedSearchCriteria.Text
+                SQLWhere = SQLWhere & " And (" & AdvancedSearchCriteria.Text & ")"
             End If
         End If
 
