@@ -208,18 +208,18 @@ Partial Public Class KnownErrorSearch
 
         If IsNothing(AdvancedSearchCriteria.Text) = False And Trim(AdvancedSearchCriteria.Text) <> "" Then
             If Len(SearchCriteriaString) < 1 Then
-                SearchCriteriaString = AdvancedSearchCriteria.Text
+                SearchCriteriaString = "(" & AdvancedSearchCriteria.Text & ")"
             Else
-                SearchCriteriaString = SearchCriteriaString & " " & LogicalOperatorString & " " & AdvancedSearchCriteria.Text
+                SearchCriteriaString = SearchCriteriaString & " " & LogicalOperatorString & " (" & AdvancedSearchCriteria.Text & ")"
             End If
         End If
 
         If Not IsNothing(PreSavedCriteria) Then
             If Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
                 If Len(SearchCriteriaString) < 1 Then
-                    SearchCriteriaString = PreSavedCriteria.SelectedItem.Text
+                    SearchCriteriaString = "(" & PreSavedCriteria.SelectedItem.Text & ")"
                 Else
-                    SearchCriteriaString = SearchCriteriaString & " " & LogicalOperatorString & " " & PreSavedCriteria.SelectedItem.Text
+                    SearchCriteriaString = SearchCriteriaString & " " & LogicalOperatorString & " (" & PreSavedCriteria.SelectedItem.Text & ")"
                 End If
             End If
         End If
