@@ -213,20 +213,20 @@ Partial Public Class RequisitionSearch
 
         If Not IsNothing(AdvancedSearchCriteria.Text) And Trim(AdvancedSearchCriteria.Text) <> "" Then
             If Len(strCriteria0) < 1 Then
-                strCriteria0 = AdvancedSearchCriteria.Text
+                strCriteria0 = "(" + AdvancedSearchCriteria.Text + ")"
             Else
-                strCriteria0 = strCriteria0 + " " + LogicOperator + " " + _
-                  AdvancedSearchCriteria.Text
+                strCriteria0 = strCriteria0 + " " + LogicOperator + " (" + _
+                  AdvancedSearchCriteria.Text + ")"
             End If
         End If
 
         If Not IsNothing(PreSavedCriteria) Then
             If Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
                 If Len(strCriteria0) < 1 Then
-                    strCriteria0 = PreSavedCriteria.SelectedItem.Text
+                    strCriteria0 = "(" + PreSavedCriteria.SelectedItem.Text + ")"
                 Else
-                    strCriteria0 = strCriteria0 + " " + LogicOperator + " " + _
-                      PreSavedCriteria.SelectedItem.Text
+                    strCriteria0 = strCriteria0 + " " + LogicOperator + " (" + _
+                      PreSavedCriteria.SelectedItem.Text + ")"
                 End If
             End If
         End If
