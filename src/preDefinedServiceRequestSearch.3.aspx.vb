@@ -80,18 +80,18 @@ Partial Public Class PreDefinedServiceRequestSearch
 
         If Not IsNothing(AdvancedSearchCriteria.Text) And Not Trim(AdvancedSearchCriteria.Text) = "" Then
             If Len(IncidentCriteria) < 1 Then
-                IncidentCriteria = AdvancedSearchCriteria.Text
+                IncidentCriteria = "(" & AdvancedSearchCriteria.Text & ")"
             Else
-                IncidentCriteria = IncidentCriteria & " " & Op1 & " " & AdvancedSearchCriteria.Text
+                IncidentCriteria = IncidentCriteria & " " & Op1 & " (" & AdvancedSearchCriteria.Text & ")"
             End If
         End If
 
 
         If Not IsNothing(PreSavedCriteria) AndAlso Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
             If Len(IncidentCriteria) < 1 Then
-                IncidentCriteria = PreSavedCriteria.SelectedItem.Text
+                IncidentCriteria = "(" & PreSavedCriteria.SelectedItem.Text & ")"
             Else
-                IncidentCriteria = IncidentCriteria & " " & Op1 & " " & PreSavedCriteria.SelectedItem.Text
+                IncidentCriteria = IncidentCriteria & " " & Op1 & " (" & PreSavedCriteria.SelectedItem.Text & ")"
             End If
         End If
 
