@@ -576,8 +576,7 @@ ErrorHandler:
         If e.Item.Cells(0).Text = "Asset" Then
             Dim EAModuleID As String
             Dim PageLoad As Date = Application.Item("AssetDBTimestamp")
-            If DateDiff("s", PageLoad, Session("AssetSearchResultsTimestamp")) < 0 Then
-                If Not CurrentSession.Equals(Application("AssetSubmitterSessionID")) Then
+            If DateDiff("s", PageLoad, Session("AssetSearchResultsTimestamp")) < 0 AndAlso Not CurrentSession.Equals(Application("AssetSubmitterSessionID")) Then
                     'Stale Data
                     Call BindData()
                     'Reset the timestamp
@@ -585,7 +584,6 @@ ErrorHandler:
                     Session.Add("AssetSearchResultsTimestamp", Now)
                     NumFoundLabel.Text = Application.Item(Session("Language") & " Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry.")
                     Exit Sub
-                End If
             Else
                 EAModuleID = DataGrid1.DataKeys.Item(e.Item.ItemIndex)
 
