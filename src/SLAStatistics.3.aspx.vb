@@ -199,13 +199,11 @@ Partial Public Class SLAStatistics
             If e.Item.Cells(0).Text = "Asset" Then
                 Dim AssetDBTimestamp As Date
                 AssetDBTimestamp = CType(Application("AssetDBTimestamp"), Date)
-                If DateDiff(DateInterval.Second, AssetDBTimestamp, CType(Session("AssetSearchResultsTimestamp"), Date)) < 0 Then
-                    If Not Me.CurrentSession.Equals(Application("AssetSubmitterSessionID")) Then
+                If DateDiff(DateInterval.Second, AssetDBTimestamp, CType(Session("AssetSearchResultsTimestamp"), Date)) < 0 AndAlso Not Me.CurrentSession.Equals(Application("AssetSubmitterSessionID")) Then
                         BindData()
                         Session.Remove("AssetSearchResultsTimestamp")
                         Session.Add("AssetSearchResultsTimestamp", Now)
                         Me.NumFoundLabel.Text = Application.Item(Session("Language") & " Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry.")
-                    End If
                     Exit Sub
                 Else
                     AssetID = DataGrid1.DataKeys(e.Item.ItemIndex)
