@@ -180,6 +180,32 @@ Public Class AssetTests
         WebSession.DbScalar("delete from Asset where Asset = @p0 and AssetID < 0", tpl)
     End Sub
 
+    ' The advanced criteria's OR stays inside them: a quick-search field filled too still narrows the rows.
+    <Fact> Public Sub AdvancedCriteriaWithOrAreNarrowedByTheQuickFields()
+        Dim s = Admin()
+        Dim a = Unique("OA"), b = Unique("OB")
+        NewAsset(s, a) : NewAsset(s, b)
+        s.GetPage("AssetSearch.aspx")
+        Dim html = s.PostBack("AssetSearch.aspx", F("AssetID", a, "AdvancedSearchCriteria", "Asset = '" & b & "' or Asset = '" & a & "'"), "QuickSearch")
+        Dim grid = Regex.Match(html, "<table[^>]*id=""DataGrid1"".*?</table>", RegexOptions.Singleline).Value
+        Assert.Contains(">" & a & "<", grid)
+        Assert.DoesNotContain(">" & b & "<", grid)
+    End Sub
+
+    ' Results older than the user's own asset save still open the clicked asset.
+    <Fact> Public Sub OwnSaveAfterTheSearchStillOpensTheClickedAsset()
+        Dim s = Admin()
+        Dim tag = Unique("AS")
+        NewAsset(s, tag)
+        s.GetPage("AssetSearch.aspx")
+        Assert.Contains(">" & tag & "<", s.PostBack("AssetSearch.aspx", F("AssetID", tag), "QuickSearch"))
+        Threading.Thread.Sleep(1500)
+        NewAsset(s, Unique("AN"))
+        Dim html = s.PostBack("AssetSearch.aspx", Nothing, eventTarget:="DataGrid1$ctl02$ctl00")
+        Assert.EndsWith("/Asset.aspx", s.Url.AbsolutePath)
+        Assert.Equal(tag, Field(html, "AssetID"))
+    End Sub
+
     <Fact> Public Sub ComponentIsCreatedFoundChangedTemplatedAttachedDetachedAndDeleted()
         Dim s = Admin()
         Dim id = Unique("CT"), tag = Unique("0CA") ' sorts first in the available assets (Asset Asc, 20 a page)

@@ -186,6 +186,26 @@ Public Class ContactTests
         Assert.Equal("0", Db("select count(*) from " & entity & " where " & entity & "ID = @p0", ids(level)))
     End Sub
 
+    ' Rule: deleting a level deletes the associations on either side of it, and no company's.
+    <Theory>
+    <InlineData("BusinessUnit", 1)>
+    <InlineData("Site", 2)>
+    <InlineData("Organization", 3)>
+    <InlineData("Department", 4)>
+    Public Sub LevelDeleteTakesItsOwnAssociationsOnly(entity As String, level As Integer)
+        Dim b = Admin(), u = Unique()
+        Dim ids = Chain(b, u)
+        Dim add = "insert into Association (EAModule, EAModuleID, AssociatedEAModule, AssociatedEAModuleID, PrimaryAssociationType) values ('Asset', 1, @p0, @p1, @p2)"
+        Db(add, entity, ids(level), "to " & u)
+        Db(add, "Company", ids(level), "co " & u)
+        FindAndOpen(b, entity, entity.Substring(0, 3) & u)
+        b.Post(OrgPage.All(entity).Page, button:=OrgPage.All(entity).Delete)
+        b.Post(OrgPage.All(entity).Page, button:="Yes")
+        Assert.Equal("0", Db("select count(*) from Association where PrimaryAssociationType = @p0", "to " & u))
+        Assert.Equal("1", Db("select count(*) from Association where PrimaryAssociationType = @p0", "co " & u))
+        Db("delete from Association where PrimaryAssociationType = @p0", "co " & u)
+    End Sub
+
     ' Job: on each record page an attachment, an attribute and a journal entry are added and deleted.
     <Theory>
     <InlineData("Company")>
