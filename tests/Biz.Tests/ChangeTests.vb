@@ -233,6 +233,20 @@ Public Class ChangeTests
         Assert.Equal("0", Scalar("SELECT count(*) FROM Change WHERE ChangeID = @p0", id))
     End Sub
 
+    <Fact> Public Sub OlderSearchResultsStillOpenAChangeAfterMyOwnSave()
+        Dim s = LoggedIn()
+        Dim id = NewChange(s, Unique("Own save"))
+        s.GetPage("ChangeSearch.aspx")
+        Dim found = s.PostBack("ChangeSearch.aspx", Fields("ChangeID", CStr(id)), "QuickSearch")
+        ' My own save after the search: the results are older than the last change, but not stale to me.
+        Threading.Thread.Sleep(1500)
+        s.GetPage("Change.aspx")
+        s.PostBack("Change.aspx", Fields("Summary", "Own save (changed)"), "SaveChange")
+        Dim opened = s.PostBack("ChangeSearch.aspx", Nothing, eventTarget:=LinkTarget(found, CStr(id)))
+        Assert.EndsWith("/Change.aspx", s.Url.AbsolutePath)
+        Assert.Equal(CStr(id), Field(opened, "ChangeID"))
+    End Sub
+
     <Fact> Public Sub TaskIsCreatedUnderItsChangeFoundChangedOpenedUnlinkedAndDeleted()
         Dim s = LoggedIn()
         Dim changeId = NewChange(s, Unique("Parent change"))
@@ -278,6 +292,17 @@ Public Class ChangeTests
         Assert.Contains("Are you sure?", s.PostBack("Task.aspx", Nothing, "DeleteTask"))
         s.PostBack("Task.aspx", Nothing, "YesDeleteTaskButton")
         Assert.Equal("0", Scalar("SELECT count(*) FROM Task WHERE TaskID = @p0", id))
+    End Sub
+
+    <Fact> Public Sub TheTasksTabListsTheTasksWhenTheBrowserSendsNoReferrer()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("No referrer change"))
+        Dim summary = Unique("No referrer task")
+        NewTask(s, changeId, summary)
+        OpenChange(s, changeId)
+        Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
+        client.DefaultRequestHeaders.Referrer = Nothing
+        Assert.Contains(summary, s.GetPage("ChangeTasks.aspx"))
     End Sub
 
     <Fact> Public Sub ApprovalsAreAddedDecidedFromTheConsoleAndDeleted()
