@@ -491,7 +491,7 @@ ErrorHandler:
             If e.Item.Cells(0).Text = "Change" Then
                 Dim EAModuleID As String
                 Dim PageLoad As Date = Application.Item("ChangeDBTimestamp")
-                If DateDiff("s", PageLoad, Session("ChangeSearchResultsTimestamp")) < 0 Then
+                If DateDiff("s", PageLoad, Session("ChangeSearchResultsTimestamp")) < 0 AndAlso Not CurrentSession.Equals(Application("ChangeSubmitterSessionID")) Then
                     If Not CurrentSession.Equals(Application("ChangeSubmitterSessionID")) Then
                         'Stale Data
                         Call BindData()
