@@ -120,7 +120,7 @@ Partial Public Class KnownErrorResolution
             If Not Page.IsPostBack Then
                 RestoreDirtyData()
                 Session.Remove("LastPage")
-                Session.Add("LastPage", Request.UrlReferrer.ToString)
+                If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString)
             End If
             'First Time Load or Navigated to Screen
             If Not RecordLockKnownErrorID Is Nothing And Not Page.IsPostBack Then
