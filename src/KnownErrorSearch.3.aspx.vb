@@ -334,7 +334,7 @@ Partial Public Class KnownErrorSearch
         SetLoginView()
         If Not Page.IsPostBack Then
             Session.Remove("LastPage")
-            Session.Add("LastPage", Request.UrlReferrer.ToString())
+            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString())
         End If
 ErrorHandlingCode:
     End Sub
