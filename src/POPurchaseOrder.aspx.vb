@@ -702,7 +702,7 @@ Partial Class ServiceRequestPurchaseOrder
         ' overwrite it.
         If Not Page.IsPostBack Then
             Session.Remove("LastPage")
-            Session.Add("LastPage", Request.UrlReferrer.ToString())
+            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString())
         End If
 
         ' With forced categorization, the four tier labels are shown in bold.
