@@ -72,7 +72,7 @@ Public Class PreDefinedRiskLevel
         'The PreviousPage variable contains the previous URL
         If Not Page.IsPostBack Then
             Session.Remove("LastPage")
-            Session.Add("LastPage", Request.UrlReferrer.ToString)
+            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString)
         End If
 
         If Session.Item("Language") <> "English" And Not Page.IsPostBack Then
