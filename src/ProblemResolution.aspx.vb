@@ -159,7 +159,7 @@ Public Class ProblemResolution
             If Not Page.IsPostBack Then
                 Call RestoreDirtyData()
                 Session.Remove("LastPage")
-                Session.Add("LastPage", Request.UrlReferrer.ToString)
+                If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString)
             End If
 
             If Not RecordLockProblemID Is Nothing And Not Page.IsPostBack Then
