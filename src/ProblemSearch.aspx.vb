@@ -303,7 +303,7 @@ Public Class ProblemSearch
 
         If Not Page.IsPostBack Then
             Session.Remove("LastPage")
-            Session.Add("LastPage", Request.UrlReferrer.ToString)
+            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString)
         End If
 
         If IsNothing(Session("gbl_ProblemSearchCriteriaString")) = True Then
