@@ -73,7 +73,7 @@ Partial Public Class ProblemWorklog
                 RestoreDirtyData()
 
                 Session.Remove("LastPage")
-                Session.Add("LastPage", Request.UrlReferrer.ToString)
+                If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString)
             End If
 
             'SESSION PARAMETERS
