@@ -50,7 +50,7 @@ Public Class ProjectDependencies
         ' If this is the first time through
         If Not Page.IsPostBack Then
             Session.Remove("LastPage")
-            Session.Add("LastPage", Request.UrlReferrer.ToString())
+            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString())
         End If
 
         If IsNothing(Session("ProjectDependenciesDatagridType")) Then
