@@ -580,7 +580,7 @@ Partial Public Class ProjectSearch
             Session.Remove("LastPage")
             ' LastPage is taken from the referrer on the first request only. Postbacks would
             ' otherwise make this page its own referrer.
-            Session.Add("LastPage", Request.UrlReferrer.ToString)
+            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString)
         End If
 
         '*****************************************************************************************************
