@@ -653,10 +653,10 @@ Partial Public Class PurchaseOrder
 
         If Page.IsPostBack = False Then
             Session.Remove("LastPage")
-            ' UrlReferrer is Nothing when the browser sends no referrer, and ToString then raises
-            ' an error. The page it stores is kept only from the first request, not overwritten on
+            ' UrlReferrer is Nothing when the browser sends no referrer, and LastPage is then left
+            ' unset. The page it stores is kept only from the first request, not overwritten on
             ' postbacks.
-            Session.Add("LastPage", Request.UrlReferrer.ToString)
+            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString)
         End If
 
         Dim strFSCheck As Object = Session("ForceCategorization")
