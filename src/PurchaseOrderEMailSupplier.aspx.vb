@@ -100,7 +100,7 @@ Public Class EMailSupplier
                 Session.Add("EMailContactEAModule", "PurchaseOrder")
                 Attachment.Text = Environ("Temp") & "\PurchaseOrder" & Session.Item("RecordLockPurchaseOrderID") & ".pdf"
             End If
-            If Right(Request.UrlReferrer.ToString, 25) = "PurchaseOrderPreview.aspx" Then
+            If Not Request.UrlReferrer Is Nothing AndAlso Right(Request.UrlReferrer.ToString, 25) = "PurchaseOrderPreview.aspx" Then
                 EMailAddress.Text = Session("PurchaseOrderSupplierEMail")
                 Subject.Text = "Purchase Order #" & Session("PurchaseOrderNumber")
                 Comments.Text = Session("PurchaseOrderSummary")
