@@ -142,9 +142,8 @@ Public Class RequisitionPurchaseOrders
             Session.Add("ShowAllPOs", "True")
             Session.Remove("LastPage")
             ' On first load the page returns to the purchase order list and records the referring
-            ' page. With no referrer UrlReferrer is Nothing, so ToString raises an error. With
-            ' tracing off, that skips the counts and the grid.
-            Session.Add("LastPage", Request.UrlReferrer.ToString)
+            ' page. With no referrer UrlReferrer is Nothing, and LastPage is left unset.
+            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString)
         End If
 
         ds = New DataSet
