@@ -49,7 +49,7 @@ Public Class ServiceRequestPurchaseOrderSearch
         ' from.
         If Page.IsPostBack = False Then
             Session.Remove("LastPage")
-            Session.Add("LastPage", Request.UrlReferrer.ToString())
+            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString())
         End If
 
         If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Requisition") = False Then
@@ -297,7 +297,7 @@ Public Class ServiceRequestPurchaseOrderSearch
 
         If Page.IsPostBack = False Then
             Session.Remove("LastPage")
-            Session.Add("LastPage", Request.UrlReferrer.ToString())
+            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString())
         End If
 
         ' BindData reads the criteria that QuickSearch_Click saved in
