@@ -27,7 +27,7 @@ Partial Public Class SoftwareSchedule
 
         ' On first arrival from another page, the referrer is kept in LastPage. Postbacks and
         ' reloads of this page keep the earlier value.
-        If Not Page.IsPostBack And InStr(Request.UrlReferrer.ToString, "SoftwareSchedule.aspx") < 1 Then
+        If Not Page.IsPostBack AndAlso Not IsNothing(Request.UrlReferrer) AndAlso InStr(Request.UrlReferrer.ToString, "SoftwareSchedule.aspx") < 1 Then
             Session.Remove("LastPage")
             Session.Add("LastPage", Request.UrlReferrer.ToString)
         End If
