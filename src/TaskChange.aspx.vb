@@ -78,9 +78,8 @@ Public Class TaskChange
         If Not Page.IsPostBack Then
             Session.Remove("LastPage")
             ' Recorded only on the first request, because a postback's referrer is this page
-            ' itself. With no Referer header, UrlReferrer is Nothing and ToString raises, so
-            ' control goes to ErrorHandler or out of the page.
-            Session.Add("LastPage", Request.UrlReferrer.ToString)
+            ' itself. With no Referer header, UrlReferrer is Nothing and LastPage is left unset.
+            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString)
         End If
 
         'Set Current User (done in User Login)
