@@ -241,12 +241,14 @@ Err_Renamed:
             EAObj = CreateObject("EasyAccess.biz")
             ' Types for the chosen category are returned in ascending order by Type.
             rs = EAObj.EAGet("CostCategorization", "Type", "Category = '" & Replace(CostCategoryOption, "'", "''") & "'", 9999, "Type  Asc", Session("LoginType"), Session("LoginID"),Session.SessionID)
+            CostType.Items.Clear()
+            CostType.Items.Add("")
 
             If rs.EOF <> True Then
                 rs.MoveFirst()
                 Do While rs.EOF <> True
                     If IsDBNull(rs.Fields("Type").Value) <> True Then
-                        ' Each type is appended to whatever CostType already holds.
+                        ' CostType is cleared above, so it holds only the types of the selected category.
                         CostType.Items.Add(New ListItem(rs.Fields("Type").Value, rs.Fields("Type").Value))
                         TotalRecords = TotalRecords + 1
                     End If
