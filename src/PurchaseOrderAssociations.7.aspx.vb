@@ -62,10 +62,10 @@ Partial Public Class PurchaseOrderAssociations
         CurrentDate = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
         Parameters(2) = "EAModuleID = " & Session("RecordLockPurchaseOrderID")
         Parameters(3) = "EAModule = " & "'PurchaseOrder'"
-        Parameters(4) = "SecondaryDescription = '" & Left(Replace(AssociatedDescription.Text, "'", "''"), 50) & "'"
+        Parameters(4) = "SecondaryDescription = '" & Replace(Left(AssociatedDescription.Text, 50), "'", "''") & "'"
         Parameters(5) = "AssociatedEAModuleID = " & EAModuleID.Text
         Parameters(6) = "AssociatedEAModule = '" & Replace(AssociatedEAModule.SelectedItem.Text, "'", "''") & "'"
-        Parameters(7) = "PrimaryDescription = '" & Left(Replace(PrimaryDescription.Text, "'", "''"), 50) & "'"
+        Parameters(7) = "PrimaryDescription = '" & Replace(Left(PrimaryDescription.Text, 50), "'", "''") & "'"
         Parameters(8) = "Status = '" & Replace(Status.SelectedItem.Text, "'", "''") & "'"
         Parameters(9) = "Description = '" & Replace(Description.Text, "'", "''") & "'"
 
