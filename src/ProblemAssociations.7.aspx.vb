@@ -60,10 +60,10 @@ Partial Class ProblemAssociations
 
         vValues(2) = "EAModuleID = " & Session("RecordLockProblemID")
         vValues(3) = "EAModule = 'Problem'"
-        vValues(4) = "SecondaryDescription = '" & Left(Replace(AssociatedDescription.Text, "'", "''"), 50) & "'"
+        vValues(4) = "SecondaryDescription = '" & Replace(Left(AssociatedDescription.Text, 50), "'", "''") & "'"
         vValues(5) = "AssociatedEAModuleID = " & EAModuleID.Text
         vValues(6) = "AssociatedEAModule = '" & Replace(AssociatedEAModule.SelectedItem.Text, "'", "''") & "'"
-        vValues(7) = "PrimaryDescription = '" & Left(Replace(PrimaryDescription.Text, "'", "''"), 50) & "'"
+        vValues(7) = "PrimaryDescription = '" & Replace(Left(PrimaryDescription.Text, 50), "'", "''") & "'"
         vValues(8) = "Status = '" & Replace(Status.SelectedItem.Text, "'", "''") & "'"
         vValues(9) = "Description = '" & Replace(Description.Text, "'", "''") & "'"
 
