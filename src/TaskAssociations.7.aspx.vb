@@ -64,10 +64,10 @@ Partial Class TaskAssociations
 
 		QueryString(2) = "EAModuleID = " & Session("RecordLockTaskID")
 		QueryString(3) = "EAModule = 'Task'"
-		QueryString(4) = "SecondaryDescription = '" & Left(Replace(AssociatedDescription.Text, "'", "''"), 50) & "'"
+		QueryString(4) = "SecondaryDescription = '" & Replace(Left(AssociatedDescription.Text, 50), "'", "''") & "'"
 		QueryString(5) = "AssociatedEAModuleID = " & EAModuleID.Text
 		QueryString(6) = "AssociatedEAModule = '" & Replace(AssociatedEAModule.SelectedItem.Text, "'", "''") & "'"
-		QueryString(7) = "PrimaryDescription = '" & Left(Replace(PrimaryDescription.Text, "'", "''"), 50) & "'"
+		QueryString(7) = "PrimaryDescription = '" & Replace(Left(PrimaryDescription.Text, 50), "'", "''") & "'"
 		QueryString(8) = "Status = '" & Replace(Status.SelectedItem.Text, "'", "''") & "'"
 		QueryString(9) = "Description = '" & Replace(Description.Text, "'", "''") & "'"
 
