@@ -82,12 +82,12 @@ Partial Public Class ProjectAssociations
 
         arrFields(2) = "EAModuleID = " & Session("RecordLockProjectID")
         arrFields(3) = "EAModule = 'Project'"
-        ' Apostrophes are doubled before truncating, so each one takes two of the 50 characters.
-        arrFields(4) = "SecondaryDescription = '" & Left(Replace(AssociatedDescription.Text, "'", "''"), 50) & "'"
+        ' The text is cut to 50 characters before its apostrophes are doubled, so no doubled quote is split.
+        arrFields(4) = "SecondaryDescription = '" & Replace(Left(AssociatedDescription.Text, 50), "'", "''") & "'"
 
         arrFields(5) = "AssociatedEAModuleID = " & EAModuleID.Text
         arrFields(6) = "AssociatedEAModule = '" & Replace(AssociatedEAModule.SelectedItem.Text, "'", "''") & "'"
-        arrFields(7) = "PrimaryDescription = '" & Left(Replace(PrimaryDescription.Text, "'", "''"), 50) & "'"
+        arrFields(7) = "PrimaryDescription = '" & Replace(Left(PrimaryDescription.Text, 50), "'", "''") & "'"
 
         arrFields(8) = "Status = '" & Replace(Status.SelectedItem.Text, "'", "''") & "'"
         arrFields(9) = "Description = '" & Replace(Description.Text, "'", "''") & "'"
