@@ -49,10 +49,10 @@ Partial Public Class RequisitionAssociations
         CurrentDateTime = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
         SearchCriteria(2) = "EAModuleID = " & Session.Item("RecordLockRequisitionID")
         SearchCriteria(3) = "EAModule = 'Requisition'"
-        SearchCriteria(4) = "SecondaryDescription = '" & Left(Replace(AssociatedDescription.Text, "'", "''"), 50) & "'"
+        SearchCriteria(4) = "SecondaryDescription = '" & Replace(Left(AssociatedDescription.Text, 50), "'", "''") & "'"
         SearchCriteria(5) = "AssociatedEAModuleID = " & EAModuleID.Text
         SearchCriteria(6) = "AssociatedEAModule = '" & Replace(AssociatedEAModule.SelectedItem.Text, "'", "''") & "'"
-        SearchCriteria(7) = "PrimaryDescription = '" & Left(Replace(PrimaryDescription.Text, "'", "''"), 50) & "'"
+        SearchCriteria(7) = "PrimaryDescription = '" & Replace(Left(PrimaryDescription.Text, 50), "'", "''") & "'"
         SearchCriteria(8) = "Status = '" & Replace(Status.SelectedItem.Text, "'", "''") & "'"
         SearchCriteria(9) = "Description = '" & Replace(Description.Text, "'", "''") & "'"
         If AssociatedEAModule.SelectedItem.Text = "Requisition" And EAModuleID.Text = Session.Item("RecordLockRequisitionID") Then
