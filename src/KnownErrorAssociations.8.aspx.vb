@@ -51,10 +51,10 @@ Partial Class KnownErrorAssociations
 
       strwhere(2) = "EAModuleID = " & Session("RecordLockKnownErrorID")
       strwhere(3) = "EAModule = 'KnownError'"
-      strwhere(4) = "SecondaryDescription = '" & Left(Replace(AssociatedDescription.Text, "'", "''"), 50) & "'"
+      strwhere(4) = "SecondaryDescription = '" & Replace(Left(AssociatedDescription.Text, 50), "'", "''") & "'"
       strwhere(5) = "AssociatedEAModuleID = " & CLng(EAModuleID.Text)
       strwhere(6) = "AssociatedEAModule = '" & Replace(AssociatedEAModule.SelectedItem.Text, "'", "''") & "'"
-      strwhere(7) = "PrimaryDescription = '" & Left(Replace(PrimaryDescription.Text, "'", "''"), 50) & "'"
+      strwhere(7) = "PrimaryDescription = '" & Replace(Left(PrimaryDescription.Text, 50), "'", "''") & "'"
       strwhere(8) = "Status = '" & Replace(Status.SelectedItem.Text, "'", "''") & "'"
       strwhere(9) = "Description = '" & Replace(Description.Text, "'", "''") & "'"
 
