@@ -62,10 +62,10 @@ Partial Class SoftwareAssociations
 
         sKeys(2) = "EAModuleID = " & Session("RecordLockSoftwareID")
         sKeys(3) = "EAModule = 'Software'"
-        sKeys(4) = "SecondaryDescription = '" & Left(Replace(AssociatedDescription.Text, "'", "''"), 50) & "'"
+        sKeys(4) = "SecondaryDescription = '" & Replace(Left(AssociatedDescription.Text, 50), "'", "''") & "'"
         sKeys(5) = "AssociatedEAModuleID = " & EAModuleID.Text
         sKeys(6) = "AssociatedEAModule = '" & Replace(AssociatedEAModule.SelectedItem.Text, "'", "''") & "'"
-        sKeys(7) = "PrimaryDescription = '" & Left(Replace(PrimaryDescription.Text, "'", "''"), 50) & "'"
+        sKeys(7) = "PrimaryDescription = '" & Replace(Left(PrimaryDescription.Text, 50), "'", "''") & "'"
         sKeys(8) = "Status = '" & Replace(Status.SelectedItem.Text, "'", "''") & "'"
         sKeys(9) = "Description = '" & Replace(Description.Text, "'", "''") & "'"
 
