@@ -255,6 +255,20 @@ Public Class AssetTests
         WebSession.DbScalar("delete from Component where Component = @p0 and ComponentID < 0", tpl)
     End Sub
 
+    <Fact> Public Sub ComponentEntryIsKeptWhenLeavingAndClearedByClear()
+        Dim s = Admin()
+        s.GetPage("Component.aspx")
+        s.PostBack("Component.aspx", Nothing, "ClearButton")
+        ' an unsaved entry, priority included, is back after a visit to the search page
+        s.PostBack("Component.aspx", F("ComponentName", "kept", "Priority", "2"), "SearchButton")
+        Dim html = s.GetPage("Component.aspx")
+        Assert.Equal("kept", Field(html, "ComponentName"))
+        Assert.Equal("2", Field(html, "Priority"))
+        ' and Clear empties it
+        html = s.PostBack("Component.aspx", Nothing, "ClearButton")
+        Assert.Equal("", Field(html, "Priority"))
+    End Sub
+
     <Fact> Public Sub PreDefinedAttributesAreMaintainedAndUsedOnBothAttributeTabs()
         Dim s = Admin()
         Dim name = Unique("Attr"), cname = Unique("CAttr")
@@ -483,6 +497,18 @@ Public Class AssetTests
         Assert.Contains("value=""" & otherId & """", Regex.Match(html, "<input[^>]*name=""EAModuleID""[^>]*>").Value)
     End Sub
 
+    <Fact> Public Sub DeletingASavedCriterionLeavesTheSameTextOfAnotherModule()
+        Dim s = Admin()
+        Dim crit = Unique("ComponentID = 0").Replace("-", "")
+        WebSession.DbScalar("insert into SearchCriteria (AgentID, EAModule, Criteria) values ('i9admin', 'Asset', @p0), ('i9admin', 'Incident', @p0)", crit)
+        s.GetPage("ComponentAssociations.aspx")
+        Dim html = s.PostBack("ComponentAssociations.aspx", F("EAModule", "Asset"), eventTarget:="EAModule")
+        s.PostBack("ComponentAssociations.aspx", F("PreSavedCriteria", OptionValue(html, "PreSavedCriteria", crit)), "DeletePreSavedCriteria")
+        s.PostBack("ComponentAssociations.aspx", Nothing, "DeleteCriteriaYes")
+        Assert.Equal("Incident", Q("select string_agg(EAModule, ',') from SearchCriteria where Criteria = @p0", crit))
+        WebSession.DbScalar("delete from SearchCriteria where Criteria = @p0", crit)
+    End Sub
+
     <Fact> Public Sub AuditPagesShowTheChangesAndTheAssetsIncidents()
         Dim s = Admin()
         Dim tag = Unique("AAU"), id = Unique("CAU")
@@ -669,6 +695,16 @@ Public Class AssetTests
         Next
         Assert.False(IO.Directory.Exists(folder), folder)
         Assert.Equal("1", Q("select count(*) from Audit where EAModule = 'Component' and ID = " & compId & " and AuditField = 'Delete Component'"))
+    End Sub
+
+    <Fact> Public Sub ComponentIsFoundByADateTogetherWithItsID()
+        Dim s = Admin()
+        Dim id = Unique("CD")
+        NewComponent(s, id)
+        OpenComponent(s, id)
+        s.PostBack("Component.aspx", F("ReceivedDate", "1/5/2026"), "SaveComponent")
+        s.GetPage("ComponentSearch.aspx")
+        Assert.Contains(">" & id & "<", s.PostBack("ComponentSearch.aspx", F("ComponentID", id, "ReceivedDate", "1/5/2026"), "QuickSearch"))
     End Sub
 
     ''' <summary>A company with one business unit, site, organisation and department, named from u.</summary>
