@@ -144,7 +144,7 @@ ErrorHandler:
         ' The URL is encoded before it goes inside the single-quoted JavaScript string, so a quote
         ' or backslash in a file name cannot end the string.
         Response.Write("window.open('" & JavaScriptStringEncode(AttachmentsURL) & "')" & vbLf)
-        Response.Write(", vbInformation, """ & Session("MsgBoxTitle") & """</script>" & vbLf)
+        Response.Write("</script>" & vbLf)
 
 
         ' put up messagebox if any error
