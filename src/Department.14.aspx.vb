@@ -285,7 +285,7 @@ ERROROCCURRED:
 
         Response.Write("<script language='JavaScript'>" & vbLf)
         Response.Write("window.open('" & System.Web.HttpUtility.JavaScriptStringEncode(strFilePath) & "')" & vbLf)
-        Response.Write(", vbInformation, """ & Session("MsgBoxTitle") & """</script>" & vbLf)
+        Response.Write("</script>" & vbLf)
 
 ERROROCCURRED:
         If Err.Number <> 0 Then
