@@ -104,7 +104,7 @@ L0:
         Dim FileUrl As String = Session("AttachmentURL") & "/Site" & Session("RecordLockSiteID") & "/" & FileName
         Response.Write("<script language='JavaScript'>" & vbLf)
         Response.Write("window.open('" & System.Web.HttpUtility.JavaScriptStringEncode(FileUrl) & "')" & vbLf)
-        Response.Write(", vbInformation, """ & Session("MsgBoxTitle") & """</script>" & vbLf)
+        Response.Write("</script>" & vbLf)
 L0:
         If Err.Number <> 0 Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " Please select an Attachment to display.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
