@@ -297,7 +297,7 @@ ErrorHandler:
 
         Response.Write("<script language='JavaScript'>" & vbLf)
         Response.Write("window.open('" & HttpUtility.JavaScriptStringEncode(sAttachmentURL) & "')" & vbLf)
-        Response.Write(", vbInformation, """ & Session("MsgBoxTitle") & """</script>" & vbLf)
+        Response.Write("</script>" & vbLf)
 
 ErrorHandler:
         If Err.Number <> 0 Then
