@@ -80,8 +80,8 @@ Partial Class Department
     End If
 
     If Not IsNothing(Session("DepartmentStatus")) Then
-      Status.SelectedItem.Text = Session("DepartmentStatus")
       Status.SelectedIndex = 0
+      Status.SelectedItem.Text = Session("DepartmentStatus")
     End If
 
     If Not IsNothing(Session("DepartmentCategory")) Then
