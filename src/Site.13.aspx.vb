@@ -204,7 +204,8 @@ Err_Handler:
             ' Parts are not zero-padded, so 9:05:03 in the morning gives "9:5:3". The same string
             ' stamps JournalEntryDate, CreateDate and LastModifiedDate, so the fields of one save
             ' agree.
-            Dim JournalEntryDate As String = CStr(Year(Date.Now)) & "-" & CStr(Month(Date.Now)) & "-" & CStr(Day(Date.Now)) & " " & CStr(Hour(Date.Now)) & ":" & CStr(Minute(Date.Now)) & ":" & CStr(Second(Date.Now))
+            Dim journalNow As Date = Date.Now
+            Dim JournalEntryDate As String = CStr(Year(journalNow)) & "-" & CStr(Month(journalNow)) & "-" & CStr(Day(journalNow)) & " " & CStr(Hour(journalNow)) & ":" & CStr(Minute(journalNow)) & ":" & CStr(Second(journalNow))
 
             Criteria(0) = "EAModuleID = " & Session("RecordLockSiteID")
 
