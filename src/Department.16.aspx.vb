@@ -42,7 +42,8 @@ Partial Public Class Department
             ReDim paramsUpdate(255)
             '   on the IN parameters, the name doesn't matter.
             '   do the dateadd so that it converts based on the server location.
-            actualtime = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+            Dim journalNow As Date = Date.Now
+            actualtime = Year(journalNow) & "-" & Month(journalNow) & "-" & Day(journalNow) & " " & Hour(journalNow) & ":" & Minute(journalNow) & ":" & Second(journalNow)
             paramsUpdate(0) = "EAModuleID = " & Session("RecordLockDepartmentID")
             paramsUpdate(1) = "JournalEntry = '" & Replace(JournalEntry.Text, "'", "''") & "'"
             paramsUpdate(1) = Replace(paramsUpdate(1), ";", ";")
