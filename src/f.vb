@@ -34,7 +34,8 @@ Partial Public Class f
             Dim JournalObject As Object
             ' The parts are not zero-padded, so month 3, day 7 at 9:05:02 gives "-3-7 9:5:2". The
             ' same string is used for JournalEntryDate, CreateDate and LastModifiedDate.
-            Dim CreateDate As String = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+            Dim journalNow As Date = Date.Now
+            Dim CreateDate As String = Year(journalNow) & "-" & Month(journalNow) & "-" & Day(journalNow) & " " & Hour(journalNow) & ":" & Minute(journalNow) & ":" & Second(journalNow)
             Dim TempOrganizationJournalEntryiD As Long
             
             'data to be stored with the Journal Entry
