@@ -159,7 +159,8 @@ PROC_ERR:
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Please enter the Journal Entry.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         ElseIf Not Trim(JournalEntry.Text) = "" Then
-            strSQLDate = CType(Year(System.DateTime.Now), String) & "-" & CType(Month(System.DateTime.Now), String) & "-" & CType(Day(System.DateTime.Now), String) & " " & CType(Hour(System.DateTime.Now), String) & ":" & CType(Minute(System.DateTime.Now), String) & ":" & CType(Second(System.DateTime.Now), String)
+            Dim journalNow As Date = Date.Now
+            strSQLDate = CType(Year(journalNow), String) & "-" & CType(Month(journalNow), String) & "-" & CType(Day(journalNow), String) & " " & CType(Hour(journalNow), String) & ":" & CType(Minute(journalNow), String) & ":" & CType(Second(journalNow), String)
 
             strSQLData(0) = "EAModuleID = " & Session("RecordLockBusinessUnitID")
             strSQLData(1) = "JournalEntry = '" & Replace(JournalEntry.Text, "'", "''") & "'"
