@@ -161,6 +161,29 @@ Public Class ContactTests
         Assert.Null(Db("select CompanyName from BusinessUnit where BusinessUnitID = @p0", ids(1)))
     End Sub
 
+    ' Rule: a new name typed with a trailing space reaches the company's children as saved, trimmed.
+    <Fact> Public Sub CompanyRenamedWithATrailingSpaceKeepsItsChildrenInStep()
+        Dim b = Admin(), u = Unique()
+        Dim ids As New List(Of Integer) From {Create(b, "Company", "Com" & u, {})}
+        ids.Add(Create(b, "BusinessUnit", "Bus" & u, ids))
+        FindAndOpen(b, "Company", "Com" & u)
+        b.Post("Company.aspx", F("Name", "ComNew" & u & " "), "SaveCompany")
+        Assert.Equal("ComNew" & u, Db("select CompanyName from BusinessUnit where BusinessUnitID = @p0", ids(1)))
+    End Sub
+
+    ' Rule: a status changed before a look-up is still picked on the way back, and is saved.
+    <Fact> Public Sub CompanyStatusPickedBeforeALookUpIsSaved()
+        Dim b = Admin(), u = Unique()
+        Dim id = Create(b, "Company", "Com" & u, {})
+        FindAndOpen(b, "Company", "Com" & u)
+        b.Post("Company.aspx", F("Status", "Supplier"), "SaveCompany")
+        FindAndOpen(b, "Company", "Com" & u)
+        b.Post("Company.aspx", F("Status", "Vendor"), "BusinessUnitLookUp")
+        b.GetPage("Company.aspx")
+        b.Post("Company.aspx", button:="SaveCompany")
+        Assert.Equal("Vendor", Db("select Status from Company where CompanyID = @p0", id))
+    End Sub
+
     ' Job: under a company a business unit, a site, an organisation and a department, each with the
     ' cascades that fill the next list, found, changed and deleted.
     <Theory>
