@@ -683,7 +683,7 @@ Err_Handler:
         String1 = FileInput.PostedFile.FileName
 
         'Remove everything up to the last backslash in the posted file name
-        String2 = String1
+        String2 = Replace(String1, "/", "\")
         ReplaceMe = 1
         Do Until ReplaceMe = 0
             ReplaceMe = InStr(String2, "\")
