@@ -230,7 +230,7 @@ Err_Handler:
             RS = New ADODB.Recordset
             FileName = FileInput.PostedFile.FileName()
 
-            AttachmentFile = FileName
+            AttachmentFile = Replace(FileName, "/", "\")
             Counter = 1
 
             Do Until Counter = 0
