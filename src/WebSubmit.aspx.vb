@@ -440,7 +440,7 @@ ErrorHandler:
         If Trim(FileInput.PostedFile.FileName) <> "" Then
             'Don't Allow Duplicate Filenames
             Dim strFileName As String = FileInput.PostedFile.FileName
-            Dim tmpString = strFileName
+            Dim tmpString = Replace(strFileName, "/", "\")
             Dim intRes As Integer = 1
             While intRes <> 0
                 intRes = InStr(tmpString, "\")
