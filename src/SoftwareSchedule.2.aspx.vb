@@ -142,7 +142,7 @@ Partial Public Class SoftwareSchedule
             eaObj = CreateObject("BeldaLia.biz")
             ' Quotes in LoginID are doubled before the ID is embedded in the SQL text. "Group by
             ' Product" is appended to the filter so each product is listed once.
-            rsCustom = eaObj.EAGet("Categorizations", "Product", "(EAModule = 'Asset') and (Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rsCustom = eaObj.EAGet("Categorizations", "Product", "(EAModule = 'Asset') and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rsCustom.EOF Then
                 rsCustom.MoveFirst()
                 Do While Not rsCustom.EOF()

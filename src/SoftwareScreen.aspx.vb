@@ -710,7 +710,7 @@ Partial Public Class Software
                     Tier1.Items.Add("")
                     Dim objTier1 As Object
                     objTier1 = CreateObject("BeldaLia.biz", "")
-                    StatusReasonRecordset = objTier1.EAGet("Categorizations", "Product", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) and (Company is NULL or Company = '' or Company = '" & Replace(Me.Company.SelectedItem.Value, "'", "''") & "') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    StatusReasonRecordset = objTier1.EAGet("Categorizations", "Product", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '' or Company = '" & Replace(Me.Company.SelectedItem.Value, "'", "''") & "') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If StatusReasonRecordset.EOF = False Then
                         Do While StatusReasonRecordset.EOF = False
                             If Not IsDBNull(StatusReasonRecordset.Fields("Product").Value) Then

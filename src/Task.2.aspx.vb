@@ -692,7 +692,7 @@ Partial Public Class Task
 
                 Product.Items.Add(" ")
                 obj = CreateObject("BeldaLia.biz")
-                rs1 = obj.EAGet("Categorizations", "Product", "(EAModule = 'Change' or EAModule is Null or EAModule = '') and (Company is NULL or Company = '' or Company = '" & Replace(CompanyDropDownList.SelectedItem.Value, "'", "''") & "') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                rs1 = obj.EAGet("Categorizations", "Product", "(EAModule = 'Change' or EAModule is Null or EAModule = '') and ((Company is NULL or Company = '' or Company = '" & Replace(CompanyDropDownList.SelectedItem.Value, "'", "''") & "') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not rs1.EOF Then
                     rs1.MoveFirst()
                 End If
