@@ -642,7 +642,7 @@ err_heaven:
                     NumFoundLabel.Text() = Application.Item(Session("Language") & " Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry.")
                     Exit Sub
                 End If
-            Else
+            End If                                                                      'End of: if timestamp has changed 
                 IncidentID = CStr(DataGrid1.DataKeys(e.Item.ItemIndex))
                 Session.Remove("HighlightedWorklogEntry")
                 Session.Remove("HighlightedWorklogDate")
@@ -668,7 +668,6 @@ err_heaven:
                 Session.Remove("RecordLockPreDefinedServiceRequestType")
                 Session.Add("RecordLockPreDefinedServiceRequestType", e.Item.Cells(0).Text)
                 Response.Redirect("ServiceRequest.aspx")
-            End If                                                                      'End of: if timestamp has changed 
         End If                                                                          'End of:  If e.CommandName = "IncidentID_Click" Then
     End Sub
 
