@@ -113,13 +113,13 @@ ErrorHandler:
             Session.Add("IncidentApprovalsApproverName", ApproverName.SelectedItem.Text)
         End If
 
-        If Not IsNothing(IndividualApprover.Checked) Then
-            Session.Remove("IncidentApprovals.IndividualApproverRadioButton")
+        Session.Remove("IncidentApprovals.IndividualApproverRadioButton")
+        If IndividualApprover.Checked Then
             Session.Add("IncidentApprovals.IndividualApproverRadioButton", "Checked")
         End If
 
-        If Not IsNothing(GroupApproval.Checked) Then
-            Session.Remove("IncidentApprovals.GroupApprovalRadioButton")
+        Session.Remove("IncidentApprovals.GroupApprovalRadioButton")
+        If GroupApproval.Checked Then
             Session.Add("IncidentApprovals.GroupApprovalRadioButton", "Checked")
         End If
 
