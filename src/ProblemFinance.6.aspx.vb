@@ -116,19 +116,19 @@ Partial Class ProblemFinance
         End If
 
         If Trim(UnitPrice.Text).Length <> 0 And IsNumeric(Trim(UnitPrice.Text)) Then
-            Elements(10) = "UnitPrice = " & Replace(Trim(UnitPrice.Text), ",", ".")
+            Elements(10) = "UnitPrice = " & CDec(Trim(UnitPrice.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             Elements(10) = "UnitPrice = NULL"
         End If
 
         If Trim(SalesTax.Text).Length <> 0 And IsNumeric(Trim(SalesTax.Text)) Then
-            Elements(11) = "SalesTax = " & Replace(Trim(SalesTax.Text), ",", ".")
+            Elements(11) = "SalesTax = " & CDec(Trim(SalesTax.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             Elements(11) = "SalesTax = NULL"
         End If
 
         If Trim(CostAmount.Text).Length <> 0 And IsNumeric(Trim(CostAmount.Text)) Then
-            Elements(12) = "CostAmount = " & Replace(Trim(CostAmount.Text), ",", ".")
+            Elements(12) = "CostAmount = " & CDec(Trim(CostAmount.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             Elements(12) = "CostAmount = NULL"
         End If
