@@ -128,17 +128,17 @@ Partial Class SoftwareFinance
             FieldsAndData(9) = "CostType = NULL"
         End If
         If Not Trim(UnitPrice.Text).Length = 0 And IsNumeric(Trim(UnitPrice.Text)) Then
-            FieldsAndData(10) = "UnitPrice = " & Replace(Trim(UnitPrice.Text), ",", ".")
+            FieldsAndData(10) = "UnitPrice = " & CDec(Trim(UnitPrice.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             FieldsAndData(10) = "UnitPrice = NULL"
         End If
         If Not Trim(SalesTax.Text).Length = 0 And IsNumeric(Trim(SalesTax.Text)) Then
-            FieldsAndData(11) = "SalesTax = " & Replace(Trim(SalesTax.Text), ",", ".")
+            FieldsAndData(11) = "SalesTax = " & CDec(Trim(SalesTax.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             FieldsAndData(11) = "SalesTax = NULL"
         End If
         If Not Trim(CostAmount.Text).Length = 0 And IsNumeric(Trim(CostAmount.Text)) Then
-            FieldsAndData(12) = "CostAmount = " & Replace(Trim(CostAmount.Text), ",", ".")
+            FieldsAndData(12) = "CostAmount = " & CDec(Trim(CostAmount.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             FieldsAndData(12) = "CostAmount = NULL"
         End If
