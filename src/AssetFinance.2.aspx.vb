@@ -225,10 +225,7 @@ If RecordLock Is Nothing = False And Not Me.Page.IsPostBack Then
         If Not IsDBNull(myConnection.Fields("SalesTax").Value) Then SalesTax.Text = myConnection.Fields("SalesTax").Value
         If Not IsDBNull(myConnection.Fields("CostAmount").Value) Then CostAmount.Text = myConnection.Fields("CostAmount").Value
         If Not IsDBNull(myConnection.Fields("Currency").Value) Then Currency.Text = myConnection.Fields("Currency").Value
-        ' The stored term is written into the text of the blank first item rather than selected
-        ' from the list. Because that item was added with text only, its value follows the new
-        ' text.
-        If Not IsDBNull(myConnection.Fields("CostTerm").Value) Then CostTerm.Items(0).Text = myConnection.Fields("CostTerm").Value
+        If Not IsDBNull(myConnection.Fields("CostTerm").Value) Then CostTerm.SelectedIndex = CostTerm.Items.IndexOf(CostTerm.Items.FindByValue(myConnection.Fields("CostTerm").Value))
 
         If Not IsDBNull(myConnection.Fields("CostDate").Value) Then CostDate.Text = myConnection.Fields("CostDate").Value
 
