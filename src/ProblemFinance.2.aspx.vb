@@ -310,9 +310,7 @@ Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs
                 Currency.Text = MyRecordset.Fields("Currency").Value
             End If
             If Not IsDBNull(MyRecordset.Fields("CostTerm").Value) Then
-                ' The stored term is shown through the text of the blank first entry instead of by
-                ' selecting a matching item.
-                CostTerm.Items(0).Text = MyRecordset.Fields("CostTerm").Value
+                CostTerm.SelectedIndex = CostTerm.Items.IndexOf(CostTerm.Items.FindByValue(MyRecordset.Fields("CostTerm").Value))
             End If
             If Not IsDBNull(MyRecordset.Fields("CostDate").Value) Then
                 CostDate.Text = MyRecordset.Fields("CostDate").Value
