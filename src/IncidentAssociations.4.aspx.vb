@@ -551,7 +551,7 @@ Partial Public Class IncidentAssociations
                 PageLabel2.Visible = False
                 datagrid2.Visible = False
 
-                If Microsoft.VisualBasic.Left(Session("gbl_SearchCriteriaString"), 3) = "1=2" Then
+                If Microsoft.VisualBasic.Left(Session("IncidentAssociationSearchCriteria"), 3) = "1=2" Then
                     NumFoundLabel2.Text = ""
                 Else
                     NumFoundLabel2.Text = Application(Session("Language") & " No Search Results")
