@@ -735,7 +735,7 @@ Partial Public Class KnowledgebaseAssociations
                 Datagrid2.Visible = False
 
                 'if no search results, do this
-			    If Left(Session("gbl_SearchCriteriaString"), 3) = "1=2" Then
+			    If Left(Session("KnowledgeBaseAssociationSearchCriteria"), 3) = "1=2" Then
 				    NumFoundLabel2.Text = ""
 			    Else
 				    NumFoundLabel2.Text = Application(Session("Language") & " No Search Results")
