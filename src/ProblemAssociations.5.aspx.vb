@@ -549,7 +549,7 @@ Partial Class ProblemAssociations
                 'There were no records fetched from the database.
                 PageLabel2.Visible = False
                 Datagrid2.Visible = False
-                If Left(Session.Item("gbl_SearchCriteriaString"), 3) = "1=2" Then
+                If Left(Session.Item("ProblemAssociationSearchCriteria"), 3) = "1=2" Then
                     NumFoundLabel2.Text = ""
                 End If
             Else
