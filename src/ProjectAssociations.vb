@@ -473,7 +473,7 @@ Partial Public Class ProjectAssociations
                 'No records were found
                 PageLabel2.Visible = False
                 Datagrid2.Visible = False
-                If Left(Session("gbl_SearchCriteriaString"), 3) = "1=2" Then
+                If Left(Session("ProjectAssociationSearchCriteria"), 3) = "1=2" Then
                     NumFoundLabel2.text = ""
                 Else
                     NumFoundLabel2.text = Application.Item(Session("Language") & " No Records found that meet this criteria")
