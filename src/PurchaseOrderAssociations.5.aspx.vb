@@ -416,7 +416,7 @@ Partial Class PurchaseOrderAssociations
                 PageLabel2.Visible = False
                 Datagrid2.Visible = False
 
-                If Left(Session("gbl_SearchCriteriaString"), 3) = "1=2" Then
+                If Left(Session("PurchaseOrderAssociationSearchCriteria"), 3) = "1=2" Then
                     NumFoundLabel2.Text = ""
                 Else
                     NumFoundLabel2.Text = Application.Item(Session("Language") & " No Records found that meet this criteria")
