@@ -488,7 +488,7 @@ Partial Class RequisitionAssociations
             If Datagrid2.Items.Count = 0 Then
                 PageLabel2.Visible = False
                 Datagrid2.Visible = False
-                If Left(Session("gbl_SearchCriteriaString"), 3) = "1=2" Then
+                If Left(Session("RequisitionAssociationSearchCriteria"), 3) = "1=2" Then
                     Me.NumFoundLabel2.Text = ""
                 Else
                     Me.NumFoundLabel2.Text = Application.Item(Session("Language") & " No") & " " & ModuleName & Application.Item(Session("Language") & " Records found that meet this criteria")
