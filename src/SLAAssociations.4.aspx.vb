@@ -566,7 +566,7 @@ Partial Class SLAAssociations
             If Datagrid2.Items.Count = 0 Then
                 PageLabel2.Visible = False
                 Datagrid2.Visible = False
-                If Left(Session("gbl_SearchCriteriaString"), 3) = "1=2" Then
+                If Left(Session("SLAAssociationSearchCriteria"), 3) = "1=2" Then
                     NumFoundLabel2.Text = ""
                 Else
                     NumFoundLabel2.Text = Application.Item(Session("Language") & " No Records found that meet this criteria")
