@@ -343,6 +343,16 @@ Public Class ChangeTests
         Assert.Equal("0", Scalar("SELECT count(*) FROM Approval WHERE ApprovalID = @p0", CInt(approvalId)))
     End Sub
 
+    <Fact> Public Sub ANewApprovalKeepsItsCreateDate()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Dated approval"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "ApprovalsButton")
+        s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on"), eventTarget:="IndividualApprover")
+        s.PostBack("ChangeApprovals.aspx", Fields("IndividualApprover", "on", "ApproverName", Agent, "Comments", "Dated", "Sequence", "1"), "SaveApproval")
+        Assert.Equal("1", Scalar("SELECT count(*) FROM Approval WHERE EAModuleID = @p0 AND Comments = 'Dated' AND CreateDate IS NOT NULL", changeId))
+    End Sub
+
     ''' <summary>Worklog add (with the missing-comment mistake), change and delete on a worklog tab page.</summary>
     Private Shared Sub WorklogRoundTrip(s As WebSession, page As String, table As String, idColumn As String, parentColumn As String, parentId As Integer)
         Assert.Contains("Please enter the Worklog Comment", Message(s.PostBack(page, Fields("WorklogEntry", "", "WorklogDuration", "1.5"), "AddWorklog")))
@@ -474,6 +484,27 @@ Public Class ChangeTests
         Assert.Contains("Are you sure?", s.PostBack("ChangeImpactedAreas.aspx", Nothing, "DeleteImpactedArea"))
         s.PostBack("ChangeImpactedAreas.aspx", Nothing, "Yes")
         Assert.Equal("0", Scalar("SELECT count(*) FROM ImpactedArea WHERE ImpactedAreaID = @p0", CInt(areaId)))
+    End Sub
+
+    <Fact> Public Sub AnAmountWithAThousandsSeparatorIsSavedWhole()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Separated change"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "Finances")
+        s.PostBack("ChangeFinance.aspx", Fields("Description", "Server", "CostAmount", "1,200.50", "CostDate", "12/14/2026", "CostCategory", "Hardware", "CostType", "Purchase",
+                          "CostTerm", "One-Time", "BudgetCode", "BUD-100", "AccountingCode", "ACC-100", "CostCenterCode", "CC-10", "Currency", "USD"), "SaveFinance")
+        Assert.Equal("1200.50", Scalar("SELECT CostAmount::text FROM Finance WHERE EAModule = 'Change' AND EAModuleID = @p0", changeId))
+    End Sub
+
+    <Fact> Public Sub TheAttributesTabCountsImpactedAreasOnTheirOwnButton()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Impacting change"))
+        ' An impacted area but no approval: the count is on the Impacted Areas button, not on Approvals.
+        WebSession.DbScalar("INSERT INTO ImpactedArea (EAModule, EAModuleID, Description) VALUES ('Change', @p0, 'Counted')", changeId)
+        OpenChange(s, changeId)
+        Dim page = s.PostBack("Change.aspx", Nothing, "Attributes")
+        Assert.Equal("1 Impacted Area", Field(page, "ImpactedAreas"))
+        Assert.NotEqual("1 Impacted Area", Field(page, "Approvals"))
     End Sub
 
     <Fact> Public Sub AttachmentsAreUploadedShownDownloadedAndDeletedAndTheAuditsShowThem()
