@@ -47,7 +47,7 @@ Partial Public Class TimeCalendar
         ' not overwrite the page the user came from.
         If Me.Page.IsPostBack = False Then
             Session.Remove("LastPage")
-            Session.Add("LastPage", Request.UrlReferrer.ToString())
+            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString())
         End If
 
         ' Tool tips are loaded only on the first request. The same holds for the translation
@@ -65,7 +65,7 @@ Partial Public Class TimeCalendar
         SetLoginView()
         If Me.Page.IsPostBack = False Then
             Session.Remove("LastPage")
-            Session.Add("LastPage", Request.UrlReferrer.ToString())
+            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString())
         End If
 
         ' Index 0 is January and index 11 is December, so a month number m is read as CountMonth(m

@@ -45,7 +45,7 @@ Partial Class TimeSearch
 
         If Page.IsPostBack = False Then
             Session.Remove("LastPage")
-            Session.Add("LastPage", Request.UrlReferrer.ToString)
+            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString)
         End If
         If Page.IsPostBack = False Then
             LoadToolTip()
@@ -166,7 +166,7 @@ Partial Class TimeSearch
         SetLoginView()
         If Page.IsPostBack = False Then
             Session.Remove("LastPage")
-            Session.Add("LastPage", Request.UrlReferrer.ToString)
+            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString)
         End If
         BindData()
 ErrorHandler:

@@ -62,7 +62,7 @@ Public Class RequisitionWorklog
         If Not Page.IsPostBack Then
             RestoreDirtyData()
             Session.Remove("LastPage")
-            Session.Add("LastPage", Request.UrlReferrer.ToString)
+            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString)
 
         End If
 
