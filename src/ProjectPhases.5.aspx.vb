@@ -142,19 +142,19 @@ Partial Public Class ProjectPhases
         End If
 
         If Trim(ProjectedCost.Text).Length <> 0 Then
-            args(10) = "ProjectedCost = " & Replace(Trim(ProjectedCost.Text), ",", ".")
+            args(10) = "ProjectedCost = " & CDec(Trim(ProjectedCost.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             args(10) = "ProjectedCost = NULL"
         End If
 
         If Trim(CurrentCost.Text).Length <> 0 Then
-            args(11) = "CurrentCost = " & Replace(Trim(CurrentCost.Text), ",", ".")
+            args(11) = "CurrentCost = " & CDec(Trim(CurrentCost.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             args(11) = "CurrentCost = NULL"
         End If
 
         If Trim(ActualCost.Text).Length <> 0 Then
-            args(12) = "ActualCost = " & Replace(Trim(ActualCost.Text), ",", ".")
+            args(12) = "ActualCost = " & CDec(Trim(ActualCost.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             args(12) = "ActualCost = NULL"
         End If

@@ -109,13 +109,13 @@ Partial Public Class ProjectResources
         If Not IsNothing(aProjectedCost.Text) Then
             If Trim(aProjectedCost.Text) <> "" Then
                 ' Unlike the two rates, the cost values are written inside quotes.
-                sSQL(4) = "ProjectedCost = '" & Replace(Trim(aProjectedCost.Text), ",", ".") & "'"
+                sSQL(4) = "ProjectedCost = '" & CDec(Trim(aProjectedCost.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture) & "'"
             End If
         End If
 
         If Not IsNothing(aActualCost.Text) Then
             If Trim(aActualCost.Text) <> "" Then
-                sSQL(5) = "ActualCost = '" & Replace(Trim(aActualCost.Text), ",", ".") & "'"
+                sSQL(5) = "ActualCost = '" & CDec(Trim(aActualCost.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture) & "'"
             End If
         End If
 
