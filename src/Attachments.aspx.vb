@@ -292,6 +292,11 @@ ErrorHandler:
 
         CurVal = Path.GetFileName(CurVal)
 
+        If IsBlockedAttachment(CurVal) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Return
+        End If
+
         Dim CurrentDirectory As String
         CurrentDirectory = Server.MapPath(".")
 
@@ -795,5 +800,11 @@ ErrorHandler:
     Private Sub HelpLink_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpLink.Click
         Response.Redirect("HelpConsole.aspx")
     End Sub
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
+    End Function
 
 End Class
