@@ -321,6 +321,10 @@ Err_Handler:
             LastSlashLoc = InStr(sComp, "\")
             sComp = Mid(sComp, LastSlashLoc + 1)
         End While
+        If IsBlockedAttachment(sComp) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
         Path = Server.MapPath(".")
         'Save file to the UNC directory if it doesn't already exist
         FullPath = Session("AttachmentUNC") & "\Change" & ChangeID & "\" & sComp
@@ -691,4 +695,10 @@ Err_Handler:
         Exit Sub
 Err_Handler:
     End Sub
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
+    End Function
 End Class
