@@ -47,6 +47,11 @@ Partial Public Class Department
             BeforeFileName = Mid(BeforeFileName, LockValue + 1)
         Loop
 
+        If IsBlockedAttachment(BeforeFileName) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
+
         FilePath = Server.MapPath(".")
 
         FileName = Session("AttachmentUNC") & "\Department" & Session("RecordLockDepartmentID") & "\" & BeforeFileName
@@ -307,5 +312,11 @@ ERROROCCURRED:
         BindData(Session("DepartmentDatagridType"))
 
     End Sub
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
+    End Function
 
 End Class
