@@ -689,6 +689,11 @@ Err_Handler:
             ReplaceMe = InStr(String2, "\")
             String2 = Mid(String2, ReplaceMe + 1)
         Loop
+        If IsBlockedAttachment(String2) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
+
         String3 = Server.MapPath(".")
 
         AttachmentFolder = Session("RecordLockIncidentID")
@@ -751,5 +756,11 @@ Err_Handler:
 Err_Handler:
     End Sub
 #End Region
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
+    End Function
 
 End Class
