@@ -104,6 +104,11 @@ PROC_EXIT:
             gstrSourceFileNoPath = Mid(gstrSourceFileNoPath, gintFileNameFirstPos + 1)
         Loop
 
+        If IsBlockedAttachment(gstrSourceFileNoPath) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            GoTo PROC_EXIT
+        End If
+
         ' Without a help library folder in the settings, the library is the "help" folder of the
         ' attachment folder, which ShowAttachment serves as AttachmentURL/help.
         If Session("HelpDocumentationUNC") & "" = "" Then Session("HelpDocumentationUNC") = Session("AttachmentUNC") & "\help"
@@ -655,5 +660,11 @@ PROC_EXIT:
 PROC_EXIT:
 
     End Sub
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
+    End Function
 
 End Class
