@@ -245,6 +245,11 @@ NoError:
             Exit Sub
         End If
 
+        If IsBlockedAttachment(sFilename) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
+
         sMapFile = Server.MapPath(".")
         sSaveFilename = Session("AttachmentUNC") & "\KnownError" & ProductID & "\" & sFilename
 
@@ -733,5 +738,11 @@ NoError:
         Return sName.IndexOfAny(Path.GetInvalidFileNameChars()) < 0
     End Function
 
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
+    End Function
 
 End Class
