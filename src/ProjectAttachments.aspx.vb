@@ -307,6 +307,11 @@ EndActivities:
             Exit Sub
         End If
 
+        If IsBlockedAttachment(AttachmentFilename) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
+
         myPhysicalApplicationPath = Server.MapPath(".")
         DestinationFile = Session("AttachmentUNC") & "\Project" & ProjectID & "\" & AttachmentFilename
 
@@ -712,4 +717,10 @@ EndActivities:
     Protected Sub Tracking_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Tracking.Click
         Response.Redirect("ProjectTracking.aspx")
     End Sub
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
+    End Function
 End Class
