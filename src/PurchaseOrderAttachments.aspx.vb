@@ -221,6 +221,10 @@ ErrorHandler:
             SlashLocation = InStr(FileName, "\")
             FileName = Mid(FileName, SlashLocation + 1)
         Loop
+        If IsBlockedAttachment(FileName) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
         UploadPath = Server.MapPath(".")
         FileName = Session("AttachmentUNC") & "\PurchaseOrder" & PurchaseOrderID & "\" & FileName
         CheckAttachmentPath(Session("AttachmentUNC") & "\PurchaseOrder" & PurchaseOrderID, FileName)
@@ -561,5 +565,11 @@ ErrorHandler:
     Protected Sub Approvals_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Approvals.Click
         Response.Redirect("PurchaseOrderApprovals.aspx")
     End Sub
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
+    End Function
 
 End Class
