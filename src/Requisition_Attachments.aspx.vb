@@ -296,6 +296,11 @@ Err_Handler:
             TempName = Mid(TempName, TempPos + 1)
         Loop
 
+        If IsBlockedAttachment(TempName) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
+
         SaveLocation = Server.MapPath(".")
         NameOfFile = Session("AttachmentUNC") & "\Requisition" & vAttachmentID & "\" & TempName
 
@@ -750,4 +755,10 @@ Err_Handler:
                                     & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
         End If
     End Sub
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
+    End Function
 End Class
