@@ -210,6 +210,11 @@ Err_PageLoad:
             TempFileName = Mid(TempFileName, Count + 1)
         End While
 
+        If IsBlockedAttachment(TempFileName) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
+
         UNCPath = Server.MapPath(".")
 
         FileToBeSaved = Session("AttachmentUNC") & "\SLA" & objRecordLockSLAID & "\" & TempFileName
@@ -634,4 +639,10 @@ Err_SaveToDisk:
         Response.Redirect("HelpConsole.aspx")
 
     End Sub
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
+    End Function
 End Class
