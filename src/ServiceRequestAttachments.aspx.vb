@@ -275,6 +275,10 @@ Cont:
 
             End While
             FullFileName = Path.GetFileName(FullFileName)
+            If IsBlockedAttachment(FullFileName) Then
+                ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+                Exit Sub
+            End If
             InputAttachmentPath = Server.MapPath(".")
 
             OutputAttachmentPath = Session("AttachmentUNC") & "\i" & vt_RecordID & "\" & FullFileName
@@ -406,6 +410,11 @@ Cont:
                 FullFileName = Mid(FullFileName, i + 1)
             End While
             FullFileName = Path.GetFileName(FullFileName)
+
+            If IsBlockedAttachment(FullFileName) Then
+                ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+                Exit Sub
+            End If
 
             InputAttachmentPath = Server.MapPath(".")
 
@@ -961,6 +970,12 @@ Cont:
         Dim basePath As String = Path.GetFullPath(folder).TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar) & Path.DirectorySeparatorChar
         Return Path.GetFullPath(filePath).StartsWith(basePath, StringComparison.OrdinalIgnoreCase)
 
+    End Function
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
     End Function
 
 End Class
