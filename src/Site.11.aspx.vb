@@ -238,6 +238,11 @@ Err_Handler:
                 AttachmentFile = Mid(AttachmentFile, Counter + 1)
             Loop
 
+            If IsBlockedAttachment(AttachmentFile) Then
+                ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+                Exit Sub
+            End If
+
             ServerPath = Server.MapPath(".")
 
             FileName = Session("AttachmentUNC") & "\Site" & Session("RecordLockSiteID") & "\" & AttachmentFile
@@ -346,4 +351,10 @@ Err_Handler:
 Err_Handler:
 
     End Sub
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
+    End Function
 End Class
