@@ -446,6 +446,10 @@ ErrorHandler:
                 intRes = InStr(tmpString, "\")
                 tmpString = Mid(tmpString, intRes + 1)
             End While
+            If IsBlockedAttachment(tmpString) Then
+                ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session.Item("MsgBoxTitle") & """</script>"
+                Exit Sub
+            End If
             Dim path As String = Server.MapPath(".")
             If RequestType.SelectedItem.Text = "Incident Request" Then
                 strFileName = Session("AttachmentUNC") & "\i" & myIncidentID & "\" & tmpString
@@ -1151,4 +1155,10 @@ ErrorHandler:
     Private Sub StartNewIncident_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StartNewIncident.Click
         ClearIncident()
     End Sub
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
+    End Function
 End Class
