@@ -51,6 +51,11 @@ Partial Public Class f
             sAttachmentFilename = Mid(sAttachmentFilename, iWherePosition + 1)
         Loop
 
+        If IsBlockedAttachment(sAttachmentFilename) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This type of file cannot be attached."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
+
         sMappedPath = Server.MapPath(".")
         sAttachmentFullPathname = Session("AttachmentUNC") & "\Organization" & Session("RecordLockOrganizationID") & "\" & sAttachmentFilename
 
@@ -315,4 +320,10 @@ ErrorHandler:
         Session.Remove("OrganizationSearchSortColumnNumber")
         BindData(Session("OrganizationDatagridType"))
     End Sub
+
+    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
+        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
+        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
+        Return Array.IndexOf(Blocked, Ext) >= 0
+    End Function
 End Class
