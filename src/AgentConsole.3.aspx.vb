@@ -146,7 +146,7 @@ PROC_ERR:
                 If rs.EOF Then
                     StillLoggedIn = False
 
-                ElseIf rs.Fields("Status").Value = "Logged Out" Then
+                ElseIf Not IsDBNull(rs.Fields("Status").Value) AndAlso rs.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
 
 

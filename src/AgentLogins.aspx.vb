@@ -246,7 +246,7 @@ CheckPoint:
             If rs.EOF Then
                 StillLoggedIn = False
             Else
-                If rs.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rs.Fields("Status").Value) AndAlso rs.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -91,7 +91,7 @@ ErrorHandler:
             If RS.EOF Then
                 StillLoggedIn = False
             Else
-                If RS("Status").Value = "Logged Out" Then
+                If Not IsDBNull(RS("Status").Value) AndAlso RS("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

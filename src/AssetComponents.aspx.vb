@@ -716,7 +716,7 @@ ErrorHandler:
             If rs.EOF Then 'not a contact, so stop looking
                 Agent = False
             Else
-                If rs.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rs.Fields("Status").Value) AndAlso rs.Fields("Status").Value = "Logged Out" Then
                     Agent = False
                 Else
                     Agent = True

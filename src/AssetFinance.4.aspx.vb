@@ -104,7 +104,7 @@ Err_Handler:
             If rs.EOF Then
                 'The user is really logged out 
                 StillLoggedIn = False
-            ElseIf rs.Fields("Status").Value = "Logged Out" Then
+            ElseIf Not IsDBNull(rs.Fields("Status").Value) AndAlso rs.Fields("Status").Value = "Logged Out" Then
                 'The user is really logged out 
                 StillLoggedIn = False
             Else

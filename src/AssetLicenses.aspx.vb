@@ -772,7 +772,7 @@ ErrorExit:
             If oRs.EOF Then
                 StillLoggedIn = False
             Else
-                If oRs.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(oRs.Fields("Status").Value) AndAlso oRs.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

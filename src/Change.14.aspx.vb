@@ -343,7 +343,7 @@ ErrorHandler:
             If r.EOF Then
                 StillLoggedIn = False
             Else
-                If r.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(r.Fields("Status").Value) AndAlso r.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -55,7 +55,7 @@ errorhandler:
 			If ObjRS.EOF Then
 				StillLoggedIn = False
 			Else
-				If ObjRS.Fields("Status").Value = "Logged Out" Then
+				If Not IsDBNull(ObjRS.Fields("Status").Value) AndAlso ObjRS.Fields("Status").Value = "Logged Out" Then
 					StillLoggedIn = False
 				Else
 					StillLoggedIn = True

@@ -145,7 +145,7 @@ error_Renamed:
             If rs.EOF Then
                 StillLoggedIn = False
             Else
-                If rs.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rs.Fields("Status").Value) AndAlso rs.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

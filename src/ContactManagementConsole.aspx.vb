@@ -168,7 +168,7 @@ EndPoint:
             If rstIn.EOF = True Then
                 StillLoggedIn = False
             Else
-                If rstIn.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rstIn.Fields("Status").Value) AndAlso rstIn.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

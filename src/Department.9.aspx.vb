@@ -264,7 +264,7 @@ ErrorHandler:
             If RS.EOF = True Then
                 StillLoggedIn = False
 
-            ElseIf RS.Fields("Status").Value = "Logged Out" Then
+            ElseIf Not IsDBNull(RS.Fields("Status").Value) AndAlso RS.Fields("Status").Value = "Logged Out" Then
                 StillLoggedIn = False
 
             Else

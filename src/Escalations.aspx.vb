@@ -845,7 +845,7 @@ ErrHandler:
             If rsLoginStatus.EOF = True Then
                 StillLoggedIn = False
             Else
-                If rsLoginStatus.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rsLoginStatus.Fields("Status").Value) AndAlso rsLoginStatus.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -360,7 +360,7 @@ ErrorHandlerWithoutTrace:
                 StillLoggedIn = False
             Else
                 'if the user is found then this will get their Login Status
-                If rs.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rs.Fields("Status").Value) AndAlso rs.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

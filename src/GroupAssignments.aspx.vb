@@ -794,7 +794,7 @@ ErrorHandler:
             If theRS.EOF = True Then
                 StillLoggedIn = False
             Else
-                If theRS.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(theRS.Fields("Status").Value) AndAlso theRS.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -207,7 +207,7 @@ ErrorHandler:
                         If objADODBRecordset.EOF Then
                             StillLoggedIn = False
                         Else
-                            If objADODBRecordset.Fields("Status").Value = "Logged Out" Then
+                            If Not IsDBNull(objADODBRecordset.Fields("Status").Value) AndAlso objADODBRecordset.Fields("Status").Value = "Logged Out" Then
                                 StillLoggedIn = False
                             Else
                                 StillLoggedIn = True

@@ -224,7 +224,7 @@ PageError:
             If rs.EOF() = True Then
                 StillLoggedIn = False
             Else
-                If rs("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rs("Status").Value) AndAlso rs("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

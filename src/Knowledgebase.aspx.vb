@@ -1066,7 +1066,7 @@ e_0:
             Recordset = dbc.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & AgentID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Recordset.EOF = True Then
                 StillLoggedIn = False
-            ElseIf Recordset.Fields("Status").Value = "Logged Out" Then
+            ElseIf Not IsDBNull(Recordset.Fields("Status").Value) AndAlso Recordset.Fields("Status").Value = "Logged Out" Then
                 StillLoggedIn = False
             Else
                 StillLoggedIn = True

@@ -505,7 +505,7 @@ ErrorHandler:
             If rs.EOF Then
                 'LDAPLogin Resolution
                 StillLoggedIn = False
-            ElseIf rs("Status").Value = "Logged Out" Then
+            ElseIf Not IsDBNull(rs("Status").Value) AndAlso rs("Status").Value = "Logged Out" Then
                 StillLoggedIn = False
             Else
                 StillLoggedIn = True

@@ -290,7 +290,7 @@ Err_Proc:
             StatusRS = objBizLogic.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & FormattedLogin & "'", 1, "LDAPLoginID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If StatusRS.EOF Then
                 StillLoggedIn = False
-            ElseIf StatusRS.Fields("Status").Value = "Logged Out" Then
+            ElseIf Not IsDBNull(StatusRS.Fields("Status").Value) AndAlso StatusRS.Fields("Status").Value = "Logged Out" Then
                 StillLoggedIn = False
             Else
                 StillLoggedIn = True

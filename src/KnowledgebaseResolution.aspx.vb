@@ -207,7 +207,7 @@ PageError:
             rs = EAObj.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & AgentID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rs.EOF Then
                 StillLoggedIn = False
-            ElseIf rs.Fields("Status").Value = "Logged Out" Then
+            ElseIf Not IsDBNull(rs.Fields("Status").Value) AndAlso rs.Fields("Status").Value = "Logged Out" Then
                 StillLoggedIn = False
             Else
                 StillLoggedIn = True

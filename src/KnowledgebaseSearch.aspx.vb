@@ -857,7 +857,7 @@ UnexpectedError:
             If AgentRecordset.EOF Then
                 StillLoggedIn = False
             Else
-                If AgentRecordset("Status").Value = "Logged Out" Then
+                If Not IsDBNull(AgentRecordset("Status").Value) AndAlso AgentRecordset("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -62,7 +62,7 @@ errorHandler:
             If rs.EOF Then
                 valid = False
             Else
-                If rs.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rs.Fields("Status").Value) AndAlso rs.Fields("Status").Value = "Logged Out" Then
                     valid = False
                 Else
                     valid = True

@@ -134,7 +134,7 @@ RecordError:
             If rsAgentStatus.EOF Then
                 StillLoggedIn = False
             Else
-                If rsAgentStatus.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rsAgentStatus.Fields("Status").Value) AndAlso rsAgentStatus.Fields("Status").Value = "Logged Out" Then
                     StillLoggedin = False
                 Else
                     StillLoggedIn = True

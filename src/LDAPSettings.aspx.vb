@@ -257,7 +257,7 @@ Error_Handler:
             If rs3.EOF = True Then
                 StillLoggedIn = False
             Else
-                If rs3.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rs3.Fields("Status").Value) AndAlso rs3.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

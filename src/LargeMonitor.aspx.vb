@@ -383,14 +383,14 @@ Dim Obj As Object
                 Session("LoginID"), Session.SessionID)
             If rs.EOF Then
                 StillLoggedIn = False
-            ElseIf rs.Fields("Status").Value = "Logged Out" Then
+            ElseIf Not IsDBNull(rs.Fields("Status").Value) AndAlso rs.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True
 		End If
                 Else
                     ' A null Status is treated as logged out in the Agents branch. The LDAPLogin
-                    ' branch compares Status directly without a null check.
+                    ' branch does not treat a null Status as logged out.
                     rs.MoveFirst
                     If IsDBNull(Rs.Fields("Status").Value) Then
                         StillLoggedIn = False

@@ -298,7 +298,7 @@ ErrorHandler:
             Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rs.EOF Then
                 StillLoggedIn = False
-            ElseIf rs.Fields("Status").Value = "Logged Out" Then
+            ElseIf Not IsDBNull(rs.Fields("Status").Value) AndAlso rs.Fields("Status").Value = "Logged Out" Then
                 StillLoggedIn = False
             Else
                 StillLoggedIn = True

@@ -388,7 +388,7 @@ GoHome:
 
             If myRecordset.EOF = True Then
                 myReturnValue = False
-            ElseIf myRecordset.Fields("Status").Value = "Logged Out" Then
+            ElseIf Not IsDBNull(myRecordset.Fields("Status").Value) AndAlso myRecordset.Fields("Status").Value = "Logged Out" Then
                 myReturnValue = False
             Else
                 myReturnValue = True

@@ -382,7 +382,7 @@ L0:
             Recordset1 = ModRec.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & xSafety & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Recordset1.EOF Then
                 StillLoggedIn = False
-            ElseIf Recordset1.Fields("Status").Value = "Logged Out" Then
+            ElseIf Not IsDBNull(Recordset1.Fields("Status").Value) AndAlso Recordset1.Fields("Status").Value = "Logged Out" Then
                 StillLoggedIn = False
             Else
                 StillLoggedIn = True

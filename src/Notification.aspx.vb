@@ -630,7 +630,7 @@ ErrorHandler:
             If oRs.EOF Then
                 StillLoggedIn = False
             Else
-                If oRs.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(oRs.Fields("Status").Value) AndAlso oRs.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

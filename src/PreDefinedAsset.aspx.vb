@@ -712,7 +712,7 @@ Err_Renamed:
                 StillLoggedIn = False
             Else
                 '-------------Verify that they are still logged in - did not log out from another window:
-                If AgentRecordset.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(AgentRecordset.Fields("Status").Value) AndAlso AgentRecordset.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -728,7 +728,7 @@ PageError:
             If rstAgents.EOF Then
                 StillLoggedIn = False
             Else
-                If rstAgents.Fields.Item("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rstAgents.Fields.Item("Status").Value) AndAlso rstAgents.Fields.Item("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -207,7 +207,7 @@ ErrorHandler: 'Proc Level Error Handler
             Else
                 ' Only the exact status "Logged Out" counts as logged out. Any other value counts
                 ' as logged in.
-                If rst.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rst.Fields("Status").Value) AndAlso rst.Fields("Status").Value = "Logged Out" Then
                     LoggedIn = False
                 Else
                     LoggedIn = True

@@ -64,7 +64,7 @@ LocalError:
             If RS.EOF = True Then
                 StillLoggedIn = False
             Else
-                If RS.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(RS.Fields("Status").Value) AndAlso RS.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

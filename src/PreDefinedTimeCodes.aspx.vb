@@ -751,7 +751,7 @@ TRAP:
             If CheckRS.EOF = True Then
                 StillLoggedIn = False
             Else
-                If CheckRS.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(CheckRS.Fields("Status").Value) AndAlso CheckRS.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

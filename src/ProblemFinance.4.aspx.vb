@@ -91,7 +91,7 @@ SkipDebug:
                 StillLoggedIn = False
             Else
                 ' Any status other than "Logged Out" counts as logged in.
-                If rsLoggedIn.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rsLoggedIn.Fields("Status").Value) AndAlso rsLoggedIn.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -79,7 +79,7 @@ ErrorTrap:
             If StillLoggedInRS.EOF = True Then
                 StillLoggedIn = False
             Else
-                If StillLoggedInRS.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(StillLoggedInRS.Fields("Status").Value) AndAlso StillLoggedInRS.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

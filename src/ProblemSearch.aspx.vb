@@ -1146,7 +1146,7 @@ ErrorHandler:
             If objRS.EOF = True Then
                 StillLoggedIn = False
             Else
-                If objRS.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(objRS.Fields("Status").Value) AndAlso objRS.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -71,7 +71,7 @@ ErrorHandler:
             If RecordsetTemp.EOF Then
                 LoginGood = False
             Else
-                If RecordsetTemp.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(RecordsetTemp.Fields("Status").Value) AndAlso RecordsetTemp.Fields("Status").Value = "Logged Out" Then
                     LoginGood = False
                 Else
                     LoginGood = True

@@ -149,7 +149,7 @@ ErrorHandler:
                 If rsResult.EOF Then
                     bLoggedIn = False
                 Else
-                    If rsResult.Fields("Status").Value = "Logged Out" Then
+                    If Not IsDBNull(rsResult.Fields("Status").Value) AndAlso rsResult.Fields("Status").Value = "Logged Out" Then
                         bLoggedIn = False
                     Else
                         bLoggedIn = True

@@ -34,7 +34,7 @@ Partial Public Class ProjectSearch
                 StillLoggedIn = False
             Else
                 ' Any status other than exactly "Logged Out" counts as logged in.
-                If rsResults.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rsResults.Fields("Status").Value) AndAlso rsResults.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

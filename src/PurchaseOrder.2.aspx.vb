@@ -109,7 +109,7 @@ Err_Renamed:
                 StillLoggedIn = False
             Else
                 ' In the LDAP branch, any status other than "Logged Out" counts as logged in.
-                If AgentsRS.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(AgentsRS.Fields("Status").Value) AndAlso AgentsRS.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

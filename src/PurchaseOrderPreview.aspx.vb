@@ -437,7 +437,7 @@ HandleErr:
             If ds.EOF = True Then
                 StillLoggedIn = False    'No Agent - must be a Contact.
             Else
-                If ds.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(ds.Fields("Status").Value) AndAlso ds.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False    'Logged off.
                 Else
                     StillLoggedIn = True    'Still logged in!
@@ -446,8 +446,8 @@ HandleErr:
         Else
             ' Only the first row's Status is read.
             ds.MoveFirst()
-            ' A null Status on an Agents row counts as logged out. The LDAPLogin branch compares
-            ' Status without a null test.
+            ' A null Status on an Agents row counts as logged out. The LDAPLogin branch does
+            ' not treat a null Status as logged out.
             If IsDBNull(ds.Fields("Status").Value) Then
                 StillLoggedIn = False    'Logged off.
             ElseIf ds.Fields("Status").Value = "Logged Out" Then

@@ -912,7 +912,7 @@ ProcError:
             rsObject = oBizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & LoginIDTemp & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rsObject.EOF = True Then
                 StillLoggedIn = False
-            ElseIf rsObject.Fields("Status").Value = "Logged Out" Then
+            ElseIf Not IsDBNull(rsObject.Fields("Status").Value) AndAlso rsObject.Fields("Status").Value = "Logged Out" Then
                 StillLoggedIn = False
             Else
                 StillLoggedIn = True

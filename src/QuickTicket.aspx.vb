@@ -448,7 +448,7 @@ errorhandler:
             If rsBiz.EOF Then
                 StillLoggedIn = False
             Else
-                If rsBiz.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rsBiz.Fields("Status").Value) AndAlso rsBiz.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

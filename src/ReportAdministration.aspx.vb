@@ -284,7 +284,7 @@ PageError:
                                         Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rs_status.EOF Then
                 StillLoggedIn = False
-            ElseIf rs_status.Fields("Status").Value = "Logged Out" Then
+            ElseIf Not IsDBNull(rs_status.Fields("Status").Value) AndAlso rs_status.Fields("Status").Value = "Logged Out" Then
                 StillLoggedIn = False
             Else
                 StillLoggedIn = True

@@ -189,7 +189,7 @@ ErrorHandler:
             If Rec.EOF = True Then
                 StillLoggedIn = False
             Else
-                If Rec.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(Rec.Fields("Status").Value) AndAlso Rec.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -545,7 +545,7 @@ ErrorOccured:
             If rsAgent.EOF = True Then
                 StillLoggedIn = False
             Else
-                If rsAgent.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rsAgent.Fields("Status").Value) AndAlso rsAgent.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

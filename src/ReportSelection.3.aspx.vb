@@ -88,7 +88,7 @@ LogoutErr:
             If rs.EOF = True Then
                 StillLoggedIn = False
             Else
-                If rs.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rs.Fields("Status").Value) AndAlso rs.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -288,7 +288,7 @@ ErrorHandler:
             If mrs.EOF Then
                 StillLoggedIn = False
             Else
-                If mrs("Status").Value = "Logged Out" Then
+                If Not IsDBNull(mrs("Status").Value) AndAlso mrs("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

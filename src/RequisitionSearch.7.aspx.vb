@@ -43,7 +43,7 @@ Partial Class RequisitionSearch
             Else
                 ' Only the exact text "Logged Out" counts as logged out. Any other status counts
                 ' as logged in.
-                If rstValdaLorAgents.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rstValdaLorAgents.Fields("Status").Value) AndAlso rstValdaLorAgents.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -189,7 +189,7 @@ ErrorHandler:
             If rst.EOF Then
                 StillLoggedIn = False
             Else
-                If rst.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rst.Fields("Status").Value) AndAlso rst.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

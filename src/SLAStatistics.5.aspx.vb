@@ -55,7 +55,7 @@ Err_Description:
                             Case True
                                 StillLoggedIn = False
                             Case Else
-                                If .Fields("Status").Value = "Logged Out" Then
+                                If Not IsDBNull(.Fields("Status").Value) AndAlso .Fields("Status").Value = "Logged Out" Then
                                     StillLoggedIn = False
                                 Else
                                     StillLoggedIn = True

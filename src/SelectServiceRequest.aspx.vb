@@ -501,7 +501,7 @@ L0:
                 bStillLoggedIn = False
 
             Else
-                If rs.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rs.Fields("Status").Value) AndAlso rs.Fields("Status").Value = "Logged Out" Then
                     bStillLoggedIn = False
                 Else
 

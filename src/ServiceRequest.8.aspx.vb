@@ -391,8 +391,8 @@ err_err:
             If rs.EOF = True Then
                 StillLoggedIn = False
             Else
-                ' In this branch a null Status is not tested separately, unlike the Agents branch.
-                If rs.Fields("Status").Value = "Logged Out" Then
+                ' In this branch a null Status is not treated as logged out, unlike the Agents branch.
+                If Not IsDBNull(rs.Fields("Status").Value) AndAlso rs.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

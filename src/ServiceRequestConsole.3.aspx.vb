@@ -102,7 +102,7 @@ errorhandler:
 
             Else
 
-                If Details.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(Details.Fields("Status").Value) AndAlso Details.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -108,7 +108,7 @@ NoError:
 			If rst.EOF Then
 				StillLoggedIn = False
 			Else
-				If rst.Fields("Status").Value = "Logged Out" Then
+				If Not IsDBNull(rst.Fields("Status").Value) AndAlso rst.Fields("Status").Value = "Logged Out" Then
 					StillLoggedIn = False
 				Else
 					StillLoggedIn = True

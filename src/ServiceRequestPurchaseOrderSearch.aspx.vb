@@ -1111,7 +1111,7 @@ PageError:
             If objRS.EOF Then
                 StillLoggedIn = False
             Else
-                If objRS.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(objRS.Fields("Status").Value) AndAlso objRS.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

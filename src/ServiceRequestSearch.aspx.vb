@@ -940,7 +940,7 @@ err_heaven:
             If RA.EOF() Then
                 StillLoggedIn = False
             Else
-                If RA.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(RA.Fields("Status").Value) AndAlso RA.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

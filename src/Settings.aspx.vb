@@ -415,7 +415,7 @@ ErrorHandler:
             If objRST.EOF = True Then
                 StillLoggedIn = False
             Else
-                If objRST.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(objRST.Fields("Status").Value) AndAlso objRST.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -88,7 +88,7 @@ ErrorHandler:
                 RetVal = False
 
             Else
-                If rst.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rst.Fields("Status").Value) AndAlso rst.Fields("Status").Value = "Logged Out" Then
                     RetVal = False
                 Else
                     RetVal = True

@@ -308,7 +308,7 @@ L0:
             If objRs.EOF Then
                 StillLoggedIn = False
             Else
-                If objRs.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(objRs.Fields("Status").Value) AndAlso objRs.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

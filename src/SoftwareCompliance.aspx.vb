@@ -651,7 +651,7 @@ err_Renamed:
             If MyRecordset.EOF Then
                 StillLoggedIn = False
             Else
-                If MyRecordset.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(MyRecordset.Fields("Status").Value) AndAlso MyRecordset.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

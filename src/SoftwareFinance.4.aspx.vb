@@ -47,7 +47,7 @@ ErrorHandler:
             If oRS.EOF = True Then
                 StillLoggedIn = False
             Else
-                If oRS.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(oRS.Fields("Status").Value) AndAlso oRS.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

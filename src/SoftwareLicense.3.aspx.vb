@@ -316,7 +316,7 @@ DefaultErrorHandler:
             If myRecordset.EOF Then
                 StillLoggedIn = False
             Else
-                If myRecordset.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(myRecordset.Fields("Status").Value) AndAlso myRecordset.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

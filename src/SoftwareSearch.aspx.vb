@@ -1672,7 +1672,7 @@ ErrorHandler:
                 ' Found a Record--Check to see if it is "Logged In"
                 '-----------------------------------------------------------------
             Else
-                If Rset.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(Rset.Fields("Status").Value) AndAlso Rset.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

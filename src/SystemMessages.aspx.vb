@@ -144,7 +144,7 @@ tracingoff:
                 'redirect user...not logged in
                 loggedin = False
             Else
-                If rs.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rs.Fields("Status").Value) AndAlso rs.Fields("Status").Value = "Logged Out" Then
                     'redirect user
                     loggedin = False
                 Else

@@ -140,9 +140,9 @@ ErrorHandler:
             If rsSecurity.EOF = True Then
                 StillLoggedIn = False
             Else
-                ' A null Status here is compared directly rather than checked with IsDBNull as in
+                ' A null Status here is not treated as logged out, unlike
                 ' the Agents branch.
-                If rsSecurity.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rsSecurity.Fields("Status").Value) AndAlso rsSecurity.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

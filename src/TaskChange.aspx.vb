@@ -319,7 +319,7 @@ ErrorHandler:
             If objBizRecordset.EOF Then
                 StillLoggedIn = False
             Else
-                If objBizRecordset.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(objBizRecordset.Fields("Status").Value) AndAlso objBizRecordset.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -290,7 +290,7 @@ ErrorHandler:
 			If myDataSet.EOF Then 'no login at all
 				StillLoggedIn = False
 			Else
-				If myDataSet.Fields("Status").Value = "Logged Out" Then
+				If Not IsDBNull(myDataSet.Fields("Status").Value) AndAlso myDataSet.Fields("Status").Value = "Logged Out" Then
 					StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -338,7 +338,7 @@ ErrorHandler:
 
 			If oRst.EOF Then
 				StillLoggedIn = False
-			ElseIf oRst.Fields("Status").Value = "Logged Out" Then
+			ElseIf Not IsDBNull(oRst.Fields("Status").Value) AndAlso oRst.Fields("Status").Value = "Logged Out" Then
 				StillLoggedIn = False
 			Else
 				StillLoggedIn = True

@@ -888,7 +888,7 @@ PageError:
             If objRs.EOF Then
                 StillLoggedIn = False
             Else
-                If objRs.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(objRs.Fields("Status").Value) AndAlso objRs.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -231,7 +231,7 @@ L0:
             If Results.EOF = True Then
                 StillLoggedIn = False
             Else
-                If Results.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(Results.Fields("Status").Value) AndAlso Results.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -257,7 +257,7 @@ ErrorHandler:
             If objRecordset.EOF = True Then
                 StillLoggedIn = False
             Else
-                If objRecordset.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(objRecordset.Fields("Status").Value) AndAlso objRecordset.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

@@ -100,7 +100,7 @@ ErrHand:
                 StillLoggedIn = False
             Else
                 ' Any status other than "Logged Out" counts as logged in.
-                If rs.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rs.Fields("Status").Value) AndAlso rs.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True

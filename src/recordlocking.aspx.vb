@@ -417,7 +417,7 @@ L0:
             Else
                 ' Only the exact text "Logged Out" counts as logged out. Any other value counts as
                 ' logged in.
-                If rsAgent.Fields.Item("Status").Value = "Logged Out" Then
+                If Not IsDBNull(rsAgent.Fields.Item("Status").Value) AndAlso rsAgent.Fields.Item("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True
