@@ -90,7 +90,7 @@ Partial Public Class Incident
         ' The contact's own company goes in first. A freshly filled list with no selection reports
         ' its first item as selected, so this value drives the business unit query. It appears
         ' again in the full list below.
-        If IsDBNull(myDataRow.Item("CompanyName").ToString()) = False Then
+        If IsDBNull(myDataRow.Item("CompanyName")) = False Then
             CompanyDropDownList.Items.Add(New ListItem(myDataRow.Item("CompanyName").ToString(), myDataRow.Item("CompanyName").ToString()))
         End If
         CompanyDropDownList.Items.Add(New ListItem("", ""))
@@ -106,7 +106,7 @@ Partial Public Class Incident
 
         'BusinessUnit
         BusinessUnit.Items.Clear()
-        If IsDBNull(myDataRow.Item("BusinessUnitName").ToString()) = False Then
+        If IsDBNull(myDataRow.Item("BusinessUnitName")) = False Then
             BusinessUnit.Items.Add(New ListItem(myDataRow.Item("BusinessUnitName").ToString(), myDataRow.Item("BusinessUnitName").ToString()))
         End If
         BusinessUnit.Items.Add(New ListItem("", ""))
@@ -117,7 +117,7 @@ Partial Public Class Incident
                 SubDS = ContactOBJ.EAGet("BusinessUnit", "BusinessUnitName", "CompanyName = '" & Replace(Trim(CompanyDropDownList.SelectedItem.Text), "'", "''") & "'", 99999, "BusinessUnitName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If SubDS.Tables(0).Rows.Count > 0 Then
                     For Each SubRow In SubDS.Tables(0).Rows
-                        If IsDBNull(SubRow.Item("BusinessUnitName").ToString()) = False Then
+                        If IsDBNull(SubRow.Item("BusinessUnitName")) = False Then
                             BusinessUnit.Items.Add(New ListItem(SubRow.Item("BusinessUnitName").ToString(), SubRow.Item("BusinessUnitName").ToString()))
                         End If
                     Next
@@ -133,7 +133,7 @@ Partial Public Class Incident
             SubDS = ContactOBJ.EAGet("BusinessUnit", "BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 99999, "BusinessUnitName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If SubDS.Tables(0).Rows.Count > 0 Then
                 For Each SubRow In SubDS.Tables(0).Rows
-                    If IsDBNull(SubRow.Item("BusinessUnitName").ToString()) = False Then
+                    If IsDBNull(SubRow.Item("BusinessUnitName")) = False Then
                         BusinessUnit.Items.Add(New ListItem(SubRow.Item("BusinessUnitName").ToString(), SubRow.Item("BusinessUnitName").ToString()))
                     End If
                 Next
@@ -144,7 +144,7 @@ Partial Public Class Incident
 
         'SiteId
         SiteDropDownList.Items.Clear()
-        If IsDBNull(myDataRow.Item("SiteName").ToString()) = False Then
+        If IsDBNull(myDataRow.Item("SiteName")) = False Then
             SiteDropDownList.Items.Add(New ListItem(myDataRow.Item("SiteName").ToString(), myDataRow.Item("SiteName").ToString()))
         End If
         SiteDropDownList.Items.Add(New ListItem("", ""))
@@ -155,7 +155,7 @@ Partial Public Class Incident
                 SubDS = ContactOBJ.EAGet("Site", "SiteName", "BusinessUnitName = '" & Replace(Trim(BusinessUnit.SelectedItem.Text), "'", "''") & "'", 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If SubDS.Tables(0).Rows.Count > 0 Then
                     For Each SubRow In SubDS.Tables(0).Rows
-                        If IsDBNull(SubRow.Item("SiteName").ToString()) = False And IsDBNull(SubRow.Item("SiteName").ToString()) = False Then
+                        If IsDBNull(SubRow.Item("SiteName")) = False And IsDBNull(SubRow.Item("SiteName")) = False Then
                             SiteDropDownList.Items.Add(New ListItem(SubRow.Item("SiteName").ToString(), SubRow.Item("SiteName").ToString()))
                         End If
                     Next
@@ -172,7 +172,7 @@ Partial Public Class Incident
                 SubDS = ContactOBJ.EAGet("Site", "SiteName", "(CompanyName = '" & Replace(Trim(CompanyDropDownList.SelectedItem.Text), "'", "''") & "') and (BusinessUnitID = 0 or BusinessUnitID Is Null)", 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If SubDS.Tables(0).Rows.Count > 0 Then
                     For Each SubRow In SubDS.Tables(0).Rows
-                        If IsDBNull(SubRow.Item("SiteName").ToString()) = False Then
+                        If IsDBNull(SubRow.Item("SiteName")) = False Then
                             SiteDropDownList.Items.Add(New ListItem(SubRow.Item("SiteName").ToString(), SubRow.Item("SiteName").ToString()))
                         End If
                     Next
@@ -187,7 +187,7 @@ Partial Public Class Incident
             SubDS = ContactOBJ.EAGet("Site", "SiteName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null)", 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If SubDS.Tables(0).Rows.Count > 0 Then
                 For Each SubRow In SubDS.Tables(0).Rows
-                    If IsDBNull(SubRow.Item("SiteName").ToString()) = False Then
+                    If IsDBNull(SubRow.Item("SiteName")) = False Then
                         SiteDropDownList.Items.Add(New ListItem(SubRow.Item("SiteName").ToString(), SubRow.Item("SiteName").ToString()))
                     End If
                 Next
@@ -198,7 +198,7 @@ Partial Public Class Incident
 
         'Organization
         Organization.Items.Clear()
-        If IsDBNull(myDataRow.Item("OrganizationName").ToString()) = False Then
+        If IsDBNull(myDataRow.Item("OrganizationName")) = False Then
             Organization.Items.Add(New ListItem(myDataRow.Item("OrganizationName").ToString(), myDataRow.Item("OrganizationName").ToString()))
         End If
         Organization.Items.Add(New ListItem("", ""))
@@ -209,7 +209,7 @@ Partial Public Class Incident
                 SubDS = ContactOBJ.EAGet("Organization", "OrganizationName", "SiteName = '" & Replace(Trim(SiteDropDownList.SelectedItem.Text), "'", "''") & "'", 99999, "OrganizationName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If SubDS.Tables(0).Rows.Count > 0 Then
                     For Each SubRow In SubDS.Tables(0).Rows
-                        If IsDBNull(SubRow.Item("OrganizationName").ToString()) = False Then
+                        If IsDBNull(SubRow.Item("OrganizationName")) = False Then
                             Organization.Items.Add(New ListItem(SubRow.Item("OrganizationName").ToString(), SubRow.Item("OrganizationName").ToString()))
                         End If
                     Next
@@ -225,7 +225,7 @@ Partial Public Class Incident
             SubDS = ContactOBJ.EAGet("Organization", "OrganizationName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null)", 99999, "OrganizationName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If ContactDS.Tables(0).Rows.Count > 0 Then
                 For Each SubRow In SubDS.Tables(0).Rows
-                    If IsDBNull(SubRow.Item("OrganizationName").ToString()) = False Then
+                    If IsDBNull(SubRow.Item("OrganizationName")) = False Then
                         Organization.Items.Add(New ListItem(SubRow.Item("OrganizationName").ToString(), SubRow.Item("OrganizationName").ToString()))
                     End If
                 Next
@@ -236,7 +236,7 @@ Partial Public Class Incident
 
         'Department
         Department.Items.Clear()
-        If IsDBNull(myDataRow.Item("DepartmentName").ToString()) = False Then
+        If IsDBNull(myDataRow.Item("DepartmentName")) = False Then
             Department.Items.Add(New ListItem(myDataRow.Item("DepartmentName").ToString(), myDataRow.Item("DepartmentName").ToString()))
         End If
         Department.Items.Add(New ListItem("", ""))
@@ -247,7 +247,7 @@ Partial Public Class Incident
                 SubDS = ContactOBJ.EAGet("Department", "DepartmentName", "OrganizationName = '" & Replace(Trim(Organization.SelectedItem.Text), "'", "''") & "'", 99999, "DepartmentName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If SubDS.Tables(0).Rows.Count > 0 Then
                     For Each SubRow In SubDS.Tables(0).Rows
-                        If IsDBNull(SubRow.Item("DepartmentName").ToString()) = False Then
+                        If IsDBNull(SubRow.Item("DepartmentName")) = False Then
                             Department.Items.Add(New ListItem(SubRow.Item("DepartmentName").ToString(), SubRow.Item("DepartmentName").ToString()))
                         End If
                     Next
@@ -262,7 +262,7 @@ Partial Public Class Incident
             SubDS = ContactOBJ.EAGet("Department", "DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 99999, "DepartmentName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If SubDS.Tables(0).Rows.Count > 0 Then
                 For Each SubRow In SubDS.Tables(0).Rows
-                    If IsDBNull(SubRow.Item("DepartmentName").ToString()) = False Then
+                    If IsDBNull(SubRow.Item("DepartmentName")) = False Then
                         Department.Items.Add(New ListItem(SubRow.Item("DepartmentName").ToString(), SubRow.Item("DepartmentName").ToString()))
                     End If
                 Next
@@ -281,7 +281,7 @@ Partial Public Class Incident
         ' Assets owned by the chosen contact. AssetID must be above zero.
         ContactDS = ContactOBJ.EAGet("Asset", "Asset", "AssetID > 0 and Owner = '" & Replace(ContactID.SelectedItem.Value, "'", "''") & "'", 99999, "Asset Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each myDataRow In ContactDS.Tables(0).Rows
-            If IsDBNull(myDataRow.Item("Asset").ToString()) = False Then
+            If IsDBNull(myDataRow.Item("Asset")) = False Then
                 AssetDropDownList.Items.Add(myDataRow.Item("Asset").ToString())
             End If
         Next
@@ -307,7 +307,7 @@ Partial Public Class Incident
             ' text so each product comes back once.
             ContactDS = ContactOBJ.EAGet("Categorizations", "Product", "(EAModule = 'Incident' or EAModule = '' or EAModule is Null) And " & "(Company = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "' or (Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))) Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each myDataRow In ContactDS.Tables(0).Rows
-                If IsDBNull(myDataRow.Item("Product").ToString()) = False Then
+                If IsDBNull(myDataRow.Item("Product")) = False Then
                     ' Only consecutive repeats are skipped, so this relies on the "Product Asc"
                     ' order. For example, A, A, B gives A, B.
                     If PrevProduct <> myDataRow.Item("Product").ToString() Then

@@ -251,7 +251,7 @@ Partial Public Class Incident
         myClass6 = Nothing
         If CreateDataSet.Tables(0).Rows.Count > 0 Then
             For Each Row In CreateDataSet.Tables(0).Rows
-                If Not IsDBNull(Row("BusinessUnitName").ToString) Then
+                If Not IsDBNull(Row("BusinessUnitName")) Then
                     ' CurrentIncidentID is used here as the index of the item just added. Slot 0
                     ' holds the blank, so the third row lands at index 3. The counter must be
                     ' reset to 0 before each list, as the later blocks do. Here it still holds its
@@ -280,7 +280,7 @@ Partial Public Class Incident
         myClass5 = Nothing
         If CreateDataSet.Tables(0).Rows.Count > 0 Then
             For Each Row In CreateDataSet.Tables(0).Rows
-                If Not IsDBNull(Row("SiteName").ToString) Then
+                If Not IsDBNull(Row("SiteName")) Then
                     CurrentIncidentID = CurrentIncidentID + 1
                     SiteDropDownList.Items.Add(Row("SiteName").ToString)
                     SiteDropDownList.Items(CurrentIncidentID).Text = Row("SiteName").ToString
@@ -305,7 +305,7 @@ Partial Public Class Incident
         myClass4 = Nothing
         If CreateDataSet.Tables(0).Rows.Count > 0 Then
             For Each Row In CreateDataSet.Tables(0).Rows
-                If Not IsDBNull(Row("OrganizationName").ToString) Then
+                If Not IsDBNull(Row("OrganizationName")) Then
                     CurrentIncidentID = CurrentIncidentID + 1
                     Organization.Items.Add(Row("OrganizationName").ToString)
                     Organization.Items(CurrentIncidentID).Text = Row("OrganizationName").ToString
@@ -331,7 +331,7 @@ Partial Public Class Incident
 
         If CreateDataSet.Tables(0).Rows.Count > 0 Then
             For Each Row In CreateDataSet.Tables(0).Rows
-                If Not IsDBNull(Row("DepartmentName").ToString) Then
+                If Not IsDBNull(Row("DepartmentName")) Then
                     CurrentIncidentID = CurrentIncidentID + 1
                     Department.Items.Add(Row("DepartmentName").ToString())
                     Department.Items(CurrentIncidentID).Text = Row("DepartmentName").ToString()
@@ -360,7 +360,7 @@ Partial Public Class Incident
 
         myClass32 = Nothing
         For Each Row In CreateDataSet.Tables(0).Rows
-            If Not IsDBNull(Row("ContactID").ToString) Then
+            If Not IsDBNull(Row("ContactID")) Then
                 ContactID.Items.Add(New System.Web.UI.WebControls.ListItem(Row("ContactID").ToString))
             End If
         Next

@@ -228,7 +228,7 @@ Partial Public Class Incident
                 MyObj = CreateObject("BizClass.NET")
                 MyDS = MyObj.EAGet("BusinessUnit", "BusinessUnitName", j, 99999, "BusinessUnitName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each MyDR In MyDS.Tables(0).Rows
-                    If Not IsDBNull(MyDR("BusinessUnitName").ToString) Then
+                    If Not IsDBNull(MyDR("BusinessUnitName")) Then
                         ' Name lists store the name as both text and value, so postbacks read
                         ' names here, not IDs.
                         BusinessUnit.Items.Add(New ListItem(MyDR("BusinessUnitName").ToString, MyDR("BusinessUnitName").ToString))
@@ -266,7 +266,7 @@ Partial Public Class Incident
                 MyObj = CreateObject("BizClass.NET")
                 MyDS = MyObj.EAGet("Site", "SiteName", j, 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each MyDR In MyDS.Tables(0).Rows
-                    If Not IsDBNull(MyDR("SiteName").ToString) And Not IsDBNull(MyDR("SiteName").ToString) Then
+                    If Not IsDBNull(MyDR("SiteName")) And Not IsDBNull(MyDR("SiteName")) Then
                         SiteDropDownList.Items.Add(New ListItem(MyDR("SiteName").ToString, MyDR("SiteName").ToString))
                     End If
                 Next
@@ -299,7 +299,7 @@ Partial Public Class Incident
                 MyObj = CreateObject("BizClass.NET")
                 MyDS = MyObj.EAGet("Organization", "OrganizationName", j, 99999, "OrganizationName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each MyDR In MyDS.Tables(0).Rows
-                    If Not IsDBNull(MyDR("OrganizationName").ToString) Then
+                    If Not IsDBNull(MyDR("OrganizationName")) Then
                         Organization.Items.Add(New ListItem(MyDR("OrganizationName").ToString, MyDR("OrganizationName").ToString))
                     End If
                 Next
@@ -334,7 +334,7 @@ Partial Public Class Incident
                 MyObj = CreateObject("BizClass.NET")
                 MyDS = MyObj.EAGet("Department", "DepartmentName", j, 99999, "DepartmentName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each MyDR In MyDS.Tables(0).Rows
-                    If Not IsDBNull(MyDR("DepartmentName").ToString) Then
+                    If Not IsDBNull(MyDR("DepartmentName")) Then
                         Department.Items.Add(New ListItem(MyDR("DepartmentName").ToString, MyDR("DepartmentName").ToString))
                     End If
                 Next

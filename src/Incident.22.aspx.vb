@@ -120,7 +120,7 @@ HandleError:
         Dim ds As DataSet = myObject.EAGet("Site", "SiteName", WhereClause, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Dim dr As System.Data.DataRow
         For Each dr In ds.Tables(0).Rows
-            If Not IsDBNull(dr("SiteName").ToString) Then
+            If Not IsDBNull(dr("SiteName")) Then
                 ListCount = ListCount + 1
                 Me.SiteDropDownList.Items.Add(dr("SiteName").ToString)
                 Me.SiteDropDownList.Items(ListCount).Text = dr("SiteName").ToString
@@ -135,7 +135,7 @@ HandleError:
         ds = myObject.EAGet("Organization", "OrganizationID, OrganizationName", WhereClause, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         For Each dr In ds.Tables(0).Rows
-            If Not IsDBNull(dr("OrganizationName").ToString) Then
+            If Not IsDBNull(dr("OrganizationName")) Then
                 ListCount = ListCount + 1
                 Me.Organization.Items.Add(dr("OrganizationName").ToString)
                 Me.Organization.Items(ListCount).Text = dr("OrganizationName").ToString
@@ -150,7 +150,7 @@ HandleError:
         myObject = CreateObject("BizClass.NET")
         ds = myObject.EAGet("Department", "DepartmentID, DepartmentName", WhereClause, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each dr In ds.Tables(0).Rows
-            If Not IsDBNull(dr("DepartmentName").ToString) Then
+            If Not IsDBNull(dr("DepartmentName")) Then
                 ListCount = ListCount + 1
                 Me.Department.Items.Add(dr("DepartmentName").ToString)
                 Me.Department.Items(ListCount).Text = dr("DepartmentName").ToString
@@ -204,7 +204,7 @@ HandleError:
 
         Dim dr As System.Data.DataRow
         For Each dr In ds.Tables(0).Rows
-            If Not IsDBNull(dr("OrganizationName").ToString) Then
+            If Not IsDBNull(dr("OrganizationName")) Then
                 ListCount = ListCount + 1
                 Me.Organization.Items.Add(dr("OrganizationName").ToString)
                 Me.Organization.Items(ListCount).Text = dr("OrganizationName").ToString
@@ -221,7 +221,7 @@ HandleError:
         myObject = CreateObject("BizClass.NET")
         ds = myObject.EAGet("Department", "DepartmentID, DepartmentName", WhereClause, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each dr In ds.Tables(0).Rows
-            If Not IsDBNull(dr("DepartmentName").ToString) Then
+            If Not IsDBNull(dr("DepartmentName")) Then
                 ListCount = ListCount + 1
                 Me.Department.Items.Add(dr("DepartmentName").ToString)
                 Me.Department.Items(ListCount).Text = dr("DepartmentName").ToString
@@ -283,7 +283,7 @@ HandleError:
 
         Dim dr As System.Data.DataRow
         For Each dr In ds.Tables(0).Rows
-            If Not IsDBNull(dr("DepartmentName").ToString) Then
+            If Not IsDBNull(dr("DepartmentName")) Then
                 ListCount = ListCount + 1
                 Me.Department.Items.Add(dr("DepartmentName").ToString)
                 Me.Department.Items(ListCount).Text = dr("DepartmentName").ToString

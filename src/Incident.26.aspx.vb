@@ -123,7 +123,7 @@ Partial Public Class Incident
             For Each Row In Results.Tables(0).Rows
                 'And contains the contactID for the vendor in row("ContactID")
                 'make sure that ContactID contains data
-                If Not (IsDBNull(Row("ContactID").ToString)) Then
+                If Not (IsDBNull(Row("ContactID"))) Then
                     'Add Contact from Contact Table to VendorContact drop down list
                     VendorContact.Items.Add(Row("ContactID").ToString)
                 End If

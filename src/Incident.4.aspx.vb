@@ -243,7 +243,7 @@ Partial Public Class Incident
             ' lists are built from the record further down.
             objSiteDS = objBC.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objSiteDR In objSiteDS.Tables(0).Rows
-                If IsDBNull(objSiteDR("SiteName").ToString) Then
+                If IsDBNull(objSiteDR("SiteName")) Then
                 Else
                     intCount = intCount + 1
                     SiteDropDownList.Items.Add(objSiteDR("SiteName").ToString)
@@ -270,7 +270,7 @@ Partial Public Class Incident
             objBC = CreateObject("BizClass.NET")
             objOrganizationDS = objBC.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objOrganizationDR In objOrganizationDS.Tables(0).Rows
-                If IsDBNull(objOrganizationDR("OrganizationName").ToString) Then
+                If IsDBNull(objOrganizationDR("OrganizationName")) Then
                 Else
                     intCount = intCount + 1
                     Organization.Items.Add(objOrganizationDR("OrganizationName").ToString)
@@ -297,7 +297,7 @@ Partial Public Class Incident
             objBC = CreateObject("BizClass.NET")
             objDepartmentDS = objBC.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objDepartmentDR In objDepartmentDS.Tables(0).Rows
-                If IsDBNull(objDepartmentDR("DepartmentName").ToString) Then
+                If IsDBNull(objDepartmentDR("DepartmentName")) Then
                 Else
                     intCount = intCount + 1
                     Department.Items.Add(objDepartmentDR("DepartmentName").ToString)
@@ -325,7 +325,7 @@ Partial Public Class Incident
             End If
 
             For Each objContactDR In objContactDS.Tables(0).Rows
-                If IsDBNull(objContactDR("ContactID").ToString) Then
+                If IsDBNull(objContactDR("ContactID")) Then
                 Else
                     ContactID.Items.Add(New ListItem(objContactDR("ContactID").ToString))
                 End If
@@ -871,7 +871,7 @@ Partial Public Class Incident
 
                 objProductDS = objBC.EAGet("Categorizations", "Product", "(EAModule='Incident' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each objProductDR In objProductDS.Tables(0).Rows
-                    If IsDBNull(objProductDR("Product").ToString) Then
+                    If IsDBNull(objProductDR("Product")) Then
                     Else
                         Product.Items.Add(objProductDR("Product").ToString)
                     End If
@@ -896,7 +896,7 @@ Partial Public Class Incident
                 objBC = CreateObject("BizClass.NET")
                 objVersionDS = objBC.EASelect("Select Distinct Version from Categorizations where Product = '" & Replace(strCurrentProduct, "'", "''") & "' And (EAModule = 'Incident' or EAModule = '' or EAModule Is Null)", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each objVersionDR In objVersionDS.Tables(0).Rows
-                    If IsDBNull(objVersionDR("Version").ToString) Then
+                    If IsDBNull(objVersionDR("Version")) Then
                     Else
                         Version.Items.Add(objVersionDR("Version").ToString)
                     End If
@@ -924,7 +924,7 @@ Partial Public Class Incident
                 objBC = CreateObject("BizClass.NET")
                 objPlatformDS = objBC.EASelect("Select Distinct Platform from Categorizations where Product = '" & Replace(aryCategorizations5(0), "'", "''") & "' and Version = '" & Replace(aryCategorizations5(1), "'", "''") & "' And ( EAModule = 'Incident' or EAModule = '' or EAModule Is Null )", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each objPlatformDR In objPlatformDS.Tables(0).Rows
-                    If IsDBNull(objPlatformDR("Platform").ToString) Then
+                    If IsDBNull(objPlatformDR("Platform")) Then
                     Else
                         Platform.Items.Add(objPlatformDR("Platform").ToString)
                     End If
@@ -949,7 +949,7 @@ Partial Public Class Incident
                 objBC = CreateObject("BizClass.NET")
                 objDatabaseDS = objBC.EASelect("Select Distinct DB from Categorizations where Product = '" & Replace(aryCategorizations5(0), "'", "''") & "' and Version = '" & Replace(aryCategorizations5(1), "'", "''") & "' and Platform = '" & Replace(aryCategorizations5(2), "'", "''") & "' And (EAModule = 'Incident'  or EAModule = '' or EAModule Is Null)", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each objDatabaseDR In objDatabaseDS.Tables(0).Rows
-                    If IsDBNull(objDatabaseDR("DB").ToString) Then
+                    If IsDBNull(objDatabaseDR("DB")) Then
                     Else
                         Database.Items.Add(objDatabaseDR("DB").ToString)
                     End If
@@ -968,7 +968,7 @@ Partial Public Class Incident
                     objAgentGroupDS = objBC.getAssignToGroup("Incident", aryCategorizations5, Session("LoginType"), Session("LoginID"), Session.SessionID)
                     AssignedToGroup.Items.Add(" ")
                     For Each objAgentGroupDR In objAgentGroupDS.Tables(0).Rows
-                        If IsDBNull(objAgentGroupDR("GroupName").ToString) Then
+                        If IsDBNull(objAgentGroupDR("GroupName")) Then
                         Else
                             AssignedToGroup.Items.Add(objAgentGroupDR("GroupName").ToString)
                         End If
@@ -999,7 +999,7 @@ Partial Public Class Incident
                 objAssetDS = objBC.EAGet("Asset", "Asset", "Owner = '" & Replace(ContactID.SelectedItem.Value, "'", "''") & "'", 999, "Asset Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
             For Each objAssetDR In objAssetDS.Tables(0).Rows
-                If IsDBNull(objAssetDR("Asset").ToString) Then
+                If IsDBNull(objAssetDR("Asset")) Then
                 Else
                     AssetDropDownList.Items.Add(objAssetDR("Asset").ToString)
                 End If
@@ -1052,7 +1052,7 @@ Partial Public Class Incident
             objBC = CreateObject("BizClass.NET")
             objBusinessUnitDS = objBC.EAGet("BusinessUnit", "BusinessUnitName", strNewString, 99999, "BusinessUnitName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objBusinessUnitDR In objBusinessUnitDS.Tables(0).Rows
-                If Not (IsDBNull(objBusinessUnitDR("BusinessUnitName").ToString)) Then
+                If Not (IsDBNull(objBusinessUnitDR("BusinessUnitName"))) Then
                     BusinessUnit.Items.Add(New ListItem(objBusinessUnitDR("BusinessUnitName").ToString, objBusinessUnitDR("BusinessUnitName").ToString))
                 End If
             Next
@@ -1085,7 +1085,7 @@ Partial Public Class Incident
             objBC = CreateObject("BizClass.NET")
             objSiteDS = objBC.EAGet("Site", "SiteName", strNewString, 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objSiteDR In objSiteDS.Tables(0).Rows
-                If Not (IsDBNull(objSiteDR("SiteName").ToString)) And Not (IsDBNull(objSiteDR("SiteName").ToString)) Then
+                If Not (IsDBNull(objSiteDR("SiteName"))) And Not (IsDBNull(objSiteDR("SiteName"))) Then
                     SiteDropDownList.Items.Add(New ListItem(objSiteDR("SiteName").ToString, objSiteDR("SiteName").ToString))
                 End If
             Next
@@ -1114,7 +1114,7 @@ Partial Public Class Incident
                 objBC = CreateObject("BizClass.NET")
                 objOrganizationDS = objBC.EAGet("Organization", "OrganizationName", strNewString, 99999, "OrganizationName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each objOrganizationDR In objOrganizationDS.Tables(0).Rows
-                    If Not (IsDBNull(objOrganizationDR("OrganizationName").ToString)) Then
+                    If Not (IsDBNull(objOrganizationDR("OrganizationName"))) Then
                         Organization.Items.Add(New ListItem(objOrganizationDR("OrganizationName").ToString, objOrganizationDR("OrganizationName").ToString))
                     End If
                 Next
@@ -1142,7 +1142,7 @@ Partial Public Class Incident
                 objBC = CreateObject("BizClass.NET")
                 objDepartmentDS = objBC.EAGet("Department", "DepartmentName", strNewString, 99999, "DepartmentName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each objDepartmentDR In objDepartmentDS.Tables(0).Rows
-                    If Not (IsDBNull(objDepartmentDR("DepartmentName").ToString)) Then
+                    If Not (IsDBNull(objDepartmentDR("DepartmentName"))) Then
                         Department.Items.Add(New ListItem(objDepartmentDR("DepartmentName").ToString, objDepartmentDR("DepartmentName").ToString))
                     End If
                 Next
@@ -1181,7 +1181,7 @@ Partial Public Class Incident
                 objProductDS = objBC.EAGet("Categorizations", "Product", "(EAModule='Incident' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "' Group by Product)))) Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
             For Each objProductDR In objProductDS.Tables(0).Rows
-                If IsDBNull(objProductDR("Product").ToString) Then
+                If IsDBNull(objProductDR("Product")) Then
                 Else
                     ' Rows come sorted by product, so comparing with the previous row drops
                     ' repeats. For example, P, P, Q adds P and Q.

@@ -75,7 +75,7 @@ Partial Class Incident
             ' Rows arrive sorted, so equal values are adjacent and comparing with the previous one
             ' drops repeats. For example "1.0", "1.0", "2.0" gives " ", "1.0", "2.0".
             For Each versionRow In l_rstVersion.Tables(0).Rows
-                If Not IsDBNull(versionRow.Item("Version").ToString()) Then
+                If Not IsDBNull(versionRow.Item("Version")) Then
 
                     If lastVersion <> versionRow.Item("Version").ToString() Then
                         Version.Items.Add(versionRow.Item("Version").ToString)
@@ -280,7 +280,7 @@ PageError:
 
             ' Same adjacent-duplicate filter as the version list.
             For Each platformRow In l_rstPlatform.Tables(0).Rows
-                If Not IsDBNull(platformRow.Item("Platform").ToString()) Then
+                If Not IsDBNull(platformRow.Item("Platform")) Then
 
                     If lastPlatform <> platformRow.Item("Platform").ToString() Then
                         Platform.Items.Add(platformRow.Item("Platform").ToString)

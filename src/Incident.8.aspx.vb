@@ -54,7 +54,7 @@ Partial Public Class Incident
             ' the previous value is enough to drop them. Because oldDB starts empty, leading empty
             ' DB values are skipped and the blank entry is not repeated.
             For Each dr In Results.Tables(0).Rows
-                If Not IsDBNull(dr("DB").ToString) Then
+                If Not IsDBNull(dr("DB")) Then
                     If oldDB <> dr("DB").ToString Then
                         Database.Items.Add(dr("DB").ToString)
                     End If

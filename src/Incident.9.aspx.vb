@@ -43,7 +43,7 @@ Partial Public Class Incident
         DS = Obj.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", Filter, 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If DS.Tables(0).Rows.Count >= 1 Then
             For Each MyRow In DS.Tables(0).Rows
-                If Not IsDBNull(MyRow("BusinessUnitName").ToString) Then
+                If Not IsDBNull(MyRow("BusinessUnitName")) Then
                     LoopCnt += 1
                     BusinessUnit.Items.Add(MyRow("BusinessUnitName").ToString)
                     BusinessUnit.Items.Item(LoopCnt).Text = MyRow("BusinessUnitName").ToString
@@ -71,7 +71,7 @@ Partial Public Class Incident
         DS = Obj.EAGet("Site", "SiteID, SiteName", Filter, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If DS.Tables(0).Rows.Count > 0 Then
             For Each MyRow In DS.Tables(0).Rows
-                If Not IsDBNull(MyRow("SiteName").ToString) Then
+                If Not IsDBNull(MyRow("SiteName")) Then
                     LoopCnt += 1
                     SiteDropDownList.Items.Add(MyRow("SiteName").ToString)
                     SiteDropDownList.Items.Item(LoopCnt).Text = MyRow("SiteName").ToString
@@ -102,7 +102,7 @@ Partial Public Class Incident
         DS = Obj.EAGet("Organization", "OrganizationID, OrganizationName", Filter, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If DS.Tables(0).Rows.Count > 0 Then
             For Each MyRow In DS.Tables(0).Rows
-                If Not IsDBNull(MyRow("OrganizationName").ToString) Then
+                If Not IsDBNull(MyRow("OrganizationName")) Then
                     LoopCnt += 1
                     Organization.Items.Add(MyRow("OrganizationName").ToString)
                     Organization.Items.Item(LoopCnt).Text = MyRow("OrganizationName").ToString
@@ -133,7 +133,7 @@ Partial Public Class Incident
         DS = Obj.EAGet("Department", "DepartmentID, DepartmentName", Filter, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If DS.Tables(0).Rows.Count > 0 Then
             For Each MyRow In DS.Tables(0).Rows
-                If Not IsDBNull(MyRow("DepartmentName").ToString) Then
+                If Not IsDBNull(MyRow("DepartmentName")) Then
                     LoopCnt += 1
                     Department.Items.Add(MyRow("DepartmentName").ToString)
                     Department.Items.Item(LoopCnt).Text = MyRow("DepartmentName").ToString
@@ -169,7 +169,7 @@ Partial Public Class Incident
                            Session.SessionID)
 
             For Each MyRow In DS.Tables(0).Rows
-                If Not IsDBNull(MyRow("Product").ToString) Then
+                If Not IsDBNull(MyRow("Product")) Then
                     If Prod <> MyRow("Product").ToString Then
                         Product.Items.Add(MyRow("Product").ToString)
                     End If
@@ -191,7 +191,7 @@ Partial Public Class Incident
             Obj = CreateObject("BizClass.NET")
             DS = Obj.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each MyRow In DS.Tables(0).Rows
-                If Not IsDBNull(MyRow("ContactID").ToString) Then
+                If Not IsDBNull(MyRow("ContactID")) Then
                     If Prod <> MyRow("ContactID").ToString Then
                         ContactID.Items.Add(MyRow("ContactID").ToString)
                     End If

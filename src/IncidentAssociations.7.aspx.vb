@@ -157,7 +157,7 @@ NextStep:
             Dim rowCollectionObject As System.Collections.IEnumerator = PreSavedCriteriaDS.Tables(0).Rows.GetEnumerator
             While rowCollectionObject.MoveNext
                 row = CType(rowCollectionObject.Current, DataRow)
-                If IsDBNull(row("Criteria").ToString) = False Then PreSavedCriteria.Items.Add(New ListItem(row("Criteria").ToString, row("CriteriaID").ToString))
+                If IsDBNull(row("Criteria")) = False Then PreSavedCriteria.Items.Add(New ListItem(row("Criteria").ToString, row("CriteriaID").ToString))
             End While
             Dim disposableEnumerator As IDisposable = TryCast(rowCollectionObject, IDisposable)
             If Not disposableEnumerator Is Nothing Then

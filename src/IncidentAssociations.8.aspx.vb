@@ -75,7 +75,7 @@ Partial Public Class IncidentAssociations
         PreSavedCriteria.Items.Clear()
         PreSavedCriteria.Items.Add(" ")
         For Each dr In dsSearch.Tables(0).Rows
-            If Not IsDBNull(dr("Criteria").ToString()) Then
+            If Not IsDBNull(dr("Criteria")) Then
                 PreSavedCriteria.Items.Add(New System.Web.UI.WebControls.ListItem(dr("Criteria").ToString(), dr("CriteriaID").ToString()))
             End If
         Next
@@ -141,7 +141,7 @@ ErrorExit:
         PreSavedCriteria.Items.Clear()
         PreSavedCriteria.Items.Add(" ")
         For Each dr In dsSearch.Tables(0).Rows
-            If Not IsDBNull(dr("Criteria").ToString()) Then
+            If Not IsDBNull(dr("Criteria")) Then
                 PreSavedCriteria.Items.Add(New System.Web.UI.WebControls.ListItem(dr("Criteria").ToString(), dr("CriteriaID").ToString()))
             End If
         Next

@@ -135,7 +135,7 @@ Partial Public Class IncidentAssociations
             PreSavedCriteria.Items.Clear()
             PreSavedCriteria.Items.Add(" ")
             For Each DR In DS.Tables(0).Rows
-                If Not IsDBNull(DR("Criteria").ToString) Then
+                If Not IsDBNull(DR("Criteria")) Then
                     PreSavedCriteria.Items.Add(New ListItem(DR("Criteria").ToString, DR("CriteriaID").ToString))
                 End If
             Next

@@ -82,7 +82,7 @@ Partial Public Class IncidentImpactedAreas
             BizObject = CreateObject("BizClass.NET")
             MyDataSet = BizObject.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each MyDataRow In MyDataSet.Tables(0).Rows
-                If IsDBNull(MyDataRow("BusinessUnitName").ToString) = False Then
+                If IsDBNull(MyDataRow("BusinessUnitName")) = False Then
                     y = y + 1
                     Me.BusinessUnit.Items.Add(MyDataRow("BusinessUnitName").ToString)
                     Me.BusinessUnit.Items(y).Text = MyDataRow("BusinessUnitName").ToString
@@ -110,7 +110,7 @@ Partial Public Class IncidentImpactedAreas
             ' Departments have none of the four.
             MyDataSet = BizObject.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each MyDataRow In MyDataSet.Tables(0).Rows
-                If IsDBNull(MyDataRow("SiteName").ToString) = False Then
+                If IsDBNull(MyDataRow("SiteName")) = False Then
                     y = y + 1
                     ImpactedAreaSite.Items.Add(MyDataRow("SiteName").ToString)
                     ImpactedAreaSite.Items(y).Text = MyDataRow("SiteName").ToString
@@ -134,7 +134,7 @@ Partial Public Class IncidentImpactedAreas
             BizObject = CreateObject("BizClass.NET")
             MyDataSet = BizObject.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each MyDataRow In MyDataSet.Tables(0).Rows
-                If IsDBNull(MyDataRow("OrganizationName").ToString) = False Then
+                If IsDBNull(MyDataRow("OrganizationName")) = False Then
                     y = y + 1
                     Organization.Items.Add(MyDataRow("OrganizationName").ToString)
                     Organization.Items(y).Text = MyDataRow("OrganizationName").ToString
@@ -158,7 +158,7 @@ Partial Public Class IncidentImpactedAreas
             BizObject = CreateObject("BizClass.NET")
             MyDataSet = BizObject.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each MyDataRow In MyDataSet.Tables(0).Rows
-                If IsDBNull(MyDataRow("DepartmentName").ToString) = False Then
+                If IsDBNull(MyDataRow("DepartmentName")) = False Then
                     y = y + 1
                     Me.Department.Items.Add(MyDataRow("DepartmentName").ToString)
                     Me.Department.Items(y).Text = MyDataRow("DepartmentName").ToString
@@ -229,7 +229,7 @@ Partial Public Class IncidentImpactedAreas
             ' it is the item selected. Values here are names, not the IDs used in the first fill.
             ' The stored name can appear twice: once from the record and once from the query.
             Me.Company.Items.Clear()
-            If IsDBNull(MyDataRow("Company").ToString) = False Then
+            If IsDBNull(MyDataRow("Company")) = False Then
                 Me.Company.Items.Add(New ListItem(MyDataRow("Company").ToString, MyDataRow("Company").ToString))
             End If
             Me.Company.Items.Add(New ListItem("", ""))
@@ -262,7 +262,7 @@ Partial Public Class IncidentImpactedAreas
             MyDataSet2 = BizObject2.EAGet("BusinessUnit", "BusinessUnitName", ClauseString, 99999, "BusinessUnitName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             For Each MyDataRow2 In MyDataSet2.Tables(0).Rows
-                If IsDBNull(MyDataRow2("BusinessUnitName").ToString) = False Then
+                If IsDBNull(MyDataRow2("BusinessUnitName")) = False Then
                     Me.BusinessUnit.Items.Add(New ListItem(MyDataRow2("BusinessUnitName").ToString, MyDataRow2("BusinessUnitName").ToString))
                 End If
             Next
@@ -296,7 +296,7 @@ Partial Public Class IncidentImpactedAreas
             MyDataSet2 = BizObject2.EAGet("Site", "SiteName", ClauseString, 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             For Each MyDataRow2 In MyDataSet2.Tables(0).Rows
-                If IsDBNull(MyDataRow2("SiteName").ToString) = False And IsDBNull(MyDataRow2("SiteName").ToString) = False Then
+                If IsDBNull(MyDataRow2("SiteName")) = False And IsDBNull(MyDataRow2("SiteName")) = False Then
                     ImpactedAreaSite.Items.Add(New ListItem(MyDataRow2("SiteName").ToString, MyDataRow2("SiteName").ToString))
                 End If
             Next
@@ -322,7 +322,7 @@ Partial Public Class IncidentImpactedAreas
                 BizObject2 = CreateObject("BizClass.NET")
                 MyDataSet2 = BizObject2.EAGet("Organization", "OrganizationName", ClauseString, 99999, "OrganizationName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each MyDataRow2 In MyDataSet2.Tables(0).Rows
-                    If IsDBNull(MyDataRow2("OrganizationName").ToString) = False Then
+                    If IsDBNull(MyDataRow2("OrganizationName")) = False Then
                         Organization.Items.Add(New ListItem(MyDataRow2("OrganizationName").ToString, MyDataRow2("OrganizationName").ToString))
                     End If
                 Next
@@ -347,7 +347,7 @@ Partial Public Class IncidentImpactedAreas
                 BizObject2 = CreateObject("BizClass.NET")
                 MyDataSet2 = BizObject2.EAGet("Department", "DepartmentName", ClauseString, 99999, "DepartmentName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each MyDataRow2 In MyDataSet2.Tables(0).Rows
-                    If IsDBNull(MyDataRow2("DepartmentName").ToString) = False Then
+                    If IsDBNull(MyDataRow2("DepartmentName")) = False Then
                         Me.Department.Items.Add(New ListItem(MyDataRow2("DepartmentName").ToString, MyDataRow2("DepartmentName").ToString))
                     End If
                 Next

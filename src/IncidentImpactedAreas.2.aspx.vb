@@ -179,7 +179,7 @@ ErrorHandler:
                 o = CreateObject("BizClass.NET")
                 DS = o.EAGet("BusinessUnit", "BusinessUnitName", sCon, 99999, "BusinessUnitName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each DR In DS.Tables(0).Rows
-                    If Not IsDBNull(DR("BusinessUnitName").ToString) Then
+                    If Not IsDBNull(DR("BusinessUnitName")) Then
                         BusinessUnit.Items.Add(New ListItem(DR("BusinessUnitName").ToString, DR("BusinessUnitName").ToString))
                     End If
                 Next
@@ -212,7 +212,7 @@ ErrorHandler:
                 o = CreateObject("BizClass.NET")
                 DS = o.EAGet("Site", "SiteName", sCon, 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each DR In DS.Tables(0).Rows
-                    If Not IsDBNull(DR("SiteName").ToString) And Not IsDBNull(DR("SiteName").ToString) Then
+                    If Not IsDBNull(DR("SiteName")) And Not IsDBNull(DR("SiteName")) Then
                         ImpactedAreaSite.Items.Add(New ListItem(DR("SiteName").ToString, DR("SiteName").ToString))
                     End If
                 Next
@@ -244,7 +244,7 @@ ErrorHandler:
                     o = CreateObject("BizClass.NET")
                     DS = o.EAGet("Organization", "OrganizationName", sCon, 99999, "OrganizationName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     For Each DR In DS.Tables(0).Rows
-                        If Not IsDBNull(DR("OrganizationName").ToString) Then
+                        If Not IsDBNull(DR("OrganizationName")) Then
                             Organization.Items.Add(New ListItem(DR("OrganizationName").ToString, DR("OrganizationName").ToString))
                         End If
                     Next
@@ -275,7 +275,7 @@ ErrorHandler:
                 o = CreateObject("BizClass.NET")
                 DS = o.EAGet("Department", "DepartmentName", sCon, 99999, "DepartmentName", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each DR In DS.Tables(0).Rows
-                    If Not IsDBNull(DR("DepartmentName").ToString) Then
+                    If Not IsDBNull(DR("DepartmentName")) Then
                         Department.Items.Add(New ListItem(DR("DepartmentName").ToString, DR("DepartmentName").ToString))
                     End If
                 Next

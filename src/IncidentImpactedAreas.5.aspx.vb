@@ -56,7 +56,7 @@ Partial Public Class IncidentImpactedAreas
                     Session("LoginID"), _
                     Session.SessionID)
         For Each oDataItem In lcResourceSet.Tables(0).Rows
-            If Not IsDBNull(oDataItem("BusinessUnitName").ToString()) Then
+            If Not IsDBNull(oDataItem("BusinessUnitName")) Then
                 lcCount = lcCount + 1
                 'Add Resource
                 BusinessUnit.Items.Add(oDataItem("BusinessUnitName").ToString())
@@ -94,7 +94,7 @@ Partial Public Class IncidentImpactedAreas
                     Session("LoginID"), _
                     Session.SessionID)
         For Each oDataItem In lcResourceSet.Tables(0).Rows
-            If Not IsDBNull(oDataItem("SiteName").ToString()) Then
+            If Not IsDBNull(oDataItem("SiteName")) Then
                 lcCount = lcCount + 1
                 'Add Item
                 ImpactedAreaSite.Items.Add(oDataItem("SiteName").ToString())
@@ -129,7 +129,7 @@ Partial Public Class IncidentImpactedAreas
                     Session("LoginID"), _
                     Session.SessionID)
         For Each oDataItem In lcResourceSet.Tables(0).Rows
-            If Not IsDBNull(oDataItem("OrganizationName").ToString()) Then
+            If Not IsDBNull(oDataItem("OrganizationName")) Then
                 lcCount = lcCount + 1
                 'Add Item
                 Organization.Items.Add(oDataItem("OrganizationName").ToString())
@@ -164,7 +164,7 @@ Partial Public Class IncidentImpactedAreas
                     Session("LoginID"), _
                     Session.SessionID)
         For Each oDataItem In lcResourceSet.Tables(0).Rows
-            If Not IsDBNull(oDataItem("DepartmentName").ToString()) Then
+            If Not IsDBNull(oDataItem("DepartmentName")) Then
                 lcCount = lcCount + 1
                 'Add Item
                 Department.Items.Add(oDataItem("DepartmentName").ToString())
@@ -244,7 +244,7 @@ EndPage:
                     Session.SessionID)
 
         For Each oDataItem In lcResourceSet.Tables(0).Rows
-            If Not IsDBNull(oDataItem("SiteName").ToString()) Then
+            If Not IsDBNull(oDataItem("SiteName")) Then
                 lcCount = lcCount + 1
                 ImpactedAreaSite.Items.Add(oDataItem("SiteName").ToString())
                 ImpactedAreaSite.Items.Item(lcCount).Text = oDataItem("SiteName").ToString()
@@ -264,7 +264,7 @@ EndPage:
                     Session("LoginID"), _
                     Session.SessionID)
         For Each oDataItem In lcResourceSet.Tables(0).Rows
-            If Not IsDBNull(oDataItem("OrganizationName").ToString()) Then
+            If Not IsDBNull(oDataItem("OrganizationName")) Then
                 lcCount = lcCount + 1
                 'Add Resource
                 Organization.Items.Add(oDataItem("OrganizationName").ToString())
@@ -284,7 +284,7 @@ EndPage:
                     Session("LoginID"), _
                     Session.SessionID)
         For Each oDataItem In lcResourceSet.Tables(0).Rows
-            If Not IsDBNull(oDataItem("DepartmentName").ToString()) Then
+            If Not IsDBNull(oDataItem("DepartmentName")) Then
                 lcCount = lcCount + 1
                 'Add Department
                 Department.Items.Add(oDataItem("DepartmentName").ToString())

@@ -62,7 +62,7 @@ Partial Public Class IncidentImpactedAreas
                               Session("LoginType"), Session("LoginID"), _
                               Session.SessionID)
         For Each DRow In DSi.Tables(0).Rows
-            If IsDBNull(DRow.Item("OrganizationName").ToString) Then
+            If IsDBNull(DRow.Item("OrganizationName")) Then
             Else
                 i = i + 1
                 Organization.Items.Add(DRow.Item("OrganizationName").ToString)
@@ -86,7 +86,7 @@ Partial Public Class IncidentImpactedAreas
                               Session("LoginType"), Session("LoginID"), _
                               Session.SessionID)
         For Each DRow In DSi.Tables(0).Rows
-            If IsDBNull(DRow.Item("DepartmentName").ToString) Then
+            If IsDBNull(DRow.Item("DepartmentName")) Then
             Else
                 i = i + 1
                 Department.Items.Add(DRow.Item("DepartmentName").ToString)
@@ -154,7 +154,7 @@ ErrorHandler:
                               Session("LoginType"), Session("LoginID"), _
                               Session.SessionID)
         For Each DRow In DSi.Tables(0).Rows
-            If IsDBNull(DRow.Item("DepartmentName").ToString) Then
+            If IsDBNull(DRow.Item("DepartmentName")) Then
             Else
                 i = i + 1
                 Department.Items.Add(DRow.Item("DepartmentName").ToString)

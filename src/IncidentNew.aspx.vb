@@ -96,7 +96,7 @@ Partial Public Class Requisition
 
         'BindData to DropDown Controls
         'Company ComboBox
-        If Not (IsDBNull(drUser("CompanyName").ToString)) Then
+        If Not (IsDBNull(drUser("CompanyName"))) Then
             CompanyDropDownList.Items.Add(New ListItem(drUser("CompanyName").ToString, drUser("CompanyName").ToString))
         End If
 
@@ -120,7 +120,7 @@ Partial Public Class Requisition
         BusinessUnit.Items.Clear()
 
         'BusinessUnit ComboBox
-        If Not (IsDBNull(drUser("BusinessUnitName").ToString)) Then
+        If Not (IsDBNull(drUser("BusinessUnitName"))) Then
             BusinessUnit.Items.Add(New ListItem(drUser("BusinessUnitName").ToString, drUser("BusinessUnitName").ToString))
         End If
 
@@ -139,7 +139,7 @@ Partial Public Class Requisition
             If dsLookup.Tables(0).Rows.Count > 0 Then
                 For Each drSite In dsLookup.Tables(0).Rows
                     'BusinessUnit ComboBox
-                    If Not (IsDBNull(drSite("BusinessUnitName").ToString)) Then
+                    If Not (IsDBNull(drSite("BusinessUnitName"))) Then
                         BusinessUnit.Items.Add(New ListItem(drSite("BusinessUnitName").ToString, drSite("BusinessUnitName").ToString))
                     End If
 
@@ -156,7 +156,7 @@ Partial Public Class Requisition
             If dsLookup.Tables(0).Rows.Count > 0 Then
                 For Each drSite In dsLookup.Tables(0).Rows
                     'BusinessUnit ComboBox
-                    If Not (IsDBNull(drSite("BusinessUnitName").ToString)) Then
+                    If Not (IsDBNull(drSite("BusinessUnitName"))) Then
                         BusinessUnit.Items.Add(New ListItem(drSite("BusinessUnitName").ToString, drSite("BusinessUnitName").ToString))
                     End If
 
@@ -169,7 +169,7 @@ Partial Public Class Requisition
         SiteDropDownList.Items.Clear()
 
         'SiteDropDownList
-        If Not (IsDBNull(drUser("SiteName").ToString)) Then
+        If Not (IsDBNull(drUser("SiteName"))) Then
             SiteDropDownList.Items.Add(New ListItem(drUser("SiteName").ToString, drUser("SiteName").ToString))
         End If
 
@@ -181,7 +181,7 @@ Partial Public Class Requisition
             'SiteDropDownList
             If dsLookup.Tables(0).Rows.Count > 0 Then
                 For Each drSite In dsLookup.Tables(0).Rows
-                    If Not (IsDBNull(drSite("SiteName").ToString)) And Not (IsDBNull(drSite("SiteName").ToString)) Then
+                    If Not (IsDBNull(drSite("SiteName"))) And Not (IsDBNull(drSite("SiteName"))) Then
                         SiteDropDownList.Items.Add(New ListItem(drSite("SiteName").ToString, drSite("SiteName").ToString))
                     End If
                 Next
@@ -196,7 +196,7 @@ Partial Public Class Requisition
             dsLookup = objLookup.EAGet("Site", "SiteName", "(CompanyName = '" & Replace(Trim(CompanyDropDownList.SelectedItem.Text), "'", "''") & "') and (BusinessUnitID = 0 or BusinessUnitID Is Null)", 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If dsLookup.Tables(0).Rows.Count > 0 Then
                 For Each drSite In dsLookup.Tables(0).Rows
-                    If Not (IsDBNull(drSite("SiteName").ToString)) Then
+                    If Not (IsDBNull(drSite("SiteName"))) Then
                         SiteDropDownList.Items.Add(New ListItem(drSite("SiteName").ToString, drSite("SiteName").ToString))
                     End If
                 Next
@@ -211,7 +211,7 @@ Partial Public Class Requisition
             dsLookup = objLookup.EAGet("Site", "SiteName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null)", 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If dsLookup.Tables(0).Rows.Count > 0 Then
                 For Each drSite In dsLookup.Tables(0).Rows
-                    If Not (IsDBNull(drSite("SiteName").ToString)) Then
+                    If Not (IsDBNull(drSite("SiteName"))) Then
                         SiteDropDownList.Items.Add(New ListItem(drSite("SiteName").ToString, drSite("SiteName").ToString))
                     End If
                 Next
@@ -221,7 +221,7 @@ Partial Public Class Requisition
         End If
 
         Organization.Items.Clear()
-        If Not (IsDBNull(drUser("OrganizationName").ToString)) Then
+        If Not (IsDBNull(drUser("OrganizationName"))) Then
             Organization.Items.Add(New ListItem(drUser("OrganizationName").ToString, drUser("OrganizationName").ToString))
         End If
 
@@ -233,7 +233,7 @@ Partial Public Class Requisition
             dsLookup = objLookup.EAGet("Organization", "OrganizationName", "SiteName = '" & Replace(Trim(SiteDropDownList.SelectedItem.Text), "'", "''") & "'", 99999, "OrganizationName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If dsLookup.Tables(0).Rows.Count > 0 Then
                 For Each drSite In dsLookup.Tables(0).Rows
-                    If Not (IsDBNull(drSite("OrganizationName").ToString)) Then
+                    If Not (IsDBNull(drSite("OrganizationName"))) Then
                         Organization.Items.Add(New ListItem(drSite("OrganizationName").ToString, drSite("OrganizationName").ToString))
                     End If
                 Next
@@ -247,7 +247,7 @@ Partial Public Class Requisition
             dsLookup = objLookup.EAGet("Organization", "OrganizationName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null)", 99999, "OrganizationName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If dsUserList.Tables(0).Rows.Count > 0 Then
                 For Each drSite In dsLookup.Tables(0).Rows
-                    If Not (IsDBNull(drSite("OrganizationName").ToString)) Then
+                    If Not (IsDBNull(drSite("OrganizationName"))) Then
                         Organization.Items.Add(New ListItem(drSite("OrganizationName").ToString, drSite("OrganizationName").ToString))
                     End If
                 Next
@@ -258,7 +258,7 @@ Partial Public Class Requisition
 
         Department.Items.Clear()
 
-        If Not (IsDBNull(drUser("DepartmentName").ToString)) Then
+        If Not (IsDBNull(drUser("DepartmentName"))) Then
             Department.Items.Add(New ListItem(drUser("DepartmentName").ToString, drUser("DepartmentName").ToString))
         End If
 
@@ -269,7 +269,7 @@ Partial Public Class Requisition
             dsLookup = objLookup.EAGet("Department", "DepartmentName", "OrganizationName = '" & Replace(Trim(Organization.SelectedItem.Text), "'", "''") & "'", 99999, "DepartmentName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If dsLookup.Tables(0).Rows.Count > 0 Then
                 For Each drSite In dsLookup.Tables(0).Rows
-                    If Not (IsDBNull(drSite("DepartmentName").ToString)) Then
+                    If Not (IsDBNull(drSite("DepartmentName"))) Then
                         Department.Items.Add(New ListItem(drSite("DepartmentName").ToString, drSite("DepartmentName").ToString))
                     End If
                 Next
@@ -283,7 +283,7 @@ Partial Public Class Requisition
             dsLookup = objLookup.EAGet("Department", "DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 99999, "DepartmentName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If dsLookup.Tables(0).Rows.Count > 0 Then
                 For Each drSite In dsLookup.Tables(0).Rows
-                    If Not (IsDBNull(drSite("DepartmentName").ToString)) Then
+                    If Not (IsDBNull(drSite("DepartmentName"))) Then
                         Department.Items.Add(New ListItem(drSite("DepartmentName").ToString, drSite("DepartmentName").ToString))
                     End If
                 Next
@@ -302,7 +302,7 @@ Partial Public Class Requisition
         'Put all assets for the contactid
         dsUserList = objBA.EAGet("Asset", "Asset", "AssetID > 0 and Owner = '" & Replace(ContactID.SelectedItem.Value, "'", "''") & "'", 99999, "Asset Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each drUser In dsUserList.Tables(0).Rows
-            If Not (IsDBNull(drUser("Asset").ToString)) Then
+            If Not (IsDBNull(drUser("Asset"))) Then
                 AssetDropDownList.Items.Add(drUser("Asset").ToString)
             End If
         Next
@@ -325,7 +325,7 @@ Partial Public Class Requisition
 
             For Each drUser In dsUserList.Tables(0).Rows
 
-                If Not (IsDBNull(drUser("Product").ToString)) Then
+                If Not (IsDBNull(drUser("Product"))) Then
                     If productid <> drUser("Product").ToString Then
                         Product.Items.Add(drUser("Product").ToString)
                     End If

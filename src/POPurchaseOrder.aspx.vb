@@ -129,7 +129,7 @@ Partial Class ServiceRequestPurchaseOrder
             End If
 
             For Each NewDataRow In ds.Tables(0).Rows
-                If Not IsDBNull(NewDataRow.Item("ContactID").ToString()) Then
+                If Not IsDBNull(NewDataRow.Item("ContactID")) Then
                     AttentionTo.Items.Add(New System.Web.UI.WebControls.ListItem(NewDataRow.Item("ContactID").ToString()))
                 End If
             Next
@@ -158,7 +158,7 @@ Partial Class ServiceRequestPurchaseOrder
             End If
 
             For Each NewDataRow In ds.Tables(0).Rows
-                If Not IsDBNull(NewDataRow.Item("ContactID").ToString()) Then
+                If Not IsDBNull(NewDataRow.Item("ContactID")) Then
                     SupplierContact.Items.Add(New System.Web.UI.WebControls.ListItem(NewDataRow.Item("ContactID").ToString()))
                 End If
             Next
@@ -177,7 +177,7 @@ Partial Class ServiceRequestPurchaseOrder
             End If
 
             For Each NewDataRow In ds.Tables(0).Rows
-                If Not IsDBNull(NewDataRow.Item("ContactID").ToString()) Then
+                If Not IsDBNull(NewDataRow.Item("ContactID")) Then
                     BillingAttentionTo.Items.Add(New System.Web.UI.WebControls.ListItem(NewDataRow.Item("ContactID").ToString()))
                 End If
             Next

@@ -47,7 +47,7 @@ Partial Public Class PurchaseOrder
 
             For Each myRow In MyDataSet.Tables(0).Rows
 
-                If IsDBNull(myRow("Version").ToString) = False Then
+                If IsDBNull(myRow("Version")) = False Then
 
                     If lastData <> myRow("Version").ToString Then
                         Version.Items.Add(myRow("Version").ToString)
@@ -90,7 +90,7 @@ ErrorHandler:
 
             For Each myRow In MyDataSet.Tables(0).Rows
 
-                If IsDBNull(myRow("Platform").ToString) = False Then
+                If IsDBNull(myRow("Platform")) = False Then
 
                     If lastData <> myRow("Platform").ToString Then
                         Platform.Items.Add(myRow("Platform").ToString)
@@ -127,7 +127,7 @@ ErrorHandler:
 
             For Each myRow In MyDataSet.Tables(0).Rows
 
-                If IsDBNull(myRow("DB").ToString) = False Then
+                If IsDBNull(myRow("DB")) = False Then
 
                     If lastData <> myRow("DB").ToString Then
                         Database.Items.Add(myRow("DB").ToString)

@@ -199,7 +199,7 @@ Partial Public Class PurchaseOrder
 			End If
 
 			For Each RRow As DataRow In Rs.Tables(0).Rows
-				If IsDBNull(RRow("ContactID").ToString) Then
+				If IsDBNull(RRow("ContactID")) Then
 				Else
 					AttentionTo.Items.Add(New ListItem(RRow("ContactID").ToString))
 				End If
@@ -403,7 +403,7 @@ PurchaseOrder_Error:
 			Rs = R.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Supplier.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
 			For Each RRow In Rs.Tables(0).Rows
-				If IsDBNull(RRow("ContactID").ToString) Then
+				If IsDBNull(RRow("ContactID")) Then
 				Else
 					' Only adjacent duplicates are skipped. This works because rows are sorted
 					' by ContactID Asc, e.g. A, A, B gives A, B.

@@ -99,7 +99,7 @@ ErrorTrap:
             objContact = CreateObject("BizClass.NET")
             dstContact = objContact.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(BillingCompany.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             For Each drwContact In dstContact.Tables(0).Rows
-                If Not IsDBNull(drwContact("ContactID").ToString()) Then
+                If Not IsDBNull(drwContact("ContactID")) Then
                     ' Rows are sorted by ContactID, so duplicates sit next to each other and
                     ' comparing with the previous ID drops them.
                     If strLastContactID <> drwContact("ContactID").ToString() Then

@@ -135,7 +135,7 @@ Partial Public Class ServiceRequestPurchaseOrder
             End If
 
             For Each ObjRow In Objds.Tables(0).Rows
-                If Not IsDBNull(ObjRow.Item("ContactID").ToString()) Then
+                If Not IsDBNull(ObjRow.Item("ContactID")) Then
                     AttentionTo.Items.Add(New ListItem(ObjRow.Item("ContactID").ToString()))
                 End If
             Next
@@ -292,7 +292,7 @@ ErrorHandler:
             ObjContacts = CreateObject("BizClass.NET")
             Objds = CType(ObjContacts.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Supplier.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID), DataSet)
             For Each ObjDataRow In Objds.Tables(0).Rows
-                If Not IsDBNull(ObjDataRow.Item("ContactID").ToString()) Then
+                If Not IsDBNull(ObjDataRow.Item("ContactID")) Then
                     ' Rows come sorted by ContactID, so duplicates are adjacent and comparing
                     ' with the previous ID is enough to add each ID once. The kept contact at
                     ' the top can still appear a second time.

@@ -150,7 +150,7 @@ Partial Public Class PurchaseOrder
             End If
 
             For Each drRecords In dsRecords.Tables(0).Rows
-                If Not IsDBNull(drRecords("ContactID").ToString()) Then AttentionTo.Items.Add(New ListItem(drRecords("ContactID").ToString()))
+                If Not IsDBNull(drRecords("ContactID")) Then AttentionTo.Items.Add(New ListItem(drRecords("ContactID").ToString()))
             Next
             dsRecords.Dispose()
 
@@ -185,7 +185,7 @@ Partial Public Class PurchaseOrder
             End If
 
             For Each drRecords In dsRecords.Tables(0).Rows
-                If Not IsDBNull(drRecords("ContactID").ToString()) Then SupplierContact.Items.Add(New ListItem(drRecords("ContactID").ToString()))
+                If Not IsDBNull(drRecords("ContactID")) Then SupplierContact.Items.Add(New ListItem(drRecords("ContactID").ToString()))
             Next
             dsRecords.Dispose()
 
@@ -205,7 +205,7 @@ Partial Public Class PurchaseOrder
             End If
 
             For Each drRecords In dsRecords.Tables(0).Rows
-                If Not IsDBNull(drRecords("ContactID").ToString()) Then BillingAttentionTo.Items.Add(New ListItem(drRecords("ContactID").ToString()))
+                If Not IsDBNull(drRecords("ContactID")) Then BillingAttentionTo.Items.Add(New ListItem(drRecords("ContactID").ToString()))
             Next
             dsRecords.Dispose()
 

@@ -119,7 +119,7 @@ Public Class PurchaseOrderSearch
                 oDS = oBizObject.EAGet("Contact", "ContactID", "1=1", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
             For Each oDR In oDS.Tables(0).Rows
-                If IsDBNull(oDR("ContactID").ToString) = False Then
+                If IsDBNull(oDR("ContactID")) = False Then
                     AttentionTo.Items.Add(New ListItem(oDR("ContactID").ToString))
                 End If
             Next
@@ -138,7 +138,7 @@ Public Class PurchaseOrderSearch
                 oDS = oBizObject.EAGet("Contact", "ContactID", "1=1", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
             For Each oDR In oDS.Tables(0).Rows
-                If IsDBNull(oDR("ContactID").ToString) = False Then
+                If IsDBNull(oDR("ContactID")) = False Then
                     SupplierContact.Items.Add(New ListItem(oDR("ContactID").ToString))
                 End If
             Next
@@ -1021,7 +1021,7 @@ ProcError:
             ' whose company is a group the login belongs to.
             oDS = oBizObject.EAGet("Categorizations", "Version", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '')  or ( Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Version Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each oDR In oDS.Tables(0).Rows
-                If IsDBNull(oDR("Version").ToString) = False Then
+                If IsDBNull(oDR("Version")) = False Then
                     ' This removes only duplicates that sit next to each other, so it relies on
                     ' the query being sorted by Version.
                     If OldVersion <> oDR("Version").ToString Then
@@ -1060,7 +1060,7 @@ ProcError:
             oBizObject = CreateObject("BizClass.NET")
             oDS = oBizObject.EAGet("Categorizations", "Platform", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each oDR In oDS.Tables(0).Rows
-                If IsDBNull(oDR("Platform").ToString) = False Then
+                If IsDBNull(oDR("Platform")) = False Then
                     ' Duplicates are removed only when they are next to each other, which relies
                     ' on the query being sorted by Platform.
                     If OldPlatform <> oDR("Platform").ToString Then
@@ -1098,7 +1098,7 @@ ProcError:
             ' to.
             oDS = oBizObject.EAGet("Categorizations", "DB", "(EAModule='Requisition' or EAModule = '' or EAModule Is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'  And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "DB Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each oDR In oDS.Tables(0).Rows
-                If IsDBNull(oDR("DB").ToString) = False Then
+                If IsDBNull(oDR("DB")) = False Then
                     ' Duplicates are removed only when they are next to each other, which relies
                     ' on the query being sorted by DB.
                     If OldDB <> oDR("DB").ToString Then
@@ -1145,7 +1145,7 @@ ProcError:
             oBizObject = CreateObject("BizClass.NET")
             oContactDS = oBizObject.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Supplier.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each oDRC In oContactDS.Tables(0).Rows
-                If IsDBNull(oDRC("ContactID").ToString) = False Then
+                If IsDBNull(oDRC("ContactID")) = False Then
                     If OldContact <> oDRC("ContactID").ToString Then
                         SupplierContact.Items.Add(oDRC("ContactID").ToString)
                     End If

@@ -47,7 +47,7 @@ Partial Public Class Requisition
         oData = oBiz.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", sCriteria, 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If oData.Tables(0).Rows.Count >= 1 Then
             For Each oRow In oData.Tables(0).Rows
-                If Not IsDBNull(oRow("BusinessUnitName").ToString()) Then
+                If Not IsDBNull(oRow("BusinessUnitName")) Then
                     j += 1
                     BusinessUnit.Items.Add(oRow("BusinessUnitName").ToString())
                     BusinessUnit.Items(j).Text = oRow("BusinessUnitName").ToString()
@@ -79,7 +79,7 @@ Partial Public Class Requisition
         oData = oBiz.EAGet("Site", "SiteID, SiteName", sCriteria, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If oData.Tables(0).Rows.Count > 0 Then
             For Each oRow In oData.Tables(0).Rows
-                If Not IsDBNull(oRow("SiteName").ToString()) Then
+                If Not IsDBNull(oRow("SiteName")) Then
                     j += 1
                     SiteDropDownList.Items.Add(oRow("SiteName").ToString())
                     SiteDropDownList.Items(j).Text = oRow("SiteName").ToString()
@@ -108,7 +108,7 @@ Partial Public Class Requisition
         oData = oBiz.EAGet("Organization", "OrganizationID, OrganizationName", sCriteria, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If oData.Tables(0).Rows.Count > 0 Then
             For Each oRow In oData.Tables(0).Rows
-                If Not IsDBNull(oRow("OrganizationName").ToString()) Then
+                If Not IsDBNull(oRow("OrganizationName")) Then
                     j += 1
                     Organization.Items.Add(oRow("OrganizationName").ToString())
                     Organization.Items(j).Text = oRow("OrganizationName").ToString()
@@ -137,7 +137,7 @@ Partial Public Class Requisition
         oData = oBiz.EAGet("Department", "DepartmentID, DepartmentName", sCriteria, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If oData.Tables(0).Rows.Count > 0 Then
             For Each oRow In oData.Tables(0).Rows
-                If Not IsDBNull(oRow("DepartmentName").ToString()) Then
+                If Not IsDBNull(oRow("DepartmentName")) Then
                     j += 1
                     Department.Items.Add(oRow("DepartmentName").ToString())
                     Department.Items(j).Text = oRow("DepartmentName").ToString()
@@ -167,7 +167,7 @@ Partial Public Class Requisition
             ' product comes back once.
             oData = oBiz.EAGet("Categorizations", "Product", "(EAModule = 'Requisition' or EAModule = '' or EAModule is Null) And ((Company = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "' or (Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))) Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each oRow In oData.Tables(0).Rows
-                If Not IsDBNull(oRow("Product").ToString()) Then
+                If Not IsDBNull(oRow("Product")) Then
                     ' Only repeats next to each other are skipped, which relies on the "Product
                     ' Asc" sort.
                     If sValue2 <> oRow("Product").ToString() Then
@@ -200,7 +200,7 @@ Partial Public Class Requisition
             ' Contacts are matched by company name, with quotes doubled as above.
             oData = oBiz.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each oRow In oData.Tables(0).Rows
-                If Not IsDBNull(oRow("ContactID").ToString()) Then
+                If Not IsDBNull(oRow("ContactID")) Then
                     ' Repeated contact IDs in a row are skipped, relying on the "ContactID Asc"
                     ' sort.
                     If sValue2 <> oRow("ContactID").ToString() Then

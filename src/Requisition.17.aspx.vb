@@ -301,7 +301,7 @@ ErrorHandler:
         ' At most 9999 rows are loaded into each list.
         ds = BizObject.EAGet("Site", "SiteName", sCriteria, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each dr In ds.Tables(0).Rows
-            If Not IsDBNull(dr("SiteName").ToString) Then
+            If Not IsDBNull(dr("SiteName")) Then
                 ' cnt is incremented before Add, so it equals the new item's index. After the
                 ' blank entry, the first site is item 1 and the second is item 2.
                 cnt = cnt + 1
@@ -317,7 +317,7 @@ ErrorHandler:
         BizObject = CreateObject("BizClass.NET")
         ds = BizObject.EAGet("Organization", "OrganizationID, OrganizationName", sCriteria, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each dr In ds.Tables(0).Rows
-            If Not IsDBNull(dr("OrganizationName").ToString) Then
+            If Not IsDBNull(dr("OrganizationName")) Then
                 cnt = cnt + 1
                 Organization.Items.Add(dr("OrganizationName").ToString)
                 Organization.Items(cnt).Text = dr("OrganizationName").ToString
@@ -334,7 +334,7 @@ ErrorHandler:
         BizObject = CreateObject("BizClass.NET")
         ds = BizObject.EAGet("Department", "DepartmentID, DepartmentName", sCriteria, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each dr In ds.Tables(0).Rows
-            If Not IsDBNull(dr("DepartmentName").ToString) Then
+            If Not IsDBNull(dr("DepartmentName")) Then
                 cnt = cnt + 1
                 Department.Items.Add(dr("DepartmentName").ToString)
                 Department.Items(cnt).Text = dr("DepartmentName").ToString

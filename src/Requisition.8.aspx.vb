@@ -69,7 +69,7 @@ Partial Public Class Requisition
             End If
 
             For Each theRow In theVersionDataSet.Tables(0).Rows()
-                If Not (IsDBNull(theRow.Item("Version").ToString())) Then
+                If Not (IsDBNull(theRow.Item("Version"))) Then
                     ' Rows arrive sorted by "Version Asc", so duplicates sit next to each other
                     ' and only a repeat of the previous value is skipped. For example, rows 1.0,
                     ' 1.0, 2.0 give 1.0, 2.0. If the sort order changes, duplicates will reappear.
@@ -221,7 +221,7 @@ ErrorHandler:
                 thePlatformDataSet = theObject.EAGet("Categorizations", "Platform", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and (Product = '" + Replace(Product.SelectedItem.Text, "'", "''") + "' And Version = '" + Replace(Version.SelectedItem.Text, "'", "''") + "' And (Company is NULL or Company = '') or (Product = '" + Replace(Product.SelectedItem.Text, "'", "''") + "' And Version = '" + Replace(Version.SelectedItem.Text, "'", "''") + "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" + Replace(Session("LoginID"), "'", "''") + "'))))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
             For Each theRow In thePlatformDataSet.Tables(0).Rows()
-                If Not (IsDBNull(theRow.Item("Platform").ToString())) Then
+                If Not (IsDBNull(theRow.Item("Platform"))) Then
                     If theListValue <> theRow.Item("Platform").ToString() Then
                         Platform.Items.Add(theRow.Item("Platform").ToString())
                     End If

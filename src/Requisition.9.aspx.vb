@@ -26,7 +26,7 @@ Partial Public Class Requisition
             End If
 
             For Each objRow In objRecordset.Tables(0).Rows
-                If Not IsDBNull(objRow("DB").ToString) Then
+                If Not IsDBNull(objRow("DB")) Then
                     If TempDB1 <> objRow("DB").ToString Then
                         Database.Items.Add(objRow("DB").ToString)
                     End If

@@ -114,7 +114,7 @@ ErrorHandler:
 
             ' Populate the datarow
             For Each drData In dsGeneral.Tables(0).Rows
-                If Not IsDBNull(drData.Item("Version").ToString) Then
+                If Not IsDBNull(drData.Item("Version")) Then
                     If strVersionDB <> drData.Item("Version").ToString Then
                         Version.Items.Add(drData.Item("Version").ToString)
                     End If
@@ -166,7 +166,7 @@ ErrorHandler:
 
             ' Populate the datarow
             For Each drData In dsGeneral.Tables(0).Rows
-                If Not IsDBNull(drData.Item("Platform").ToString) Then
+                If Not IsDBNull(drData.Item("Platform")) Then
                     If strPlatformDB <> drData.Item("Platform").ToString Then
                         Platform.Items.Add(drData.Item("Platform").ToString)
                     End If
@@ -216,7 +216,7 @@ ErrorHandler:
 
             ' Populate the datarow
             For Each drData In dsGeneral.Tables(0).Rows
-                If Not IsDBNull(drData.Item("DB").ToString) Then
+                If Not IsDBNull(drData.Item("DB")) Then
                     If strDatabaseDB <> drData.Item("DB").ToString Then
                         Database.Items.Add(drData.Item("DB").ToString)
                     End If

@@ -76,7 +76,7 @@ Partial Public Class ServiceRequest
 
 
             For Each myrow In MyCommand.Tables(0).Rows
-                If IsDBNull(myrow("Version").ToString()) = False Then
+                If IsDBNull(myrow("Version")) = False Then
                     ' Rows come sorted by Version, so duplicates sit next to each other and
                     ' only a change from the previous row adds an item. For example, A, A, B
                     ' gives " ", A, B.

@@ -72,7 +72,7 @@ Partial Public Class ServiceRequest
             ' never added.
             For Each drrowdata In dsGetData.Tables(0).Rows
 
-                If Not IsDBNull(drrowdata.Item("Platform").ToString) Then
+                If Not IsDBNull(drrowdata.Item("Platform")) Then
                     If drPlatform <> drrowdata.Item("Platform").ToString Then Platform.Items.add(drrowdata.Item("Platform").ToString)
                     drPlatform = drrowdata.Item("Platform").ToString
                 End If

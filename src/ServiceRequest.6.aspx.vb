@@ -104,7 +104,7 @@ Partial Public Class ServiceRequest
 
             For Each Row In Categorizations.Tables(0).Rows
 
-                If Not IsDBNull(Row.Item("DB").ToString()) Then
+                If Not IsDBNull(Row.Item("DB")) Then
 
                     If tempDatabase <> Row.Item("DB").ToString() Then
                         Database.Items.Add(Row.Item("DB").ToString())

@@ -123,7 +123,7 @@ ErrorExit:
             ' Comparing with the previous row drops repeats, so "Mail", "Mail", "VPN" adds only
             ' Mail and VPN.
             For Each oRow In oDS.Tables(0).Rows
-                If IsDBNull(oRow("Product").ToString()) Then
+                If IsDBNull(oRow("Product")) Then
                     'dont include what could otherwise be null records
                 Else
                     If Not sTemp = oRow("Product").ToString() Then

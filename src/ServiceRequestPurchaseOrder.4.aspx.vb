@@ -36,7 +36,7 @@ Partial Public Class ServiceRequestPurchaseOrder
             ' are doubled inside each literal. At most 9999 rows come back, sorted by Version.
             ds = bizObject.EAGet("Categorizations", "Version", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '')  or ( Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'))))", 9999, "Version Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each row In ds.Tables(0).Rows
-                If Not IsDBNull(row("Version").ToString()) Then
+                If Not IsDBNull(row("Version")) Then
                     ' Only adjacent repeats are skipped, so this relies on the Version Asc sort.
                     ' For example, A, A, B gives A, B.
                     If lastValue <> row("Version").ToString() Then
@@ -77,7 +77,7 @@ L0:
             ' chosen version.
             ds = bizObject.EAGet("Categorizations", "Platform", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'))))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each row In ds.Tables(0).Rows
-                If Not IsDBNull(row("Platform").ToString()) Then
+                If Not IsDBNull(row("Platform")) Then
                     If lastValue <> row("Platform").ToString() Then
                         Platform.Items.Add(row("Platform").ToString())
                     End If
@@ -109,7 +109,7 @@ L0:
             ' The column is DB, while the list is named Database.
             ds = bizObject.EAGet("Categorizations", "DB", "(EAModule='Requisition' or EAModule = '' or EAModule Is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'  And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'))))", 9999, "DB Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each row In ds.Tables(0).Rows
-                If Not IsDBNull(row("DB").ToString()) Then
+                If Not IsDBNull(row("DB")) Then
                     If lastValue <> row("DB").ToString() Then
                         Database.Items.Add(row("DB").ToString())
                     End If

@@ -101,7 +101,7 @@ ErrorHandler:
 
 
             For Each objRow In objXMLDoc.Tables(0).Rows
-                If Not IsDBNull(objRow("ContactID").ToString) Then
+                If Not IsDBNull(objRow("ContactID")) Then
                     If strLastContactID <> objRow("ContactID").ToString Then
                         BillingAttentionTo.Items.Add(objRow("ContactID").ToString)
                     End If

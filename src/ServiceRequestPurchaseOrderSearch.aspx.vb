@@ -141,7 +141,7 @@ Public Class ServiceRequestPurchaseOrderSearch
 
 
             For Each dr In ds.Tables(0).Rows
-                If IsDBNull(dr("ContactID").ToString) = False Then
+                If IsDBNull(dr("ContactID")) = False Then
                     AttentionTo.Items.Add(New ListItem(dr("ContactID").ToString))
                 End If
             Next
@@ -168,7 +168,7 @@ Public Class ServiceRequestPurchaseOrderSearch
 
 
             For Each dr In ds.Tables(0).Rows
-                If IsDBNull(dr("ContactID").ToString) = False Then
+                If IsDBNull(dr("ContactID")) = False Then
                     SupplierContact.Items.Add(New ListItem(dr("ContactID").ToString))
                 End If
             Next
@@ -1243,7 +1243,7 @@ PageError:
             ' group companies.
             objDS2 = objBF.EAGet("Categorizations", "Version", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '')  or ( Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Version Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objDR2 In objDS2.Tables(0).Rows
-                If IsDBNull(objDR2("Version").ToString) = False Then
+                If IsDBNull(objDR2("Version")) = False Then
                     ' Rows come sorted, so skipping a value equal to the previous one removes
                     ' duplicates. For example, A, A, B gives A, B.
                     If tmp2 <> objDR2("Version").ToString Then
@@ -1291,7 +1291,7 @@ PageError:
             ' same company rules as Tier 2.
             objDS2 = objBF.EAGet("Categorizations", "Platform", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Me.Version.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Me.Version.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objDR2 In objDS2.Tables(0).Rows
-                If IsDBNull(objDR2("Platform").ToString) = False Then
+                If IsDBNull(objDR2("Platform")) = False Then
                     If tmp2 <> objDR2("Platform").ToString Then
                         Me.Platform.Items.Add(objDR2("Platform").ToString)
                     End If
@@ -1332,7 +1332,7 @@ PageError:
             objDS2 = objBF.EAGet("Categorizations", "DB", "(EAModule='Requisition' or EAModule = '' or EAModule Is Null) and (Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Me.Version.SelectedItem.Text, "'", "''") & "'  And Platform = '" & Replace(Me.Platform.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Me.Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Me.Platform.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "DB Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             For Each objDR2 In objDS2.Tables(0).Rows
-                If IsDBNull(objDR2("DB").ToString()) = False Then
+                If IsDBNull(objDR2("DB")) = False Then
                     If tmp2 <> objDR2("DB").ToString Then
                         Me.Database.Items.Add(objDR2("DB").ToString)
                     End If
@@ -1381,7 +1381,7 @@ PageError:
             objBF = CreateObject("BizClass.NET")
             objDS = objBF.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Me.Supplier.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objDR2 In objDS.Tables(0).Rows
-                If IsDBNull(objDR2("ContactID").ToString) = False Then
+                If IsDBNull(objDR2("ContactID")) = False Then
                     If tmp2 <> objDR2("ContactID").ToString Then
                         Me.SupplierContact.Items.Add(objDR2("ContactID").ToString)
                     End If
