@@ -56,7 +56,7 @@ Partial Public Class KnowledgebaseAssociations
             ' The delete matches on this user's AgentID and the criteria name, not on CriteriaID.
             ' A Global entry with the same name is therefore not removed. Single quotes are
             ' doubled so the text stays inside the quoted SQL literals.
-            Message = objRecordsets.EADelete("SearchCriteria", "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "' And Criteria = '" & Trim(Replace(PreSavedCriteria.SelectedItem.Text, "'", "''")) & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            Message = objRecordsets.EADelete("SearchCriteria", "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "' And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Trim(Replace(PreSavedCriteria.SelectedItem.Text, "'", "''")) & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
             objRecordsets = Nothing
             'Save the CriteriaID with the selected item so we can delete the right one
             objRecordsets = CreateObject("EasyAccess.biz")

@@ -145,7 +145,7 @@ Err_Trap:
         strLoginID = Session.Item("LoginID")
 
         resultobj = CreateObject("EasyAccess.biz")
-        strCriteria = resultobj.EADelete("SearchCriteria", "AgentID = '" & Replace(Session.Item("LoginID"), "'", "''") & "' And Criteria = '" & Trim(Replace(PreSavedCriteria.SelectedItem.Text, "'", "''")) & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        strCriteria = resultobj.EADelete("SearchCriteria", "AgentID = '" & Replace(Session.Item("LoginID"), "'", "''") & "' And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Trim(Replace(PreSavedCriteria.SelectedItem.Text, "'", "''")) & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
         resultobj = Nothing
 
         resultobj = CreateObject("EasyAccess.biz")
