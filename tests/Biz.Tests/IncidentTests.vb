@@ -322,6 +322,24 @@ Public Class IncidentTests
         s.PostBack("IncidentAssociations.aspx", Nothing, "Yes")
         Assert.Equal(0L, CLng(Db("SELECT count(*) FROM Association WHERE EAModule = 'Incident' AND EAModuleID = @p0", id)))
     End Sub
+    ' Job: the same criterion saved for two modules is deleted in one; the other module keeps its copy.
+    <Fact> Public Sub SavedCriterionDeletedInOneModuleStaysInTheOther()
+        Dim s = LoggedIn(), t = Tag()
+        NewIncident(s, t)
+        s.GetPage("Incident.aspx")
+        s.PostBack("Incident.aspx", Nothing, "IncidentAssociations")
+        Dim crit = "Summary = 'Crit " & t & "'"
+        For Each m In {"Problem", "Change"}
+            s.PostBack("IncidentAssociations.aspx", Fields("EAModule", m), eventTarget:="EAModule")
+            s.PostBack("IncidentAssociations.aspx", Fields("EAModule", m, "SearchCriteria", crit), "SaveCriteria")
+        Next
+        Dim criterion = CStr(Db("SELECT CriteriaID FROM SearchCriteria WHERE EAModule = 'Problem' AND Criteria = @p0", crit))
+        s.PostBack("IncidentAssociations.aspx", Fields("EAModule", "Problem"), eventTarget:="EAModule")
+        s.PostBack("IncidentAssociations.aspx", Fields("EAModule", "Problem", "PreSavedCriteria", criterion), "DeletePreSavedCriteria")
+        s.PostBack("IncidentAssociations.aspx", Nothing, "DeleteCriteriaYes")
+        Assert.Equal(0L, CLng(Db("SELECT count(*) FROM SearchCriteria WHERE EAModule = 'Problem' AND Criteria = @p0", crit)))
+        Assert.Equal(1L, CLng(Db("SELECT count(*) FROM SearchCriteria WHERE EAModule = 'Change' AND Criteria = @p0", crit)))
+    End Sub
     ' Job: a resolution is saved, and save-and-resolve and save-and-close set the status.
     <Fact> Public Sub ResolutionIsSavedResolvedAndClosed()
         Dim s = LoggedIn(), t = Tag()
