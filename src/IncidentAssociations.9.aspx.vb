@@ -147,8 +147,7 @@ Partial Public Class IncidentAssociations
         End If
         If Not IsNothing(Session("IncidentPreSavedCriteria")) Then
             If PreSavedCriteria.Items.Count > 0 Then
-                PreSavedCriteria.SelectedIndex = 0
-                PreSavedCriteria.SelectedItem.Text = Session("IncidentPreSavedCriteria")
+                PreSavedCriteria.SelectedIndex = PreSavedCriteria.Items.IndexOf(PreSavedCriteria.Items.FindByText(Session("IncidentPreSavedCriteria")))
             End If
         End If
 L0:
