@@ -222,10 +222,8 @@ Err_Handler:
         If Not IsNothing(Session.Item("KnowledgeBaseSearchCriteria")) Then SearchCriteria.Text = Session.Item("KnowledgeBaseSearchCriteria")
         If Not IsNothing(Session.Item("KnowledgeBasePreSavedCriteria")) Then
             If PreSavedCriteria.Items.Count > 0 Then
-                PreSavedCriteria.SelectedIndex = 0
-                ' This puts the saved name into the blank first entry rather than selecting a
-                ' matching item. The name shows, but the item's value is still the blank entry's.
-                PreSavedCriteria.SelectedItem.Text = Session.Item("KnowledgeBasePreSavedCriteria")
+                ' The entry whose text matches the stored name is selected, keeping its ID as value.
+                PreSavedCriteria.SelectedIndex = PreSavedCriteria.Items.IndexOf(PreSavedCriteria.Items.FindByText(Session.Item("KnowledgeBasePreSavedCriteria")))
             End If
         End If
 ' The label is also reached on normal completion. After an error, the remaining restores are
