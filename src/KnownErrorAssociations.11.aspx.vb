@@ -146,8 +146,7 @@ Skip:   'Do nothing, just get out of the procedure
         End If
         If Not IsNothing(Session("KnownErrorPreSavedCriteria")) Then
             If PreSavedCriteria.Items.Count > 0 Then
-                PreSavedCriteria.SelectedIndex = 0
-                PreSavedCriteria.SelectedItem.Text = Session("KnownErrorPreSavedCriteria")
+                PreSavedCriteria.SelectedIndex = PreSavedCriteria.Items.IndexOf(PreSavedCriteria.Items.FindByText(Session("KnownErrorPreSavedCriteria")))
             End If
         End If
 
