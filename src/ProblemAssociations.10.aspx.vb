@@ -52,10 +52,8 @@ Partial Public Class ProblemAssociations
         ' The list is only refilled when a module is selected, so the count check guards the index
         ' assignment below.
         If Not IsNothing(Session("ProblemPreSavedCriteria")) AndAlso PreSavedCriteria.Items.Count > 0 Then
-            PreSavedCriteria.SelectedIndex = 0
-            ' This restores only the displayed text, onto the blank first entry. It does not
-            ' select a matching saved criterion.
-            PreSavedCriteria.SelectedItem.Text = CType(Session("ProblemPreSavedCriteria"), String)
+            ' The entry whose text matches the stored name is selected, keeping its ID as value.
+            PreSavedCriteria.SelectedIndex = PreSavedCriteria.Items.IndexOf(PreSavedCriteria.Items.FindByText(CType(Session("ProblemPreSavedCriteria"), String)))
         End If
 ErrorHandler:
     End Sub
