@@ -194,8 +194,7 @@ Partial Public Class ProjectAssociations
 
         'Presaved Criteria---------------------------------------------------------
         If Not IsNothing(Session.Item("ProjectPreSavedCriteria")) AndAlso PreSavedCriteria.Items.Count > 0 Then
-            PreSavedCriteria.SelectedIndex = 0
-            PreSavedCriteria.SelectedItem.Text = Session.Item("ProjectPreSavedCriteria")
+            PreSavedCriteria.SelectedIndex = PreSavedCriteria.Items.IndexOf(PreSavedCriteria.Items.FindByText(Session.Item("ProjectPreSavedCriteria")))
         End If
 
     DoNothing:
