@@ -224,10 +224,8 @@ Partial Class PurchaseOrderAssociations
             ' If the module was blank, the list was not rebuilt and may be empty, so index 0 could
             ' not be selected.
             If PreSavedCriteria.Items.Count > 0 Then
-                PreSavedCriteria.SelectedIndex = 0
-                ' This relabels the blank first entry with the saved name rather than selecting
-                ' the matching saved item. The entry's value stays the blank.
-                PreSavedCriteria.SelectedItem.Text = Session("PurchaseOrderPreSavedCriteria")
+                ' The entry whose text matches the stored name is selected, keeping its ID as value.
+                PreSavedCriteria.SelectedIndex = PreSavedCriteria.Items.IndexOf(PreSavedCriteria.Items.FindByText(Session("PurchaseOrderPreSavedCriteria")))
             End If
         End If
 
