@@ -181,8 +181,7 @@ Err_Handler:
 
         If Not IsNothing(Session("RequisitionPreSavedCriteria")) Then
             If PreSavedCriteria.Items.Count > 0 Then
-                PreSavedCriteria.SelectedIndex = 0
-                PreSavedCriteria.SelectedItem.Text = Session("RequisitionPreSavedCriteria")
+                PreSavedCriteria.SelectedIndex = PreSavedCriteria.Items.IndexOf(PreSavedCriteria.Items.FindByText(Session("RequisitionPreSavedCriteria")))
             End If
         End If
 
