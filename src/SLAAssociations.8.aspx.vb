@@ -208,10 +208,8 @@ Partial Class SLAAssociations
         ' The list is empty here when no module was selected, because the query above did not run.
         If IsNothing(Session("SLAPreSavedCriteria")) = False Then
             If PreSavedCriteria.Items.Count > 0 Then
-                ' The saved name is written as the text of the leading blank entry rather than
-                ' selecting a matching entry, so that entry's value stays blank.
-                PreSavedCriteria.SelectedIndex = 0
-                PreSavedCriteria.SelectedItem.Text = Session("SLAPreSavedCriteria")
+                ' The entry whose text matches the stored name is selected, keeping its ID as value.
+                PreSavedCriteria.SelectedIndex = PreSavedCriteria.Items.IndexOf(PreSavedCriteria.Items.FindByText(Session("SLAPreSavedCriteria")))
             End If
         End If
 
