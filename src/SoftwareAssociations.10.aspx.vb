@@ -217,11 +217,9 @@ ErrorTrap:
             SearchCriteria.Text = Session("SoftwareSearchCriteria")
         End If
         If (Not IsNothing(Session("SoftwarePreSavedCriteria"))) Then
-            ' The blank first entry's text is overwritten with the saved name. None of the loaded
-            ' entries is selected, so the entry's value does not identify a saved criteria.
+            ' The entry whose text matches the stored name is selected, keeping its ID as value.
             If (PreSavedCriteria.Items.Count > 0) Then
-                PreSavedCriteria.SelectedIndex = 0
-                PreSavedCriteria.SelectedItem.Text = Session("SoftwarePreSavedCriteria")
+                PreSavedCriteria.SelectedIndex = PreSavedCriteria.Items.IndexOf(PreSavedCriteria.Items.FindByText(Session("SoftwarePreSavedCriteria")))
             End If
         End If
 ErrorTrap:
