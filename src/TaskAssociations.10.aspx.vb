@@ -187,8 +187,7 @@ Err_Renamed:
         If Not IsNothing(Session("TaskPreSavedCriteria")) Then
 
             If PreSavedCriteria.Items.Count > 0 Then
-                PreSavedCriteria.SelectedIndex = 0
-                PreSavedCriteria.SelectedItem.Text = Session("TaskPreSavedCriteria")
+                PreSavedCriteria.SelectedIndex = PreSavedCriteria.Items.IndexOf(PreSavedCriteria.Items.FindByText(Session("TaskPreSavedCriteria")))
             End If
 
         End If
