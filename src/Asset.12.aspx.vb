@@ -182,7 +182,8 @@ TrapError:
             aAuditArray(3) = "Action = 'Delete'"
             aAuditArray(4) = "EAModule = 'Asset'"
             ' Parts are not zero-padded, so month 3, day 5 at 9:07:02 gives "-3-5 9:7:2".
-            aAuditArray(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+            Dim dtNow As Date = Now
+            aAuditArray(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
             oEAObject = CreateObject("EasyAccess.biz")
             With oEAObject

@@ -360,7 +360,8 @@ ErrorHandler:
             AuditArgument(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             AuditArgument(3) = "Action = 'Add Attachment'"
             AuditArgument(4) = "EAModule = 'Incident'"
-            AuditArgument(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+            Dim dtNow As Date = Now()
+            AuditArgument(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             AuditArgument(6) = "BeforeValue = '" & Replace(PostedFileName, "'", "''") & "'"
             AuditArgument(7) = "AfterValue = '" & "" & "'"
 
@@ -728,7 +729,8 @@ ErrorHandler:
             AuditArgument(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             AuditArgument(3) = "Action = 'Save Attachment to Disk'"
             AuditArgument(4) = "EAModule = 'Incident'"
-            AuditArgument(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+            Dim dtNow As Date = Now()
+            AuditArgument(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             AuditArgument(6) = "BeforeValue = '" & Replace(File, "'", "''") & "'"
             AuditArgument(7) = "AfterValue = '" & "" & "'"
 

@@ -663,7 +663,8 @@ Err_Handler:
             arrAudit(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             arrAudit(3) = "Action = 'Save Attachment to Disk'"
             arrAudit(4) = "EAModule = 'Change'"
-            arrAudit(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+            Dim dtNow As Date = Now()
+            arrAudit(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             arrAudit(6) = "BeforeValue = '" & UNCPathname & "'"
             arrAudit(7) = "AfterValue = ''"
             'Build AuditHist and call approriate subroutine to save it to the database

@@ -160,7 +160,8 @@ NoJump:
 
             Dim TempDateStr As String
             TempDateStr = ""
-            TempDateStr = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+            Dim dtNow As Date = Now()
+            TempDateStr = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             qfields(4) = "LastModifiedDate = '" & Trim(TempDateStr) & "'"
 
         Else

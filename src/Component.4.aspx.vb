@@ -38,8 +38,9 @@ Partial Class c
             SQLStatements(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             SQLStatements(3) = "Action = 'Delete'"
             SQLStatements(4) = "EAModule = 'Component'"
-            SQLStatements(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & _
-                ":" & Minute(Now) & ":" & Second(Now) & "'"
+            Dim dtNow As Date = Now
+            SQLStatements(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & _
+                ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
             rsObj = CreateObject("EasyAccess.biz")
             Results = rsObj.EASave("Audit", "AuditID", SQLStatements, Session("LoginType"), Session("LoginID"), Session.SessionID)

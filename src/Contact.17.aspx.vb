@@ -240,8 +240,9 @@ ErrorHandler:
         If ((Trim(CStr(System.DateTime.Now)).Length <> 0) And _
             (IsDate(System.DateTime.Now) = True)) Then
             searchAttributeValue = ""
-            searchAttributeValue = Year(System.DateTime.Now) & "-" & Month(System.DateTime.Now) & "-" & Day(System.DateTime.Now) _
-            & " " & Hour(System.DateTime.Now) & ":" & Minute(System.DateTime.Now) & ":" & Second(System.DateTime.Now)
+            Dim dtNow As Date = System.DateTime.Now
+            searchAttributeValue = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) _
+            & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
             Args(5) = "CreateDate = '" + Trim(searchAttributeValue) + "'"
 
@@ -252,8 +253,9 @@ ErrorHandler:
         If ((Trim(CStr(System.DateTime.Now)).Length <> 0) And _
             (IsDate(System.DateTime.Now) = True)) Then
             searchAttributeValue = ""
-            searchAttributeValue = Year(System.DateTime.Now) & "-" & Month(System.DateTime.Now) & "-" & Day(System.DateTime.Now) _
-            & " " & Hour(System.DateTime.Now) & ":" & Minute(System.DateTime.Now) & ":" & Second(System.DateTime.Now)
+            Dim dtNow As Date = System.DateTime.Now
+            searchAttributeValue = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) _
+            & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
             Args(6) = "LastModifiedDate = '" + Trim(searchAttributeValue) + "'"
 

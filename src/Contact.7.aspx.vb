@@ -235,7 +235,8 @@ Partial Public Class Contact
 
         End If
 
-        thisDate = Year(System.DateTime.Now()) & "-" & Month(System.DateTime.Now()) & "-" & Day(System.DateTime.Now()) & " 12:00:00"
+        Dim dtNow As Date = System.DateTime.Now()
+        thisDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 12:00:00"
 
         If Password.Text <> "NotChanged" Then
             strValueArray(18) = "ContactPassword = '" & Replace(Trim(Password.Text), "'", "''") & "'"
@@ -299,7 +300,7 @@ Partial Public Class Contact
             strValueArray(31) = "DepartmentName = ''"
         End If
 
-        thisDate = Year(System.DateTime.Now()) & "-" & Month(System.DateTime.Now()) & "-" & Day(System.DateTime.Now()) & " 12:00:00"
+        thisDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 12:00:00"
 
         If DBID.Text = "" Then
 

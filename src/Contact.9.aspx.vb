@@ -50,7 +50,8 @@ Partial Class Contact
             sqlParam(3) = "Action = 'Delete'"
             sqlParam(4) = "EAModule = 'Contact'"
             ' The parts are not zero-padded, so hour 9, minute 5, second 3 is written as "9:5:3".
-            sqlParam(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+            Dim dtNow As Date = Now
+            sqlParam(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             App = CreateObject("EasyAccess.biz")
             Response = App.EASave("Audit", "AuditID", sqlParam, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             App = Nothing

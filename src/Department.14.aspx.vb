@@ -70,7 +70,8 @@ Partial Public Class Department
         FileInput.PostedFile.SaveAs(FileName)
 
         ReDim TempRows(2555)
-        FileDate = CStr(Year(Now)) & "-" & CStr(Month(Now)) & "-" & CStr(Day(Now)) & " " & CStr(Hour(Now)) & ":" & CStr(Minute(Now)) & ":" & CStr(Second(Now))
+        Dim dtNow As Date = Now
+        FileDate = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
         TempRows(0) = "EAModule = 'Department'"
         TempRows(1) = "EAModuleID = " & Session("RecordLockDepartmentID")
         TempRows(2) = "FileName = '" & Replace(FileName, "'", "''") & "'"

@@ -77,7 +77,8 @@ Partial Public Class Department
             Dim sFormattedDateTime As String = ""
             ' Month, day, hour, minute and second are not zero-padded, so a time of 9:07:02 is
             ' written as "9:7:2".
-            sFormattedDateTime = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+            Dim dtNow As Date = Date.Now
+            sFormattedDateTime = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             fieldsArray(5) = "CreateDate = '" & Trim(sFormattedDateTime) & "'"
         Else
             fieldsArray(5) = "CreateDate = NULL"
@@ -85,7 +86,8 @@ Partial Public Class Department
 
         If Not Trim(Date.Now).Length = 0 And IsDate(Date.Now) Then
             Dim sFormattedDateTime As String = ""
-            sFormattedDateTime = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+            Dim dtNow As Date = Date.Now
+            sFormattedDateTime = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             fieldsArray(6) = "LastModifiedDate = '" & Trim(sFormattedDateTime) & "'"
         Else
             fieldsArray(6) = "LastModifiedDate = NULL"

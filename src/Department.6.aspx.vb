@@ -82,7 +82,8 @@ ErrorHandler:
             Fields(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             Fields(3) = "Action = 'Delete'"
             Fields(4) = "EAModule = 'Department'"
-            Fields(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+            Dim dtNow As Date = Now
+            Fields(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             objEasyAccess = CreateObject("EasyAccess.biz")
             ReturnValue = objEasyAccess.EASave("Audit", "AuditID", Fields, Session("LoginType"), Session("LoginID"), Session.SessionID)
             objEasyAccess = Nothing

@@ -197,7 +197,8 @@ Partial Class f
             Updates(24) = "ExpiryDate = '" & SaveDate & "'"
         End If
 
-        SaveDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " 12:00:00"
+        Dim dtNow As Date = Date.Now
+        SaveDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 12:00:00"
         If DBID.Text = "" Then
             ' adding a new record
             Updates(25) = "LastModifiedDate = '" & SaveDate & "'"

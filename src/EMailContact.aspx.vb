@@ -281,7 +281,8 @@ Err_Handler:
                     strAttachments(4) = "Agent = '" & Replace(Session("LoginID"), "'", "''") & "'"
 
                     FormattedTodaysDate = ""
-                    FormattedTodaysDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+                    Dim dtNow As Date = Date.Now
+                    FormattedTodaysDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
                     strAttachments(5) = "CreateDate = '" & Trim(FormattedTodaysDate) & "'"
                     strAttachments(6) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
@@ -718,7 +719,8 @@ Err_Handler:
 
         Dim FormattedTodaysDate As String
 
-        FormattedTodaysDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+        Dim dtNow As Date = Now
+        FormattedTodaysDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
         strAttachments(0) = "EAModule = 'Incident'"
         strAttachments(1) = "EAModuleID = " & Session("RecordLockIncidentID")
@@ -741,7 +743,7 @@ Err_Handler:
             AuditArray(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             AuditArray(3) = "Action = 'Add Attachment'"
             AuditArray(4) = "EAModule = 'Item'"
-            AuditArray(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+            AuditArray(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             AuditArray(6) = "BeforeValue = '" & Replace(String1, "'", "''") & "'"
             AuditArray(7) = "AfterValue = ''"
 

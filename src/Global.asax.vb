@@ -206,7 +206,8 @@ EndSession:
 
         ' An audit row is written only when the shutdown reason is anything other than None.
         If InStr(System.Web.Hosting.HostingEnvironment.ShutdownReason.ToString, "None") = 0 Then
-            auditID = CStr(Year(Now)) & "-" & CStr(Month(Now)) & "-" & CStr(Day(Now)) & " " & CStr(Hour(Now)) & ":" & CStr(Minute(Now)) & ":" & CStr(Second(Now))
+            Dim dtNow As Date = Now
+            auditID = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
             ReDim myArray(255)
             myArray(0) = "ID = 2"
             myArray(1) = "AuditField = '.Biz Application End'"
@@ -216,7 +217,7 @@ EndSession:
             myArray(3) = "Action = 'Reason: " & Left(Replace(System.Web.Hosting.HostingEnvironment.ShutdownReason.ToString, "'", "''") & ". Message:" & Replace(internalname, "'", "''"), 245) & "'"
             myArray(4) = "EAModule = 'System'"
             ' Parts are not zero-padded, so March 5 at 09:07:02 yields -3-5 9:7:2.
-            myArray(5) = "AuditDate = '" & CStr(Year(Now())) & "-" & CStr(Month(Now())) & "-" & CStr(Day(Now())) & " " & CStr(Hour(Now())) & ":" & CStr(Minute(Now())) & ":" & CStr(Second(Now())) & "'"
+            myArray(5) = "AuditDate = '" & CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow)) & "'"
             ' Err holds whatever error was last raised in this handler. The text is capped at 2030
             ' characters.
             myArray(6) = "BeforeValue = 'Return Code: " & Left(Err.Number & " - " & Replace(Err.Description, "'", "''"), 2030) & "'"

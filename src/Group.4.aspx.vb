@@ -103,9 +103,10 @@ Partial Public Class Group
             Dim strDate = ""
             ' Date parts are not zero-padded, so month 3 and minute 7 are written as 3 and 7, not
             ' 03 and 07.
-            strDate = CStr(Year(System.DateTime.Now)) & "-" & CStr(Month(System.DateTime.Now)) & "-" & _
-            CStr(Day(System.DateTime.Now)) & " " & CStr(Hour(System.DateTime.Now)) & ":" & _
-            CStr(Minute(System.DateTime.Now)) & ":" & CStr(Second(System.DateTime.Now))
+            Dim dtNow As Date = System.DateTime.Now
+            strDate = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & _
+            CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & _
+            CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
 
             SQL(6) = "LastModifiedDate = '" & Trim(strDate) & "'"
         Else
@@ -119,9 +120,10 @@ Partial Public Class Group
 
             SQL(7) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
             Dim strDate = ""
-            strDate = CStr(Year(System.DateTime.Now)) & "-" & CStr(Month(System.DateTime.Now)) & "-" & _
-            CStr(Day(System.DateTime.Now)) & " " & CStr(Hour(System.DateTime.Now)) & ":" & _
-            CStr(Minute(System.DateTime.Now)) & ":" & CStr(Second(System.DateTime.Now))
+            Dim dtNow As Date = System.DateTime.Now
+            strDate = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & _
+            CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & _
+            CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
 
             SQL(8) = "CreateDate = '" & Trim(strDate) & "'"
 

@@ -131,7 +131,8 @@ PROC_EXIT:
 
         Dim gobjFieldValues(255) As Object
 
-        gdtmNow = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+        Dim dtNow As Date = Now
+        gdtmNow = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
         gobjFieldValues(0) = "EAModule = 'Help'"
         gobjFieldValues(1) = "FileName = '" & Replace(gstrHelpDocNameFull, "'", "''") & "'"

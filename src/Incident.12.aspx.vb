@@ -142,7 +142,8 @@ Partial Public Class Incident
 		aryNames(2) = "AgentID = '" & Replace( Session( "LoginID"), "'", "''" ) & "'"
 		aryNames(3) = "Action = 'Delete'"
 		aryNames(4) = "EAModule = 'Incident'"
-		aryNames(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+		Dim dtNow As Date = Now
+		aryNames(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 		objResult = CreateObject( "BizClass.NET" )
 		success = objResult.EASave("Audit", "AuditID", aryNames, Session( "LoginType" ), Session( "LoginID" ), Session.SessionID)
 		'Unload the object.

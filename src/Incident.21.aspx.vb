@@ -341,7 +341,8 @@ Partial Public Class Incident
 
         Dim strAssociationDate As String
         ' This always uses local Now(), whatever the ServerTime setting.
-        strAssociationDate = CStr(Year(Now())) & "-" & CStr(Month(Now())) & "-" & CStr(Day(Now())) & " " & CStr(Hour(Now())) & ":" & CStr(Minute(Now())) & ":" & CStr(Second(Now()))
+        Dim dtNow As Date = Now()
+        strAssociationDate = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
 
         ' The association uses the session problem ID just stored and the record-locked incident
         ' ID, not the IncidentID textbox.

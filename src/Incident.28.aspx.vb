@@ -143,14 +143,15 @@ Partial Public Class Incident
         arrFields(43) = "Duration = NULL"
         arrFields(44) = "CompletionDate = NULL"
 
+        Dim dtNow As Date = Date.Now
         If Trim(Date.Now).Length <> 0 And IsDate(Date.Now) Then
             Dim strInsertDate As String = ""
-            strInsertDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+            strInsertDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             arrFields(45) = "CreateDate = '" & Trim(strInsertDate) & "'"
         End If
 
         Dim sSaveDate As String = ""
-        sSaveDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+        sSaveDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
         arrFields(46) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
         arrFields(47) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'" ' Added the ' at the end of the string.
         arrFields(48) = "LastModifiedDate = '" & Trim(sSaveDate) & "'"
@@ -225,7 +226,7 @@ Partial Public Class Incident
         arrFieldsOut(0) = "PrimaryAssociationType = 'Child'"
         arrFieldsOut(1) = "SecondaryAssociationType = 'Parent'"
         Dim strInsertDate2 As String
-        strInsertDate2 = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+        strInsertDate2 = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
         arrFieldsOut(2) = "EAModuleID = " & ModuleIDLogonID
         arrFieldsOut(3) = "EAModule = 'Change'"

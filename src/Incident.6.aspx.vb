@@ -365,12 +365,13 @@ Partial Public Class Incident
         If IncidentID.Text = "" Then
 
             ' contact tracking code
+            Dim dtNow As Date = Now
             If Trim(Now).Length <> 0 And IsDate(Now) Then
                 vDate = ""
-                vDate = Year(Now) & "-" & Month(Now) & "-" & Microsoft.VisualBasic.DateAndTime.Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                vDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 Items(45) = "CreateDate = '" & Trim(vDate) & "'"
             End If
-            vDate = "" : vDate = Year(Now) & "-" & Month(Now) & "-" & Microsoft.VisualBasic.DateAndTime.Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+            vDate = "" : vDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
             Items(46) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
             Items(47) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
@@ -389,7 +390,8 @@ Partial Public Class Incident
         Else
 
             ' contact tracking code
-            vDate = "" : vDate = Year(Now) & "-" & Month(Now) & "-" & Microsoft.VisualBasic.DateAndTime.Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+            Dim dtNow As Date = Now
+            vDate = "" : vDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             Items(47) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
             Items(48) = "LastModifiedDate = '" & Trim(vDate) & "'"
 

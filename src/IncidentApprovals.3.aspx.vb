@@ -126,12 +126,13 @@ ErrorHandler:
         Dim NowMonth, NowDay, NowYear As String
         Dim NowHour, NowMinute, NowSecond As String
         tmpDtTm = ""
-        NowYear = Year(Date.Now)
-        NowMonth = Month(Date.Now)
-        NowDay = DateAndTime.Day(Date.Now)
-        NowHour = Hour(Date.Now)
-        NowMinute = Minute(Date.Now)
-        NowSecond = Second(Date.Now)
+        Dim dtNow As Date = Date.Now
+        NowYear = Year(dtNow)
+        NowMonth = Month(dtNow)
+        NowDay = DateAndTime.Day(dtNow)
+        NowHour = Hour(dtNow)
+        NowMinute = Minute(dtNow)
+        NowSecond = Second(dtNow)
         tmpDtTm = NowYear & "-" & NowMonth & "-" & NowDay & " " & NowHour & ":" & NowMinute & ":" & NowSecond
 
         Dim myArray(255)

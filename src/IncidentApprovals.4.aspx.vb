@@ -83,7 +83,8 @@ Partial Public Class IncidentApprovals
         'Status Approved
         If Session("IncidentApprovalOriginalStatus") <> ApprovalStatus.SelectedItem.Text And (ApprovalStatus.SelectedItem.Text = "Approved" Or ApprovalStatus.SelectedItem.Text = "Rejected") Then
             Dim strDecisionDate As String = ""
-            strDecisionDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+            Dim dtNow As Date = Now
+            strDecisionDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             strFields(5) = "DecisionDate = '" & Trim(strDecisionDate) & "'"
         End If
 
@@ -123,19 +124,21 @@ Partial Public Class IncidentApprovals
         strFields(14) = "EAModuleID = " & Replace(Session("RecordLockIncidentID"), "'", "''")
 
         If DBID.Text = "" Then
+            Dim dtNow As Date = Date.Now
             If Trim(CStr(Date.Now)).Length <> 0 And IsDate(Date.Now) Then
                 Dim strCreateDate As String = ""
-                strCreateDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+                strCreateDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 strFields(16) = "CreateDate = '" & Trim(strCreateDate) & "'"
             End If
             Dim strLastModifiedDate1 As String = ""
-            strLastModifiedDate1 = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+            strLastModifiedDate1 = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             strFields(17) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
             strFields(18) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
             strFields(19) = "LastModifiedDate = '" & Trim(strLastModifiedDate1) & "'"
         Else
             Dim strLastModifiedDate As String = ""
-            strLastModifiedDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+            Dim dtNow As Date = Date.Now
+            strLastModifiedDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             strFields(18) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
             strFields(19) = "LastModifiedDate = '" & Trim(strLastModifiedDate) & "'"
         End If
@@ -214,7 +217,8 @@ Partial Public Class IncidentApprovals
             varFields(2) = "AgentID = '" & Replace((Session("LoginID")), "'", "''") & "'"
             varFields(3) = "Action = 'Incident Approval'"
             varFields(4) = "EAModule = 'Incident'"
-            varFields(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+            Dim dtNow As Date = Now
+            varFields(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             varFields(6) = "BeforeValue = '" & Replace((Session("IncidentApprovalOriginalStatus")), "'", "''") & "'"
             varFields(7) = "AfterValue = '" & strStatus & "'"
 

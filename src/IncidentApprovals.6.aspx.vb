@@ -38,7 +38,8 @@ Private Sub Reject_Click(ByVal sender As System.Object, ByVal e As System.EventA
 
     ActualApprover.Text = Session("LoginID")
     NewDate = ""
-    NewDate = Year(System.DateTime.Now) & "-" & Month(System.DateTime.Now) & "-" & Day(System.DateTime.Now) & " " & Hour(System.DateTime.Now) & ":" & Minute(System.DateTime.Now) & ":" & Second(System.DateTime.Now)
+    Dim dtNow As Date = System.DateTime.Now
+    NewDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
     Values(0) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
     Values(1) = "LastModifiedDate = '" & Trim(NewDate) & "'"
     Values(2) = "DecidedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"

@@ -76,7 +76,8 @@ Partial Public Class IncidentAssociations
         Dim strCurrentDateTime As String
         ' Parts are not zero-padded: 5 March at 09:05:03 yields month "3", day "5" and time
         ' "9:5:3".
-        strCurrentDateTime = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+        Dim dtNow As Date = Now()
+        strCurrentDateTime = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
         strfields(2) = "EAModuleID = " & Session("RecordLockIncidentID")
         strfields(3) = "EAModule = 'Incident'"

@@ -202,7 +202,8 @@ Err_Handler:
 
         If Len(Trim(Date.Now)) <> 0 And IsDate(Date.Now) Then
             Dim strTemp As String = ""
-            strTemp = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+            Dim dtNow As Date = Date.Now
+            strTemp = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             values(4) = "LastModifiedDate = '" & Trim(strTemp) & "'"
         Else
             values(4) = "LastModifiedDate = NULL"

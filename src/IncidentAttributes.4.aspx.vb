@@ -69,7 +69,8 @@ vbErrorHandler:
             auditData(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             auditData(3) = "Action = 'Delete'"
             auditData(4) = "EAModule = 'Incident'"
-            auditData(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+            Dim dtNow As Date = Now
+            auditData(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             auditData(6) = "BeforeValue = '" & Replace(Session("IncidentAttributeBeforeValue"), "'", "''") & "'"
             auditData(7) = "AfterValue = ''"
             objADO = CreateObject("BizClass.NET")

@@ -41,7 +41,8 @@ Partial Public Class IncidentAttributes
                 If Not Trim(CType(Date.Now, String)).Length = 0 And IsDate(Date.Now) Then
                     ' Parts are not zero-padded, so a single-digit month, hour or minute stays one
                     ' digit.
-                    sDynamicDate = CType(Year(Date.Now), String) & "-" & CType(Month(Date.Now), String) & "-" & CType(Day(Date.Now), String) & " " & CType(Hour(Date.Now), String) & ":" & CType(Minute(Date.Now), String) & ":" & CType(Second(Date.Now), String)
+                    Dim dtNow As Date = Date.Now
+                    sDynamicDate = CType(Year(dtNow), String) & "-" & CType(Month(dtNow), String) & "-" & CType(Day(dtNow), String) & " " & CType(Hour(dtNow), String) & ":" & CType(Minute(dtNow), String) & ":" & CType(Second(dtNow), String)
                     cSQL(6) = "LastModifiedDate = '" & Trim(sDynamicDate) & "'"
                 Else
                     cSQL(6) = "LastModifiedDate = NULL"
@@ -76,7 +77,8 @@ Partial Public Class IncidentAttributes
 
                     sDynamicDate = ""
                     If Not Trim(CType(Date.Now, String)).Length = 0 And IsDate(Date.Now) Then
-                        sDynamicDate = CType(Year(Date.Now), String) & "-" & CType(Month(Date.Now), String) & "-" & CType(Day(Date.Now), String) & " " & CType(Hour(Date.Now), String) & ":" & CType(Minute(Date.Now), String) & ":" & CType(Second(Date.Now), String)
+                        Dim dtNow As Date = Date.Now
+                        sDynamicDate = CType(Year(dtNow), String) & "-" & CType(Month(dtNow), String) & "-" & CType(Day(dtNow), String) & " " & CType(Hour(dtNow), String) & ":" & CType(Minute(dtNow), String) & ":" & CType(Second(dtNow), String)
                         cSQL(6) = "LastModifiedDate = '" & Trim(sDynamicDate) & "'"
                     Else
                         cSQL(6) = "LastModifiedDate = NULL"

@@ -67,7 +67,8 @@ Partial Public Class IncidentAttributes
             If DBID.Text = "" Then
                 If Trim(Date.Now).Length <> 0 And IsDate(Date.Now) Then
                     tmpTimeNow = ""
-                    tmpTimeNow = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Microsoft.VisualBasic.Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+                    Dim dtNow As Date = Date.Now
+                    tmpTimeNow = Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                     arrFieldList(5) = "CreateDate = '" & Trim(tmpTimeNow) & "'"
                 Else
                     arrFieldList(5) = "CreateDate = NULL"
@@ -77,7 +78,8 @@ Partial Public Class IncidentAttributes
 
             If Trim(Date.Now).Length <> 0 And IsDate(Date.Now) Then
                 tmpTimeNow = ""
-                tmpTimeNow = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Microsoft.VisualBasic.Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+                Dim dtNow As Date = Date.Now
+                tmpTimeNow = Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 arrFieldList(6) = "LastModifiedDate = '" & Trim(tmpTimeNow) & "'"
             Else
                 arrFieldList(6) = "LastModifiedDate = NULL"
@@ -114,7 +116,8 @@ Partial Public Class IncidentAttributes
                 tmpArray(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 tmpArray(3) = "Action = 'Create'"
                 tmpArray(4) = "EAModule = 'Incident'"
-                tmpArray(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Microsoft.VisualBasic.Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+                Dim dtNow As Date = Now
+                tmpArray(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
                 tmpArray(6) = "BeforeValue = '" & Replace(Session("IncidentAttributeBeforeValue"), "'", "''") & "'"
                 tmpArray(7) = "AfterValue = '" & Replace(AttributeValueTextBox.Text, "'", "''") & "'"
                 objBizClass = CreateObject("BizClass.NET")
@@ -137,7 +140,8 @@ Partial Public Class IncidentAttributes
                 tmpArray(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 tmpArray(3) = "Action = 'Modify'"
                 tmpArray(4) = "EAModule = 'Incident'"
-                tmpArray(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Microsoft.VisualBasic.Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+                Dim dtNow As Date = Now
+                tmpArray(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
                 tmpArray(6) = "BeforeValue = '" & Replace(Session("IncidentAttributeBeforeValue"), "'", "''") & "'"
                 tmpArray(7) = "AfterValue = '" & Replace(AttributeValueTextBox.Text, "'", "''") & "'"
 

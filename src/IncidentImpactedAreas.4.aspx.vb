@@ -102,13 +102,15 @@ Inherits System.Web.UI.Page
             If Not Trim(CStr(Now)).Length = 0 And IsDate(Now) Then
                 q = ""
                 ' Parts are not zero-padded, so a time of 9:05:02 is written as "9:5:2".
-                q = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                Dim dtNow As Date = Now
+                q = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 l(11) = "LastModifiedDate = '" & Trim(q) & "'"
                 l(12) = "CreateDate = '" & Trim(q) & "'"
             End If
         Else
             q = ""
-            q = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+            Dim dtNow As Date = Now
+            q = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             l(10) = "LastModifiedBy = '" & Session("LoginID") & "'"
             l(11) = "LastModifiedDate = '" & Trim(q) & "'"
         End If

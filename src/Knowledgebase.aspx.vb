@@ -469,7 +469,8 @@ e_0:
         CriteriaVar(1) = Replace(Status.SelectedItem.Value, "'", "''")
 
         If Trim(KBDate.Text) = "" Then
-            CriteriaVar(2) = Year(Now) & "-" & Month(Now) & "-" & Day(Now)
+            Dim dtNow As Date = Now
+            CriteriaVar(2) = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow)
         Else
             CriteriaVar(2) = Replace(KBDate.Text, "'", "''")
         End If
@@ -868,7 +869,8 @@ e_0:
             CriteriaVar(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             CriteriaVar(3) = "Action = 'Delete'"
             CriteriaVar(4) = "EAModule = 'Knowledgebase'"
-            CriteriaVar(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+            Dim dtNow As Date = Now()
+            CriteriaVar(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             dbc = CreateObject("EasyAccess.biz")
             dbc.EASave("Audit", "AuditID", CriteriaVar, Session("LoginType"), Session("LoginID"), Session.SessionID)
             dbc = Nothing

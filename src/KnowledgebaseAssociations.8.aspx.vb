@@ -71,7 +71,8 @@ Partial Class KnowledgebaseAssociations
             Fields(1) = "SecondaryAssociationType = ''"
         End If
 
-        CreateDateString = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+        Dim dtNow As Date = Now()
+        CreateDateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
         Fields(2) = "EAModuleID = " & Session("RecordLockKBID")
         Fields(3) = "EAModule = " & "'KnowledgeBase'"
