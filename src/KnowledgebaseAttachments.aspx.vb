@@ -680,7 +680,8 @@ ErrorHandler:
             strAudit(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             strAudit(3) = "Action = 'Save Attachment to Disk'"
             strAudit(4) = "EAModule = 'Incident'"
-            strAudit(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+            Dim dtNow As Date = Now()
+            strAudit(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             strAudit(6) = "BeforeValue = '" & templatepath2 & "'"
             strAudit(7) = "AfterValue = ''"
 

@@ -243,7 +243,8 @@ Partial Public Class KnownError
             Dim tempCreateDate As String = ""
 
             'load the createdate field
-            tempCreateDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+            Dim dtNow As Date = Date.Now
+            tempCreateDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             KnownErrorFields(24) = "CreateDate = '" & Trim(tempCreateDate) & "'"
             KnownErrorFields(25) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
             KnownErrorFields(26) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
@@ -269,7 +270,8 @@ Partial Public Class KnownError
 
             'add last modified date and author to field update
             Dim tempModifiedDate As String = ""
-            tempModifiedDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+            Dim dtNow As Date = Date.Now
+            tempModifiedDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             KnownErrorFields(26) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
             KnownErrorFields(27) = "LastModifiedDate = '" & Trim(tempModifiedDate) & "'"
 

@@ -78,7 +78,8 @@ Partial Public Class KnownError
 			NewAuditSQL(4) = "EAModule = 'KnownError'"
 			' The date parts are not zero-padded. For example, month 3 and minute 7 produce "-3-"
 			' and ":7:" in the stored text.
-			NewAuditSQL(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+			Dim dtNow As Date = Now()
+			NewAuditSQL(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
 			TmpBiz = CreateObject("EasyAccess.biz")
 			Success = TmpBiz.EASave("Audit", "AuditID", NewAuditSQL, Session("LoginType"), Session("LoginID"), Session.SessionID)

@@ -47,7 +47,8 @@ Partial Class KnownErrorAssociations
         strwhere(1) = "SecondaryAssociationType = ''"
       End If
 
-      dtmCreateDate = CStr(Year(Now)) & "-" & CStr(Month(Now)) & "-" & CStr(Day(Now)) & " " & CStr(Hour(Now)) & ":" & CStr(Minute(Now)) & ":" & CStr(Second(Now))
+      Dim dtNow As Date = Now
+      dtmCreateDate = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
 
       strwhere(2) = "EAModuleID = " & Session("RecordLockKnownErrorID")
       strwhere(3) = "EAModule = 'KnownError'"

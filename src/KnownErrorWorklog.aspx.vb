@@ -328,22 +328,24 @@ ErrorHandler:
 
             If WorklogID.Text = "" Then
                 Dim tmpIncidentCreateDate As String
+                Dim dtNow As Date = Date.Now
                 If Not Trim(Date.Now).Length = 0 And IsDate(Date.Now) Then
                     tmpIncidentCreateDate = ""
-                    tmpIncidentCreateDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+                    tmpIncidentCreateDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                     SaveData(5) = "CreateDate = '" & Trim(tmpIncidentCreateDate) & "'"
                 End If
 
                 Dim tmpIncidentModDate As String
                 tmpIncidentModDate = ""
-                tmpIncidentModDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+                tmpIncidentModDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 SaveData(6) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 SaveData(7) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 SaveData(8) = "LastModifiedDate = '" & Trim(tmpIncidentModDate) & "'"
             Else
                 Dim tmpIncidentModDate As String
                 tmpIncidentModDate = ""
-                tmpIncidentModDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+                Dim dtNow As Date = Date.Now
+                tmpIncidentModDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
                 SaveData(7) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 SaveData(8) = "LastModifiedDate = '" & Trim(tmpIncidentModDate) & "'"

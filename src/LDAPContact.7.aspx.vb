@@ -319,9 +319,10 @@ SkipSaveAgent_Click_Trace:
         'Add the saving of the Create Date
         If DBID.Text = "" Then
             Dim valueDateNow As String
+            Dim dtNow As Date = System.DateTime.Now
             If Trim(System.DateTime.Now).Length <> 0 And IsDate(System.DateTime.Now) = True Then
                 valueDateNow = ""
-                valueDateNow = (DateAndTime.Year(System.DateTime.Now) & "-" & DateAndTime.Month(System.DateTime.Now) & "-" & DateAndTime.Day(System.DateTime.Now) & " " & DateAndTime.Hour(System.DateTime.Now) & ":" & DateAndTime.Minute(System.DateTime.Now) & ":" & DateAndTime.Second(System.DateTime.Now))
+                valueDateNow = (DateAndTime.Year(dtNow) & "-" & DateAndTime.Month(dtNow) & "-" & DateAndTime.Day(dtNow) & " " & DateAndTime.Hour(dtNow) & ":" & DateAndTime.Minute(dtNow) & ":" & DateAndTime.Second(dtNow))
                 valueArray(46) = "CreateDate = '" & Trim(valueDateNow) & "'"
             End If
 
@@ -329,7 +330,7 @@ SkipSaveAgent_Click_Trace:
             Dim ModifiedDate As String
 
             ModifiedDate = ""
-            ModifiedDate = (DateAndTime.Year(System.DateTime.Now) & "-" & DateAndTime.Month(System.DateTime.Now) & "-" & DateAndTime.Day(System.DateTime.Now) & " " & DateAndTime.Hour(System.DateTime.Now) & ":" & DateAndTime.Minute(System.DateTime.Now) & ":" & DateAndTime.Second(System.DateTime.Now))
+            ModifiedDate = (DateAndTime.Year(dtNow) & "-" & DateAndTime.Month(dtNow) & "-" & DateAndTime.Day(dtNow) & " " & DateAndTime.Hour(dtNow) & ":" & DateAndTime.Minute(dtNow) & ":" & DateAndTime.Second(dtNow))
             valueArray(47) = "Submitter = '" & Session("LoginID") & "'"
             valueArray(48) = "LastModifiedBy = '" & Session("LoginID") & "'"
             valueArray(49) = "LastModifiedDate = '" & Trim(ModifiedDate) & "'"

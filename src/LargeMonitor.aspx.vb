@@ -264,14 +264,15 @@ End If
         ' Counts incidents started today. Month and day are not zero-padded, so single-digit parts
         ' appear as one digit. Both bounds are strict, so times of exactly 00:00:01 and 23:59:59
         ' fall outside. At most 99999 rows are returned, which caps the count.
+        Dim dtNow As Date = Now
         Rs = Obj.EAGet("Incident", _
                                 "IncidentID", _
-                                "StartDate > '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " 00:00:01' and StartDate < '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " 23:59:59'", _
+                                "StartDate > '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:01' and StartDate < '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 23:59:59'", _
                                 99999, _
                                 "IncidentID" & " Asc", _
                                 Session("LoginType"), _
                 Session("LoginID"), Session.SessionID)
-        TotalNewIncidents.Text = "Total new Incidents for " & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " : " & Rs.RecordCount
+        TotalNewIncidents.Text = "Total new Incidents for " & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " : " & Rs.RecordCount
         rs.Close
         Obj = nothing
 
@@ -280,12 +281,12 @@ End If
         ' incidents closed today.
         Rs = Obj.EAGet("Incident", _
                                 "IncidentID", _
-                                "ResolutionDate > '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " 00:00:01' and ResolutionDate < '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " 23:59:59'", _
+                                "ResolutionDate > '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:01' and ResolutionDate < '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 23:59:59'", _
                                 99999, _
                                 "IncidentID" & " Asc", _
                                 Session("LoginType"), _
                 Session("LoginID"), Session.SessionID)
-        TotalClosedIncidents.Text = "Total Closed Incidents for " & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " : " & Rs.RecordCount
+        TotalClosedIncidents.Text = "Total Closed Incidents for " & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " : " & Rs.RecordCount
         rs.Close
         Obj = nothing
 

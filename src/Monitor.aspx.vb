@@ -277,11 +277,12 @@ Public Class Monitor
 
         myIncidentCount = CreateObject("EasyAccess.biz")
 
-        MyObject1 = myIncidentCount.EAGet("Incident", "IncidentID", "StartDate > '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " 00:00:01' and StartDate < '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " 23:59:50' and IncidentID > 0", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim dtNow As Date = Now
+        MyObject1 = myIncidentCount.EAGet("Incident", "IncidentID", "StartDate > '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:01' and StartDate < '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 23:59:50' and IncidentID > 0", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         MyRecordset = MyObject1
 
-        TotalNewIncidents.Text = "Total new Incidents for " & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " : " & MyRecordset.RecordCount
+        TotalNewIncidents.Text = "Total new Incidents for " & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " : " & MyRecordset.RecordCount
 
         MyRecordset.Close()
 
@@ -290,19 +291,19 @@ Public Class Monitor
         myIncidentCount = CreateObject("EasyAccess.biz")
 
         MyObject1 = myIncidentCount.EAGet("Incident", "IncidentID", "ResolutionDate > '" & _
-                                          Year(Now) & "-" & _
-                                          Month(Now) & "-" & _
-                                          Day(Now) & " 00:00:01' and ResolutionDate < '" & _
-                                          Year(Now) & "-" & _
-                                          Month(Now) & "-" & _
-                                          Day(Now) & " 23:59:50' and IncidentID > 0", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                                          Year(dtNow) & "-" & _
+                                          Month(dtNow) & "-" & _
+                                          Day(dtNow) & " 00:00:01' and ResolutionDate < '" & _
+                                          Year(dtNow) & "-" & _
+                                          Month(dtNow) & "-" & _
+                                          Day(dtNow) & " 23:59:50' and IncidentID > 0", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         MyRecordset = MyObject1
 
         TotalClosedIncidents.Text = "Total Closed Incidents for " _
-            & Year(Now) & "-" _
-            & Month(Now) & "-" _
-            & Day(Now) & " : " & MyRecordset.RecordCount
+            & Year(dtNow) & "-" _
+            & Month(dtNow) & "-" _
+            & Day(dtNow) & " : " & MyRecordset.RecordCount
 
         MyRecordset.Close()
 
@@ -970,7 +971,8 @@ GoHome:
         Dim myMemberSearch As Object
         myMemberSearch = CreateObject("EasyAccess.biz")
         Dim MyObject As Object
-        MyObject = myMemberSearch.EAGet("Incident", "*", "IncidentID > 0 and Status = 'Open' and Not IncidentID in (Select IncidentID from Incidentworklog where WorklogDate > '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & "')", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim dtNow As Date = Now
+        MyObject = myMemberSearch.EAGet("Incident", "*", "IncidentID > 0 and Status = 'Open' and Not IncidentID in (Select IncidentID from Incidentworklog where WorklogDate > '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & "')", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         myRecordset = MyObject
 
         myTotalCount = myRecordset.RecordCount

@@ -302,7 +302,8 @@ L0:
         Else
             ColumnValues(1) = "Status = ''"
         End If
-        CurrentDateandTime = Year(Now()) & "-" & Month(Now()) & "-" & DateAndTime.Day(Now()) & " " & DateAndTime.Hour(Now()) & ":" & Minute(Now()) & ":" & DateAndTime.Second(Now())
+        Dim dtNow As Date = Now()
+        CurrentDateandTime = Year(dtNow) & "-" & Month(dtNow) & "-" & DateAndTime.Day(dtNow) & " " & DateAndTime.Hour(dtNow) & ":" & Minute(dtNow) & ":" & DateAndTime.Second(dtNow)
         ColumnValues(2) = "PostingDate = '" & CurrentDateandTime & "'"
 
         ColumnValues(3) = "AgentID = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'"

@@ -55,7 +55,8 @@ Partial Public Class f
         If Not (Trim(CStr(Date.Now)).Length = 0) And IsDate(Date.Now) Then
             Dim myDateString As String
             myDateString = ""
-            myDateString = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+            Dim dtNow As Date = Date.Now
+            myDateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             rowValues(5) = "CreateDate = '" & Trim(myDateString) & "'"
         Else
             rowValues(5) = "CreateDate = NULL"
@@ -64,7 +65,8 @@ Partial Public Class f
         If Not (Trim(CStr(Date.Now)).Length = 0) And IsDate(Date.Now) Then
             Dim myDateString As String
             myDateString = ""
-            myDateString = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+            Dim dtNow As Date = Date.Now
+            myDateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             rowValues(6) = "LastModifiedDate = '" & Trim(myDateString) & "'"
         Else
             rowValues(6) = "LastModifiedDate = NULL"

@@ -96,7 +96,8 @@ ErrorHandler:
             Fields(3) = "Action = 'Delete'"
             Fields(4) = "EAModule = 'Organization'"
             ' Parts are not zero-padded, so month 3 and minute 7 appear as "-3-" and ":7".
-            Fields(5) = "AuditDate = '" & Year(DateAndTime.Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+            Dim dtNow As Date = DateAndTime.Now
+            Fields(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             objBizObject = CreateObject("EasyAccess.biz")
             myResult = objBizObject.EASave("Audit", "AuditID", Fields, Session("LoginType"), Session("LoginID"), Session.SessionID)
             objBizObject = Nothing

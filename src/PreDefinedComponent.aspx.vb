@@ -310,8 +310,9 @@ Partial Public Class c
         'finally put the adate modified in there
         '---------------------------------------------
         SQLStr = ""
-        SQLStr = CStr(Year(DateTime.Now)) & "-" & CStr(Month(DateTime.Now)) & "-" & CStr(Day(DateTime.Now)) &
-               " " & CStr(Hour(DateTime.Now)) & ":" & CStr(Minute(DateTime.Now)) & ":" & CStr(Second(DateTime.Now))
+        Dim dtNow As Date = DateTime.Now
+        SQLStr = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) &
+               " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
         SetValues(38) = "CreateDate = '" & Trim(SQLStr) & "'"
         SetValues(39) = "LastModifiedDate = '" & Trim(SQLStr) & "'"
         If Trim(Session("LoginID")).Length <> 0 Then

@@ -302,12 +302,13 @@ ErrorHandler:
                     CreateDateTime = ""
                     ' The parts are not zero padded, so month 3, day 5 at 09:07:02 gives "-3-5
                     ' 9:7:2" after the year.
-                    CreateDateTime = Year(System.DateTime.Now) & "-" & _
-                        Month(System.DateTime.Now) & "-" & _
-                        Day(System.DateTime.Now) & " " & _
-                        Hour(System.DateTime.Now) & ":" & _
-                        Minute(System.DateTime.Now) & ":" & _
-                        Second(System.DateTime.Now)
+                    Dim dtNow As Date = System.DateTime.Now
+                    CreateDateTime = Year(dtNow) & "-" & _
+                        Month(dtNow) & "-" & _
+                        Day(dtNow) & " " & _
+                        Hour(dtNow) & ":" & _
+                        Minute(dtNow) & ":" & _
+                        Second(dtNow)
                     ' CreateDate is stamped only when adding, never on an edit.
                     UpdateCriteria(5) = "CreateDate = '" & Trim(CreateDateTime) & "'"
                 Else
@@ -322,12 +323,13 @@ ErrorHandler:
             If Trim(System.DateTime.Now).Length <> 0 And IsDate(System.DateTime.Now) Then
 
                 LastModifiedDateTime = ""
-                LastModifiedDateTime = Year(System.DateTime.Now) & "-" & _
-                    Month(System.DateTime.Now) & "-" & _
-                    Day(System.DateTime.Now) & " " & _
-                    Hour(System.DateTime.Now) & ":" & _
-                    Minute(System.DateTime.Now) & ":" & _
-                    Second(System.DateTime.Now)
+                Dim dtNow As Date = System.DateTime.Now
+                LastModifiedDateTime = Year(dtNow) & "-" & _
+                    Month(dtNow) & "-" & _
+                    Day(dtNow) & " " & _
+                    Hour(dtNow) & ":" & _
+                    Minute(dtNow) & ":" & _
+                    Second(dtNow)
 
                 UpdateCriteria(6) = "LastModifiedDate = '" & Trim(LastModifiedDateTime) & "'"
             Else

@@ -232,7 +232,8 @@ PROC_EXIT:
         strCriteria(1) = "SecondaryAssociationType = 'Related To'"
 
         ' The parts are not zero-padded, so five past nine renders as "9:5".
-        strCreateDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+        Dim dtNow As Date = Now
+        strCreateDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
         ' The IDs are concatenated without quotes, so they must be numeric.
         strCriteria(2) = "EAModuleID = " & Session("RecordLockProblemID")

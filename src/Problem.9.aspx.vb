@@ -90,9 +90,10 @@ Partial Public Class Problem
 			AuditKeys(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
 			AuditKeys(3) = "Action = 'Delete'"
 			AuditKeys(4) = "EAModule = 'Problem'"
-			' Parts are not zero-padded, so 9:07:02 is written as 9:7:2. Now() is read separately
-			' for each part.
-			AuditKeys(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+			' Parts are not zero-padded, so 9:07:02 is written as 9:7:2. Now() is read once for
+			' all parts.
+			Dim dtNow As Date = Now()
+			AuditKeys(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 			EA = CreateObject(Application("EAObjectsName"))
 			Retval = EA.EASave("Audit", "AuditID", AuditKeys, Session("LoginType"), Session("LoginID"), Session.SessionID)
 			EA = Nothing

@@ -479,7 +479,8 @@ Partial Public Class Problem
 
 
                 daterecord = ""
-                daterecord = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                Dim dtNow As Date = Now
+                daterecord = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 Condition(52) = "ResolutionDate = '" & Trim(daterecord) & "'"
 
             End If
@@ -493,15 +494,16 @@ Partial Public Class Problem
         If ProblemID.Text = "" Then
 
             ' Now is always a date, so CreateDate is always set on insert.
+            Dim dtNow As Date = Now
             If Trim(Now).Length <> 0 And IsDate(Now) = True Then
                 daterecord = ""
-                daterecord = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                daterecord = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 Condition(41) = "CreateDate = '" & Trim(daterecord) & "'"
             End If
 
             ''''''''''''''''''''' INSERT INTO DATABASE
             daterecord = ""
-            daterecord = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+            daterecord = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             Condition(42) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
             Condition(43) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
             Condition(44) = "LastModifiedDate = '" & Trim(daterecord) & "'"
@@ -528,7 +530,8 @@ Partial Public Class Problem
 
             'update database
             daterecord = ""
-            daterecord = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+            Dim dtNow As Date = Now
+            daterecord = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             Condition(43) = ("LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'")
             Condition(44) = "LastModifiedDate = '" & Trim(daterecord) & "'"
 

@@ -55,7 +55,8 @@ Partial Class ProblemAssociations
             vValues(1) = "SecondaryAssociationType = ''"
         End If
 
-        CreateDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+        Dim dtNow As Date = Now
+        CreateDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
 
         vValues(2) = "EAModuleID = " & Session("RecordLockProblemID")

@@ -76,7 +76,8 @@ Partial Public Class Problem
                                 ' Date parts are not zero-padded, so 9:07:03 is written as 9:7:3.
                                 ' The same string goes into LastModifiedDate and ResolutionDate so
                                 ' the two match.
-                                resolvedDateCriteria = Year(System.DateTime.Now) & "-" & Month(System.DateTime.Now) & "-" & Day(System.DateTime.Now) & " " & Hour(System.DateTime.Now) & ":" & Minute(System.DateTime.Now) & ":" & Second(System.DateTime.Now)
+                                Dim dtNow As Date = System.DateTime.Now
+                                resolvedDateCriteria = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                                 columns(2) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
                                 columns(3) = "LastModifiedDate = '" & Trim(resolvedDateCriteria) & "'"
 
@@ -153,12 +154,12 @@ Partial Public Class Problem
 
                                 Dim createDateCriteria As String = ""
                                 If Trim(System.DateTime.Now).Length() <> 0 And IsDate(System.DateTime.Now) = True Then
-                                    createDateCriteria = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                                    createDateCriteria = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                                     values(5) = "CreateDate = '" & Trim(createDateCriteria) & "'"
                                 End If
 
                                 Dim lastModifiedDateCriteria As String = ""
-                                lastModifiedDateCriteria = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                                lastModifiedDateCriteria = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
                                 values(6) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
                                 values(7) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"

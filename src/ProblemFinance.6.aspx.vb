@@ -168,7 +168,8 @@ Partial Class ProblemFinance
 
         Dim s2 As String
         s2 = ""
-        s2 = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+        Dim dtNow As Date = Now
+        s2 = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
         Elements(19) = "LastModifiedDate = '" & Trim(s2) & "'"
         If Trim(Session("LoginID")).Length <> 0 Then
             Elements(20) = "LastModifiedBy = '" & Trim(Replace(Session("LoginID"), "'", "''")) & "'"
@@ -180,7 +181,7 @@ Partial Class ProblemFinance
             If Trim(Now).Length <> 0 And IsDate(Now) = True Then
                 Dim s3 As String
                 s3 = ""
-                s3 = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                s3 = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
                 Elements(21) = "CreateDate = '" & Trim(s3) & "'"
 

@@ -144,14 +144,16 @@ ErrorHandler:
             Serials(10) = "LastModifiedBy = '" & Session("LoginID") & "'"
             If Not Trim(Now).Length = 0 And IsDate(Now) Then
                 FiscalMonth = ""
-                FiscalMonth = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                Dim dtNow As Date = Now
+                FiscalMonth = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 Serials(11) = "LastModifiedDate = '" & Trim(FiscalMonth) & "'"
                 Serials(12) = "CreateDate = '" & Trim(FiscalMonth) & "'"
 
             End If
         Else
             FiscalMonth = ""
-            FiscalMonth = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+            Dim dtNow As Date = Now
+            FiscalMonth = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             Serials(10) = "LastModifiedBy = '" & Session("LoginID") & "'"
             Serials(11) = "LastModifiedDate = '" & Trim(FiscalMonth) & "'"
 

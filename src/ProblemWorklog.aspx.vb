@@ -268,21 +268,23 @@ ErrorHandler:
             NewSearchString(4) = "Agent = '" & Replace(Session("LoginID"), "'", "''") & "'"
 
             If WorklogID.Text = "" Then
+                Dim dtNow As Date = DateTime.Now
                 If Not Trim(DateTime.Now).Length = 0 And IsDate(DateTime.Now) Then
                     Dim TheDateString As String = ""
-                    TheDateString = Year(DateTime.Now) & "-" & Month(DateTime.Now) & "-" & Day(DateTime.Now) & " " & Hour(DateTime.Now) & ":" & Minute(DateTime.Now) & ":" & Second(DateTime.Now)
+                    TheDateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                     NewSearchString(5) = "CreateDate = '" & Trim(TheDateString) & "'"
                 End If
 
                 Dim myDateString As String = ""
-                myDateString = Year(DateTime.Now) & "-" & Month(DateTime.Now) & "-" & Day(DateTime.Now) & " " & Hour(DateTime.Now) & ":" & Minute(DateTime.Now) & ":" & Second(DateTime.Now)
+                myDateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
                 NewSearchString(6) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 NewSearchString(7) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 NewSearchString(8) = "LastModifiedDate = '" & Trim(myDateString) & "'"
             Else
                 Dim myDateString As String = ""
-                myDateString = Year(DateTime.Now) & "-" & Month(DateTime.Now) & "-" & Day(DateTime.Now) & " " & Hour(DateTime.Now) & ":" & Minute(DateTime.Now) & ":" & Second(DateTime.Now)
+                Dim dtNow As Date = DateTime.Now
+                myDateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
                 NewSearchString(7) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 NewSearchString(8) = "LastModifiedDate = '" & Trim(myDateString) & "'"

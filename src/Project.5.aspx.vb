@@ -213,7 +213,8 @@ Partial Public Class Project
         End If
         'format the current date and time for the LastModifiedDate and the CreateDate if this is a new saved project
         Dim fixdatetoday As String = ""
-        fixdatetoday = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+        Dim dtNow As Date = Date.Now
+        fixdatetoday = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
         fixdatetoday = Trim(fixdatetoday)
 
         If DBID.Text = "" Then

@@ -177,7 +177,8 @@ No_Err:
             oStringArray(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             oStringArray(3) = "Action = 'Delete'"
             oStringArray(4) = "EAModule = 'Project'"
-            oStringArray(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+            Dim dtNow As Date = Now()
+            oStringArray(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
             obj = CreateObject("EasyAccess.biz")
 

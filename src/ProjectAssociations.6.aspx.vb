@@ -124,7 +124,8 @@ Partial Public Class ProjectAssociations
             ' Get information for audit columns
             arrFields(10) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
             ' Parts are not zero-padded, so 09:07:02 is written 9:7:2 and March as 3.
-            dtToday = CStr(Year(Now)) + "-" + CStr(Month(Now)) + "-" + CStr(Day(Now)) + " " + CStr(Hour(Now)) + ":" + CStr(Minute(Now)) + ":" + CStr(Second(Now))
+            Dim dtNow As Date = Now
+            dtToday = CStr(Year(dtNow)) + "-" + CStr(Month(dtNow)) + "-" + CStr(Day(dtNow)) + " " + CStr(Hour(dtNow)) + ":" + CStr(Minute(dtNow)) + ":" + CStr(Second(dtNow))
             arrFields(11) = "CreateDate = '" & dtToday & "'"
 
 
@@ -158,7 +159,8 @@ Partial Public Class ProjectAssociations
 
             ' Get information for audit columns
             arrFields(10) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
-            dtToday = CStr(Year(Now)) + "-" + CStr(Month(Now)) + "-" + CStr(Day(Now)) + " " + CStr(Hour(Now)) + ":" + CStr(Minute(Now)) + ":" + CStr(Second(Now))
+            Dim dtNow As Date = Now
+            dtToday = CStr(Year(dtNow)) + "-" + CStr(Month(dtNow)) + "-" + CStr(Day(dtNow)) + " " + CStr(Hour(dtNow)) + ":" + CStr(Minute(dtNow)) + ":" + CStr(Second(dtNow))
             arrFields(11) = "LastModifiedDate = '" & dtToday & "'"
 
             objEasyAccess = CreateObject("EasyAccess.biz")

@@ -309,7 +309,8 @@ ErrorHandler:
             C7 = (Application.Item(Session("Language") & " Proposed End"))
             Dim sTempTime As String
 
-            sTempTime = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+            Dim dtNow As Date = Now()
+            sTempTime = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             SQLString = "Status <> 'Rejected' And Status <> 'Completed' And Status <> 'Cancelled' and ActualEnd is NULL and ProposedEnd < '" & sTempTime & "'"
 
             With objBiz

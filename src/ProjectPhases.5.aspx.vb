@@ -204,7 +204,8 @@ Partial Public Class ProjectPhases
 
 
         LastChangedDate = ""
-        LastChangedDate = Trim(Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now))
+        Dim dtNow As Date = Now
+        LastChangedDate = Trim(Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow))
 
         ReDim myTable(255)
 

@@ -91,22 +91,24 @@ Partial Class ProjectWorklog
                 strItems(4) = "Agent = '" & Replace(Session("LoginID"), "'", "''") & "'"
             End If
             If (WorklogID.Text = "") Then
+                Dim dtNow As Date = Now()
                 If Not (Trim(CStr(Now())).Length = 0) And (IsDate(Now())) Then
                     Dim CreateDateTmp As String = ""
-                    CreateDateTmp = CStr(Year(Now())) + "-" + CStr(Month(Now())) + "-" + CStr(Day(Now())) + " " + CStr(Hour(Now())) + ":" + CStr(Minute(Now())) + ":" + CStr(Second(Now()))
+                    CreateDateTmp = CStr(Year(dtNow)) + "-" + CStr(Month(dtNow)) + "-" + CStr(Day(dtNow)) + " " + CStr(Hour(dtNow)) + ":" + CStr(Minute(dtNow)) + ":" + CStr(Second(dtNow))
                     strItems(5) = "CreateDate = '" & Trim(CreateDateTmp) & "'"
                 End If
 
                 'New worklog or No worklogid has been created yet.
                 Dim tmpstr2 As String = ""
-                tmpstr2 = CStr(Year(Now())) + "-" + CStr(Month(Now())) + "-" + CStr(Day(Now())) + " " + CStr(Hour(Now())) + ":" + CStr(Minute(Now())) + ":" + CStr(Second(Now()))
+                tmpstr2 = CStr(Year(dtNow)) + "-" + CStr(Month(dtNow)) + "-" + CStr(Day(dtNow)) + " " + CStr(Hour(dtNow)) + ":" + CStr(Minute(dtNow)) + ":" + CStr(Second(dtNow))
                 strItems(6) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 strItems(7) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 strItems(8) = "LastModifiedDate = '" & Trim(tmpstr2) & "'"
 
             Else
                 Dim tmpstr2 As String = ""
-                tmpstr2 = CStr(Year(Now())) + "-" + CStr(Month(Now())) + "-" + CStr(Day(Now())) + " " + CStr(Hour(Now())) + ":" + CStr(Minute(Now())) + ":" + CStr(Second(Now()))
+                Dim dtNow As Date = Now()
+                tmpstr2 = CStr(Year(dtNow)) + "-" + CStr(Month(dtNow)) + "-" + CStr(Day(dtNow)) + " " + CStr(Hour(dtNow)) + ":" + CStr(Minute(dtNow)) + ":" + CStr(Second(dtNow))
                 strItems(7) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 strItems(8) = "LastModifiedDate = '" & Trim(tmpstr2) & "'"
 

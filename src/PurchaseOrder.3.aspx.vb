@@ -471,12 +471,13 @@ Partial Public Class PurchaseOrder
     If DBID.Text = "" Then
       myChangedValues(41) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
       Dim myCreateDate As String
-      myCreateDate = Year(Now()) & "-" & _
-      Month(Now()) & "-" & _
-      Day(Now()) & " " & _
-      Hour(Now()) & ":" & _
-      Minute(Now()) & ":" & _
-      Second(Now())
+      Dim dtNow As Date = Now()
+      myCreateDate = Year(dtNow) & "-" & _
+      Month(dtNow) & "-" & _
+      Day(dtNow) & " " & _
+      Hour(dtNow) & ":" & _
+      Minute(dtNow) & ":" & _
+      Second(dtNow)
       myChangedValues(42) = "CreateDate = '" & myCreateDate & "'"
       myPurchaseOrderID = CreateObject("EasyAccess.biz")
       myPurchaseOrderID = myPurchaseOrderID.EASave("PurchaseOrder", "PurchaseOrderID", myChangedValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -487,12 +488,13 @@ Partial Public Class PurchaseOrder
     Else
       myChangedValues(43) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
       Dim myModifiedDate As String
-      myModifiedDate = Year(Now()) & "-" & _
-      Month(Now()) & "-" & _
-      Day(Now()) & " " & _
-      Hour(Now()) & ":" & _
-      Minute(Now()) & ":" & _
-      Second(Now())
+      Dim dtNow As Date = Now()
+      myModifiedDate = Year(dtNow) & "-" & _
+      Month(dtNow) & "-" & _
+      Day(dtNow) & " " & _
+      Hour(dtNow) & ":" & _
+      Minute(dtNow) & ":" & _
+      Second(dtNow)
       myChangedValues(44) = "LastModifiedDate = '" & myModifiedDate & "'"
       Dim myDBWhereClause As Object
       myDBWhereClause = "PurchaseOrderID = " & CLng(Trim(DBID.Text)).ToString(CultureInfo.InvariantCulture)

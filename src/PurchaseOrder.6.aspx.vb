@@ -167,7 +167,8 @@ ErrorHandler:
                 sFieldsToAudit(4) = "EAModule = 'PurchaseOrder'"                                            'Type of Access
                 ' The date parts are not zero-padded, so nine minutes past the hour is written as
                 ' "9", not "09".
-                sFieldsToAudit(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"   'When activity took place
+                Dim dtNow As Date = Now
+                sFieldsToAudit(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"   'When activity took place
 
                 oBiz = CreateObject("EasyAccess.biz")
                 gResult = oBiz.EASave("Audit", "AuditID", sFieldsToAudit, Session("LoginType"), Session("LoginID"), Session.SessionID)

@@ -97,7 +97,8 @@ Partial Class PurchaseOrderApprovals
 
         If (Session("PurchaseOrderApprovalOriginalStatus") <> ApprovalStatus.SelectedItem.Text) And (ApprovalStatus.SelectedItem.Text = "Approved" Or ApprovalStatus.SelectedItem.Text = "Rejected") Then
             TempStr = ""
-            TempStr = CStr(Year(Now)) & "-" & CStr(Month(Now)) & "-" & CStr(Day(Now)) & " " & CStr(Hour(Now)) & ":" & CStr(Minute(Now)) & ":" & CStr(Second(Now))
+            Dim dtNow As Date = Now
+            TempStr = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
             UpdateSQL(5) = "DecisionDate = '" & Trim(TempStr) & "'"
         End If
 
@@ -143,19 +144,21 @@ Partial Class PurchaseOrderApprovals
         'Checking if its a Insert or Update
 
         If DBID.Text = "" Then
+            Dim dtNow As Date = DateTime.Now
             If Not Trim(DateTime.Now).Length = 0 And IsDate(DateTime.Now) Then
                 TempStr = ""
-                TempStr = CStr(Year(DateTime.Now)) & "-" & CStr(Month(DateTime.Now)) & "-" & CStr(Day(DateTime.Now)) & " " & CStr(Hour(DateTime.Now)) & ":" & CStr(Minute(DateTime.Now)) & ":" & CStr(Second(DateTime.Now))
+                TempStr = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
                 UpdateSQL(15) = "CreateDate = '" & Trim(TempStr) & "'"
             End If
             TempStr = ""
-            TempStr = CStr(Year(DateTime.Now)) & "-" & CStr(Month(DateTime.Now)) & "-" & CStr(Day(DateTime.Now)) & " " & CStr(Hour(DateTime.Now)) & ":" & CStr(Minute(DateTime.Now)) & ":" & CStr(Second(DateTime.Now))
+            TempStr = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
             UpdateSQL(16) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
             UpdateSQL(17) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
             UpdateSQL(18) = "LastModifiedDate = '" & Trim(TempStr) & "'"
         Else
             TempStr = ""
-            TempStr = CStr(Year(DateTime.Now)) & "-" & CStr(Month(DateTime.Now)) & "-" & CStr(Day(DateTime.Now)) & " " & CStr(Hour(DateTime.Now)) & ":" & CStr(Minute(DateTime.Now)) & ":" & CStr(Second(DateTime.Now))
+            Dim dtNow As Date = DateTime.Now
+            TempStr = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
             UpdateSQL(17) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
             UpdateSQL(18) = "LastModifiedDate = '" & Trim(TempStr) & "'"
         End If

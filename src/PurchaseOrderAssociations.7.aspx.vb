@@ -59,7 +59,8 @@ Partial Public Class PurchaseOrderAssociations
             Parameters(1) = "SecondaryAssociationType = ''"
         End If
 
-        CurrentDate = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+        Dim dtNow As Date = Now()
+        CurrentDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
         Parameters(2) = "EAModuleID = " & Session("RecordLockPurchaseOrderID")
         Parameters(3) = "EAModule = " & "'PurchaseOrder'"
         Parameters(4) = "SecondaryDescription = '" & Replace(Left(AssociatedDescription.Text, 50), "'", "''") & "'"

@@ -299,12 +299,13 @@ ErrorHandler:
             args(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             args(3) = "Action = 'Show Attachment'"
             args(4) = "EAModule = 'PurchaseOrder'"
-            args(5) = "AuditDate = '" & Year(Now) _
-                    & "-" & Month(Now) _
-                    & "-" & Day(Now) _
-                    & " " & Hour(Now) _
-                    & ":" & Minute(Now) _
-                    & ":" & Second(Now) & "'"
+            Dim dtNow As Date = Now
+            args(5) = "AuditDate = '" & Year(dtNow) _
+                    & "-" & Month(dtNow) _
+                    & "-" & Day(dtNow) _
+                    & " " & Hour(dtNow) _
+                    & ":" & Minute(dtNow) _
+                    & ":" & Second(dtNow) & "'"
             args(6) = "BeforeValue = '" & Replace(url, "'", "''") & "'"
             args(7) = "AfterValue = '" & "" & "'"
             RecordLockObject = CreateObject("BizClass.NET")
@@ -529,12 +530,13 @@ ErrorHandler:
             args(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             args(3) = "Action = 'Save Attachment to Disk'"
             args(4) = "EAModule = 'PurchaseOrder'"
-            args(5) = "AuditDate = '" & Year(Now) _
-                    & "-" & Month(Now) _
-                    & "-" & Day(Now) _
-                    & " " & Hour(Now) _
-                    & ":" & Minute(Now) _
-                    & ":" & Second(Now) & "'"
+            Dim dtNow As Date = Now
+            args(5) = "AuditDate = '" & Year(dtNow) _
+                    & "-" & Month(dtNow) _
+                    & "-" & Day(dtNow) _
+                    & " " & Hour(dtNow) _
+                    & ":" & Minute(dtNow) _
+                    & ":" & Second(dtNow) & "'"
             args(6) = "BeforeValue = '" & Replace(pfile, "'", "''") & "'"
             args(7) = "AfterValue = '" & "" & "'"
             RecordLockObject = CreateObject("BizClass.NET")
