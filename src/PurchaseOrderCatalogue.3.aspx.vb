@@ -116,7 +116,8 @@ Partial Public Class PurchaseOrderCatalogue
             ' The date parts are not zero-padded, so March 7 at 9:05:03 gives "-3-7 9:5:3". The
             ' same string feeds both CreateDate and LastModifiedDate, so a new line has matching
             ' values.
-            CurrentDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+            Dim dtNow As Date = Now
+            CurrentDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             Parameter(14) = "CreateDate = '" & CurrentDate & "'"
 
             Parameter(15) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
@@ -139,7 +140,8 @@ Partial Public Class PurchaseOrderCatalogue
         Else
             Parameter(15) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
 
-            CurrentDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+            Dim dtNow As Date = Now
+            CurrentDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
             Parameter(16) = "LastModifiedDate = '" & CurrentDate & "'"
 

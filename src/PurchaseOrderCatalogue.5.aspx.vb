@@ -158,7 +158,8 @@ ErrorHandler:
 
             ' Parts are not zero-padded, e.g. the 7th of March at 9:05:02 gives "-3-7 9:5:2" after
             ' the year.
-            strDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+            Dim dtNow As Date = Now
+            strDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
             cValue(14) = "CreateDate = " & "'" & strDate & "'"
 

@@ -253,7 +253,8 @@ ErrorHandler:
             SQL(2) = "AgentID = '" & Replace(Session.Item("LoginID"), "'", "''") & "'"
             SQL(3) = "Action = 'E-Mail Supplier'"
             SQL(4) = "EAModule = 'PurchaseOrder'"
-            SQL(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+            Dim dtNow As Date = Now()
+            SQL(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             oBiz = CreateObject("BizClass.NET")
             objResult = oBiz.EASave("Audit", "AuditID", SQL, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             oBiz = Nothing

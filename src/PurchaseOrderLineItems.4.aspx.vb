@@ -222,7 +222,8 @@ Partial Public Class PurchaseOrderLineItems
                 SQLArray(13) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
 
                 'Get current date and time
-                NewMessageDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                Dim dtNow As Date = Now
+                NewMessageDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
                 SQLArray(14) = "CreateDate = '" & NewMessageDate & "'"
                 SQLArray(15) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
@@ -244,7 +245,8 @@ Partial Public Class PurchaseOrderLineItems
                 SQLArray(15) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 ' On update, slots 12 to 14 (EAModule, Submitter, CreateDate) stay unset, and only
                 ' the last-modified fields are added.
-                NewMessageDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                Dim dtNow As Date = Now
+                NewMessageDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 SQLArray(16) = "LastModifiedDate = '" & NewMessageDate & "'"
 
                 'Save the changed record.
@@ -296,7 +298,8 @@ Partial Public Class PurchaseOrderLineItems
                     SQLArray(13) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
 
                     'Get current date and time
-                    NewMessageDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                    Dim dtNow As Date = Now
+                    NewMessageDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
                     SQLArray(14) = "CreateDate = '" & NewMessageDate & "'"
                     SQLArray(15) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"

@@ -321,7 +321,8 @@ ErrorHandler:
 
         ' Date parts are not zero-padded, so a month of 3 gives "-3-". The same string is used for
         ' CreateDate and LastModifiedDate, so both start equal.
-        strRequestDate = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+        Dim dtNow As Date = Now()
+        strRequestDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
         Arraylist.SetValue("CreateDate = '" + strRequestDate + "'", 15)
         Arraylist.SetValue("LastModifiedBy = '" + Replace(Session("LoginID"), "'", "''") + "'", 16)
 

@@ -220,7 +220,8 @@ Error_Handler:
 
                 If CheckBox1.Checked = True Then
 
-                    Dim strDate As String = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                    Dim dtNow As Date = Now
+                    Dim strDate As String = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
                     ' Only slots 0 to 11 are filled for each save; the rest of the array stays
                     ' Nothing.
@@ -257,7 +258,7 @@ Error_Handler:
                     strDate = ""
                     ' The date parts are not zero-padded, so a month of 3 and a minute of 7
                     ' appear as "-3-" and ":7".
-                    strDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+                    strDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
                     strQuery(11) = "CreateDate = '" & Trim(strDate) & "'"
 

@@ -226,7 +226,8 @@ Partial Public Class Requisition
                     AuditValues(4) = "EAModule = 'PurchaseOrder'"
                     ' Parts are not zero-padded, so month 3 and minute 7 appear as "-3-" and
                     ' ":7".
-                    AuditValues(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Microsoft.VisualBasic.Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+                    Dim dtNow As Date = Now
+                    AuditValues(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
                     [Object] = CreateObject("EasyAccess.biz")
                     Found = [Object].EASave("Audit", "AuditID", AuditValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -256,7 +257,8 @@ SkipPurchaseOrder:
             AuditValues(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             AuditValues(3) = "Action = 'Delete'"
             AuditValues(4) = "EAModule = 'Requisition'"
-            AuditValues(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Microsoft.VisualBasic.Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+            Dim dtNow As Date = Now
+            AuditValues(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
             [Object] = CreateObject("EasyAccess.biz")
             Found = [Object].EASave("Audit", "AuditID", AuditValues, Session("LoginType"), Session("LoginID"), Session.SessionID)

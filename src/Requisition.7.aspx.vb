@@ -261,13 +261,14 @@ Partial Class Requisition
         Dim strLoginID As String = Session("LoginID")
 
         If IncidentID.Text = "" Then
+            Dim dtNow As Date = Now
             If Trim(Now).Length <> 0 And IsDate(Now) = True Then
                 Dim varDate As String = ""
-                varDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                varDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 ArrData(41) = "CreateDate = '" & Trim(varDate) & "'"
             End If
             Dim varDate2 As String = ""
-            varDate2 = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+            varDate2 = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             ArrData(42) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
             ArrData(43) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
             ArrData(44) = "LastModifiedDate = '" & Trim(varDate2) & "'"
@@ -281,7 +282,8 @@ Partial Class Requisition
             IncidentLabel.Text = Application.Item(Session("Language") & " Requisition") & " " & intID
         Else
             Dim varDate As String = ""
-            varDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+            Dim dtNow As Date = Now
+            varDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             ArrData(43) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
             ArrData(44) = "LastModifiedDate = '" & Trim(varDate) & "'"
             Dim strWhere As Object

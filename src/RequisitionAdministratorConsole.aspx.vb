@@ -421,7 +421,8 @@ PageError:
 
             ' Lists projects that are not closed, have no actual end, and whose proposed end is
             ' before now. The cutoff uses no padding, so 9:07:05 becomes "9:7:5".
-            SearchField = "Status <> 'Rejected' And Status <> 'Completed' And Status <> 'Cancelled' and ActualEnd is NULL and ProposedEnd < '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+            Dim dtNow As Date = Now()
+            SearchField = "Status <> 'Rejected' And Status <> 'Completed' And Status <> 'Cancelled' and ActualEnd is NULL and ProposedEnd < '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
             ' At most 9999 rows, with the highest ProjectID first.
             rs = wb.EAGet("Project", DisplayColumn, SearchField, , 9999, , "ProjectID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -452,7 +453,8 @@ PageError:
             ColumnStartDate = "Actual Start"
             ColumnProposedEnd = "Proposed End"
 
-            SearchField = "Status <> 'Rejected' And Status <> 'Completed' And Status <> 'Cancelled' and ActualEndDate is NULL and ProposedEndDate < '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+            Dim dtNow As Date = Now()
+            SearchField = "Status <> 'Rejected' And Status <> 'Completed' And Status <> 'Cancelled' and ActualEndDate is NULL and ProposedEndDate < '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
             ' Oldest proposed end date first.
             rs = wb.EAGet("ProjectItem", DisplayColumn, SearchField, , 9999, , "ProposedEndDate Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)

@@ -46,7 +46,8 @@ Partial Public Class RequisitionAssociations
             SearchCriteria(0) = "PrimaryAssociationType = ''"
             SearchCriteria(1) = "SecondaryAssociationType = ''"
         End If
-        CurrentDateTime = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+        Dim dtNow As Date = Now
+        CurrentDateTime = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
         SearchCriteria(2) = "EAModuleID = " & Session.Item("RecordLockRequisitionID")
         SearchCriteria(3) = "EAModule = 'Requisition'"
         SearchCriteria(4) = "SecondaryDescription = '" & Replace(Left(AssociatedDescription.Text, 50), "'", "''") & "'"

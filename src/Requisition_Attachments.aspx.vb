@@ -678,7 +678,8 @@ Err_Handler:
             AuditVars(2) = "AgentID = '" & Replace(CType(Session("LoginID"), String), "'", "''") & "'"
             AuditVars(3) = "Action = 'Save Attachment to Disk'"
             AuditVars(4) = "EAModule = 'Requisition'"
-            AuditVars(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+            Dim dtNow As Date = Now
+            AuditVars(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             AuditVars(6) = "BeforeValue = '" & Replace(CType(Attachpath, String), "'", "''") & "'"
             AuditVars(7) = "AfterValue = ''"
 
@@ -732,7 +733,8 @@ Err_Handler:
             AuditVars(2) = "AgentID = '" & Replace(CType(Session("LoginID"), String), "'", "''") & "'"
             AuditVars(3) = "Action = 'Show Attachment'"
             AuditVars(4) = "EAModule = 'Requisition'"
-            AuditVars(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+            Dim dtNow As Date = Now
+            AuditVars(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             AuditVars(6) = "BeforeValue = '" & Replace(attachURLPath, "'", "''") & "'"
             AuditVars(7) = "AfterValue = ''"
 

@@ -65,7 +65,8 @@ Partial Class SLAAssociations
             fieldValues(1) = "SecondaryAssociationType = ''"
         End If
 
-        dateStamp = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+        Dim dtNow As Date = Now
+        dateStamp = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
         fieldValues(2) = "EAModuleID = " & Session("RecordLockSLAID")
         fieldValues(3) = "EAModule = 'SLA'"
@@ -95,7 +96,7 @@ Partial Class SLAAssociations
 
             fieldValues(10) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
             dateStamp = ""
-            dateStamp = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+            dateStamp = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             fieldValues(11) = "CreateDate = '" & Trim(dateStamp) & "'"
 
             saveBiz = CreateObject("EasyAccess.biz")

@@ -199,7 +199,8 @@ ErrorHandler:
                     'New logic 1.5.4
                     Dim UniqueDateTimeName As String = ""
                     ' No zero padding is applied, so a time of 9:05:04 is written as 9:5:4.
-                    UniqueDateTimeName = Year(Date.Now) & "-" & Month(Date.Now) & "-" & DateAndTime.Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+                    Dim dtNow As Date = Date.Now
+                    UniqueDateTimeName = Year(dtNow) & "-" & Month(dtNow) & "-" & DateAndTime.Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                     Udcriteria(5) = "CreateDate = '" & Trim(UniqueDateTimeName) & "'"
                 Else
                     Udcriteria(5) = "CreateDate = NULL" 'Not suposed to happen but preventative processing
@@ -207,7 +208,8 @@ ErrorHandler:
                 If Not (Trim(Date.Now).Length = 0) And IsDate(Date.Now) Then
                     'New logic 1.5.4
                     Dim UniqueDateTimeName As String = ""
-                    UniqueDateTimeName = Year(Date.Now) & "-" & Month(Date.Now) & "-" & DateAndTime.Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+                    Dim dtNow As Date = Date.Now
+                    UniqueDateTimeName = Year(dtNow) & "-" & Month(dtNow) & "-" & DateAndTime.Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                     Udcriteria(6) = "LastModifiedDate = '" & Trim(UniqueDateTimeName) & "'"
                 Else
                     Udcriteria(6) = "LastModifiedDate = NULL" 'Not suposed to happen but preventative processing
@@ -305,7 +307,8 @@ ErrorHandler:
                     auditcriteria(4) = "EAModule = 'Change'"
                 End If
                 ' Uses the same unpadded date and time format as CreateDate.
-                auditcriteria(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+                Dim dtNow As Date = Now
+                auditcriteria(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
                 auditcriteria(6) = "BeforeValue = '" & Replace(Session("ServiceRequestFieldBeforeValue"), "'", "''") & "'"
 
                 auditcriteria(7) = "AfterValue = '" & Replace(RequestFieldValue.Text, "'", "''") & "'"

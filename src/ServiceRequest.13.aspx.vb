@@ -52,7 +52,8 @@ Partial Public Class ServiceRequest
             If Len(Trim(Now)) And IsDate(Now) Then
                Dim sTime As String = ""
                ' The parts are not zero padded, so 9:05:03 becomes "9:5:3".
-               sTime = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+               Dim dtNow As Date = Now
+               sTime = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                aCriteria(6) = "LastModifiedDate = '" & Trim(sTime) & "'"
             Else
                aCriteria(6) = "LastModifiedDate = NULL"
@@ -170,7 +171,8 @@ ErrorHandler:
 
       If Len(Trim(Now)) And IsDate(Now) Then
          Dim sTime As String = ""
-         sTime = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+         Dim dtNow As Date = Now
+         sTime = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
          aCriteria(6) = "LastModifiedDate = '" & Trim(sTime) & "'"
       Else
          aCriteria(6) = "LastModifiedDate = NULL"
@@ -215,7 +217,8 @@ ErrorHandler:
 
          If Len(Trim(Now)) And IsDate(Now) Then
             Dim sTime As String = ""
-            sTime = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+            Dim dtNow As Date = Now
+            sTime = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             aCriteria(6) = "LastModifiedDate = '" & Trim(sTime) & "'"
          Else
             aCriteria(6) = "LastModifiedDate = NULL"

@@ -52,14 +52,16 @@ Partial Public Class ServiceRequest
             If Not Trim(DateTime.Now).Length = 0 And IsDate(DateTime.Now) Then
                 DateString = ""
                 ' The parts are not zero-padded, so 9:05:02 is written as 9:5:2.
-                DateString = Year(DateTime.Now) & "-" & Month(DateTime.Now) & "-" & Day(DateTime.Now) & " " & Hour(DateTime.Now) & ":" & Minute(DateTime.Now) & ":" & Second(DateTime.Now)
+                Dim dtNow As Date = DateTime.Now
+                DateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 FieldValues(5) = "CreateDate = '" & Trim(DateString) & "'"
             Else
                 FieldValues(5) = "CreateDate = NULL"
             End If
             If Not Trim(DateTime.Now).Length = 0 And IsDate(DateTime.Now) Then
                 DateString = ""
-                DateString = Year(DateTime.Now) & "-" & Month(DateTime.Now) & "-" & Day(DateTime.Now) & " " & Hour(DateTime.Now) & ":" & Minute(DateTime.Now) & ":" & Second(DateTime.Now)
+                Dim dtNow As Date = DateTime.Now
+                DateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 FieldValues(6) = "LastModifiedDate = '" & Trim(DateString) & "'"
             Else
                 FieldValues(6) = "LastModifiedDate = NULL"
@@ -109,7 +111,8 @@ Partial Public Class ServiceRequest
             Else
                 AuditFields(4) = "EAModule = 'Change'"
             End If
-            AuditFields(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+            Dim dtNow As Date = Now
+            AuditFields(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             AuditFields(6) = "BeforeValue = '" & Replace(Session("ServiceRequestFieldBeforeValue"), "'", "''") & "'"
             AuditFields(7) = "AfterValue = '" & Replace(RequestFieldValue.Text, "'", "''") & "'"
             EasyAccessObject = CreateObject("EasyAccess.biz")

@@ -146,9 +146,10 @@ Partial Public Class ServiceRequest
 				If Len(Trim(Now())) <> 0 And IsDate(Now()) Then
 
 					TimeString = ""
-					TimeString = Year(Now()) & "-" & Month(Now()) _
-					& "-" & Microsoft.VisualBasic.DateAndTime.Day(Now()) & " " _
-					& Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+					Dim dtNow As Date = Now()
+					TimeString = Year(dtNow) & "-" & Month(dtNow) _
+					& "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " _
+					& Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 					NewColumnValues(5) = "CreateDate = '" & Trim(TimeString) & "'"
 				Else
 					NewColumnValues(5) = "CreateDate = NULL"
@@ -156,9 +157,10 @@ Partial Public Class ServiceRequest
 				If Len(Trim(Now())) <> 0 And IsDate(Now()) Then
 
 					TimeString = ""
-					TimeString = Year(Now()) & "-" & Month(Now()) _
-					& "-" & Microsoft.VisualBasic.DateAndTime.Day(Now()) & " " _
-					& Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+					Dim dtNow As Date = Now()
+					TimeString = Year(dtNow) & "-" & Month(dtNow) _
+					& "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " _
+					& Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
 					NewColumnValues(6) = "LastModifiedDate = '" & Trim(TimeString) & "'"
 				Else
@@ -528,9 +530,10 @@ Partial Public Class ServiceRequest
 
 			If IncidentID.Text = "" Then
 				TimeString = ""
-				TimeString = Year(Now()) & "-" & Month(Now()) _
-				& "-" & Microsoft.VisualBasic.DateAndTime.Day(Now()) & " " _
-				& Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+				Dim dtNow As Date = Now()
+				TimeString = Year(dtNow) & "-" & Month(dtNow) _
+				& "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " _
+				& Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
 				ColumnValues(34) = "CreateDate = '" & Trim(TimeString) & "'"
 
@@ -784,19 +787,20 @@ Partial Public Class ServiceRequest
 				End If
 			End If
 			If Trim(IncidentID.Text) = "" Then
+				Dim dtNow As Date = Now()
 				If Len(Trim(Now())) <> 0 And IsDate(Now()) Then
 
 					TimeString = ""
-					TimeString = Year(Now()) & "-" & Month(Now()) _
-					& "-" & Microsoft.VisualBasic.DateAndTime.Day(Now()) & " " _
-					& Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+					TimeString = Year(dtNow) & "-" & Month(dtNow) _
+					& "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " _
+					& Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
 					ColumnValues2(45) = "CreateDate = '" & Trim(TimeString) & "'"
 				End If
 				TimeString = ""
-				TimeString = Year(Now()) & "-" & Month(Now()) _
-				& "-" & Microsoft.VisualBasic.DateAndTime.Day(Now()) & " " _
-				& Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+				TimeString = Year(dtNow) & "-" & Month(dtNow) _
+				& "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " _
+				& Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
 				ColumnValues2(46) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
 				ColumnValues2(47) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
@@ -804,9 +808,10 @@ Partial Public Class ServiceRequest
 
 			Else
 				TimeString = ""
-				TimeString = Year(Now()) & "-" & Month(Now()) _
-				& "-" & Microsoft.VisualBasic.DateAndTime.Day(Now()) & " " _
-				& Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+				Dim dtNow As Date = Now()
+				TimeString = Year(dtNow) & "-" & Month(dtNow) _
+				& "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " _
+				& Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
 				ColumnValues2(47) = "LastModifiedBy = " & "'" & Replace(Session("LoginID"), "'", "''") & "'"
 				ColumnValues2(48) = "LastModifiedDate = '" & Trim(TimeString) & "'"
@@ -975,9 +980,10 @@ Partial Public Class ServiceRequest
 			ColumnValues3(23) = "Department = '" & Replace(LDAPDepartment.Text, "'", "''") & "'"
 			ColumnValues3(24) = "BusinessUnit = '" & Replace(BusinessUnit.Text, "'", "''") & "'"
 			ColumnValues3(25) = "Organization = '" & Replace(Organization.Text, "'", "''") & "'"
-			TimeString = Year(Now()) & "-" & Month(Now()) _
-			& "-" & Microsoft.VisualBasic.DateAndTime.Day(Now()) & " " _
-			& Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+			Dim dtNow As Date = Now()
+			TimeString = Year(dtNow) & "-" & Month(dtNow) _
+			& "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " _
+			& Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 			ColumnValues3(47) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
 			ColumnValues3(48) = "LastModifiedDate = '" & Trim(TimeString) & "'"
 			LastModifiedDate = Session("LoginID")

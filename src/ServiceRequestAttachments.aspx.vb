@@ -365,7 +365,8 @@ Cont:
                 Parameters(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 Parameters(3) = "Action = 'Add Attachment'"
                 Parameters(4) = "EAModule = 'Incident'"
-                Parameters(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+                Dim dtNow As Date = Now()
+                Parameters(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
                 Parameters(6) = "BeforeValue = '" & Replace(OutputAttachmentPath, "'", "''") & "'"
                 Parameters(7) = "AfterValue = ''"
 
@@ -872,7 +873,8 @@ Cont:
                 Parameters(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 Parameters(3) = "Action = 'Save Attachment to Disk'"
                 Parameters(4) = "EAModule = 'Incident'"
-                Parameters(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+                Dim dtNow As Date = Now()
+                Parameters(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
                 Parameters(6) = "BeforeValue = '" & Replace(OutputAttachmentPath, "'", "''") & "'"
                 Parameters(7) = "AfterValue = ''"
 
@@ -934,7 +936,8 @@ Cont:
                 Parameters(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 Parameters(3) = "Action = 'Save Attachment to Disk'"
                 Parameters(4) = "EAModule = 'Change'"
-                Parameters(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+                Dim dtNow As Date = Now()
+                Parameters(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
                 Parameters(6) = "BeforeValue = '" & Replace(OutputAttachmentPath, "'", "''") & "'"
                 Parameters(7) = "AfterValue = ''"
 

@@ -121,7 +121,8 @@ Partial Public Class ServiceRequestConsole
             Dim nEAModuleID As Integer = e.Item.Cells(1).Text
             ' The date parts are not zero-padded, so month 3 and day 5 give "-3-5" and 9:05:00
             ' gives "9:5:0". The same string is used for DecisionDate and LastModifiedDate.
-            Dim nNow As String = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+            Dim dtNow As Date = Now()
+            Dim nNow As String = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             objData = CreateObject("BizClass.NET")
             ' Single quotes in the login ID are doubled for the SQL literal, so a'b becomes a''b.
             objResult = objData.EASQL("Update Approval set Status = 'Approved', DecisionDate = '" & nNow & "', DecidedBy = '" & Replace(Session.Item("LoginID"), "'", "''") & "', LastModifiedBy = '" & Replace(Session.Item("LoginID"), "'", "''") & "', LastModifiedDate = '" & nNow & "' where ApprovalID = " & nApprovalID, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
@@ -241,7 +242,8 @@ Partial Public Class ServiceRequestConsole
             ' This handler matches the approve handler except for the status written. It uses the
             ' escaped login ID for every notification check.
             Dim nApprovalID As Integer = e.Item.Cells(6).Text
-            Dim nNow As String = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+            Dim dtNow As Date = Now()
+            Dim nNow As String = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             objData = CreateObject("BizClass.NET")
             objResult = objData.EASQL("Update Approval set Status = 'Rejected', DecisionDate = '" & nNow & "', DecidedBy = '" & Replace(Session.Item("LoginID"), "'", "''") & "', LastModifiedBy = '" & Replace(Session.Item("LoginID"), "'", "''") & "', LastModifiedDate = '" & nNow & "' where ApprovalID = " & nApprovalID, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             objData = Nothing

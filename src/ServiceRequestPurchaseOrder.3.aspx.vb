@@ -502,7 +502,8 @@ Partial Public Class ServiceRequestPurchaseOrder
             ' Submitter and CreateDate are set only when the order is first inserted. An
             ' update never changes them.
             Parameters(41) = "Submitter = '" & (Replace(Session("LoginID"), "'", "''")) & "'"
-            CurrentTime = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+            Dim dtNow As Date = Now()
+            CurrentTime = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             Parameters(42) = "CreateDate = '" & CurrentTime & "'"
             obj = CreateObject("EasyAccess.biz")
             ' EASave returns the new PurchaseOrderID. It is written to DBID so the follow-up
@@ -526,7 +527,8 @@ Partial Public Class ServiceRequestPurchaseOrder
             ' LastModifiedBy and LastModifiedDate are set only on update. The timestamp uses
             ' the same unpadded layout as the order date.
             Parameters(43) = "LastModifiedBy = '" & (Replace(Session("LoginID"), "'", "''")) & "'"
-            CurrentTime = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+            Dim dtNow As Date = Now()
+            CurrentTime = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             Parameters(44) = "LastModifiedDate = '" & CurrentTime & "'"
             ' i is the key condition that selects the row to update, for example
             ' "PurchaseOrderID = 42".

@@ -202,7 +202,8 @@ NoTrace:
             fa(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             fa(3) = "Action = 'Delete'"
             fa(4) = "EAModule = 'PurchaseOrder'"
-            fa(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+            Dim dtNow As Date = Now()
+            fa(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
             oAccess = CreateObject("EasyAccess.biz")
             bResult = oAccess.EASave("Audit", "AuditID", fa, Session("LoginType"), Session("LoginID"), Session.SessionID)

@@ -67,7 +67,8 @@ Partial Public Class ServiceRequestPurchaseOrderApprovals
 
             If (Session("PurchaseOrderApprovalOriginalStatus") <> (ApprovalStatus.SelectedItem.Text)) And (ApprovalStatus.SelectedItem.Text = "Approved" Or ApprovalStatus.SelectedItem.Text = "Rejected") Then
                 Leader = ""
-                Leader = "" & Year(Now) & "-" & Month(Now) & "-" & Microsoft.VisualBasic.DateAndTime.Day(Now) & " " & Microsoft.VisualBasic.DateAndTime.Hour(Now) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(Now) & ":" & Microsoft.VisualBasic.DateAndTime.Second(Now) & ""
+                Dim dtNow As Date = Now
+                Leader = "" & Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & Microsoft.VisualBasic.DateAndTime.Hour(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Second(dtNow) & ""
                 NewApprovalValues(5) = "DecisionDate = '" & Trim(Leader) & "'"
             End If
             If IndividualApproverRadioButton.Checked Then
@@ -107,21 +108,23 @@ Partial Public Class ServiceRequestPurchaseOrderApprovals
 
             'New Creatdate and Submitter code
             If DBID.Text = "" Then
+                Dim dtNow As Date = Now
                 If Trim(CStr(Now())).Length <> 0 And IsDate(Now()) Then
                     Leader = ""
-                    Leader = "" & Year(Now) & "-" & Month(Now) & "-" & Microsoft.VisualBasic.DateAndTime.Day(Now) & " " & Microsoft.VisualBasic.DateAndTime.Hour(Now) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(Now) & ":" & Microsoft.VisualBasic.DateAndTime.Second(Now) & ""
+                    Leader = "" & Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & Microsoft.VisualBasic.DateAndTime.Hour(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Second(dtNow) & ""
                     NewApprovalValues(15) = "CreateDate = '" & Trim(Leader) & "'"
                 End If
 
                 Leader = ""
-                Leader = "" & Year(Now) & "-" & Month(Now) & "-" & Microsoft.VisualBasic.DateAndTime.Day(Now) & " " & Microsoft.VisualBasic.DateAndTime.Hour(Now) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(Now) & ":" & Microsoft.VisualBasic.DateAndTime.Second(Now) & ""
+                Leader = "" & Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & Microsoft.VisualBasic.DateAndTime.Hour(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Second(dtNow) & ""
                 NewApprovalValues(16) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 NewApprovalValues(17) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
 
                 NewApprovalValues(18) = "LastModifiedDate = '" & Trim(Leader) & "'"
             Else
                 Leader = ""
-                Leader = "" & Year(Now) & "-" & Month(Now) & "-" & Microsoft.VisualBasic.DateAndTime.Day(Now) & " " & Microsoft.VisualBasic.DateAndTime.Hour(Now) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(Now) & ":" & Microsoft.VisualBasic.DateAndTime.Second(Now) & ""
+                Dim dtNow As Date = Now
+                Leader = "" & Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & Microsoft.VisualBasic.DateAndTime.Hour(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Second(dtNow) & ""
                 NewApprovalValues(17) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 NewApprovalValues(18) = "LastModifiedDate = '" & Trim(Leader) & "'"
 

@@ -285,7 +285,8 @@ ERROR_HANDLER:
             aValues(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             aValues(3) = "Action = 'Show Attachment'"
             aValues(4) = "EAModule = 'PurchaseOrder'"
-            aValues(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+            Dim dtNow As Date = Now
+            aValues(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             aValues(6) = "BeforeValue = '" & Replace(sFile, "'", "''") & "'"
             aValues(7) = "AfterValue = ''"
             oClass = CreateObject("BizClass.NET")
@@ -535,7 +536,8 @@ ERROR_HANDLER:
             aValues(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             aValues(3) = "Action = 'Save Attachment to Disk'"
             aValues(4) = "EAModule = 'PurchaseOrder'"
-            aValues(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+            Dim dtNow As Date = Now
+            aValues(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             aValues(6) = "BeforeValue = '" & Replace(sPath2, "'", "''") & "'"
             aValues(7) = "AfterValue = ''"
             oClass = CreateObject("BizClass.NET")

@@ -185,7 +185,8 @@ Partial Public Class ServiceRequestPurchaseOrderLineItems
                 ValueArray(12) = "EAModule = 'PurchaseOrder'"
 
                 ValueArray(13) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
-                Dim CurrentDateTime As String = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+                Dim dtNow As Date = Now()
+                Dim CurrentDateTime As String = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
                 ValueArray(14) = "CreateDate = '" & CurrentDateTime & "'"
 
@@ -204,7 +205,8 @@ Partial Public Class ServiceRequestPurchaseOrderLineItems
                 'Using EAUpdate
                 ValueArray(15) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
 
-                Dim CurrentDateTime As String = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+                Dim dtNow As Date = Now()
+                Dim CurrentDateTime As String = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 ValueArray(16) = "LastModifiedDate = '" & CurrentDateTime & "'"
 
                 Dim StringID As String = "LineItemID = '" & Replace(CStr(DBID.Text), "'", "''") & "'"
@@ -243,7 +245,8 @@ Partial Public Class ServiceRequestPurchaseOrderLineItems
                     ValueArray(12) = "EAModule = 'PurchaseOrder'"
 
                     ValueArray(13) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
-                    Dim CurrentDateTime As String = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+                    Dim dtNow As Date = Now()
+                    Dim CurrentDateTime As String = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
                     ValueArray(14) = "CreateDate = '" & CurrentDateTime & "'"
 

@@ -293,7 +293,8 @@ ErrorHandler:
 
         arSQL(14) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
 
-        sCreateDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+        Dim dtNow As Date = Now
+        sCreateDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
         'now use it
         arSQL(15) = "CreateDate = '" & sCreateDate & "'"
