@@ -196,7 +196,8 @@ ErrorTrap:
                 If CheckBox1.Checked = True Then
                     Dim DateTime As String
 
-                    DateTime = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                    Dim dtNow As Date = Now
+                    DateTime = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                     ' One Association row is saved per checked line item. It links the user
                     ' (module Agent or Contact, id AgentInt) to the LineItem whose id is in grid
                     ' column 8.
@@ -222,10 +223,10 @@ ErrorTrap:
                     DateTime = ""
                     ' Parts are not zero-padded: 9:05:03 in month 3 on day 7 gives "-3-7 9:5:3"
                     ' after the year.
-                    DateTime = Year(System.DateTime.Now) & "-" & Month(System.DateTime.Now) & _
-                        "-" & Day(System.DateTime.Now) & " " & _
-                        Hour(System.DateTime.Now) & ":" & Minute(System.DateTime.Now) & ":" & _
-                        Second(System.DateTime.Now)
+                    DateTime = Year(dtNow) & "-" & Month(dtNow) & _
+                        "-" & Day(dtNow) & " " & _
+                        Hour(dtNow) & ":" & Minute(dtNow) & ":" & _
+                        Second(dtNow)
                     Criteria(11) = "CreateDate = '" & Trim(DateTime) & "'"
                     objBiz = CreateObject("EasyAccess.biz")
                     SaveResult = objBiz.EASave("Association", "AssociationID", Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)

@@ -240,14 +240,15 @@ PROC_ERR:
                 tmpDate = Year(tmpWorkLogDate) & "-" & Month(tmpWorkLogDate) & "-" & Day(tmpWorkLogDate) & " " & Hour(tmpWorkLogDate) & ":" & Minute(tmpWorkLogDate) & ":" & Second(tmpWorkLogDate)
                 sValues(3) = "WorkLogDate = '" & tmpDate & "'"
                 sValues(4) = "Agent = '" & Replace(Session("LoginID"), "'", "''") & "'"
+                Dim dtNow As Date = DateAndTime.Now
                 If Not Trim(Date.Now.ToString).Length = 0 And IsDate(Date.Now) Then
                     tmpCreateDate = ""
-                    tmpCreateDate = Year(DateAndTime.Now) & "-" & Month(DateAndTime.Now) & "-" & Day(DateAndTime.Now) & " " & Hour(DateAndTime.Now) & ":" & Minute(DateAndTime.Now) & ":" & Second(DateAndTime.Now)
+                    tmpCreateDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                     sValues(5) = "CreateDate = '" & Trim(tmpCreateDate) & "'"
                 End If
 
                 tmpDate = ""
-                tmpDate = Year(DateAndTime.Now) & "-" & Month(DateAndTime.Now) & "-" & Day(DateAndTime.Now) & " " & Hour(DateAndTime.Now) & ":" & Minute(DateAndTime.Now) & ":" & Second(DateAndTime.Now)
+                tmpDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 sValues(6) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 sValues(7) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 sValues(8) = "LastModifiedDate = '" & Trim(tmpDate) & "'"
@@ -327,14 +328,15 @@ PROC_ERR:
                 tmpDate = Year(tmpWorkLogDate) & "-" & Month(tmpWorkLogDate) & "-" & Day(tmpWorkLogDate) & " " & Hour(tmpWorkLogDate) & ":" & Minute(tmpWorkLogDate) & ":" & Second(tmpWorkLogDate)
                 sValues(3) = "WorkLogDate = '" & tmpDate & "'"
                 sValues(4) = "Agent = '" & Replace(Session("LoginID"), "'", "''") & "'"
+                Dim dtNow As Date = DateAndTime.Now
                 If Not Trim(Date.Now.ToString).Length = 0 And IsDate(Date.Now) Then
                     tmpCreateDate = ""
-                    tmpCreateDate = Year(DateAndTime.Now) & "-" & Month(DateAndTime.Now) & "-" & Day(DateAndTime.Now) & " " & Hour(DateAndTime.Now) & ":" & Minute(DateAndTime.Now) & ":" & Second(DateAndTime.Now)
+                    tmpCreateDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                     sValues(5) = "CreateDate = '" & Trim(tmpCreateDate) & "'"
                 End If
 
                 tmpDate = ""
-                tmpDate = Year(DateAndTime.Now) & "-" & Month(DateAndTime.Now) & "-" & Day(DateAndTime.Now) & " " & Hour(DateAndTime.Now) & ":" & Minute(DateAndTime.Now) & ":" & Second(DateAndTime.Now)
+                tmpDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 sValues(6) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 sValues(7) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 sValues(8) = "LastModifiedDate = '" & Trim(tmpDate) & "'"
@@ -403,14 +405,15 @@ PROC_ERR:
                 tmpDate = Year(tmpWorkLogDate) & "-" & Month(tmpWorkLogDate) & "-" & Day(tmpWorkLogDate) & " " & Hour(tmpWorkLogDate) & ":" & Minute(tmpWorkLogDate) & ":" & Second(tmpWorkLogDate)
                 sValues(3) = "WorkLogDate = '" & tmpDate & "'"
                 sValues(4) = "Agent = '" & Replace(Session("LoginID"), "'", "''") & "'"
+                Dim dtNow As Date = DateAndTime.Now
                 If Not Trim(Date.Now.ToString).Length = 0 And IsDate(Date.Now) Then
                     tmpCreateDate = ""
-                    tmpCreateDate = Year(DateAndTime.Now) & "-" & Month(DateAndTime.Now) & "-" & Day(DateAndTime.Now) & " " & Hour(DateAndTime.Now) & ":" & Minute(DateAndTime.Now) & ":" & Second(DateAndTime.Now)
+                    tmpCreateDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                     sValues(5) = "CreateDate = '" & Trim(tmpCreateDate) & "'"
                 End If
 
                 tmpDate = ""
-                tmpDate = Year(DateAndTime.Now) & "-" & Month(DateAndTime.Now) & "-" & Day(DateAndTime.Now) & " " & Hour(DateAndTime.Now) & ":" & Minute(DateAndTime.Now) & ":" & Second(DateAndTime.Now)
+                tmpDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 sValues(6) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 sValues(7) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 sValues(8) = "LastModifiedDate = '" & Trim(tmpDate) & "'"

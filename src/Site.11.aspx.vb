@@ -262,7 +262,8 @@ Err_Handler:
 
                 Dim s(2555) as Object
 
-                TimeStamp = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+                Dim dtNow As Date = Date.Now
+                TimeStamp = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
                 s(0) = "EAModule = 'Site'"
                 s(1) = "EAModuleID = " & Session("RecordLockSiteID")

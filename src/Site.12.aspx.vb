@@ -162,14 +162,16 @@ L0:
         BeldaLiaObject = Nothing
         If Not Trim(Now).Length = 0 And IsDate(Now) Then
             DateString = ""
-            DateString = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+            Dim dtNow As Date = Now
+            DateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             FieldList(5) = "CreateDate = '" & Trim(DateString) & "'"
         Else
             FieldList(5) = "CreateDate = NULL"
         End If
         If Not Trim(Now).Length = 0 And IsDate(Now) Then
             DateString = ""
-            DateString = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+            Dim dtNow As Date = Now
+            DateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             FieldList(6) = "LastModifiedDate = '" & Trim(DateString) & "'"
         Else
             FieldList(6) = "LastModifiedDate = NULL"

@@ -156,7 +156,8 @@ Partial Public Class Site
             sDate = CStr(Year(ExpiryDate.Text)) & "-" & CStr(Month(CDate(ExpiryDate.Text))) & "-" & CStr(Day(CDate(ExpiryDate.Text))) & " 12:00:00"
             saFieldValues(18) = "ExpiryDate = '" & sDate & "'"
         End If
-        sDate = CStr(Year(Now)) & "-" & CStr(Month(Now)) & "-" & CStr(Day(Now)) & " 12:00:00"
+        Dim dtNow As Date = Now
+        sDate = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " 12:00:00"
         If DBID.Text = "" Then
             saFieldValues(19) = "LastModifiedDate = '" & sDate & "'"
             saFieldValues(20) = "CreateDate = '" & sDate & "'"

@@ -98,7 +98,8 @@ EndProc:
             AuditEntry(3) = "Action = 'Delete'"
             AuditEntry(4) = "EAModule = 'Site'"
             ' Parts are not zero-padded, so hour 9, minute 5, second 7 gives "9:5:7".
-            AuditEntry(5) = "AuditDate = '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "'"
+            Dim dtNow As Date = Now
+            AuditEntry(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
             objAudit = CreateObject("EasyAccess.biz")
             IsError = objAudit.EASave("Audit", "AuditID", AuditEntry, Session("LoginType"), Session("LoginID"), Session.SessionID)

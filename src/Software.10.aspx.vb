@@ -139,7 +139,8 @@ ErrorHandler:
             WhereClause(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             WhereClause(3) = "Action = 'Delete'"
             WhereClause(4) = "EAModule = 'Software'"
-            WhereClause(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+            Dim dtNow As Date = Now()
+            WhereClause(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
             Dim Biz7
             Biz7 = CreateObject("EasyAccess.biz")

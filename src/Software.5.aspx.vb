@@ -279,7 +279,8 @@ Partial Public Class Software
         If DBID.Text = "" Then
             If Trim(Now).Length <> 0 And IsDate(Now) = True Then
                 EaString = ""
-                EaString = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                Dim dtNow As Date = Now
+                EaString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 EaVariant(33) = "CreateDate = '" & Trim(EaString) & "'"
             Else
                 EaVariant(33) = "CreateDate = NULL"
@@ -287,7 +288,8 @@ Partial Public Class Software
         End If
         If Trim(Now).Length <> 0 And IsDate(Now) = True Then
             EaString = ""
-            EaString = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+            Dim dtNow As Date = Now
+            EaString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             EaVariant(34) = "LastModifiedDate = '" & Trim(EaString) & "'"
         Else
             EaVariant(34) = "LastModifiedDate = NULL"

@@ -58,7 +58,8 @@ Partial Class SoftwareAssociations
 
         End If
 
-        sCurrentDate = Year(Now) & "-" & Month(Now) & "-" & Microsoft.VisualBasic.DateAndTime.Day(Now) & " " & Microsoft.VisualBasic.DateAndTime.Hour(Now) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(Now) & ":" & Microsoft.VisualBasic.DateAndTime.Second(Now)
+        Dim dtNow As Date = Now
+        sCurrentDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & Microsoft.VisualBasic.DateAndTime.Hour(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Second(dtNow)
 
         sKeys(2) = "EAModuleID = " & Session("RecordLockSoftwareID")
         sKeys(3) = "EAModule = 'Software'"
@@ -90,7 +91,7 @@ Partial Class SoftwareAssociations
             oData = Nothing
             sKeys(10) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
             sCurrentDate = ""
-            sCurrentDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Microsoft.VisualBasic.DateAndTime.Day(Date.Now) & " " & Microsoft.VisualBasic.DateAndTime.Hour(Date.Now) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(Date.Now) & ":" & Microsoft.VisualBasic.DateAndTime.Second(Date.Now)
+            sCurrentDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & Microsoft.VisualBasic.DateAndTime.Hour(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Second(dtNow)
             sKeys(11) = "CreateDate = '" & Trim(sCurrentDate) & "'"
             oData = CreateObject("EasyAccess.biz")
             nNewAssociationID = oData.EASave("Association", "AssociationID", sKeys, Session("LoginType"), Session("LoginID"), Session.SessionID)

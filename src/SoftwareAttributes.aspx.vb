@@ -623,7 +623,8 @@ L0:
                 If DBID.Text = "" Then
                     If Not Trim(Date.Now).Length = 0 And IsDate(Date.Now) Then
                         Dim CreateDate As String = ""
-                        CreateDate = (Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now))
+                        Dim dtNow As Date = Date.Now
+                        CreateDate = (Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow))
                         strFields(5) = "CreateDate = '" & Trim(CreateDate) & "'"
                     Else : strFields(5) = "CreateDate = NULL"
                     End If
@@ -631,7 +632,8 @@ L0:
                 'Check for LastModifiedDate
                 If Not Trim(Date.Now).Length = 0 And IsDate(Date.Now) Then
                     Dim LastModifiedDate As String = ""
-                    LastModifiedDate = (Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now))
+                    Dim dtNow As Date = Date.Now
+                    LastModifiedDate = (Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow))
                     strFields(6) = "LastModifiedDate = '" & Trim(LastModifiedDate) & "'"
                 Else : strFields(6) = "LastModifiedDate = NULL"
                 End If
@@ -726,7 +728,8 @@ L0:
 
         If Not Trim(Date.Now).Length = 0 And IsDate(Date.Now) Then
             Dim LastModifiedDate As String = ""
-            LastModifiedDate = (Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now))
+            Dim dtNow As Date = Date.Now
+            LastModifiedDate = (Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow))
             strFields(4) = "LastModifiedDate = '" & Trim(LastModifiedDate) & "'"
         Else : strFields(4) = "LastModifiedDate = NULL"
         End If

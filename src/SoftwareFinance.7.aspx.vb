@@ -174,7 +174,8 @@ Partial Class SoftwareFinance
 
         Dim UpdateTime As String
         UpdateTime = ""
-        UpdateTime = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+        Dim dtNow As Date = Now
+        UpdateTime = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
         FieldsAndData(19) = "LastModifiedDate = '" & Trim(UpdateTime) & "'"
 
         If Trim(Session("LoginID")).Length <> 0 Then
@@ -194,7 +195,7 @@ Partial Class SoftwareFinance
             If Trim(Now).Length <> 0 And IsDate(Now) Then
 
                 UpdateTime = ""
-                UpdateTime = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                UpdateTime = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 FieldsAndData(21) = "CreateDate = '" & Trim(UpdateTime) & "'"
             Else
                 FieldsAndData(21) = "CreateDate = NULL"

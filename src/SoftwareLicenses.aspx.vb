@@ -129,7 +129,8 @@ Partial Public Class SoftwareLicense
         If DBID.Text = "" Then
             If Trim(Now).Length <> 0 And IsDate(Now) Then
                 DateTimeStamp = ""
-                Dim DateString() As String = {Year(Now), "-", Month(Now), "-", Day(Now), " ", Hour(Now), ":", Minute(Now), ":", Second(Now)}
+                Dim dtNow As Date = Now
+                Dim DateString() As String = {Year(dtNow), "-", Month(dtNow), "-", Day(dtNow), " ", Hour(dtNow), ":", Minute(dtNow), ":", Second(dtNow)}
                 DateTimeStamp = String.Concat(DateString)
                 Fields(17) = "CreateDate = '" & Trim(DateTimeStamp) & "'"
             Else
@@ -138,7 +139,8 @@ Partial Public Class SoftwareLicense
         End If
         If Trim(Now).Length <> 0 And IsDate(Now) Then
             DateTimeStamp = ""
-            Dim DateString() As String = {Year(Now), "-", Month(Now), "-", Day(Now), " ", Hour(Now), ":", Minute(Now), ":", Second(Now)}
+            Dim dtNow As Date = Now
+            Dim DateString() As String = {Year(dtNow), "-", Month(dtNow), "-", Day(dtNow), " ", Hour(dtNow), ":", Minute(dtNow), ":", Second(dtNow)}
             DateTimeStamp = String.Concat(DateString)
             Fields(18) = "LastModifiedDate = '" & Trim(DateTimeStamp) & "'"
         Else

@@ -231,7 +231,8 @@ Partial Class SoftwareSchedule
         Dim DateString As String = ""
 
         'LastModifiedDate
-        DateString = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+        Dim dtNow As Date = Now()
+        DateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
         FieldandValue(26) = "LastModifiedDate = '" & Trim(DateString) & "'"
 
         FieldandValue(27) = "EAModule = 'Software'"
@@ -243,7 +244,7 @@ Partial Class SoftwareSchedule
             End If
 
             'CreateDate
-            DateString = Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now())
+            DateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             FieldandValue(30) = "CreateDate = '" & Trim(DateString) & "'"
 
             Dim CreateDateResponse

@@ -497,7 +497,8 @@ ErrorHandler:
         If Trim(EAModuleID.Text) <> "" Then
             If IsNumeric(EAModuleID.Text) Then iEAModuleID = CInt(EAModuleID.Text)
         End If
-        Dim sDate As String = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+        Dim dtNow As Date = Date.Now
+        Dim sDate As String = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
         AEAFields(0) = "SurveyID = 1"
         AEAFields(1) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
         AEAFields(2) = "SurveyDate = '" & sDate & "'"

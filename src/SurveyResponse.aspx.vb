@@ -746,7 +746,8 @@ TrapError:
         Dim strLastUpdate As String
         ' The date and time parts are not zero-padded. Month 3, day 7 and the time 9:05:02 give
         ' "-3-7 9:5:2".
-        strLastUpdate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+        Dim dtNow As Date = Now
+        strLastUpdate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
         arrParams(0) = "SurveyID = 1"
         If Not IsNothing(AssignedTo.SelectedItem) Then
             ' Single quotes in the name are doubled so the value stays inside the SQL string

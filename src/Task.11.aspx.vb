@@ -90,9 +90,10 @@ Partial Public Class Task
             aVals(3) = "Action = 'Delete'"
             aVals(4) = "EAModule = 'Task'"
             'Insert Date and time of change
-            aVals(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & _
-                                       Day(Now()) & " " & Hour(Now()) & ":" & _
-                                       Minute(Now()) & ":" & Second(Now()) & "'"
+            Dim dtNow As Date = Now()
+            aVals(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & _
+                                       Day(dtNow) & " " & Hour(dtNow) & ":" & _
+                                       Minute(dtNow) & ":" & Second(dtNow) & "'"
 
             obj = CreateObject("EasyAccess.biz")
             bReturn = obj.EASave("Audit", "AuditID", aVals, Session("LoginType"), Session("LoginID"), Session.SessionID)

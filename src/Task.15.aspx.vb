@@ -354,21 +354,23 @@ Partial Public Class Task
 
         If DBID.Text = "" Then
 
+            Dim dtNow As Date = Date.Now
             If Not Trim(Date.Now).Length = 0 And IsDate(Date.Now) Then
                 ImplDate = ""
-                ImplDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+                ImplDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 attributestring(36) = "CreateDate = '" & Trim(ImplDate) & "'"
             End If
 
             ImplDate = ""
-            ImplDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+            ImplDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             attributestring(37) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
             attributestring(38) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
             attributestring(39) = "LastModifiedDate = '" & Trim(ImplDate) & "'"
 
         Else
             ImplDate = ""
-            ImplDate = Year(Date.Now) & "-" & Month(Date.Now) & "-" & Day(Date.Now) & " " & Hour(Date.Now) & ":" & Minute(Date.Now) & ":" & Second(Date.Now)
+            Dim dtNow As Date = Date.Now
+            ImplDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
             attributestring(38) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
             attributestring(39) = "LastModifiedDate = '" & Trim(ImplDate) & "'"
         End If

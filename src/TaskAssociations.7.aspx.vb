@@ -60,7 +60,8 @@ Partial Class TaskAssociations
 			QueryString(0) = "PrimaryAssociationType = ''"
 			QueryString(1) = "SecondaryAssociationType = ''"
 		End If
-		ModifiedDate = Year(Now) & "-" & Month(Now) & "-" & Microsoft.VisualBasic.DateAndTime.Day(Now) & " " & Microsoft.VisualBasic.DateAndTime.Hour(Now) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(Now) & ":" & Microsoft.VisualBasic.DateAndTime.Second(Now)
+		Dim dtNow As Date = Now
+		ModifiedDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & Microsoft.VisualBasic.DateAndTime.Hour(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Second(dtNow)
 
 		QueryString(2) = "EAModuleID = " & Session("RecordLockTaskID")
 		QueryString(3) = "EAModule = 'Task'"

@@ -575,7 +575,8 @@ ErrorHandler:
             ValueList(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             ValueList(3) = "Action = 'Save Attachment to Disk'"
             ValueList(4) = "EAModule = 'Task'"
-            ValueList(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+            Dim dtNow As Date = Now()
+            ValueList(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             ValueList(6) = "BeforeValue = '" & ClientPath & "'"
             ValueList(7) = "AfterValue = ''"
             AuditReference = CreateObject("BeldaLia.biz")

@@ -256,19 +256,21 @@ ErrorHandler:
             Criteria(4) = "Agent = '" & Replace(Session("LoginID"), "'", "''") & "'"
             'Update LastModifiedDate and Submitter when Adding a Worklog
             If WorklogID.Text = "" Then
+                Dim dtNow As Date = DateTime.Now
                 If Trim(CStr(DateTime.Now)).Length <> 0 And IsDate(DateTime.Now) Then
                     submitCreateDate = ""
-                    submitCreateDate = CStr(Year(DateTime.Now)) & "-" & CStr(Month(DateTime.Now)) & "-" & CStr(Day(DateTime.Now)) & " " & CStr(Hour(DateTime.Now)) & ":" & CStr(Minute(DateTime.Now)) & ":" & CStr(Second(DateTime.Now))
+                    submitCreateDate = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
                     Criteria(5) = "CreateDate = '" & Trim(submitCreateDate) & "'"
                 End If
                 submitCreateDate = ""
-                submitCreateDate = CStr(Year(DateTime.Now)) & "-" & CStr(Month(DateTime.Now)) & "-" & CStr(Day(DateTime.Now)) & " " & CStr(Hour(DateTime.Now)) & ":" & CStr(Minute(DateTime.Now)) & ":" & CStr(Second(DateTime.Now))
+                submitCreateDate = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
                 Criteria(6) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 Criteria(7) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 Criteria(8) = "LastModifiedDate = '" & Trim(submitCreateDate) & "'"
             Else
                 submitCreateDate = ""
-                submitCreateDate = CStr(Year(DateTime.Now)) & "-" & CStr(Month(DateTime.Now)) & "-" & CStr(Day(DateTime.Now)) & " " & CStr(Hour(DateTime.Now)) & ":" & CStr(Minute(DateTime.Now)) & ":" & CStr(Second(DateTime.Now))
+                Dim dtNow As Date = DateTime.Now
+                submitCreateDate = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
                 Criteria(7) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
                 Criteria(8) = "LastModifiedDate = '" & Trim(submitCreateDate) & "'"
             End If

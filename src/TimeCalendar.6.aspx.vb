@@ -61,8 +61,9 @@ Partial Public Class TimeCalendar
         ' year-month-day with no zero padding, for example "-3-5", so the backend must accept that
         ' form.
         If Not IsNothing(Session("ShowToday")) Then
-            StartDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " 00:00:00"
-            EndDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " 23:59:59"
+            Dim dtNow As Date = Now
+            StartDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:00"
+            EndDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 23:59:59"
             ' Quotes are doubled so the login ID stays inside its SQL string literal. Time entries
             ' filter on AgentID, while the worklog tables filter on Agent.
             ServerBuild = "Agent = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'"

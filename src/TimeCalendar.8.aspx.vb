@@ -57,8 +57,9 @@ Partial Class TimeCalendar
         ' the login ID.
         If Not IsNothing(Session("ShowToday")) Then
 
-            strFromDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " 00:00:00"
-            strToDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " 23:59:59"
+            Dim dtNow As Date = Now
+            strFromDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:00"
+            strToDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 23:59:59"
             strSearchString = "Agent = '" & Replace(Session("LoginID"), "'", "''") & "'"
             vSearchString = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
 

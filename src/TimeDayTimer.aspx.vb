@@ -675,12 +675,12 @@ PageError:
         strSQL(5) = "DayTimerDate = '" & TempDate & "'"
         ' The timestamp parts are not zero-padded, for example hour 9, minute 5 and second 7 give
         ' "9:5:7".
-        TempDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+        Dim dtNow As Date = Now
+        TempDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
         strSQL(6) = "CreateDate = '" & Trim(TempDate) & "'"
         ' Creation and last-modified times are both set to now, because every save inserts a fresh
-        ' row after the delete. They come from separate Now calls, so they can differ by a second
-        ' if the clock ticks between them.
-        TempDate = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+        ' row after the delete. Both come from the one clock read above, so they are equal.
+        TempDate = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
         strSQL(7) = "LastModifiedDate = '" & Trim(TempDate) & "'"
         ' Submitter and LastModifiedBy both record the current login, with quotes doubled and
         ' trimmed.

@@ -369,8 +369,9 @@ ErrorHandler:
         Dim t1 As String
         t1 = "TimeEntryData"
         If Not IsNothing(Session("ShowToday")) Then
-            sd = CType(Year(Now), String) & "-" & CType(Month(Now), String) & "-" & CType(Day(Now), String) & " 00:00:00"
-            ed = CType(Year(Now), String) & "-" & CType(Month(Now), String) & "-" & CType(Day(Now), String) & " 23:59:59"
+            Dim dtNow As Date = Now
+            sd = CType(Year(dtNow), String) & "-" & CType(Month(dtNow), String) & "-" & CType(Day(dtNow), String) & " 00:00:00"
+            ed = CType(Year(dtNow), String) & "-" & CType(Month(dtNow), String) & "-" & CType(Day(dtNow), String) & " 23:59:59"
             AgentCriteria = "Agent = '" & Replace(Session("LoginID"), "'", "''") & "'"
             AgentCriteria2 = "AgentID = '" & Replace(Agents.SelectedItem.Text, "'", "''") & "'"
             Session.Remove("TimeSearchAgent")

@@ -136,7 +136,8 @@ If Session("RequisitionApprovalOriginalStatus") <> ApprovalStatus.SelectedItem.T
 
     DateString = ""
 
-    DateString = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+    Dim dtNow As Date = Now
+    DateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
     Holder0(5) = "DecisionDate = '" & Trim(DateString) & "'"
 
@@ -210,11 +211,12 @@ End If
 'Get the Create Date, Submitter, LastModifiedBy and LastModifiedDate
 If DBID.Text = "" Then
 
+    Dim dtNow As Date = Now
     If Trim(Now) <> "" And IsDate(Now) = True Then
 
         DateString = ""
 
-        DateString = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+        DateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
         Holder0(15) = "CreateDate = '" & Trim(DateString) & "'"
 
@@ -223,7 +225,7 @@ If DBID.Text = "" Then
 
     DateString = ""
 
-    DateString = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+    DateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
     Holder0(16) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
     Holder0(17) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
@@ -234,7 +236,8 @@ Else
 
     DateString = ""
 
-    DateString = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+    Dim dtNow As Date = Now
+    DateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
     Holder0(17) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
     Holder0(18) = "LastModifiedDate = '" & Trim(DateString) & "'"

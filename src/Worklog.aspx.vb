@@ -387,15 +387,16 @@ ErrorHandler:
             updateString(4) = "Agent = '" & Replace(Session("LoginID"), "'", "''") & "'"
 
             If WorklogID.Text = "" Then
+                Dim dtNow As Date = Now
                 If Not Trim(Date.Now).Length = 0 And IsDate(Date.Now) Then
                     Dim CreateDateString As String = ""
-                    CreateDateString = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                    CreateDateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
                     updateString(5) = "CreateDate = '" & Trim(CreateDateString) & "'"
                 End If
 
                 Dim LastModifiedDateString As String = ""
-                LastModifiedDateString = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                LastModifiedDateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
                 updateString(6) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
 
@@ -404,7 +405,8 @@ ErrorHandler:
                 updateString(8) = "LastModifiedDate = '" & Trim(LastModifiedDateString) & "'"
             Else
                 Dim LastModifiedDateString As String = ""
-                LastModifiedDateString = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                Dim dtNow As Date = Now
+                LastModifiedDateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
                 updateString(7) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
 

@@ -72,7 +72,8 @@ Partial Public Class f
 
         ReDim objData(2555)
 
-        sNow = CStr(Year(Now())) & "-" & CStr(Month(Now())) & "-" & CStr(Day(Now())) & " " & CStr(Hour(Now())) & ":" & CStr(Minute(Now())) & ":" & CStr(Second(Now()))
+        Dim dtNow As Date = Now()
+        sNow = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
         objData(0) = "EAModule = 'Organization'"  ' VOR field value
         objData(1) = "EAModuleID = " & Session("RecordLockOrganizationID") ' VOR field value
         objData(2) = "FileName = '" & Replace(sAttachmentFullPathname, "'", "''") & "'" ' VOR field value

@@ -318,20 +318,22 @@ ErrorHandler:
 
             FieldStringArray(4) = "Agent = '" & Replace(Session.Item("LoginID"), "'", "''") & "'"
             If WorklogID.Text = "" Then
+                Dim dtNow As Date = Date.Now
                 If Trim(Date.Now).Length <> 0 And IsDate(Date.Now) = True Then
                     CurrentDate = ""
-                    CurrentDate = CStr(Year(Date.Now)) & "-" & CStr(Month(Date.Now)) & "-" & CStr(Day(Date.Now)) & " " & CStr(Hour(Date.Now)) & ":" & CStr(Minute(Date.Now)) & ":" & CStr(Second(Date.Now))
+                    CurrentDate = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
                     FieldStringArray(5) = "CreateDate = '" & Trim(CurrentDate) & "'"
                 End If
 
                 CurrentDate = ""
-                CurrentDate = CStr(Year(Date.Now)) & "-" & CStr(Month(Date.Now)) & "-" & CStr(Day(Date.Now)) & " " & CStr(Hour(Date.Now)) & ":" & CStr(Minute(Date.Now)) & ":" & CStr(Second(Date.Now))
+                CurrentDate = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
                 FieldStringArray(6) = "Submitter = '" & Replace(Session.Item("LoginID"), "'", "''") & "'"
                 FieldStringArray(7) = "LastModifiedBy = '" & Replace(Session.Item("LoginID"), "'", "''") & "'"
                 FieldStringArray(8) = "LastModifiedDate = '" & Trim(CurrentDate) & "'"
             Else
                 CurrentDate = ""
-                CurrentDate = CStr(Year(Date.Now)) & "-" & CStr(Month(Date.Now)) & "-" & CStr(Day(Date.Now)) & " " & CStr(Hour(Date.Now)) & ":" & CStr(Minute(Date.Now)) & ":" & CStr(Second(Date.Now))
+                Dim dtNow As Date = Date.Now
+                CurrentDate = CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow))
 
                 FieldStringArray(7) = "LastModifiedBy = '" & Replace(Session.Item("LoginID"), "'", "''") & "'"
                 FieldStringArray(8) = "LastModifiedDate = '" & Trim(CurrentDate) & "'"

@@ -325,7 +325,8 @@ Partial Public Class ServiceRequest
         Submitter.Text = Session("LoginID")
         CreatedBy = Session("LoginID")
         sFieldValue = ""
-        sFieldValue = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+        Dim dtNow As Date = Now
+        sFieldValue = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
 
         wkCustFields(35) = "CreateDate = '" & Trim(sFieldValue) & "'"
         wkCustFields(36) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
@@ -422,7 +423,7 @@ Partial Public Class ServiceRequest
             wkCustFields(4) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             If Trim(CStr(Now())).Length > 0 And IsDate(Now()) Then
                 sFieldValue = ""
-                sFieldValue = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                sFieldValue = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                 wkCustFields(6) = "LastModifiedDate = '" & Trim(sFieldValue) & "'"
             Else
                 wkCustFields(6) = "LastModifiedDate = NULL"

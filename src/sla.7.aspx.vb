@@ -79,7 +79,8 @@ Partial Public Class sla
             AuditValues(3) = "Action = 'Delete'"
             AuditValues(4) = "EAModule = 'SLA'"
             ' The parts are not zero-padded, so seven minutes past nine is written as 9:7.
-            AuditValues(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Microsoft.VisualBasic.Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+            Dim dtNow As Date = Now()
+            AuditValues(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
             EA = CreateObject("EasyAccess.biz")
             Dim Auditing As Object

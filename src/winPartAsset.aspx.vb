@@ -274,7 +274,8 @@ Partial Public Class Asset
                 If DBID.Text = "" Then
                     If Trim(Now).Length <> 0 And IsDate(Now) Then
                         DateString = ""
-                        DateString = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                        Dim dtNow As Date = Now
+                        DateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                         Fields(31) = "CreateDate = '" & Trim(DateString) & "'"
                     Else
                         Fields(31) = "CreateDate = NULL"
@@ -283,7 +284,8 @@ Partial Public Class Asset
 
                 If Trim(Now).Length <> 0 And IsDate(Now) Then
                     DateString = ""
-                    DateString = Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now)
+                    Dim dtNow As Date = Now
+                    DateString = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
                     Fields(32) = "LastModifiedDate = '" & Trim(DateString) & "'"
                 Else
                     Fields(32) = "LastModifiedDate = NULL"
