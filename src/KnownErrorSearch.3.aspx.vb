@@ -241,7 +241,7 @@ Partial Public Class KnownErrorSearch
                 SortBy.SelectedIndex = Session("SortBy")
                 SortOrder.SelectedIndex = Session("SortOrder")
                 SaveSrchCheckBox.Checked = Session("SaveSrch")
-                PreSavedCriteria.SelectedItem.Text = Session("PreSavedCriteria")
+                PreSavedCriteria.SelectedIndex = PreSavedCriteria.Items.IndexOf(PreSavedCriteria.Items.FindByText(Session("PreSavedCriteria")))
             Else
                 MyNewCookie = Request.Cookies("EASrchInfo")
                 If Not MyNewCookie Is Nothing Then
@@ -257,7 +257,7 @@ Partial Public Class KnownErrorSearch
                         If Not .Values("SDate") Is Nothing And Trim(.Values("SDate")) <> "" Then SDate.Text = .Values("SDate")
                         If Not .Values("EDate") Is Nothing And Trim(.Values("EDate")) <> "" Then EDate.Text = .Values("EDate")
                         If Not .Values("AdvCriteria") Is Nothing And Trim(.Values("AdvCriteria")) <> "" Then AdvancedSearchCriteria.Text = .Values("AdvCriteria")
-                        If Not .Values("PreSavedCriteria") Is Nothing And Trim(.Values("PreSavedCriteria")) <> "" Then PreSavedCriteria.SelectedItem.Text = .Values("PreSavedCriteria")
+                        If Not .Values("PreSavedCriteria") Is Nothing And Trim(.Values("PreSavedCriteria")) <> "" Then PreSavedCriteria.SelectedIndex = PreSavedCriteria.Items.IndexOf(PreSavedCriteria.Items.FindByText(.Values("PreSavedCriteria")))
                         SortBy.SelectedIndex = .Values("SortBy")
                         SortOrder.SelectedIndex = .Values("SortOrder")
                     End With

@@ -283,7 +283,7 @@ Partial Public Class PreDefinedServiceRequestSearch
                     AdvancedSearchCriteria.Text = loginCookie.Values("AdvCriteria")
                 End If
                 If (Not loginCookie.Values("PreSavedCriteria") Is Nothing) And Trim(loginCookie.Values("PreSavedCriteria")) <> "" Then
-                    PreSavedCriteria.SelectedItem.Text = loginCookie.Values("PreSavedCriteria")
+                    PreSavedCriteria.SelectedIndex = PreSavedCriteria.Items.IndexOf(PreSavedCriteria.Items.FindByText(loginCookie.Values("PreSavedCriteria")))
                 End If
             Else
                 SaveSrchCheckBox.Checked = False
