@@ -108,8 +108,9 @@ PROC_ERR:
             AuditArray(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             AuditArray(3) = "Action = 'Delete'"
             AuditArray(4) = "EAModule = 'Company'"
+            Dim dtNow As Date = Now()
             ' The parts are not zero-padded. Month 3, day 5, hour 9 and minute 7 give "-3-5 9:7".
-            AuditArray(5) = "AuditDate = '" & Year(Now()) & "-" & Month(Now()) & "-" & Day(Now()) & " " & Hour(Now()) & ":" & Minute(Now()) & ":" & Second(Now()) & "'"
+            AuditArray(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             EAObject = CreateObject("EasyAccess.biz")
             smgResponse = EAObject.EASave("Audit", "AuditID", AuditArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
             EAObject = Nothing
