@@ -552,10 +552,4 @@ err_Handler:
     Protected Sub Licenses_Click(sender As Object, e As EventArgs) Handles Licenses.Click
         Response.Redirect("AssetLicenses.aspx")
     End Sub
-
-    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
-        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
-        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
-        Return Array.IndexOf(Blocked, Ext) >= 0
-    End Function
 End Class

@@ -676,12 +676,6 @@ Show_error:
         Response.Redirect("HelpConsole.aspx")
     End Sub
 
-    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
-        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
-        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
-        Return Array.IndexOf(Blocked, Ext) >= 0
-    End Function
-
     Private Sub CheckAttachmentPath(ByVal Folder As String, ByVal Name As String)
         Dim BaseFolder As String = System.IO.Path.GetFullPath(Folder).TrimEnd(System.IO.Path.DirectorySeparatorChar, System.IO.Path.AltDirectorySeparatorChar) & System.IO.Path.DirectorySeparatorChar
         Dim FullPath As String = System.IO.Path.GetFullPath(System.IO.Path.Combine(BaseFolder, Name))

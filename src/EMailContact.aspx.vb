@@ -759,10 +759,4 @@ Err_Handler:
     End Sub
 #End Region
 
-    Private Function IsBlockedAttachment(ByVal Name As String) As Boolean
-        Dim Blocked() As String = {".asp", ".aspx", ".asa", ".asax", ".ascx", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".config", ".cshtml", ".vbhtml", ".shtml", ".shtm", ".stm", ".svc", ".rem", ".soap", ".idc", ".htr", ".php", ".pl", ".cgi"}
-        Dim Ext As String = System.IO.Path.GetExtension(Name.TrimEnd("."c, " "c)).ToLowerInvariant()
-        Return Array.IndexOf(Blocked, Ext) >= 0
-    End Function
-
 End Class
