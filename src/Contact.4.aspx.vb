@@ -429,7 +429,7 @@ Partial Public Class Contact
             ' becomes the selection. With no company, the blank entry is first and selected. The
             ' contact's company also appears a second time in the full list.
             CompanyDropDown.Items.Clear()
-            If Not IsDBNull(rs.Fields("CompanyName").Value) And Not IsDBNull(rs.Fields("CompanyID").Value) Then CompanyDropDown.Items.Add(New ListItem(rs.Fields("CompanyName").Value, rs.Fields("CompanyID").Value))
+            If Not rs.EOF AndAlso (Not IsDBNull(rs.Fields("CompanyName").Value) And Not IsDBNull(rs.Fields("CompanyID").Value)) Then CompanyDropDown.Items.Add(New ListItem(rs.Fields("CompanyName").Value, rs.Fields("CompanyID").Value))
 
             CompanyDropDown.Items.Add(New ListItem("", 0))
 
@@ -453,7 +453,7 @@ Partial Public Class Contact
             ' The same pattern is used for every level below: the contact's own entry first, then
             ' a blank value 0. Each child query reads SelectedItem, which at this point is that
             ' first entry, so this order decides what the cascade loads.
-            If Not IsDBNull(rs.Fields("BusinessUnitName").Value) And Not IsDBNull(rs.Fields("BusinessUnitID").Value) Then BusinessUnitDropdown.Items.Add(New ListItem(rs.Fields("BusinessUnitName").Value, rs.Fields("BusinessUnitID").Value))
+            If Not rs.EOF AndAlso (Not IsDBNull(rs.Fields("BusinessUnitName").Value) And Not IsDBNull(rs.Fields("BusinessUnitID").Value)) Then BusinessUnitDropdown.Items.Add(New ListItem(rs.Fields("BusinessUnitName").Value, rs.Fields("BusinessUnitID").Value))
             BusinessUnitDropdown.Items.Add(New ListItem("", 0))
 
             If Not IsNothing(CompanyDropDown.SelectedItem) Then
@@ -498,7 +498,7 @@ Partial Public Class Contact
             'POPULATE INITIALLY WITH SITE LOADED
             '*****************************************************************************************
             SiteDropDown.Items.Clear()
-            If Not IsDBNull(rs.Fields("SiteName").Value) And Not IsDBNull(rs.Fields("SiteID").Value) Then SiteDropDown.Items.Add(New ListItem(rs.Fields("SiteName").Value, rs.Fields("SiteID").Value))
+            If Not rs.EOF AndAlso (Not IsDBNull(rs.Fields("SiteName").Value) And Not IsDBNull(rs.Fields("SiteID").Value)) Then SiteDropDown.Items.Add(New ListItem(rs.Fields("SiteName").Value, rs.Fields("SiteID").Value))
             SiteDropDown.Items.Add(New ListItem("", 0))
             'Populate Sites from parent
             If Not IsNothing(BusinessUnitDropdown.SelectedItem) Then
@@ -562,7 +562,7 @@ Partial Public Class Contact
             'POPULATE INITIALLY WITH ORGANIZATION LOADED
             '*****************************************************************************************
             OrganizationDropDown.Items.Clear()
-            If Not IsDBNull(rs.Fields("OrganizationName").Value) And Not IsDBNull(rs.Fields("OrganizationID").Value) Then OrganizationDropDown.Items.Add(New ListItem(rs.Fields("OrganizationName").Value, rs.Fields("OrganizationID").Value))
+            If Not rs.EOF AndAlso (Not IsDBNull(rs.Fields("OrganizationName").Value) And Not IsDBNull(rs.Fields("OrganizationID").Value)) Then OrganizationDropDown.Items.Add(New ListItem(rs.Fields("OrganizationName").Value, rs.Fields("OrganizationID").Value))
             OrganizationDropDown.Items.Add(New ListItem("", 0))
             'Populate Organizations from parent
             If Not IsNothing(SiteDropDown.SelectedItem) Then
@@ -605,7 +605,7 @@ Partial Public Class Contact
             'START POPULATE INITIALLY WITH DEPARTMENT LOADED
             '*****************************************************************************************
             DepartmentDropDown.Items.Clear()
-            If Not IsDBNull(rs.Fields("DepartmentName").Value) And Not IsDBNull(rs.Fields("DepartmentID").Value) Then DepartmentDropDown.Items.Add(New ListItem(rs.Fields("DepartmentName").Value, rs.Fields("DepartmentID").Value))
+            If Not rs.EOF AndAlso (Not IsDBNull(rs.Fields("DepartmentName").Value) And Not IsDBNull(rs.Fields("DepartmentID").Value)) Then DepartmentDropDown.Items.Add(New ListItem(rs.Fields("DepartmentName").Value, rs.Fields("DepartmentID").Value))
             DepartmentDropDown.Items.Add(New ListItem("", 0))
 
             'Populate Departments from parent
