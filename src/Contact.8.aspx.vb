@@ -233,8 +233,17 @@ Partial Class Contact
         SelectContact.Enabled = False
 
 ' Reached on normal completion as well. After a trapped error, every step after the failing one is
-' skipped and no message is shown.
+' skipped, any open recordset is closed and the error is shown.
 Err_Handler:
+        If Err.Number <> 0 Then
+            If Not daContact Is Nothing AndAlso daContact.State <> ADODB.ObjectStateEnum.adStateClosed Then daContact.Close()
+            Result = Nothing
+            Session.Remove("RecordLockContactID")
+            Session.Remove("HighlightedContactID")
+            Session.Remove("HighlightedContactDatagridID")
+            ErrorMessage.Text = "<script language=""vbscript"">" _
+             & "MsgBox  "" " & Replace(Replace(Err.Description, """", "'"), vbCrLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
+        End If
     End Sub
 
     ''' <summary>
