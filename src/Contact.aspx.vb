@@ -10,8 +10,8 @@ Partial Public Class c
 #Region "Button Click Events"
 
 	Private Sub ViewOrganization_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ViewOrganization.Click
-	' Only when Tracing is exactly "False" does an error jump to ErrorHandler, which leaves
-	' silently with no message and no redirect. Any other value, or no value, lets errors surface.
+	' Only when Tracing is exactly "False" does an error jump to ErrorHandler, which shows the
+	' error in a message box and does not redirect. Any other value, or no value, lets errors surface.
 	If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
 
 		Dim oAdoRs As ADODB.Recordset
@@ -74,6 +74,7 @@ Partial Public Class c
 
 
 ErrorHandler:
+		If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 		Exit Sub
 
 	End Sub
