@@ -106,6 +106,11 @@ Public Partial Class ContactManagementConsole
 EndPoint:
         Exit Sub
 ErrorHandler:
+        If Not rstIn Is Nothing AndAlso rstIn.State = ADODB.ObjectStateEnum.adStateOpen Then rstIn.Close()
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            If IsNothing(Session("LoggedIn")) Then Response.Redirect("Login.aspx?SessionTimeout=True")
+            If StillLoggedIn() = False Then Response.Redirect("Login.aspx")
+        End If
 
     End Sub
     Private Sub Translate()
@@ -147,6 +152,10 @@ ErrorHandler:
         Response.Redirect("Login.aspx")
 
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            Session.Abandon()
+            Response.Redirect("Login.aspx")
+        End If
 EndPoint:
 
     End Sub
@@ -190,6 +199,7 @@ EndPoint:
         EasyAccessBiz = Nothing
 
 ErrorHandler:
+        If Not rstIn Is Nothing AndAlso rstIn.State = ADODB.ObjectStateEnum.adStateOpen Then rstIn.Close()
 EndPoint:
     End Function
 
