@@ -65,8 +65,7 @@ Partial Public Class Contact
             Workstation.Text = Session("ContactWorkstation")
         End If
         If IsNothing(Session("ContactSLA")) = False Then
-            DefaultLanguage.SelectedIndex = 0
-            DefaultLanguage.SelectedItem.Text = Session("ContactSLA")
+            DefaultLanguage.SelectedIndex = DefaultLanguage.Items.IndexOf(DefaultLanguage.Items.FindByText(Session("ContactSLA")))
         End If
         If IsNothing(Session("ContactAddress")) = False Then
             Address.Text = Session("ContactAddress")
@@ -75,8 +74,7 @@ Partial Public Class Contact
             City.Text = Session("ContactCity")
         End If
         If IsNothing(Session("ContactState")) = False Then
-            State.SelectedIndex = 0
-            State.SelectedItem.Text = Session("ContactState")
+            State.SelectedIndex = State.Items.IndexOf(State.Items.FindByText(Session("ContactState")))
         End If
         If IsNothing(Session("ContactCountry")) = False Then
             Country.Text = Session("ContactCountry")
@@ -364,6 +362,9 @@ Partial Public Class Contact
 ' Trapped errors land here, so the method ends without restoring the fields and lists that follow
 ' the failing step.
 Cleanup:
+        If IsNothing(Result2) = False Then
+            If Result2.State <> ADODB.ObjectStateEnum.adStateClosed Then Result2.Close()
+        End If
 
     End Sub
 
