@@ -253,44 +253,44 @@ Err_Handler:
             Session.Add("DepartmentName", Me.Name.Text)
         End If
         ' The company name and ID are saved as a pair from the same selected item.
-        If Not IsNothing(Me.CompanyDropDown.SelectedItem.Text) Then
+        If Not IsNothing(Me.CompanyDropDown.SelectedItem) Then
             Session.Remove("DepartmentCompanyDropDownName")
             Session.Add("DepartmentCompanyDropDownName", Me.CompanyDropDown.SelectedItem.Text)
         End If
-        If Not IsNothing(Me.CompanyDropDown.SelectedItem.Text) Then
+        If Not IsNothing(Me.CompanyDropDown.SelectedItem) Then
             Session.Remove("DepartmentCompanyDropDownID")
             Session.Add("DepartmentCompanyDropDownID", Me.CompanyDropDown.SelectedItem.Value)
         End If
-        If Not IsNothing(Me.SiteDropDown.SelectedItem.Text) Then
+        If Not IsNothing(Me.SiteDropDown.SelectedItem) Then
             Session.Remove("DepartmentSiteDropDownName")
             Session.Add("DepartmentSiteDropDownName", Me.SiteDropDown.SelectedItem.Text)
         End If
-        If Not IsNothing(Me.SiteDropDown.SelectedItem.Value) Then
+        If Not IsNothing(Me.SiteDropDown.SelectedItem) Then
             Session.Remove("DepartmentSiteDropDownID")
             Session.Add("DepartmentSiteDropDownID", Me.SiteDropDown.SelectedItem.Value)
         End If
-        If Not IsNothing(Me.BusinessUnitDropDown.SelectedItem.Text) Then
+        If Not IsNothing(Me.BusinessUnitDropDown.SelectedItem) Then
             Session.Remove("DepartmentBusinessUnitDropDownName")
             Session.Add("DepartmentBusinessUnitDropDownName", Me.BusinessUnitDropDown.SelectedItem.Text)
         End If
-        If Not IsNothing(Me.BusinessUnitDropDown.SelectedItem.Value) Then
+        If Not IsNothing(Me.BusinessUnitDropDown.SelectedItem) Then
             Session.Remove("DepartmentBusinessUnitDropDownID")
             Session.Add("DepartmentBusinessUnitDropDownID", Me.BusinessUnitDropDown.SelectedItem.Value)
         End If
-        If Not IsNothing(Me.OrganizationDropDown.SelectedItem.Text) Then
+        If Not IsNothing(Me.OrganizationDropDown.SelectedItem) Then
             Session.Remove("DepartmentOrganizationDropDownName")
             Session.Add("DepartmentOrganizationDropDownName", Me.OrganizationDropDown.SelectedItem.Text)
         End If
-        If Not IsNothing(Me.OrganizationDropDown.SelectedItem.Value) Then
+        If Not IsNothing(Me.OrganizationDropDown.SelectedItem) Then
             Session.Remove("DepartmentOrganizationDropDownID")
             Session.Add("DepartmentOrganizationDropDownID", Me.OrganizationDropDown.SelectedItem.Value)
         End If
 
-        If Not IsNothing(Me.ContactDropDown.SelectedItem.Text) Then
+        If Not IsNothing(Me.ContactDropDown.SelectedItem) Then
             Session.Remove("DepartmentContactDropDownName")
             Session.Add("DepartmentContactDropDownName", Me.ContactDropDown.SelectedItem.Text)
         End If
-        If Not IsNothing(Me.ContactDropDown.SelectedItem.Value) Then
+        If Not IsNothing(Me.ContactDropDown.SelectedItem) Then
             Session.Remove("DepartmentContactDropDownID")
             Session.Add("DepartmentContactDropDownID", Me.ContactDropDown.SelectedItem.Value)
         End If
@@ -302,7 +302,7 @@ Err_Handler:
             Session.Remove("DepartmentCity")
             Session.Add("DepartmentCity", Me.City.Text)
         End If
-        If Not IsNothing(Me.State.SelectedItem.Text) Then
+        If Not IsNothing(Me.State.SelectedItem) Then
             Session.Remove("DepartmentState")
             Session.Add("DepartmentState", Me.State.SelectedItem.Text)
         End If
@@ -330,19 +330,19 @@ Err_Handler:
             Session.Remove("DepartmentVendor")
             Session.Add("DepartmentVendor", Me.Vendor.Text)
         End If
-        If Not IsNothing(Me.Status.SelectedItem.Text) Then
+        If Not IsNothing(Me.Status.SelectedItem) Then
             Session.Remove("DepartmentStatus")
             Session.Add("DepartmentStatus", Me.Status.SelectedItem.Text)
         End If
-        If Not IsNothing(Me.Category.SelectedItem.Text) Then
+        If Not IsNothing(Me.Category.SelectedItem) Then
             Session.Remove("DepartmentCategory")
             Session.Add("DepartmentCategory", Me.Category.SelectedItem.Text)
         End If
-        If Not IsNothing(Me.Connectivity.SelectedItem.Text) Then
+        If Not IsNothing(Me.Connectivity.SelectedItem) Then
             Session.Remove("DepartmentConnectivity")
             Session.Add("DepartmentConnectivity", Me.Connectivity.SelectedItem.Text)
         End If
-        If Not IsNothing(Me.SLA.SelectedItem.Text) Then
+        If Not IsNothing(Me.SLA.SelectedItem) Then
             Session.Remove("DepartmentSLA")
             Session.Add("DepartmentSLA", Me.SLA.SelectedItem.Text)
         End If
