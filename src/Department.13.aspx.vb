@@ -365,9 +365,13 @@ PageError:
     ' changes above outlast this call. The control settings made here are not sent to the browser.
     Response.Redirect("Department.aspx")
 
-' A trapped error while filling the lists ends the method here, so the session cleanup and the
-' redirect below are skipped.
+' A trapped error while filling the lists ends the method here. The record locks are still
+' released, but the other session cleanup and the redirect are skipped.
 PageError:
+
+    Session.Remove("RecordLockDepartmentID")
+    Session.Remove("RecordLockDepartmentAttributeID")
+    Session.Remove("RecordLockDepartmentJournalEntryID")
 
     Exit Sub
 
