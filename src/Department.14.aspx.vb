@@ -25,6 +25,7 @@ Partial Public Class Department
         Dim TempCriteriaGiven As Object
         Dim TempRows()
         Dim FileDate As String
+        Dim FileSaved As Boolean
 
         If Session("RecordLockDepartmentID") Is Nothing Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " You must be updating a Department to save an Attachment. Please save this Department first, or select an existing Department.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
@@ -40,7 +41,7 @@ Partial Public Class Department
 
         FileName = FileInput.PostedFile.FileName
 
-        BeforeFileName = FileName
+        BeforeFileName = Replace(FileName, "/", "\")
         LockValue = 1
         Do While LockValue <> 0
             LockValue = InStr(BeforeFileName, "\")
@@ -68,6 +69,7 @@ Partial Public Class Department
         End If
 
         FileInput.PostedFile.SaveAs(FileName)
+        FileSaved = True
 
         ReDim TempRows(2555)
         Dim dtNow As Date = Now
@@ -83,6 +85,7 @@ Partial Public Class Department
 
         objEasyAccessBizAssembly = CreateObject("EasyAccess.biz")
         ReturnValue = objEasyAccessBizAssembly.EASave("Attachments", "AttachmentID", TempRows, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        FileSaved = False
 
         objEasyAccessBizAssembly = Nothing
 
@@ -132,6 +135,10 @@ Partial Public Class Department
         BindData(Session("DepartmentDatagridType"))
 
 ERROROCCURRED:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " The Attachment could not be saved.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            If FileSaved Then File.Delete(FileName)
+        End If
 
     End Sub
 
@@ -179,12 +186,12 @@ ERROROCCURRED:
 
         Dim objEasyAccessBizAssembly
 
+        File.Delete(Session("AttachmentUNC") & "\Department" & Session("RecordLockDepartmentID") & "\" & FileName)
+
         objEasyAccessBizAssembly = CreateObject("EasyAccess.biz")
         ReturnValue = objEasyAccessBizAssembly.EADelete("Attachments", PathUNC, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         objEasyAccessBizAssembly = Nothing
-
-        File.Delete(Session("AttachmentUNC") & "\Department" & Session("RecordLockDepartmentID") & "\" & FileName)
 
         DeleteAttachment.Text = Application.Item(Session("Language") & " Delete Attachment")
         DeleteAttachment.Enabled = True
@@ -197,11 +204,11 @@ ERROROCCURRED:
 
         BindData(Session("DepartmentDatagridType"))
 
-        If Err.Number <> 0 Then
+ERROROCCURRED:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Please select an Attachment to delete.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
         End If
 
-ERROROCCURRED:
     End Sub
 
     Private Sub DeleteAttachment_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeleteAttachment.Click
