@@ -67,6 +67,8 @@ Partial Public Class Department
             ' including its leading space. The text and title end up inside a VBScript string, so
             ' they must not contain a double quote.
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " This Attribute already exists for this Department. Please specif a unique Attribute.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            rsEAResults.Close()
+            oEAObject = Nothing
             Exit Sub
         End If
 
