@@ -115,9 +115,10 @@ Partial Public Class Department
         'reset the search variables
         Session.Remove("DepartmentPageIndex")
         BindData(Session("DepartmentDatagridType"))
-
+        Exit Sub
 
 TraceError:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" The Journal Entry could not be saved. "", vbCritical, """ & Session.Item("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ShowJournalEntries_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowJournalEntries.Click
@@ -178,8 +179,15 @@ TraceError:
         JournalEntry.Text = ""
 
         BindData(Session("DepartmentDatagridType"))
+        Exit Sub
 
 TraceError:
+        If TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then Exit Sub
+        DeleteJournalEntry.Text = "Delete Entry"
+        DeleteJournalEntry.Enabled = True
+        DeleteJournalEntryNo.Enabled = False
+        DeleteJournalEntryYes.Enabled = False
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" The Journal Entry could not be deleted. "", vbCritical, """ & Session.Item("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ShowOpenIncidents_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowOpenIncidents.Click
