@@ -207,7 +207,9 @@ Partial Public Class Department
 
         'Error handling code
 ErrorHandler:
-        Exit Sub
+        If Not objrecordset Is Nothing AndAlso objrecordset.State <> ADODB.ObjectStateEnum.adStateClosed Then objrecordset.Close()
+        objemails = Nothing
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" The Attribute could not be cleared. "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
@@ -355,8 +357,11 @@ ErrorHandler:
 
         'Error handler
 ErrorHandler:
-        ' A trapped error ends the handler with the dropdowns possibly only partly filled.
-        Exit Sub
+        ' A trapped error releases the recordset and is shown; the dropdowns may be only partly
+        ' filled.
+        If Not objrecordset Is Nothing AndAlso objrecordset.State <> ADODB.ObjectStateEnum.adStateClosed Then objrecordset.Close()
+        objemails = Nothing
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" The Site and Organization lists could not be loaded. "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
