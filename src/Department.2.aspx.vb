@@ -378,7 +378,7 @@ Partial Public Class Department
             ' SelectedItem below is the department's company, or the blank when it has none. The
             ' department's company therefore appears twice.
             CompanyDropDown.Items.Clear()
-            If Not IsDBNull(DepartmentRS.Fields("CompanyName").Value) And Not IsDBNull(DepartmentRS.Fields("CompanyID").Value) Then CompanyDropDown.Items.Add(New ListItem(DepartmentRS.Fields("CompanyName").Value, DepartmentRS.Fields("CompanyID").Value))
+            If Not DepartmentRS.EOF AndAlso (Not IsDBNull(DepartmentRS.Fields("CompanyName").Value) And Not IsDBNull(DepartmentRS.Fields("CompanyID").Value)) Then CompanyDropDown.Items.Add(New ListItem(DepartmentRS.Fields("CompanyName").Value, DepartmentRS.Fields("CompanyID").Value))
             CompanyDropDown.Items.Add(New ListItem("", 0))
             objBiz2 = CreateObject("EasyAccess.biz")
             CompanyRS = objBiz2.EAget("Company", "CompanyID, CompanyName", "1=1", 99999, "CompanyName", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
@@ -395,7 +395,7 @@ Partial Public Class Department
             ' the units of the company picked above. This must run after the company list is
             ' rebuilt because it reads CompanyDropDown.SelectedItem.
             BusinessUnitDropDown.Items.Clear()
-            If Not IsDBNull(DepartmentRS.Fields("BusinessUnitName").Value) And Not IsDBNull(DepartmentRS.Fields("BusinessUnitID").Value) Then
+            If Not DepartmentRS.EOF AndAlso (Not IsDBNull(DepartmentRS.Fields("BusinessUnitName").Value) And Not IsDBNull(DepartmentRS.Fields("BusinessUnitID").Value)) Then
                 BusinessUnitDropDown.Items.Add(New ListItem(DepartmentRS.Fields("BusinessUnitName").Value, DepartmentRS.Fields("BusinessUnitID").Value))
             End If
             BusinessUnitDropDown.Items.Add(New ListItem("", 0))
@@ -436,10 +436,10 @@ Partial Public Class Department
             ' Sites follow the same pattern and read both the business unit and the company
             ' selections. So the business unit and company lists must already be rebuilt.
             SiteDropDown.Items.Clear()
-            If Not IsDBNull(DepartmentRS.Fields("SiteName").Value) And Not IsDBNull(DepartmentRS.Fields("SiteID").Value) Then SiteDropDown.Items.Add(New ListItem(DepartmentRS.Fields("SiteName").Value, DepartmentRS.Fields("SiteID").Value))
+            If Not DepartmentRS.EOF AndAlso (Not IsDBNull(DepartmentRS.Fields("SiteName").Value) And Not IsDBNull(DepartmentRS.Fields("SiteID").Value)) Then SiteDropDown.Items.Add(New ListItem(DepartmentRS.Fields("SiteName").Value, DepartmentRS.Fields("SiteID").Value))
             SiteDropDown.Items.Add(New ListItem("", 0))
             If Not IsNothing(BusinessUnitDropDown.SelectedItem) Then
-                If IsNumeric(BusinessUnitDropDown.SelectedItem.Value) Then
+                If IsNumeric(BusinessUnitDropDown.SelectedItem.Value) AndAlso BusinessUnitDropDown.SelectedItem.Value <> 0 Then
                     objBiz2 = CreateObject("EasyAccess.biz")
                     CompanyRS = objBiz2.EAGet("Site", "SiteID, SiteName", "BusinessUnitID = " & Trim(BusinessUnitDropDown.SelectedItem.Value), 99999, "SiteName", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
                     If Not CompanyRS.EOF Then
@@ -454,7 +454,7 @@ Partial Public Class Department
             End If
 
             If Not IsNothing(CompanyDropDown.SelectedItem) Then
-                If IsNumeric(CompanyDropDown.SelectedItem.Value) Then
+                If IsNumeric(CompanyDropDown.SelectedItem.Value) AndAlso CompanyDropDown.SelectedItem.Value <> 0 Then
                     objBiz2 = CreateObject("EasyAccess.biz")
                     CompanyRS = objBiz2.EAGet("Site", "SiteID, SiteName", "(CompanyID = " & CompanyDropDown.SelectedItem.Value & ") and (BusinessUnitID = 0 or BusinessUnitID Is Null)", 99999, "SiteName", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
                     If Not CompanyRS.EOF Then
@@ -463,10 +463,10 @@ Partial Public Class Department
                             CompanyRS.MoveNext()
                         Loop
                     End If
+                    CompanyRS.Close()
+                    objBiz2 = Nothing
                 End If
             End If
-            CompanyRS.Close()
-            objBiz2 = Nothing
 
             ' Unassigned sites are added only when both company and business unit are blank.
             If Trim(CompanyDropDown.SelectedItem.Text) = "" And Trim(BusinessUnitDropDown.SelectedItem.Text) = "" Then
@@ -485,10 +485,10 @@ Partial Public Class Department
             ' Organisations are last in the chain because they read the site selection built just
             ' above.
             OrganizationDropDown.Items.Clear()
-            If Not IsDBNull(DepartmentRS.Fields("OrganizationName").Value) And Not IsDBNull(DepartmentRS.Fields("OrganizationID").Value) Then OrganizationDropDown.Items.Add(New ListItem(DepartmentRS.Fields("OrganizationName").Value, DepartmentRS.Fields("OrganizationID").Value))
+            If Not DepartmentRS.EOF AndAlso (Not IsDBNull(DepartmentRS.Fields("OrganizationName").Value) And Not IsDBNull(DepartmentRS.Fields("OrganizationID").Value)) Then OrganizationDropDown.Items.Add(New ListItem(DepartmentRS.Fields("OrganizationName").Value, DepartmentRS.Fields("OrganizationID").Value))
             OrganizationDropDown.Items.Add(New ListItem("", 0))
             If Not IsNothing(SiteDropDown.SelectedItem) Then
-                If IsNumeric(SiteDropDown.SelectedItem.Value) Then
+                If IsNumeric(SiteDropDown.SelectedItem.Value) AndAlso SiteDropDown.SelectedItem.Value <> 0 Then
                     objBiz2 = CreateObject("EasyAccess.biz")
                     CompanyRS = objBiz2.EAGet("Organization", "OrganizationID, OrganizationName", "SiteID = " & Trim(SiteDropDown.SelectedItem.Value), 99999, "OrganizationName", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
                     If Not CompanyRS.EOF Then
