@@ -170,18 +170,26 @@ Partial Public Class Department
         If (Trim(StartDate.Text) <> "") Then
             Dim Startdatestring As String = CType(CInt(Year((CDate(StartDate.Text)))), String) + "-" + CType(CInt(Month((CDate(StartDate.Text)))), String) + "-" + CType(CInt(Microsoft.VisualBasic.DateAndTime.Day((CDate(StartDate.Text)))), String) + " 12:00:00"
             values(23) = "StartDate = " & "'" & Startdatestring & "'"
+        Else
+            values(23) = "StartDate = Null"
         End If
         If (Trim(EndDate.Text) <> "") Then
             Dim EndDateString As String = CType(CInt(Year((CDate(EndDate.Text)))), String) + "-" + CType(CInt(Month((CDate(EndDate.Text)))), String) + "-" + CType(CInt(Microsoft.VisualBasic.DateAndTime.Day((CDate(EndDate.Text)))), String) + " 12:00:00"
             values(24) = "EndDate = " & "'" & EndDateString & "'"
+        Else
+            values(24) = "EndDate = Null"
         End If
         If (Trim(RenewalDate.Text) <> "") Then
             Dim RenewalDateString As String = CType(CInt(Year((CDate(RenewalDate.Text)))), String) + "-" + CType(CInt(Month((CDate(RenewalDate.Text)))), String) + "-" + CType(CInt(Microsoft.VisualBasic.DateAndTime.Day((CDate(RenewalDate.Text)))), String) + " 12:00:00"
             values(25) = "RenewalDate = " & "'" & RenewalDateString & "'"
+        Else
+            values(25) = "RenewalDate = Null"
         End If
         If (Trim(ExpiryDate.Text) <> "") Then
             Dim ExpiryDateString As String = CType(CInt(Year((CDate(ExpiryDate.Text)))), String) + "-" + CType(CInt(Month((CDate(ExpiryDate.Text)))), String) + "-" + CType(CInt(Microsoft.VisualBasic.DateAndTime.Day((CDate(ExpiryDate.Text)))), String) + " 12:00:00"
             values(26) = "ExpiryDate = " & "'" & ExpiryDateString & "'"
+        Else
+            values(26) = "ExpiryDate = Null"
         End If
         Dim DateNow As String = CType(CInt(Year((Now))), String) + "-" + CType(CInt(Month((Now))), String) + "-" + CType(CInt(Microsoft.VisualBasic.DateAndTime.Day((Now))), String) + " 12:00:00"
         If (Trim(DBID.Text) = "") Then
@@ -247,7 +255,9 @@ Partial Public Class Department
         Label1.Text = Name.Text
         DeleteDepartment.Enabled = True
         BindData(Session("DepartmentDatagridType"))
+        Exit Sub
 trap:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" The Department could not be saved. "", vbCritical, """ & Session("MsgBoxTitle") & """" & "</script>"
     End Sub
 
 End Class
