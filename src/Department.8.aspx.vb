@@ -259,6 +259,8 @@ Partial Public Class Department
         DataGrid1.Columns(session("DepartmentSearchSortColumnNumber")).ItemStyle.BackColor = Gainsboro
 
 ErrorHandler:
+        If Not MyRS Is Nothing AndAlso MyRS.State <> ObjectStateEnum.adStateClosed Then MyRS.Close()
+        MyRS = Nothing
 
     End Sub
 End Class
