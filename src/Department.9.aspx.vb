@@ -292,6 +292,7 @@ ErrorHandler:
         objAccess = Nothing
 
 ErrorHandler:
+        If Not RS Is Nothing AndAlso RS.State <> ObjectStateEnum.adStateClosed Then RS.Close()
     End Function
 
     ''' <summary>
