@@ -155,7 +155,7 @@ Partial Class f
         ' session check is blank. Otherwise the existing list is kept.
         If Not IsNothing(Session("OrganizationCompanyDropDownName")) AndAlso _
             ((Session("OrganizationCompanyDropDownName") <> CompanyDropDown.SelectedItem.Text) Or _
-             (Trim(Session("DepartmentCompanyDropDownName")) = "")) Then
+             (Trim(Session("OrganizationCompanyDropDownName")) = "")) Then
 
             ' Entries go in a fixed order: the saved entry first, then a blank item with value 0,
             ' then the fetched rows. For example, a saved "North"/12 gives North(12), ""(0), then
@@ -398,6 +398,10 @@ Partial Class f
         End If
 
 Exit_Handler:
+        On Error Resume Next
+        If Not rsRecords Is Nothing AndAlso rsRecords.State = ADODB.ObjectStateEnum.adStateOpen Then
+            rsRecords.Close()
+        End If
         Exit Sub
 
 ' Any runtime error jumps here and ends the sub quietly. Controls restored before the error keep
