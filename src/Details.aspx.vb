@@ -253,15 +253,15 @@ Partial Class f
             ResultID = oApp.EAUpdate(DBID0, "Organization", Criteria, LoginID, Updates, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             ' Carry a changed organization name over to its departments and contacts
-            If Session("OriginalOrganizationName") <> Name.Text Then
+            If Session("OriginalOrganizationName") <> Trim(Name.Text) Then
                 oApp = CreateObject("EasyAccess.biz")
-                ResultID = oApp.EASQL("Update Department Set OrganizationName = '" & Replace(Name.Text, "'", "''") & "' Where OrganizationID = " & NumericId(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                ResultID = oApp.EASQL("Update Department Set OrganizationName = '" & strName & "' Where OrganizationID = " & NumericId(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
                 oApp = Nothing
                 oApp = CreateObject("EasyAccess.biz")
-                ResultID = oApp.EASQL("Update Contact Set OrganizationName = '" & Replace(Name.Text, "'", "''") & "' Where OrganizationID = " & NumericId(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                ResultID = oApp.EASQL("Update Contact Set OrganizationName = '" & strName & "' Where OrganizationID = " & NumericId(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
                 oApp = Nothing
                 Session.Remove("OriginalOrganizationName")
-                Session.Add("OriginalOrganizationName", Name.Text)
+                Session.Add("OriginalOrganizationName", Trim(Name.Text))
             End If
         End If
 
@@ -287,7 +287,9 @@ Partial Class f
 
         oApp = Nothing
         BindData(Session("OrganizationDatagridType"))
+        Exit Sub
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" The Organization could not be saved. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class
