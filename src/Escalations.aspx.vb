@@ -477,7 +477,8 @@ ErrHandler:
         End If
         ' The value must be numeric because it is placed unquoted in the NotifyAfter fragment at
         ' 487.
-        If EscalateAfter.Text = "" Or Not IsNumeric(EscalateAfter.Text) Then
+        Dim AfterValue As Double
+        If EscalateAfter.Text = "" Or Not Double.TryParse(EscalateAfter.Text, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, AfterValue) Then
             Response.Write("<script language=""vbscript"">MsgBox(""Please enter the Escalate After numeric value."")</script>")
             Exit Sub
         End If
@@ -632,6 +633,7 @@ ErrHandler:
         SaveEscalation.Text = "Modify Escalation"
         Exit Sub
 ErrHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then Response.Write("<script language=""vbscript"">MsgBox(""The escalation could not be saved. Please check the values and try again."")</script>")
     End Sub
 
     ''' <summary>
@@ -677,6 +679,7 @@ ErrHandler:
         ReturnValue = biz.EADelete("Escalations", "EscalationID = " & Val(dbid.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
         biz = Nothing
         dbid.Text = ""
+        EscalateAfterType.Items(0).Text = " "
         EscalationStartCriteria.Text = ""
         EscalationStopCriteria.Text = ""
         Modules.Items(0).Text = " "
@@ -703,6 +706,7 @@ ErrHandler:
         Session.Remove("EscalationsPageIndex")
         Session.Add("EscalationsPageIndex", 0)
         DataGrid1.CurrentPageIndex = 0
+        Session.Remove("HighlightedEscalationID")
         Session.Remove("RecordLockEscalationID")
 
         BindData()
