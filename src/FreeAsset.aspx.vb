@@ -53,12 +53,12 @@ Partial Public Class Asset
             oPlatformRs.Close()
             oPlatformCmd = Nothing
         Else
-            Tier2.Items.Clear()
-            Tier2.Items.Add("")
+            Tier3.Items.Clear()
+            Tier3.Items.Add("")
             'use category info to populate tier3 categories
             oPlatformCmd = CreateObject("EasyAccess.biz")
             If Not IsNothing(Me.Company.SelectedItem) Then
-                oPlatformRs = oPlatformCmd.EAGet("Categorizations", "Platform", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) and Product = '" & Replace(Tier1.SelectedItem.Text(), "'", "''") & "' And (Company = '" & Trim(Replace(Me.Company.SelectedItem.Text(), "'", "''")) & "' or Company is NULL or Company = '') or (Product = '" & Replace(Tier1.SelectedItem.Text(), "'", "''") & "' And Version = '" & Replace(Tier2.SelectedItem.Text(), "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                oPlatformRs = oPlatformCmd.EAGet("Categorizations", "Platform", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) and Product = '" & Replace(Tier1.SelectedItem.Text(), "'", "''") & "' And (Company = '" & Trim(Replace(Me.Company.SelectedItem.Text(), "'", "''")) & "' or Company is NULL or Company = '') or (Product = '" & Replace(Tier1.SelectedItem.Text(), "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))) Group by Platform", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
                 oPlatformRs = oPlatformCmd.EAGet("Categorizations", "Platform", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) and Product = '" & Replace(Tier1.SelectedItem.Text(), "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Tier1.SelectedItem.Text(), "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
@@ -139,12 +139,13 @@ ErrHandler:
         Dim oCmd
         Dim oNewRS = New ADODB.Recordset
         Dim lCompanyID As Long
+        Dim bLookupDone As Boolean
         ' This compares against the single-space placeholder text; changing the placeholder in the
         ' list code breaks this test.
         If MfgName.SelectedItem.Text <> " " Then
             ' Remove then Add replaces any earlier value under the same key.
             Session.Remove("CompanySearchCriteria")
-            Session.Add("CompanySearchCriteria", "CompanyName Like '%" & Replace(Me.Company.SelectedItem.Text(), "'", "''") & "%'")
+            Session.Add("CompanySearchCriteria", "CompanyName Like '%" & Replace(MfgName.SelectedItem.Text(), "'", "''") & "%'")
             sCompanyFirst = MfgName.SelectedItem.Text()
             oCmd = CreateObject("EasyAccess.biz")
             oNewRS = oCmd.EAGet("Company", "CompanyID", "CompanyName = '" & Replace(sCompanyFirst, "'", "''") & "'", 9999, "CompanyName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -159,6 +160,8 @@ ErrHandler:
             oNewRS.Close()
             oCmd = Nothing
         End If
+LookupDone:
+        bLookupDone = True
         Session.Remove("CompanyInitialLoad")
         ' This is set on every click, even when no manufacturer is chosen.
         Session.Add("CompanyInitialLoad", False)
@@ -168,6 +171,7 @@ ErrHandler:
         Response.Redirect("Company.aspx")
         Exit Sub
 ErrHandler:
+        If Not bLookupDone Then Resume LookupDone
         Exit Sub
     End Sub
 
@@ -182,7 +186,7 @@ ErrHandler:
         ' Same placeholder test as the manufacturer button; a space means no supplier is chosen.
         If SupplierName.SelectedItem.Text <> " " Then
             Session.Remove("CompanySearchCriteria")
-            Session.Add("CompanySearchCriteria", "CompanyName Like '%" & Replace(Me.Company.SelectedItem.Text(), "'", "''") & "%'")
+            Session.Add("CompanySearchCriteria", "CompanyName Like '%" & Replace(SupplierName.SelectedItem.Text(), "'", "''") & "%'")
             sCompanyFirst = SupplierName.SelectedItem.Text()
             oCmd = CreateObject("EasyAccess.biz")
             oNewRS = oCmd.EAGet("Company", "CompanyID", "CompanyName = '" & Replace(sCompanyFirst, "'", "''") & "'", 9999, "CompanyName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
