@@ -184,7 +184,7 @@ Partial Public Class Group
 
             strVal(0) = dbid.Text
             strVal(1) = "Create"
-            strVal(2) = "Asset"
+            strVal(2) = "Change"
 
             Save = CreateObject("EasyAccess.biz")
             Save.saveGroupPermission(strVal, Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -415,9 +415,9 @@ Partial Public Class Group
                     GroupPermissions.Items.Add(New ListItem((rs.Fields("PermissionType").Value & " - " & rs.Fields("EAModule").Value)))
                     rs.MoveNext()
                 Loop
-                rs.Close()
-                Save = Nothing
             End If
+            rs.Close()
+            Save = Nothing
         End If
 
         GroupMembers.ClearSelection()
@@ -436,9 +436,9 @@ Partial Public Class Group
                     GroupMembers.Items.Add(New ListItem(rs.Fields("AgentID").Value))
                     rs.MoveNext()
                 Loop
-                rs.Close()
-                Save = Nothing
             End If
+            rs.Close()
+            Save = Nothing
         End If
 
         BindData()
