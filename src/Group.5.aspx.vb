@@ -102,6 +102,7 @@ Partial Class Group
         Exit Sub
 
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Group could not be deleted. "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
         Exit Sub
 
     End Sub
@@ -132,7 +133,7 @@ ErrorHandler:
             Exit Sub
         End If
 
-        If SelectAgent.SelectedItem.Text = " " Or IsNothing(SelectAgent.SelectedItem.Text) Then
+        If SelectAgent.SelectedItem.Text = " " Or IsNothing(SelectAgent.SelectedItem.Text) Or SelectAgent.SelectedItem.Text = "*** Contacts ***" Then
 
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""Please choose an Agent.  "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
@@ -188,7 +189,6 @@ ErrorHandler:
         If recordset1.EOF Then
             recordset1.Close()
             as3 = Nothing
-            Exit Sub
         Else
             recordset1.Sort = "AgentID ASC"
             recordset1.MoveFirst()
@@ -222,6 +222,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Agent could not be added to the Group. "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
         Exit Sub
 
     End Sub
@@ -262,6 +263,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""Unable to check the selected Group Member. Please choose an Agent from the Group Members drop down list. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
         Exit Sub
 
     End Sub
