@@ -101,21 +101,17 @@ Partial Public Class Group
             "AgentID",
             " AgentID Not In (Select AgentID from GroupMembers where GroupID = " & Val(dbid.Text) & ")",
             2048, " AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        ' With no agent left to add, the sub ends here, so no contacts are listed and the Yes, No
-        ' and Delete buttons keep their current state.
-        If RS.EOF = True Then
-            RS.Close()
-            obj = Nothing
-            Exit Sub
+        ' With no agent left to add, the agent rows are skipped and the contacts are still listed.
+        If Not RS.EOF Then
+            RS.Sort = "AgentID ASC"
+            ' The move to the first row comes after the sort so the loop walks the rows in AgentID
+            ' order.
+            RS.MoveFirst()
+            Do Until RS.EOF
+                SelectAgent.Items.Add(New ListItem(RS.Fields("AgentID").Value, RS.Fields("AgentID").Value))
+                RS.MoveNext()
+            Loop
         End If
-        RS.Sort = "AgentID ASC"
-        ' The move to the first row comes after the sort so the loop walks the rows in AgentID
-        ' order.
-        RS.MoveFirst()
-        Do Until RS.EOF
-            SelectAgent.Items.Add(New ListItem(RS.Fields("AgentID").Value, RS.Fields("AgentID").Value))
-            RS.MoveNext()
-        Loop
         RS.Close()
         obj = Nothing
         'add an Empty Line between Agents and Contacts
