@@ -99,7 +99,6 @@ Public Class groupassignments
                 If theRS.EOF Then
                     theRS.Close()
                     EA = Nothing
-                    Exit Sub
                 Else
                     theRS.Sort = "GroupName ASC"
                     theRS.MoveFirst()
@@ -169,6 +168,10 @@ Public Class groupassignments
                     tempModule = "Change"
                 End If
 
+                If EAModule.SelectedItem.Text = "Requisition" Then
+                    tempModule = "Requisition"
+                End If
+
                 'Load the Product table list based on the Module
                 theRecord = CreateObject("EasyAccess.biz")
                 RS = theRecord.getProductList(tempModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -203,6 +206,9 @@ Public Class groupassignments
         End If
 
 ErrorHandler:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The page could not be loaded.  "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        End If
 
     End Sub
 
@@ -421,6 +427,10 @@ ErrorHandler:
                 theModule = "Change"
             End If
 
+            If EAModule.SelectedItem.Text = "Requisition" Then
+                theModule = "Requisition"
+            End If
+
             theRecord = CreateObject("EasyAccess.biz")
             theRS = theRecord.getVersionList(theModule, theProduct, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -480,10 +490,18 @@ ErrorHandler:
             theModule = "Change"
         End If
 
+        If EAModule.SelectedItem.Text = "Requisition" Then
+            theModule = "Requisition"
+        End If
+
         theRecord = CreateObject("EasyAccess.biz")
         theRS = theRecord.getPlatformList(theModule, theArgs, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If theRS.EOF = True Then
+            Platform.Items.Clear()
+            Platform.Items.Add(" ")
+            Database.Items.Clear()
+            Database.Items.Add(" ")
             theRS.Close()
             theRecord = Nothing
             Exit Sub
@@ -542,10 +560,16 @@ ErrorHandler:
             theModule = "Change"
         End If
 
+        If EAModule.SelectedItem.Text = "Requisition" Then
+            theModule = "Requisition"
+        End If
+
         theRecord = CreateObject("EasyAccess.biz")
         theRS = theRecord.getDatabaseList(theModule, theArgs, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If theRS.EOF = True Then
+            Database.Items.Clear()
+            Database.Items.Add(" ")
             theRS.Close()
             theRecord = Nothing
             Exit Sub
@@ -656,6 +680,9 @@ ErrorHandler:
         No.Enabled = False
 
 ErrorHandler:
+        If Err.Number <> 0 Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Group Assignment could not be saved.  "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        End If
 
     End Sub
 
@@ -912,6 +939,13 @@ ErrorHandler:
         theRS = theRecord.getProductList(theModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If theRS.EOF = True Then
+            Version.Items.Clear()
+            Version.Items.Add(" ")
+            Platform.Items.Clear()
+            Platform.Items.Add(" ")
+            Database.Items.Clear()
+            Database.Items.Add(" ")
+            Session.Remove("RecordLockGroupAssignmentID")
             theRS.Close()
             theRecord = Nothing
             Exit Sub
