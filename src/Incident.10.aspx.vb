@@ -176,9 +176,9 @@ Partial Public Class Incident
                             SiteDropDownList.Items.Add(New ListItem(SubRow.Item("SiteName").ToString(), SubRow.Item("SiteName").ToString()))
                         End If
                     Next
-                    SubDS.Dispose()
-                    ContactOBJ = Nothing
                 End If
+                SubDS.Dispose()
+                ContactOBJ = Nothing
             End If
         End If
         ' With neither a company nor a business unit, only sites assigned to neither are offered.
@@ -252,7 +252,7 @@ Partial Public Class Incident
                         End If
                     Next
                 End If
-                ContactDS.Dispose()
+                SubDS.Dispose()
                 ContactOBJ = Nothing
             End If
         End If
