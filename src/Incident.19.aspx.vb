@@ -76,11 +76,13 @@ Partial Public Class Incident
         EvntLogID = Nothing
 
         'Add the KBID of the new KB to the Incident record.
+        If Trim(IncidentID.Text) <> "" Then
         EvntLogID = CreateObject("BizClass.NET")
         ' The invariant culture keeps the numbers free of culture-specific formatting in the SQL
         ' text.
         Dim strUpdateIncident As Object = EvntLogID.EASQL("Update Incident Set KBID = " & CLng(strCreateKB).ToString(System.Globalization.CultureInfo.InvariantCulture) & " Where IncidentID = " & CLng(IncidentID.Text).ToString(System.Globalization.CultureInfo.InvariantCulture), Session("LoginType"), Session("LoginID"), Session.SessionID)
         EvntLogID = Nothing
+        End If
         ' The new caption no longer matches the create text, so the next click opens this entry
         ' rather than creating a second one.
         CreateKB.Text = "KB " & strCreateKB & " " & Application(Session("Language") & " Created!")
@@ -88,7 +90,12 @@ Partial Public Class Incident
         ' The open branch reads this key to choose which entry to lock and show.
         Session.Add("IncidentKBID", strCreateKB)
 
+        Exit Sub
+
 Err_Handler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Err.Description, """", """""") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
+        End If
     End Sub
 
 End Class
