@@ -41,7 +41,7 @@ Partial Public Class Incident
                 Exit Sub
             End If
         End If
-        If ContactID.SelectedItem.Value = "" Or IsNothing(ContactID.SelectedItem) Then
+        If IsNothing(ContactID.SelectedItem) OrElse ContactID.SelectedItem.Value = "" Then
             myData(0) = "ContactID = '" & Trim(Replace(FirstName.Text, "'", "''")) & " " & Trim(Replace(LastName.Text, "'", "''")) & "'"
         Else
             myData(0) = "ContactID = '" & Replace(ContactID.SelectedItem.Value, "'", "''") & "'"
@@ -60,14 +60,14 @@ Partial Public Class Incident
             myData(7) = "Priority = " & priorityValue.ToString(CultureInfo.InvariantCulture)
         End If
 
-        If Not IsNothing(Status.SelectedItem) And Trim(Status.SelectedItem.Text) <> "" Then
+        If Not IsNothing(Status.SelectedItem) AndAlso Trim(Status.SelectedItem.Text) <> "" Then
             myData(8) = "Status = '" & Replace(Status.SelectedItem.Text, "'", "''") & "'"
         End If
         If Not IsNothing(SLA.SelectedItem) Then
             myData(9) = "SLAName = '" & Replace(SLA.SelectedItem.Text, "'", "''") & "'"
         Else
             myData(9) = "SLAName = 'Default SLA'"
-            SLA.Items(0).Text = "Default SLA"
+            If SLA.Items.Count > 0 Then SLA.Items(0).Text = "Default SLA"
         End If
 
         '10 Was Scope
