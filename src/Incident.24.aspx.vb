@@ -29,7 +29,7 @@ Partial Public Class Incident
         oData = oClass.EAGet("DefaultValues", "DefaultField, DefaultValue, AgentID", "AgentID = 'Global' and EAModule = 'Incident.aspx' ", 99999, "DefaultValuesID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         For Each oRow In oData.Tables(0).Rows
-            If Not IsDbNull(oRow.Item("DefaultField").ToString()) And Not IsDbNull(oRow.Item("DefaultValue").ToString()) Then
+            If Not IsDbNull(oRow.Item("DefaultField")) And Not IsDbNull(oRow.Item("DefaultValue")) Then
                 ' Field names are compared in upper case, so "Priority" and "PRIORITY" both match.
                 If UCase(oRow.Item("DefaultField").ToString()) = "PRIORITY" Then
                     ' The list is not searched for the stored value. Its first entry is rewritten
@@ -133,7 +133,7 @@ Partial Public Class Incident
         ' This pass handles fewer fields than the global one. SLA, Impact, Urgency and ServiceType
         ' come only from global defaults.
         For Each oRow In oData.Tables(0).Rows
-            If Not IsDbNull(oRow.Item("DefaultField").ToString()) And Not IsDbNull(oRow.Item("DefaultValue").ToString()) Then
+            If Not IsDbNull(oRow.Item("DefaultField")) And Not IsDbNull(oRow.Item("DefaultValue")) Then
                 If UCase(oRow.Item("DefaultField").ToString()) = "PRIORITY" Then
                     Priority.SelectedIndex = 0
                     Priority.SelectedItem.Text = oRow.Item("DefaultValue").ToString()
