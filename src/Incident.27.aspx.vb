@@ -16,40 +16,40 @@ Partial Class Incident
         SaveDirtyData()
         Session.Remove("KBSearchTier1")
 
-        If Trim(Product.SelectedItem.Text) <> "" And (Not IsNothing(Product.SelectedItem)) Then
+        If Not IsNothing(Product.SelectedItem) AndAlso Trim(Product.SelectedItem.Text) <> "" Then
             ' Single quotes are doubled so the selected text stays inside the SQL string literal,
             ' e.g. O'Neil becomes 'O''Neil'.
-            SearchCriteriaString = "KBProduct = '" & Replace(Product.SelectedItem.Text, "'", "''") & "'"
+            SearchCriteriaString = "Tier1 = '" & Replace(Product.SelectedItem.Text, "'", "''") & "'"
         End If
 
-        If Trim(Version.SelectedItem.Text) <> "" And (Not IsNothing(Version.SelectedItem)) Then
+        If Not IsNothing(Version.SelectedItem) AndAlso Trim(Version.SelectedItem.Text) <> "" Then
             ' Only the first clause is written without a leading " And ", so the joined criteria
             ' reads "A = 'x' And B = 'y'".
             If Len(SearchCriteriaString) < 1 Then
-                SearchCriteriaString = "KBVersion = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'"
+                SearchCriteriaString = "Tier2 = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'"
             Else
-                SearchCriteriaString = SearchCriteriaString & " And KBVersion = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'"
+                SearchCriteriaString = SearchCriteriaString & " And Tier2 = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'"
             End If
         End If
 
-        If Trim(Platform.SelectedItem.Text) <> "" And (Not IsNothing(Platform.SelectedItem)) Then
+        If Not IsNothing(Platform.SelectedItem) AndAlso Trim(Platform.SelectedItem.Text) <> "" Then
             If Len(SearchCriteriaString) < 1 Then
-                SearchCriteriaString = "KBPlatform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "'"
+                SearchCriteriaString = "Tier3 = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "'"
             Else
-                SearchCriteriaString = SearchCriteriaString & " And KBPlatform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "'"
+                SearchCriteriaString = SearchCriteriaString & " And Tier3 = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "'"
             End If
         End If
 
-        If Trim(Database.SelectedItem.Text) <> "" And (Not IsNothing(Database.SelectedItem)) Then
+        If Not IsNothing(Database.SelectedItem) AndAlso Trim(Database.SelectedItem.Text) <> "" Then
             If Len(SearchCriteriaString) < 1 Then
-                SearchCriteriaString = "KBDB = '" & Replace(Database.SelectedItem.Text, "'", "''") & "'"
+                SearchCriteriaString = "Tier4 = '" & Replace(Database.SelectedItem.Text, "'", "''") & "'"
             Else
-                SearchCriteriaString = SearchCriteriaString & " And KBDB = '" & Replace(Database.SelectedItem.Text, "'", "''") & "'"
+                SearchCriteriaString = SearchCriteriaString & " And Tier4 = '" & Replace(Database.SelectedItem.Text, "'", "''") & "'"
             End If
         End If
 
         Session.Remove("gbl_ProblemSearchCriteriaString")
-        Session.Add("gbl_ProblemSearchCriteriaString", "1=1")
+        Session.Add("gbl_ProblemSearchCriteriaString", IIf(Len(SearchCriteriaString) = 0, "1=1", SearchCriteriaString))
         Response.Redirect("ProblemSearch.aspx")
 errorhandler:
     End Sub
@@ -224,11 +224,12 @@ errorhandler:
         Dim Incident As Object = CreateObject("BizClass.NET")
 
         Dim objICDR As DataRow
-        ' Contact logins see only their own ContactID. Every other login type gets all contacts.
+        ' Contact logins see only their own ContactID. Every other login type gets the contacts
+        ' matching the search criteria.
         If Session.Item("LoginType") = "Contact" Or Session.Item("LoginType") = "LDAP-Contact" Then
             objICDS = Incident.EAGet("Contact", "ContactID", "ContactID = '" & Replace(Session.Item("LoginID"), "'", "''") & "'", 99999, "ContactID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         Else
-            objICDS = Incident.EAGet("Contact", "ContactID", "1=1", 99999, "ContactID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+            objICDS = Incident.EAGet("Contact", "ContactID", SearchCriteriaString, 99999, "ContactID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         End If
 
         For Each objICDR In objICDS.Tables(0).Rows
