@@ -152,11 +152,17 @@ Partial Public Class Incident
             objProductDS.Dispose()
         End If
 
-        ' These three lists have no fill guard, so at least one item exists on every request. The
+        ' These three lists get a blank only when empty, so at least one item exists on every request. The
         ' cascade below reads SelectedItem on them, and that would be Nothing on an empty list.
-        Version.Items.Add(" ")
-        Platform.Items.Add(" ")
-        Database.Items.Add(" ")
+        If Version.Items.Count < 1 Then
+            Version.Items.Add(" ")
+        End If
+        If Platform.Items.Count < 1 Then
+            Platform.Items.Add(" ")
+        End If
+        If Database.Items.Count < 1 Then
+            Database.Items.Add(" ")
+        End If
 
 
         If SLA.Items.Count < 1 Then
@@ -889,7 +895,7 @@ Partial Public Class Incident
             ' Each level of the cascade is filled only when the record has a value and the level
             ' above is not blank. The order is Product, then Version, then Platform, then DB.
             If (IsDBNull(objIncidentDR("Version").ToString)) = False And Product.SelectedItem.Text <> " " Then
-                strCurrentProduct = Replace(Product.SelectedItem.Text, "'", "''")
+                strCurrentProduct = Product.SelectedItem.Text
                 Version.Items.Clear()
                 Version.Items.Add(objIncidentDR("Version").ToString)
                 Version.Items.Add(" ")
@@ -922,7 +928,7 @@ Partial Public Class Incident
                 aryCategorizations5(2) = " "
                 aryCategorizations5(3) = " "
                 objBC = CreateObject("BizClass.NET")
-                objPlatformDS = objBC.EASelect("Select Distinct Platform from Categorizations where Product = '" & Replace(aryCategorizations5(0), "'", "''") & "' and Version = '" & Replace(aryCategorizations5(1), "'", "''") & "' And ( EAModule = 'Incident' or EAModule = '' or EAModule Is Null )", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                objPlatformDS = objBC.EASelect("Select Distinct Platform from Categorizations where Product = '" & aryCategorizations5(0) & "' and Version = '" & aryCategorizations5(1) & "' And ( EAModule = 'Incident' or EAModule = '' or EAModule Is Null )", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each objPlatformDR In objPlatformDS.Tables(0).Rows
                     If IsDBNull(objPlatformDR("Platform")) Then
                     Else
@@ -947,7 +953,7 @@ Partial Public Class Incident
                 aryCategorizations5(3) = ""
 
                 objBC = CreateObject("BizClass.NET")
-                objDatabaseDS = objBC.EASelect("Select Distinct DB from Categorizations where Product = '" & Replace(aryCategorizations5(0), "'", "''") & "' and Version = '" & Replace(aryCategorizations5(1), "'", "''") & "' and Platform = '" & Replace(aryCategorizations5(2), "'", "''") & "' And (EAModule = 'Incident'  or EAModule = '' or EAModule Is Null)", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                objDatabaseDS = objBC.EASelect("Select Distinct DB from Categorizations where Product = '" & aryCategorizations5(0) & "' and Version = '" & aryCategorizations5(1) & "' and Platform = '" & aryCategorizations5(2) & "' And (EAModule = 'Incident'  or EAModule = '' or EAModule Is Null)", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 For Each objDatabaseDR In objDatabaseDS.Tables(0).Rows
                     If IsDBNull(objDatabaseDR("DB")) Then
                     Else
