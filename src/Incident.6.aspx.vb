@@ -168,7 +168,7 @@ Partial Public Class Incident
         End If
 
         ' check that we have a contact.
-        If ContactID.SelectedItem.Value = "" Or IsNothing(ContactID.SelectedItem) Then
+        If IsNothing(ContactID.SelectedItem) OrElse ContactID.SelectedItem.Value = "" Then
             Items(0) = "ContactID = '" & Trim(Replace(FirstName.Text, "'", "''")) & " " & Trim(Replace(LastName.Text, "'", "''")) & "'"
         Else
             Items(0) = "ContactID = '" & Replace(ContactID.SelectedItem.Value, "'", "''") & "'"
@@ -528,6 +528,9 @@ Partial Public Class Incident
         Response.Redirect("Incident.aspx")
 
 NextStep:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Incident could not be saved completely. Please check the record and try again."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        End If
 
     End Sub
 End Class
