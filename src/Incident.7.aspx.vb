@@ -167,7 +167,7 @@ Partial Class Incident
 
                 ' The current agent is read before the list is cleared so the choice survives the
                 ' rebuild, even when that agent is not in the group.
-                If AssignedTo.SelectedItem.Text <> " " Then
+                If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
                     cmdSubgroup = AssignedTo.SelectedItem.Text
                 Else
                     cmdSubgroup = ""
@@ -205,7 +205,7 @@ Partial Class Incident
 
         If Session("AgentAssignments") = "Enabled" Then
             ' A count of 2 is the blank plus one other entry.
-            If AssignedTo.Items.Count = 2 Then
+            If AssignedTo.Items.Count = 2 AndAlso AssignedTo.Items(1).Text <> " " Then
                 AssignedTo.SelectedIndex = 1
             End If
         End If
@@ -372,7 +372,7 @@ PageError:
                                                   200, "GroupMembers.AgentID", _
                                                   Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-                If AssignedTo.SelectedItem.Text <> " " Then
+                If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
                     cmdSubgroup = AssignedTo.SelectedItem.Text
                 Else
                     cmdSubgroup = ""
@@ -413,7 +413,7 @@ PageError:
         End If
 
         If Session("AgentAssignments") = "Enabled" Then
-            If AssignedTo.Items.Count = 2 Then
+            If AssignedTo.Items.Count = 2 AndAlso AssignedTo.Items(1).Text <> " " Then
                 AssignedTo.SelectedIndex = 1
             End If
         End If
