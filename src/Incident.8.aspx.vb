@@ -67,7 +67,7 @@ Partial Public Class Incident
 
         If Session("GroupAssignments") = "Enabled" Then
             'Assign arguments to array
-            If Not Product.SelectedItem.Value = " " And Not IsNothing(Product.SelectedItem) Then
+            If Not IsNothing(Product.SelectedItem) AndAlso Not Product.SelectedItem.Value = " " Then
                 ' The blank " " item means no filter, so it is sent to the component as "".
                 Arguments(0) = Product.SelectedItem.Value
             Else
@@ -126,7 +126,7 @@ Partial Public Class Incident
                 Dim lngOldAssignedTo As String
                 ' The previously chosen agent is kept as the first item, so it stays selected. The
                 ' loop below skips it to avoid a duplicate.
-                If AssignedTo.SelectedItem.Text <> " " Then lngOldAssignedTo = AssignedTo.SelectedItem.Text Else lngOldAssignedTo = ""
+                If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then lngOldAssignedTo = AssignedTo.SelectedItem.Text Else lngOldAssignedTo = ""
                 AssignedTo.Items.Clear()
                 If lngOldAssignedTo <> "" Then AssignedTo.Items.Add(lngOldAssignedTo)
                 AssignedTo.Items.Add(" ")
@@ -151,7 +151,7 @@ Partial Public Class Incident
             If Session("AgentAssignments") = "Enabled" Then
                 ' With no previous agent kept, a count of 2 is the blank plus one agent, so that
                 ' agent is selected.
-                If AssignedTo.Items.Count = 2 Then
+                If AssignedTo.Items.Count = 2 AndAlso AssignedTo.Items(1).Text <> " " Then
                     AssignedTo.SelectedIndex = 1
                 End If
             End If
