@@ -192,7 +192,7 @@ Partial Public Class Incident
             DS = Obj.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each MyRow In DS.Tables(0).Rows
                 If Not IsDBNull(MyRow("ContactID")) Then
-                    If Prod <> MyRow("ContactID").ToString Then
+                    If ID <> MyRow("ContactID").ToString Then
                         ContactID.Items.Add(MyRow("ContactID").ToString)
                     End If
                     Prod = MyRow("ContactID").ToString
