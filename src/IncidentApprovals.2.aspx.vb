@@ -83,9 +83,11 @@ errorhandler1:
         If Session("Tracing") = "False" Then
             On Error GoTo errorhandler1
         End If
-        ' From here errors are skipped whatever Tracing holds, so the handler installed above has
-        ' no further effect in this method.
-        On Error Resume Next
+        ' From here errors are skipped only when Tracing holds "False"; with any other value they
+        ' are raised so they can be seen.
+        If Session("Tracing") = "False" Then
+            On Error Resume Next
+        End If
         Response.Redirect(Session("ConsolePage"))
 errorhandler1:
     End Sub
