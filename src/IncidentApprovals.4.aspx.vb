@@ -73,6 +73,10 @@ Partial Public Class IncidentApprovals
         End If
 
         If Trim(ApprovalDeadline.Text).Length <> 0 Then
+            If Not IsDate(ApprovalDeadline.Text) Then
+                ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" Please enter a valid Approval Deadline date. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+                Exit Sub
+            End If
             Dim strApprovalDeadline1 As String = ""
             strApprovalDeadline1 = Year(CType(ApprovalDeadline.Text, Date)) & "-" & Month(CType(ApprovalDeadline.Text, Date)) & "-" & Day(CType(ApprovalDeadline.Text, Date)) & " " & Hour(CType(ApprovalDeadline.Text, Date)) & ":" & Minute(CType(ApprovalDeadline.Text, Date)) & ":" & Second(CType(ApprovalDeadline.Text, Date))
             strFields(4) = "ApprovalDeadline = '" & Trim(strApprovalDeadline1) & "'"
@@ -233,8 +237,10 @@ Partial Public Class IncidentApprovals
         Session.Remove("IncidentStatus")
 
         Response.Redirect("IncidentApprovals.aspx")
+        Exit Sub
 
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" The Approval could not be saved. Please check the entered values and try again. "", vbExclamation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class
