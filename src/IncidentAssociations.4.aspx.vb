@@ -43,6 +43,7 @@ Partial Public Class IncidentAssociations
             NumFoundLabel2.Text = ""
             PageLabel2.Text = ""
             datagrid2.Dispose()      'clear out the datagrid since we aren't going to bind it
+            datagrid2.Visible = False
             Exit Sub
         End If
 
@@ -54,6 +55,7 @@ Partial Public Class IncidentAssociations
             NumFoundLabel2.Text = ""
             PageLabel2.Text = ""
             datagrid2.Dispose()      'clear out the datagrid since we aren't going to bind it
+            datagrid2.Visible = False
             Exit Sub
         End If
         'storing in a variable
@@ -545,7 +547,11 @@ Partial Public Class IncidentAssociations
             datagrid2.Columns.Add(col4)
 
             datagrid2.DataSource = ds.Tables(0)
+            If Not IsNothing(Session("IncidentAssociationsDatagrid2PageIndex")) Then
+                datagrid2.CurrentPageIndex = CInt(Session("IncidentAssociationsDatagrid2PageIndex"))
+            End If
             datagrid2.DataBind()
+            itemCount = ds.Tables(0).Rows.Count
 
             If datagrid2.Items.Count = 0 Then
                 PageLabel2.Visible = False
@@ -580,18 +586,17 @@ Partial Public Class IncidentAssociations
 
         End If
 
-        If Not IsNothing(Session("IncidentAssociationsDatagrid2PageIndex")) Then
-            datagrid2.CurrentPageIndex = CInt(Session("IncidentAssociationsDatagrid2PageIndex"))
-        End If
-
         If Not IsNothing(Session("IncidentHighlightedModuleAssociationID")) Then
             datagrid2.SelectedIndex = CInt(Session("IncidentHighlightedModuleAssociationID"))
-            datagrid2.SelectedItem.BackColor = Color.Gray
-            datagrid2.SelectedItem.ForeColor = Color.White
+            If Not IsNothing(datagrid2.SelectedItem) Then
+                datagrid2.SelectedItem.BackColor = Color.Gray
+                datagrid2.SelectedItem.ForeColor = Color.White
+            End If
         End If
         Exit Sub
 
 Err_Handler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Err.Description, """", "'"), vbCrLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
