@@ -102,6 +102,9 @@ Partial Public Class IncidentAssociations
         AssociatedEAModule.Enabled = False
         BindData()
 BizASPError:
+        If Err.Number <> 0 Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The search could not be completed."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        End If
     End Sub
 #End Region
 
