@@ -44,8 +44,8 @@ Partial Public Class IncidentAssociations
             'Get all worklogs
             '''''''''''''''''''''''
             MyData = CreateObject("BizClass.NET")
-            ' All count queries filter on the record-lock incident ID, not on CurrentIncident.
-            MyDS = MyData.EAGet("IncidentWorkLog", "IncidentID", "IncidentID = " & SqlNumber(Session("RecordLockIncidentID")), 999, "WorkLogDate Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            ' All count queries filter on CurrentIncident, which matches the record-lock incident ID when one is held.
+            MyDS = MyData.EAGet("IncidentWorkLog", "IncidentID", "IncidentID = " & SqlNumber(Session("CurrentIncident")), 999, "WorkLogDate Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' With no rows the label keeps its design-time text and style. Only a non-zero count
             ' is drawn bold dark blue.
             If MyDS.Tables(0).Rows.Count > 0 Then
@@ -67,7 +67,7 @@ Partial Public Class IncidentAssociations
             'Get all attachments
             '''''''''''''''''''''''''''''
             MyData = CreateObject("BizClass.NET")
-            MyDS = MyData.EAGet("Attachments", "EAModuleID", "EAModule = 'Incident' and EAModuleID = " & SqlNumber(Session("RecordLockIncidentID")), 999, "EAModuleID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            MyDS = MyData.EAGet("Attachments", "EAModuleID", "EAModule = 'Incident' and EAModuleID = " & SqlNumber(Session("CurrentIncident")), 999, "EAModuleID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If MyDS.Tables(0).Rows.Count > 0 Then
                 Attach.ForeColor = Color.DarkBlue
                 Attach.Font.Bold = True
@@ -84,7 +84,7 @@ Partial Public Class IncidentAssociations
             'Get all approvals with this record
             '''''''''''''''''''
             MyData = CreateObject("BizClass.NET")
-            MyDS = MyData.EAGet("Approval", "ApprovalID", "EAModule = 'Incident' and EAModuleID = " & SqlNumber(Session("RecordLockIncidentID")), 999, "EAModuleID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            MyDS = MyData.EAGet("Approval", "ApprovalID", "EAModule = 'Incident' and EAModuleID = " & SqlNumber(Session("CurrentIncident")), 999, "EAModuleID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If MyDS.Tables(0).Rows.Count > 0 Then
                 Approvals.ForeColor = Color.DarkBlue
                 Approvals.Font.Bold = True
@@ -102,7 +102,7 @@ Partial Public Class IncidentAssociations
             'Get all request fields
             '''''''''''''''''''''''''''
             MyData = CreateObject("BizClass.NET")
-            MyDS = MyData.EAGet("Attribute", "AttributeID", "EAModule = 'Incident' and EAModuleID = " & SqlNumber(Session("RecordLockIncidentID")), 999, "EAModuleID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            MyDS = MyData.EAGet("Attribute", "AttributeID", "EAModule = 'Incident' and EAModuleID = " & SqlNumber(Session("CurrentIncident")), 999, "EAModuleID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If MyDS.Tables(0).Rows.Count > 0 Then
                 Attributes.ForeColor = Color.DarkBlue
                 Attributes.Font.Bold = True
@@ -119,7 +119,7 @@ Partial Public Class IncidentAssociations
             'Get all Impacted Areas
             '''''''''''''''''''''''''''
             MyData = CreateObject("BizClass.NET")
-            MyDS = MyData.EAGet("ImpactedArea", "ImpactedAreaID", "EAModule = 'Incident' and EAModuleID = " & SqlNumber(Session("RecordLockIncidentID")), 999, "EAModuleID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            MyDS = MyData.EAGet("ImpactedArea", "ImpactedAreaID", "EAModule = 'Incident' and EAModuleID = " & SqlNumber(Session("CurrentIncident")), 999, "EAModuleID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If MyDS.Tables(0).Rows.Count > 0 Then
                 ImpactedAreas.ForeColor = Color.DarkBlue
                 ImpactedAreas.Font.Bold = True
@@ -139,7 +139,7 @@ Partial Public Class IncidentAssociations
             MyData = CreateObject("BizClass.NET")
             ' Matches links where the incident is either the source or the target. Each
             ' association row is counted once, even if the incident is on both sides.
-            MyDS = MyData.EAGet("Association", "AssociationID", "(EAModule = 'Incident' and EAModuleID = " & SqlNumber(Session("RecordLockIncidentID")) & ") Or (AssociatedEAModule = 'Incident' and AssociatedEAModuleID = " & SqlNumber(Session("RecordLockIncidentID")) & ")", 999, "AssociationID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            MyDS = MyData.EAGet("Association", "AssociationID", "(EAModule = 'Incident' and EAModuleID = " & SqlNumber(Session("CurrentIncident")) & ") Or (AssociatedEAModule = 'Incident' and AssociatedEAModuleID = " & SqlNumber(Session("CurrentIncident")) & ")", 999, "AssociationID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If MyDS.Tables(0).Rows.Count > 0 Then
                 Associations.ForeColor = Color.DarkBlue
                 Associations.Font.Bold = True
