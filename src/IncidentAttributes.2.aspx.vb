@@ -125,7 +125,7 @@ Partial Class IncidentAttributes
                 Worklogs.ForeColor = Drawing.Color.DarkBlue
                 Worklogs.Font.Bold = True
                 If ds.Tables(0).Rows.Count = 1 Then
-                    Worklogs.Text = ds.Tables(0).Rows.Count & " " & Application.Item(Session("Language") & " Worklogs")
+                    Worklogs.Text = ds.Tables(0).Rows.Count & " " & Application.Item(Session("Language") & " Worklog")
                 Else
                     Worklogs.Text = ds.Tables(0).Rows.Count & " " & Application.Item(Session("Language") & " Worklogs")
                 End If
@@ -268,8 +268,10 @@ Partial Class IncidentAttributes
             DataGrid1.SelectedItem.ForeColor = Drawing.Color.White
         End If
 
+        Exit Sub
 
 PROC_ERR:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Err.Description, """", "'"), vbCrLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
