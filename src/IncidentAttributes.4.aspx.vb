@@ -98,7 +98,7 @@ vbErrorHandler:
         On Error GoTo vbErrorHandler
         If Session("Tracing") = "False" Then On Error GoTo 0
         Dim str As String
-        str = ""
+        str = "EAModule = 'Incident' AND EAModuleID = " & Session("RecordlockIncidentID")
         Dim strAnd As String
         strAnd = " And "
         If Len(Trim(Attribute.Text)) <> 0 Then
