@@ -61,9 +61,8 @@ Partial Public Class IncidentAttributes
                 iBizObject = Nothing
                 '#2012-10-16 - Convert all attribute field update trigger to use L2C2 feature (Using external SP)
                 iBizObject = CreateObject("BizClass.NET")
-                ' The notification check runs after each save, keyed on the locked incident
-                ' attribute ID rather than the new row's ID.
-                lNewAttributeID = iBizObject.CheckNotificationCriteria(Session("RecordLockIncidentAttributeID"), Replace(CType(Session("LoginID"), String), "'", "''"), "Attribute", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                ' The notification check runs after each save, keyed on the new row's ID.
+                iBizObject.CheckNotificationCriteria(lNewAttributeID, Replace(CType(Session("LoginID"), String), "'", "''"), "Attribute", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 iBizObject = Nothing
 
                 ' If the predefined request has no attributes, only the separator row is added.
@@ -97,7 +96,7 @@ Partial Public Class IncidentAttributes
                     iBizObject = Nothing
                     '#2012-10-16 - Convert all attribute field update trigger to use L2C2 feature (Using external SP)
                     iBizObject = CreateObject("BizClass.NET")
-                    lNewAttributeID = iBizObject.CheckNotificationCriteria(Session("RecordLockIncidentAttributeID"), Replace(CType(Session("LoginID"), String), "'", "''"), "Attribute", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    iBizObject.CheckNotificationCriteria(lNewAttributeID, Replace(CType(Session("LoginID"), String), "'", "''"), "Attribute", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     iBizObject = Nothing
                 Next
                 dsRequestAttributes.Dispose()
