@@ -157,7 +157,8 @@ Partial Public Class IncidentAttributes
         'reload and redisplay the page
         Clear_Info()
 
-        Response.Redirect("IncidentAttributes.aspx")
+        Response.Redirect("IncidentAttributes.aspx", False)
+        Context.ApplicationInstance.CompleteRequest()
 
         If 1 = 0 Then
 ErrorHandler:
