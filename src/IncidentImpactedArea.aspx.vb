@@ -36,7 +36,9 @@ Partial Public Class IncidentImpactedAreas
             Session.Remove("LastPage")
             ' The referring page is stored only on the first load, so postbacks to this page do
             ' not overwrite it.
-            Session.Add("LastPage", Request.UrlReferrer.ToString)
+            If Not Request.UrlReferrer Is Nothing Then
+                Session.Add("LastPage", Request.UrlReferrer.ToString)
+            End If
         End If
         If Me.Page.IsPostBack = False Then
             LoadToolTips()
@@ -326,7 +328,7 @@ Partial Public Class IncidentImpactedAreas
                         Organization.Items.Add(New ListItem(MyDataRow2("OrganizationName").ToString, MyDataRow2("OrganizationName").ToString))
                     End If
                 Next
-                MyDataSet.Dispose()
+                MyDataSet2.Dispose()
                 BizObject2 = Nothing
                 Organization.Items.Add(New ListItem("", ""))
             End If
