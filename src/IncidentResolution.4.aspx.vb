@@ -212,8 +212,12 @@ Partial Public Class IncidentResolution
 
         SaveDirtyData()
         Response.Redirect("IncidentResolution.aspx")
+        Exit Sub
 
 err_AddResolution:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Resolution could not be saved."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        End If
     End Sub
 
 End Class
