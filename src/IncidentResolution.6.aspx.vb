@@ -37,7 +37,7 @@ Partial Public Class IncidentResolution
             Exit Sub
         End If
         '*******Start New Code 20070116 HP871 CRC00000533 Resolution Enhancement **************
-        If Trim(ResolutionDescription.Text) = "" And (Status.SelectedItem.Text = Application(Session("Language") & " Closed") Or Status.SelectedItem.Text = Application(Session("Language") & " Resolved")) Then
+        If Trim(ResolutionDescription.Text) = "" Then
             ErrorMessage.Text = "<script language=" & chr(34) & "vbscript" & chr(34) & ">MsgBox " & chr(34) & "" & Application(Session("Language") & " If the Status is Closed or Resolved,  then you must enter a Resolution.") & chr(34) & ", vbInformation, " & chr(34) & "" & Session("MsgBoxTitle") & "" & chr(34) & "" & "</script>"
             Exit Sub
         End If
@@ -183,6 +183,9 @@ Partial Public Class IncidentResolution
         SaveDirtyData()
         Response.Redirect("IncidentResolution.aspx")
 line1:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=" & chr(34) & "vbscript" & chr(34) & ">MsgBox " & chr(34) & "The Incident could not be saved." & chr(34) & ", vbCritical, " & chr(34) & "" & Session("MsgBoxTitle") & "" & chr(34) & "" & "</script>"
+        End If
     End Sub
 
 End Class
