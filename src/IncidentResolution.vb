@@ -191,6 +191,9 @@ Partial Public Class IncidentResolution
         Call SaveDirtyData()
         Response.Redirect("IncidentResolution.aspx")
 DidNotSave:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Incident was not saved."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        End If
         Exit Sub
     End Sub
 
