@@ -274,8 +274,11 @@ Partial Class f
         Response.Redirect("Organization.aspx")
 
 ' A caught error lands here and leaves the sub without redirecting, and any steps already done
-' stay in effect.
+' stay in effect. A message on the page tells the user the reset did not finish.
 subError: 
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" The organization form could not be cleared. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        End If
     End Sub
 
 End Class
