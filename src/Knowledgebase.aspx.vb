@@ -140,9 +140,9 @@ Public Class Knowledgebase
 
         End If
 
-        Version.Items.Add(" ")
-        Platform.Items.Add(" ")
-        Database.Items.Add(" ")
+        If Version.Items.Count < 1 Then Version.Items.Add(" ")
+        If Platform.Items.Count < 1 Then Platform.Items.Add(" ")
+        If Database.Items.Count < 1 Then Database.Items.Add(" ")
 
         If Status.Items.Count < 1 Then
             Status.Items.Add(" ")
@@ -292,6 +292,7 @@ Public Class Knowledgebase
         End If
 
 e_0:
+        If Not UserNTID Is Nothing AndAlso UserNTID.State = ADODB.ObjectStateEnum.adStateOpen Then UserNTID.Close()
     End Sub
 
     Private Sub SearchButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -410,6 +411,8 @@ e_0:
         If Recordset.EOF = True Then
             Recordset.Close()
             dbc = Nothing
+            Database.Items.Clear()
+            Database.Items.Add(" ")
 
             Exit Sub
         End If
@@ -517,8 +520,10 @@ e_0:
         DeleteKnowledgebase.Text = Application(Session("Language") & " Delete")
         KBYesButton.Enabled = False
         KBNoButton.Enabled = False
+        Exit Sub
 
 e_0:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Knowledgebase entry could not be saved.   "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub LoadTooltips()
@@ -887,10 +892,10 @@ e_0:
         Kill(AttachmentDir & "\*.*")
         RmDir(AttachmentDir)
 
-        If Session("Tracing") = "True" Then
+        If Session("Tracing") = "False" Then
             On Error GoTo e_0
         Else
-            On Error Resume Next
+            On Error GoTo 0
         End If
 
         KBID.Text = ""
@@ -1345,6 +1350,7 @@ e_0:
         End If
 
 
+        Try
         myReportDocument.Load(ReportPath & "KnowledgebaseInformation.rpt")
         If Session("Version") = "MSSQL" Then
             With myConnectionInfo
@@ -1365,7 +1371,7 @@ e_0:
 
         CrystalReportViewer1.DisplayGroupTree = False
         CrystalReportViewer1.DisplayToolbar = False
-        CRExportPath = Environ("Temp") & "\" & "CrystalReportTempFile.pdf"
+        CRExportPath = Environ("Temp") & "\" & "CrystalReportTempFile" & System.Guid.NewGuid().ToString() & ".pdf"
 
 
         DiskOpts = New CrystalDecisions.Shared.DiskFileDestinationOptions
@@ -1395,11 +1401,15 @@ e_0:
 
         Response.ContentType = "application/pdf"
 
-        Response.WriteFile(CRExportPath)
+        Response.WriteFile(CRExportPath, True)
 
         Response.End()
 
-        System.IO.File.Delete(CRExportPath)
+        Finally
+            myReportDocument.Close()
+            myReportDocument.Dispose()
+            If Not CRExportPath Is Nothing Then System.IO.File.Delete(CRExportPath)
+        End Try
 
     End Sub
 
