@@ -162,7 +162,7 @@ Partial Public Class KnowledgebaseAssociations
                     If Not IsDBNull(rsKnowledgeBaseAssociation.Fields("PrimaryAssociationType").Value) Then AssociationType.SelectedIndex = AssociationType.Items.IndexOf(AssociationType.Items.FindByText(rsKnowledgeBaseAssociation.Fields("PrimaryAssociationType").Value))
                     If Not IsDBNull(rsKnowledgeBaseAssociation.Fields("Status").Value) Then Status.SelectedIndex = Status.Items.IndexOf(Status.Items.FindByText(rsKnowledgeBaseAssociation.Fields("Status").Value))
                 Else
-                    If Not IsDBNull(rsKnowledgeBaseAssociation.Fields("AssociatedEAModuleID").Value) Then AssociatedID.Text = rsKnowledgeBaseAssociation.Fields("AssociatedEAModuleID").Value
+                    If Not IsDBNull(rsKnowledgeBaseAssociation.Fields("EAModuleID").Value) Then AssociatedID.Text = rsKnowledgeBaseAssociation.Fields("EAModuleID").Value
                     If Not IsDBNull(rsKnowledgeBaseAssociation.Fields("AssociatedEAModule").Value) Then AssociatedEAModule.SelectedIndex = AssociatedEAModule.Items.IndexOf(AssociatedEAModule.Items.FindByText(rsKnowledgeBaseAssociation.Fields("AssociatedEAModule").Value))
                     If Not IsDBNull(rsKnowledgeBaseAssociation.Fields("SecondaryDescription").Value) Then AssociatedDescription.Text = rsKnowledgeBaseAssociation.Fields("SecondaryDescription").Value
                     If Not IsDBNull(rsKnowledgeBaseAssociation.Fields("Description").Value) Then Description.Text = rsKnowledgeBaseAssociation.Fields("Description").Value
