@@ -726,6 +726,9 @@ Partial Public Class KnowledgebaseAssociations
             Datagrid2.DataSource = m_dsResults.Tables(0)
             ' With paging, binding produces only the rows of CurrentPageIndex from the full table.
             ' PageCount is derived from the full row count.
+            If Not IsNothing(Session("KnowledgebaseAssociationsDatagrid2PageIndex")) Then
+                Datagrid2.CurrentPageIndex = Session("KnowledgebaseAssociationsDatagrid2PageIndex")
+            End If
             Datagrid2.DataBind()
 
             ' Items.Count is the number of rows on the current page after binding. Zero means this
@@ -748,9 +751,9 @@ Partial Public Class KnowledgebaseAssociations
                 ' The grid and page label are made visible again, because an earlier empty result
                 ' may have hidden them.
                 PageLabel2.Visible = True
-			    ' PageLabel1's colour is set here while PageLabel2 carries the text. Both labels
+			    ' PageLabel2's colour is set here, since PageLabel2 carries the text. Both labels
 			    ' exist on the page.
-			    PageLabel1.ForeColor = System.Drawing.Color.White
+			    PageLabel2.ForeColor = System.Drawing.Color.White
                 Datagrid2.Visible = True
 
                 '***Compute and render the range of records currenty being viewed
@@ -780,9 +783,8 @@ Partial Public Class KnowledgebaseAssociations
 
 		'***If user is revisiting xpage and set a page for this grid, set the grid to that page
 		If Not IsNothing(Session("KnowledgebaseAssociationsDatagrid2PageIndex")) Then
-			' This runs after DataBind, so the rows and labels already rendered above were
-			' produced with the page index in effect before this assignment. It also runs when no
-			' module block matched and nothing was bound.
+			' This runs after DataBind and repeats the assignment made before binding. It also
+			' runs when no module block matched and nothing was bound.
 			Datagrid2.CurrentPageIndex = Session("KnowledgebaseAssociationsDatagrid2PageIndex")
 		End If
 
