@@ -4,7 +4,7 @@ Partial Class KnowledgebaseAssociations
     'Add button on click event handler
     Private Sub AddAssociation_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddAssociation.Click
 
-        If Not Session("Tracing") = "False" Then On Error GoTo Error_Handler
+        If Session("Tracing") = "False" Then On Error GoTo Error_Handler
 
         'Check to see if user is still logged in
         If Session("LoggedIn") Is Nothing Then
@@ -195,6 +195,7 @@ Partial Class KnowledgebaseAssociations
         Exit Sub
 
 Error_Handler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Association could not be saved. Please try again.  "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
         Exit Sub
     End Sub
 
@@ -227,7 +228,7 @@ Error_Handler:
 
     Function CheckPermissions(ByVal AgentID As String, ByVal PermissionType As String, ByVal EAModule As String) As Boolean
 
-        If Not Session("Tracing") = "False" Then On Error GoTo Error_Handler
+        If Session("Tracing") = "False" Then On Error GoTo Error_Handler
 
         If Session("LoginType") = "LDAP-Agent" Then
             AgentID = "LDAP-Agent"
