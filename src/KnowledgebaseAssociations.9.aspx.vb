@@ -44,7 +44,9 @@ Partial Public Class KnowledgebaseAssociations
         Status.SelectedIndex = 0
         ClearDirtyData()
         Response.Redirect("KnowledgeBaseAssociations.aspx")
+        Exit Sub
 Err_Renamed:
+        ShowErrorMessage(Err.Description)
     End Sub
 
     Private Sub ClearAssociation_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearAssociation.Click
@@ -110,7 +112,9 @@ Err_Renamed:
         Datagrid2.Visible = False
         PageLabel2.Text = ""
         NumFoundLabel2.Text = ""
+        Exit Sub
 Err_Renamed:
+        ShowErrorMessage(Err.Description)
     End Sub
 
     Private Sub SaveCriteria_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveCriteria.Click
@@ -180,7 +184,15 @@ Err_Renamed:
         DeletePreSavedCriteria.Text = Application.Item(Session("Language") & " Delete Criteria")
         Yes.Enabled = False
         No.Enabled = False
+        Exit Sub
 Err_Renamed:
+        ShowErrorMessage(Err.Description)
+    End Sub
+
+    Private Sub ShowErrorMessage(ByVal Description As String)
+        If TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then Exit Sub
+        Description = Replace(Replace(Replace(Description, """", "'"), vbCr, " "), vbLf, " ")
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Description & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class
