@@ -74,7 +74,7 @@ Partial Class KnowledgebaseKeywords
         Dim Keywords(255) As Object
         Dim rtn
         ' Error trapping is on only when Tracing is "False". Otherwise errors surface, and with
-        ' trapping any error silently ends the method at Err_Proc.
+        ' trapping any error ends the method at Err_Proc, which tells the user.
         If Session.Item("Tracing") = "False" Then On Error GoTo Err_Proc
         If IsNothing(Session.Item("RecordLockKBID")) Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session.Item("Language") & " You must be viewing a Knowledgebase in order to add Keywords.") & " "", vbInformation, """ & Session.Item("MsgBoxTitle") & """</script>"
@@ -114,6 +114,9 @@ Partial Class KnowledgebaseKeywords
         ' Redirecting reloads the page, so the grid rebinds with the new keyword.
         Response.Redirect("KnowledgebaseKeywords.aspx")
 Err_Proc:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Keyword could not be added.  "", vbExclamation, """ & Session.Item("MsgBoxTitle") & """</script>"
+        End If
     End Sub
 
 
