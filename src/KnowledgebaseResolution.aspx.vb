@@ -81,7 +81,10 @@ Public Class KnowledgebaseResolution
         If Session("Language") <> "English" And Not Me.Page.IsPostBack Then
             Translate()
         End If
+        Exit Sub
 PageError:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Knowledgebase entry could not be loaded."", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
+        If Not Page.IsPostBack Then SaveKnowledgebase.Enabled = False
 
     End Sub
 
@@ -149,7 +152,10 @@ PageError:
         EAObj = CreateObject("EasyAccess.biz")
         intCount = EAObj.EAUpdate(lngItemID, "Knowledgebase", strFilter, AgentID, strColumnsToUpdate, Session("LoginType"), Session("LoginID"), Session.SessionID)
         EAObj = Nothing
+        If intCount = 0 Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Knowledgebase Resolution was not saved."", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
+        Exit Sub
 PageError:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Knowledgebase Resolution was not saved."", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
