@@ -170,9 +170,9 @@ Public Class KnowledgebaseSearch
 
         End If
 
-        Tier2.Items.Add(" ")
-        Tier3.Items.Add(" ")
-        Tier4.Items.Add(" ")
+        If Tier2.Items.Count < 1 Then Tier2.Items.Add(" ")
+        If Tier3.Items.Count < 1 Then Tier3.Items.Add(" ")
+        If Tier4.Items.Count < 1 Then Tier4.Items.Add(" ")
 
         'determines whether the search parameters should be saved from search to search.
         'This decision is made via a checkbox.
@@ -222,19 +222,19 @@ Public Class KnowledgebaseSearch
         Else 'handles the loading of the page from menu
             If Session.Item("KBGoneOut") = "True" Then ' if we are comming back from a non-postback (see sub GoneOut)
                 'restores all the variables from the previous page that are saved in Session VRs
-                Statusdropdownlist.SelectedItem.Text = Session.Item("KBStatus")
-                AdvancedSearchCriteria.Text = Session.Item("KBAdvanced")
-                SortBy.SelectedIndex = Session.Item("KBSortBy")
-                SortOrder.SelectedIndex = Session.Item("KBSortOrder")
+                Statusdropdownlist.SelectedIndex = Statusdropdownlist.Items.IndexOf(Statusdropdownlist.Items.FindByValue(Session.Item("Status")))
+                AdvancedSearchCriteria.Text = Session.Item("Advanced")
+                SortBy.SelectedIndex = Session.Item("SortBy")
+                SortOrder.SelectedIndex = Session.Item("SortOrder")
                 SaveSrchCheckBox.Checked = Session.Item("KBSaveSrch")
                 DataGrid1.CurrentPageIndex = Session.Item("KBPageNum")
             Else 'first time page has been run for the user's login session
-                cookieGet = Request.Cookies("KBEASrchInfo")
+                cookieGet = Request.Cookies("EAKBSrchInfo")
                 'if page is coming from a not-postback and cookie HAS been previously created
                 If Not cookieGet Is Nothing Then
                     SaveSrchCheckBox.Checked = True
                     If Not (cookieGet.Values("KBStatus") Is Nothing) And (Trim(cookieGet.Values("KBStatus")) <> "") Then
-                        Statusdropdownlist.SelectedItem.Text = cookieGet.Values("Status")
+                        Statusdropdownlist.SelectedIndex = Statusdropdownlist.Items.IndexOf(Statusdropdownlist.Items.FindByValue(cookieGet.Values("KBStatus")))
                     End If
                     If Not (cookieGet.Values("KBAdvCriteria") Is Nothing) And (Trim(cookieGet.Values("KBAdvCriteria")) <> "") Then
                         AdvancedSearchCriteria.Text = cookieGet.Values("KBAdvCriteria")
@@ -353,8 +353,7 @@ Public Class KnowledgebaseSearch
             'Popluate the where clause here instead of in the sub since this is done only once when the user first comes to this KB page from Incident.
             If Not IsNothing(Session.Item("KBSearchTier1")) Then
                 IncidentSQLWhere = "KBProduct = '" & Replace(Session.Item("KBSearchTier1"), "'", "''") & "'"
-                Tier1.SelectedIndex = 0
-                Tier1.SelectedItem.Text = Session.Item("KBSearchTier1")
+                Tier1.SelectedIndex = Tier1.Items.IndexOf(Tier1.Items.FindByValue(Session.Item("KBSearchTier1")))
             End If
             If Not IsNothing(Session.Item("KBSearchTier2")) Then
                 If Len(IncidentSQLWhere) < 1 Then
@@ -403,6 +402,12 @@ Public Class KnowledgebaseSearch
         End If
         Exit Sub
 UnexpectedError:
+        ShowUnexpectedError(Err.Description)
+    End Sub
+
+    Private Sub ShowUnexpectedError(ByVal Description As String)
+        If TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then Exit Sub
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Description, """", """"""), vbCr, " "), vbLf, " ") & " "", vbCritical, """ & Session.Item("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub Translate()
@@ -797,6 +802,7 @@ UnexpectedError:
         Exit Sub
 
 UnexpectedError:
+        ShowUnexpectedError(Err.Description)
     End Sub
 
     Public Sub GoneOut()
@@ -1121,8 +1127,8 @@ UnexpectedError:
                     'x will increment even if the user does not change any fields
                     x = x + 1
                 Loop
-                If Len(SearchString) = 0 Then
-                    SearchString = " ( " & BuildString & " ) "
+                If Len(SearchString) = 0 Or SearchString = "Not " Then
+                    SearchString = SearchString & " ( " & BuildString & " ) "
                 Else
                     SearchString = SearchString & " " & LogicalSearchString & " ( " & BuildString & " ) "
                 End If
@@ -1222,7 +1228,7 @@ UnexpectedError:
             currentWordLengh = Len(currentWordFull)
 
             IndexToSpace = 1
-            While IndexToSpace <= currentWordLengh
+            While currentWordLengh > 0
                 IndexToSpace = InStr(1, currentWordFull, " ")
                 currentWord = Left(currentWordFull, IndexToSpace - 1)
                 currentWord = Trim(currentWord)
@@ -1246,6 +1252,12 @@ UnexpectedError:
         Session.Remove("KnowledgebaseSearchDatagridPage")
         Session.Add("KnowledgebaseSearchDatagridPage", 0) 'set page to go back to the first page of new search
         DataGrid1.CurrentPageIndex = 0
+        Session.Remove("KnowledgebaseSearchSortColumn")
+        Session.Add("KnowledgebaseSearchSortColumn", SortBy.SelectedItem.Text)
+        Session.Remove("KnowledgebaseSearchSortOrder")
+        Session.Add("KnowledgebaseSearchSortOrder", IIf(SortOrder.SelectedItem.Text = "Ascending", "Asc", "Desc"))
+        Session.Remove("KnowledgebaseSearchSortColumnNumber")
+        Session.Add("KnowledgebaseSearchSortColumnNumber", SortBy.SelectedIndex)
         BindData()
         Exit Sub
 UnexpectedError:
