@@ -222,6 +222,14 @@ ErrorHandler:
             Session.Remove("KnownErrorViewAccess")
             Session.Add("KnownErrorViewAccess", ViewAccess.SelectedItem.Text)
         End If
+        If Not IsNothing(Manager.SelectedItem) Then
+            Session.Remove("KnownErrorManager")
+            Session.Add("KnownErrorManager", Manager.SelectedItem.Text)
+        End If
+        If Not IsNothing(VendorName.Text) Then
+            Session.Remove("KnownErrorVendorName")
+            Session.Add("KnownErrorVendorName", VendorName.Text)
+        End If
         If Not IsNothing(AssignedDate.Text) Then
             Session.Remove("KnownErrorAssignedDate")
             Session.Add("KnownErrorAssignedDate", AssignedDate.Text)
