@@ -87,7 +87,7 @@ Partial Public Class KnownError
         Me.ChangePassword.Text = Application.Item(Session("Language") & " Change My Password")
         Me.Knowledgebase.Text = Application.Item(Session("Language") & " Search Knowledgebase")
         Me.Logout.Text = Application.Item(Session("Language") & " Logout")
-        Me.Summary.Text = Application.Item(Session("Language") & " Summary")
+        Me.SummaryLabel.Text = Application.Item(Session("Language") & " Summary")
 
     End Sub
 
