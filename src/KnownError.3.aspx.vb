@@ -88,9 +88,10 @@ Partial Public Class KnownError
         ' path.
         Response.Redirect("KnownErrorSearch.aspx")
 
-' Reached only through On Error; the method ends here without reporting anything, so a trapped
-' error is silent.
+' Reached only through On Error; the user is told that the changes could not be saved and stays
+' on this page.
 errorhandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The changes could not be saved. Please try again."", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class
