@@ -33,12 +33,12 @@ Partial Public Class KnownError
         Dim StatusOK As Boolean
         Dim RoleAssignment As String
 
-        If Trim(Status.SelectedItem.Text) = "" Then
+        If IsNothing(Status.SelectedItem) OrElse Trim(Status.SelectedItem.Text) = "" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " Please enter the Status.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             SetFocus(Status)
             Exit Sub
         End If
-        If Trim(Priority.SelectedItem.Text) = "" Or IsNothing(Priority.SelectedItem) Then
+        If IsNothing(Priority.SelectedItem) OrElse Trim(Priority.SelectedItem.Text) = "" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " Please enter the Priority.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             SetFocus(Priority)
             Exit Sub
@@ -323,7 +323,7 @@ Partial Public Class KnownError
 
         'Check Assignment
         '-----------------------------------------------------------------------------------------------------
-        If Trim(AssignedTo.SelectedItem.Text) = "" And Session("AgentAssignments") = "Enabled" Then
+        If (IsNothing(AssignedTo.SelectedItem) OrElse Trim(AssignedTo.SelectedItem.Text) = "") And Session("AgentAssignments") = "Enabled" Then
             If Not IsNothing(AssignedToGroup.SelectedItem) Then
                 If Trim(AssignedToGroup.SelectedItem.Text) <> "" Then
                     RoleAssignment = AssignedToGroup.SelectedItem.Text
