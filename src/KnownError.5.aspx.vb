@@ -143,8 +143,11 @@ Partial Class KnownError
 
         SetFocus(Version)
 
-' A trapped error jumps here and ends the handler without any message.
+' A trapped error jumps here; a recordset left open is closed and the handler ends without any message.
 ProductChangedError:
+        If Not rs Is Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then
+            rs.Close()
+        End If
 
     End Sub
 
