@@ -34,7 +34,7 @@ Partial Class KnownError
                 ' company, plus rows whose Company is one of the agent's group names.
                 rs = c.EAGet("Categorizations", "Platform", "Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And (EAModule='Incident' or EAModule = '' or EAModule is Null) and ((Company = '" & Trim(Replace(CompanyDropDownList.SelectedItem.Text, "'", "''")) & "' or Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
-                rs = c.EAGet("Categorizations", "Platform", "Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And (EAModule='Incident' or EAModule = '' or EAModule is Null) and (Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                rs = c.EAGet("Categorizations", "Platform", "Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And (EAModule='Incident' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
 
             If rs.EOF <> True Then rs.MoveFirst()
@@ -103,7 +103,7 @@ Partial Class KnownError
 
                     ' The current agent is kept as the first item so it stays selected; the loop
                     ' below skips it to avoid a duplicate.
-                    If AssignedTo.SelectedItem.Text <> " " Then AssignedToValue = AssignedTo.SelectedItem.Text Else AssignedToValue = ""
+                    If IsNothing(AssignedTo.SelectedItem) = False AndAlso AssignedTo.SelectedItem.Text <> " " Then AssignedToValue = AssignedTo.SelectedItem.Text Else AssignedToValue = ""
                     AssignedTo.Items.Clear()
                     If AssignedToValue <> "" Then AssignedTo.Items.Add(AssignedToValue)
                     AssignedTo.Items.Add(" ")
