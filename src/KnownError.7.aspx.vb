@@ -163,7 +163,7 @@ Partial Public Class KnownError
                 Dim TempAgent As String
                 'To prevent the drop-down list from being reloaded every page it is fact checked.
                 'If it is checked reassign it back to itself. If not assign it back to blank.
-                If AssignedTo.SelectedItem.Text <> " " Then
+                If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
                     TempAgent = AssignedTo.SelectedItem.Text
                 Else
                     TempAgent = ""
@@ -233,17 +233,17 @@ ErrorHandler:
         RS = BizSession.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
         'To prevent the drop-down list from being reloaded every page it is fact checked.
         'If it is checked reassign it back to itself. If not assign it back to blank.
-        If AssignedTo.Items(0).Text <> " " Then
-            TempAgent = AssignedTo.Items(0).Text
+        If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
+            TempAgent = AssignedTo.SelectedItem.Text
         Else
             TempAgent = ""
         End If
         AssignedTo.Items.Clear()
-        ' Here the blank goes first, so the kept agent lands at index 1.
-        AssignedTo.Items.Add(" ")
+        ' Here the kept agent goes first, so it stays selected, and the blank follows.
         If TempAgent <> "" Then
             AssignedTo.Items.Add(TempAgent)
         End If
+        AssignedTo.Items.Add(" ")
 
         ' No available agents: only the blank and the kept agent remain, and focus is not moved.
         If RS.EOF = True Then
