@@ -19,9 +19,12 @@ Partial Class KnownError
         Dim m_rdoTable As ADODB.Recordset = objData.EAGet("Company", "*", "CompanyName = '" & Replace(sCompanySelect, "'", "''") & "'", 99999, "CompanyID", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If m_rdoTable.EOF = False Then
             m_rdoTable.MoveFirst()
-            ' This sets the Value of whichever SLA item is already selected; it does not pick a
-            ' different item in the list.
-            If Not IsDBNull(m_rdoTable.Fields("SLAName").Value) Then SLA.SelectedItem.Value = m_rdoTable.Fields("SLAName").Value
+            ' This selects the SLA item whose Value matches the company's SLA name, when the list
+            ' contains one.
+            If Not IsDBNull(m_rdoTable.Fields("SLAName").Value) Then
+                Dim iSLAIndex As Integer = SLA.Items.IndexOf(SLA.Items.FindByValue(CStr(m_rdoTable.Fields("SLAName").Value)))
+                If iSLAIndex >= 0 Then SLA.SelectedIndex = iSLAIndex
+            End If
         End If
         m_rdoTable.Close()
         objData = Nothing
