@@ -159,7 +159,7 @@ Partial Public Class KnownErrorAssociations
                     If Not IsDBNull(r.Fields("PrimaryAssociationType").Value) Then AssociationType.SelectedIndex = AssociationType.Items.IndexOf(AssociationType.Items.FindByText(r.Fields("PrimaryAssociationType").Value))
                     If Not IsDBNull(r.Fields("Status").Value) Then Status.SelectedIndex = Status.Items.IndexOf(Status.Items.FindByText(r.Fields("Status").Value))
                 Else 'Load Secondary stuff for the editing
-                    If Not IsDBNull(r.Fields("AssociatedEAModuleID").Value) Then AssociatedID.Text = r.Fields("AssociatedEAModuleID").Value
+                    If Not IsDBNull(r.Fields("EAModuleID").Value) Then AssociatedID.Text = r.Fields("EAModuleID").Value
                     If Not IsDBNull(r.Fields("AssociatedEAModule").Value) Then AssociatedEAModule.SelectedIndex = AssociatedEAModule.Items.IndexOf(AssociatedEAModule.Items.FindByText(r.Fields("AssociatedEAModule").Value))
                     If Not IsDBNull(r.Fields("SecondaryDescription").Value) Then AssociatedDescription.Text = r.Fields("SecondaryDescription").Value
                     If Not IsDBNull(r.Fields("Description").Value) Then Description.Text = r.Fields("Description").Value
@@ -200,8 +200,10 @@ Partial Public Class KnownErrorAssociations
         If Not Page.IsPostBack Then
             RestoreDirtyData()
         End If
+        Exit Sub
 
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 
