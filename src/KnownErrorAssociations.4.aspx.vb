@@ -45,8 +45,8 @@ Partial Public Class KnownErrorAssociations
         No.Text = Application.Item(Session.Item("Language") & " No")
         SaveCriteria.Text = Application.Item(Session.Item("Language") & " Save Criteria")
         DeletePreSavedCriteria.Text = Application.Item(Session.Item("Language") & " Delete Criteria")
-        DeleteCriteriaNo.Text = Application.Item(Session.Item("Language") & " Yes")
-        DeleteCriteriaYes.Text = Application.Item(Session.Item("Language") & " No")
+        DeleteCriteriaNo.Text = Application.Item(Session.Item("Language") & " No")
+        DeleteCriteriaYes.Text = Application.Item(Session.Item("Language") & " Yes")
     End Sub
 
     Private Sub Logout_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Logout.Click
