@@ -26,6 +26,7 @@ Partial Public Class KnownErrorAssociations
             NumFoundLabel2.Text = ""
             PageLabel2.Text = ""
             Datagrid2.Dispose()
+            Datagrid2.Visible = False
             Exit Sub
         End If
 
@@ -762,6 +763,7 @@ Partial Public Class KnownErrorAssociations
                 NumFoundLabel2.ForeColor = Color.White
             End If
             oda.Dispose()
+            If MyMessage.State <> ADODB.ObjectStateEnum.adStateClosed Then MyMessage.Close()
             oEABiz = Nothing
 
         End If
