@@ -175,7 +175,10 @@ Partial Class KnownErrorAssociations
 
     End If
 
+    Exit Sub
+
 ErrHandler:
+    If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
 
   End Sub
 
