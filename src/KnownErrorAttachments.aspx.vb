@@ -333,6 +333,7 @@ NoError:
         AttachmentGUID = Session("AttachmentSelected")
  
         sLocation = Session("AttachmentURL") & "/KnownError" & Session("RecordLockKnownErrorID") & "/" & Me.AttachmentList.SelectedItem.Value
+        sLocation = Replace(Replace(sLocation, "\", "\\"), "'", "\'")
 
         'Display the selected attachment
         Response.Write("<script language='JavaScript'>" & Chr(10))
@@ -388,7 +389,7 @@ NoError:
         Dim ProductID As Object
 
         'Check for a tracing variable
-        If Session("Tracing") = "False" Then On Error GoTo NoError
+        If Session("Tracing") = "False" Then On Error Resume Next
 
         'Check for a timeout
         If Session("LoggedIn") Is Nothing Then
