@@ -54,12 +54,14 @@ Partial Class KnownErrorSearch
         DeletePreSavedCriteria.Text = Application.Item(Session("Language") & " Delete Criteria")
         Yes.Enabled = False
         No.Enabled = False
+        Exit Sub
 ErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Err.Description, """", """"""), vbCrLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub Yes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Yes.Click
 
-        On Error Resume Next
+        If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         Dim MyCriteriaID As Long
         Dim MyAgentID, NewCriteria As String
         Dim rsData As New ADODB.Recordset
@@ -97,7 +99,9 @@ ErrorHandler:
         DeletePreSavedCriteria.Text = Application.Item(Session("Language") & " Delete Criteria")
         Yes.Enabled = False
         No.Enabled = False
-
+        Exit Sub
+ErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Err.Description, """", """"""), vbCrLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub No_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles No.Click
