@@ -33,10 +33,9 @@ Partial Public Class KnownErrorSearch
         End If
 
         If IsNothing(Session("KnownErrorAssignedTo")) = False Then
-            ' Setting SelectedIndex to 0 needs at least one item in the list, or it throws; the
-            ' saved text then goes onto that first item.
-            AssignedTo.SelectedIndex = 0
-            AssignedTo.SelectedItem.Text = Session.Item("KnownErrorAssignedTo")
+            ' The item whose text matches the saved text is selected; if none matches, the
+            ' selection is cleared.
+            AssignedTo.SelectedIndex = AssignedTo.Items.IndexOf(AssignedTo.Items.FindByText(CStr(Session.Item("KnownErrorAssignedTo"))))
         End If
 
         If IsNothing(Session("KnownErrorAssignToGroup")) = False Then
