@@ -408,6 +408,7 @@ ErrorHandler:
         Exit Sub 'this is just here to avoid the error handler at the bottom if there was no error
 
 ErrorHandler:
+        ErrorMessage.Text = "<script language=" & """" & "vbscript" & """" & ">MsgBox " & """" & "The Worklog could not be saved." & """" & ", vbInformation, " & """" & Session("MsgBoxTitle") & """" & "</script>"
 
     End Sub
     Private Sub Logout_Click(ByVal Sender As System.Object, ByVal E As System.EventArgs) Handles Logout.Click
@@ -440,6 +441,7 @@ ErrorHandler:
         Exit Function  'this is just here to avoid the error handler at the bottom if there was no error
 
 ErrorHandler:
+        GetServerTime = Now()
 
     End Function
     Private Sub MainConsole_Click(ByVal Sender As System.Object, ByVal E As System.EventArgs) Handles MainConsole.Click
@@ -522,9 +524,9 @@ ErrorHandler:
             Session.Remove("KnownErrorHighlightedWorklogDuration")
             Session.Add("KnownErrorHighlightedWorklogDuration", e.Item.Cells(3).Text)
             Session.Remove("KnownErrorHighlightedWorklogEntry")
-            Session.Add("KnownErrorHighlightedWorklogEntry", e.Item.Cells(4).Text)
+            Session.Add("KnownErrorHighlightedWorklogEntry", Server.HtmlDecode(e.Item.Cells(4).Text))
             Session.Remove("KnownErrorWorklogEntry")
-            Session.Add("KnownErrorWorklogEntry", e.Item.Cells(4).Text)
+            Session.Add("KnownErrorWorklogEntry", Server.HtmlDecode(e.Item.Cells(4).Text))
             Session.Remove("KnownErrorWorklogDuration")
             Session.Add("KnownErrorWorklogDuration", e.Item.Cells(3).Text)
             Session.Remove("KnownErrorWorklogDate")
@@ -580,6 +582,12 @@ ErrorHandler:
         Dim dstThroughputDateRange As New DataSet
 
         odapThroughputDateRange.Fill(dstThroughputDateRange, SearchAdo, "Results")
+
+        For Each CommentRow As System.Data.DataRow In dstThroughputDateRange.Tables(0).Rows
+            If Not IsDBNull(CommentRow("Comments")) Then
+                CommentRow("Comments") = Server.HtmlEncode(CStr(CommentRow("Comments")))
+            End If
+        Next
 
         DataGrid1.Columns.Clear()
 
