@@ -130,7 +130,7 @@ Partial Public Class LDAPContact
             t = Nothing
         End If
 
-        If Page.IsPostBack Then
+        If Page.IsPostBack AndAlso DataSources.SelectedItem IsNot Nothing Then
             'Get Configuration information
             t = CreateObject("EasyAccess.biz")
             ' Single quotes are doubled so the server name stays one SQL string literal. Only the
@@ -226,8 +226,9 @@ Partial Public Class LDAPContact
                 If Not IsDBNull(rs.Fields("facsimileTelephoneNumber").Value) Then Fax.Text = rs.Fields("facsimileTelephoneNumber").Value
                 If Not IsDBNull(rs.Fields("info").Value) Then Notes.Text = rs.Fields("info").Value
                 If Not IsDBNull(rs.Fields("physicalDeliveryOfficeName").Value) Then Office.Text = rs.Fields("physicalDeliveryOfficeName").Value
-                db.close()
             End If
+            rs.Close()
+            db.close()
         End If
         ' ContactInitialLoad is added once per session and never reset here.
         If Not Page.IsPostBack And IsNothing(Session("ContactInitialLoad")) Then
@@ -271,9 +272,13 @@ Partial Public Class LDAPContact
         If Session("IsAdmin") = True Then
             SaveAgent.Enabled = True
         End If
+        Exit Sub
 
-' Target of On Error. Reaching it ends the load with no message shown.
+' Target of On Error. Reaching it ends the load and shows the error message.
 PageError:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Err.Description, """", """"""), vbCrLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
+        End If
     End Sub
 
     Private Sub SearchButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
