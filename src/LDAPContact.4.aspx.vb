@@ -216,7 +216,11 @@ Partial Public Class LDAPContact
                 Response.Redirect("Contact.aspx")
             End If
         End If
+        Exit Sub
 ErrHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Contact could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+        End If
     End Sub
 
 End Class
