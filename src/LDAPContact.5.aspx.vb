@@ -334,9 +334,8 @@ CatchExceptionNow:
         SLA.Items.Add(" ")
 
         ResponseRS = CreateObject("EasyAccess.biz")
-        ' This list is requested with "Incident", whereas ClearContactButton_Click requests
-        ' "Contact".
-        rs = ResponseRS.getSLAShortList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        ' This list is requested with "Contact", as in ClearContactButton_Click.
+        rs = ResponseRS.getSLAShortList("Contact", Session("LoginType"), Session("LoginID"), Session.SessionID)
         While Not rs.EOF
             SLA.Items.Add(rs.Fields("SLAName").Value)
             rs.MoveNext()
@@ -352,7 +351,7 @@ CatchExceptionNow:
 
         ResponseRS = CreateObject("EasyAccess.biz")
         rs = ResponseRS.EAGet("Company", "*", "1=1", 99999, "CompanyName", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        rs.MoveFirst()
+        If Not rs.EOF Then rs.MoveFirst()
         While Not rs.EOF
             CompanyDropDown.Items.Add(rs.Fields("CompanyName").Value)
             CompanyDropDown.Items(t).Text = rs.Fields("CompanyName").Value
