@@ -137,6 +137,7 @@ Error_Renamed:
         Adoconnection.Properties("Encrypt Password") = True
 
         Adoconnection.Open("ADs Provider")
+        Dim ConnectionOpen As Boolean = True
 
         Dim strQL As String
 
@@ -204,9 +205,9 @@ Error_Renamed:
         Bc3.DataField = "streetAddress"
         DataGrid1.Columns.Add(Bc3)
 
-        ' With fewer than 20 results there is only one page, so a page index saved from an
+        ' With 20 or fewer results there is only one page, so a page index saved from an
         ' earlier, larger search is reset to the first page.
-        If RecordCount < 20 Then
+        If RecordCount <= 20 Then
             DataGrid1.CurrentPageIndex = 0
 
         End If
@@ -237,10 +238,9 @@ Error_Renamed:
             NumFoundLabel.ForeColor = System.Drawing.Color.White
         End If
 
-        Oda.Dispose()
-        Adoconnection.Close()
-
 Error_Renamed:
+        If Not Oda Is Nothing Then Oda.Dispose()
+        If ConnectionOpen Then Adoconnection.Close()
 
     End Sub
 
@@ -401,7 +401,7 @@ Error_Renamed:
 
         ' When no field is filled in, a fixed cn term keeps the combined filter from being empty.
         If Search = "" Then
-            Search = "cn=xxxxxxxxxx"
+            Search = "(cn=xxxxxxxxxx)"
         End If
 
         ' All terms are joined with AND, so a result must match every filled-in field.
@@ -431,7 +431,7 @@ Error_Renamed:
     Private Sub Logout_Click(ByVal sender As Object, _
                                        ByVal e As System.EventArgs) Handles Logout.Click
 
-        On Error GoTo Error_Renamed
+        On Error Resume Next
 
         Dim strSQL As String
 
