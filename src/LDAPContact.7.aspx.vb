@@ -317,45 +317,51 @@ SkipSaveAgent_Click_Trace:
         valueArray(50) = "AgentStatus = 'Available'"
 
         'Add the saving of the Create Date
+        Dim dtNow As Date = System.DateTime.Now
         If DBID.Text = "" Then
             Dim valueDateNow As String
-            Dim dtNow As Date = System.DateTime.Now
             If Trim(System.DateTime.Now).Length <> 0 And IsDate(System.DateTime.Now) = True Then
                 valueDateNow = ""
                 valueDateNow = (DateAndTime.Year(dtNow) & "-" & DateAndTime.Month(dtNow) & "-" & DateAndTime.Day(dtNow) & " " & DateAndTime.Hour(dtNow) & ":" & DateAndTime.Minute(dtNow) & ":" & DateAndTime.Second(dtNow))
                 valueArray(46) = "CreateDate = '" & Trim(valueDateNow) & "'"
             End If
+        End If
 
             Dim logid As String
             Dim ModifiedDate As String
 
             ModifiedDate = ""
             ModifiedDate = (DateAndTime.Year(dtNow) & "-" & DateAndTime.Month(dtNow) & "-" & DateAndTime.Day(dtNow) & " " & DateAndTime.Hour(dtNow) & ":" & DateAndTime.Minute(dtNow) & ":" & DateAndTime.Second(dtNow))
-            valueArray(47) = "Submitter = '" & Session("LoginID") & "'"
-            valueArray(48) = "LastModifiedBy = '" & Session("LoginID") & "'"
+            If DBID.Text = "" Then valueArray(47) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
+            valueArray(48) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
             valueArray(49) = "LastModifiedDate = '" & Trim(ModifiedDate) & "'"
 
 
             Dim logAgentLookup As Object
             Dim ResultsLogAgent As Object
             logAgentLookup = CreateObject("EasyAccess.biz")
+            If DBID.Text = "" Then
             ResultsLogAgent = logAgentLookup.EASave("Agents",
                                                         "AgentIDInt",
                                                          valueArray,
                                                          Session("LoginType"),
                                                          Session("LoginID"),
                                                          Session.SessionID)
+            Else
+                ResultsLogAgent = logAgentLookup.EAUpdate(DBID.Text, "Agents", "AgentIDInt = " & CLng(Val(DBID.Text)), Session("LoginID"), valueArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            End If
 
             logAgentLookup = Nothing
-            DBID.Text = ResultsLogAgent
-
-        End If
+            If DBID.Text = "" Then DBID.Text = ResultsLogAgent
 
 SaveAgent_Click_resume:
 
         Exit Sub
 
 SaveAgent_Click_error:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox "" The contact could not be saved.  "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        End If
         GoTo SaveAgent_Click_resume
 
 
