@@ -161,9 +161,10 @@ Public Class LDAPSettings
                     Me.Description.Text = rs.Fields("LDAPTarget").Value
                 End If
                 If Not IsDBNull(rs.Fields("LDAPPassword").Value) Then
-                    Me.LDAPUserPassword.Attributes("value") = rs.Fields("LDAPPassword").Value
-                    Me.ConfirmationPassword.Attributes("value") = rs.Fields("LDAPPassword").Value
+                    Session.Remove("RecordLockLDAPPassword")
+                    Session.Add("RecordLockLDAPPassword", rs.Fields("LDAPPassword").Value)
                 Else
+                    Session.Remove("RecordLockLDAPPassword")
                     Me.LDAPUserPassword.Attributes("value") = ""
                 End If
             End If
@@ -358,12 +359,17 @@ Error_Handler:
             EAUpdateInstruction(0) = "LDAPServer = '" & Replace(Replace(Me.LDAPServer.Text, "GC://", ""), "'", "''") & "'"
         End If
         EAUpdateInstruction(1) = "LDAPUser = '" & Replace(Me.LDAPUser.Text, "'", "''") & "'"
-        EAUpdateInstruction(2) = "LDAPPassword = '" & Replace(Me.LDAPUserPassword.Text, "'", "''") & "'"
+        'A blank password keeps the stored one when modifying a setting.
+        Dim LDAPPasswordToSave As String = Me.LDAPUserPassword.Text
+        If Me.LDAPUserPassword.Text = "" And Not IsNothing(Session("RecordLockLDAPSettingsID")) And Not IsNothing(Session("RecordLockLDAPPassword")) Then
+            LDAPPasswordToSave = CStr(Session("RecordLockLDAPPassword"))
+        End If
+        EAUpdateInstruction(2) = "LDAPPassword = '" & Replace(LDAPPasswordToSave, "'", "''") & "'"
         EAUpdateInstruction(3) = "LDAPTarget = '" & Replace(Me.Description.Text, "'", "''") & "'"
 
         If IsNothing(Session("RecordLockLDAPSettingsID")) Then
             EA_ObjectForLDAPSettings = CreateObject("EasyAccess.biz")
-            RSetLDAPSettings = EA_ObjectForLDAPSettings.EASQL("Insert into LDAPSettings (LDAPTarget, LDAPServer, LDAPUser, LDAPPassword) values ('" & Replace(Me.Description.Text, "'", "''") & "', '" & Replace(Me.LDAPServer.Text, "'", "''") & "', '" & Replace(Me.LDAPUser.Text, "'", "''") & "', '" & Replace(Me.LDAPUserPassword.Text, "'", "''") & "')", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            RSetLDAPSettings = EA_ObjectForLDAPSettings.EASQL("Insert into LDAPSettings (LDAPTarget, LDAPServer, LDAPUser, LDAPPassword) values ('" & Replace(Me.Description.Text, "'", "''") & "', " & Mid(CStr(EAUpdateInstruction(0)), 14) & ", '" & Replace(Me.LDAPUser.Text, "'", "''") & "', '" & Replace(Me.LDAPUserPassword.Text, "'", "''") & "')", Session("LoginType"), Session("LoginID"), Session.SessionID)
             EA_ObjectForLDAPSettings = Nothing
         Else
             RecordLock = Session("RecordLockLDAPSettingsID")
@@ -416,6 +422,9 @@ Error_Handler_Exit:
         Exit Sub
 
 Error_Handler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            Response.Write("<script language=""vbscript"">MsgBox(""The LDAP Settings could not be saved. Please try again."")</script>")
+        End If
         Resume Error_Handler_Exit
 
     End Sub
@@ -491,10 +500,8 @@ Error_Handler:
 
         If DataGrid1.Items.Count = 0 Then
             DataGrid1.Visible = False
-            If Left(Session("gbl_SearchCriteriaString"), 3) = "1=2" Then
-                NumFoundLabel.Text = "No Records Found"
-                PageLabel1.Text = ""
-            End If
+            NumFoundLabel.Text = "No Records Found"
+            PageLabel1.Text = ""
 
         Else
             DataGrid1.Visible = True
