@@ -75,7 +75,7 @@ ErrorHandler:
         Session.Remove("IncidentApprovalsApprovalGroup")
         Session.Remove("IncidentApprovalsApproverName")
         Session.Remove("IncidentApprovals.IndividualApproverRadioButton")
-        Session.Remove("IncidentApprovalsGroupApprovalRadioButton")
+        Session.Remove("IncidentApprovals.GroupApprovalRadioButton")
         Session.Remove("RecordLockIncidentApprovalID")
 
 ErrorHandler:
