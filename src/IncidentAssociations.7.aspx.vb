@@ -99,6 +99,7 @@ NextStep:
         Session.Add("IncidentAssociationsDatagrid2PageIndex", "0")
         Response.Redirect("IncidentAssociations.aspx")
 NextStep:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ClearAssociation_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ClearAssociation.Click
