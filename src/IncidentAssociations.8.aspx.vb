@@ -84,10 +84,11 @@ Partial Public Class IncidentAssociations
 
         DeletePreSavedCriteria.Enabled = True
         DeletePreSavedCriteria.Text = Application(Session("Language") & " Delete Criteria")
-        Yes.Enabled = False
-        No.Enabled = False
+        DeleteCriteriaYes.Enabled = False
+        DeleteCriteriaNo.Enabled = False
         Exit Sub
 ErrorExit:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Search Criteria could not be saved."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub DeletePreSavedCriteria_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeletePreSavedCriteria.Click
@@ -155,6 +156,11 @@ ErrorExit:
         Exit Sub
 
 ErrorExit:
+        DeletePreSavedCriteria.Enabled = True
+        DeletePreSavedCriteria.Text = Application(Session("Language") & " Delete Criteria")
+        DeleteCriteriaNo.Enabled = False
+        DeleteCriteriaYes.Enabled = False
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Search Criteria could not be deleted."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub DeleteCriteriaNo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeleteCriteriaNo.Click
