@@ -235,6 +235,9 @@ Public Class IncidentTests
         s.PostBack("IncidentApprovals.aspx", Fields("ApprovalStatus", "Rejected"), eventTarget:="ApprovalStatus")
         s.PostBack("IncidentApprovals.aspx", Fields("ApprovalStatus", "Rejected", "RejectionReason", "Not Justified"), "SaveApproval")
         Assert.Equal("Rejected|Rejected", status())
+        ' A deadline that is no date is answered with a message, not dropped silently.
+        html = s.PostBack("IncidentApprovals.aspx", Fields("ApprovalDeadline", "no date"), "SaveApproval")
+        AssertMsgBox(html, "valid Approval Deadline")
     End Sub
 
     ' Rule: only a member of the approval group may decide a group approval.
@@ -263,8 +266,20 @@ Public Class IncidentTests
         AssertMsgBox(html, "Please specify an Attribute")
         s.PostBack("IncidentAttributes.aspx", Fields("Attribute", "Serial", "AttributeValueTextBox", "SN" & t), "SaveAttribute")
         Assert.Equal("SN" & t, CStr(Db("SELECT AttributeValue FROM Attribute WHERE EAModule = 'Incident' AND EAModuleID = @p0 AND Attribute = 'Serial'", id)))
-        s.PostBack("IncidentAttributes.aspx", Nothing, "AddNewSetOfRequestFields")
+        ' A search by field name lists this incident's fields only.
+        Db("INSERT INTO Attribute (EAModule, EAModuleID, Attribute, AttributeValue) VALUES ('Incident', @p0, 'Serial', @p1)", template, "Other" & t)
+        html = s.PostBack("IncidentAttributes.aspx", Fields("Attribute", "Serial", "AttributeValueTextBox", ""), "Search")
+        Assert.Contains("SN" & t, html)
+        Assert.DoesNotContain("Other" & t, html)
+        ' The copied rows are checked against the notification rules under their own IDs.
+        Dim rule = Db("INSERT INTO Notifications (EAModule, Enabled, NotificationCriteria, NotifyWho, EMailSubject, EMailBody) VALUES ('Attribute', 'TRUE', @p0, @p1, 'Colour', 'x') RETURNING NotificationID", "Attribute = 'Colour' AND EAModuleID = " & id, "i6n" & t & "@localhost")
+        Try
+            s.PostBack("IncidentAttributes.aspx", Nothing, "AddNewSetOfRequestFields")
+        Finally
+            Db("DELETE FROM Notifications WHERE NotificationID = @p0", rule)
+        End Try
         Assert.Equal("Colour=Blue;Size=Large", CStr(Db("SELECT string_agg(Attribute || '=' || AttributeValue, ';' ORDER BY Attribute) FROM Attribute WHERE EAModule = 'Incident' AND EAModuleID = @p0 AND Attribute IN ('Colour', 'Size')", id)))
+        Assert.Equal(1L, CLng(Db("SELECT count(*) FROM NotificationAudit n JOIN Attribute a ON a.AttributeID = n.EAModuleID WHERE n.EAModule = 'Attribute' AND a.EAModuleID = @p0 AND a.Attribute = 'Colour'", id)))
     End Sub
     ' Job: an impacted area is saved and deleted (Yes now has its Handles clause and returns to the page).
     <Fact> Public Sub ImpactedAreaIsSavedAndDeleted()
@@ -307,6 +322,7 @@ Public Class IncidentTests
         s.PostBack("IncidentAssociations.aspx", Fields("EAModule", "Problem"), eventTarget:="EAModule")
         Dim html = s.PostBack("IncidentAssociations.aspx", Fields("EAModule", "Problem", "PreSavedCriteria", criterion, "SearchCriteria", ""), "Search")
         Assert.Matches(">\s*" & problem & "\s*<", html)
+        Assert.Matches("id=""NumFoundLabel2""[^>]*>[^<]*1-1\s[^<]*\s1\s*<", html) ' "Displaying 1-1 Of 1"
         html = s.PostBack("IncidentAssociations.aspx", Nothing, eventTarget:=GridLink(html, "Datagrid2"))
         html = s.PostBack("IncidentAssociations.aspx", Fields("AssociationType", " ", "Status", "Valid"), "AddAssociation")
         AssertMsgBox(html, "Please select the Association type.")
