@@ -78,6 +78,7 @@ Partial Public Class KnownErrorAssociations
         Exit Sub
 Error_Handler:
         'Exception.
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Search Criteria could not be saved. Please try again."", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub DeletePreSavedCriteria_Click(sender As Object, e As EventArgs) Handles DeletePreSavedCriteria.Click
