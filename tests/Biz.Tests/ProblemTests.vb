@@ -238,6 +238,20 @@ Public Class ProblemTests
         Assert.Equal("1", Db("SELECT count(*) FROM Association WHERE EAModule = @p0 AND EAModuleID = @p1 AND AssociatedEAModuleID = @p2", record, id, other))
     End Sub
 
+    ''' <summary>An association the known error made, opened again: its own ID in its box; Modify keeps the other's.</summary>
+    <Fact> Public Sub Rule_OpenedKnownErrorAssociationKeepsBothIDs()
+        Dim s = Login()
+        Dim other = CreateProblem(s, "Linked " & Stamp())
+        Dim id = CreateKnownError(s, "Linking " & Stamp())
+        Const page = "KnownErrorAssociations.aspx"
+        s.GetPage(page)
+        s.PostBack(page, F("AssociatedEAModule", "Problem", "AssociatedID", id.ToString(), "EAModuleID", other.ToString(),
+                           "AssociationType", "Related To", "Status", "Valid"), "AddAssociation")
+        Assert.Equal(CStr(id), WebSession.FormValues(s.PostBack(page, Nothing, Nothing, "DataGrid1$ctl02$ctl01"))("AssociatedID"))
+        s.PostBack(page, F("Description", "same roller"), "AddAssociation")
+        Assert.Equal(other & "|same roller", Db("SELECT AssociatedEAModuleID || '|' || Description FROM Association WHERE EAModule = 'KnownError' AND EAModuleID = @p0", id))
+    End Sub
+
     <Theory>
     <InlineData("Problem")>
     <InlineData("KnownError")>
@@ -432,6 +446,13 @@ Public Class ProblemTests
         s.GetPage("Problem.aspx")
         Dim form = WebSession.FormValues(s.PostBack("Problem.aspx", F("ContactID", contact), Nothing, "ContactID"))
         Assert.Equal("Robin|Pick|555-0177|Springfield", form("FirstName") & "|" & form("LastName") & "|" & form("Phone") & "|" & form("City"))
+    End Sub
+
+    <Fact> Public Sub Rule_KnownErrorAgentStaysPickedWhenTheGroupChanges()
+        Dim s = Login()
+        s.GetPage("KnownError.aspx")
+        Dim html = s.PostBack("KnownError.aspx", F("AssignedTo", Agent, "AssignedToGroup", "Administrators"), Nothing, "AssignedToGroup")
+        Assert.Equal(Agent, WebSession.FormValues(html)("AssignedTo"))
     End Sub
 
     <Fact> Public Sub Rule_ProblemWithStatusResolvedGetsItsResolutionDate()
