@@ -218,7 +218,7 @@ Partial Class Department
         If Not IsNothing(CompanyDropDown.SelectedItem) Then
           ' The selected value is pasted into the filter text, so only numeric values are used. A
           ' company value of "12" gives the filter "CompanyID = 12".
-          If IsNumeric(CompanyDropDown.SelectedItem.Value) Then
+          If IsNumeric(CompanyDropDown.SelectedItem.Value) AndAlso CompanyDropDown.SelectedItem.Value <> 0 Then
 
             sOutput = CreateObject("EasyAccess.biz")
             oRs = sOutput.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = " & Trim(CompanyDropDown.SelectedItem.Value), 99999, "BusinessUnitName", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -253,12 +253,12 @@ Partial Class Department
         'Handle case when no company is selected 
 
         'only retrieve organizations for valid companies 
-        If CompanyDropDown.SelectedItem.Value <> 0 Then
+        If CompanyDropDown.SelectedItem.Value = 0 Then
 
           If Trim(CompanyDropDown.SelectedItem.Text) = "" Then
 
             sOutput = CreateObject("EasyAccess.biz")
-            ' This runs only when the selected company has a nonzero value but blank text. It
+            ' This runs only when the selected company has the value 0 and blank text. It
             ' appends the units that have no company, CompanyID 0 or null.
             oRs = sOutput.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 99999, "BusinessUnitName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -493,9 +493,9 @@ Partial Class Department
         If Trim(CompanyDropDown.SelectedItem.Text) = "" And Trim(BusinessUnitDropDown.SelectedItem.Text) = "" And Trim(SiteDropDown.SelectedItem.Text) = "" Then
 
           sOutput = CreateObject("EasyAccess.biz")
-          ' This runs when company, unit and site texts are all blank. The next check still resets
-          ' the list to just the blank item when the site value is 0 and either the unit value is
-          ' 0 or the company value is nonzero.
+          ' This runs when company, unit and site texts are all blank. The next check resets
+          ' the list to just the blank item only when the site value is 0 and either the unit value
+          ' or the company value is nonzero.
           oRs = sOutput.EAGet("Organization", "OrganizationID, OrganizationName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null)", 99999, "OrganizationName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
           If Not oRs.EOF Then
@@ -520,9 +520,9 @@ Partial Class Department
 
         End If
 
-        'Handle case when company or business unit is selected but site is not selected or nothing is selected
+        'Handle case when company or business unit is selected but site is not selected
 
-        If (((BusinessUnitDropDown.SelectedItem.Value = 0) Or (CompanyDropDown.SelectedItem.Value <> 0)) And (SiteDropDown.SelectedItem.Value = 0)) Then
+        If (((BusinessUnitDropDown.SelectedItem.Value <> 0) Or (CompanyDropDown.SelectedItem.Value <> 0)) And (SiteDropDown.SelectedItem.Value = 0)) Then
 
           'clear drop down
           OrganizationDropDown.Items.Clear()
