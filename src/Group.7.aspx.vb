@@ -145,6 +145,11 @@ ErrorHandlerWithoutTrace:
 
         Exit Sub
 ErrorHandlerWithoutTrace:
+        ErrorMessage.Text = "<script language=""vbscript"">" & "MsgBox ""The permission could not be deleted from the Group.  "", vbInformation, """ & VbsString(Session("MsgBoxTitle")) & """" & "</script>"
+        DeletePermissionfromGroup.Text = "Delete Permission From Group"
+        DeletePermissionfromGroup.Enabled = True
+        YesDeletePermission.Enabled = False
+        NoDeletePermission.Enabled = False
 
     End Sub
 
