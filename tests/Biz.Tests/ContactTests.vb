@@ -229,6 +229,25 @@ Public Class ContactTests
         Db("delete from Association where PrimaryAssociationType = @p0", "co " & u)
     End Sub
 
+    ' Rule: a department's date emptied and saved is stored empty; deleting the department leaves the
+    ' attachment folder of the company with the same ID alone.
+    <Fact> Public Sub DepartmentDateClearedAndDeleteKeepsTheSameIdCompanysFiles()
+        Dim b = Admin(), u = Unique()
+        Dim ids = Chain(b, u)
+        FindAndOpen(b, "Department", "Dep" & u)
+        b.Post("Department.aspx", F("StartDate", "2024-01-15"), "SaveDepartment")
+        Assert.NotNull(Db("select StartDate from Department where DepartmentID = @p0", ids(4)))
+        b.Post("Department.aspx", F("StartDate", ""), "SaveDepartment")
+        Assert.Null(Db("select StartDate from Department where DepartmentID = @p0", ids(4)))
+        Dim keep = IO.Path.Combine(Db("select AttachmentUNC from EAConfiguration"), "Company" & ids(4), "keep" & u & ".txt")
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(keep)) : IO.File.WriteAllText(keep, u)
+        b.Post("Department.aspx", button:="DeleteDepartment")
+        b.Post("Department.aspx", button:="Yes")
+        Assert.Equal("0", Db("select count(*) from Department where DepartmentID = @p0", ids(4)))
+        Assert.True(IO.File.Exists(keep), "company files kept")
+        IO.File.Delete(keep)
+    End Sub
+
     ' Job: on each record page an attachment, an attribute and a journal entry are added and deleted.
     <Theory>
     <InlineData("Company")>
