@@ -91,6 +91,18 @@ Public Class AdministrationTests
         Assert.True(N("SELECT count(*) FROM Groups WHERE GroupID = @p0", id) = 0, "group deleted")
     End Sub
 
+    ' Rule: a new group gets the default Read, Modify and Create rights on Change, as on Incident and Asset.
+    <Fact> Public Sub NewGroupMayCreateChanges()
+        Const P = "Groups.aspx"
+        Dim s = Admin(P)
+        Dim name = Unique("T3 Group")
+        s.PostBack(P, Fields("GroupName", name, "GroupStatus", "Active"), "SaveGroup")
+        Dim id = WebSession.DbScalar("SELECT GroupID FROM Groups WHERE GroupName = @p0", name)
+        Assert.Equal(1L, N("SELECT count(*) FROM GroupPermissions WHERE GroupID = @p0 AND PermissionType = 'Create' AND EAModule = 'Change'", id))
+        WebSession.DbScalar("DELETE FROM GroupPermissions WHERE GroupID = @p0", id)
+        WebSession.DbScalar("DELETE FROM Groups WHERE GroupID = @p0", id)
+    End Sub
+
     <Fact> Public Sub GroupAssignmentIsSavedChangedAndDeleted()
         Const P = "GroupAssignments.aspx"
         Dim product = Unique("T3Prod")
