@@ -166,7 +166,7 @@ PageError:
 
         'HELP(2302)
         If Session("Tracing") = "False" Then
-            On Error GoTo PageError
+            On Error Resume Next
         End If
         ' Covers every lock owned by this login, not only the locks for the open incident. Single
         ' quotes are doubled for the filter.
