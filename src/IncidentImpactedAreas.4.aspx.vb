@@ -97,8 +97,8 @@ Inherits System.Web.UI.Page
         ' Submitter and CreateDate are set only for a new record; an update leaves slots 9 and 12
         ' empty.
         If DBID.Text = "" Then
-            l(9) = "Submitter = '" & Session("LoginID") & "'"
-            l(10) = "LastModifiedBy = '" & Session("LoginID") & "'"
+            l(9) = "Submitter = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'"
+            l(10) = "LastModifiedBy = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'"
             If Not Trim(CStr(Now)).Length = 0 And IsDate(Now) Then
                 q = ""
                 ' Parts are not zero-padded, so a time of 9:05:02 is written as "9:5:2".
@@ -111,7 +111,7 @@ Inherits System.Web.UI.Page
             q = ""
             Dim dtNow As Date = Now
             q = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
-            l(10) = "LastModifiedBy = '" & Session("LoginID") & "'"
+            l(10) = "LastModifiedBy = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'"
             l(11) = "LastModifiedDate = '" & Trim(q) & "'"
         End If
 
