@@ -176,7 +176,7 @@ ErrorHandler:
         ' it executes.
         SaveDirtyData()
         Session.Remove("OpenIncidentRedirect")
-        Session.Add("OpenIncidenttRedirect", "True")
+        Session.Add("OpenIncidentRedirect", "True")
         Response.Redirect("IncidentSearch.aspx")
 ErrorHandler:
     End Sub
