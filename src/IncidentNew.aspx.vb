@@ -200,9 +200,9 @@ Partial Public Class Requisition
                         SiteDropDownList.Items.Add(New ListItem(drSite("SiteName").ToString, drSite("SiteName").ToString))
                     End If
                 Next
-                dsLookup.Dispose()
-                objLookup = Nothing
             End If
+            dsLookup.Dispose()
+            objLookup = Nothing
         End If
 
         If Trim(CompanyDropDownList.SelectedItem.Text) = "" And Trim(BusinessUnit.SelectedItem.Text) = "" Then
@@ -245,7 +245,7 @@ Partial Public Class Requisition
         If Trim(CompanyDropDownList.SelectedItem.Text) = "" And Trim(BusinessUnit.SelectedItem.Text) = "" And Trim(SiteDropDownList.SelectedItem.Text) = "" Then
             objLookup = CreateObject("BizClass.NET")
             dsLookup = objLookup.EAGet("Organization", "OrganizationName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null)", 99999, "OrganizationName", Session("LoginType"), Session("LoginID"), Session.SessionID)
-            If dsUserList.Tables(0).Rows.Count > 0 Then
+            If dsLookup.Tables(0).Rows.Count > 0 Then
                 For Each drSite In dsLookup.Tables(0).Rows
                     If Not (IsDBNull(drSite("OrganizationName"))) Then
                         Organization.Items.Add(New ListItem(drSite("OrganizationName").ToString, drSite("OrganizationName").ToString))
@@ -274,7 +274,7 @@ Partial Public Class Requisition
                     End If
                 Next
             End If
-            dsUserList.Dispose()
+            dsLookup.Dispose()
             objLookup = Nothing
         End If
 
