@@ -278,7 +278,7 @@ Public Class Monitor
         myIncidentCount = CreateObject("EasyAccess.biz")
 
         Dim dtNow As Date = Now
-        MyObject1 = myIncidentCount.EAGet("Incident", "IncidentID", "StartDate > '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:01' and StartDate < '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 23:59:50' and IncidentID > 0", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        MyObject1 = myIncidentCount.EAGet("Incident", "IncidentID", "StartDate >= '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:00' and StartDate < '" & Year(dtNow.AddDays(1)) & "-" & Month(dtNow.AddDays(1)) & "-" & Day(dtNow.AddDays(1)) & " 00:00:00' and IncidentID > 0", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         MyRecordset = MyObject1
 
@@ -311,6 +311,14 @@ Public Class Monitor
 
 GoHome:
 
+    End Sub
+
+    Private Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        If TypeOf CrystalReportViewer1.ReportSource Is CrystalDecisions.CrystalReports.Engine.ReportDocument Then
+            Dim myLoadedReport As CrystalDecisions.CrystalReports.Engine.ReportDocument = CType(CrystalReportViewer1.ReportSource, CrystalDecisions.CrystalReports.Engine.ReportDocument)
+            myLoadedReport.Close()
+            myLoadedReport.Dispose()
+        End If
     End Sub
 
     Private Sub HelpDesk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -623,6 +631,9 @@ GoHome:
         Else
             MyURLTemp = Session("ReportsURL")
         End If
+        If Not System.IO.File.Exists(MyURLTemp & Session("ReportFileName")) Then
+            MyURLTemp = Server.MapPath(".") & "\" & Session("Version") & "\"
+        End If
 
         MyReportDocument.Load(MyURLTemp & Session("ReportFileName"))
 
@@ -640,11 +651,11 @@ GoHome:
         End If
 
         If ExportToApplication.SelectedItem.Text = "Adobe Acrobat (v5+)" Then
-            FileName = Environ("Temp") & "\CrystalReportTempFile.pdf"
+            FileName = Environ("Temp") & "\" & "CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
         End If
 
         If ExportToApplication.SelectedItem.Text = "Microsoft Word" Then
-            FileName = Environ("Temp") & "\CrystalReportTempFile.doc"
+            FileName = Environ("Temp") & "\" & "CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".doc"
         End If
 
         myDiskOptions = New CrystalDecisions.Shared.DiskFileDestinationOptions()
@@ -706,6 +717,8 @@ GoHome:
         End If
 
         MyReportDocument.Export()
+        MyReportDocument.Close()
+        MyReportDocument.Dispose()
 
         Response.ClearContent()
         Response.ClearHeaders()
