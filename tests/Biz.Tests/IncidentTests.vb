@@ -376,6 +376,16 @@ Public Class IncidentTests
         s.PostBack("IncidentResolution.aspx", Fields("ResolutionDescription", "Replaced toner " & t), "SaveAndCloseIncident")
         Assert.StartsWith("Closed|", incident())
     End Sub
+    ' Job: save-and-close always closes, so it needs a resolution whatever the Status list shows.
+    <Fact> Public Sub SaveAndCloseWithoutResolutionIsRefused()
+        Dim s = LoggedIn(), t = Tag()
+        Dim id = NewIncident(s, t)
+        s.GetPage("Incident.aspx")
+        s.PostBack("Incident.aspx", Nothing, "Resolution")
+        Dim html = s.PostBack("IncidentResolution.aspx", Fields("ResolutionDescription", ""), "SaveAndCloseIncident")
+        AssertMsgBox(html, "you must enter a Resolution")
+        Assert.Equal("New", CStr(Db("SELECT Status FROM Incident WHERE IncidentID = @p0", id)))
+    End Sub
     ' Job: a quick ticket is saved from an incident and opened as a new incident.
     <Fact> Public Sub QuickTicketIsSavedAndOpenedAsANewIncident()
         Dim s = LoggedIn(), t = Tag()
