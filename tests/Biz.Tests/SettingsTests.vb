@@ -422,6 +422,18 @@ Public Class SettingsTests
         Assert.EndsWith("%%EOF" & vbLf, pdf)
     End Sub
 
+    ' Job: the monitor's count of the day's new incidents takes in one started at midnight.
+    <Fact> Public Sub MonitorCountsAnIncidentStartedAtMidnight()
+        Dim id = DbText("INSERT INTO Incident (Summary, Status, StartDate) VALUES ('T4 midnight', 'Open', date_trunc('day', localtimestamp)) RETURNING IncidentID")
+        Try
+            Dim day = CInt(DbText("SELECT count(*) FROM Incident WHERE IncidentID > 0 AND StartDate >= date_trunc('day', localtimestamp) AND StartDate < date_trunc('day', localtimestamp) + interval '1 day'"))
+            Dim shown = Regex.Match(Admin().GetPage("Monitor.aspx"), "Total new Incidents for [0-9-]+ : (\d+)").Groups(1).Value
+            Assert.True(CInt(shown) >= day, shown & " shown, " & day & " started today")
+        Finally
+            Exec("DELETE FROM Incident WHERE IncidentID = " & id)
+        End Try
+    End Sub
+
     <Fact> Public Sub LargeMonitorSwitchesReportsAndExports()
         Dim s = Admin()
         Dim html = s.GetPage("LargeMonitor.aspx")
