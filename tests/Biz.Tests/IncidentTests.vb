@@ -302,6 +302,27 @@ Public Class IncidentTests
         Assert.EndsWith("/IncidentImpactedAreas.aspx", s.Url.AbsolutePath)
         Assert.Equal(0L, CLng(Db("SELECT count(*) FROM ImpactedArea WHERE EAModule = 'Incident' AND EAModuleID = @p0", id)))
     End Sub
+    ' Job: an agent whose login ID holds an apostrophe saves an impacted area.
+    <Fact> Public Sub ImpactedAreaIsSavedByALoginWithAnApostrophe()
+        Dim t = Tag(), agent = "o'i6" & t
+        Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language) VALUES (@p0, 'O I6', 'pw', 'Logged Out', 'English')", agent)
+        Dim gid = Db("INSERT INTO Groups (GroupName, GroupStatus) VALUES (@p0, 'Active') RETURNING GroupID", "I6Group" & t)
+        Db("INSERT INTO GroupPermissions (GroupID, PermissionType, EAModule) SELECT @p0, p, 'Incident' FROM unnest(array['Read','Create','Modify']) p", gid)
+        Db("INSERT INTO GroupMembers (GroupID, AgentID) VALUES (@p0, @p1)", gid, agent)
+        Try
+            Dim s As New WebSession()
+            s.Login(agent, "pw")
+            Dim id = NewIncident(s, t)
+            Dim company = CStr(Db("INSERT INTO Company (CompanyName, Status) VALUES (@p0, 'Active') RETURNING CompanyID", "I6Co" & t))
+            s.GetPage("Incident.aspx")
+            s.PostBack("Incident.aspx", Nothing, "ImpactedAreas")
+            s.PostBack("IncidentImpactedAreas.aspx", Fields("Company", company), eventTarget:="Company")
+            s.PostBack("IncidentImpactedAreas.aspx", Fields("Company", company, "Description", "Area " & t), "SaveImpactedArea")
+            Assert.Equal(agent, CStr(Db("SELECT Submitter FROM ImpactedArea WHERE EAModule = 'Incident' AND EAModuleID = @p0", id)))
+        Finally
+            Db("DELETE FROM Agents WHERE AgentID = @p0", agent)
+        End Try
+    End Sub
     Private Shared Function GridLink(html As String, grid As String) As String
         Return Regex.Match(html, "__doPostBack\(&#39;(" & grid & "\$[^&]+)&#39;").Groups(1).Value
     End Function
