@@ -562,4 +562,18 @@ Public Class ContactTests
         b.Post("LDAPContact.aspx", button:="SaveAgent")
         Assert.Equal("Bob|Dir" & u & "|b" & u & "@example.test", Db("select FirstName || '|' || LastName || '|' || EMailAddress from Agents where AgentID = @p0", "b" & u))
     End Sub
+
+    ' Job: an agent imported on LDAPContact is changed and saved again from the same page; the change is kept.
+    <Fact> Public Sub LdapAgentSavedAgainKeepsTheChange()
+        EnsureDirectory()
+        Dim u = Unique()
+        AddPerson("c" & u, "Carl", "Dir" & u)
+        Dim b = Admin()
+        b.GetPage("LDAPContact.aspx")
+        b.Post("LDAPContact.aspx", F("DataSources", "127.0.0.1:" & LdapPort & "/" & LdapBase, "LastName", "Dir" & u), "SearchContactButton")
+        b.GridClick("LDAPContact.aspx", 0)
+        b.Post("LDAPContact.aspx", button:="SaveAgent")
+        b.Post("LDAPContact.aspx", F("Title", "Lead"), "SaveAgent")
+        Assert.Equal("1|Lead", Db("select count(*) || '|' || max(Title) from Agents where AgentID = @p0", "c" & u))
+    End Sub
 End Class
