@@ -127,6 +127,16 @@ Public Class SettingsTests
         Assert.Null(WebSession.DbScalar("SELECT LDAPServer FROM LDAPSettings WHERE LDAPTarget = 'Test4 LDAP'"))
     End Sub
 
+    <Fact> Public Sub NewLdapRowMarkedGlobalCatalogueIsStoredAsGlobalCatalogue()
+        Dim s = Admin()
+        Dim name = "GC LDAP " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        s.GetPage("LDAPSettings.aspx")
+        s.PostBack("LDAPSettings.aspx", Fields("LDAPServer", "gc.test", "LDAPUser", "cn=gc", "LDAPUserPassword", "a", "ConfirmationPassword", "a", "Description", name, "GlobalCatalogue", "on"), "SaveSettings")
+        Dim server = DbText("SELECT LDAPServer FROM LDAPSettings WHERE LDAPTarget = @p0", name)
+        WebSession.DbScalar("DELETE FROM LDAPSettings WHERE LDAPTarget = @p0", name)
+        Assert.Equal("GC://gc.test", server)
+    End Sub
+
     ' ---- Licensing ----
 
     <Fact> Public Sub LicencePageListsTheRowsAndSavesAKey()
