@@ -130,6 +130,7 @@ Partial Public Class KnownErrorResolution
                 Dim rst As ADODB.Recordset
                 Instance = CreateObject("EasyAccess.biz")
                 rst = Instance.EAGet("KnownError", "*", "KnownErrorID = " & RecordLockKnownErrorID, 1, "KnownErrorID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                If Not rst.EOF Then
                 If Not IsDBNull(rst.Fields.Item("WorkAround").Value()) Then
                     WorkAround.Text = rst.Fields.Item("WorkAround").Value()
                 End If
@@ -170,8 +171,11 @@ Partial Public Class KnownErrorResolution
                 If Not IsDBNull(rst.Fields.Item("LastModifiedBy").Value()) Then
                     LastModifiedBy.Text = rst.Fields.Item("LastModifiedBy").Value()
                 End If
+                End If
+                rst.Close()
                 DBID.Text = RecordLockKnownErrorID
                 DeleteWorklog.Enabled = True
+                RestoreDirtyData()
             End If
 
             If Not IsNothing(Session("RecordLockKnownErrorID")) And Not Page.IsPostBack Then
