@@ -90,7 +90,7 @@ Partial Public Class KnownErrorSearch
         End If
 
         If Trim(KnownErrorID.Text) <> "" Then
-            SearchCriteriaString = "KnownErrorID = " & KnownErrorID.Text
+            SearchCriteriaString = SearchCriteriaString & "KnownErrorID = " & KnownErrorID.Text
         End If
 
         If Trim(Priority.SelectedItem.Value) <> "" Then
@@ -198,7 +198,7 @@ Partial Public Class KnownErrorSearch
             EndDate = Year(EndDateTime) & "-" & Month(EndDateTime) & "-" & Day(EndDateTime) & " 23:59:59"
 
             If SearchCriteriaString = "" Or SearchCriteriaString = "Not " Then
-                SearchCriteriaString = SearchCriteriaString & "CreateDate >= '" & StartDate & "' " & LogicalOperatorString & " CreateDate <= '" & EndDate & "'"
+                SearchCriteriaString = SearchCriteriaString & "(CreateDate >= '" & StartDate & "' And CreateDate <= '" & EndDate & "')"
             Else
                 SearchCriteriaString = SearchCriteriaString & " " & LogicalOperatorString & " CreateDate >= '" & StartDate & "' And CreateDate <= '" & EndDate & "'"
             End If
@@ -207,8 +207,8 @@ Partial Public Class KnownErrorSearch
         End If
 
         If IsNothing(AdvancedSearchCriteria.Text) = False And Trim(AdvancedSearchCriteria.Text) <> "" Then
-            If Len(SearchCriteriaString) < 1 Then
-                SearchCriteriaString = "(" & AdvancedSearchCriteria.Text & ")"
+            If SearchCriteriaString = "" Or SearchCriteriaString = "Not " Then
+                SearchCriteriaString = SearchCriteriaString & "(" & AdvancedSearchCriteria.Text & ")"
             Else
                 SearchCriteriaString = SearchCriteriaString & " " & LogicalOperatorString & " (" & AdvancedSearchCriteria.Text & ")"
             End If
@@ -216,8 +216,8 @@ Partial Public Class KnownErrorSearch
 
         If Not IsNothing(PreSavedCriteria) Then
             If Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
-                If Len(SearchCriteriaString) < 1 Then
-                    SearchCriteriaString = "(" & PreSavedCriteria.SelectedItem.Text & ")"
+                If SearchCriteriaString = "" Or SearchCriteriaString = "Not " Then
+                    SearchCriteriaString = SearchCriteriaString & "(" & PreSavedCriteria.SelectedItem.Text & ")"
                 Else
                     SearchCriteriaString = SearchCriteriaString & " " & LogicalOperatorString & " (" & PreSavedCriteria.SelectedItem.Text & ")"
                 End If
@@ -247,7 +247,9 @@ Partial Public Class KnownErrorSearch
 
         GoneOut()
         PopulateTable()
+        Exit Sub
 TheEnd:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Public Sub PopulateTable()
