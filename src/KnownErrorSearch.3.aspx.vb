@@ -188,7 +188,7 @@ Partial Public Class KnownErrorSearch
                         If Not IsNothing(Priority.SelectedItem.Value) And Trim(Priority.SelectedItem.Value) <> "" Then .Values.Add("Priority", Priority.SelectedItem.Value)
                         If Not IsNothing(AssignedTo.SelectedItem.Value) And Trim(AssignedTo.SelectedItem.Value) <> "" Then .Values.Add("AssignedTo", AssignedTo.SelectedItem.Value)
                         If Not IsNothing(CompanyDropDown.SelectedItem.Value) And Trim(CompanyDropDown.SelectedItem.Value) <> "" Then .Values.Add("Company", CompanyDropDown.SelectedItem.Value)
-                        If Not IsNothing(Manager.SelectedItem.Value) And Trim(Manager.SelectedItem.Value) <> "" Then .Values.Add("ContactName", Manager.SelectedItem.Value)
+                        If Not IsNothing(Manager.SelectedItem.Value) And Trim(Manager.SelectedItem.Value) <> "" Then .Values.Add("Manager", Manager.SelectedItem.Value)
                         If Not IsNothing(AssignToGroup.SelectedItem.Value) And Trim(AssignToGroup.SelectedItem.Value) <> "" Then .Values.Add("AssignedToGroup", AssignToGroup.SelectedItem.Value)
                         If Not IsNothing(Statusdropdownlist.SelectedItem.Value) And Trim(Statusdropdownlist.SelectedItem.Value) <> "" Then .Values.Add("Status", Statusdropdownlist.SelectedItem.Value)
                         If Not IsNothing(PreSavedCriteria.SelectedItem) And Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then .Values.Add("PreSavedCriteria", PreSavedCriteria.SelectedItem.Text)
@@ -229,12 +229,12 @@ Partial Public Class KnownErrorSearch
             'Session("GoneOut") = "True" if we are "Browsing Back" Then Set the Search Criteria to what happened last time.
             If Session("GoneOut") = "True" Then
                 KnownErrorID.Text = Session("KnownErrorID")
-                Priority.SelectedItem.Text = Session("Priority")
-                AssignedTo.SelectedItem.Text = Session("AssignedTo")
-                CompanyDropDown.SelectedItem.Text = Session("Company")
-                Manager.SelectedItem.Text = Session("Manager")
-                AssignToGroup.SelectedItem.Text = Session("AssignToGroup")
-                Statusdropdownlist.SelectedItem.Text = Session("Status")
+                SelectListValue(Priority, Session("Priority"))
+                SelectListValue(AssignedTo, Session("AssignedTo"))
+                SelectListValue(CompanyDropDown, Session("Company"))
+                SelectListValue(Manager, Session("Contact"))
+                SelectListValue(AssignToGroup, Session("AssignToGroup"))
+                SelectListValue(Statusdropdownlist, Session("Status"))
                 SDate.Text = Session("SDate")
                 EDate.Text = Session("EDate")
                 AdvancedSearchCriteria.Text = Session("Advanced")
@@ -248,12 +248,12 @@ Partial Public Class KnownErrorSearch
                     SaveSrchCheckBox.Checked = True
                     With MyNewCookie
                         If Not .Values("KnownErrorID") Is Nothing And Trim(.Values("KnownErrorID")) <> "" Then KnownErrorID.Text = .Values("KnownErrorID")
-                        If Not .Values("Priority") Is Nothing And Trim(.Values("Priority")) <> "" Then Priority.SelectedItem.Text = .Values("Priority")
-                        If Not .Values("AssignedTo") Is Nothing And Trim(.Values("AssignedTo")) <> "" Then AssignedTo.SelectedItem.Text = .Values("AssignedTo")
-                        If Not .Values("Company") Is Nothing And Trim(.Values("Company")) <> "" Then CompanyDropDown.SelectedItem.Text = .Values("Company")
-                        If Not .Values("Manager") Is Nothing And Trim(.Values("Manager")) <> "" Then Manager.SelectedItem.Text = .Values("Manager")
-                        If Not .Values("AssignedToGroup") Is Nothing And Trim(.Values("AssignedToGroup")) <> "" Then AssignToGroup.SelectedItem.Text = .Values("AssignedToGroup")
-                        If Not .Values("Status") Is Nothing And Trim(.Values("Status")) <> "" Then Statusdropdownlist.SelectedItem.Text = .Values("Status")
+                        If Not .Values("Priority") Is Nothing And Trim(.Values("Priority")) <> "" Then SelectListValue(Priority, .Values("Priority"))
+                        If Not .Values("AssignedTo") Is Nothing And Trim(.Values("AssignedTo")) <> "" Then SelectListValue(AssignedTo, .Values("AssignedTo"))
+                        If Not .Values("Company") Is Nothing And Trim(.Values("Company")) <> "" Then SelectListValue(CompanyDropDown, .Values("Company"))
+                        If Not .Values("Manager") Is Nothing And Trim(.Values("Manager")) <> "" Then SelectListValue(Manager, .Values("Manager"))
+                        If Not .Values("AssignedToGroup") Is Nothing And Trim(.Values("AssignedToGroup")) <> "" Then SelectListValue(AssignToGroup, .Values("AssignedToGroup"))
+                        If Not .Values("Status") Is Nothing And Trim(.Values("Status")) <> "" Then SelectListValue(Statusdropdownlist, .Values("Status"))
                         If Not .Values("SDate") Is Nothing And Trim(.Values("SDate")) <> "" Then SDate.Text = .Values("SDate")
                         If Not .Values("EDate") Is Nothing And Trim(.Values("EDate")) <> "" Then EDate.Text = .Values("EDate")
                         If Not .Values("AdvCriteria") Is Nothing And Trim(.Values("AdvCriteria")) <> "" Then AdvancedSearchCriteria.Text = .Values("AdvCriteria")
@@ -337,6 +337,11 @@ Partial Public Class KnownErrorSearch
             If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString())
         End If
 ErrorHandlingCode:
+    End Sub
+
+    Private Sub SelectListValue(ByVal List As ListControl, ByVal Value As Object)
+        Dim Item As ListItem = List.Items.FindByValue(CStr(Value))
+        If Not Item Is Nothing Then List.SelectedIndex = List.Items.IndexOf(Item)
     End Sub
 
 End Class
