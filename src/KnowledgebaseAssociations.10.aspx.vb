@@ -76,6 +76,10 @@ Partial Public Class KnowledgebaseAssociations
             Loop
             rs.Close()
             objRecordsets = Nothing
+            DeletePreSavedCriteria.Enabled = True
+            DeletePreSavedCriteria.Text = Application(Session("Language") & " Delete Criteria")
+            DeleteCriteriaNo.Enabled = False
+            DeleteCriteriaYes.Enabled = False
         End If
         Exit Sub
 Err_Handler:
