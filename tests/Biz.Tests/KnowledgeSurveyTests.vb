@@ -79,6 +79,12 @@ Public Class KnowledgeSurveyTests
         Assert.Empty(GridIds(html))
         html = s.PostBack("KnowledgebaseSearch.aspx", Fields("Tier1", "KBP" & t, "Summary", "nothing like it", "LogicalOperator", "Or"), "QuickSearch")
         Assert.Contains(id.ToString(), GridIds(html))
+        ' Not with any word: the entries whose summary has none of the words.
+        Dim other = CInt(Db("INSERT INTO KnowledgeBase (KBStatus, KBSummary) VALUES ('Current', @p0) RETURNING KBID", "Toner low " & t))
+        Dim notJams = GridIds(s.PostBack("KnowledgebaseSearch.aspx", Fields("Tier1", " ", "Summary", "jams", "SearchType", "Any Word", "NotOperator", "on"), "QuickSearch"))
+        Assert.Contains(other.ToString(), notJams)
+        Assert.DoesNotContain(id.ToString(), notJams)
+        s.GetPage("KnowledgebaseSearch.aspx")
 
         ' Paged (20 a page) and sorted (the ID header flips the order).
         For i = 1 To 21
@@ -94,6 +100,8 @@ Public Class KnowledgeSurveyTests
         Assert.True(CInt(sorted(0)) < CInt(sorted(19)), String.Join(",", sorted))
         html = s.PostBack("KnowledgebaseSearch.aspx", Nothing, eventTarget:=WebSession.LinkTarget(html, "2"))
         Assert.Equal({first(0)}, GridIds(html))
+        ' A new search takes the order chosen in the form again (the header had flipped it).
+        Assert.Equal(first, GridIds(s.PostBack("KnowledgebaseSearch.aspx", Fields("Tier1", " ", "Summary", "Paging " & t, "LogicalOperator", "And", "SortOrder", "Descending"), "QuickSearch")))
 
         ' Opened from the search, changed, printed, its URL opened.
         html = s.PostBack("KnowledgebaseSearch.aspx", Fields("Tier1", "KBP" & t, "Summary", "jams " & t, "LogicalOperator", "And"), "QuickSearch")
@@ -143,6 +151,8 @@ Public Class KnowledgeSurveyTests
         ' The KB search finds the entry by its keyword.
         s.GetPage("KnowledgebaseSearch.aspx")
         Assert.Equal({id.ToString()}, GridIds(s.PostBack("KnowledgebaseSearch.aspx", Fields("Tier1", " ", "KeywordSearchList", "spooler" & t), "QuickSearch")))
+        ' A long first word does not cut the later keywords off.
+        Assert.Equal({id.ToString()}, GridIds(s.PostBack("KnowledgebaseSearch.aspx", Fields("Tier1", " ", "KeywordSearchList", "nosuchkeywordatall" & t & " spooler" & t, "LogicalOperator", "Or"), "QuickSearch")))
         html = s.GetPage("KnowledgebaseKeywords.aspx")
         html = s.PostBack("KnowledgebaseKeywords.aspx", Nothing, eventTarget:=WebSession.LinkTarget(html, kid.ToString()))
         html = s.PostBack("KnowledgebaseKeywords.aspx", Nothing, "DeleteKeyword")
