@@ -131,6 +131,10 @@ Public Class HelpConsole
         End If
 
 ErrorHandler:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            If IsNothing(Session("LoggedIn")) Then Response.Redirect("Login.aspx?SessionTimeout=True")
+            If StillLoggedIn() = False Then Response.Redirect("Login.aspx")
+        End If
         Exit Sub
     End Sub
 
@@ -181,6 +185,10 @@ ErrorHandler:
         Session.Abandon()
         Response.Redirect("Login.aspx")
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            Session.Abandon()
+            Response.Redirect("Login.aspx")
+        End If
         Exit Sub
     End Sub
 
