@@ -258,6 +258,11 @@ Partial Public Class Incident
                         ' whichever parent levels contributed.
                         If Len(j) = 0 Then
                             j = " BusinessUnitName = '" & Replace(BusinessUnit.SelectedItem.Text, "'", "''") & "'"
+                            If Not IsNothing(CompanyDropDownList.SelectedItem) Then
+                                If Trim(CompanyDropDownList.SelectedItem.Text) <> "" Then
+                                    j = "CompanyName = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "' And" & j
+                                End If
+                            End If
                         Else
                             j = j & " And BusinessUnitName = '" & Replace(BusinessUnit.SelectedItem.Text, "'", "''") & "'"
                         End If
