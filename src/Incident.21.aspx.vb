@@ -65,7 +65,7 @@ Partial Public Class Incident
             SetFocus(Status)
             Exit Sub
         End If
-        If Trim(Priority.SelectedItem.Text) = "" Or IsNothing(Priority.SelectedItem) Then
+        If IsNothing(Priority.SelectedItem) OrElse Trim(Priority.SelectedItem.Text) = "" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " Please enter the Priority.") & """" & ", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
             SetFocus(Priority)
             Exit Sub
@@ -114,7 +114,7 @@ Partial Public Class Incident
         End If
 
         'Contact
-        If ContactID.SelectedItem.Value = "" Or IsNothing(ContactID.SelectedItem) Then
+        If IsNothing(ContactID.SelectedItem) OrElse ContactID.SelectedItem.Value = "" Then
             ' When no contact is picked from the list, the contact ID becomes "First Last" built
             ' from the typed names. For example, "Ann" and "Lee" give 'Ann Lee'.
             prbCriteria(0) = "ContactID = '" & Trim(Replace(FirstName.Text, "'", "''")) & " " & Trim(Replace(LastName.Text, "'", "''")) & "'"
@@ -279,10 +279,10 @@ Partial Public Class Incident
         End If
 
 
-        prbCriteria(34) = "VendorName = '" & Replace(Vendor.SelectedItem.Text, "'", "''") & "'"
+        If IsNothing(Vendor.SelectedItem) = False Then prbCriteria(34) = "VendorName = '" & Replace(Vendor.SelectedItem.Text, "'", "''") & "'"
         prbCriteria(35) = "VendorPhone = '" & Replace(VendorPhone.Text, "'", "''") & "'"
         prbCriteria(36) = "VendorEmail = '" & Replace(VendorEmail.Text, "'", "''") & "'"
-        prbCriteria(37) = "VendorContact = '" & Replace(VendorContact.SelectedItem.Text, "'", "''") & "'"
+        If IsNothing(VendorContact.SelectedItem) = False Then prbCriteria(37) = "VendorContact = '" & Replace(VendorContact.SelectedItem.Text, "'", "''") & "'"
         prbCriteria(38) = "Ticket = '" & Replace(Ticket.Text, "'", "''") & "'"
         If IsNothing(VendorSLA.SelectedItem) = False Then prbCriteria(39) = "VendorSLA = '" & Replace(VendorSLA.SelectedItem.Text, "'", "''") & "'"
 
