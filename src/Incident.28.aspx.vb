@@ -212,12 +212,12 @@ Partial Public Class Incident
         ModuleID = IncidentID.Text
         LoginID = Session("LoginID")
         Result2 = CreateObject("BizClass.NET")
-        bNotify = Result2.CheckNotificationCriteria(ModuleID, LoginID, "Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bNotify = Result2.CheckNotificationCriteria(ModuleID, LoginID, "Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Result2 = Nothing
 
         'Check SLA
         Result2 = CreateObject("BizClass.NET")
-        Resolved = Result2.checkSLA(ModuleID, "Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Resolved = Result2.checkSLA(ModuleID, "Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Result2 = Nothing
 
         'Relate to Parent Incident
@@ -244,6 +244,7 @@ Partial Public Class Incident
             c.Close()
             Result3 = Nothing
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application("Item")(Session("Language") & " This Incident has already been Related to this Change.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
         Else
             c.Close()
             Result3 = Nothing
