@@ -90,6 +90,23 @@ Public Class IncidentTests
         Assert.Equal(group & "|admin|" & contact, CStr(Db("SELECT AssignedToGroup || '|' || AssignedTo || '|' || ContactID FROM Incident WHERE Summary = @p0", "Printer on fire " & t)))
     End Sub
 
+    ' Issue 33: a company change keeps the chosen contact once, the contact lookup lists only the matching contacts,
+    ' and postbacks add no further blanks to the version list.
+    <Fact> Public Sub ContactListKeepsTheChosenContactOnceAndTheLookupFilters()
+        Dim s = LoggedIn(), t = Tag(), company = "I33Co" & t
+        Dim contact = NewContact(t)
+        Db("UPDATE Contact SET CompanyName = @p0 WHERE ContactID = @p1", company, contact)
+        Db("INSERT INTO Company (CompanyName) VALUES (@p0)", company)
+        If WebSession.FormValues(s.GetPage("Incident.aspx"))("IncidentID") <> "" Then s.PostBack("Incident.aspx", Nothing, "StartNewIncident")
+        s.PostBack("Incident.aspx", Fields("ContactID", contact), eventTarget:="ContactID")
+        s.PostBack("Incident.aspx", Fields("CompanyDropDownList", ""), eventTarget:="CompanyDropDownList")
+        Dim html = s.PostBack("Incident.aspx", Fields("CompanyDropDownList", company), eventTarget:="CompanyDropDownList")
+        Assert.Single(Options(html, "ContactID").Where(Function(o) o = contact))
+        html = s.PostBack("Incident.aspx", Nothing, "ContactIDLookup")
+        Assert.Equal({"", contact}, Options(html, "ContactID").Select(Function(o) o.Trim()).ToArray())
+        Assert.Single(Options(html, "Version").Where(Function(o) o.Trim() = ""))
+    End Sub
+
     ' Issue 22: in English the page captions each field beside it, and its buttons say what they do.
     <Fact> Public Sub IncidentPageShowsItsEnglishCaptions()
         Dim html = LoggedIn().GetPage("Incident.aspx")
