@@ -183,6 +183,7 @@ ErrHandler:
         Dim oCmd
         Dim oNewRS = New ADODB.Recordset
         Dim lCompanyID As Long
+        Dim bLookupDone As Boolean
         ' Same placeholder test as the manufacturer button; a space means no supplier is chosen.
         If SupplierName.SelectedItem.Text <> " " Then
             Session.Remove("CompanySearchCriteria")
@@ -200,6 +201,8 @@ ErrHandler:
             oNewRS.Close()
             oCmd = Nothing
         End If
+LookupDone:
+        bLookupDone = True
         Session.Remove("CompanyInitialLoad")
         Session.Add("CompanyInitialLoad", False)
         ' Edits are saved before Redirect, which ends the request.
@@ -207,6 +210,7 @@ ErrHandler:
         Response.Redirect("Company.aspx")
         Exit Sub
 ErrHandler:
+        If Not bLookupDone Then Resume LookupDone
         Exit Sub
     End Sub
 
