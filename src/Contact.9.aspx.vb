@@ -62,8 +62,8 @@ Partial Class Contact
         App = Nothing
 
         UrlPath = Session.Item("AttachmentUNC")
-        ' From here on errors are skipped, so a missing or locked attachment folder does not stop
-        ' the contact itself from being deleted.
+        ' While the folder is removed errors are skipped, so a missing or locked attachment folder
+        ' does not stop the contact itself from being deleted.
         On Error Resume Next
         ' This avoids a doubled separator; "X:\Att\" and "X:\Att" both give "X:\Att\Company12" for
         ' DBID 12.
@@ -75,6 +75,8 @@ Partial Class Contact
         ' The folder is emptied first because RmDir fails on a directory that still holds files.
         Kill(UrlPath & "\*.*")
         RmDir(UrlPath)
+        On Error GoTo 0
+        If Session.Item("Tracing") = "False" Then On Error GoTo ErrorHandler
         ' The final delete uses the ContactID text box, not DBID.
         ContactID = Me.ContactID.Text
         AttachmentServer = CreateObject("EasyAccess.biz")
