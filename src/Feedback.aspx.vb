@@ -216,7 +216,7 @@ MyError:
         End If
         objMailMessage.Subject = "Feedback from .Biz from " & Name.Text
         If ContactMeCheckBox.Checked = True Then
-            objMailMessage.Body = Comments.Text & ".  Please Contact Me."
+            objMailMessage.Body = Comments.Text & ".  Please Contact Me.  Phone: " & PhoneNumber.Text
         Else
             objMailMessage.Body = Comments.Text
         End If
@@ -227,6 +227,8 @@ MyError:
         ' without sending and without telling the user.
         rst = objBeldaLia.EAGet("EMailSettings", "*", "EMailSettingsID = 1", 1, "EMailSettingsID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rst.EOF = True Then
+            rst.Close()
+            objBeldaLia = Nothing
             Exit Sub
         End If
         rst.MoveFirst()
@@ -258,6 +260,10 @@ MyError:
         Response.Write("<script language=""vbscript"">MsgBox(""Thank you for submitting your feedback."")</script>")
 
 MyError:
+        If Not rst Is Nothing AndAlso rst.State = ADODB.ObjectStateEnum.adStateOpen Then
+            rst.Close()
+        End If
+        objBeldaLia = Nothing
     End Sub
 
     Private Sub MainConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainConsole.Click
