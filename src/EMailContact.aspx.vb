@@ -313,6 +313,7 @@ Err_Handler:
         Exit Sub
 Err_Handler:
         'END INCLUDE: CODE_TO_TRACE_PAGE
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">" & "MsgBox "" The e-mail could not be sent. "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
     End Sub
 
 #End Region
@@ -410,7 +411,7 @@ Err_Handler:
             ID_Selected = Session("AttachmentSelected")
             AttachmentPath = Session("AttachmentURL") & "/i" & Session("RecordLockIncidentID") & "/" & AttachmentSelected
             Response.Write("<script language='JavaScript'>" & vbLf)
-            Response.Write("window.open('" & AttachmentPath & "')" & vbLf)
+            Response.Write("window.open('" & Replace(Replace(Replace(AttachmentPath, "\", "\\"), "'", "\'"), "<", "\x3C") & "')" & vbLf)
             Response.Write("</script>" & vbLf)
 
         End If
@@ -438,14 +439,16 @@ Err_Handler:
                 Exit Sub
             End If
             ValueToDelete = "EAModule = 'Incident' And EAModuleID = " & ID_Selected & " and Filename = '" & Replace(Session("AttachmentUNC") & "\i" & Session("RecordLockIncidentID") & "\" & AttachmentSelected, "'", "''") & "'"
+            Try
+                System.IO.File.Delete(Session("AttachmentUNC") & "\i" & Session("RecordLockIncidentID") & "\" & AttachmentSelected)
+            Catch ex As System.IO.DirectoryNotFoundException
+            Catch ex As System.Exception
+                ErrorMessage.Text = "<script language=""vbscript"">" & "MsgBox """ & Application(Session("Language") & " Please select an Attachment to delete.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+                Exit Sub
+            End Try
             EMailComp = CreateObject("BizClass.NET")
             Status = EMailComp.EADelete("Attachments", ValueToDelete, Session("LoginType"), Session("LoginID"), Session.SessionID)
             EMailComp = Nothing
-            System.IO.File.Delete(Session("AttachmentUNC") & "\i" & Session("RecordLockIncidentID") & "\" & AttachmentSelected)
-            If Err.Number Then
-                ErrorMessage.Text = "<script language=""vbscript"">" & "MsgBox """ & Application(Session("Language") & " Please select an Attachment to delete.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
-                Exit Sub
-            End If
             Call BindData()
 
         End If
@@ -756,6 +759,7 @@ Err_Handler:
         Exit Sub
 
 Err_Handler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">" & "MsgBox "" The attachment could not be saved. "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
     End Sub
 #End Region
 
