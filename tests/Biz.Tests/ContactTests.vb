@@ -171,6 +171,15 @@ Public Class ContactTests
         Assert.Equal("ComNew" & u, Db("select CompanyName from BusinessUnit where BusinessUnitID = @p0", ids(1)))
     End Sub
 
+    ' Rule: so does a new organisation name: its departments get it as saved, trimmed.
+    <Fact> Public Sub OrganizationRenamedWithATrailingSpaceKeepsItsChildrenInStep()
+        Dim b = Admin(), u = Unique()
+        Dim ids = Chain(b, u)
+        FindAndOpen(b, "Organization", "Org" & u)
+        b.Post("Organization.aspx", F("Name", "OrgNew" & u & " "), "SaveCompany")
+        Assert.Equal("OrgNew" & u, Db("select OrganizationName from Department where DepartmentID = @p0", ids(4)))
+    End Sub
+
     ' Rule: a status changed before a look-up is still picked on the way back, and is saved.
     <Fact> Public Sub CompanyStatusPickedBeforeALookUpIsSaved()
         Dim b = Admin(), u = Unique()
@@ -344,6 +353,17 @@ Public Class ContactTests
         b.Post("Contact.aspx", button:="DeleteContactButton")
         b.Post("Contact.aspx", button:="Yes")
         Assert.Equal("0", Db("select count(*) from Contact where ContactID = @p0", "c" & u))
+    End Sub
+
+    ' Rule: a state picked before a look-up is still picked on the way back, and is saved.
+    <Fact> Public Sub ContactStatePickedBeforeALookUpIsSaved()
+        Dim b = Admin(), u = Unique()
+        Dim id = Db("insert into Contact (ContactID, FirstName, LastName, Phone, Email, StateProv) values (@p0, 'Ann', @p1, '555-0100', @p2, 'Ontario') returning Contact_ID", "c" & u, "L" & u, "c" & u & "@example.test")
+        OpenContact(b, "L" & u)
+        b.Post("Contact.aspx", F("State", "Quebec"), target:="FrequentlyAsked")
+        b.GetPage("Contact.aspx")
+        b.Post("Contact.aspx", button:="SaveContactButton")
+        Assert.Equal("Quebec", Db("select StateProv from Contact where Contact_ID = @p0", CInt(id)))
     End Sub
 
     ' Job: on the contact page an attachment, an attribute and a journal entry are added and deleted.
