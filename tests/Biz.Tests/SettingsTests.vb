@@ -305,6 +305,22 @@ Public Class SettingsTests
         Assert.Contains(DbText("SELECT AdminEMailAddress FROM EMailSettings WHERE EMailSettingsID = 1"), IO.File.ReadAllText(found))
     End Sub
 
+    ' Rule: asked to be called back, the administrator gets the phone number in the mail.
+    <Fact> Public Sub FeedbackAskingForACallBackCarriesThePhoneNumber()
+        Dim mailbox = IO.Path.Combine(If(Environment.GetEnvironmentVariable("BIZ_MAIL"), "/work/main/var/mail"), "new")
+        Dim marker = "Call back " & Guid.NewGuid().ToString("N")
+        Dim s = Admin()
+        s.GetPage("Feedback.aspx")
+        s.PostBack("Feedback.aspx", Fields("Comments", marker, "ContactMeCheckBox", "on", "PhoneNumber", "555-0177"), "SendFeedback")
+        Dim found As String = Nothing
+        For i = 1 To 20
+            found = IO.Directory.GetFiles(mailbox).Select(Function(f) IO.File.ReadAllText(f)).FirstOrDefault(Function(m) m.Contains(marker))
+            If found IsNot Nothing Then Exit For
+            Threading.Thread.Sleep(250)
+        Next
+        Assert.Contains("555-0177", found)
+    End Sub
+
     <Fact> Public Sub WhiteboardMessageIsPostedShownOnTheRecipientsMarqueeAndDeleted()
         Dim group As Integer
         Try
