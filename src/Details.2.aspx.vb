@@ -78,10 +78,8 @@ Partial Class f
         End If
 
         If Not IsNothing(Session("OrganizationState")) Then
-            ' Only the text of the first item is replaced. Its value stays whatever the first item
-            ' already had.
-            State.SelectedIndex = 0
-            State.SelectedItem.Text = Session("OrganizationState")
+            ' The entry with the saved text is selected, so its value matches what is shown.
+            State.SelectedIndex = State.Items.IndexOf(State.Items.FindByText(Session("OrganizationState")))
         End If
 
         If Not IsNothing(Session("OrganizationCountry")) Then
