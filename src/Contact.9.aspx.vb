@@ -65,12 +65,12 @@ Partial Class Contact
         ' While the folder is removed errors are skipped, so a missing or locked attachment folder
         ' does not stop the contact itself from being deleted.
         On Error Resume Next
-        ' This avoids a doubled separator; "X:\Att\" and "X:\Att" both give "X:\Att\Company12" for
+        ' This avoids a doubled separator; "X:\Att\" and "X:\Att" both give "X:\Att\Contact12" for
         ' DBID 12.
         If Right(UrlPath, 1) = "\" Then
-            UrlPath = UrlPath & "Company" & DBID.Text
+            UrlPath = UrlPath & "Contact" & DBID.Text
         Else
-            UrlPath = UrlPath & "\" & "Company" & DBID.Text
+            UrlPath = UrlPath & "\" & "Contact" & DBID.Text
         End If
         ' The folder is emptied first because RmDir fails on a directory that still holds files.
         Kill(UrlPath & "\*.*")
