@@ -659,6 +659,7 @@ ErrorHandler:
         CurFile = Session("AttachmentSelected")
 
         URL = Session("AttachmentURL") & "/i" & Session("RecordLockIncidentID") & "/" & AttachmentList.SelectedItem.Value
+        URL = Replace(Replace(URL, "\", "\\"), "'", "\'")
         Response.Write("<script language='JavaScript'>" & vbLf)
         Response.Write("window.open('" & URL & "')" & vbLf)
         Response.Write("</script>" & vbLf)

@@ -609,6 +609,7 @@ Err_Handler:
         End If
         x = Session("AttachmentSelected")
         AttachmentPath = Session("AttachmentURL") & "/Change" & Session("RecordLockChangeID") & "/" & AttachmentList.SelectedItem.Value
+        AttachmentPath = Replace(Replace(AttachmentPath, "\", "\\"), "'", "\'")
         Response.Write("<script language='JavaScript'>" & vbLf)
         Response.Write("window.open('" & AttachmentPath & "')" & vbLf)
         Response.Write("</script>" & vbLf)

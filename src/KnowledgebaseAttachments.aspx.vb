@@ -300,6 +300,7 @@ ErrorHandler:
 
         strPath = Session("AttachmentSelected")
         strPath = Session("AttachmentURL") & "/k" & Session("RecordLockKBID") & "/" & KBAttachments.SelectedItem.Value
+        strPath = Replace(Replace(strPath, "\", "\\"), "'", "\'")
         Response.Write("<script language='JavaScript'>" & vbLf)
         Response.Write("window.open('" & strPath & "')" & vbLf)
         Response.Write("</script>" & vbLf)

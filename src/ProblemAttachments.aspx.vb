@@ -586,6 +586,7 @@ PageError:
 
         sSelection = Session("AttachmentSelected")
         sFullPath = Session("AttachmentURL") & "/Problem" & Session("RecordLockProblemID") & "/" & AttachmentList.SelectedItem.Value
+        sFullPath = Replace(Replace(sFullPath, "\", "\\"), "'", "\'")
 
         Response.Write("<script language='JavaScript'>" & Chr(10))
         Response.Write("window.open('" & sFullPath & "')" & Chr(10))

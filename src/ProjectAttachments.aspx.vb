@@ -384,6 +384,7 @@ EndActivities:
         End If
 
         AttachmentPath = Session("AttachmentURL") & "/Project" & Session("RecordLockProjectID") & "/" & Me.AttachmentList.SelectedItem.Text
+        AttachmentPath = Replace(Replace(AttachmentPath, "\", "\\"), "'", "\'")
         Response.Write("<script language='JavaScript'>" & vbLf)
         Response.Write("window.open('" & AttachmentPath & "')" & vbLf)
         Response.Write("</script>" & vbLf)

@@ -312,6 +312,7 @@ ErrorHandler:
             Result = RecordLockObject.EASave("Audit", "AuditID", args, Session("LoginType"), Session("LoginID"), Session.SessionID)
             RecordLockObject = Nothing
         End If
+        url = Replace(Replace(url, "\", "\\"), "'", "\'")
         Response.Write("<script language='JavaScript'>" & vbLf)
         Response.Write("window.open('" & url & "')" & vbLf)
         Response.Write("</script>" & vbLf)

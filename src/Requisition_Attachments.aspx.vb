@@ -746,6 +746,7 @@ Err_Handler:
             AuditBS = Nothing
         End If
 
+        attachURLPath = Replace(Replace(attachURLPath, "\", "\\"), "'", "\'")
         Response.Write("<script language='JavaScript'>" & vbLf)
         Response.Write("window.open('" & attachURLPath & "')" & vbLf)
         Response.Write("</script>" & vbLf)

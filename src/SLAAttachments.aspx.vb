@@ -295,6 +295,7 @@ Err_Add:
         End If
 
         sFileName = Session("AttachmentURL") & "/SLA" & Session("RecordLockSLAID") & "/" & AttachmentList.SelectedItem.Text
+        sFileName = Replace(Replace(sFileName, "\", "\\"), "'", "\'")
 
         Response.Write("<script language='JavaScript'>" & vbLf)
         Response.Write("window.open('" & sFileName & "')" & vbLf)

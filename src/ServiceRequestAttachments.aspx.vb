@@ -517,6 +517,7 @@ Cont:
 
             InputAttachmentPath = Session("AttachmentURL") & "/i" & Session("RecordLockServiceRequestID") & "/" & AttachmentList.SelectedItem.Text
 
+            InputAttachmentPath = Replace(Replace(InputAttachmentPath, "\", "\\"), "'", "\'")
             Response.Write("<script language='JavaScript'>" & vbLf)
 
             Response.Write("window.open('" & InputAttachmentPath & "')" & vbLf)
@@ -529,6 +530,7 @@ Cont:
 
             InputAttachmentPath = Session("AttachmentURL") & "/Change" & Session("RecordLockServiceRequestID") & "/" & AttachmentList.SelectedItem.Text
 
+            InputAttachmentPath = Replace(Replace(InputAttachmentPath, "\", "\\"), "'", "\'")
             Response.Write("<script language='JavaScript'>" & vbLf)
 
             Response.Write("window.open('" & InputAttachmentPath & "')" & vbLf)

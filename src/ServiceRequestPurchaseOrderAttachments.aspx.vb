@@ -295,6 +295,7 @@ ERROR_HANDLER:
         End If
 
         ' Pop up a new window on the screen to render the HTML text.
+        sFile = Replace(Replace(sFile, "\", "\\"), "'", "\'")
         Response.Write("<script language='JavaScript'>" & vbLf)
         Response.Write("window.open('" & sFile & "')" & vbLf)
         Response.Write("</script>" & vbLf)

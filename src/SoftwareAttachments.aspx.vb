@@ -696,6 +696,7 @@ PageError:
 
         strAttachment = Session("AttachmentSelected")
         strAttachmentURL = Session("AttachmentURL") & "/Software" & Session("RecordLockSoftwareID") & "/" & AttachmentList.SelectedItem.Value
+        strAttachmentURL = Replace(Replace(strAttachmentURL, "\", "\\"), "'", "\'")
 
         Response.Write("<script language='JavaScript'>" & vbLf)
         Response.Write("window.open('" & strAttachmentURL & "')" & vbLf)
