@@ -467,6 +467,7 @@ Err_Handler:
         DeleteAttachment.Enabled = True
         DeleteYes.Visible = False
         DeleteNo.Visible = False
+Err_Handler:
         If Err.Number <> 0 Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " Please select an Attachment to delete.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
         End If
@@ -487,7 +488,6 @@ Err_Handler:
         End If
         ds.Dispose()
         oBiz = Nothing
-Err_Handler:
     End Sub
 
     Private Sub Logout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logout.Click

@@ -386,13 +386,13 @@ ErrorHandler:
         DeleteYes.Enabled = False
         DeleteNo.Enabled = False
 
+ErrorHandler:
         If Err.Number <> 0 Then
             'Error deleting Attachment
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " Please select an Attachment to delete.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
             Exit Sub
         End If
 
-ErrorHandler:
     End Sub
 
     Private Sub DeleteNo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteNo.Click

@@ -378,12 +378,12 @@ PageError:
         DeleteYes.Enabled = False
         DeleteNo.Enabled = False
 
+PageError:
         'trap errors if there is an attempt to delete one that doesn't exist.
         If Err.Number Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application("Item")(Session("Language") & " Please select an Attachment to delete.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
         End If
 
-PageError:
 
     End Sub
 

@@ -466,13 +466,13 @@ Err_Handler:
         DeleteAttachment.Text = Application.Item(Session("Language") & " Delete Attachment")
         DeleteAttachment.Enabled = True
 
+Err_Handler:
         If Err.Number <> (0) Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") _
                                     & " Please select an Attachment to delete.") _
                                     & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
         End If
 
-Err_Handler:
     End Sub
     Private Sub Logout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logout.Click
         If Session("Tracing") = "False" Then

@@ -412,12 +412,12 @@ Err_DeleteAttachment:
         DeleteYes.Visible = False
         DeleteNo.Visible = False
 
+Err_DeleteYes:
         If Err.Number <> 0 Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Please select an Attachment to delete.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
             Exit Sub
         End If
 
-Err_DeleteYes:
     End Sub
 
     Private Sub Logout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logout.Click

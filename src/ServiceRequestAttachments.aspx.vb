@@ -718,11 +718,11 @@ Cont:
         DeleteYes.Visible = False
         DeleteNo.Visible = False
 
+Cont:
         If Err.Number Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & "  Please select an Attachment to delete.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
         End If
 
-Cont:
     End Sub
 
     Private Sub Logout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logout.Click

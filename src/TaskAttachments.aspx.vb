@@ -375,10 +375,10 @@ ErrorHandler:
         DeleteAttachment.Enabled = True
         DeleteYes.Visible = False
         DeleteNo.Visible = False
+ErrorHandler:
         If Err.Number <> 0 Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application("Item")(Session("Language") & " Please select an Attachment to delete.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
         End If
-ErrorHandler:
     End Sub
 
     Private Sub Logout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logout.Click
