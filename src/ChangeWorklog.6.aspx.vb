@@ -67,9 +67,9 @@ Skip:
             Session.Remove("HighlightedChangeWorklogDuration")
             Session.Add("HighlightedChangeWorklogDuration", CType(e.Item.Cells(3).Text, String))
             Session.Remove("HighlightedChangeWorklogEntry")
-            Session.Add("HighlightedChangeWorklogEntry", CType(e.Item.Cells(4).Text, String))
+            Session.Add("HighlightedChangeWorklogEntry", CType(Server.HtmlDecode(e.Item.Cells(4).Text), String))
             Session.Remove("ChangeWorklogEntry")
-            Session.Add("ChangeWorklogEntry", CType(e.Item.Cells(4).Text, String))
+            Session.Add("ChangeWorklogEntry", CType(Server.HtmlDecode(e.Item.Cells(4).Text), String))
             Session.Remove("ChangeWorklogDuration")
             Session.Add("ChangeWorklogDuration", CType(e.Item.Cells(3).Text, String))
             Session.Remove("ChangeWorklogDate")
@@ -115,6 +115,12 @@ Skip:
         Dim oDS As DataSet = New DataSet
 
         oCmd.Fill(oDS, objRecordset, "Results")
+
+        For Each CommentRow As System.Data.DataRow In oDS.Tables(0).Rows
+            If Not IsDBNull(CommentRow("Comments")) Then
+                CommentRow("Comments") = Server.HtmlEncode(CStr(CommentRow("Comments")))
+            End If
+        Next
 
         ' Columns are rebuilt on every bind; clearing them first keeps repeated binds from
         ' adding a second set.

@@ -429,10 +429,10 @@ ErrorHandler:
             Session.Remove("ProblemHighlightedWorklogDuration")
             Session.Add("ProblemHighlightedWorklogDuration", e.Item.Cells(3).Text)
             Session.Remove("ProblemHighlightedWorklogEntry")
-            Session.Add("ProblemHighlightedWorklogEntry", e.Item.Cells(4).Text)
+            Session.Add("ProblemHighlightedWorklogEntry", Server.HtmlDecode(e.Item.Cells(4).Text))
 
             Session.Remove("ProblemWorklogEntry")
-            Session.Add("ProblemWorklogEntry", e.Item.Cells(4).Text)
+            Session.Add("ProblemWorklogEntry", Server.HtmlDecode(e.Item.Cells(4).Text))
 
             Session.Remove("ProblemWorklogDuration")
             Session.Add("ProblemWorklogDuration", e.Item.Cells(3).Text)
@@ -483,6 +483,12 @@ ErrorHandler:
 
 
         MyDataAdapter.Fill(new_ds, rst, "Results")
+
+        For Each CommentRow As System.Data.DataRow In new_ds.Tables(0).Rows
+            If Not IsDBNull(CommentRow("Comments")) Then
+                CommentRow("Comments") = Server.HtmlEncode(CStr(CommentRow("Comments")))
+            End If
+        Next
 
         DataGrid1.Columns.Clear()
 

@@ -406,10 +406,10 @@ ErrorHandler:
             Session.Remove("HighlightedTaskWorklogDuration")
             Session.Add("HighlightedTaskWorklogDuration", e.Item.Cells(3).Text)
             Session.Remove("HighlightedTaskWorklogEntry")
-            Session.Add("HighlightedTaskWorklogEntry", e.Item.Cells(4).Text)
+            Session.Add("HighlightedTaskWorklogEntry", Server.HtmlDecode(e.Item.Cells(4).Text))
 
             Session.Remove("TaskWorklogEntry")
-            Session.Add("TaskWorklogEntry", e.Item.Cells(4).Text)
+            Session.Add("TaskWorklogEntry", Server.HtmlDecode(e.Item.Cells(4).Text))
             Session.Remove("TaskWorklogDuration")
             Session.Add("TaskWorklogDuration", e.Item.Cells(3).Text)
             Session.Remove("TaskWorklogDate")
@@ -449,6 +449,12 @@ ErrorHandler:
         objDataAdapter = New System.Data.OleDb.OleDbDataAdapter
         objDataSet = New System.Data.DataSet
         objDataAdapter.Fill(objDataSet, Success, "Results")
+
+        For Each CommentRow As System.Data.DataRow In objDataSet.Tables(0).Rows
+            If Not IsDBNull(CommentRow("Comments")) Then
+                CommentRow("Comments") = Server.HtmlEncode(CStr(CommentRow("Comments")))
+            End If
+        Next
 
         DataGrid1.Columns.Clear()
 

@@ -521,6 +521,12 @@ ErrorHandler:
 
         myDA.Fill(ds, ADODBRecordset, "Results")
 
+        For Each CommentRow As System.Data.DataRow In ds.Tables(0).Rows
+            If Not IsDBNull(CommentRow("Comments")) Then
+                CommentRow("Comments") = Server.HtmlEncode(CStr(CommentRow("Comments")))
+            End If
+        Next
+
         DataGrid1.Columns.Clear()
         Dim buttonColumn As New ButtonColumn
         buttonColumn.HeaderText = Application.Item(Session.Item("Language") & " ID")
