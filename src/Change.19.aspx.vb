@@ -328,7 +328,7 @@ ErrorHandler:
         CrystalReportViewer1.DisplayGroupTree = False
         CrystalReportViewer1.DisplayToolbar = False
 
-        Dim fileName As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "CrystalReportTempFile.pdf")
+        Dim fileName As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf")
 
         Dim diskOpts As New DiskFileDestinationOptions
         diskOpts.DiskFileName = fileName
@@ -357,9 +357,8 @@ ErrorHandler:
         Response.WriteFile(fileName)
         Response.Flush()
         Response.SuppressContent = True
-        Response.End()
-
         File.Delete(fileName)
+        Response.End()
 
         Exit Sub
 ErrorHandler:

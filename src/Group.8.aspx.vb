@@ -46,7 +46,7 @@ Partial Public Class Group
 
         CrystalReportViewer1.DisplayGroupTree = False
         CrystalReportViewer1.DisplayToolbar = False
-        Dim strPath As String = Environ("Temp") & "\CrystalReportTempFile.pdf"
+        Dim strPath As String = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
 
         Dim dopt As New DiskFileDestinationOptions
         dopt.DiskFileName = strPath
@@ -70,8 +70,8 @@ Partial Public Class Group
         Response.ContentType = "application/pdf"
         Response.WriteFile(strPath)
         Response.Flush() : Response.SuppressContent = True
-        Response.End()
         System.IO.File.Delete(strPath)
+        Response.End()
 
 ErrorHandler:
     End Sub

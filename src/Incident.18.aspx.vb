@@ -246,7 +246,7 @@ DatabaseSkip:
         CrystalReportViewer1.DisplayToolbar = False
 
         ' Export Options reassigning from above to an Export Destination Type PDF
-        CrystalTempFileNamePath = Environ$("Temp") & "\CrystalReportTempFile.pdf"  'Temp
+        CrystalTempFileNamePath = Environ$("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"  'Temp
         DiskOpts = New CrystalDecisions.Shared.DiskFileDestinationOptions()
         DiskOpts.DiskFileName = CrystalTempFileNamePath
         exportOptions = CrystalReport.ExportOptions
@@ -276,10 +276,9 @@ DatabaseSkip:
 
         'Response.End raises an exception.  And no place to trap it.
         'close response stream
-        Response.End()
-
         'delete the temporary file
         System.IO.File.Delete(CrystalTempFileNamePath)
+        Response.End()
 
         ' Error Trap for this Procedure
 ErrorHandler:

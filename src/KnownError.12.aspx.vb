@@ -67,7 +67,7 @@ Partial Public Class KnownError
             Dim exportOpts As CrystalDecisions.Shared.ExportOptions
             Dim ReportFilePath As String
 
-            ReportFilePath = Environ("Temp") & "\CrystalReportTempFile.pdf"
+            ReportFilePath = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
             DiskOpts.DiskFileName = ReportFilePath
 
             exportOpts = Report.ExportOptions

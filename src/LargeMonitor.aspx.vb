@@ -538,11 +538,11 @@ Err_Handler:
         ' The file extension and, further down, the export format and content type must all follow
         ' the same selected item. If neither option matches, TempFileName is never set.
         If ExportToApplication.SelectedItem.Text = "Adobe Acrobat (v5+)" Then
-            TempFileName = Environ("Temp") & "\CrystalReportTempFile.pdf"
+            TempFileName = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
         End If
 
         If ExportToApplication.SelectedItem.Text = "Microsoft Word" Then
-            TempFileName = Environ("Temp") & "\CrystalReportTempFile.doc"
+            TempFileName = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".doc"
         End If
 
         MyDiskFileDestinationOption = New CrystalDecisions.Shared.DiskFileDestinationOptions

@@ -254,7 +254,7 @@ PROC_ERR:
         CrystalReportViewer1.DisplayToolbar = False
 
         'build path and filename for temp file
-        exportPath = Environ("Temp") & "\CrystalReportTempFile.pdf"
+        exportPath = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
         'define and set diskfileoptions
         diskOpts = New CrystalDecisions.Shared.DiskFileDestinationOptions
         diskOpts.DiskFileName = exportPath

@@ -216,13 +216,14 @@ ErrorHandler:
 
     Protected Sub PrintPurchaseOrder_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrintPurchaseOrder.Click
         If Session.Item("Tracing") = "False" Then On Error GoTo EventHandler
-        Dim strTempFileName As String = Environ("Temp") & "\CrystalReportTempFile.pdf"
+        Dim strTempFileName As String = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
         If Not ExportPurchaseOrder(strTempFileName) Then Exit Sub
         Response.Clear()
         Response.Buffer = True
         Response.ContentType = "application/pdf"
         Response.WriteFile(strTempFileName)
         Response.Flush() : Response.SuppressContent = True
+        System.IO.File.Delete(strTempFileName)
         Response.End()
 EventHandler: Exit Sub
     End Sub

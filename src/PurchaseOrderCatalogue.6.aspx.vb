@@ -208,9 +208,9 @@ PROC_EXIT:
 
         CrystalReportViewer1.DisplayToolbar = False
 
-        ' Every export writes to this same file name in the Temp folder. It is streamed to the
+        ' Every export writes to its own file name in the Temp folder. It is streamed to the
         ' client and then deleted.
-        strPath = Environ("Temp") + "\CrystalReportTempFile.pdf"
+        strPath = Environ("Temp") + "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
 
 
         Dim diskOpts As New DiskFileDestinationOptions
@@ -238,9 +238,8 @@ PROC_EXIT:
         Response.ContentType = "application/pdf"
         Response.WriteFile(strPath)
         Response.Flush() : Response.SuppressContent = True
-        Response.End()
-
         File.Delete(strPath)
+        Response.End()
 
 
 PROC_EXIT:

@@ -264,9 +264,9 @@ EventHandler: Exit Sub
         CrystalReportViewer1.DisplayGroupTree = False
         CrystalReportViewer1.DisplayToolbar = False
 
-        ' The file name is fixed under the Temp environment folder, so every print writes to the
-        ' same path.
-        strTempFileName = Environ("Temp") & "\CrystalReportTempFile.pdf"
+        ' The file name is unique under the Temp environment folder, so every print writes to its
+        ' own path.
+        strTempFileName = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
 
         DestinationOption = New CrystalDecisions.Shared.DiskFileDestinationOptions()
         DestinationOption.DiskFileName = strTempFileName
@@ -305,9 +305,8 @@ EventHandler: Exit Sub
         Response.WriteFile(strTempFileName)
         Response.Flush() : Response.SuppressContent = True
         ' Response.End stops the page here, so nothing after this line in the handler runs.
-        Response.End()
-
         System.IO.File.Delete(strTempFileName)
+        Response.End()
 
 
 EventHandler: Exit Sub

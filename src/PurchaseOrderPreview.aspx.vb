@@ -593,13 +593,13 @@ HandleErr:
         'Choose which application to export to
         If ExportToApplication.SelectedItem.Text = "Adobe Acrobat (v5+)" Then
             'Get file name, this will be a temp file with no name to it
-            lcWriteFileName = Environ("Temp") & "\CrystalReportTempFile.pdf"
+            lcWriteFileName = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
         End If
         If ExportToApplication.SelectedItem.Text = "Microsoft Word" Then
-            lcWriteFileName = Environ("Temp") & "\CrystalReportTempFile.doc"
+            lcWriteFileName = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".doc"
         End If
         If ExportToApplication.SelectedItem.Text = "Microsoft Excel" Then
-            lcWriteFileName = Environ("Temp") & "\CrystalReportExcelFile.xls"
+            lcWriteFileName = Environ("Temp") & "\CrystalReportExcelFile" & Guid.NewGuid().ToString("N") & ".xls"
         End If
 
         'Set Disk File options, this is what is done if there is a file already this will write in overwrite mode
@@ -676,10 +676,8 @@ HandleErr:
 
         Response.Flush() : Response.SuppressContent = True
         'Calling Response.End here causes an error: Thread was being aborted.
-        Response.End()
-
-        ' This delete sits after Response.End, so it is not reached on the normal path.
         System.IO.File.Delete(lcWriteFileName)
+        Response.End()
 
     End Sub
 

@@ -717,14 +717,14 @@ ErrorOccured:
         ' The export format is chosen by the selected item's exact display text. These strings
         ' must match the RadioButtonList items word for word.
         If ExportToApplication.SelectedItem.Text = "Adobe Acrobat (v5+)" Then
-            exportLocation = Environ("Temp") & "\CrystalReportTempFile.pdf"
+            exportLocation = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
         End If
         If ExportToApplication.SelectedItem.Text = "Microsoft Word" Then
-            exportLocation = Environ("Temp") & "\CrystalReportTempFile.doc"
+            exportLocation = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".doc"
         End If
 
         If ExportToApplication.SelectedItem.Text = "Microsoft Excel" Then
-            exportLocation = Environ("Temp") & "\CrystalReportExcelFile.xls"
+            exportLocation = Environ("Temp") & "\CrystalReportExcelFile" & Guid.NewGuid().ToString("N") & ".xls"
         End If
 
         opts2 = New CrystalDecisions.Shared.DiskFileDestinationOptions()

@@ -171,7 +171,7 @@ ErrorHandler:
         CrystalReportViewer1.DisplayToolbar = False
 
         '  Set Parameters
-        Dim TempFileToDelete As String = Environ("Temp") & "\CrystalReportTempFile.pdf"
+        Dim TempFileToDelete As String = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
 
         Dim oDfDo As New DiskFileDestinationOptions
         oDfDo.DiskFileName = TempFileToDelete

@@ -179,9 +179,9 @@ myErrorHandler:
 
         ' The file name and format depend on an exact match with the list item text. Renaming an
         ' item, or selecting none, leaves FileName empty.
-        If ExportToApplication.SelectedItem.Text = "Adobe Acrobat (v5+)" Then FileName = Environ("Temp") & "\CrystalReportTempFile.pdf"
-        If ExportToApplication.SelectedItem.Text = "Microsoft Word" Then FileName = Environ("Temp") & "\CrystalReportTempFile.doc"
-        If ExportToApplication.SelectedItem.Text = "Microsoft Excel" Then FileName = Environ("Temp") & "\CrystalReportExcelFile.xls"
+        If ExportToApplication.SelectedItem.Text = "Adobe Acrobat (v5+)" Then FileName = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
+        If ExportToApplication.SelectedItem.Text = "Microsoft Word" Then FileName = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".doc"
+        If ExportToApplication.SelectedItem.Text = "Microsoft Excel" Then FileName = Environ("Temp") & "\CrystalReportExcelFile" & Guid.NewGuid().ToString("N") & ".xls"
 
         ' The .rpt must define a parameter named ReportAgentID. Clear_Click deletes rows by the
         ' same login ID.
@@ -232,9 +232,8 @@ myErrorHandler:
         Response.Flush()
 
         Response.SuppressContent = True
-        Response.End()
-
         System.IO.File.Delete(FileName)
+        Response.End()
 
 myErrorHandler:
     End Sub 'PrintReport_Click

@@ -150,8 +150,8 @@ HandleErr:
             'Add Crystal Export. 
             Dim ExportFileName As String
             ' The PDF is written to the process Temp folder first and then streamed. The path is
-            ' the same on every call.
-            ExportFileName = Environ("Temp") & "\CrystalReportTempFile.pdf"
+            ' new on every call.
+            ExportFileName = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
 
             Dim DestOptions As New DiskFileDestinationOptions
             DestOptions.DiskFileName = ExportFileName
@@ -229,7 +229,7 @@ HandleErr:
             'Enhancement 345 App Global I18N
             'Add Crystal Export. 
             Dim ExportFileName As String
-            ExportFileName = Environ("Temp") & "\CrystalReportTempFile.pdf"
+            ExportFileName = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
 
             Dim DestOptions As New DiskFileDestinationOptions
             DestOptions.DiskFileName = ExportFileName
@@ -256,10 +256,9 @@ HandleErr:
             Response.ContentType = "application/pdf"
             Response.WriteFile(ExportFileName)
             Response.Flush() : Response.SuppressContent = True
-            Response.End()
-
             'Clean up the temp file
             File.Delete(ExportFileName)
+            Response.End()
 
         End If
 

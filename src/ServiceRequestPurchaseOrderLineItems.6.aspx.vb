@@ -200,7 +200,7 @@ ErrorHandler:
         CrystalReportViewer1.DisplayGroupTree = False
         CrystalReportViewer1.DisplayToolbar = False
 
-        Dim tempFile As String = Environ("Temp") & "\CrystalReportTempFile.pdf"
+        Dim tempFile As String = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
         Dim fileOptions As New CrystalDecisions.Shared.DiskFileDestinationOptions()
         fileOptions.DiskFileName = tempFile
 
@@ -226,9 +226,8 @@ ErrorHandler:
         Response.WriteFile(tempFile)
         Response.Flush() : Response.SuppressContent = True
 
-        Response.End()
-
         System.IO.File.Delete(tempFile)
+        Response.End()
 
 ErrorHandler:
 

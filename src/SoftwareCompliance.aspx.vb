@@ -818,19 +818,19 @@ err_Renamed:
         ' based on the file extension, save in cache directory
         If ExportToApplication.SelectedItem.Text = "Adobe Acrobat (v5+)" Then
 
-            ExportFileName = Environ("Temp") & "\CrystalReportTempFile.pdf"
+            ExportFileName = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
 
         End If
 
         If ExportToApplication.SelectedItem.Text = "Microsoft Word" Then
 
-            ExportFileName = Environ("Temp") & "\CrystalReportTempFile.doc"
+            ExportFileName = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".doc"
 
         End If
 
         If ExportToApplication.SelectedItem.Text = "Microsoft Excel" Then
 
-            ExportFileName = Environ("Temp") & "\CrystalReportExcelFile.xls"
+            ExportFileName = Environ("Temp") & "\CrystalReportExcelFile" & Guid.NewGuid().ToString("N") & ".xls"
 
         End If
 

@@ -57,7 +57,7 @@ Partial Public Class TimeCalendar
         CrystalReportViewer1.DisplayToolbar = False
 
         ' The PDF is written to the temp folder first, then streamed to the browser and deleted.
-        Dim strExportFile As String = Environ("Temp") & "\CrystalReportTempFile.pdf"
+        Dim strExportFile As String = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
         Dim strDiskOptions As New CrystalDecisions.Shared.DiskFileDestinationOptions
         strDiskOptions.DiskFileName = strExportFile
         Dim strExportOpts As CrystalDecisions.Shared.ExportOptions

@@ -735,7 +735,7 @@ ErrorHandler:
         End If
         CrystalReportViewer1.DisplayGroupTree = False
         CrystalReportViewer1.DisplayToolbar = False
-        Dim Pdf As String = Environ("Temp") & "\CrystalReportTempFile.pdf"
+        Dim Pdf As String = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
         Dim myExportOptions As ExportOptions
         Dim myDiskFileDestinationOptions As New CrystalDecisions.Shared.DiskFileDestinationOptions()
         myDiskFileDestinationOptions.DiskFileName = Pdf
@@ -775,8 +775,8 @@ ErrorHandler:
         Response.WriteFile(Pdf)
         Response.Flush()
         Response.SuppressContent = True
-        Response.End()
         File.Delete(Pdf)
+        Response.End()
 ErrorHandler:
     End Sub
 
@@ -869,7 +869,7 @@ ErrorHandler:
 
         CrystalReportViewer1.DisplayGroupTree = False
         CrystalReportViewer1.DisplayToolbar = False
-        Dim Pdf As String = Environ("Temp") & "\CrystalReportTempFile.pdf"
+        Dim Pdf As String = Environ("Temp") & "\CrystalReportTempFile" & Guid.NewGuid().ToString("N") & ".pdf"
 
 
         Dim myExportOptions As ExportOptions
@@ -914,8 +914,8 @@ ErrorHandler:
         Response.WriteFile(Pdf)
         Response.Flush()
         Response.SuppressContent = True
-        Response.End()
         File.Delete(Pdf)
+        Response.End()
 ErrorHandler:
     End Sub
 
