@@ -281,8 +281,8 @@ Partial Public Class IncidentAssociations
                         Status.SelectedIndex = Status.Items.IndexOf(Status.Items.FindByText(MyRow.Item("Status").ToString))
                     End If
                 Else
-                    If Not IsDBNull(MyRow.Item("AssociatedEAModuleID").ToString) Then
-                        AssociatedID.Text = MyRow.Item("AssociatedEAModuleID").ToString
+                    If Not IsDBNull(MyRow.Item("EAModuleID").ToString) Then
+                        AssociatedID.Text = MyRow.Item("EAModuleID").ToString
                     End If
                     If Not IsDBNull(MyRow.Item("AssociatedEAModule").ToString) Then
                         AssociatedEAModule.SelectedIndex = AssociatedEAModule.Items.IndexOf(AssociatedEAModule.Items.FindByText(MyRow.Item("AssociatedEAModule").ToString))
@@ -296,8 +296,7 @@ Partial Public Class IncidentAssociations
                     If Not IsDBNull(MyRow.Item("PrimaryDescription").ToString) Then
                         PrimaryDescription.Text = MyRow.Item("PrimaryDescription").ToString
                     End If
-                    ' In this order the module ID box shows the associated ID, the same value
-                    ' written to AssociatedID above.
+                    ' In this order the module ID box shows the associated ID.
                     If Not IsDBNull(MyRow.Item("AssociatedEAModuleID").ToString) Then
                         EAModuleID.Text = MyRow.Item("AssociatedEAModuleID").ToString
                     End If

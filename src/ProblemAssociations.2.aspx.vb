@@ -132,7 +132,7 @@ Partial Public Class ProblemAssociations
                     If Not IsDBNull(rs.Fields("PrimaryAssociationType").Value) Then AssociationType.SelectedIndex = AssociationType.Items.IndexOf(AssociationType.Items.FindByText(rs.Fields("PrimaryAssociationType").Value))
                     If Not IsDBNull(rs.Fields("Status").Value) Then Status.SelectedIndex = Status.Items.IndexOf(Status.Items.FindByText(rs.Fields("Status").Value))
                 Else
-                    If Not IsDBNull(rs.Fields("AssociatedEAModuleID").Value) Then AssociatedID.Text = rs.Fields("AssociatedEAModuleID").Value
+                    If Not IsDBNull(rs.Fields("EAModuleID").Value) Then AssociatedID.Text = rs.Fields("EAModuleID").Value
                     If Not IsDBNull(rs.Fields("AssociatedEAModule").Value) Then AssociatedEAModule.SelectedIndex = AssociatedEAModule.Items.IndexOf(AssociatedEAModule.Items.FindByText(rs.Fields("AssociatedEAModule").Value))
                     If Not IsDBNull(rs.Fields("SecondaryDescription").Value) Then AssociatedDescription.Text = rs.Fields("SecondaryDescription").Value
                     If Not IsDBNull(rs.Fields("Description").Value) Then Description.Text = rs.Fields("Description").Value

@@ -142,7 +142,7 @@ Partial Public Class ProjectAssociations
 
                 Else
 
-                    If Not IsDBNull(rstModule.Fields("AssociatedEAModuleID").Value) Then AssociatedID.Text = rstModule.Fields("AssociatedEAModuleID").Value
+                    If Not IsDBNull(rstModule.Fields("EAModuleID").Value) Then AssociatedID.Text = rstModule.Fields("EAModuleID").Value
                     If Not IsDBNull(rstModule.Fields("AssociatedEAModule").Value) Then AssociatedEAModule.SelectedIndex = AssociatedEAModule.Items.IndexOf(AssociatedEAModule.Items.FindByText(rstModule.Fields("AssociatedEAModule").Value))
                     If Not IsDBNull(rstModule.Fields("SecondaryDescription").Value) Then AssociatedDescription.Text = rstModule.Fields("SecondaryDescription").Value
                     If Not IsDBNull(rstModule.Fields("Description").Value) Then Description.Text = rstModule.Fields("Description").Value

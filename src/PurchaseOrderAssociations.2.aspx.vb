@@ -206,9 +206,9 @@ Partial Public Class PurchaseOrderAssociations
                 Else
 
                     'Checks if the field contains a null value
-                    If Not IsDBNull(myRecordset.Fields("AssociatedEAModuleID").Value) Then
+                    If Not IsDBNull(myRecordset.Fields("EAModuleID").Value) Then
                         'Show the item in the textbox
-                        Me.AssociatedID.Text = myRecordset.Fields("AssociatedEAModuleID").Value
+                        Me.AssociatedID.Text = myRecordset.Fields("EAModuleID").Value
                     End If
 
                     If Not IsDBNull(myRecordset.Fields("AssociatedEAModule").Value) Then

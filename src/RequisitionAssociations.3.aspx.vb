@@ -120,7 +120,7 @@ Partial Public Class RequisitionAssociations
                     If Not IsDBNull(rsTemp.Fields("PrimaryAssociationType").Value) Then AssociationType.SelectedIndex = AssociationType.Items.IndexOf(AssociationType.Items.FindByText(rsTemp.Fields("PrimaryAssociationType").Value))
                     If Not IsDBNull(rsTemp.Fields("Status").Value) Then Status.SelectedIndex = Status.Items.IndexOf(Status.Items.FindByText(rsTemp.Fields("Status").Value))
                 Else
-                    If Not IsDBNull(rsTemp.Fields("AssociatedEAModuleID").Value) Then AssociatedID.Text = rsTemp.Fields("AssociatedEAModuleID").Value
+                    If Not IsDBNull(rsTemp.Fields("EAModuleID").Value) Then AssociatedID.Text = rsTemp.Fields("EAModuleID").Value
                     If Not IsDBNull(rsTemp.Fields("AssociatedEAModule").Value) Then AssociatedEAModule.SelectedIndex = AssociatedEAModule.Items.IndexOf(AssociatedEAModule.Items.FindByText(rsTemp.Fields("AssociatedEAModule").Value))
                     If Not IsDBNull(rsTemp.Fields("SecondaryDescription").Value) Then AssociatedDescription.Text = rsTemp.Fields("SecondaryDescription").Value
                     If Not IsDBNull(rsTemp.Fields("Description").Value) Then Description.Text = rsTemp.Fields("Description").Value

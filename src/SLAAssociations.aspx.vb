@@ -216,7 +216,7 @@ Partial Public Class SLAAssociations
                 Else
 
                     '*** NOW DISPLAY THE RESULTS IN TEXT BOXES ***
-                    If Not IsDBNull(rs.Fields("AssociatedEAModuleID").Value) Then AssociatedID.Text = CStr(rs.Fields("AssociatedEAModuleID").Value)
+                    If Not IsDBNull(rs.Fields("EAModuleID").Value) Then AssociatedID.Text = CStr(rs.Fields("EAModuleID").Value)
                     If Not IsDBNull(rs.Fields("AssociatedEAModule").Value) Then AssociatedEAModule.SelectedIndex = AssociatedEAModule.Items.IndexOf(AssociatedEAModule.Items.FindByText(rs.Fields("AssociatedEAModule").Value))
                     If Not IsDBNull(rs.Fields("SecondaryDescription").Value) Then AssociatedDescription.Text = CStr(rs.Fields("SecondaryDescription").Value)
                     If Not IsDBNull(rs.Fields("Description").Value) Then Description.Text = CStr(rs.Fields("Description").Value)

@@ -156,7 +156,7 @@ Partial Public Class SoftwareAssociations
                     If Not IsDBNull(rs("PrimaryAssociationType").Value) Then AssociationType.SelectedIndex = AssociationType.Items.IndexOf(AssociationType.Items.FindByText(rs("PrimaryAssociationType").Value))
                     If Not IsDBNull(rs("Status").Value) Then Status.SelectedIndex = Status.Items.IndexOf(Status.Items.FindByText(rs("Status").Value))
                 Else
-                    If Not IsDBNull(rs("AssociatedEAModuleID").Value) Then AssociatedID.Text = rs("AssociatedEAModuleID").Value
+                    If Not IsDBNull(rs("EAModuleID").Value) Then AssociatedID.Text = rs("EAModuleID").Value
                     If Not IsDBNull(rs("AssociatedEAModule").Value) Then AssociatedEAModule.SelectedIndex = AssociatedEAModule.Items.IndexOf(AssociatedEAModule.Items.FindByText(rs("AssociatedEAModule").Value))
                     If Not IsDBNull(rs("SecondaryDescription").Value) Then AssociatedDescription.Text = rs("SecondaryDescription").Value
                     If Not IsDBNull(rs("Description").Value) Then Description.Text = rs("Description").Value

@@ -174,8 +174,8 @@ Partial Class TaskAssociations
                        End If
 
                    Else
-                       If IsDBNull(objtaskRS.Fields("AssociatedEAModuleID").Value) = False Then
-                           AssociatedID.Text = objtaskRS.Fields("AssociatedEAModuleID").Value
+                       If IsDBNull(objtaskRS.Fields("EAModuleID").Value) = False Then
+                           AssociatedID.Text = objtaskRS.Fields("EAModuleID").Value
                        End If
 
                        If IsDBNull(objtaskRS.Fields("AssociatedEAModule").Value) = False Then
