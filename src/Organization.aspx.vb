@@ -104,7 +104,7 @@ ErrorHandler:
         End If
         '--------Clean up Attachments table
         objBizObject = CreateObject("EasyAccess.biz")
-        myResult = objBizObject.EADelete("Attachments", "EAModule = 'Company' And EAModuleID = " & DBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        myResult = objBizObject.EADelete("Attachments", "EAModule = 'Organization' And EAModuleID = " & DBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
         objBizObject = Nothing
         '---Directory cleanup routine
         Dim attachmentUpload As String
@@ -113,11 +113,11 @@ ErrorHandler:
         ' a locked file still lets ClearOrganization run.
         On Error Resume Next
         If Right(attachmentUpload, 1) = "\" Then
-            ' With AttachmentUNC "D:\Uploads\" and ID 42 this gives "D:\Uploads\Company42";
+            ' With AttachmentUNC "D:\Uploads\" and ID 42 this gives "D:\Uploads\Organization42";
             ' without the trailing slash, one is added.
-            attachmentUpload = attachmentUpload & "Company" & DBID.Text
+            attachmentUpload = attachmentUpload & "Organization" & DBID.Text
         Else
-            attachmentUpload = attachmentUpload & "\" & "Company" & DBID.Text
+            attachmentUpload = attachmentUpload & "\" & "Organization" & DBID.Text
         End If
         ' Files are removed first because RmDir only removes an empty directory; the folder is
         ' always deleted after the database rows.

@@ -115,12 +115,12 @@ EndProc:
         ' From here on, errors are ignored even with tracing on, so a missing folder still lets
         ' ClearSite run.
         On Error Resume Next
-        ' The folder is the base path plus "Company" and the id, so "Files" with id 42 gives
-        ' "Files\Company42", and a trailing backslash is not doubled.
+        ' The folder is the base path plus "Site" and the id, so "Files" with id 42 gives
+        ' "Files\Site42", and a trailing backslash is not doubled.
         If Right(AttachmentUNC, 1) = "\" Then
-            AttachmentUNC = AttachmentUNC & "Company" & DBID.Text
+            AttachmentUNC = AttachmentUNC & "Site" & DBID.Text
         Else
-            AttachmentUNC = AttachmentUNC & "\Company" & DBID.Text
+            AttachmentUNC = AttachmentUNC & "\Site" & DBID.Text
         End If
         ' The folder is emptied first because RmDir fails on a folder that still holds files.
         Kill(AttachmentUNC & "\*.*")
