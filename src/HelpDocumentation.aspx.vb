@@ -95,7 +95,7 @@ PROC_EXIT:
         gobjRecordset = New ADODB.Recordset
 
         gstrHelpDocNameFull = FileInput.PostedFile.FileName
-        gstrSourceFileNoPath = gstrHelpDocNameFull
+        gstrSourceFileNoPath = Replace(gstrHelpDocNameFull, "/", "\")
 
         gintFileNameFirstPos = 1
 

@@ -289,7 +289,7 @@ Err_Handler:
         RS = New ADODB.Recordset
         '// Parse the name of the file from the name AND path of the file
         NameOfFile = FileInput.PostedFile.FileName
-        TempName = NameOfFile
+        TempName = Replace(NameOfFile, "/", "\")
         TempPos = 1
         Do While TempPos <> 0
             TempPos = InStr(TempName, "\")

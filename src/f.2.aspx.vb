@@ -43,7 +43,7 @@ Partial Public Class f
         rsAttachments = New ADODB.Recordset
 
         sAttachmentFullPathname = FileInput.PostedFile.FileName
-        sAttachmentFilename = sAttachmentFullPathname
+        sAttachmentFilename = Replace(sAttachmentFullPathname, "/", "\")
         iWherePosition = 1
 
         Do Until iWherePosition = 0
