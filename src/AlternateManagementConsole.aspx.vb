@@ -245,12 +245,12 @@ Partial Class AlternateManagementConsole
         Dim EAObj4 As Object
         EAObj4 = CreateObject("EasyAccess.biz")
         Dim dtNow As Date = Now()
-        Rst = EAObj4.EAGet("Incident", "IncidentID", "IncidentID > 0 And AssignedToGroup = '" & Replace(Session("AlternateManagementReportGroupID"), "'", "''") & "' And StartDate > '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:01' and StartDate < '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 23:59:59'", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Rst = EAObj4.EAGet("Incident", "IncidentID", "IncidentID > 0 And AssignedToGroup = '" & Replace(Session("AlternateManagementReportGroupID"), "'", "''") & "' And StartDate >= '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:00' and StartDate < '" & Year(dtNow.AddDays(1)) & "-" & Month(dtNow.AddDays(1)) & "-" & Day(dtNow.AddDays(1)) & " 00:00:00'", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         TotalNewIncidents.Text = "Today's Total New Incidents for " & Session("AlternateManagementReportGroupID") & " : " & Rst.RecordCount
         Rst.Close()
         EAObj4 = Nothing
         EAObj4 = CreateObject("EasyAccess.biz")
-        Rst = EAObj4.EAGet("Incident", "IncidentID", "IncidentID > 0 And AssignedToGroup = '" & Replace(Session("AlternateManagementReportGroupID"), "'", "''") & "' And ResolutionDate > '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:01' and ResolutionDate < '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 23:59:59'", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Rst = EAObj4.EAGet("Incident", "IncidentID", "IncidentID > 0 And AssignedToGroup = '" & Replace(Session("AlternateManagementReportGroupID"), "'", "''") & "' And ResolutionDate >= '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:00' and ResolutionDate < '" & Year(dtNow.AddDays(1)) & "-" & Month(dtNow.AddDays(1)) & "-" & Day(dtNow.AddDays(1)) & " 00:00:00'", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         TotalClosedIncidents.Text = "Today's Total Closed Incidents by " & Session("AlternateManagementReportGroupID") & " : " & Rst.RecordCount
         Rst.Close()
         EAObj4 = Nothing

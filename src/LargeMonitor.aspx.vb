@@ -262,12 +262,11 @@ End If
 
         Obj = CreateObject("EasyAccess.biz")
         ' Counts incidents started today. Month and day are not zero-padded, so single-digit parts
-        ' appear as one digit. Both bounds are strict, so times of exactly 00:00:01 and 23:59:59
-        ' fall outside. At most 99999 rows are returned, which caps the count.
+        ' appear as one digit. The window runs from 00:00:00 up to (not including) the next midnight. At most 99999 rows are returned, which caps the count.
         Dim dtNow As Date = Now
         Rs = Obj.EAGet("Incident", _
                                 "IncidentID", _
-                                "StartDate > '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:01' and StartDate < '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 23:59:59'", _
+                                "StartDate >= '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:00' and StartDate < '" & Year(dtNow.AddDays(1)) & "-" & Month(dtNow.AddDays(1)) & "-" & Day(dtNow.AddDays(1)) & " 00:00:00'", _
                                 99999, _
                                 "IncidentID" & " Asc", _
                                 Session("LoginType"), _
@@ -281,7 +280,7 @@ End If
         ' incidents closed today.
         Rs = Obj.EAGet("Incident", _
                                 "IncidentID", _
-                                "ResolutionDate > '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:01' and ResolutionDate < '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 23:59:59'", _
+                                "ResolutionDate >= '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:00' and ResolutionDate < '" & Year(dtNow.AddDays(1)) & "-" & Month(dtNow.AddDays(1)) & "-" & Day(dtNow.AddDays(1)) & " 00:00:00'", _
                                 99999, _
                                 "IncidentID" & " Asc", _
                                 Session("LoginType"), _

@@ -290,13 +290,13 @@ Public Class Monitor
 
         myIncidentCount = CreateObject("EasyAccess.biz")
 
-        MyObject1 = myIncidentCount.EAGet("Incident", "IncidentID", "ResolutionDate > '" & _
+        MyObject1 = myIncidentCount.EAGet("Incident", "IncidentID", "ResolutionDate >= '" & _
                                           Year(dtNow) & "-" & _
                                           Month(dtNow) & "-" & _
-                                          Day(dtNow) & " 00:00:01' and ResolutionDate < '" & _
-                                          Year(dtNow) & "-" & _
-                                          Month(dtNow) & "-" & _
-                                          Day(dtNow) & " 23:59:50' and IncidentID > 0", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                                          Day(dtNow) & " 00:00:00' and ResolutionDate < '" & _
+                                          Year(dtNow.AddDays(1)) & "-" & _
+                                          Month(dtNow.AddDays(1)) & "-" & _
+                                          Day(dtNow.AddDays(1)) & " 00:00:00' and IncidentID > 0", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         MyRecordset = MyObject1
 
