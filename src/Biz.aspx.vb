@@ -570,10 +570,10 @@ Partial Public Class Agents
             'Submitter
             CurrentDateTime = ""
             CurrentDateTime = Microsoft.VisualBasic.DateAndTime.Year(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Month(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & Microsoft.VisualBasic.DateAndTime.Hour(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Second(dtNow)
-            Args(47) = "Submitter = '" & Session("LoginID") & "'"
+            Args(47) = "Submitter = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'"
 
             'LastModifiedBy
-            Args(48) = "LastModifiedBy = '" & Session("LoginID") & "'"
+            Args(48) = "LastModifiedBy = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'"
 
             'LastModifiedDate
             Args(49) = "LastModifiedDate = '" & Trim(CurrentDateTime) & "'"
@@ -595,7 +595,7 @@ Partial Public Class Agents
             Dim CurrentDateTime As String
             Dim dtNow As Date = Now()
             CurrentDateTime = Microsoft.VisualBasic.DateAndTime.Year(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Month(dtNow) & "-" & Microsoft.VisualBasic.DateAndTime.Day(dtNow) & " " & Microsoft.VisualBasic.DateAndTime.Hour(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(dtNow) & ":" & Microsoft.VisualBasic.DateAndTime.Second(dtNow)
-            Args(48) = "LastModifiedBy = '" & Session("LoginID") & "'"
+            Args(48) = "LastModifiedBy = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'"
 
             'LastModifiedDate
             Args(49) = "LastModifiedDate = '" & Trim(CurrentDateTime) & "'"

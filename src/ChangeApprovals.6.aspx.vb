@@ -48,9 +48,9 @@ Partial Public Class ChangeApprovals
         Dim dtNow As Date = Now
         MyDateTime = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
         '----------------------
-        MyValueKeysArray(0) = "LastModifiedBy = '" & Session("LoginID") & "'"
+        MyValueKeysArray(0) = "LastModifiedBy = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'"
         MyValueKeysArray(1) = "LastModifiedDate = '" & Trim(MyDateTime) & "'"
-        MyValueKeysArray(2) = "DecidedBy = '" & Session("LoginID") & "'"
+        MyValueKeysArray(2) = "DecidedBy = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'"
         MyValueKeysArray(3) = "DecisionDate = '" & Trim(MyDateTime) & "'"
         MyValueKeysArray(4) = "RejectionReason = '" & Replace(RejectionReason.SelectedItem.Text, "'", "''") & "'"
 

@@ -546,7 +546,7 @@ Error_Redirect:
         End If
         fieldList(2) = "EAModule = 'Component'"
         fieldList(3) = "EAModuleID = " & Session("RecordLockComponentID")
-        fieldList(4) = "AgentID = '" & Session("LoginID") + "'"
+        fieldList(4) = "AgentID = '" & Replace(CStr(Session("LoginID")), "'", "''") + "'"
 
         If DBID.Text = "" Then
 

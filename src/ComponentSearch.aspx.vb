@@ -297,9 +297,9 @@ Partial Public Class ComponentSearch
 
         If Session("LoginType") = "Contact" Then
             If Len(EASrchWhere) < 1 Then
-                EASrchWhere = "ContactID = '" & Session("LoginID") & "'"
+                EASrchWhere = "ContactID = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'"
             Else
-                EASrchWhere = EASrchWhere + " And ContactID = '" & Session("LoginID") & "'"
+                EASrchWhere = EASrchWhere + " And ContactID = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'"
             End If
         End If
 

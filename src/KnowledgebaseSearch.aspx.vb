@@ -313,9 +313,9 @@ Public Class KnowledgebaseSearch
         If Session.Item("LoginType") = "Contact" Then
             'if the login type is Contact then restrict the SQL WHEREClause to only those assigned to the Contact only
             If Len(SQLWhere) < 1 Then
-                SQLWhere = "ContactID = '" & Session.Item("LoginID") & "'"
+                SQLWhere = "ContactID = '" & Replace(CStr(Session.Item("LoginID")), "'", "''") & "'"
             Else
-                SQLWhere = SQLWhere & " And ContactID = '" & Session.Item("LoginID") & "'"
+                SQLWhere = SQLWhere & " And ContactID = '" & Replace(CStr(Session.Item("LoginID")), "'", "''") & "'"
             End If
         End If
         

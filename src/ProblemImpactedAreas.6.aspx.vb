@@ -140,8 +140,8 @@ ErrorHandler:
         End If
 
         If DBID.Text = "" Then
-            Serials(9) = "Submitter = '" & Session("LoginID") & "'"
-            Serials(10) = "LastModifiedBy = '" & Session("LoginID") & "'"
+            Serials(9) = "Submitter = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'"
+            Serials(10) = "LastModifiedBy = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'"
             If Not Trim(Now).Length = 0 And IsDate(Now) Then
                 FiscalMonth = ""
                 Dim dtNow As Date = Now
@@ -154,7 +154,7 @@ ErrorHandler:
             FiscalMonth = ""
             Dim dtNow As Date = Now
             FiscalMonth = Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow)
-            Serials(10) = "LastModifiedBy = '" & Session("LoginID") & "'"
+            Serials(10) = "LastModifiedBy = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'"
             Serials(11) = "LastModifiedDate = '" & Trim(FiscalMonth) & "'"
 
         End If

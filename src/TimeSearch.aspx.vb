@@ -157,9 +157,9 @@ Partial Class TimeSearch
         End If
         If Session("LoginType") = "Contact" Then
             If Len(cn) < 1 Then
-                cn = "ContactID = '" & Session("LoginID") & "'"
+                cn = "ContactID = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'"
             Else
-                cn = cn & " And ContactID = '" & Session("LoginID") & "'"
+                cn = cn & " And ContactID = '" & Replace(CStr(Session("LoginID")), "'", "''") & "'"
             End If
         End If
 
