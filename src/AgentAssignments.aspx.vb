@@ -630,7 +630,7 @@ ErrorHandler:
     End Sub
 
     Private Sub Logout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logout.Click
-        If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
+        If Session("Tracing") = "False" Then On Error Resume Next
 
         Dim vOK As Object
         Dim sSQL As String

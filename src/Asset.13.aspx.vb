@@ -29,7 +29,7 @@ ErrorHandler:
     End Function
 
     Private Sub Logout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logout.Click
-        If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
+        If Session("Tracing") = "False" Then On Error Resume Next
 
         ' Quotes are doubled so the login ID fits inside a SQL string literal; O'Neil becomes
         ' O''Neil.

@@ -209,7 +209,7 @@ ErrorHandler:
     Private Sub Logout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logout.Click
 
         If Session("Tracing") = "False" Then
-            On Error GoTo ErrorHandler
+            On Error Resume Next
         End If
         Dim eaObjectResult As Object
         ' Deletes every RecordLock row owned by this login, not only the rows for the current

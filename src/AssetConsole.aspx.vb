@@ -208,7 +208,7 @@ ErrorHandler:
     Private Sub Logout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logout.Click
 
 
-        If Session.Item("Tracing") = "False" Then On Error GoTo ErrorHandler
+        If Session.Item("Tracing") = "False" Then On Error Resume Next
 
         'Unlock the Agent Record
         Dim Temp, AccessObject As Object, Criteria As String

@@ -265,7 +265,7 @@ ErrorHandler:
 
     Private Sub Logout_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Logout.Click
         If Session("Tracing") = "False" Then
-            On Error GoTo ErrorHandler
+            On Error Resume Next
         End If
 
         ' Single quotes are doubled only in this first argument. The raw LoginID is still passed

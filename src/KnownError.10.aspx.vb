@@ -8,7 +8,7 @@ Partial Public Class KnownError
     Private Sub Logout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logout.Click
         ' When Tracing is "False", any runtime error jumps to errorHandler and the sub ends
         ' silently; otherwise errors propagate to the page.
-        If Session("Tracing") = "False" Then On Error GoTo errorHandler
+        If Session("Tracing") = "False" Then On Error Resume Next
 
         Dim sSQL As String
         Dim obj As Object

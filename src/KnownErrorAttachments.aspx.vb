@@ -457,7 +457,7 @@ NoError:
         Dim strLoginID As String
         Dim oEAAdmin As Object
         'Check for a tracing variable
-        If Session("Tracing") = "False" Then On Error GoTo NoError
+        If Session("Tracing") = "False" Then On Error Resume Next
 
         strCriteria = "LockOwner = '" & Replace(Session("LoginID"), "'", "''") & "'"
 

@@ -109,7 +109,7 @@ PageError:
         Dim LoginID As String
 
         If Session("Tracing") = "False" Then
-            On Error GoTo PageError
+            On Error Resume Next
         End If
 
         ' Single quotes are doubled for use inside an SQL literal. The raw LoginID is passed

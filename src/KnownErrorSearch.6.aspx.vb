@@ -66,7 +66,7 @@ Partial Class KnownErrorSearch
             ' Errors are trapped only when Tracing is "False"; any failure then jumps to
             ' RecordError at the end. The remaining steps are skipped, so the agent's status is
             ' not saved, the session is not abandoned and there is no redirect.
-            On Error GoTo RecordError
+            On Error Resume Next
         End If
         Dim LockOwner As String
         ' Quotes are doubled because the login goes inside a single-quoted filter literal, e.g.

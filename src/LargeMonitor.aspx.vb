@@ -327,7 +327,7 @@ Err_Handler:
     ''' </summary>
     Private Sub Logout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logout.Click
 If Session("Tracing") = "False" Then
-On Error GoTo Err_Handler
+On Error Resume Next
 End If
 Dim Z, Obj As Object
 

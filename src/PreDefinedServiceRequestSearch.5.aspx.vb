@@ -13,7 +13,7 @@ Partial Public Class PreDefinedServiceRequestSearch
         ' Errors are trapped only when Tracing is exactly "False"; they jump to LocalError and the
         ' handler ends silently. With any other Tracing value, errors propagate so they can be
         ' seen.
-        If Session.Item("Tracing") = "False" Then On Error GoTo LocalError
+        If Session.Item("Tracing") = "False" Then On Error Resume Next
         Dim GlobalResult As Object
         Dim RecLock As String
         ' Doubling single quotes keeps the login ID inside the SQL string literal, so a'b becomes

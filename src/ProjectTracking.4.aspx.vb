@@ -68,7 +68,7 @@ Partial Public Class ProjectTracking
 
         ' Errors are caught only when Tracing is "False"; otherwise they propagate. A caught error
         ' jumps to the end and skips both Session.Abandon and the redirect.
-        If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
+        If Session("Tracing") = "False" Then On Error Resume Next
 
         Dim objDataObject As Object, strResult As String
 

@@ -402,7 +402,7 @@ errorhandler:
     Private Sub Logout_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Logout.Click
         Dim objBiz As Object
         If Session("Tracing") = "False" Then
-            On Error GoTo errorhandler
+            On Error Resume Next
         End If
         Dim strSQL As String
         ' Every record lock held by this login is removed before the status is set to Logged Out.

@@ -429,7 +429,7 @@ Err_DeleteYes:
         Dim objBizRule As Object
 
         If Session("Tracing") = "False" Then
-            On Error GoTo Err_Logout
+            On Error Resume Next
         End If
 
         SQLStuff = "LockOwner = '" & Replace(Session("LoginID"), "'", "''") & "'"
