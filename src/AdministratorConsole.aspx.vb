@@ -157,6 +157,10 @@ Public Class AdministratorConsole
             Session.Remove("GoToPage")
         End If
 NoTrace:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            If IsNothing(Session("LoggedIn")) Then Response.Redirect("Login.aspx?SessionTimeout=True")
+            If StillLoggedIn() = False Then Response.Redirect("Login.aspx")
+        End If
     End Sub
 
 

@@ -166,6 +166,10 @@ Partial Public Class AgentConsole
         End If
 
 SkipTracingStatements:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            If IsNothing(Session("LoggedIn")) Then Response.Redirect("Login.aspx?SessionTimeout=True")
+            If StillLoggedIn() = False And Session("LoginType") <> "LDAP-Agent" Then Response.Redirect("Login.aspx")
+        End If
     End Sub
 
 End Class

@@ -301,6 +301,10 @@ Partial Class AlternateManagementConsole
         ReportViewer1.LocalReport.Refresh()
         ReportViewer1.Visible = True
 ErrHandler:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            If IsNothing(Session("LoggedIn")) Then Response.Redirect("Login.aspx?SessionTimeout=True")
+            If StillLoggedIn() = False Then Response.Redirect("Login.aspx")
+        End If
 
     End Sub
 

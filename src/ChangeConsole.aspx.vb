@@ -108,6 +108,10 @@ Public Class ChangeConsole
             Session.Add("ChangeSearchResultsTimestamp", Now)
         End If
 ErrorHandler:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            If IsNothing(Session("LoggedIn")) Then Response.Redirect("Login.aspx?SessionTimeout=True")
+            If StillLoggedIn() = False Then Response.Redirect("Login.aspx")
+        End If
     End Sub
 
     Private Sub Translate()

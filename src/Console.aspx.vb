@@ -114,6 +114,9 @@ Public Class Console
         End If
 
 Err:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            If StillLoggedIn() = False Then Response.Redirect("Login.aspx")
+        End If
     End Sub
 
     Private Sub HelpDesk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpDesk.Click

@@ -149,6 +149,10 @@ Public Class IncidentConsole : Inherits System.Web.UI.Page
         LoadToolTip()
 
 PageError:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            If IsNothing(Session("LoggedIn")) Then Response.Redirect("Login.aspx?SessionTimeout=True")
+            If StillLoggedIn() = False Then Response.Redirect("Login.aspx")
+        End If
     End Sub
     Private Sub HelpDesk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpDesk.Click
         Response.Redirect("Search.aspx")

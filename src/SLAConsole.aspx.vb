@@ -219,6 +219,9 @@ Public Class SLAConsole
         End If
 
 ErrorHandler:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            If IsNothing(Session("LoggedIn")) Then Response.Redirect("Login.aspx?SessionTimeout=True")
+        End If
     End Sub
 
     Private Sub Translate()

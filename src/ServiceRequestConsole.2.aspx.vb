@@ -197,6 +197,10 @@ Partial Class ServiceRequestConsole
             IncidentRadioButton.Visible = True
         End If
 ErrorHandler:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            If IsNothing(Session("LoggedIn")) Then Response.Redirect("Login.aspx?SessionTimeout=True")
+            If Session("LoginType") <> "Contact" And Session("LoginType") <> "LDAP-Contact" AndAlso StillLoggedIn() = False Then Response.Redirect("Login.aspx")
+        End If
         ErrorMessage.Visible = True
     End Sub
 

@@ -186,6 +186,9 @@ Public Class SurveyConsole
         Exit Sub
 
 Error_Handler:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            If IsNothing(Session("LoggedIn")) Then Response.Redirect("Login.aspx?SessionTimeout=True")
+        End If
 
     End Sub
 
