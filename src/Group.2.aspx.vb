@@ -173,10 +173,10 @@ NoContacts:
         oldselected = Session("RecordLockGroupName")
 
         If Not oldselected Is Nothing And Page.IsPostBack = False Then
-            If Session("Tracing") = "True" Then
+            If Session("Tracing") = "False" Then
                 On Error GoTo L0
             Else
-                On Error Resume Next
+                On Error GoTo 0
             End If
             strWhere = "GroupName = '" & Replace(CStr(oldselected), "'", "''") & "'"
             obj = CreateObject("EasyAccess.biz")
