@@ -237,7 +237,7 @@ Partial Public Class LDAPContact
         ' A default criteria value is stored whenever none exists, so BindData always finds one.
         If IsNothing(Session("LDAPContactSearchCriteria")) Then
             Session.Remove("LDAPContactSearchCriteria")
-            Session.Add("LDAPContactSearchCriteria", "cn=xxxxxxxxxxxxxxx")
+            Session.Add("LDAPContactSearchCriteria", "(cn=xxxxxxxxxxxxxxx)")
         End If
         'Keep the DataGrid PageIndex
         If Not IsNothing(Session("LDAPContactPageIndex")) Then
