@@ -1165,8 +1165,8 @@ UnexpectedError:
                     'x will increment even if the user does not change any fields
                     x = x + 1
                 Loop
-                If Len(SearchString) = 0 Then
-                    SearchString = " ( " & BuildResolutionString & " ) "
+                If Len(SearchString) = 0 Or SearchString = "Not " Then
+                    SearchString = SearchString & " ( " & BuildResolutionString & " ) "
                 Else
                     SearchString = SearchString & " " & LogicalSearchString & " ( " & BuildResolutionString & " ) "
                 End If
@@ -1202,8 +1202,8 @@ UnexpectedError:
                     'x will increment even if the user does not change any fields
                     x = x + 1
                 Loop
-                If Len(SearchString) = 0 Then
-                    SearchString = " ( " & BuildStringKeyWord & " ) "
+                If Len(SearchString) = 0 Or SearchString = "Not " Then
+                    SearchString = SearchString & " ( " & BuildStringKeyWord & " ) "
                 Else
                     SearchString = SearchString & " " & LogicalSearchString & " ( " & BuildStringKeyWord & " ) "
                 End If
