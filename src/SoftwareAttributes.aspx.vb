@@ -932,7 +932,7 @@ L0:
         If Session("Tracing") = "False" Then
             On Error GoTo L0
         End If
-        Dim strCriteria As String = ""
+        Dim strCriteria As String = "EAModule = 'Software' AND EAModuleID = " & Session("RecordlockSoftwareID")
         Dim AND_ As String = " And "
 
         If Trim(Attribute.Text).Length <> 0 Then
