@@ -193,8 +193,8 @@ ErrorHandler:
       ' CHECK NOTIFICATION CRITERIA AND SEND EMAIL MESSAGE IF IT MEETS CRITERIA
       ' ----------------------------------------------------------------------------------------
       oBiz = CreateObject("EasyAccess.biz")
-      ' The check uses the locked attribute's ID, not the row just saved.
-      iReturnCode = oBiz.CheckNotificationCriteria(Session("RecordLockIncidentAttributeID"), Replace(Session("LoginID"), "'", "''"), "Attribute", Session("LoginType"), Session("LoginID"), Session.SessionID)
+      ' The check is keyed on the row just saved.
+      iReturnCode = oBiz.CheckNotificationCriteria(lRecsAffected, Replace(Session("LoginID"), "'", "''"), "Attribute", Session("LoginType"), Session("LoginID"), Session.SessionID)
       oBiz = Nothing
 
       '-------------------------------------------------------------------------------------------------------
@@ -241,7 +241,7 @@ ErrorHandler:
          ' CHECK NOTIFICATION CRITERIA AND SEND EMAIL MESSAGE IF IT MEETS CRITERIA
          ' ----------------------------------------------------------------------------------------
          oBiz = CreateObject("EasyAccess.biz")
-         iReturnCode = oBiz.CheckNotificationCriteria(Session("RecordLockIncidentAttributeID"), Replace(Session("LoginID"), "'", "''"), "Attribute", Session("LoginType"), Session("LoginID"), Session.SessionID)
+         iReturnCode = oBiz.CheckNotificationCriteria(lRecsAffected, Replace(Session("LoginID"), "'", "''"), "Attribute", Session("LoginType"), Session("LoginID"), Session.SessionID)
          oBiz = Nothing
 
          ' MOVETO NEXTROW

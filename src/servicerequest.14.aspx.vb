@@ -443,7 +443,7 @@ Partial Public Class ServiceRequest
 
             'check Notication Criteria
             objADO = CreateObject("EasyAccess.biz")
-            EscalationActionSuspended = objADO.CheckNotificationCriteria(Session("RecordLockIncidentAttributeID"), Replace(Session("LoginID"), "'", "''"), "Attribute", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            EscalationActionSuspended = objADO.CheckNotificationCriteria(wkAttributeID, Replace(Session("LoginID"), "'", "''"), "Attribute", Session("LoginType"), Session("LoginID"), Session.SessionID)
             objADO = Nothing
 
             rstAttribs.MoveNext()
