@@ -133,8 +133,8 @@ NoTrace:
                 If Trim(AssignedToGroup.SelectedItem.Text) <> "" Then
                     EACOM = CreateObject("EasyAccess.biz")
                     EACOMRecordset = EACOM.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Text, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                    If AssignedTo.Items.Count > 0 AndAlso AssignedTo.Items(0).Text <> " " Then
-                        CurrentAssignedTo = AssignedTo.Items(0).Text
+                    If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
+                        CurrentAssignedTo = AssignedTo.SelectedItem.Text
                     Else
                         CurrentAssignedTo = ""
                     End If

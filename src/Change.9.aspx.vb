@@ -199,8 +199,8 @@ Partial Public Class Change
                 '
                 Dim selectedAgentName As String
 
-                If AssignedTo.Items(0).Text <> " " Then
-                    selectedAgentName = AssignedTo.Items(0).Text
+                If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
+                    selectedAgentName = AssignedTo.SelectedItem.Text
                 Else
                     selectedAgentName = ""
                 End If
@@ -280,8 +280,8 @@ Err_Renamed:
         '
         Dim selectedAgentName As String
 
-        If AssignedTo.Items(0).Text <> " " Then
-            selectedAgentName = AssignedTo.Items(0).Text
+        If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
+            selectedAgentName = AssignedTo.SelectedItem.Text
         Else
             selectedAgentName = ""
         End If
@@ -289,10 +289,10 @@ Err_Renamed:
         'clear the assigned to list
         '
         AssignedTo.Items.Clear()
-        AssignedTo.Items.Add(" ")
         If selectedAgentName <> "" Then
             AssignedTo.Items.Add(selectedAgentName)
         End If
+        AssignedTo.Items.Add(" ")
         '
         'check for recordset errors or no records found
         '

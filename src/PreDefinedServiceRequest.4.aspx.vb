@@ -202,19 +202,19 @@ err_handler:
 
         mrs = obj.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available'" & " And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        If AssignedTo.Items(0).Text <> " " Then
-            selected = AssignedTo.Items(0).Text
+        If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
+            selected = AssignedTo.SelectedItem.Text
         Else
             selected = ""
         End If
 
         AssignedTo.Items.Clear()
-        AssignedTo.Items.Add(" ")
 
-        ' HACK ALERT: This checks to see if assigned to is blank and if it is it adds a blank line to the dropdown
-        If selected = "" Then
+        ' The kept agent goes first, so it stays selected, and the blank follows.
+        If selected <> "" Then
             AssignedTo.Items.Add(selected)
         End If
+        AssignedTo.Items.Add(" ")
 
 
         While Not mrs.EOF

@@ -256,18 +256,19 @@ LocalError:
                             "GroupMembers.AgentID", _
                             Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        If AssignedTo.Items(0).Text <> " " Then
-            Agent = AssignedTo.Items(0).Text
+        If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
+            Agent = AssignedTo.SelectedItem.Text
         Else
             Agent = ""
         End If
 
         AssignedTo.Items.Clear()
-        AssignedTo.Items.Add(" ")
 
         If Agent <> "" Then
             AssignedTo.Items.Add(Agent)
         End If
+
+        AssignedTo.Items.Add(" ")
 
         Do While Not rstBiz.EOF
             If rstBiz.Fields("AgentID").Value <> Agent Then

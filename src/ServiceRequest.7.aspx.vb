@@ -25,21 +25,20 @@ Partial Public Class ServiceRequest
         ' whose status is Available are returned.
         rsList = obj.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        ' This assumes the list has at least one item. The text of the first item is taken as the
-        ' agent to keep.
-        If Not Trim(AssignedTo.Items.Item(0).Text) = "" Then
-            sCurrentValue = AssignedTo.Items.Item(0).Text
+        ' The selected agent is kept.
+        If Not IsNothing(AssignedTo.SelectedItem) AndAlso Not Trim(AssignedTo.SelectedItem.Text) = "" Then
+            sCurrentValue = AssignedTo.SelectedItem.Text
         Else
             sCurrentValue = ""
         End If
-        ' The list is rebuilt as a blank entry, then the kept agent, then the available agents.
-        ' For example, with kept "A12" and query rows A12 and B7, the list becomes " ", "A12",
+        ' The list is rebuilt as the kept agent, then a blank entry, then the available agents.
+        ' For example, with kept "A12" and query rows A12 and B7, the list becomes "A12", " ",
         ' "B7".
         AssignedTo.Items.Clear()
-        AssignedTo.Items.Add(" ")
         If Not sCurrentValue = "" Then
             AssignedTo.Items.Add(sCurrentValue)
         End If
+        AssignedTo.Items.Add(" ")
         If Not rsList.EOF() Then
             Do While Not rsList.EOF()
                 ' The kept agent is already in the list, so it is skipped here to avoid listing it
