@@ -89,7 +89,7 @@ ErrorExit:
         End If
         If Not IsDBNull(rsCompany.Fields("PCode").Value) Then Zip.Text = rsCompany.Fields("PCode").Value
         If Not IsDBNull(rsCompany.Fields("Phone").Value) Then Phone.Text = rsCompany.Fields("Phone").Value
-        If Not IsDBNull(rsCompany.Fields("SLAName").Value) Then SLA.SelectedItem.Value = rsCompany.Fields("SLAName").Value
+        If Not IsDBNull(rsCompany.Fields("SLAName").Value) Then SetListText(SLA, CStr(rsCompany.Fields("SLAName").Value))
         rsCompany.Close()
         obj = Nothing
 
