@@ -426,7 +426,7 @@ ErrorHandler:
             Exit Sub
         End If
 
-        If Trim(AssignToGroup.SelectedItem.Text) = "" Or IsNothing(AssignToGroup) Then
+        If IsNothing(AssignToGroup.SelectedItem) OrElse Trim(AssignToGroup.SelectedItem.Text) = "" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""Please select the Assign To Group.  "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If

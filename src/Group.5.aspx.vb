@@ -133,7 +133,7 @@ ErrorHandler:
             Exit Sub
         End If
 
-        If SelectAgent.SelectedItem.Text = " " Or IsNothing(SelectAgent.SelectedItem.Text) Or SelectAgent.SelectedItem.Text = "*** Contacts ***" Then
+        If IsNothing(SelectAgent.SelectedItem) OrElse SelectAgent.SelectedItem.Text = " " OrElse SelectAgent.SelectedItem.Text = "*** Contacts ***" Then
 
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""Please choose an Agent.  "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
@@ -237,7 +237,7 @@ ErrorHandler:
         Dim recordset1 As New ADODB.Recordset
         Dim m_exists As Boolean
 
-        If GroupMembers.SelectedItem.Text = " " Or IsNothing(GroupMembers.SelectedItem.Text) Then
+        If IsNothing(GroupMembers.SelectedItem) OrElse GroupMembers.SelectedItem.Text = " " Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""Please choose an Agent to delete from the Group Members drop down list. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If

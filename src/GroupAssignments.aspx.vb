@@ -616,7 +616,7 @@ ErrorHandler:
             Exit Sub
         End If
 
-        If AssignToGroup.SelectedItem.Text = " " Or IsNothing(AssignToGroup) Then
+        If IsNothing(AssignToGroup.SelectedItem) OrElse AssignToGroup.SelectedItem.Text = " " Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""Please select the Group to Assign. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If

@@ -49,22 +49,22 @@ Err_Renamed:
         ' SelArray slots are 0 Product, 1 Version, 2 Platform, 3 Database. A value of a single
         ' space means no selection and is sent as "".
         If Session("GroupAssignments") = "Enabled" Then
-            If ((Product.SelectedItem.Value <> " ") And (Not IsNothing(Product.SelectedItem))) Then
+            If ((Not IsNothing(Product.SelectedItem)) AndAlso (Product.SelectedItem.Value <> " ")) Then
                 SelArray(0) = Product.SelectedItem.Value
             Else
                 SelArray(0) = ""
             End If
-            If ((Version.SelectedItem.Value <> " ") And (Not IsNothing(Version.SelectedItem))) Then
+            If ((Not IsNothing(Version.SelectedItem)) AndAlso (Version.SelectedItem.Value <> " ")) Then
                 SelArray(1) = Version.SelectedItem.Value
             Else
                 SelArray(1) = ""
             End If
-            If ((Platform.SelectedItem.Value <> " ") And (Not IsNothing(Platform.SelectedItem))) Then
+            If ((Not IsNothing(Platform.SelectedItem)) AndAlso (Platform.SelectedItem.Value <> " ")) Then
                 SelArray(2) = Platform.SelectedItem.Value
             Else
                 SelArray(2) = ""
             End If
-            If ((Database.SelectedItem.Value <> " ") And (Not IsNothing(Database.SelectedItem))) Then
+            If ((Not IsNothing(Database.SelectedItem)) AndAlso (Database.SelectedItem.Value <> " ")) Then
                 SelArray(3) = Database.SelectedItem.Value
             Else
                 SelArray(3) = ""
@@ -101,7 +101,7 @@ Err_Renamed:
                     200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                 ' A single space is the blank placeholder, meaning no agent is chosen.
-                If AssignedTo.SelectedItem.Text <> " " Then
+                If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
                     AssignedToAgent = AssignedTo.SelectedItem.Text
                 Else
                     AssignedToAgent = ""

@@ -31,7 +31,7 @@ Partial Public Class Incident
         'Add the Tier Session Variables so they can be checked on the Knowledgebase Search page
         Session.Remove("KBSearchTier1")
         'If Tier 1 is selected add it to the session
-        If Product.SelectedItem.Text <> " " And Not IsNothing(Product.SelectedItem) Then Session.Add("KBSearchTier1", Product.SelectedItem.Text)
+        If Not IsNothing(Product.SelectedItem) AndAlso Product.SelectedItem.Text <> " " Then Session.Add("KBSearchTier1", Product.SelectedItem.Text)
         Session.Remove("KBSearchTier2")
         'If Tier 2 is selected add it to the session
         If Not IsNothing(Version.SelectedItem) Then Session.Add("KBSearchTier2", Version.SelectedItem.Text)
@@ -106,7 +106,7 @@ ErrorHandler:
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
 
         'Adds the StateProv to the Search Criteria string if not set to selection
-        If State.SelectedItem.Text <> " " And Not IsNothing(State.SelectedItem) Then
+        If Not IsNothing(State.SelectedItem) AndAlso State.SelectedItem.Text <> " " Then
             SearchCriteria = "StateProv = '" & Replace(State.SelectedItem.Value, "'", "''") & "'"
         End If
         'Adds the Zip to the Search Criteria string if not set to selection

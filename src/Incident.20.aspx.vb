@@ -122,7 +122,7 @@ Partial Public Class Incident
                 myData(20) = "AssignedToGroup = ''"
             End If
         End If
-        If ServiceType.SelectedItem.Text <> " " And Not IsNothing(ServiceType) Then
+        If Not IsNothing(ServiceType.SelectedItem) AndAlso ServiceType.SelectedItem.Text <> " " Then
             myData(21) = "ServiceType = '" & Replace(ServiceType.SelectedItem.Text, "'", "''") & "'"
         Else
             myData(21) = "ServiceType = ''"

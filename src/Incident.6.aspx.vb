@@ -92,7 +92,7 @@ Partial Public Class Incident
             Exit Sub
         End If
 
-        If Trim(Priority.SelectedItem.Text) = "" Or IsNothing(Priority.SelectedItem) Then
+        If IsNothing(Priority.SelectedItem) OrElse Trim(Priority.SelectedItem.Text) = "" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " Please enter the Priority.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             SetFocus(Priority)
             Exit Sub

@@ -95,7 +95,7 @@ Partial Class Incident
             '-----------------------------------------
             ' Build the array for the Assigned to Group 
             '-----------------------------------------
-            If Product.SelectedItem.Value <> " " And Not IsNothing(Product.SelectedItem) Then
+            If Not IsNothing(Product.SelectedItem) AndAlso Product.SelectedItem.Value <> " " Then
                 ' Slot order is product, version, platform, database, and blank choices are sent
                 ' as "". Index 4 is never filled.
                 lcArray(0) = Product.SelectedItem.Value
@@ -106,20 +106,20 @@ Partial Class Incident
             ' Version, Platform and Database were just reset to a lone blank. A DropDownList
             ' reports its first item as selected, so these three slots are "" here and only the
             ' product narrows the group.
-            If Version.SelectedItem.Value <> " " And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso Version.SelectedItem.Value <> " " Then
                 lcArray(1) = Version.SelectedItem.Value
             Else
                 lcArray(1) = ""
             End If
 
             'Build the array for the Assigned to Group according to the assigned fields
-            If Platform.SelectedItem.Value <> " " And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Platform.SelectedItem.Value <> " " Then
                 lcArray(2) = Platform.SelectedItem.Value
             Else
                 lcArray(2) = ""
             End If
 
-            If Database.SelectedItem.Value <> " " And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso Database.SelectedItem.Value <> " " Then
                 lcArray(3) = Database.SelectedItem.Value
             Else
                 lcArray(3) = ""
@@ -300,7 +300,7 @@ PageError:
             '-----------------------------------------
             ' Build the array for the Assigned to Group 
             '-----------------------------------------
-            If Product.SelectedItem.Value <> " " And Not IsNothing(Product.SelectedItem) Then
+            If Not IsNothing(Product.SelectedItem) AndAlso Product.SelectedItem.Value <> " " Then
                 lcArray(0) = Product.SelectedItem.Value
             Else
                 lcArray(0) = ""
@@ -308,20 +308,20 @@ PageError:
 
             ' Here the version is the one just picked, while platform and database were reset
             ' above and go out as "".
-            If Version.SelectedItem.Value <> " " And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso Version.SelectedItem.Value <> " " Then
                 lcArray(1) = Version.SelectedItem.Value
             Else
                 lcArray(1) = ""
             End If
 
             'Build the array for the Assigned to Group according to the assigned fields
-            If Platform.SelectedItem.Value <> " " And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Platform.SelectedItem.Value <> " " Then
                 lcArray(2) = Platform.SelectedItem.Value
             Else
                 lcArray(2) = ""
             End If
 
-            If Database.SelectedItem.Value <> " " And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso Database.SelectedItem.Value <> " " Then
                 lcArray(3) = Database.SelectedItem.Value
             Else
                 lcArray(3) = ""

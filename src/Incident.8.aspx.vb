@@ -73,19 +73,19 @@ Partial Public Class Incident
             Else
                 Arguments(0) = ""
             End If
-            If Not Version.SelectedItem.Value = " " And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso Not Version.SelectedItem.Value = " " Then
                 Arguments(1) = Version.SelectedItem.Value
             Else
                 Arguments(1) = ""
             End If
-            If Not Platform.SelectedItem.Value = " " And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Not Platform.SelectedItem.Value = " " Then
                 Arguments(2) = Platform.SelectedItem.Value
             Else
                 Arguments(2) = ""
             End If
             ' Database was just rebuilt, so its selection is normally the blank first item and ""
             ' is passed.
-            If Not Database.SelectedItem.Value = " " And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso Not Database.SelectedItem.Value = " " Then
                 Arguments(3) = Database.SelectedItem.Value
             Else
                 Arguments(3) = ""

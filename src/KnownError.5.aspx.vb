@@ -69,22 +69,22 @@ Partial Class KnownError
         ' Database were just reset, so they always hold only the blank here.
         If Session("GroupAssignments") = "Enabled" Then
 
-            If (Product.SelectedItem.Value <> " ") And Not IsNothing(Product.SelectedItem) Then
+            If Not IsNothing(Product.SelectedItem) AndAlso (Product.SelectedItem.Value <> " ") Then
                 arguments(0) = Product.SelectedItem.Value
             Else
                 arguments(0) = ""
             End If
-            If (Version.SelectedItem.Value <> " ") And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso (Version.SelectedItem.Value <> " ") Then
                 arguments(1) = Version.SelectedItem.Value
             Else
                 arguments(1) = ""
             End If
-            If (Platform.SelectedItem.Value <> " ") And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso (Platform.SelectedItem.Value <> " ") Then
                 arguments(2) = Platform.SelectedItem.Value
             Else
                 arguments(2) = ""
             End If
-            If (Database.SelectedItem.Value <> " ") And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso (Database.SelectedItem.Value <> " ") Then
                 arguments(3) = Database.SelectedItem.Value
             Else
                 arguments(3) = ""
@@ -109,7 +109,7 @@ Partial Class KnownError
                 rs2 = CreateObject("EasyAccess.biz")
 
                 rs = rs2.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                If AssignedTo.SelectedItem.Text <> " " Then
+                If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
                     oldAssignedTo = AssignedTo.SelectedItem.Text
                 Else
                     oldAssignedTo = ""

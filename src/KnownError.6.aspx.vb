@@ -55,10 +55,10 @@ Partial Class KnownError
             ' Slots 0-3 hold product, version, platform and database, with a blank entry passed as
             ' "". Platform and Database were just rebuilt, so their leading blank is normally
             ' selected here.
-            If Product.SelectedItem.Value <> " " And IsNothing(Product.SelectedItem) = False Then o(0) = Product.SelectedItem.Value Else o(0) = ""
-            If Version.SelectedItem.Value <> " " And IsNothing(Version.SelectedItem) = False Then o(1) = Version.SelectedItem.Value Else o(1) = ""
-            If Platform.SelectedItem.Value <> " " And IsNothing(Platform.SelectedItem) = False Then o(2) = Platform.SelectedItem.Value Else o(2) = ""
-            If Database.SelectedItem.Value <> " " And IsNothing(Database.SelectedItem) = False Then o(3) = Database.SelectedItem.Value Else o(3) = ""
+            If IsNothing(Product.SelectedItem) = False AndAlso Product.SelectedItem.Value <> " " Then o(0) = Product.SelectedItem.Value Else o(0) = ""
+            If IsNothing(Version.SelectedItem) = False AndAlso Version.SelectedItem.Value <> " " Then o(1) = Version.SelectedItem.Value Else o(1) = ""
+            If IsNothing(Platform.SelectedItem) = False AndAlso Platform.SelectedItem.Value <> " " Then o(2) = Platform.SelectedItem.Value Else o(2) = ""
+            If IsNothing(Database.SelectedItem) = False AndAlso Database.SelectedItem.Value <> " " Then o(3) = Database.SelectedItem.Value Else o(3) = ""
             c = CreateObject("EasyAccess.biz")
             rs = c.getAssignToGroup("KnownError", o, Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' With no matching group, both assignment lists are emptied and the focus step is

@@ -78,24 +78,24 @@ Partial Public Class KnownError
 
             ' The " " placeholder is sent as an empty string; slots 0-3 are product, version,
             ' platform, database.
-            If Not Product.SelectedItem.Value = " " And Not IsNothing(Product.SelectedItem) Then
+            If Not IsNothing(Product.SelectedItem) AndAlso Not Product.SelectedItem.Value = " " Then
                 Args(0) = Product.SelectedItem.Value
             Else
                 Args(0) = ""
             End If
-            If Not Version.SelectedItem.Value = " " And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso Not Version.SelectedItem.Value = " " Then
                 Args(1) = Version.SelectedItem.Value
             Else
                 Args(1) = ""
             End If
-            If Not Platform.SelectedItem.Value = " " And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Not Platform.SelectedItem.Value = " " Then
                 Args(2) = Platform.SelectedItem.Value
             Else
                 Args(2) = ""
             End If
             ' Database was just rebuilt with the blank first, so this normally sends an empty
             ' string.
-            If Not Database.SelectedItem.Value = " " And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso Not Database.SelectedItem.Value = " " Then
                 Args(3) = Database.SelectedItem.Value
             Else
                 Args(3) = ""

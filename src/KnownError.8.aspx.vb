@@ -96,22 +96,22 @@ PageError:
         'Auto assign (if Product and AssignToGroup is set) Group based on Admin->GroupAssignments form
         If Session("GroupAssignments") = "Enabled" Then
             ' A single space marks an unset choice and is sent to the lookup as an empty string.
-            If Product.SelectedItem.Value <> " " And Not IsNothing(Product.SelectedItem) Then
+            If Not IsNothing(Product.SelectedItem) AndAlso Product.SelectedItem.Value <> " " Then
                 DataArr(0) = Product.SelectedItem.Value
             Else
                 DataArr(0) = ""
             End If
-            If Version.SelectedItem.Value <> " " And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso Version.SelectedItem.Value <> " " Then
                 DataArr(1) = Version.SelectedItem.Value
             Else
                 DataArr(1) = ""
             End If
-            If Platform.SelectedItem.Value <> " " And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Platform.SelectedItem.Value <> " " Then
                 DataArr(2) = Platform.SelectedItem.Value
             Else
                 DataArr(2) = ""
             End If
-            If Database.SelectedItem.Value <> " " And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso Database.SelectedItem.Value <> " " Then
                 DataArr(3) = Database.SelectedItem.Value
             Else
                 DataArr(3) = ""

@@ -270,25 +270,25 @@ err_handler:
         assignedGroup = AssignedToGroup.SelectedItem.Text
 
         If Session("GroupAssignments") = "Enabled" Then
-            If Not (Product.SelectedItem.Value = " ") And Not IsNothing(Product.SelectedItem) Then
+            If Not IsNothing(Product.SelectedItem) AndAlso Not (Product.SelectedItem.Value = " ") Then
                 Parms(0) = Product.SelectedItem.Value
             Else
                 Parms(0) = ""
             End If
 
-            If Not (Version.SelectedItem.Value = " ") And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso Not (Version.SelectedItem.Value = " ") Then
                 Parms(1) = Version.SelectedItem.Value
             Else
                 Parms(1) = ""
             End If
 
-            If Not (Platform.SelectedItem.Value = " ") And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Not (Platform.SelectedItem.Value = " ") Then
                 Parms(2) = Platform.SelectedItem.Value
             Else
                 Parms(2) = ""
             End If
 
-            If Not (Database.SelectedItem.Value = " ") And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso Not (Database.SelectedItem.Value = " ") Then
                 Parms(3) = Database.SelectedItem.Value
             Else
                 Parms(3) = ""

@@ -45,7 +45,7 @@ PROC_ERR:
 
         'Load Search Criteria into Session Variables
         Session.Remove("KBSearchTier1")
-        If Not Product.SelectedItem.Text = " " And Not IsNothing(Product.SelectedItem) Then
+        If Not IsNothing(Product.SelectedItem) AndAlso Not Product.SelectedItem.Text = " " Then
             Session.Add("KBSearchTier1", Product.SelectedItem.Text)
         End If
 
@@ -135,7 +135,7 @@ PROC_ERR:
 
         If Session("Tracing") = "False" Then On Error GoTo PROC_ERR
 
-        If Not State.SelectedItem.Text = " " And Not IsNothing(State.SelectedItem) Then
+        If Not IsNothing(State.SelectedItem) AndAlso Not State.SelectedItem.Text = " " Then
             strSearchCriteria = "StateProv = '" & Replace(State.SelectedItem.Value, "'", "''") & "'"
         End If
 

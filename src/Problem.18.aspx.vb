@@ -76,7 +76,7 @@ Partial Public Class Problem
         End If
 
 
-        If Trim(Priority.SelectedItem.Text) = "" Or IsNothing(Priority.SelectedItem) Then
+        If IsNothing(Priority.SelectedItem) OrElse Trim(Priority.SelectedItem.Text) = "" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " Please enter the Priority.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             SetFocus(Priority)
             Exit Sub
@@ -102,7 +102,7 @@ Partial Public Class Problem
             End If
         End If
 
-        If ContactID.SelectedItem.Value = "" Or IsNothing(ContactID.SelectedItem) Then
+        If IsNothing(ContactID.SelectedItem) OrElse ContactID.SelectedItem.Value = "" Then
             strSQLString(0) = "ContactID = '" & Trim(Replace(FirstName.Text, "'", "''")) & " " & Trim(Replace(LastName.Text, "'", "''")) & "'"
         Else
             strSQLString(0) = "ContactID = '" & Replace(ContactID.SelectedItem.Value, "'", "''") & "'"

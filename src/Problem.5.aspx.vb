@@ -81,13 +81,13 @@ Partial Class Problem
         'find out if we are assigning automatically the incident by group, if so, try to assign it automatically
         If Session("GroupAssignments") = "Enabled" Then
             'set the array of assigned product, version, platform, and database
-            If Product.SelectedItem.Value <> " " And Not IsNothing(Product.SelectedItem) Then
+            If Not IsNothing(Product.SelectedItem) AndAlso Product.SelectedItem.Value <> " " Then
                 nmvcEASearchArray(0) = Product.SelectedItem.Value
             Else
                 nmvcEASearchArray(0) = ""
             End If
 
-            If Version.SelectedItem.Value <> " " And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso Version.SelectedItem.Value <> " " Then
                 nmvcEASearchArray(1) = Version.SelectedItem.Value
             Else
                 nmvcEASearchArray(1) = ""
@@ -95,13 +95,13 @@ Partial Class Problem
 
             ' The platform and database lists were just rebuilt with only the blank selected, so
             ' these two entries end up empty.
-            If Platform.SelectedItem.Value <> " " And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Platform.SelectedItem.Value <> " " Then
                 nmvcEASearchArray(2) = Platform.SelectedItem.Value
             Else
                 nmvcEASearchArray(2) = ""
             End If
 
-            If Database.SelectedItem.Value <> " " And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso Database.SelectedItem.Value <> " " Then
                 nmvcEASearchArray(3) = Database.SelectedItem.Value
             Else
                 nmvcEASearchArray(3) = ""
@@ -167,7 +167,7 @@ Partial Class Problem
                         "And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                     'this is here in case there is more than one group chosen
-                    If AssignedTo.SelectedItem.Text <> " " Then
+                    If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
                         strAssignedString = AssignedTo.SelectedItem.Text
                     Else
                         strAssignedString = ""

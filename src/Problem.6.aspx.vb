@@ -100,25 +100,25 @@ Partial Public Class Problem
 
         If Session("GroupAssignments") = "Enabled" Then
 
-            If Product.SelectedItem.Value <> " " And Not IsNothing(Product.SelectedItem) Then
+            If Not IsNothing(Product.SelectedItem) AndAlso Product.SelectedItem.Value <> " " Then
                 Parameters(0) = Product.SelectedItem.Value
             Else
                 Parameters(0) = ""
             End If
 
-            If Version.SelectedItem.Value <> " " And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso Version.SelectedItem.Value <> " " Then
                 Parameters(1) = Version.SelectedItem.Value
             Else
                 Parameters(1) = ""
             End If
 
-            If Platform.SelectedItem.Value <> " " And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Platform.SelectedItem.Value <> " " Then
                 Parameters(2) = Platform.SelectedItem.Value
             Else
                 Parameters(2) = ""
             End If
 
-            If Database.SelectedItem.Value <> " " And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso Database.SelectedItem.Value <> " " Then
                 Parameters(3) = Database.SelectedItem.Value
             Else
                 Parameters(3) = ""
@@ -189,7 +189,7 @@ Partial Public Class Problem
                                     "GroupMembers.AgentID", _
                                     Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-                If AssignedTo.SelectedItem.Text <> " " Then
+                If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
                     Agent = AssignedTo.SelectedItem.Text
                 Else
                     Agent = ""

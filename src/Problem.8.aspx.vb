@@ -43,22 +43,22 @@ Err_StartNewProblem_Click:
 
         If Session.Item("GroupAssignments") = "Enabled" Then
             'get EasyAccess group assignements RS based upon selection in the Product(s)
-            If Trim(Product.SelectedItem.Text) <> "" And Not IsNothing(Product.SelectedItem) Then
+            If Not IsNothing(Product.SelectedItem) AndAlso Trim(Product.SelectedItem.Text) <> "" Then
                 Arguments(0) = Product.SelectedItem.Text
             Else
                 Arguments(0) = ""
             End If
-            If Trim(Version.SelectedItem.Text) <> "" And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso Trim(Version.SelectedItem.Text) <> "" Then
                 Arguments(1) = Version.SelectedItem.Text
             Else
                 Arguments(1) = ""
             End If
-            If Trim(Platform.SelectedItem.Text) <> "" And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Trim(Platform.SelectedItem.Text) <> "" Then
                 Arguments(2) = Platform.SelectedItem.Text
             Else
                 Arguments(2) = ""
             End If
-            If Trim(Database.SelectedItem.Text) <> "" And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso Trim(Database.SelectedItem.Text) <> "" Then
                 Arguments(3) = Database.SelectedItem.Text
             Else
                 Arguments(3) = ""
@@ -115,7 +115,7 @@ Err_StartNewProblem_Click:
                                           "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", _
                                           200, "GroupMembers.AgentID", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
                 'add the Agents to the About To Be Completed By dropdown list if they are set to Available
-                If AssignedTo.SelectedItem.Text <> " " Then
+                If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
                     ' The comparison is against a single space because that is the blank first
                     ' entry this handler adds.
                     OldAssignedTo = AssignedTo.SelectedItem.Text

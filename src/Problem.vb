@@ -96,7 +96,7 @@ Partial Public Class Problem
             Exit Sub
         End If
 
-        If Trim(Priority.SelectedItem.Text) = "" Or IsNothing(Priority.SelectedItem) Then
+        If IsNothing(Priority.SelectedItem) OrElse Trim(Priority.SelectedItem.Text) = "" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " Please enter the Priority.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             SetFocus(Priority)
             Exit Sub
@@ -146,7 +146,7 @@ Partial Public Class Problem
 
 
         'set the contact info incase they are different
-        If ContactID.SelectedItem.Value = "" Or IsNothing(ContactID.SelectedItem) Then
+        If IsNothing(ContactID.SelectedItem) OrElse ContactID.SelectedItem.Value = "" Then
             ' With no existing contact picked, the contact ID becomes the first and last name
             ' joined by one space.
             Condition(0) = "ContactID = '" & Trim(Replace(FirstName.Text, "'", "''")) & " " & Trim(Replace(LastName.Text, "'", "''")) & "'"

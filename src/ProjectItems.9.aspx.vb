@@ -150,7 +150,7 @@ Partial Class ProjectItems
 
         If Not IsNothing(AssignedTo.SelectedItem) Then
             'Bug 2924
-            If AssignedTo.SelectedItem.Text <> " " Then
+            If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
                 row(17) = "AssignedTo = '" & Replace(AssignedTo.SelectedItem.Text, "'", "''") & "'"
             Else
                 row(17) = "AssignedTo = NULL"

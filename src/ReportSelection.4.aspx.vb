@@ -274,11 +274,11 @@ Partial Public Class ReportSelection
 
             ' The report name and module are replaced only when a real entry is selected.
             ' Otherwise the previous session values remain.
-            If Not ReportList.SelectedItem.Text = " " And Not IsNothing(ReportList.SelectedItem) Then
+            If Not IsNothing(ReportList.SelectedItem) AndAlso Not ReportList.SelectedItem.Text = " " Then
                 Session.Remove("ReportName")
                 Session.Add("ReportName", ReportList.SelectedItem.Text)
             End If
-            If Not EAModule.SelectedItem.Text = " " And Not IsNothing(ReportList.SelectedItem) Then
+            If Not IsNothing(EAModule.SelectedItem) AndAlso Not EAModule.SelectedItem.Text = " " Then
                 Session.Remove("ReportModule")
                 Session.Add("ReportModule", EAModule.SelectedItem.Text)
             End If

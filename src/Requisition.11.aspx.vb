@@ -70,25 +70,25 @@ ErrorHandler:
         If Session("GroupAssignments") = "Enabled" Then
             ' Slots 0 to 3 hold product, version, platform and database in that order; a " "
             ' choice is sent as an empty string.
-            If Not Product.SelectedItem.Value = " " And Not IsNothing(Product.SelectedItem) Then
+            If Not IsNothing(Product.SelectedItem) AndAlso Not Product.SelectedItem.Value = " " Then
                 myStringArray(0) = Product.SelectedItem.Value
             Else
                 myStringArray(0) = ""
             End If
 
-            If Not Version.SelectedItem.Value = " " And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso Not Version.SelectedItem.Value = " " Then
                 myStringArray(1) = Version.SelectedItem.Value
             Else
                 myStringArray(1) = ""
             End If
 
-            If Not Platform.SelectedItem.Value = " " And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Not Platform.SelectedItem.Value = " " Then
                 myStringArray(2) = Platform.SelectedItem.Value
             Else
                 myStringArray(2) = ""
             End If
 
-            If Not Database.SelectedItem.Value = " " And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso Not Database.SelectedItem.Value = " " Then
                 myStringArray(3) = Database.SelectedItem.Value
             Else
                 myStringArray(3) = ""

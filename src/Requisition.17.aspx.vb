@@ -74,7 +74,7 @@ ErrorHandler:
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
 
         '  State Criteria
-        If State.SelectedItem.Text <> " " And Not IsNothing(State.SelectedItem) Then ContactCriteria = "StateProv = '" & Replace(State.SelectedItem.Value, "'", "''") & "'"
+        If Not IsNothing(State.SelectedItem) AndAlso State.SelectedItem.Text <> " " Then ContactCriteria = "StateProv = '" & Replace(State.SelectedItem.Value, "'", "''") & "'"
 
         '  Zip Code Criteria 
         If Trim(Zip.Text) <> "" Then

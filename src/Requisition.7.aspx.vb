@@ -45,7 +45,7 @@ Partial Class Requisition
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Please enter the Status.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If
-        If Trim(Priority.SelectedItem.Text) = "" Or IsNothing(Priority.SelectedItem) = True Then
+        If IsNothing(Priority.SelectedItem) = True OrElse Trim(Priority.SelectedItem.Text) = "" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Please enter the Priority.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If
@@ -102,7 +102,7 @@ Partial Class Requisition
         End If
 
 
-        If ContactID.SelectedItem.Value = "" Or IsNothing(ContactID.SelectedItem) = True Then
+        If IsNothing(ContactID.SelectedItem) = True OrElse ContactID.SelectedItem.Value = "" Then
             ArrData(0) = "ContactID = '" & Trim(Replace(FirstName.Text, "'", "''")) & " " & Trim(Replace(LastName.Text, "'", "''")) & "'"
         Else
             ArrData(0) = "ContactID = '" & Replace(ContactID.SelectedItem.Value, "'", "''") & "'"

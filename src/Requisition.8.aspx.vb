@@ -87,7 +87,7 @@ Partial Public Class Requisition
         'if group assignments enabled and if product is not null
         If Session("GroupAssignments") = "Enabled" Then
 
-            If Product.SelectedItem.Value <> " " And Not IsNothing(Product.SelectedItem) Then
+            If Not IsNothing(Product.SelectedItem) AndAlso Product.SelectedItem.Value <> " " Then
                 theArguments(0) = Product.SelectedItem.Value
             Else
                 theArguments(0) = ""
@@ -95,19 +95,19 @@ Partial Public Class Requisition
 
             ' Version was just refilled, so its selection is the blank starter and this passes "".
             ' Platform and database below do the same.
-            If Version.SelectedItem.Value <> " " And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso Version.SelectedItem.Value <> " " Then
                 theArguments(1) = Version.SelectedItem.Value
             Else
                 theArguments(1) = ""
             End If
 
-            If Platform.SelectedItem.Value <> " " And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Platform.SelectedItem.Value <> " " Then
                 theArguments(2) = Platform.SelectedItem.Value
             Else
                 theArguments(2) = ""
             End If
 
-            If Database.SelectedItem.Value <> " " And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso Database.SelectedItem.Value <> " " Then
                 theArguments(3) = Database.SelectedItem.Value
             Else
                 theArguments(3) = ""
@@ -141,7 +141,7 @@ Partial Public Class Requisition
 
                 ' The agent already chosen is kept at the top of the rebuilt list. It is skipped
                 ' in the loop below so it isn't listed twice.
-                If AssignedTo.SelectedItem.Text <> " " Then
+                If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
                     theListValue1 = AssignedTo.SelectedItem.Text
                 Else
                     theListValue1 = ""
@@ -237,25 +237,25 @@ ErrorHandler:
         'if group assignments enabled and if product is not null
         If Session("GroupAssignments") = "Enabled" Then
 
-            If Product.SelectedItem.Value <> " " And Not IsNothing(Product.SelectedItem) Then
+            If Not IsNothing(Product.SelectedItem) AndAlso Product.SelectedItem.Value <> " " Then
                 theArguments(0) = Product.SelectedItem.Value
             Else
                 theArguments(0) = ""
             End If
 
-            If Version.SelectedItem.Value <> " " And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso Version.SelectedItem.Value <> " " Then
                 theArguments(1) = Version.SelectedItem.Value
             Else
                 theArguments(1) = ""
             End If
 
-            If Platform.SelectedItem.Value <> " " And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Platform.SelectedItem.Value <> " " Then
                 theArguments(2) = Platform.SelectedItem.Value
             Else
                 theArguments(2) = ""
             End If
 
-            If Database.SelectedItem.Value <> " " And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso Database.SelectedItem.Value <> " " Then
                 theArguments(3) = Database.SelectedItem.Value
             Else
                 theArguments(3) = ""
@@ -292,7 +292,7 @@ ErrorHandler:
                 theObject = CreateObject("BizClass.NET")
                 theGroupDataReader = theObject.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-                If AssignedTo.SelectedItem.Text <> " " Then
+                If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
                     theListValue1 = AssignedTo.SelectedItem.Text
                 Else
                     theListValue1 = ""

@@ -91,7 +91,7 @@ Partial Public Class ServiceRequest
         End If
         '   Get the group assigned to based on the Productst
         If Session("GroupAssignments") = "Enabled" Then
-            If Product.SelectedItem.Value <> " " And IsNothing(Product.SelectedItem) = False Then
+            If IsNothing(Product.SelectedItem) = False AndAlso Product.SelectedItem.Value <> " " Then
                 ' Parameter order is Product, Version, Platform, Database. A blank selection
                 ' is sent as an empty string.
                 aParams(0) = Product.SelectedItem.Value
@@ -101,19 +101,19 @@ Partial Public Class ServiceRequest
 
             ' Version, Platform and Database were just rebuilt with the blank entry first, so
             ' they resolve to " " here and pass "".
-            If Version.SelectedItem.Value <> " " And IsNothing(Version.SelectedItem) = False Then
+            If IsNothing(Version.SelectedItem) = False AndAlso Version.SelectedItem.Value <> " " Then
                 aParams(1) = Version.SelectedItem.Value
             Else
                 aParams(1) = ""
             End If
 
-            If Platform.SelectedItem.Value <> " " And IsNothing(Platform.SelectedItem) = False Then
+            If IsNothing(Platform.SelectedItem) = False AndAlso Platform.SelectedItem.Value <> " " Then
                 aParams(2) = Platform.SelectedItem.Value
             Else
                 aParams(2) = ""
             End If
 
-            If Database.SelectedItem.Value <> " " And IsNothing(Database.SelectedItem) = False Then
+            If IsNothing(Database.SelectedItem) = False AndAlso Database.SelectedItem.Value <> " " Then
                 aParams(3) = Database.SelectedItem.Value
             Else
                 aParams(3) = ""
@@ -144,7 +144,7 @@ Partial Public Class ServiceRequest
                 MyCommand = MyBizCommand.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                 Dim PreviousAssignedTo As String
-                If AssignedTo.SelectedItem.Text <> " " Then
+                If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
                     PreviousAssignedTo = AssignedTo.SelectedItem.Text
                 Else
                     PreviousAssignedTo = ""

@@ -89,10 +89,10 @@ Partial Public Class ServiceRequest
             ' A single space marks the blank entry and is passed on as an empty string. Platform
             ' and Database were just refilled with nothing selected, so their first entry, the
             ' blank, is read here.
-            If Product.SelectedItem.Value <> " " And Not IsNothing(Product.SelectedItem) Then arguments(0) = Product.SelectedItem.Value Else arguments(0) = ""
-            If Version.SelectedItem.Value <> " " And Not IsNothing(Version.SelectedItem) Then arguments(1) = Version.SelectedItem.Value Else arguments(1) = ""
-            If Platform.SelectedItem.Value <> " " And Not IsNothing(Platform.SelectedItem) Then arguments(2) = Platform.SelectedItem.Value Else arguments(2) = ""
-            If Database.SelectedItem.Value <> " " And Not IsNothing(Database.SelectedItem) Then arguments(3) = Database.SelectedItem.Value Else arguments(3) = ""
+            If Not IsNothing(Product.SelectedItem) AndAlso Product.SelectedItem.Value <> " " Then arguments(0) = Product.SelectedItem.Value Else arguments(0) = ""
+            If Not IsNothing(Version.SelectedItem) AndAlso Version.SelectedItem.Value <> " " Then arguments(1) = Version.SelectedItem.Value Else arguments(1) = ""
+            If Not IsNothing(Platform.SelectedItem) AndAlso Platform.SelectedItem.Value <> " " Then arguments(2) = Platform.SelectedItem.Value Else arguments(2) = ""
+            If Not IsNothing(Database.SelectedItem) AndAlso Database.SelectedItem.Value <> " " Then arguments(3) = Database.SelectedItem.Value Else arguments(3) = ""
 
             oClass = CreateObject("BizClass.NET")
 
@@ -160,7 +160,7 @@ Partial Public Class ServiceRequest
 
                 ' The agent already picked stays first and is not added again from the query. With
                 ' no agent kept, the list starts with the blank entry.
-                If AssignedTo.SelectedItem.Text <> " " Then strAssignedTo = AssignedTo.SelectedItem.Text Else strAssignedTo = ""
+                If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then strAssignedTo = AssignedTo.SelectedItem.Text Else strAssignedTo = ""
                 AssignedTo.Items.Clear()
                 If strAssignedTo <> "" Then AssignedTo.Items.Add(strAssignedTo)
                 AssignedTo.Items.Add(" ")

@@ -125,22 +125,22 @@ Partial Public Class ServiceRequest
         'to setup Auto assignment
         If Session("GroupAssignments") = "Enabled" Then
 
-            If Platform.SelectedItem.Value <> " " And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Platform.SelectedItem.Value <> " " Then
                 RSArray(0) = Product.SelectedItem.Value
             Else
                 RSArray(0) = ""
             End If
-            If Version.SelectedItem.Value <> " " And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso Version.SelectedItem.Value <> " " Then
                 RSArray(1) = Version.SelectedItem.Value
             Else
                 RSArray(1) = ""
             End If
-            If Platform.SelectedItem.Value <> " " And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Platform.SelectedItem.Value <> " " Then
                 RSArray(2) = Platform.SelectedItem.Value
             Else
                 RSArray(2) = ""
             End If
-            If Database.SelectedItem.Value <> " " And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso Database.SelectedItem.Value <> " " Then
                 RSArray(3) = Database.SelectedItem.Value
             Else
                 RSArray(3) = ""
@@ -214,7 +214,7 @@ Partial Public Class ServiceRequest
                         Session("LoginID"),
                         Session.SessionID)
 
-                    If AssignedTo.SelectedItem.Text <> " " Then
+                    If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
                         tempDatabase = AssignedTo.SelectedItem.Text
                     Else
                         tempDatabase = ""

@@ -26,25 +26,25 @@ Partial Public Class ServiceRequest
 
         If Session("GroupAssignments") = "Enabled" Then
             '--------- for group assignments ---------------
-            If Product.SelectedItem.Value <> " " And Not IsNothing(Product.SelectedItem) Then
+            If Not IsNothing(Product.SelectedItem) AndAlso Product.SelectedItem.Value <> " " Then
                 strArray1(0) = Product.SelectedItem.Value
             Else
                 strArray1(0) = ""
             End If
 
-            If Version.SelectedItem.Value <> " " And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso Version.SelectedItem.Value <> " " Then
                 strArray1(1) = Version.SelectedItem.Value
             Else
                 strArray1(1) = ""
             End If
 
-            If Platform.SelectedItem.Value <> " " And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Platform.SelectedItem.Value <> " " Then
                 strArray1(2) = Platform.SelectedItem.Value
             Else
                 strArray1(2) = ""
             End If
 
-            If Database.SelectedItem.Value <> " " And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso Database.SelectedItem.Value <> " " Then
                 strArray1(3) = Database.SelectedItem.Value
             Else
                 strArray1(3) = ""

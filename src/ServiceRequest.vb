@@ -343,7 +343,7 @@ Partial Public Class ServiceRequest
 			ColumnValues(18) = "ContactEMail = '" & Replace(EMail.Text, "'", "''") & "'"
 
 			If Not IsNothing(AssignedTo.SelectedItem) Then
-				If AssignedTo.SelectedItem.Text <> " " Then
+				If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
 					ColumnValues(19) = "AssignedTo = '" & Replace(AssignedTo.SelectedItem.Text, "'", "''") & "'"
 				Else
 					ColumnValues(19) = "AssignedTo = ''"
@@ -361,22 +361,22 @@ Partial Public Class ServiceRequest
 						Dim ParamArray1(4) As Object
 						Dim objBizStart As Object
 
-						If Not Product.SelectedItem.Value = " " And Not IsNothing(Product.SelectedItem) Then
+						If Not IsNothing(Product.SelectedItem) AndAlso Not Product.SelectedItem.Value = " " Then
 							ParamArray1(0) = Product.SelectedItem.Value
 						Else
 							ParamArray1(0) = ""
 						End If
-						If Not Version.SelectedItem.Value = " " And Not IsNothing(Version.SelectedItem) Then
+						If Not IsNothing(Version.SelectedItem) AndAlso Not Version.SelectedItem.Value = " " Then
 							ParamArray1(1) = Version.SelectedItem.Value
 						Else
 							ParamArray1(1) = ""
 						End If
-						If Not Platform.SelectedItem.Value = " " And Not IsNothing(Platform.SelectedItem) Then
+						If Not IsNothing(Platform.SelectedItem) AndAlso Not Platform.SelectedItem.Value = " " Then
 							ParamArray1(2) = Platform.SelectedItem.Value
 						Else
 							ParamArray1(2) = ""
 						End If
-						If Not Database.SelectedItem.Value = " " And Not IsNothing(Database.SelectedItem) Then
+						If Not IsNothing(Database.SelectedItem) AndAlso Not Database.SelectedItem.Value = " " Then
 							ParamArray1(3) = Database.SelectedItem.Value
 						Else
 							ParamArray1(3) = ""

@@ -64,25 +64,25 @@ Partial Public Class Task
 
         If Session("GroupAssignments") = "Enabled" Then
 
-            If Me.Product.SelectedItem.Value <> " " And Not IsNothing(Me.Product.SelectedItem) Then
+            If Not IsNothing(Me.Product.SelectedItem) AndAlso Me.Product.SelectedItem.Value <> " " Then
                 searchArgs.SetValue(Me.Product.SelectedItem.Value, 0)
             Else
                 searchArgs.SetValue("", 0)
             End If
 
-            If Me.Version.SelectedItem.Value <> " " And Not IsNothing(Me.Version.SelectedItem) Then
+            If Not IsNothing(Me.Version.SelectedItem) AndAlso Me.Version.SelectedItem.Value <> " " Then
                 searchArgs.SetValue(Me.Version.SelectedItem.Value, 1)
             Else
                 searchArgs.SetValue("", 1)
             End If
 
-            If Me.Platform.SelectedItem.Value <> " " And Not IsNothing(Me.Platform.SelectedItem) Then
+            If Not IsNothing(Me.Platform.SelectedItem) AndAlso Me.Platform.SelectedItem.Value <> " " Then
                 searchArgs.SetValue(Me.Platform.SelectedItem.Value, 2)
             Else
                 searchArgs.SetValue("", 2)
             End If
 
-            If Me.Database.SelectedItem.Value <> " " And Not IsNothing(Me.Database.SelectedItem) Then
+            If Not IsNothing(Me.Database.SelectedItem) AndAlso Me.Database.SelectedItem.Value <> " " Then
                 searchArgs.SetValue(Me.Database.SelectedItem.Value, 3)
             Else
                 searchArgs.SetValue("", 3)
@@ -205,25 +205,25 @@ ProductChangeErr:
 
         If Session("GroupAssignments") = "Enabled" Then
 
-            If Me.Product.SelectedItem.Value <> " " And Not IsNothing(Me.Product.SelectedItem) Then
+            If Not IsNothing(Me.Product.SelectedItem) AndAlso Me.Product.SelectedItem.Value <> " " Then
                 searchArgs.SetValue(Me.Product.SelectedItem.Value, 0)
             Else
                 searchArgs.SetValue("", 0)
             End If
 
-            If Me.Version.SelectedItem.Value <> " " And Not IsNothing(Me.Version.SelectedItem) Then
+            If Not IsNothing(Me.Version.SelectedItem) AndAlso Me.Version.SelectedItem.Value <> " " Then
                 searchArgs.SetValue(Me.Version.SelectedItem.Value, 1)
             Else
                 searchArgs.SetValue("", 1)
             End If
 
-            If Me.Platform.SelectedItem.Value <> " " And Not IsNothing(Me.Platform.SelectedItem) Then
+            If Not IsNothing(Me.Platform.SelectedItem) AndAlso Me.Platform.SelectedItem.Value <> " " Then
                 searchArgs.SetValue(Me.Platform.SelectedItem.Value, 2)
             Else
                 searchArgs.SetValue("", 2)
             End If
 
-            If Me.Database.SelectedItem.Value <> " " And Not IsNothing(Me.Database.SelectedItem) Then
+            If Not IsNothing(Me.Database.SelectedItem) AndAlso Me.Database.SelectedItem.Value <> " " Then
                 searchArgs.SetValue(Me.Database.SelectedItem.Value, 3)
             Else
                 searchArgs.SetValue("", 3)

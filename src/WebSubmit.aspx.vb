@@ -583,22 +583,22 @@ ErrorHandler:
         End If
         'Check the Depth of the Dropdown List of Independant Order. If customer wants to use Group to Assign functionality then this is the way to get the list of groups.
         If Session("GroupAssignments") = "Enabled" Then
-            If Not (Product.SelectedItem.Value = " ") And Not IsNothing(Product.SelectedItem) Then
+            If Not IsNothing(Product.SelectedItem) AndAlso Not (Product.SelectedItem.Value = " ") Then
                 myValues(0) = Product.SelectedItem.Value
             Else
                 myValues(0) = ""
             End If
-            If Not (Version.SelectedItem.Value = " ") And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso Not (Version.SelectedItem.Value = " ") Then
                 myValues(1) = Version.SelectedItem.Value
             Else
                 myValues(1) = ""
             End If
-            If Not (Platform.SelectedItem.Value = " ") And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Not (Platform.SelectedItem.Value = " ") Then
                 myValues(2) = Platform.SelectedItem.Value
             Else
                 myValues(2) = ""
             End If
-            If Not (Database.SelectedItem.Value = " ") And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso Not (Database.SelectedItem.Value = " ") Then
                 myValues(3) = Database.SelectedItem.Value
             Else
                 myValues(3) = ""
@@ -680,22 +680,22 @@ ErrorHandler:
             End If
         End If
         If Session("GroupAssignments") = "Enabled" Then
-            If Not (Product.SelectedItem.Value = " ") And Not IsNothing(Product.SelectedItem) Then
+            If Not IsNothing(Product.SelectedItem) AndAlso Not (Product.SelectedItem.Value = " ") Then
                 myValues(0) = Product.SelectedItem.Value
             Else
                 myValues(0) = ""
             End If
-            If Not (Version.SelectedItem.Value = " ") And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso Not (Version.SelectedItem.Value = " ") Then
                 myValues(1) = Version.SelectedItem.Value
             Else
                 myValues(1) = ""
             End If
-            If Not (Platform.SelectedItem.Value = " ") And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Not (Platform.SelectedItem.Value = " ") Then
                 myValues(2) = Platform.SelectedItem.Value
             Else
                 myValues(2) = ""
             End If
-            If Not (Database.SelectedItem.Value = " ") And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso Not (Database.SelectedItem.Value = " ") Then
                 myValues(3) = Database.SelectedItem.Value
             Else
                 myValues(3) = ""
@@ -754,22 +754,22 @@ ErrorHandler:
         End If
         'IF CUSTOMER WANTS TO USE GROUP TO ASSIGN BY CLASSIFICATION TYPES THEN THIS CODE RUNS.THIS IS DEPENDING UPON THE CHOICE OF OUR CUSTOMERS. 
         If Session("GroupAssignments") = "Enabled" Then
-            If Not (Product.SelectedItem.Value = " ") And Not IsNothing(Product.SelectedItem) Then
+            If Not IsNothing(Product.SelectedItem) AndAlso Not (Product.SelectedItem.Value = " ") Then
                 myValues(0) = Product.SelectedItem.Value
             Else
                 myValues(0) = ""
             End If
-            If Not (Version.SelectedItem.Value = " ") And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso Not (Version.SelectedItem.Value = " ") Then
                 myValues(1) = Version.SelectedItem.Value
             Else
                 myValues(1) = ""
             End If
-            If Not (Platform.SelectedItem.Value = " ") And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Not (Platform.SelectedItem.Value = " ") Then
                 myValues(2) = Platform.SelectedItem.Value
             Else
                 myValues(2) = ""
             End If
-            If Not (Database.SelectedItem.Value = " ") And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso Not (Database.SelectedItem.Value = " ") Then
                 myValues(3) = Database.SelectedItem.Value
             Else
                 myValues(3) = ""

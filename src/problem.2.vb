@@ -84,10 +84,10 @@ Partial Public Class Problem
 
             ' A lone blank entry means no criterion and is sent as an empty string. Element 4 is
             ' never set.
-            If Product.SelectedItem.Value <> " " And Not IsNothing(Product.SelectedItem) Then asCriteria(0) = Product.SelectedItem.Value Else asCriteria(0) = ""
-            If Version.SelectedItem.Value <> " " And Not IsNothing(Version.SelectedItem) Then asCriteria(1) = Version.SelectedItem.Value Else asCriteria(1) = ""
-            If Platform.SelectedItem.Value <> " " And Not IsNothing(Platform.SelectedItem) Then asCriteria(2) = Platform.SelectedItem.Value Else asCriteria(2) = ""
-            If Database.SelectedItem.Value <> " " And Not IsNothing(Database.SelectedItem) Then asCriteria(3) = Database.SelectedItem.Value Else asCriteria(3) = ""
+            If Not IsNothing(Product.SelectedItem) AndAlso Product.SelectedItem.Value <> " " Then asCriteria(0) = Product.SelectedItem.Value Else asCriteria(0) = ""
+            If Not IsNothing(Version.SelectedItem) AndAlso Version.SelectedItem.Value <> " " Then asCriteria(1) = Version.SelectedItem.Value Else asCriteria(1) = ""
+            If Not IsNothing(Platform.SelectedItem) AndAlso Platform.SelectedItem.Value <> " " Then asCriteria(2) = Platform.SelectedItem.Value Else asCriteria(2) = ""
+            If Not IsNothing(Database.SelectedItem) AndAlso Database.SelectedItem.Value <> " " Then asCriteria(3) = Database.SelectedItem.Value Else asCriteria(3) = ""
 
             ' The current group text is saved before the list is cleared.
             If Not IsNothing(AssignedToGroup.SelectedItem) Then AssignedToGroupVar = AssignedToGroup.SelectedItem.Text

@@ -205,7 +205,7 @@ Partial Public Class ServiceRequest
         wkDate = Now()
         wkCustFields(16) = "StartDate = '" & DatePart("yyyy", wkDate) & "-" & DatePart("m", wkDate) & "-" & DatePart("d", wkDate) & " " & DatePart("h", wkDate) & ":" & DatePart("n", wkDate) & ":" & DatePart("s", wkDate) & "'"
 
-        If AssignedTo.SelectedItem.Text <> " " Then
+        If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
             wkCustFields(19) = "AssignedTo = '" & Replace(AssignedTo.SelectedItem.Text, "'", "''") & "'"
         Else
             wkCustFields(19) = "AssignedTo = ''"
@@ -215,22 +215,22 @@ Partial Public Class ServiceRequest
         If Trim(AssignedToGroup.SelectedItem.Text) = "" AndAlso Session("GroupAssignments") = "Enabled" Then
             Dim sProduct() As Object
             ReDim sProduct(4)
-            If Product.SelectedItem.Value <> " " And Not IsNothing(Product.SelectedItem) Then
+            If Not IsNothing(Product.SelectedItem) AndAlso Product.SelectedItem.Value <> " " Then
                 sProduct(0) = Product.SelectedItem.Value
             Else
                 sProduct(0) = ""
             End If
-            If Version.SelectedItem.Value <> " " And Not IsNothing(Version.SelectedItem) Then
+            If Not IsNothing(Version.SelectedItem) AndAlso Version.SelectedItem.Value <> " " Then
                 sProduct(1) = Version.SelectedItem.Value
             Else
                 sProduct(1) = ""
             End If
-            If Platform.SelectedItem.Value <> " " And Not IsNothing(Platform.SelectedItem) Then
+            If Not IsNothing(Platform.SelectedItem) AndAlso Platform.SelectedItem.Value <> " " Then
                 sProduct(2) = Platform.SelectedItem.Value
             Else
                 sProduct(2) = ""
             End If
-            If Database.SelectedItem.Value <> " " And Not IsNothing(Database.SelectedItem) Then
+            If Not IsNothing(Database.SelectedItem) AndAlso Database.SelectedItem.Value <> " " Then
                 sProduct(3) = Database.SelectedItem.Value
             Else
                 sProduct(3) = ""
