@@ -337,7 +337,7 @@ ErrorHandler:
     ''' <summary>
     ''' Each non-blank selection becomes an equality test with single quotes doubled. The tests are
     ''' joined with " And " in the order product, version, platform, database. For example, product
-    ''' "Tom's" and database "X" give "KBProduct = 'Tom''s' And KBDB = 'X'".
+    ''' "Tom's" and database "X" give "Tier1 = 'Tom''s' And Tier4 = 'X'".
     ''' </summary>
     Private Sub SearchSimilarProblems_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SearchSimilarProblems.Click
 
@@ -349,36 +349,36 @@ ErrorHandler:
 
         Session.Remove("KBSearchTier1")
         If Not IsNothing(Product.SelectedItem) AndAlso Not Trim(Product.SelectedItem.Text) = "" Then
-            problemSearchCriteriaString = "KBProduct = '" & Replace(Product.SelectedItem.Text, "'", "''") & "'"
+            problemSearchCriteriaString = "Tier1 = '" & Replace(Product.SelectedItem.Text, "'", "''") & "'"
         End If
 
         If Not IsNothing(Version.SelectedItem) AndAlso Not Trim(Version.SelectedItem.Text) = "" Then
             ' The first non-blank field starts the string without the " And " prefix.
             If Len(problemSearchCriteriaString) < 1 Then
-                problemSearchCriteriaString = "KBVersion = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'"
+                problemSearchCriteriaString = "Tier2 = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'"
             Else
-                problemSearchCriteriaString = problemSearchCriteriaString & " And KBVersion = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'"
+                problemSearchCriteriaString = problemSearchCriteriaString & " And Tier2 = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'"
             End If
         End If
 
         If Not IsNothing(Platform.SelectedItem) AndAlso Not Trim(Platform.SelectedItem.Text) = "" Then
             If Len(problemSearchCriteriaString) < 1 Then
-                problemSearchCriteriaString = "KBPlatform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "'"
+                problemSearchCriteriaString = "Tier3 = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "'"
             Else
-                problemSearchCriteriaString = problemSearchCriteriaString & " And KBPlatform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "'"
+                problemSearchCriteriaString = problemSearchCriteriaString & " And Tier3 = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "'"
             End If
         End If
 
         If Not IsNothing(Database.SelectedItem) AndAlso Not Trim(Database.SelectedItem.Text) = "" Then
             If Len(problemSearchCriteriaString) < 1 Then
-                problemSearchCriteriaString = "KBDB = '" & Replace(Database.SelectedItem.Text, "'", "''") & "'"
+                problemSearchCriteriaString = "Tier4 = '" & Replace(Database.SelectedItem.Text, "'", "''") & "'"
             Else
-                problemSearchCriteriaString = problemSearchCriteriaString & " And KBDB = '" & Replace(Database.SelectedItem.Text, "'", "''") & "'"
+                problemSearchCriteriaString = problemSearchCriteriaString & " And Tier4 = '" & Replace(Database.SelectedItem.Text, "'", "''") & "'"
             End If
         End If
 
         Session.Remove("gbl_ProblemSearchCriteriaString")
-        Session.Add("gbl_ProblemSearchCriteriaString", "1=1")
+        Session.Add("gbl_ProblemSearchCriteriaString", IIf(Len(problemSearchCriteriaString) = 0, "1=1", problemSearchCriteriaString))
 
         Response.Redirect("ProblemSearch.aspx")
 
@@ -399,35 +399,35 @@ ErrorHandler:
 
         Session.Remove("KBSearchTier1")
         If Not IsNothing(Product.SelectedItem) AndAlso Not Trim(Product.SelectedItem.Text) = "" Then
-            problemSearchCriteriaString = "KBProduct = '" & Replace(Product.SelectedItem.Text, "'", "''") & "'"
+            problemSearchCriteriaString = "Tier1 = '" & Replace(Product.SelectedItem.Text, "'", "''") & "'"
         End If
 
         If Not IsNothing(Version.SelectedItem) AndAlso Not Trim(Version.SelectedItem.Text) = "" Then
             If Len(problemSearchCriteriaString) < 1 Then
-                problemSearchCriteriaString = "KBVersion = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'"
+                problemSearchCriteriaString = "Tier2 = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'"
             Else
-                problemSearchCriteriaString = problemSearchCriteriaString & " And KBVersion = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'"
+                problemSearchCriteriaString = problemSearchCriteriaString & " And Tier2 = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'"
             End If
         End If
 
         If Not IsNothing(Platform.SelectedItem) AndAlso Not Trim(Platform.SelectedItem.Text) = "" Then
             If Len(problemSearchCriteriaString) < 1 Then
-                problemSearchCriteriaString = "KBPlatform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "'"
+                problemSearchCriteriaString = "Tier3 = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "'"
             Else
-                problemSearchCriteriaString = problemSearchCriteriaString & " And KBPlatform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "'"
+                problemSearchCriteriaString = problemSearchCriteriaString & " And Tier3 = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "'"
             End If
         End If
 
         If Not IsNothing(Database.SelectedItem) AndAlso Not Trim(Database.SelectedItem.Text) = "" Then
             If Len(problemSearchCriteriaString) < 1 Then
-                problemSearchCriteriaString = "KBDB = '" & Replace(Database.SelectedItem.Text, "'", "''") & "'"
+                problemSearchCriteriaString = "Tier4 = '" & Replace(Database.SelectedItem.Text, "'", "''") & "'"
             Else
-                problemSearchCriteriaString = problemSearchCriteriaString & " And KBDB = '" & Replace(Database.SelectedItem.Text, "'", "''") & "'"
+                problemSearchCriteriaString = problemSearchCriteriaString & " And Tier4 = '" & Replace(Database.SelectedItem.Text, "'", "''") & "'"
             End If
         End If
 
         Session.Remove("gbl_ProblemSearchCriteriaString")
-        Session.Add("gbl_ProblemSearchCriteriaString", "1=1")
+        Session.Add("gbl_ProblemSearchCriteriaString", IIf(Len(problemSearchCriteriaString) = 0, "1=1", problemSearchCriteriaString))
 
         Response.Redirect("ProblemSearch.aspx")
 
