@@ -46,8 +46,7 @@ Partial Public Class IncidentResolution
         End If
 
         'New code to handle call status and close date
-        If Trim(ResolutionDescription.Text) = "" And (Status.SelectedItem.Text = Application(Session("Language") & " Closed") Or _
-                    Status.SelectedItem.Text = Application(Session("Language") & " Resolved")) Then
+        If Trim(ResolutionDescription.Text) = "" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " If the Status is Closed or Resolved,  then you must enter a Resolution.") & _
                                         """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
