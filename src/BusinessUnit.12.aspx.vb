@@ -93,8 +93,7 @@ Partial Class BusinessUnit
             ContactDropDown.SelectedItem.Text = Session("BusinessUnitContactDropDown")
         End If
         If Not IsNothing(Session("BusinessUnitState")) Then
-            State.SelectedIndex = 0
-            State.SelectedItem.Text = Session("BusinessUnitState")
+            State.SelectedIndex = State.Items.IndexOf(State.Items.FindByText(Session("BusinessUnitState")))
         End If
         If Not IsNothing(Session("BusinessUnitStatus")) Then
             Status.SelectedIndex = 0

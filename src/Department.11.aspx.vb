@@ -49,10 +49,8 @@ Partial Class Department
     End If
 
     If Not IsNothing(Session("DepartmentState")) Then
-      ' Index 0 is selected first, and then the saved text is written into that item. The list
-      ' shows the saved value even if no item has that text, but the first item's text changes.
-      State.SelectedIndex = 0
-      State.SelectedItem.Text = Session("DepartmentState")
+      ' The entry with the saved text is selected, so its value matches what is shown.
+      State.SelectedIndex = State.Items.IndexOf(State.Items.FindByText(Session("DepartmentState")))
     End If
 
     If Not IsNothing(Session("DepartmentCountry")) Then

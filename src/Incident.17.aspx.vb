@@ -64,9 +64,8 @@ Partial Public Class Incident
             City.Text = Session("IncidentCity")
         End If
         If Not IsNothing(Session("IncidentState")) Then
-            ' Unlike the other lists, the index is not reset first, so the caption of whichever
-            ' State item is currently selected is overwritten.
-            State.SelectedItem.Text = Session("IncidentState")
+            ' The entry with the saved text is selected, so its value matches what is shown.
+            State.SelectedIndex = State.Items.IndexOf(State.Items.FindByText(Session("IncidentState")))
         End If
         If Not IsNothing(Session("IncidentZip")) Then
             Zip.Text = Session("IncidentZip")

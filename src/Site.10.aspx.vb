@@ -33,8 +33,8 @@ Partial Public Class Site
         'Do not pull in Company address, city, etc info as the info in the Company table may not be up to date.
         If Not IsNothing(Session("SiteAddress")) Then Address.Text = Session("SiteAddress")
         If Not IsNothing(Session("SiteCity")) Then City.Text = Session("SiteCity")
-        ' Only the text of item 0 is replaced. The value of item 0 stays as it was.
-        If Not IsNothing(Session("SiteState")) Then State.SelectedIndex = 0 : State.SelectedItem.Text = Session("SiteState")
+        ' The entry with the saved text is selected, so its value matches what is shown.
+        If Not IsNothing(Session("SiteState")) Then State.SelectedIndex = State.Items.IndexOf(State.Items.FindByText(Session("SiteState")))
         If Not IsNothing(Session("SiteCountry")) Then Country.Text = Session("SiteCountry")
         If Not IsNothing(Session("SiteZip")) Then Zip.Text = Session("SiteZip")
         If Not IsNothing(Session("SitePhone")) Then Phone.Text = Session("SitePhone")

@@ -64,9 +64,8 @@ Partial Class Requisition
             City.Text = Session("RequisitionCity")
         End If
         If Not IsNothing(Session("RequisitionState")) Then
-            ' Without resetting SelectedIndex, this relabels whichever State item is currently
-            ' selected, which is the first one when nothing was chosen.
-            State.SelectedItem.Text = Session("RequisitionState")
+            ' The entry with the saved text is selected, so its value matches what is shown.
+            State.SelectedIndex = State.Items.IndexOf(State.Items.FindByText(Session("RequisitionState")))
         End If
         If Not IsNothing(Session("RequisitionZip")) Then
             Zip.Text = Session("RequisitionZip")
