@@ -25,7 +25,7 @@ Partial Public Class Asset
 
 	Private Sub ViewCompany_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ViewCompany.Click
 		' While tracing is "False", any runtime error jumps to PageError and the click ends
-		' silently, with no message, no save and no redirect. Otherwise errors are raised
+		' with the error shown, no save and no redirect. Otherwise errors are raised
 		' normally.
 		If Session("Tracing") = "False" Then
 			On Error GoTo PageError
@@ -102,6 +102,7 @@ Partial Public Class Asset
 		Response.Redirect("Company.aspx")
 
 PageError:
+		If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 		Exit Sub
 
 	End Sub
@@ -171,6 +172,7 @@ PageError:
 		SaveDirtyData()
 		Response.Redirect("BusinessUnit.aspx")
 PageError:
+		If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 		Exit Sub
 
 	End Sub
@@ -252,6 +254,7 @@ PageError:
 
 		Response.Redirect("Site.aspx")
 PageError:
+		If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 		Exit Sub
 
 	End Sub
@@ -338,6 +341,7 @@ PageError:
 		SaveDirtyData()
 		Response.Redirect("Organization.aspx")
 PageError:
+		If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 		Exit Sub
 
 	End Sub

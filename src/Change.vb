@@ -25,7 +25,7 @@ Partial Public Class Change
 
     Private Sub ViewSite_Click(sender As Object, e As EventArgs) Handles ViewSite.Click
         ' Only when Session Tracing is exactly "False" does a runtime error jump to Err_Handler,
-        ' which ends the Sub with no message and no redirect. In any other case the error
+        ' which shows the error and ends the Sub with no redirect. In any other case the error
         ' propagates.
         If Session("Tracing") = "False" Then On Error GoTo Err_Handler
 
@@ -105,6 +105,7 @@ Partial Public Class Change
         Response.Redirect("Site.aspx")
 
         Err_Handler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ViewOrg_Click(sender As Object, e As EventArgs) Handles ViewOrg.Click
@@ -180,6 +181,7 @@ Partial Public Class Change
         Response.Redirect("Organization.aspx")
 
         Err_Handler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ViewDept_Click(sender As Object, e As EventArgs) Handles ViewDept.Click
@@ -261,6 +263,7 @@ Partial Public Class Change
         Response.Redirect("Department.aspx")
 
         Err_Handler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ViewAdd_Click(sender As Object, e As EventArgs) Handles ViewAdd.Click
@@ -293,6 +296,7 @@ Partial Public Class Change
         End If
 
         Err_Handler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ViewCity_Click(sender As Object, e As EventArgs) Handles ViewCity.Click
@@ -321,6 +325,7 @@ Partial Public Class Change
         End If
 
         Err_Handler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ViewFN_Click(sender As Object, e As EventArgs) Handles ViewFN.Click
@@ -358,6 +363,7 @@ Partial Public Class Change
         End If
 
         Err_Handler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     ''' <summary>

@@ -218,6 +218,7 @@ End Sub
 Exit Sub
 ErrorHandler:
 
+    If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 End Sub
     Private Sub ViewBusinessUnit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ViewBusinessUnit.Click
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
@@ -263,6 +264,7 @@ End Sub
 Exit Sub
 ErrorHandler:
 
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ViewSite_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ViewSite.Click
@@ -309,6 +311,7 @@ ErrorHandler:
 Exit Sub
 ErrorHandler:
 
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class

@@ -103,6 +103,7 @@ Partial Public Class Problem
         Response.Redirect("Department.aspx")
 
 PROC_EXIT:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ContactIDLookup_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContactIDLookup.Click

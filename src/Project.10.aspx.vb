@@ -63,6 +63,7 @@ Partial Public Class Project
         SaveDirtyData()
         Response.Redirect("BusinessUnit.aspx")
 RedirectError:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ViewSite_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ViewSite.Click
@@ -132,6 +133,7 @@ RedirectError:
         SaveDirtyData()
         Response.Redirect("Site.aspx")
 RedirectError:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ViewOrganization_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ViewOrganization.Click
@@ -204,6 +206,7 @@ RedirectError:
         SaveDirtyData()
         Response.Redirect("Organization.aspx")
 RedirectError:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ViewDepartment_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ViewDepartment.Click
@@ -282,6 +285,7 @@ RedirectError:
         SaveDirtyData()
         Response.Redirect("Department.aspx")
 RedirectError:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class

@@ -193,6 +193,7 @@ ErrorHandler:
         Response.Redirect("Company.aspx")
 
 ErrorHandler:    
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ViewBusinessUnit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewBusinessUnit.Click
@@ -231,6 +232,7 @@ ErrorHandler:
         Response.Redirect("BusinessUnit.aspx")
 
 ErrorHandler:    
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ViewSite_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewSite.Click
@@ -269,6 +271,7 @@ ErrorHandler:
         Response.Redirect("Site.aspx")
 
 ErrorHandler:    
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
  End Class

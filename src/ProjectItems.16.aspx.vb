@@ -8,8 +8,8 @@ Partial Public Class ProjectItems
     ''' </summary>
     Private Sub ViewOrganization_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewOrganization.Click
 
-        ' When Tracing is anything but "False", errors propagate; otherwise any error exits
-        ' silently, skipping the save and redirect.
+        ' When Tracing is anything but "False", errors propagate; otherwise any error is shown
+        ' and the save and redirect are skipped.
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler Else On Error GoTo 0
 
         Dim objBiz
@@ -51,6 +51,7 @@ Partial Public Class ProjectItems
 
         Exit Sub
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
         Exit Sub
     End Sub
 
@@ -93,6 +94,7 @@ ErrorHandler:
 
         Exit Sub
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
         Exit Sub
     End Sub
 
@@ -122,6 +124,7 @@ ErrorHandler:
 
         Exit Sub
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
         Exit Sub
     End Sub
 

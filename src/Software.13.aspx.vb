@@ -50,6 +50,7 @@ Partial Public Class Software
 
     ErrorHandler:
 
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ViewOrganization_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewOrganization.Click
@@ -94,6 +95,7 @@ Partial Public Class Software
 
 ErrorHandler:
 
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ViewDepartment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewDepartment.Click
@@ -138,6 +140,7 @@ ErrorHandler:
 
 ErrorHandler:
 
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 #End Region
