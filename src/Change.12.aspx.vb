@@ -143,8 +143,8 @@ WrapItUp:
                 If Trim(AssignedToGroup.SelectedItem.Text) <> "" Then
                     oAssignedGroup = CreateObject("EasyAccess.biz")
                     rs = oAssignedGroup.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Text, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
-                    If AssignedTo.Items.Count > 0 AndAlso AssignedTo.Items.Item(0).Text <> " " Then
-                        OldAgent = AssignedTo.Items(0).Text
+                    If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
+                        OldAgent = AssignedTo.SelectedItem.Text
                     Else
                         OldAgent = ""
                     End If

@@ -107,11 +107,12 @@ ErrorHandler: Session("Error") = Err.Description : Response.Redirect("CheckError
         objBizClass = CreateObject("EasyAccess.biz")
         objRecordset = objBizClass.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        If Not AssignedTo.Items(0).Text = " " Then
-            oldValue = AssignedTo.Items(0).Text
+        If Not IsNothing(AssignedTo.SelectedItem) AndAlso Not AssignedTo.SelectedItem.Text = " " Then
+            oldValue = AssignedTo.SelectedItem.Text
         End If
 
         AssignedTo.Items.Clear()
+        If oldValue <> "" Then AssignedTo.Items.Add(oldValue)
         AssignedTo.Items.Add(" ")
 
         If objRecordset.EOF Then
