@@ -82,11 +82,7 @@ ErrorExit:
         ' A null column leaves the existing text in place rather than blanking it.
         If Not IsDBNull(rsCompany.Fields("StreetAddress").Value) Then Address.Text = rsCompany.Fields("StreetAddress").Value
         If Not IsDBNull(rsCompany.Fields("City").Value) Then City.Text = rsCompany.Fields("City").Value
-        If Not IsDBNull(rsCompany.Fields("StateProv").Value) Then
-            ' Setting SelectedItem.Value changes the value of the item already selected. It does
-            ' not choose a different item.
-            State.SelectedItem.Value = rsCompany.Fields("StateProv").Value
-        End If
+        If Not IsDBNull(rsCompany.Fields("StateProv").Value) Then SetListText(State, CStr(rsCompany.Fields("StateProv").Value))
         If Not IsDBNull(rsCompany.Fields("PCode").Value) Then Zip.Text = rsCompany.Fields("PCode").Value
         If Not IsDBNull(rsCompany.Fields("Phone").Value) Then Phone.Text = rsCompany.Fields("Phone").Value
         If Not IsDBNull(rsCompany.Fields("SLAName").Value) Then SetListText(SLA, CStr(rsCompany.Fields("SLAName").Value))
