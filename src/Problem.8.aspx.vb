@@ -116,19 +116,19 @@ Err_StartNewProblem_Click:
                                           200, "GroupMembers.AgentID", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
                 'add the Agents to the About To Be Completed By dropdown list if they are set to Available
                 If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
-                    ' The comparison is against a single space because that is the blank first
+                    ' The comparison is against a single space because that is the blank
                     ' entry this handler adds.
                     OldAssignedTo = AssignedTo.SelectedItem.Text
                 Else
                     OldAssignedTo = ""
                 End If
                 AssignedTo.Items.Clear()
-                AssignedTo.Items.Add(" ") 'always first item in dropdownlist blank
                 ' The previous agent is kept even if they are no longer available, so the current
                 ' assignment is not lost.
                 If OldAssignedTo <> "" Then 'enter old value into dropdownlist for agents no longer available
                     AssignedTo.Items.Add(OldAssignedTo)
                 End If
+                AssignedTo.Items.Add(" ")
                 While Not Save_rs.EOF
                     ' This skips the previous agent so they are not listed twice.
                     If Save_rs.Fields.Item("AgentID").Value <> OldAssignedTo Then
