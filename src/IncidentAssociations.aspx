@@ -52,8 +52,8 @@
     <div><span class="cap">Associated ID</span> <asp:TextBox ID="AssociatedID" runat="server" /></div>
     <div><span class="cap">Association DBID</span> <asp:TextBox ID="AssociationDBID" runat="server" /></div>
     <div><asp:Label ID="Label5" runat="server" /></div>
-    <div><asp:Button ID="DeleteCriteriaNo" runat="server" Text="Yes" /></div>
-    <div><asp:Button ID="DeleteCriteriaYes" runat="server" Text="No" /></div>
+    <div><asp:Button ID="DeleteCriteriaNo" runat="server" Text="No" /></div>
+    <div><asp:Button ID="DeleteCriteriaYes" runat="server" Text="Yes" /></div>
     <div><span class="cap">Global Criteria</span> <asp:CheckBox ID="GlobalCriteria" runat="server" /></div>
     <div><asp:Label ID="Label4" runat="server" /></div>
     <div><span class="cap">Primary Description</span> <asp:TextBox ID="PrimaryDescription" runat="server" /></div>

@@ -47,8 +47,8 @@ Partial Class ProblemAssociations
         No.Text = Application(Session("Language") & " No")
         SaveCriteria.Text = Application(Session("Language") & " Save Criteria")
         DeletePreSavedCriteria.Text = Application(Session("Language") & " Delete Criteria")
-        DeleteCriteriaNo.Text = Application(Session("Language") & " Yes")
-        DeleteCriteriaYes.Text = Application(Session("Language") & " No")
+        DeleteCriteriaNo.Text = Application(Session("Language") & " No")
+        DeleteCriteriaYes.Text = Application(Session("Language") & " Yes")
     End Sub
     Private Sub MainConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainConsole.Click
         ' Errors are caught and the handler exits quietly only when tracing is "False". Otherwise

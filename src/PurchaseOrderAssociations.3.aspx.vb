@@ -40,8 +40,8 @@ Partial Class PurchaseOrderAssociations
         No.Text = Application.Item(CStr(Session("Language")) & " No")
         SaveCriteria.Text = Application.Item(CStr(Session("Language")) & " Save Criteria")
         DeletePreSavedCriteria.Text = Application.Item(CStr(Session("Language")) & " Delete Criteria")
-        DeleteCriteriaNo.Text = Application.Item(CStr(Session("Language")) & " Yes")
-        DeleteCriteriaYes.Text = Application.Item(CStr(Session("Language")) & " No")
+        DeleteCriteriaNo.Text = Application.Item(CStr(Session("Language")) & " No")
+        DeleteCriteriaYes.Text = Application.Item(CStr(Session("Language")) & " Yes")
         ClearAssociation.Text = Application.Item(CStr(Session("Language")) & " Clear")
 TranslateError:
     End Sub

@@ -53,8 +53,8 @@ Partial Public Class RequisitionAssociations
         No.Text = Application.Item(Session("Language") & " No")
         SaveCriteria.Text = Application.Item(Session("Language") & " Save Criteria")
         DeletePreSavedCriteria.Text = Application.Item(Session("Language") & " Delete Criteria")
-        DeleteCriteriaNo.Text = Application.Item(Session("Language") & " Yes")
-        DeleteCriteriaYes.Text = Application.Item(Session("Language") & " No")
+        DeleteCriteriaNo.Text = Application.Item(Session("Language") & " No")
+        DeleteCriteriaYes.Text = Application.Item(Session("Language") & " Yes")
         ClearAssociation.Text = Application.Item(Session("Language") & " Clear")
 
 debugend:
