@@ -90,8 +90,8 @@ Partial Public Class ChangeAssociations
         BizObj = Nothing
         DeletePreSavedCriteria.Enabled = True
         DeletePreSavedCriteria.Text = Application(Session("Language") & " Delete Criteria")
-        Yes.Enabled = False
-        No.Enabled = False
+        DeleteCriteriaYes.Enabled = False
+        DeleteCriteriaNo.Enabled = False
         Exit Sub
 OnErrorHandler:
     End Sub

@@ -120,8 +120,8 @@ Partial Public Class ComponentAssociations
         DeletePreSavedCriteria.Text = Application(Session("Language") & " Delete Criteria")
 
         'disable other buttons
-        Yes.Enabled = False
-        No.Enabled = False
+        DeleteCriteriaYes.Enabled = False
+        DeleteCriteriaNo.Enabled = False
 
 PROC_EXIT:
         Exit Sub
@@ -130,8 +130,8 @@ PROC_ERR:
         If Not recSearchCriteria Is Nothing AndAlso recSearchCriteria.State = ADODB.ObjectStateEnum.adStateOpen Then recSearchCriteria.Close()
         DeletePreSavedCriteria.Enabled = True
         DeletePreSavedCriteria.Text = Application(Session("Language") & " Delete Criteria")
-        Yes.Enabled = False
-        No.Enabled = False
+        DeleteCriteriaYes.Enabled = False
+        DeleteCriteriaNo.Enabled = False
         ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""An error occurred while saving the Search Criteria."", vbExclamation, """ & Session("MsgBoxTitle") & """" & "</script>"
         Exit Sub
 

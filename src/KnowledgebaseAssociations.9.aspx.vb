@@ -182,8 +182,8 @@ Err_Renamed:
         biz = Nothing
         DeletePreSavedCriteria.Enabled = True
         DeletePreSavedCriteria.Text = Application.Item(Session("Language") & " Delete Criteria")
-        Yes.Enabled = False
-        No.Enabled = False
+        DeleteCriteriaYes.Enabled = False
+        DeleteCriteriaNo.Enabled = False
         Exit Sub
 Err_Renamed:
         ShowErrorMessage(Err.Description)

@@ -73,8 +73,8 @@ Partial Public Class KnownErrorAssociations
         objBiz = Nothing
         DeletePreSavedCriteria.Enabled = True
         DeletePreSavedCriteria.Text = Application(Session("Language") & " Delete Criteria")
-        Yes.Enabled = False
-        No.Enabled = False
+        DeleteCriteriaYes.Enabled = False
+        DeleteCriteriaNo.Enabled = False
         Exit Sub
 Error_Handler:
         'Exception.

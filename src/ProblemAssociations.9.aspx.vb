@@ -78,8 +78,8 @@ Partial Class ProblemAssociations
         obj = Nothing
         DeletePreSavedCriteria.Enabled = True
         DeletePreSavedCriteria.Text = "Delete Criteria"
-        Yes.Enabled = False
-        No.Enabled = False
+        DeleteCriteriaYes.Enabled = False
+        DeleteCriteriaNo.Enabled = False
 
         Exit Sub
 

@@ -95,8 +95,8 @@ Partial Public Class ProjectAssociations
 
         DeletePreSavedCriteria.Enabled = True
         DeletePreSavedCriteria.Text = Application.Item(Session("Language") & (" Delete Criteria"))
-        Yes.Enabled = False
-        No.Enabled = False
+        DeleteCriteriaYes.Enabled = False
+        DeleteCriteriaNo.Enabled = False
 
 
 Err_Trap:

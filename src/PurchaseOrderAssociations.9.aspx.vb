@@ -71,8 +71,8 @@ Partial Public Class PurchaseOrderAssociations
         oComp = Nothing
         DeletePreSavedCriteria.Enabled = True
         DeletePreSavedCriteria.Text = Application.Item(Session("Language") & " Delete Criteria")
-        Yes.Enabled = False
-        No.Enabled = False
+        DeleteCriteriaYes.Enabled = False
+        DeleteCriteriaNo.Enabled = False
 ErrorArea:
     End Sub
 

@@ -74,8 +74,8 @@ Partial Public Class RequisitionAssociations
         sErrorInfo = Nothing
         DeletePreSavedCriteria.Enabled = True
         DeletePreSavedCriteria.Text = Application.Item(Session("Language") & " Delete Criteria")
-        Yes.Enabled = False
-        No.Enabled = False
+        DeleteCriteriaYes.Enabled = False
+        DeleteCriteriaNo.Enabled = False
 lerror:
     End Sub
 

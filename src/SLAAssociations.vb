@@ -110,8 +110,8 @@ Biz = Nothing
 DeletePreSavedCriteria.Enabled=true
 	
 DeletePreSavedCriteria.Text = Application.Item(Session("Language") & " Delete Criteria")
-Yes.Enabled=false
-No.Enabled=false
+DeleteCriteriaYes.Enabled=false
+DeleteCriteriaNo.Enabled=false
 
 Exit Sub
 

@@ -94,8 +94,8 @@ Partial Public Class SoftwareAssociations
 
             DeletePreSavedCriteria.Enabled = True
             DeletePreSavedCriteria.Text = Application(Session("Language") & " Delete Criteria")
-            Yes.Enabled = False
-            No.Enabled = False
+            DeleteCriteriaYes.Enabled = False
+            DeleteCriteriaNo.Enabled = False
         End If
 
 ErrorHandler:
