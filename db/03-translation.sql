@@ -1703,6 +1703,7 @@ INSERT INTO Translation (Language, Caption, Translation) VALUES
 ('English', ' You do not have permission to delete an Organization', 'You do not have permission to delete an Organization'),
 ('English', ' You do not have permission to delete an Requisition Association.', 'You do not have permission to delete an Requisition Association.'),
 ('English', ' You do not have permission to modify a Project.', 'You do not have permission to modify a Project.'),
+('English', ' You do not have permission to modify Whiteboard Messages', 'You do not have permission to modify Whiteboard Messages'),
 ('English', ' You do not have permission to read', 'You do not have permission to read'),
 ('English', ' You do not have permission to read Asset Information', 'You do not have permission to read Asset Information'),
 ('English', ' You do not have permission to read Asset Information ', 'You do not have permission to read Asset Information'),

@@ -1705,6 +1705,7 @@ INSERT INTO Translation (Language, Caption, Translation) VALUES
 ('Français', ' You do not have permission to delete an Organization', 'Vous n''avez pas l''autorisation de supprimer une organisation'),
 ('Français', ' You do not have permission to delete an Requisition Association.', 'Vous n''avez pas l''autorisation de supprimer une association de demande d''achat.'),
 ('Français', ' You do not have permission to modify a Project.', 'Vous n''avez pas l''autorisation de modifier un projet.'),
+('Français', ' You do not have permission to modify Whiteboard Messages', 'Vous n''avez pas l''autorisation de modifier les messages du tableau blanc'),
 ('Français', ' You do not have permission to read', 'Vous n''avez pas l''autorisation de lire'),
 ('Français', ' You do not have permission to read Asset Information', 'Vous n''avez pas l''autorisation de lire les informations sur les actifs'),
 ('Français', ' You do not have permission to read Asset Information ', 'Vous n''avez pas l''autorisation de lire les informations sur les actifs'),

@@ -161,7 +161,10 @@ Public Class Whiteboard
 
                 If IsDBNull(rs.Fields("Status").Value) = False Then
                     Status.SelectedIndex = 0 ' Blank by default
-                    Status.SelectedItem.Text = rs.Fields("Status").Value
+                    If Status.Items.FindByText(CStr(rs.Fields("Status").Value)) Is Nothing Then
+                        Status.Items.Add(CStr(rs.Fields("Status").Value))
+                    End If
+                    Status.SelectedIndex = Status.Items.IndexOf(Status.Items.FindByText(CStr(rs.Fields("Status").Value)))
                 End If
 
                 If IsDBNull(rs.Fields("WhiteboardID").Value) = False Then
@@ -315,6 +318,10 @@ L0:
             obj = Nothing
         Else
             'UPDATE
+            If CheckPermissions(Replace(CStr(Session("LoginID")), "'", "''"), "Modify", "Whiteboard") = False Then
+                ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " You do not have permission to modify Whiteboard Messages") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+                Exit Sub
+            End If
             EAID = CLng(WhiteboardID.Text)
             Criteria1 = "WhiteBoardID = " & CStr(EAID)
             agentid = Replace(CStr(Session("LoginID")), "'", "''")
@@ -402,6 +409,24 @@ L0:
 
         If Session("Tracing") = "False" Then
             On Error GoTo L0
+        End If
+
+        'Verify the user is logged in 
+        If Session("LoggedIn") Is Nothing Then
+            'If not, redirect them to the login page with a message on what to do
+            Response.Redirect("Login.aspx?SessionTimeout=True")
+        End If
+
+        'Verify the user has permission to Delete
+        If CheckPermissions(Replace(CStr(Session("LoginID")), "'", "''"), "Delete", "Whiteboard") = False Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " You do not have permission to delete a Whiteboard Message.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
+
+        'Make sure a Whiteboard Message is selected from the list
+        If IsNothing(Session("WhiteboardID")) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " Please select the Message to delete.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
         End If
 
         Dim TempVal As Object
@@ -769,6 +794,7 @@ L0:
             obj = Nothing
             Exit Sub
         End If
+        rs.Close()
 
         obj = CreateObject("EasyAccess.biz")
         rs = obj.getAgentList(Session("LoginType"), Session("LoginID"), Session.SessionID)
