@@ -210,10 +210,9 @@ Public Class Notification
                     End If
                 End If
 
-                oRs.Close
-                model=Nothing
-
             End If
+            oRs.Close
+            model=Nothing
         End If
 
         If Not IsNothing(Session.Item("NotificationsPageIndex")) Then
@@ -383,6 +382,7 @@ ErrorHandler:
 #end region
 
     Private Sub SaveNotification_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveNotification.Click
+        If Session.Item("IsAdmin") = False Then Exit Sub
         If Session.Item("Tracing") = "False" Then On Error GoTo ErrorHandler
 
         If Len(Trim(NotificationCriteria.Text)) = 0 Then
@@ -469,6 +469,8 @@ ErrorHandler:
 
         If Comment.Text <> "" Then
             saveFields(6) = "Comments = '" & Replace(Comment.Text, "'", "''") & "'"
+        Else
+            saveFields(6) = "Comments = ''"
         End If
 
         Dim result
@@ -491,6 +493,11 @@ ErrorHandler:
         model=Nothing
 
 ErrorHandler:
+
+        If Err.Number <> 0 Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Notification could not be saved.  "", vbInformation, """ & Session.Item("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
 
         BindData()
         SaveNotification.Text = "Modify Notification"
@@ -520,6 +527,7 @@ ErrorHandler:
     End Sub
 
     Private Sub DeleteNotification_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteNotification.Click
+        If Session.Item("IsAdmin") = False Then Exit Sub
         If dbid.Text = "" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""Please select a Notification to Delete. "", vbInformation, """ & Session.Item("MsgBoxTitle") & """</script>"
             Exit Sub
@@ -532,6 +540,7 @@ ErrorHandler:
     End Sub
 
     Private Sub Yes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Yes.Click
+        If Session.Item("IsAdmin") = False Then Exit Sub
         If Session.Item("Tracing") = "False" Then On Error GoTo ErrorHandler
         Dim result
         Dim model = CreateObject("EasyAccess.biz")
@@ -567,7 +576,7 @@ ErrorHandler:
 
         Dim NewCriteria As String
         If EAModule = "Approval, Change" Then
-            NewCriteria = Criteria & " and ( Change.ChangeID > 0 and Approval.EAModuleID = Change.ChangeID and Approval.EAModule = 'Change'"
+            NewCriteria = Criteria & " and ( Change.ChangeID > 0 and Approval.EAModuleID = Change.ChangeID and Approval.EAModule = 'Change')"
         elseif EAModule = "Approval, Incident" Then
             NewCriteria = Criteria & " and  Incident.IncidentID > 0 and Approval.EAModuleID = Incident.IncidentID and Approval.EAModule = 'Incident'"
         elseif EAModule = "Approval, PurchaseOrder" Then
