@@ -185,43 +185,43 @@ ErrorHandler:
         End If
         ' Company, site, business unit, department and contact are each saved twice, as
         ' display text and as ID, under ...DropDownName and ...DropDownID.
-        If IsNothing(CompanyDropDown.SelectedItem.Text) = False Then
+        If IsNothing(CompanyDropDown.SelectedItem) = False Then
             Session.Remove("OrganizationCompanyDropDownName")
             Session.Add("OrganizationCompanyDropDownName", CompanyDropDown.SelectedItem.Text)
         End If
-        If IsNothing(CompanyDropDown.SelectedItem.Value) = False Then
+        If IsNothing(CompanyDropDown.SelectedItem) = False Then
             Session.Remove("OrganizationCompanyDropDownID")
             Session.Add("OrganizationCompanyDropDownID", CompanyDropDown.SelectedItem.Value)
         End If
-        If IsNothing(SiteDropDown.SelectedItem.Text) = False Then
+        If IsNothing(SiteDropDown.SelectedItem) = False Then
             Session.Remove("OrganizationSiteDropDownName")
             Session.Add("OrganizationSiteDropDownName", SiteDropDown.SelectedItem.Text)
         End If
-        If IsNothing(SiteDropDown.SelectedItem.Value) = False Then
+        If IsNothing(SiteDropDown.SelectedItem) = False Then
             Session.Remove("OrganizationSiteDropDownID")
             Session.Add("OrganizationSiteDropDownID", SiteDropDown.SelectedItem.Value)
         End If
-        If IsNothing(BusinessUnitDropDown.SelectedItem.Text) = False Then
+        If IsNothing(BusinessUnitDropDown.SelectedItem) = False Then
             Session.Remove("OrganizationBusinessUnitDropDownName")
             Session.Add("OrganizationBusinessUnitDropDownName", BusinessUnitDropDown.SelectedItem.Text)
         End If
-        If IsNothing(BusinessUnitDropDown.SelectedItem.Value) = False Then
+        If IsNothing(BusinessUnitDropDown.SelectedItem) = False Then
             Session.Remove("OrganizationBusinessUnitDropDownID")
             Session.Add("OrganizationBusinessUnitDropDownID", BusinessUnitDropDown.SelectedItem.Value)
         End If
-        If IsNothing(DepartmentDropDown.SelectedItem.Text) = False Then
+        If IsNothing(DepartmentDropDown.SelectedItem) = False Then
             Session.Remove("OrganizationDepartmentDropDownName")
             Session.Add("OrganizationDepartmentDropDownName", DepartmentDropDown.SelectedItem.Text)
         End If
-        If IsNothing(DepartmentDropDown.SelectedItem.Value) = False Then
+        If IsNothing(DepartmentDropDown.SelectedItem) = False Then
             Session.Remove("OrganizationDepartmentDropDownID")
             Session.Add("OrganizationDepartmentDropDownID", DepartmentDropDown.SelectedItem.Value)
         End If
-        If IsNothing(ContactDropDown.SelectedItem.Text) = False Then
+        If IsNothing(ContactDropDown.SelectedItem) = False Then
             Session.Remove("OrganizationContactDropDownName")
             Session.Add("OrganizationContactDropDownName", ContactDropDown.SelectedItem.Text)
         End If
-        If IsNothing(ContactDropDown.SelectedItem.Value) = False Then
+        If IsNothing(ContactDropDown.SelectedItem) = False Then
             Session.Remove("OrganizationContactDropDownID")
             Session.Add("OrganizationContactDropDownID", ContactDropDown.SelectedItem.Value)
         End If
@@ -235,7 +235,7 @@ ErrorHandler:
         End If
         ' State is saved by its display text only, with no ID, and so are Status, Category,
         ' Connectivity and SLA.
-        If IsNothing(State.SelectedItem.Text) = False Then
+        If IsNothing(State.SelectedItem) = False Then
             Session.Remove("OrganizationState")
             Session.Add("OrganizationState", State.SelectedItem.Text)
         End If
@@ -263,19 +263,19 @@ ErrorHandler:
             Session.Remove("OrganizationVendor")
             Session.Add("OrganizationVendor", Vendor.Text)
         End If
-        If IsNothing(Status.SelectedItem.Text) = False Then
+        If IsNothing(Status.SelectedItem) = False Then
             Session.Remove("OrganizationStatus")
             Session.Add("OrganizationStatus", Status.SelectedItem.Text)
         End If
-        If IsNothing(Category.SelectedItem.Text) = False Then
+        If IsNothing(Category.SelectedItem) = False Then
             Session.Remove("OrganizationCategory")
             Session.Add("OrganizationCategory", Category.SelectedItem.Text)
         End If
-        If IsNothing(Connectivity.SelectedItem.Text) = False Then
+        If IsNothing(Connectivity.SelectedItem) = False Then
             Session.Remove("OrganizationConnectivity")
             Session.Add("OrganizationConnectivity", Connectivity.SelectedItem.Text)
         End If
-        If IsNothing(SLA.SelectedItem.Text) = False Then
+        If IsNothing(SLA.SelectedItem) = False Then
             Session.Remove("OrganizationSLA")
             Session.Add("OrganizationSLA", SLA.SelectedItem.Text)
         End If
