@@ -47,6 +47,7 @@ Partial Public Class f
         Records = MyBizObject.EAGet("Attribute", "*", "Attribute = '" & Replace(Trim(Attribute.Text), "'", "''") & "'" & " AND EAModuleID = '" & Session("RecordLockOrganizationID") & "' And EAModule = 'Organization'", 9999, "Attribute Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Records.RecordCount > 0 Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " This Attribute already exists for this Organization. Please specify a unique Attribute.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</" + "script>"
+            Records.Close()
             Exit Sub
         End If
         Records.Close()
