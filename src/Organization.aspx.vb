@@ -130,6 +130,7 @@ ErrorHandler:
 
         '-----Error handler
 ErrorHandler:
+        ErrorMessage.Text = ("<script language=""vbscript"">MsgBox  "" The Organization could not be fully deleted. "", vbCritical, """ & Session("MsgBoxTitle") & """</script>")
     End Sub
     Private Sub No_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles No.Click
         ' This restores the button, and Yes and No are disabled, so a delete needs the Delete
