@@ -280,7 +280,10 @@ PageError:
         Response.Redirect("PreDefinedAttribute.aspx")
         Exit Sub
 PageError:
-
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            No_Click(sender, e)
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & " "", vbExclamation, """ & Session("MsgBoxTitle") & """</" & "script>"
+        End If
     End Sub
 
     Private Sub ClearRisk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearRisk.Click
@@ -375,6 +378,7 @@ PageError:
         DeleteRisk.Enabled = True
         Exit Sub
 PageError:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & " "", vbExclamation, """ & Session("MsgBoxTitle") & """</" & "script>"
     End Sub
 
     Private Sub SetFocus(ByVal ctrl As System.Web.UI.Control)
