@@ -436,7 +436,7 @@ PageError:
 
                 End If
 
-            Else
+            End If
 
                 Dim objbizClass As New bizClass
 
@@ -469,8 +469,6 @@ PageError:
 
 
                 Response.Redirect("Component.aspx")
-
-            End If
 
         End If
 
@@ -570,7 +568,7 @@ PageError:
         ControlField1.CommandName = "ComponentID_Click"
         ControlField1.ItemStyle.ForeColor = System.Drawing.Color.Blue
 
-        ControlField1.SortExpression = "Component"
+        ControlField1.SortExpression = "ComponentName"
 
 
         DataGrid1.Columns.Add(ControlField1)
@@ -582,7 +580,7 @@ PageError:
         ControlFieldID.CommandName = "ComponentID_Click"
         ControlFieldID.ItemStyle.ForeColor = System.Drawing.Color.Blue
 
-        ControlFieldID.SortExpression = "Component"
+        ControlFieldID.SortExpression = "ComponentAssetID"
 
         DataGrid1.Columns.Add(ControlFieldID)
 
@@ -592,7 +590,7 @@ PageError:
         ControlFieldStatus.CommandName = "ComponentID_Click"
         ControlFieldStatus.ItemStyle.ForeColor = System.Drawing.Color.Blue
 
-        ControlFieldStatus.SortExpression = "Component"
+        ControlFieldStatus.SortExpression = "Status"
 
         DataGrid1.Columns.Add(ControlFieldStatus)
 
