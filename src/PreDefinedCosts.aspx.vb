@@ -41,9 +41,11 @@ Public Class PreDefinedCosts
 
         If Page.IsPostBack = False Then
             ' LastPage is cleared first so a visit without a referrer leaves no stale target for
-            ' GoBack.
-            Session.Remove("LastPage")
-            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage",Request.UrlReferrer.ToString)
+            ' GoBack. A visit referred by this page itself keeps the earlier target.
+            If Request.UrlReferrer Is Nothing OrElse String.Compare(Request.UrlReferrer.AbsolutePath, Request.Url.AbsolutePath, True) <> 0 Then
+                Session.Remove("LastPage")
+                If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage",Request.UrlReferrer.ToString)
+            End If
         End If
 
         Dim objRecordset As ADODB.Recordset
@@ -119,6 +121,7 @@ Public Class PreDefinedCosts
         End If
 
         ' The grid is rebound on every request, postbacks included.
+        If Page.IsPostBack = False And IsNothing(Session.Item("HighlightedPreDefinedCostPage")) = False Then DataGrid1.CurrentPageIndex = Session.Item("HighlightedPreDefinedCostPage")
         BindData()
 
         ' The stored value is an item index within the grid page, not a cost ID. It is applied
@@ -201,7 +204,7 @@ Public Class PreDefinedCosts
 
 
     ''' <summary>
-    ''' This stores the clicked row's key and its index on the page, then redirects back here. The
+    ''' This stores the clicked row's key, its index on the page and the grid page, then redirects back here. The
     ''' redirect makes the next load a non-postback, so Page_Load fills the form from
     ''' RecordLockPreDefinedCostID.
     ''' </summary>
@@ -213,6 +216,8 @@ Public Class PreDefinedCosts
             Session.Add("RecordLockPreDefinedCostID", retd)
             Session.Remove("HighlightedPreDefinedCostID")
             Session.Add("HighlightedPreDefinedCostID", e.Item.ItemIndex)
+            Session.Remove("HighlightedPreDefinedCostPage")
+            Session.Add("HighlightedPreDefinedCostPage", DataGrid1.CurrentPageIndex)
             Response.Redirect("PreDefinedCosts.aspx")
         End If
     End Sub
