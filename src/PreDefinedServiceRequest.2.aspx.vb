@@ -311,9 +311,12 @@ Partial Public Class PreDefinedServiceRequest
 
                     NewObject = CreateObject("EasyAccess.biz")
 
-                    ' The filter names only the module, not this record's ID. The Change and
-                    ' Requisition branches make the same call with their own module name.
-                    RecordLock = NewObject.EADelete("RecordLock", "EAModule = 'Incident'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    ' Only this login's own lock on this record is released here. The Change and
+                    ' Requisition branches do the same with their own module name.
+                    CheckRecordLock = NewObject.checkRecordLock(CurrentIncidentID, "Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    If CheckRecordLock = Session("LoginID") Then
+                        RecordLock = NewObject.deleteRecordLock(CurrentIncidentID, "Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    End If
 
                     NewObject = Nothing
 
@@ -495,7 +498,7 @@ Partial Public Class PreDefinedServiceRequest
                 ' Version, Platform and Database each read the previous list's SelectedItem. These
                 ' blocks must stay in this order. Each block is rebuilt only when its stored field
                 ' is not null and the lists before it have a non-blank selection.
-                If IsDBNull(RS.Fields("Version").Value) = False And Product.SelectedItem.Text <> " " Then
+                If IsDBNull(RS.Fields("Version").Value) = False And Trim(Product.SelectedItem.Text) <> "" Then
 
                     Dim ProductName As String
 
@@ -649,7 +652,10 @@ Partial Public Class PreDefinedServiceRequest
 
                     NewObject = CreateObject("EasyAccess.biz")
 
-                    RecordLock = NewObject.EADelete("RecordLock", "EAModule = 'Change'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    CheckRecordLock = NewObject.checkRecordLock(CurrentIncidentID, "Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    If CheckRecordLock = Session("LoginID") Then
+                        RecordLock = NewObject.deleteRecordLock(CurrentIncidentID, "Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    End If
 
                     NewObject = Nothing
 
@@ -944,7 +950,10 @@ Partial Public Class PreDefinedServiceRequest
 
                     NewObject = CreateObject("EasyAccess.biz")
 
-                    RecordLock = NewObject.EADelete("RecordLock", "EAModule = 'Requisition'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    CheckRecordLock = NewObject.checkRecordLock(CurrentIncidentID, "Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    If CheckRecordLock = Session("LoginID") Then
+                        RecordLock = NewObject.deleteRecordLock(CurrentIncidentID, "Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    End If
 
                     NewObject = Nothing
 
