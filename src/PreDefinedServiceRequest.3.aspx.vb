@@ -169,7 +169,7 @@ Partial Public Class PreDefinedServiceRequest
                 Results = EasyAccess.EASave("Incident", "IncidentID", Fields, Session("LoginType"), Session("LoginID"), Session.SessionID)
                 EasyAccess = Nothing
                 Me.IncidentID.Text = Results
-                Me.IncidentLabel.Text = "Request" & Results
+                Me.IncidentLabel.Text = "Request " & Results
 
                 'Mark record as being updated by this user.
                 Results = Results * -1
