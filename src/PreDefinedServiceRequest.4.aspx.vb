@@ -3,7 +3,7 @@ Partial Class PreDefinedServiceRequest
     Inherits System.Web.UI.Page
 
     Private Sub Product_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Product.SelectedIndexChanged
-        On Error GoTo Err_Handler
+        On Error GoTo 0
 
         If Session("Tracing") = "False" Then
             On Error GoTo err_handler
@@ -228,7 +228,7 @@ err_handler:
 err_handler:
     End Sub
     Private Sub StartNewIncident_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles StartNewIncident.Click
-        If Session("Tracing") = "True" Then
+        If Session("Tracing") = "False" Then
             On Error GoTo err_handler
         End If
 
@@ -248,7 +248,7 @@ err_handler:
     End Sub
 
     Private Sub Database_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Database.SelectedIndexChanged
-        If Session("Tracing") = "True" Then
+        If Session("Tracing") = "False" Then
             On Error GoTo err_handler
         End If
 
