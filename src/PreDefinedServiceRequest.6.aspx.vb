@@ -253,46 +253,46 @@ ErrorHandler:
 
     Sub SaveDirtyData()
         ' Unlike the other methods, errors are always trapped here. SelectedItem is Nothing on an
-        ' empty list, so reading .Text raises an error and every later field goes unsaved.
+        ' empty list, so that field is skipped and the later fields are still saved.
         On Error GoTo ErrorHandler
         If Not IsNothing(Summary.Text) Then
             ' Session.Add then stores the current value under the key, replacing any older entry.
             Session.Remove("PreDefinedServiceRequestSummary")
             Session.Add("PreDefinedServiceRequestSummary", Summary.Text)
         End If
-        If Not IsNothing(Priority.SelectedItem.Text) Then
+        If Not IsNothing(Priority.SelectedItem) Then
             Session.Remove("PreDefinedServiceRequestPriority")
             Session.Add("PreDefinedServiceRequestPriority", Priority.SelectedItem.Text)
         End If
-        If Not IsNothing(Status.SelectedItem.Text) Then
+        If Not IsNothing(Status.SelectedItem) Then
             Session.Remove("PreDefinedServiceRequestStatus")
             Session.Add("PreDefinedServiceRequestStatus", Status.SelectedItem.Text)
         End If
-        If Not IsNothing(SLA.SelectedItem.Text) Then
+        If Not IsNothing(SLA.SelectedItem) Then
             Session.Remove("PreDefinedServiceRequestSLA")
             Session.Add("PreDefinedServiceRequestSLA", SLA.SelectedItem.Text)
         End If
-        If Not IsNothing(Product.SelectedItem.Text) Then
+        If Not IsNothing(Product.SelectedItem) Then
             Session.Remove("PreDefinedServiceRequestProduct")
             Session.Add("PreDefinedServiceRequestProduct", Product.SelectedItem.Text)
         End If
-        If Not IsNothing(Version.SelectedItem.Text) Then
+        If Not IsNothing(Version.SelectedItem) Then
             Session.Remove("PreDefinedServiceRequestVersion")
             Session.Add("PreDefinedServiceRequestVersion", Version.SelectedItem.Text)
         End If
-        If Not IsNothing(Platform.SelectedItem.Text) Then
+        If Not IsNothing(Platform.SelectedItem) Then
             Session.Remove("PreDefinedServiceRequestPlatform")
             Session.Add("PreDefinedServiceRequestPlatform", Platform.SelectedItem.Text)
         End If
-        If Not IsNothing(Database.SelectedItem.Text) Then
+        If Not IsNothing(Database.SelectedItem) Then
             Session.Remove("PreDefinedServiceRequestDatabase")
             Session.Add("PreDefinedServiceRequestDatabase", Database.SelectedItem.Text)
         End If
-        If Not IsNothing(AssignedToGroup.SelectedItem.Text) Then
+        If Not IsNothing(AssignedToGroup.SelectedItem) Then
             Session.Remove("PreDefinedServiceRequestAssignedToGroup")
             Session.Add("PreDefinedServiceRequestAssignedToGroup", AssignedToGroup.SelectedItem.Text)
         End If
-        If Not IsNothing(AssignedTo.SelectedItem.Text) Then
+        If Not IsNothing(AssignedTo.SelectedItem) Then
             Session.Remove("PreDefinedServiceRequestAssignedTo")
             Session.Add("PreDefinedServiceRequestAssignedTo", AssignedTo.SelectedItem.Text)
         End If
