@@ -89,7 +89,7 @@ PROC_ERR:
 
         'if editing record and type is Requisition Request, disable ability to change request type to incident request
         If Session("RecordLockPreDefinedServiceRequestType") = "Requisition Request" And RequestType.SelectedIndex = 0 And Not Trim(IncidentID.Text) = "" Then
-            RequestType.SelectedIndex = 0
+            RequestType.SelectedIndex = RequestType.Items.IndexOf(RequestType.Items.FindByValue("Requisition"))
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""You cannot change the Request Type once it has been saved."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If
