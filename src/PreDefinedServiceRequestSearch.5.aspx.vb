@@ -215,7 +215,7 @@ LocalError:
         ' missing key yields Nothing.
         QuickSearchLabel.Text = Application.Item(Session("Language") & " Incident Search")
         SearchButton.Text = Application.Item(Session("Language") & " Search")
-        IncidentIDLabel.Text = Application.Item(Session("Language") & " Incident")
+        Incident.Text = Application.Item(Session("Language") & " Incident")
         IncidentIDLabel.Text = Application.Item(Session("Language") & " Incident ID")
         AssignedToLabel.Text = Application.Item(Session("Language") & " Assigned To")
         AssignedToLabel1.Text = Application.Item(Session("Language") & " Assigned Group")
