@@ -619,6 +619,8 @@ TRAP:
         If dbid.Text = "" Then
             ' Create the Record 
             rstSearch = oConsole.EASave("TimeCode", "TimeCodeID", strSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            ' EASave returns the new ID, which is kept so that the next Save updates this record.
+            If rstSearch > 0 Then dbid.Text = rstSearch
         Else
             'Update the record
             lngCategorizationID = dbid.Text
