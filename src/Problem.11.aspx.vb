@@ -410,6 +410,7 @@ Partial Public Class Problem
 ' The error path lands here, so the function returns without a value whether it completed or
 ' failed.
 NoInstance:
+        If Not RS Is Nothing AndAlso (RS.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then RS.Close()
 
     End Function
 
