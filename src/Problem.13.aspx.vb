@@ -220,18 +220,23 @@ Partial Public Class Problem
             Session.Remove("ProblemCreateDate")
             Session.Add("ProblemCreateDate", CreateDate.Text)
         End If
-        ' Each reproduce box is written only when checked, and only as True. An unchecked box
-        ' never removes or resets its key, so a True saved earlier remains after the user
-        ' clears the box.
+        ' Each reproduce box is written as True when checked and as False when unchecked, so
+        ' a True saved earlier does not remain after the user clears the box.
         If YesReproduce.Checked Then
             Session.Remove("ProblemYesReproduce")
             Session.Add("ProblemYesReproduce", True)
+        Else
+            Session.Remove("ProblemYesReproduce")
+            Session.Add("ProblemYesReproduce", False)
         End If
         ' Both reproduce keys can hold True together. Nothing here enforces that only one of
         ' the two boxes is set.
         If NoReproduce.Checked Then
             Session.Remove("ProblemNoReproduce")
             Session.Add("ProblemNoReproduce", True)
+        Else
+            Session.Remove("ProblemNoReproduce")
+            Session.Add("ProblemNoReproduce", False)
         End If
 ' All error exits end here. The method returns normally with no signal that some fields were
 ' skipped.
