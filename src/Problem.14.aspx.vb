@@ -318,7 +318,6 @@ Partial Public Class Problem
 
                 oStrs.Close()
                 oRS = Nothing
-                Organization.Items.Add(New ListItem("", ""))
             End If
         End If
 
