@@ -53,9 +53,11 @@ Partial Public Class Problem
                 strNewKBID = objConnection.saveKBEntry(objData2, Session("LoginType"), Session("LoginID"), Session.SessionID)
                 objConnection = Nothing
 
-                objConnection = CreateObject("EasyAccess.biz")
-                varRetVal = objConnection.EASQL("Update Problem Set KBID = " & strNewKBID & " Where ProblemID = " & ProblemID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                objConnection = Nothing
+                If Trim(ProblemID.Text) <> "" Then
+                    objConnection = CreateObject("EasyAccess.biz")
+                    varRetVal = objConnection.EASQL("Update Problem Set KBID = " & strNewKBID & " Where ProblemID = " & ProblemID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    objConnection = Nothing
+                End If
 
                 CreateKB.Text = "KB " & strNewKBID & " Created!"
                 Session.Remove("ProblemKBID")
@@ -78,7 +80,9 @@ Partial Public Class Problem
             Response.Redirect("Knowledgebase.aspx")
         End If
 
+        Exit Sub
 errorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox " & """" & "The Knowledgebase Entry could not be created." & """" & ", vbInformation, " & """" & Session("MsgBoxTitle") & """" & "</script>"
     End Sub
 
 End Class
