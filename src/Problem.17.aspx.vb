@@ -59,7 +59,7 @@ Partial Public Class Problem
             arrColumns(9) = "SLAName = '" & Replace(SLA.SelectedItem.Text, "'", "''") & "'"
         Else
             arrColumns(9) = "SLAName = 'Default SLA'"
-            SLA.Items(0).Text = "Default SLA"
+            If SLA.Items.Count > 0 Then SLA.Items(0).Text = "Default SLA"
         End If
 
         If Not IsNothing(Product.SelectedItem) Then
@@ -149,6 +149,7 @@ Partial Public Class Problem
         ClearDirtyData()
         Exit Sub
 PROC_ERR:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Incident could not be saved."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub LinkButton4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LinkButton4.Click
