@@ -33,7 +33,7 @@ Partial Public Class Problem
         If Session.Item("LoggedIn") Is Nothing Then Response.Redirect("Login.aspx?SessionTimeout=True")
         If CheckPermissions(Replace(Session.Item("LoginID"), "'", "''"), "Read", "Incident") = False Then Response.Redirect("Contact.aspx")
         'Check to see if the user is logged in
-        If Session.Item("LoginType") <> "Contact" And Session.Item("LoginType") = "LDAP-Contact" Then
+        If Session.Item("LoginType") <> "Contact" And Session.Item("LoginType") <> "LDAP-Contact" Then
             If StillLoggedIn() = False And Session.Item("LoginType") <> "LDAP-Agent" Then Response.Redirect("Login.aspx")
         End If
         'If this a http post back skip this section. Otherwise get set up the tooltip.
@@ -104,7 +104,7 @@ Partial Public Class Problem
         'to the top of the list, the hope is that they will select it
         'the ayspx code actually checks to see if (not anySelected and itemcount < 1) then 
         'throw a javascript popup telling them to pick something.
-        StatusReason.Items.Add(" ")
+        If StatusReason.Items.Count < 1 Then StatusReason.Items.Add(" ")
 
         'Start the Priority drop down list
         If Priority.Items.Count < 1 Then
