@@ -217,10 +217,14 @@ PROC_EXIT:
 
         Dim rsAssociation As New ADODB.Recordset
 
-        ' A Problem lock is required here, but the Incident lock is not checked. A missing
-        ' incident ID leaves those criteria ending in "= ".
+        ' A Problem lock and an Incident lock are both required here.
         If Session("RecordLockProblemID") Is Nothing Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " You must be updating a Problem in order to create Associations.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
+
+        If Session("RecordLockIncidentID") Is Nothing Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " You must be updating an Incident in order to create Associations.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If
 
