@@ -58,6 +58,7 @@ Partial Public Class Problem
 
         Response.Redirect("KnownErrorSearch.aspx")
 ErrorHandler:
+        If Err.Number <> 0 Then Throw Err.GetException()
     End Sub
 
 End Class
