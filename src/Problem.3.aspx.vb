@@ -27,9 +27,10 @@ Partial Public Class Problem
         ' response, so anything left unsaved here would be lost when the search page opens.
         SaveDirtyData()
         Response.Redirect("ProblemSearch.aspx")
-' With the handler set, an error in the save or the redirect jumps here and the procedure ends
-' quietly. The user stays on this page without seeing that the save or the navigation failed.
+' With the handler set, an error in the save or the redirect jumps here and is passed on to the
+' caller, so a failed save or navigation is reported rather than ending the procedure quietly.
 err_handler:
+        Throw Err.GetException()
         Exit Sub
     End Sub
 
