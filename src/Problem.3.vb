@@ -25,6 +25,7 @@ Partial Public Class Problem
         oBusObj = CreateObject("EasyAccess.biz")
         oRs = oBusObj.getContact(strContactID, Session("LoginType"), Session("LoginID"), Session.SessionID)
         If oRs.EOF Then
+            oRs.Close()
             Exit Sub
         End If
         oRs.MoveFirst()
@@ -41,7 +42,7 @@ Partial Public Class Problem
             State.SelectedIndex = 0
         End If
         If Not IsDBNull(oRs.Fields("PCode").Value) Then Zip.Text = oRs.Fields("PCode").Value
-        If Not IsDBNull(oRs.Fields("CompanyName").Value) Then
+        If Not oRs.EOF Then
             If Not IsNothing(Product.SelectedItem) Then strProductSelectedItemText = Product.SelectedItem.Text
             CompanyDropDownList.Items.Clear()
             If Not IsDBNull(oRs.Fields("CompanyName").Value) Then
@@ -128,9 +129,9 @@ Partial Public Class Problem
                         If Not IsDBNull(oRs2.Fields("SiteName").Value) Then SiteDropDown.Items.Add(New ListItem(oRs2.Fields("SiteName").Value, oRs2.Fields("SiteName").Value))
                         oRs2.MoveNext()
                     Loop
-                    oRs2.Close()
-                    oBusObj = Nothing
                 End If
+                oRs2.Close()
+                oBusObj = Nothing
             End If
 
 
