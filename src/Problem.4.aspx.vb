@@ -113,7 +113,7 @@ Partial Public Class Problem
         ChangeSettings.Text = Application.Item(Session("Language") & " Change My Profile")
         ChangePassword.Text = Application.Item(Session("Language") & " Change My Password")
         LinkButton4.Text = Application.Item(Session("Language") & " Create Quick Ticket")
-        LinkButton3.Text = Application.Item(Session("Language") & " Start New Incident")
+        LinkButton3.Text = Application.Item(Session("Language") & " Start New Problem")
         EMailContact.Text = Application.Item(Session("Language") & " E-Mail Contact")
         AgentLookup.Text = Application.Item(Session("Language") & " Agent Lookup")
         Knowledgebase.Text = Application.Item(Session("Language") & " Search Knowledgebase")
