@@ -147,6 +147,8 @@ Partial Public Class Problem
                 Recs.MoveNext()
             Loop
         End If
+        Recs.Close()
+        objEasyAccess = Nothing
         ' The product text is read before the list is cleared, so the earlier choice can be put
         ' back as the first item above the blank entry.
         Dim ProductVal As String
@@ -185,7 +187,7 @@ Partial Public Class Problem
             Dim ContactVal As String
             ' The current contact text is kept only when it is not blank, so it can go back on top
             ' after the list is cleared.
-            If (IsNothing(Me.ContactID.SelectedItem.Text) = False AndAlso Trim(Me.ContactID.SelectedItem.Text) <> "") Then
+            If (IsNothing(Me.ContactID.SelectedItem) = False AndAlso Trim(Me.ContactID.SelectedItem.Text) <> "") Then
                 ContactVal = (Me.ContactID.SelectedItem.Text())
             End If
             'SWITCHING COMBO BOX FOR Contact
