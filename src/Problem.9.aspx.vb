@@ -131,9 +131,9 @@ Partial Public Class Problem
 
 		' Kill and Remove the directory. Must kill the files first.
 		Kill(AttachmentUNC & "\*.*")
-		' RmDir succeeds only on an empty folder; Kill removes files at this level only, and any
-		' failure passes unnoticed.
-		RmDir(AttachmentUNC)
+		' Directory.Delete removes the folder with its sub folders and files; any failure passes
+		' unnoticed.
+		System.IO.Directory.Delete(AttachmentUNC, True)
 
 		' Application state is shared by every session and is set only after the deletes have run.
 		Application("ProblemDBTimestamp") = Now()
