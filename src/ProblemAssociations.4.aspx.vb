@@ -11,8 +11,8 @@ Partial Class ProblemAssociations
     'Database Results to Datagrid
 
     Sub BindData()
-        ' Errors are only trapped when Tracing is "False". A trapped error jumps to the end, skips
-        ' the rest of the method and leaves the labels as they were.
+        ' Errors are only trapped when Tracing is "False". A trapped error jumps to the end, where
+        ' it is logged, the grid is hidden and a message is shown.
         If Session("Tracing") = "False" Then
             On Error GoTo Error_Renamed
         End If
@@ -157,7 +157,13 @@ Partial Class ProblemAssociations
 
         myDataAdapter.Dispose()
         result = Nothing
+        Exit Sub
 Error_Renamed:
+        System.Diagnostics.Trace.TraceError("ProblemAssociations.BindData: " & Err.Description)
+        DataGrid1.Visible = False
+        PageLabel1.Visible = False
+        NumFoundLabel.Text = "Unable to load associations."
+        NumFoundLabel.ForeColor = Color.Red
 
     End Sub
     Private Sub Datagrid2_Paged(ByVal sender As Object, ByVal e As DataGridPageChangedEventArgs) Handles Datagrid2.PageIndexChanged
