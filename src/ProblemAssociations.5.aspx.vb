@@ -336,9 +336,9 @@ Partial Class ProblemAssociations
         If strEAModule = "ChangeWorkLog" Then
 
             'Check if the user has permission to view the module
-            If Not (CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Incident")) Then
+            If Not (CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Change")) Then
                 ErrorMessage.Text = "<script language=" & Chr(34) & "vbscript" & Chr(34) & ">MsgBox " & Chr(34) & Application.Item(Session.Item("Language") & " You do not have permission to read Change Information.") & " " & Chr(34) & ", vbInformation, " & Chr(34) & Session.Item("MsgBoxTitle") & Chr(34) & "</script>"
-                Session.Remove("ChangeAssociationSearchEAModule")
+                Session.Remove("ProblemAssociationSearchEAModule")
                 Exit Sub
             End If
 
@@ -542,6 +542,10 @@ Partial Class ProblemAssociations
             boundColumn4.DataField = "C4"
             Datagrid2.Columns.Add(boundColumn4)
 
+            If Not IsNothing(Session.Item("ProblemAssociationsDatagrid2PageIndex")) Then
+                Datagrid2.CurrentPageIndex = Session.Item("ProblemAssociationsDatagrid2PageIndex")
+            End If
+
             Datagrid2.DataSource = oDataSet.Tables(0)
             Datagrid2.DataBind()
 
@@ -568,15 +572,13 @@ Partial Class ProblemAssociations
             oEA = Nothing
         End If
 
-        If Not IsNothing(Session.Item("ProblemAssociationsDatagrid2PageIndex")) Then
-            Datagrid2.CurrentPageIndex = Session.Item("ProblemAssociationsDatagrid2PageIndex")
-        End If
-
         'Determine whether the datagrid row would be highlighted(if previously clicked)
         If Not IsNothing(Session.Item("ProblemHighlightedModuleAssociationID")) Then
             Datagrid2.SelectedIndex = Session.Item("ProblemHighlightedModuleAssociationID")
-            Datagrid2.SelectedItem.BackColor = Gray
-            Datagrid2.SelectedItem.ForeColor = White
+            If Not IsNothing(Datagrid2.SelectedItem) Then
+                Datagrid2.SelectedItem.BackColor = Gray
+                Datagrid2.SelectedItem.ForeColor = White
+            End If
         End If
 L0:
     End Sub
