@@ -93,6 +93,9 @@ Partial Public Class ProblemAssociations
         BindData()
         Exit Sub
 CheckError:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & _
+                 Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & _
+                 """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
         Exit Sub
 
     End Sub
