@@ -151,6 +151,9 @@ Partial Class ProblemAssociations
         Response.Redirect("ProblemAssociations.aspx")
 
 NoTrap:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """" & "</script>"
+        End If
     End Sub
 
 End Class
