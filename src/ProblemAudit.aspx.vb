@@ -271,7 +271,7 @@ Public Class ProblemAudit
 
     Private Sub Audit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Audit.Click
         If Session("Tracing") = "False" Then On Error GoTo errorhandler
-        Response.Redirect("ChangeAudit.aspx")
+        Response.Redirect("ProblemAudit.aspx")
         errorhandler:
     End Sub
 
