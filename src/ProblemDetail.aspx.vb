@@ -173,7 +173,7 @@ Partial Public Class Problem
                                 obj = Nothing
 
                                 Dim obj9 As Object = CreateObject("BizClass.NET")
-                                criteriaFlag = obj9.CheckNotificationCriteria(result, Session("LoginType"), "IncidentWorklog", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                                criteriaFlag = obj9.CheckNotificationCriteria(result, agent, "IncidentWorklog", Session("LoginType"), Session("LoginID"), Session.SessionID)
                                 obj9 = Nothing
 
                                 ' Only incidents updated in this run are counted. Ones skipped
