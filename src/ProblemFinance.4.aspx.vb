@@ -253,6 +253,11 @@ SkipDebug:
             DataGrid1.CurrentPageIndex = Session("ProblemFinanceDatagridPage")
         End If
 
+        ' A stored page index past the last page moves the grid to the last page that has rows.
+        If DataGrid1.CurrentPageIndex * DataGrid1.PageSize >= CInt(RecordCount) Then
+            DataGrid1.CurrentPageIndex = Math.Max(0, (CInt(RecordCount) - 1) \ DataGrid1.PageSize)
+        End If
+
         DataGrid1.DataSource = myDataSet.Tables(0)
         DataGrid1.DataBind()
 
