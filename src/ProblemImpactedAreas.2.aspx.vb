@@ -253,6 +253,7 @@ Partial Class ProblemImpactedAreas
             objBizObject = CreateObject("EasyAccess.biz")
             ' At most one row is requested. The ID is joined straight into the filter text.
             oRS = objBizObject.EAGet("ImpactedArea", "*", "ImpactedAreaID = " & intImpactedAreaID, 1, "ImpactedAreaID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            If Not oRS.EOF Then
             If Not IsDBNull(oRS.Fields("Status").Value) Then
                 ' If the stored status is not in the list, FindByValue gives Nothing and IndexOf
                 ' gives -1, which leaves no status selected.
@@ -416,6 +417,7 @@ Partial Class ProblemImpactedAreas
                 objBizObject8 = Nothing
                 Department.Items.Add(New ListItem("", ""))
             End If
+            End If
             ' The record set stays open until now because each level above reads its stored value
             ' from it.
             oRS.Close()
@@ -448,12 +450,17 @@ Partial Class ProblemImpactedAreas
             ' The highlight is applied after binding, because SelectedItem refers to the rows of
             ' the page just bound.
             DataGrid1.SelectedIndex = Session.Item("HighlightedProblemImpactedArea")
-            DataGrid1.SelectedItem.BackColor = System.Drawing.Color.Gray
-            DataGrid1.SelectedItem.ForeColor = System.Drawing.Color.White
+            If Not IsNothing(DataGrid1.SelectedItem) Then
+                DataGrid1.SelectedItem.BackColor = System.Drawing.Color.Gray
+                DataGrid1.SelectedItem.ForeColor = System.Drawing.Color.White
+            End If
         End If
 
-' Normal completion also falls through to this label and simply exits.
+' Normal completion also falls through to this label, which closes any open record set and exits.
 ErrorHandler:
+        If Not oRS Is Nothing AndAlso (oRS.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then
+            oRS.Close()
+        End If
         Exit Sub
     End Sub
 
