@@ -324,6 +324,10 @@ ErrorTrap:
         MyCol4.Visible = False
         DataGrid1.Columns.Add(MyCol4)
 
+        For Each descRow As DataRow In MyDS.Tables(0).Rows
+            If Not IsDBNull(descRow("C5")) Then descRow("C5") = HttpUtility.HtmlEncode(descRow("C5").ToString())
+        Next
+
         DataGrid1.DataSource = MyDS.Tables(0)
         DataGrid1.DataBind()
 
