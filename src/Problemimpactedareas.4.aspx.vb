@@ -20,10 +20,15 @@ Partial Public Class ProblemImpactedAreas
             If Status.Items.Count < 1 Then
                 Status.Items.Add(" ")
             End If
-            ' The saved status is written over the text of the first item rather than matched
-            ' against the existing items. The blank item added above makes sure index 0 exists.
-            Status.SelectedIndex = 0
-            Status.SelectedItem.Text = Session("ProblemImpactedAreaStatus")
+            ' The saved status is matched against the existing items. It is added as a new item
+            ' only when no item has that text.
+            Dim oStatusItem As ListItem = Status.Items.FindByText(CStr(Session("ProblemImpactedAreaStatus")))
+            If IsNothing(oStatusItem) Then
+                oStatusItem = New ListItem(CStr(Session("ProblemImpactedAreaStatus")), CStr(Session("ProblemImpactedAreaStatus")))
+                Status.Items.Add(oStatusItem)
+            End If
+            Status.ClearSelection()
+            oStatusItem.Selected = True
         End If
 
         If Not IsNothing(Session("ProblemImpactedAreaSubmitter")) Then
@@ -192,7 +197,6 @@ Partial Public Class ProblemImpactedAreas
                 End If
                 oRecordset2.Close()
                 oImpactedAreas = Nothing
-                Organization.Items.Add(New ListItem("", ""))
             End If
         End If
 
