@@ -10,7 +10,7 @@ Partial Public Class f
     Private Sub CompanyDropDown_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) _
      Handles CompanyDropDown.SelectedIndexChanged
         ' Errors are trapped only when Tracing is "False". Otherwise exceptions propagate to the
-        ' page. A trapped error jumps to the end with no message, so the lists can be left partly
+        ' page. A trapped error jumps to the end and shows a message; the lists can be left partly
         ' filled.
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         Dim ErrMsg, EasyMsg As String
@@ -148,7 +148,9 @@ Partial Public Class f
                 BizzObj = Nothing
             End If
         End If
+        Exit Sub
 ErrorHandler:
+        ClientScript.RegisterStartupScript(Me.GetType(), "LoadError", "alert('The lists could not be loaded. Please try again.');", True)
 
     End Sub
 
@@ -202,7 +204,9 @@ ErrorHandler:
             BizzObj = Nothing
 
         End If
+        Exit Sub
 ErrorHandler:
+        ClientScript.RegisterStartupScript(Me.GetType(), "LoadError", "alert('The site list could not be loaded. Please try again.');", True)
 
     End Sub
 
