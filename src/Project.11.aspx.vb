@@ -179,9 +179,9 @@ Partial Public Class Project
         MyRST.Close() ' all done with recordset so close it
         BusinessObject = Nothing ' kill the object (freeing up memory)
 
-        If Trim(Tier1.Text) = "" Then
-            ' Tier1 ends up empty either way: lookupvalue is only set from a blank field and is
-            ' otherwise Nothing.
+        If Trim(Tier1.Text) <> "" Then
+            ' A typed Tier1 value is kept, trimmed; a blank field leaves lookupvalue Nothing and
+            ' Tier1 empty.
             lookupvalue = Trim(Tier1.Text)
         End If
         Tier1.Text = lookupvalue
