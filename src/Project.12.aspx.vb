@@ -127,6 +127,8 @@ Partial Public Class Project
         SetFocus(SiteDropDown)
 Exit Sub
 ErrorHandler:
+        Trace.Warn("BusinessUnit_SelectedIndexChanged", Err.Description)
+        ClientScript.RegisterStartupScript(Me.GetType(), "BusinessUnitLoadError", "alert('The site, organization and department lists could not be loaded.');", True)
     End Sub
 
 
@@ -208,6 +210,8 @@ ErrorHandler:
         SetFocus(Organization)
 Exit Sub
 ErrorHandler:
+        Trace.Warn("SiteDropDown_SelectedIndexChanged", Err.Description)
+        ClientScript.RegisterStartupScript(Me.GetType(), "SiteLoadError", "alert('The organization and department lists could not be loaded.');", True)
     End Sub
 
 
@@ -272,5 +276,7 @@ ErrorHandler:
         SetFocus(Department)
 Exit Sub
 ErrorHandler:
+        Trace.Warn("Organization_SelectedIndexChanged", Err.Description)
+        ClientScript.RegisterStartupScript(Me.GetType(), "OrganizationLoadError", "alert('The department list could not be loaded.');", True)
     End Sub
 End Class
