@@ -55,15 +55,15 @@ PROC_ERR:
             Session.Add("ProjectName", Name.Text)
         End If
 
-        ' A list with no selected item fails here, not in the test. From this point on, a missing
-        ' selection stops the remaining saves.
-        If Trim(Status.SelectedItem.Text).Length <> 0 Then
+        ' A list with no selected item is skipped like a blank field, and the saves after it
+        ' still run.
+        If Not IsNothing(Status.SelectedItem) AndAlso Trim(Status.SelectedItem.Text).Length <> 0 Then
             Session.Remove("ProjectStatus")
             Session.Add("ProjectStatus", Status.SelectedItem.Text)
         End If
 
 
-        If Trim(Priority.SelectedItem.Text).Length <> 0 Then
+        If Not IsNothing(Priority.SelectedItem) AndAlso Trim(Priority.SelectedItem.Text).Length <> 0 Then
             Session.Remove("ProjectPriority")
             Session.Add("ProjectPriority", Priority.SelectedItem.Text)
         End If
@@ -74,17 +74,17 @@ PROC_ERR:
         End If
 
 
-        If Trim(Impact.SelectedItem.Text).Length <> 0 Then
+        If Not IsNothing(Impact.SelectedItem) AndAlso Trim(Impact.SelectedItem.Text).Length <> 0 Then
             Session.Remove("ProjectImpact")
             Session.Add("ProjectImpact", Impact.SelectedItem.Text)
         End If
 
-        If Trim(SLA.SelectedItem.Text).Length <> 0 Then
+        If Not IsNothing(SLA.SelectedItem) AndAlso Trim(SLA.SelectedItem.Text).Length <> 0 Then
             Session.Remove("ProjectSLA")
             Session.Add("ProjectSLA", SLA.SelectedItem.Text)
         End If
 
-        If Trim(ProjectType.SelectedItem.Text).Length <> 0 Then
+        If Not IsNothing(ProjectType.SelectedItem) AndAlso Trim(ProjectType.SelectedItem.Text).Length <> 0 Then
             Session.Remove("ProjectType")
             Session.Add("ProjectType", ProjectType.SelectedItem.Text)
         End If
@@ -95,23 +95,23 @@ PROC_ERR:
             Session.Add("ProjectComment", Comment.Text)
         End If
 
-        If Trim(Owner.SelectedItem.Text).Length <> 0 Then
+        If Not IsNothing(Owner.SelectedItem) AndAlso Trim(Owner.SelectedItem.Text).Length <> 0 Then
             Session.Remove("ProjectOwner")
             Session.Add("ProjectOwner", Owner.SelectedItem.Text)
         End If
 
 
-        If Trim(Manager.SelectedItem.Text).Length <> 0 Then
+        If Not IsNothing(Manager.SelectedItem) AndAlso Trim(Manager.SelectedItem.Text).Length <> 0 Then
             Session.Remove("ProjectManager")
             Session.Add("ProjectManager", Manager.SelectedItem.Text)
         End If
 
-        If Trim(SteeringCommitteeList.SelectedItem.Text).Length <> 0 Then
+        If Not IsNothing(SteeringCommitteeList.SelectedItem) AndAlso Trim(SteeringCommitteeList.SelectedItem.Text).Length <> 0 Then
             Session.Remove("ProjectSteeringCommitteeList")
             Session.Add("ProjectSteeringCommitteeList", SteeringCommitteeList.SelectedItem.Text)
         End If
 
-        If Trim(ProjectPlayerList.SelectedItem.Text).Length <> 0 Then
+        If Not IsNothing(ProjectPlayerList.SelectedItem) AndAlso Trim(ProjectPlayerList.SelectedItem.Text).Length <> 0 Then
             Session.Remove("ProjectProjectPlayerList")
             Session.Add("ProjectProjectPlayerList", ProjectPlayerList.SelectedItem.Text)
         End If
@@ -187,7 +187,7 @@ PROC_ERR:
             Session.Add("ProjectDepartment", Department.SelectedItem.Text)
         End If
 
-        If Trim(AssignedTo.SelectedItem.Text).Length <> 0 Then
+        If Not IsNothing(AssignedTo.SelectedItem) AndAlso Trim(AssignedTo.SelectedItem.Text).Length <> 0 Then
             Session.Remove("ProjectAssignedTo")
             Session.Add("ProjectAssignedTo", AssignedTo.SelectedItem.Text)
         End If
@@ -198,17 +198,17 @@ PROC_ERR:
         End If
 
 
-        If Trim(Tier2.SelectedItem.Text).Length <> 0 Then
+        If Not IsNothing(Tier2.SelectedItem) AndAlso Trim(Tier2.SelectedItem.Text).Length <> 0 Then
             Session.Remove("ProjectTier2")
             Session.Add("ProjectTier2", Tier2.SelectedItem.Text)
         End If
 
-        If Trim(Tier3.SelectedItem.Text).Length <> 0 Then
+        If Not IsNothing(Tier3.SelectedItem) AndAlso Trim(Tier3.SelectedItem.Text).Length <> 0 Then
             Session.Remove("ProjectTier3")
             Session.Add("ProjectTier3", Tier3.SelectedItem.Text)
         End If
 
-        If Trim(Tier4.SelectedItem.Text).Length <> 0 Then
+        If Not IsNothing(Tier4.SelectedItem) AndAlso Trim(Tier4.SelectedItem.Text).Length <> 0 Then
             Session.Remove("ProjectTier4")
             Session.Add("ProjectTier4", Tier4.SelectedItem.Text)
         End If
