@@ -28,10 +28,10 @@ Partial Class Project
             If SLA.Items.Count < 1 Then
                 SLA.Items.Add("")
             End If
-            ' The stored SLA is appended and selected rather than looked up, so it shows even when
-            ' it is not one of the loaded values.
-            SLA.Items.Add(Session.Item("ProjectSLA"))
-            SLA.SelectedIndex = SLA.Items.Count - 1
+            ' The stored SLA is appended when it is not already in the list and then selected, so
+            ' it shows even when it is not one of the loaded values.
+            If SLA.Items.FindByValue(Session.Item("ProjectSLA")) Is Nothing Then SLA.Items.Add(Session.Item("ProjectSLA"))
+            SLA.SelectedIndex = SLA.Items.IndexOf(SLA.Items.FindByValue(Session.Item("ProjectSLA")))
         End If
         If Not IsNothing(Session.Item("ProjectType")) Then ProjectType.SelectedIndex = ProjectType.Items.IndexOf(ProjectType.Items.FindByValue(Session.Item("ProjectType")))
         If Not IsNothing(Session.Item("ProjectComment")) Then Comment.Text = Session.Item("ProjectComment")
