@@ -116,7 +116,7 @@ No_Err:
         obj = Nothing
 
 
-        If Trim(Tier1.Text) <> "" Then DBCommand = "Product = '" & Replace(Tier1.Text, "'", "''") & "'"
+        If Trim(Tier1.Text) <> "" Then DBCommand = "Product = '" & Replace(Tier1.Text, "'", "''") & "'" Else DBCommand = "Product = ''"
         If Not IsNothing(Tier2.SelectedItem) Then
             If Trim(Tier2.SelectedItem.Text) <> "" Then
                 DBCommand = DBCommand & " And Version = '" & Replace(Tier2.SelectedItem.Text, "'", "''") & "'"
