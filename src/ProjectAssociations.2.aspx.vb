@@ -291,9 +291,12 @@ Partial Public Class ProjectAssociations
             EasyAccess = Nothing
         End If
 
-' Any error trapped above lands here and ends the load with no message, leaving the remaining
-' steps undone.
+        Exit Sub
+
+' Any error trapped above lands here and ends the load, showing its description and leaving the
+' remaining steps undone.
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class
