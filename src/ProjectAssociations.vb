@@ -467,6 +467,9 @@ Partial Public Class ProjectAssociations
             Datagrid2Column4.DataField = "C4"
             Datagrid2.Columns.Add(Datagrid2Column4)
 
+            If IsNothing(Session("ProjectAssociationsDatagrid2PageIndex")) = False Then
+                Datagrid2.currentPageIndex = Session("ProjectAssociationsDatagrid2PageIndex")
+            End If
             Datagrid2.DataSource = objDataSet1.Tables(0)
             Datagrid2.DataBind()
             If Datagrid2.Items.Count = 0 Then
@@ -493,10 +496,9 @@ Partial Public Class ProjectAssociations
             End If
 
             objCommand1.Dispose()
+            If objRecordset.State = ADODB.ObjectStateEnum.adStateOpen Then objRecordset.Close()
+            objRecordset = Nothing
             EAObject = Nothing
-        End If
-        If IsNothing(Session("ProjectAssociationsDatagrid2PageIndex")) = False Then
-            Datagrid2.currentPageIndex = Session("ProjectAssociationsDatagrid2PageIndex")
         End If
 
         If IsNothing(Session("ProjectHighlightedModuleAssociationID")) = False Then
