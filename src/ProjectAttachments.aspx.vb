@@ -386,7 +386,7 @@ EndActivities:
         AttachmentPath = Session("AttachmentURL") & "/Project" & Session("RecordLockProjectID") & "/" & Me.AttachmentList.SelectedItem.Text
         AttachmentPath = Replace(Replace(AttachmentPath, "\", "\\"), "'", "\'")
         Response.Write("<script language='JavaScript'>" & vbLf)
-        Response.Write("window.open('" & AttachmentPath & "')" & vbLf)
+        Response.Write("window.open('" & Replace(AttachmentPath, "<", "\x3C") & "')" & vbLf)
         Response.Write("</script>" & vbLf)
 
     End Sub
@@ -446,6 +446,14 @@ EndActivities:
         If Session("LoggedIn") Is Nothing Then
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
+
+        Dim myBizClass As bizClass = New bizClass
+        If myBizClass.CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Modify", "Project") = False Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application("Item")(Session("Language") & " You do not have permissions to Modify a Project.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+            myBizClass = Nothing
+            Exit Sub
+        End If
+        myBizClass = Nothing
 
         ProjectID = Session("RecordLockProjectID")
 
