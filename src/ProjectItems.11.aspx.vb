@@ -322,10 +322,10 @@ Partial Class ProjectItems
                     objBiz = Nothing
                 End If
                 
-                ' This also drops the restored organization and leaves only the blank entry. The
-                ' operands are grouped as (A Or B) And C, and all of them are evaluated, so every
-                ' SelectedItem here must exist.
-                If (BusinessUnit.SelectedItem.Value = "" Or Company.SelectedItem.Value <> "") And SiteDropDown.SelectedItem.Value = "" Then
+                ' Cuts the list to the blank entry, dropping the restored organization, when Company
+                ' or BusinessUnit has a value but SiteDropDown has none. All operands are evaluated,
+                ' so every SelectedItem here must exist.
+                If (BusinessUnit.SelectedItem.Value <> "" Or Company.SelectedItem.Value <> "") And SiteDropDown.SelectedItem.Value = "" Then
                     Organization.Items.Clear()
                     Organization.Items.Add(New ListItem("", ""))
                 End If
