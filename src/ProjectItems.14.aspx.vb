@@ -162,12 +162,12 @@ ErrHandler:
             End If
             objRs.Close()
             objCon = Nothing
-            If Trim(strOrganization) = "" Then
-                Department.Items.Clear()
-                Department.Items.Add(New System.Web.UI.WebControls.ListItem("", ""))
-            End If
-
         End If
+        If Trim(strOrganization) = "" Then
+            Department.Items.Clear()
+            Department.Items.Add(New System.Web.UI.WebControls.ListItem("", ""))
+        End If
+
 ErrHandler:
     End Sub
 
