@@ -20,9 +20,9 @@ Partial Public Class ProjectItems
         ' A single space is the blank choice. The lookup is skipped, but the page still saves and
         ' redirects.
         If Not Organization.SelectedItem.Text = " " Then
-            Session.Remove("SiteSearchCriteria")
+            Session.Remove("OrganizationSearchCriteria")
             ' Single quotes are doubled so the name can sit inside the quoted criteria string.
-            Session.Add("SiteSearchCriteria", "OrganizationName Like '%" & Replace(Organization.SelectedItem.Text, "'", "''") & "%'")
+            Session.Add("OrganizationSearchCriteria", "OrganizationName Like '%" & Replace(Organization.SelectedItem.Text, "'", "''") & "%'")
             sRecName = Organization.SelectedItem.Text
 
             objBiz = CreateObject("EasyAccess.biz")
@@ -69,8 +69,8 @@ ErrorHandler:
 
         ' Unlike the assignee check, SelectedItem is not tested for Nothing here.
         If Not Department.SelectedItem.Text = " " Then
-            Session.Remove("SiteSearchCriteria")
-            Session.Add("SiteSearchCriteria", "DepartmentName Like '%" & Replace(Department.SelectedItem.Text, "'", "''") & "%'")
+            Session.Remove("DepartmentSearchCriteria")
+            Session.Add("DepartmentSearchCriteria", "DepartmentName Like '%" & Replace(Department.SelectedItem.Text, "'", "''") & "%'")
             sRecName = Department.SelectedItem.Text
 
             objBiz = CreateObject("EasyAccess.biz")
