@@ -203,7 +203,7 @@ Partial Public Class ProjectItems
         DataGrid1.Columns.Add(col4)
 
 
-        If TotalNumberRecords < 5 Then
+        If TotalNumberRecords < 5 OrElse DataGrid1.CurrentPageIndex * DataGrid1.PageSize >= ds.Tables(0).Rows.Count Then
             DataGrid1.CurrentPageIndex = 0
         End If
 
@@ -229,7 +229,7 @@ Partial Public Class ProjectItems
             NumFoundLabel.Visible = True
             Dim RecordNumberStart As Integer = ((DataGrid1.CurrentPageIndex + 1) * 20) - 19
             Dim RecordNumberEnd As Integer = RecordNumberStart + DataGrid1.Items.Count - 1
-            If Trim(Phase.SelectedItem.Text) <> "" Then
+            If Not IsNothing(Phase.SelectedItem) AndAlso Trim(Phase.SelectedItem.Text) <> "" Then
                 NumFoundLabel.Text = Application(Session("Language") & " Displaying") & " " & RecordNumberStart & "-" & RecordNumberEnd & " " & Application(Session("Language") & " Of") & " " & TotalNumberRecords & " for Phase " & Phase.SelectedItem.Text
             Else
                 NumFoundLabel.Text = Application(Session("Language") & " Displaying") & " " & RecordNumberStart & "-" & RecordNumberEnd & " " & Application(Session("Language") & " Of") & " " & TotalNumberRecords
@@ -240,10 +240,15 @@ Partial Public Class ProjectItems
         da.Dispose()
         oBiz = Nothing
 
-        DataGrid1.Columns(Session("ProjectSortColumnNumber")).HeaderStyle.BackColor = Color.Gainsboro
-        DataGrid1.Columns(Session("ProjectSortColumnNumber")).ItemStyle.BackColor = Color.Gainsboro
+        DataGrid1.Columns(Session("ProjectItemSortColumnNumber")).HeaderStyle.BackColor = Color.Gainsboro
+        DataGrid1.Columns(Session("ProjectItemSortColumnNumber")).ItemStyle.BackColor = Color.Gainsboro
+        Exit Sub
 
-PROC_ERR: Exit Sub
+PROC_ERR:
+        NumFoundLabel.Visible = True
+        NumFoundLabel.Text = Err.Description
+        NumFoundLabel.ForeColor = Color.White
+        Exit Sub
 
     End Sub
 
