@@ -72,9 +72,10 @@ ReportError:
     End Sub
 
     ''' <summary>
-    ''' Unlike the other links, this one saves no pending edits and writes no trace.
+    ''' Unlike the other links, this one writes no trace.
     ''' </summary>
     Private Sub LinkButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LinkButton2.Click
+        SaveDirtyData()
         Session.Remove("OpenProjectRedirect")
         Session.Add("OpenProjectRedirect", "True")
         
