@@ -70,7 +70,7 @@ Partial Class ProjectItems
         ElseIf Not (IsDate(AuditDate.Text)) And Not (AuditDate.Text = "") And Not (IsNothing(AuditDate.Text)) Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " The Audit Date is not a proper Date format. Please select using the Calendar.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
-        ElseIf Not IsNothing(PercentageCompleted) AndAlso ((Trim(Len(PercentageCompleted.Text)) > 0) AndAlso Not (IsNumeric(PercentageCompleted.Text))) Then
+        ElseIf Not IsNothing(PercentageCompleted) AndAlso ((Trim(Len(PercentageCompleted.Text)) > 0) AndAlso (Not (IsNumeric(PercentageCompleted.Text)) OrElse CDbl(PercentageCompleted.Text) < 0 OrElse CDbl(PercentageCompleted.Text) > 100)) Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " Please specify the Percentage Complete as a Number between 0 and 100.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If
@@ -396,8 +396,10 @@ Partial Class ProjectItems
         Session.Add("RecordLockProjectItemID", temp)
 
         Response.Redirect("ProjectItems.aspx")
+        Exit Sub
 
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Function RecordIdText(ByVal value As String) As String
