@@ -81,7 +81,7 @@ Partial Public Class ProjectPhases
 
         ' A page index left over from a larger result can point past the last page. The 20 here
         ' and in the range below must match the grid's page size.
-        If RecordCount < 20 Then DataGrid1.CurrentPageIndex = 0
+        If RecordCount <= DataGrid1.CurrentPageIndex * 20 Then DataGrid1.CurrentPageIndex = 0
 
         DataGrid1.DataSource = MyDataSet.Tables(0)
         DataGrid1.DataBind()
@@ -96,6 +96,7 @@ Partial Public Class ProjectPhases
                 NumFoundLabel.Text = ""
             Else
                 NumFoundLabel.Text = Application.Item(Session("Language") & " No Phases were found that meet this criteria")
+                NumFoundLabel.Visible = True
                 NumFoundLabel.ForeColor = System.Drawing.Color.White
             End If
         Else
