@@ -78,7 +78,10 @@ ErrorHandler:
             Exit Sub
         End If
 
-        Call CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Delete", "Project")
+        If Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Delete", "Project") Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application("Item")(Session("Language") & " You do not have permission to delete a Project.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
 
         Delete.Text = Application("Item")(Session("Language") & " Are you sure?")
         Delete.Enabled = False
@@ -138,12 +141,14 @@ ErrorHandler:
         objBiz = Nothing
 
         'delete all project dependencies that are related to the phase name
+        Dim StoredPhaseName As String = Name.Text
+        If Not Session("OriginalPhaseName") Is Nothing Then StoredPhaseName = Session("OriginalPhaseName")
         objBiz = CreateObject("EasyAccess.biz")
-        Dim ProjectDependenciesDeleteCount = objBiz.EADelete("Categorizations", "Product = '" & Replace(Session("ProjectTier1"), "'", "''") & "' And Version = '" & Replace(Name.Text, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim ProjectDependenciesDeleteCount = objBiz.EADelete("Categorizations", "Product = '" & Replace(Session("ProjectTier1"), "'", "''") & "' And Version = '" & Replace(StoredPhaseName, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
         objBiz = Nothing
 
         objBiz = CreateObject("EasyAccess.biz")
-        Dim ProjectPhaseNameDeleteCount = objBiz.EASQL("Update ProjectItem Set ProjectPhase = '', Tier2 = '' where ProjectPhase = '" & Replace(Name.Text, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim ProjectPhaseNameDeleteCount = objBiz.EASQL("Update ProjectItem Set ProjectPhase = '', Tier2 = '' where ProjectPhase = '" & Replace(StoredPhaseName, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
         objBiz = Nothing
 
 
