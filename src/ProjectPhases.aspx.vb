@@ -132,10 +132,10 @@ Partial Class ProjectPhases
                         Status.Items.Add("")
                     End If
                     Status.SelectedIndex = 0 'set to blank
-                    ' This renames the first entry instead of selecting a matching one. The stored
-                    ' status therefore shows even when it is missing from the fetched list, and
-                    ' the blank entry is replaced for this request.
-                    Status.SelectedItem.Text = recSet("Status").Value
+                    ' This selects the matching entry, adding the stored status when it is missing
+                    ' from the fetched list, so it still shows and the blank entry is kept.
+                    If Status.Items.FindByValue(CType(recSet("Status").Value, String)) Is Nothing Then Status.Items.Add(CType(recSet("Status").Value, String))
+                    Status.SelectedValue = CType(recSet("Status").Value, String)
                 End If
                 If IsDBNull(recSet("Comments").Value) = False Then Comments.Text = recSet("Comments").Value
                 ' The button reads Modify once an existing phase is loaded.
@@ -148,11 +148,11 @@ Partial Class ProjectPhases
         ' Project Defaults
         ' Set the fields to the defaults for the Project
         '------------------------------------------------------------------------------------------
-        Tier1.Text = Session("ProjectTier1")
+        If Not Page.IsPostBack AndAlso Tier1.Text = "" Then Tier1.Text = Session("ProjectTier1")
         If Not (Page.IsPostBack) And IsNothing(Session("ProjectPhaseInitialLoad")) Then
             Session.Remove("ProjectPhaseSearchCriteria")
             Session.Add("ProjectPhaseSearchCriteria", "ProjectID = " & Session("RecordLockProjectID"))
-            Session.Add("ProjectInitialLoad", True)
+            Session.Add("ProjectPhaseInitialLoad", True)
         End If
         ' This block runs on every request and replaces the criteria set just above. "1=2" matches
         ' no rows, so the grid stays empty when no project is locked.
