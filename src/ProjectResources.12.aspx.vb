@@ -77,6 +77,7 @@ Partial Public Class ProjectResources
         Response.Redirect("ProjectResources.aspx")
 
 ErrorHandler:
+        If Err.Number <> 0 Then Throw Err.GetException()
 
     End Sub
 
@@ -151,6 +152,7 @@ ErrorHandler:
         Response.Redirect("ProjectResources.aspx")
 
 ErrorHandler:
+        If Err.Number <> 0 Then Throw Err.GetException()
 
     End Sub
 
@@ -207,6 +209,7 @@ ErrorHandler:
         Response.Redirect("ProjectResources.aspx")
 
 ErrorHandler:
+        If Err.Number <> 0 Then Throw Err.GetException()
 
     End Sub
 
