@@ -295,11 +295,11 @@ Partial Public Class ProjectResources
                     ppRole.SelectedIndex = 0
                     ppRole.SelectedItem.Text = oRs.Fields("Role").Value
                 End If
-                oRs.Close()
-                oBiz = Nothing
                 ' Remove is enabled only when the locked assignment row was found.
                 RemoveProjectPlayer.Enabled = True
             End If
+            oRs.Close()
+            oBiz = Nothing
         End If
         '20081029 ProjectPlayerResourceID added end
         '20081018 ProjectAssetID added start
@@ -342,10 +342,10 @@ Partial Public Class ProjectResources
                 If Not IsDBNull(oRs.Fields("ActualCost").Value) Then
                     aActualCost.Text = oRs.Fields("ActualCost").Value
                 End If
-                oRs.Close()
-                oBiz = Nothing
                 RemoveAsset.Enabled = True
             End If
+            oRs.Close()
+            oBiz = Nothing
         End If
         '20081018 ProjectAssetID added end
         '20080625 steering committee added start
@@ -388,10 +388,10 @@ Partial Public Class ProjectResources
                     scRole.SelectedIndex = 0
                     scRole.SelectedItem.Text = oRs.Fields("Role").Value
                 End If
-                oRs.Close()
-                oBiz = Nothing
                 RemoveSteeringCommitteeMember.Enabled = True
             End If
+            oRs.Close()
+            oBiz = Nothing
         End If
         '20080625 steering committee added end
         Dim oDs As DataSet
