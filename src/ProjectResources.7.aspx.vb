@@ -239,12 +239,12 @@ PROC_ERR:
             Dim intEndRecord1 As Integer = intStartRecord1 + DataGrid1.Items.Count - 1
         End If
 
-        Cmd.Dispose()
+PROC_ERR:
+        If Not Cmd Is Nothing Then Cmd.Dispose()
+        If Not rsSearch Is Nothing AndAlso rsSearch.State <> ADODB.ObjectStateEnum.adStateClosed Then rsSearch.Close()
 
         ' Setting the reference to Nothing releases the COM object created for the query.
         objSearch = Nothing
-
-PROC_ERR:
 
     End Sub
 
@@ -267,10 +267,9 @@ PROC_ERR:
 
         objSearch = CreateObject("EasyAccess.biz")
 
-        ' Asset rows are sorted by ResourceType, which is always 'Asset' under this filter, so the
-        ' row order comes from the data source.
+        ' Asset rows are sorted by name.
         rsSearch = objSearch.EAGet("ProjectResource", "ResourceName, ResourceStatus, ProjectResourceID", _
-                                   "ProjectID = " & Session("RecordLockProjectID") & " And ResourceType = 'Asset'", 9999, "ResourceType Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                                   "ProjectID = " & Session("RecordLockProjectID") & " And ResourceType = 'Asset'", 9999, "ResourceName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         Dim intIncidentCount As Integer
 
