@@ -206,11 +206,16 @@ TryAgain:
             If ppAgentList.Items.Count < 1 Then
                 ppAgentList.Items.Add(" ")
             End If
-            ' The saved text is written over the first item and that item is selected. The item's
-            ' Value is not touched here, so only the displayed text comes back. For example, with
-            ' items "A","B" and saved "B", the list then reads "B","B" with the first selected.
-            ppAgentList.SelectedIndex = 0
-            ppAgentList.SelectedItem.Text = CStr(Session("ProjectppAgentList"))
+            ' An item whose text matches the saved text is selected. If none matches, the saved
+            ' text is written over the first item and that item is selected. The item's Value is
+            ' not touched then, so only the displayed text comes back.
+            Dim agentItem As ListItem = ppAgentList.Items.FindByText(CStr(Session("ProjectppAgentList")))
+            If IsNothing(agentItem) Then
+                ppAgentList.SelectedIndex = 0
+                ppAgentList.SelectedItem.Text = CStr(Session("ProjectppAgentList"))
+            Else
+                ppAgentList.SelectedIndex = ppAgentList.Items.IndexOf(agentItem)
+            End If
         End If
         If Not IsNothing(Session("ProjectppStandardRate")) Then
             ppStandardRate.Text = CStr(Session("ProjectppStandardRate"))
