@@ -120,7 +120,7 @@ Err_CheckPermissions:
             Attachments.Enabled = False
         Else
             Associations.Enabled = True
-            Attachments.Enabled = True
+            Attachments.Enabled = CheckPermissions(Replace(Session.Item("LoginID"), "'", "''"), "Read", "Whiteboard")
         End If
         '
 Err_SetLoginView:
@@ -205,19 +205,18 @@ Err_gridSort:
                     NumFoundLabel.Text = Application.Item(Session.Item("Language") & " Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry.")
                     Exit Sub
                 End If
-            Else
-                ProjectID = DataGrid1.DataKeys(e.Item.ItemIndex)
-                'Clear dirty flag
-                ClearDirtyData()
-
-                Session.Remove("HighlightedProjectID")
-                Session.Add("HighlightedProjectID", e.Item.ItemIndex)
-                Session.Remove("RecordLockProjectID")
-                Session.Add("RecordLockProjectID", ProjectID) 'mark the record as locked
-                Session.Remove("ProjectPageIndex")
-                Session.Add("ProjectPageIndex", DataGrid1.CurrentPageIndex)
-                Response.Redirect("Project.aspx")
             End If
+            ProjectID = DataGrid1.DataKeys(e.Item.ItemIndex)
+            'Clear dirty flag
+            ClearDirtyData()
+
+            Session.Remove("HighlightedProjectID")
+            Session.Add("HighlightedProjectID", e.Item.ItemIndex)
+            Session.Remove("RecordLockProjectID")
+            Session.Add("RecordLockProjectID", ProjectID) 'mark the record as locked
+            Session.Remove("ProjectPageIndex")
+            Session.Add("ProjectPageIndex", DataGrid1.CurrentPageIndex)
+            Response.Redirect("Project.aspx")
         End If
 
 Err_DataGridClick:
@@ -263,7 +262,7 @@ Err_DataGridClick:
             Session.Add("ProjectSearchSortColumn", "ProjectName")
         End If
         If IsNothing(Session("ProjectSearchSortColumnNumber")) Then
-            Session.Add("ProjectSearchSortColumnNumber", 0)
+            Session.Add("ProjectSearchSortColumnNumber", 1)
         End If
 
         Dim o As Object      'BizClass.NET Object 
