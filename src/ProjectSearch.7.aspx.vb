@@ -60,6 +60,9 @@ NoTrace:
         Exit Function
 ' Any runtime error ends here and returns whatever result was already set, False if none.
 ErrorHandler:
+        If Not rsResults Is Nothing Then
+            If rsResults.State = ObjectStateEnum.adStateOpen Then rsResults.Close()
+        End If
     End Function
 
     Private Sub ChangePassword_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChangePassword.Click
