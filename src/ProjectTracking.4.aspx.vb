@@ -25,7 +25,7 @@ Partial Public Class ProjectTracking
 
         Label5.Text = Application.Item(Session("Language") & " Project Costs")
         TotalProjectedItemCostLabel.Text = Application.Item(Session("Language") & " Total Projected Costs:")
-        TotalProjectedItemCostLabel.Text = Application.Item(Session("Language") & " Total Current Costs:")
+        TotalCurrentItemCosts.Text = Application.Item(Session("Language") & " Total Current Costs:")
 
         Label21.Text = Application.Item(Session("Language") & " Total Project Item Hours:")
         Label22.Text = Application.Item(Session("Language") & " Total Project Change Request Hours:")

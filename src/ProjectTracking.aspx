@@ -28,10 +28,9 @@
     <div><asp:Button ID="Tracking" runat="server" Text="Tracking" /></div>
     <div><asp:Label ID="Label5" runat="server" Text="Project Costs" /></div>
     <div><asp:Label ID="Label9" runat="server" Text="Number of Late Items" /></div>
-    <div><asp:Label ID="TotalProjectedItemCostLabel" runat="server" Text="Total Current Costs:" /> <asp:TextBox ID="TotalProjectedItemCost" runat="server" /></div>
+    <div><asp:Label ID="TotalProjectedItemCostLabel" runat="server" Text="Total Projected Costs:" /> <asp:TextBox ID="TotalProjectedItemCost" runat="server" /></div>
     <div><asp:Label ID="TotalActualItemCostsLabel" runat="server" Text="Total Actual Item Costs" /> <asp:TextBox ID="TotalActualItemCost" runat="server" /></div>
-    <div><asp:Label ID="TotalCurrentItemCosts" runat="server" /></div>
-    <div><span class="cap">Total Current Cost</span> <asp:TextBox ID="TotalCurrentCost" runat="server" /></div>
+    <div><asp:Label ID="TotalCurrentItemCosts" runat="server" Text="Total Current Costs:" /> <asp:TextBox ID="TotalCurrentCost" runat="server" /></div>
     <div><asp:Label ID="ItemsCompletedLabel" runat="server" Text="Project Items Completed" /></div>
     <div><asp:Label ID="NumberOfProjectItemsLabel" runat="server" Text="Number of Project Items" /> <asp:TextBox ID="NumberOfProjectItems" runat="server" /></div>
     <div><span class="cap">Number Of Completed Project Items</span> <asp:TextBox ID="NumberOfCompletedProjectItems" runat="server" /></div>
