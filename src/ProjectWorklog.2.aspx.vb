@@ -153,12 +153,22 @@ Partial Public Class ProjectWorklog
             If Not PR.EOF Then
                 WorklogID.Text = SelectedWorklogID
                 If Not IsDBNull(PR("Agent").value) Then
-                    Resource.SelectedIndex = 0
-                    Resource.SelectedItem.Text = PR("Agent").value
+                    Dim AgentItem As ListItem = Resource.Items.FindByText(PR("Agent").value)
+                    If AgentItem Is Nothing Then
+                        Resource.SelectedIndex = 0
+                        Resource.SelectedItem.Text = PR("Agent").value
+                    Else
+                        Resource.SelectedIndex = Resource.Items.IndexOf(AgentItem)
+                    End If
                 End If
                 If Not IsDBNull(PR("Rate").value) Then
-                    Rate.SelectedIndex = 0
-                    Rate.SelectedItem.Text = PR("Rate").value
+                    Dim RateItem As ListItem = Rate.Items.FindByText(PR("Rate").value)
+                    If RateItem Is Nothing Then
+                        Rate.SelectedIndex = 0
+                        Rate.SelectedItem.Text = PR("Rate").value
+                    Else
+                        Rate.SelectedIndex = Rate.Items.IndexOf(RateItem)
+                    End If
                 End If            
                 If Not IsDBNull(PR("Tier2").value) Then
                     If Tier2.Items.Count < 1 Then
@@ -194,6 +204,7 @@ Partial Public Class ProjectWorklog
                     Tier1.Text = PR("Tier1").value
                 End If
             End If
+            PR.Close
 
         End If
 
