@@ -129,7 +129,7 @@ Partial Public Class ProjectWorklog
         End If
         If Not IsNothing(Tier1.Text) Then
             Session.Remove("ProjectWorklogTier1")
-            Session.Add("ProjectItemsTier1", Tier1.Text)
+            Session.Add("ProjectWorklogTier1", Tier1.Text)
         End If
 
     End Sub
