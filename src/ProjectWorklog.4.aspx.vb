@@ -165,6 +165,7 @@ Partial Class ProjectWorklog
         Clear_Worklog()
         Exit Sub
 Error_Renamed:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" The Worklog could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
         Exit Sub
 
     End Sub
@@ -190,6 +191,7 @@ Error_Renamed:
         obizDate = Nothing
         Exit Function
 Error_Renamed:
+        GetServerTime = Now()
         Exit Function
     End Function
 
