@@ -53,7 +53,7 @@ Partial Public Class ProjectWorklog
             Session.Add("RecordLockProjectWorklogID", RecordLockProjectWorklogID)
 
             Session.Remove("HighlightedProjectWorklogDate")
-            Session.Add("HighlightedProjectWorklogDate", e.Item.Cells(0).Text)
+            Session.Add("HighlightedProjectWorklogDate", e.Item.Cells(1).Text)
 
             Session.Remove("HighlightedProjectWorklogDuration")
             ' Cell positions follow the column order built in BindData: 0 ID button, 1 date, 2
@@ -125,6 +125,9 @@ Partial Public Class ProjectWorklog
 
         ' This Fill overload copies the ADODB recordset into a DataTable named "Results".
         da.Fill(ds, Rs, "Results")
+        If Rs.State = ADODB.ObjectStateEnum.adStateOpen Then
+            Rs.Close()
+        End If
 
         ' Agent and Comments are HTML-encoded so their text renders literally; null values and
         ' non-string columns are left unchanged.
