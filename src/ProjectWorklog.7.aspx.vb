@@ -36,6 +36,8 @@ Partial Public Class ProjectWorklog
         If Not IsNothing(Tier1.Text) And Not IsNothing(Tier2.SelectedItem) And Not IsNothing(Tier3.SelectedItem) Then
             'remembers the last database added so that repeated rows are skipped
             strItem = ""
+            Tier4.Items.Clear()
+            Tier4.Items.Add("")
             'data access component that loads the databases for the Tier 4 drop down
             objAccess = CreateObject("EasyAccess.biz")
             ' Rows match when they are shared (Company null or empty) or belong to a group the
