@@ -276,7 +276,7 @@ Partial Public Class PurchaseOrder
     End If
 
     If Not IsNothing(State.SelectedItem) Then
-      If Trim(State.SelectedItem.Value) <> " " Then
+      If Trim(State.SelectedItem.Value) <> "" Then
         myChangedValues(27) = "State = '" & Replace(State.SelectedItem.Value, "'", "''") & "'"
       Else
         myChangedValues(27) = "State = ''"
