@@ -122,7 +122,7 @@ Partial Public Class PurchaseOrderApprovals
             End If
         Else
             'display page number
-            PageLabel1.Text = CType(Application.Item(Session("Language") & " Viewing Page") & " " & (DataGrid1.CurrentPageIndex + 1) & Application.Item(Session("Language") & "of") & " " & DataGrid1.PageCount, String)
+            PageLabel1.Text = CType(Application.Item(Session("Language") & " Viewing Page") & " " & (DataGrid1.CurrentPageIndex + 1) & Application.Item(Session("Language") & " of") & " " & DataGrid1.PageCount, String)
             PageLabel1.Visible = True
             PageLabel1.ForeColor = System.Drawing.Color.White
             DataGrid1.Visible = True
