@@ -8,9 +8,9 @@ Partial Public Class PurchaseOrderApprovals
     Protected Sub Yes_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Yes.Click
 
         If Session("Tracing") = "False" Then
-            ' With tracing off, any error jumps to L0 and ends silently, skipping the remaining
-            ' deletes and the redirect.
-            On Error GoTo L0
+            ' With tracing off, an error does not stop the remaining deletes; the last error is
+            ' shown once they have all run, instead of the redirect.
+            On Error Resume Next
         End If
 
         If Session("LoggedIn") Is Nothing Then
@@ -54,6 +54,10 @@ Partial Public Class PurchaseOrderApprovals
         No.Enabled = False
         DeleteApproval.Text = Application(Session("Language") & " Delete")
         DeleteApproval.Enabled = False
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
         ' Reloading gives a fresh page instead of the posted-back form.
         Response.Redirect("PurchaseOrderApprovals.aspx")
 
