@@ -37,6 +37,7 @@ Partial Class PurchaseOrderAssociations
             NumFoundLabel2.Text = ""
             PageLabel2.Text = ""
             Datagrid2.Dispose()
+            Datagrid2.Visible = False
             Exit Sub
         End If
         If IsNothing(Session("PurchaseOrderAssociationSearchEAModule")) Then
@@ -44,6 +45,7 @@ Partial Class PurchaseOrderAssociations
             NumFoundLabel2.Text = ""
             PageLabel2.Text = ""
             Datagrid2.Dispose()
+            Datagrid2.Visible = False
             Exit Sub
         End If
         maxrows = Session("MaxRows")
