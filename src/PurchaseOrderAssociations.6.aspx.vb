@@ -91,6 +91,7 @@ Partial Class PurchaseOrderAssociations
         BindData()
         Exit Sub
 ErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" An error occurred while searching. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class
