@@ -78,7 +78,7 @@ Partial Public Class PurchaseOrderCatalogue
             End If
         Else
             ' Non-agents get no supplier lookup, only a blank entry with value 0.
-            CompanyDropDownList.Items.Add(New ListItem("", 0))
+            If CompanyDropDownList.Items.Count < 1 Then CompanyDropDownList.Items.Add(New ListItem("", 0))
         End If
 
         LineItemID = Session("SelectedCatalogueLineItem")
@@ -89,6 +89,7 @@ Partial Public Class PurchaseOrderCatalogue
             rs = EA.EAGet("LineItem", "*", "LineItemID = " & LineItemID, 1 _
                            , "LineItemID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             DBID.Text = LineItemID
+            If Not Rs.EOF Then
             ' Null columns leave their field untouched.
             If Not IsDBNull(Rs("ItemNumber").Value) Then ItemNumber.Text = Rs("ItemNumber").Value
             If Not IsDBNull(Rs("PartNumber").Value) Then PartNumber.Text = Rs("PartNumber").Value
@@ -117,6 +118,7 @@ Partial Public Class PurchaseOrderCatalogue
             If Not IsDBNull(Rs("Tier2").Value) Then Version.Text = Rs("Tier2").Value
             If Not IsDBNull(Rs("Tier3").Value) Then Platform.Text = Rs("Tier3").Value
             If Not IsDBNull(Rs("Tier4").Value) Then Database.Text = Rs("Tier4").Value
+            End If
             Rs.Close()
             EA = Nothing
         End If
