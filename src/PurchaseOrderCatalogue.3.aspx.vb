@@ -4,7 +4,7 @@ Partial Public Class PurchaseOrderCatalogue
     Private Sub AddLineItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddLineItem.Click
         ' The handler is installed only when the session's Tracing value is the string "False".
         ' Otherwise runtime errors propagate to the page. When it is installed, an error ends the
-        ' handler at SaveError with no save confirmation and no redirect.
+        ' handler at SaveError with a message and no redirect.
         If Session("Tracing") = "False" Then On Error GoTo SaveError
 
         Dim Biz As Object
@@ -171,6 +171,7 @@ Partial Public Class PurchaseOrderCatalogue
         Response.Redirect("PurchaseOrderCatalogue.aspx")
 
 SaveError:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" The line item could not be saved. "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class
