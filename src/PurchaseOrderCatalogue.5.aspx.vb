@@ -141,7 +141,7 @@ ErrorHandler:
             End If
 
             If Trim(QuantityReceived.Text) <> "" Then
-                cValue(10) = "QuantityReceived = " & "'" & Replace(QuantityReceived.Text, "'", "''") & "'"
+                cValue(10) = "QuantityReceived = " & "'" & Replace(Replace(QuantityReceived.Text, ",", "."), "'", "''") & "'"
             Else
                 cValue(10) = "QuantityReceived = NULL"
             End If
@@ -304,8 +304,10 @@ ErrorHandler:
 
             Call BindData()
         End If
+        Exit Sub
 
 ErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Protected Sub ShowItemCatalogue_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowItemCatalogue.Click
