@@ -10,7 +10,7 @@ Partial Public Class PurchaseOrderLineItems
     Private Sub AddLineItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddLineItem.Click
 
         ' Errors are trapped only when Tracing is "False". A trapped error jumps to myerror and
-        ' ends the handler with no message, and rows already saved stay saved. With tracing on,
+        ' ends the handler with a message, and rows already saved stay saved. With tracing on,
         ' errors surface normally.
         If Session("Tracing") = "False" Then On Error GoTo myerror
 
@@ -137,8 +137,11 @@ Partial Public Class PurchaseOrderLineItems
             If Not QuantityRequested.Text = "" And IsNumeric(QuantityRequested.Text) Then
                 If Not ItemCost.Text = "" And IsNumeric(ItemCost.Text) Then
                     ' The line total is quantity times cost, for example 3 * 2.50 = 7.5. If the
-                    ' cost is not numeric, LineItemAmount keeps whatever text it already had.
+                    ' cost is not numeric, the add stops and asks for the cost.
                     LineItemAmount.Text = QuantityRequested.Text * ItemCost.Text
+                Else
+                    ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Please enter the Item Cost.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+                    Exit Sub
                 End If
             End If
 
@@ -333,8 +336,9 @@ Partial Public Class PurchaseOrderLineItems
         ' add again.
         Response.Redirect("PurchaseOrderLineItems.aspx")
 
-' The label sits at the very end, so a trapped error simply leaves the handler.
+' The label sits at the very end, so a trapped error shows a message and leaves the handler.
 myerror:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" The line items could not be added: " & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class
