@@ -173,9 +173,8 @@ ErrorHandler:
     Protected Sub No_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles No.Click
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         RemoveLineItem.Text = Application.Item(Session("Language") & " Remove Line Item")
-        ' RemoveLineItem stays disabled after No. In the code shown, only ClearFields enables it
-        ' again.
-        RemoveLineItem.Enabled = False
+        ' RemoveLineItem is enabled again after No.
+        RemoveLineItem.Enabled = True
 
         Yes.Enabled = False
         No.Enabled = False
