@@ -116,6 +116,10 @@ Partial Class ReportConfiguration
             EasyAccess = Nothing
         End If
 ErrorHandler:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            SaveSettings.Enabled = False
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The report settings could not be loaded."", vbExclamation, """ & Session("MsgBoxTitle") & """</script>"
+        End If
 
         Exit Sub
     End Sub
@@ -408,6 +412,9 @@ ErrorHandler:
 
 
 ErrorHandler:
+        If Err.Number <> 0 Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The report settings could not be saved."", vbExclamation, """ & Session("MsgBoxTitle") & """</script>"
+        End If
 
     End Sub
 
