@@ -476,12 +476,12 @@ Partial Public Class ReportSelection
             Session("LoginID"), _
             Session.SessionID)
 
-            ' When no report has this ID, the method returns here. That also skips restoring saved
-            ' filters, binding the grid and highlighting.
+            ' When no report has this ID, the report's settings are skipped and the page goes on to
+            ' restore saved filters, bind the grid and highlight.
             If myRecordset.EOF Then
                 myRecordset.Close()
                 myResult = Nothing
-                Exit Sub
+                GoTo RestoreFilters
             End If
 
             ' The module is shown by rewriting the text of the first EAModule entry, not by
@@ -817,9 +817,9 @@ Partial Public Class ReportSelection
                         Session.Remove("ReportImplementorGroup")
                     End If
 
-                    ' This substring test also matches "ReportImplementorGroup". A report that
-                    ' lists only the group filter therefore enables this one too.
-                    If InStr(strReportParameters, "ReportImplementor") > 0 Then
+                    ' "ReportImplementorGroup" is taken out before this substring test, so a report
+                    ' that lists only the group filter does not enable this one.
+                    If InStr(Replace(strReportParameters, "ReportImplementorGroup", ""), "ReportImplementor") > 0 Then
                         ReportImplementor.Enabled = True
                         ReportImplementorLabel.Enabled = True
                     Else
@@ -851,6 +851,7 @@ Partial Public Class ReportSelection
             End If
         End If
 
+RestoreFilters:
         ' Remembered filter values are restored only on the first request, so values the user
         ' posts back are not overwritten. Any remembered value turns its filter on, even when no
         ' report was preselected.
@@ -1036,10 +1037,11 @@ Partial Public Class ReportSelection
             DataGrid1.SelectedItem.ForeColor = Drawing.Color.White
         End If
 
-        ' This exit keeps the normal path from falling into ErrorHandler, which does nothing and
-        ' simply ends the method.
+        ' This exit keeps the normal path from falling into ErrorHandler, which shows a message and
+        ' ends the method.
         Exit Sub
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Report Selection page could not be loaded. Please contact your .Biz Administrator. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class
