@@ -117,6 +117,7 @@ LogoutErr:
         Exit Function
 
 StillLoggedInErr:
+        If Not rs Is Nothing AndAlso (rs.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then rs.Close()
         objMTS = Nothing
 
     End Function
