@@ -237,7 +237,7 @@ Partial Public Class ReportSelection
                     End If
                 End If
                 'if the Report Implementor must be entered and is blank, display error message 
-                If InStr(rsReportDetails.Fields("ReportParameters").Value, "ReportImplementor") > 0 Then
+                If InStr(Replace(rsReportDetails.Fields("ReportParameters").Value, "ReportImplementorGroup", ""), "ReportImplementor") > 0 Then
                     If Trim(ReportImplementor.SelectedItem.Text) = "" Then
                         ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""Please enter the Report Implementor.  "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
 
@@ -427,8 +427,10 @@ Partial Public Class ReportSelection
             ' saved to session, which is where ReportPreview.aspx is expected to find them.
             Response.Redirect("ReportPreview.aspx")
         End If
-    ' Target of the error trap set at the start; reaching it simply ends the handler.
+    ' Target of the error trap set at the start; reaching it releases the report lookup objects and ends the handler.
     generalerror:
+        If Not rsReportDetails Is Nothing AndAlso (rsReportDetails.State And ObjectStateEnum.adStateOpen) <> 0 Then rsReportDetails.Close()
+        objReportDetails = Nothing
     End Sub
 
 End Class
