@@ -56,7 +56,7 @@ Partial Public Class ReportSelection
         Session.Remove("ReportStatus")
         Session.Remove("ReportChangeID")
         Session.Remove("ReportAssetLocation")
-        Session.Remove("HighlightedReportSelectedID")
+        Session.Remove("HighlightedSelectedReportID")
 
         BindData()
         Exit Sub
