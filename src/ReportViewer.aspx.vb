@@ -207,6 +207,7 @@ Public Class _ReportViewer
             MaxRecords.SelectedIndex = 0
         End If
 
+        If Not IsPostBack Then
         Dim Obizadian = CreateObject("BizClass.NET")
         SDataSet = Obizadian.EASelect("Select Top 1 '" + Column1.SelectedItem.Text + "' as 'C1', '" + Column2.SelectedItem.Text + "' as 'C2', '" + Column3.SelectedItem.Text + "' as 'C3', '" + Column4.SelectedItem.Text + "' as 'C4', '" + Column5.SelectedItem.Text + "' as 'C5', '" + Column6.SelectedItem.Text + "' as 'C6', '" + Column7.SelectedItem.Text + "' as 'C7', '" + Column8.SelectedItem.Text + "' as 'C8', '" + Column9.SelectedItem.Text + "' as 'C9', '" + Column10.SelectedItem.Text + "' as 'C10' from EAConfiguration", Session("LoginType"), Session("LoginID"), Session.SessionID)
         ReportViewer1.LocalReport.DataSources.Clear()
@@ -228,6 +229,7 @@ Public Class _ReportViewer
 
         ' Set ReportViewer1 to invisible until required by the developer
         ReportViewer1.Visible = False
+        End If
 
 Err_Handler:
     End Sub
@@ -510,10 +512,11 @@ Err_Handler:
                 ReportCriteria.Items.Add("Priority = 2")
                 ReportCriteria.Items.Add("Priority = 3")
                 ReportCriteria.Items.Add("Priority = 4")
-            End If
+            Else
             ReportCriteria.Items.Clear()
             ReportCriteria.Items.Add("Status = 'Open'")
             ReportCriteria.Items.Add("Priority = 1")
+            End If
             If ReportName.SelectedItem.Text = "Open Problems by Date" Then
                 Column1.SelectedItem.Text = "ProblemID"
                 Column2.SelectedItem.Text = "Status"
@@ -716,12 +719,13 @@ Err_Handler:
                 ReportCriteria.Items.Add("Status = 'Ordered'")
                 ReportCriteria.Items.Add("Status = 'Deployed'")
                 ReportCriteria.Items.Add("Status = 'Received'")
-            End If
+            Else
 
             ReportCriteria.Items.Clear()
             ReportCriteria.Items.Add("")
             ReportCriteria.Items.Add("Status = 'Deployed'")
             ReportCriteria.Items.Add("Priority = 1")
+            End If
             If ReportName.SelectedItem.Text = "List of Assets" Then
 
                 Column1.SelectedItem.Text = "AssetID"
@@ -1028,13 +1032,13 @@ Err_Handler:
 
         ' If Start Date is visible then check to see if dates have been entered, if not then send the user a message about the date.
         If SDate.Enabled = True Then
-            If Trim(SDate.Text) = "" Then
+            If Trim(SDate.Text) = "" Or Not IsDate(SDate.Text) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""Please enter the Start Date"", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub
             End If
         End If
         If EDate.Enabled = True Then
-            If Trim(EDate.Text) = "" Then
+            If Trim(EDate.Text) = "" Or Not IsDate(EDate.Text) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""Please enter the End Date"", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub
             End If
@@ -1044,8 +1048,7 @@ Err_Handler:
         If ReportCriteria.SelectedItem.Text <> "" Then
             If EAModule.SelectedItem.Text = "Contact" Then
                 Criteria = " Where " + EAModule.SelectedItem.Text + "_ID > 0 and (" + ReportCriteria.SelectedItem.Text + ")"
-            End If
-            If EAModule.SelectedItem.Text = "KnowledgeBase" Then
+            ElseIf EAModule.SelectedItem.Text = "KnowledgeBase" Then
                 Criteria = " Where KBID > 0 and (" + ReportCriteria.SelectedItem.Text + ")"
 
             Else
@@ -1054,8 +1057,7 @@ Err_Handler:
         Else
             If EAModule.SelectedItem.Text = "Contact" Then
                 Criteria = " Where " + EAModule.SelectedItem.Text + "_ID > 0"
-            End If
-            If EAModule.SelectedItem.Text = "KnowledgeBase" Then
+            ElseIf EAModule.SelectedItem.Text = "KnowledgeBase" Then
                 Criteria = " Where KBID > 0"
 
             Else
@@ -1066,15 +1068,19 @@ Err_Handler:
         If SDate.Enabled = True Then
             SDate2 = SDate.Text
             DateText = Year(SDate2) & "-" & Month(SDate2) & "-" & Day(SDate2) & " 00:00:01"
-            If EAModule.SelectedItem.Text = "Incident" Then
+            If EAModule.SelectedItem.Text = "Incident" Or EAModule.SelectedItem.Text = "Problem" Then
                 Criteria = Criteria + " And StartDate > '" + DateText + "'"
+            ElseIf EAModule.SelectedItem.Text = "Change" Then
+                Criteria = Criteria + " And CreateDate > '" + DateText + "'"
             End If
         End If
         If EDate.Enabled = True Then
             SDate2 = EDate.Text
             DateText = Year(SDate2) & "-" & Month(SDate2) & "-" & Day(SDate2) & " 23:59:59"
-            If EAModule.SelectedItem.Text = "Incident" Then
+            If EAModule.SelectedItem.Text = "Incident" Or EAModule.SelectedItem.Text = "Problem" Then
                 Criteria = Criteria + " And StartDate < '" + DateText + "'"
+            ElseIf EAModule.SelectedItem.Text = "Change" Then
+                Criteria = Criteria + " And CreateDate < '" + DateText + "'"
             End If
         End If
 
@@ -1273,6 +1279,11 @@ Err_Handler:
     Protected Sub ShowIncidentSummary_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowIncidentSummary.Click
         Dim SDataSet As New DataSet
 
+        If Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Incident") Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" You do not have permission to view Incident Management information. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
+
         ReportViewer1.Reset()
 
         ReportViewer1.LocalReport.DataSources.Clear()
@@ -1379,8 +1390,7 @@ Err_Handler:
         If ReportCriteria.SelectedItem.Text <> "" Then
             If EAModule.SelectedItem.Text = "Contact" Then
                 Criteria = " Where " + EAModule.SelectedItem.Text + "_ID > 0 and (" + ReportCriteria.SelectedItem.Text + ")"
-            End If
-            If EAModule.SelectedItem.Text = "KnowledgeBase" Then
+            ElseIf EAModule.SelectedItem.Text = "KnowledgeBase" Then
                 Criteria = " Where KBID > 0 and (" + ReportCriteria.SelectedItem.Text + ")"
 
             Else
@@ -1389,8 +1399,7 @@ Err_Handler:
         Else
             If EAModule.SelectedItem.Text = "Contact" Then
                 Criteria = " Where " + EAModule.SelectedItem.Text + "_ID > 0"
-            End If
-            If EAModule.SelectedItem.Text = "KnowledgeBase" Then
+            ElseIf EAModule.SelectedItem.Text = "KnowledgeBase" Then
                 Criteria = " Where KBID > 0"
 
             Else
