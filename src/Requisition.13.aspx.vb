@@ -254,7 +254,7 @@ ErrorHandler:
         End If
         ' The session is abandoned before leaving, so Login.aspx starts with no login data.
         Session.Abandon()
-        Response.Redirect("Login.aspx")
+        Response.Redirect("Login.aspx", False)
         Exit Sub
 ErrorHandler:
         Response.Redirect("CustomError.aspx")
