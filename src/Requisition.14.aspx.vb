@@ -142,7 +142,7 @@ bypass:
         Session.Add("ContactInitialLoad", False)
         If Session("ContactViaLDAP") = "Enabled" Then
             Session.Remove("LDAPContactSearchCriteria")
-            Session.Add("LDAPContactSearchCriteria", "(& (givenname=" & FirstName.Text & "*) )")
+            Session.Add("LDAPContactSearchCriteria", "(& (givenname=" & EscapeLdapFilterValue(FirstName.Text) & "*) )")
             Response.Redirect("LDAPContact.aspx")
         Else
             Session.Add("ContactSearchCriteria", "FirstName Like '%" & Replace(FirstName.Text, "'", "''") & "%'")
@@ -170,7 +170,7 @@ bypass:
         Session.Add("ContactInitialLoad", False)
         If Session("ContactViaLDAP") = "Enabled" Then
             Session.Remove("LDAPContactSearchCriteria")
-            Session.Add("LDAPContactSearchCriteria", "(& (sn=" & LastName.Text & "*) )")
+            Session.Add("LDAPContactSearchCriteria", "(& (sn=" & EscapeLdapFilterValue(LastName.Text) & "*) )")
             Response.Redirect("LDAPContact.aspx")
         Else
             Session.Add("ContactSearchCriteria", "LastName Like '%" & Replace(LastName.Text, "'", "''") & "%'")
@@ -198,7 +198,7 @@ bypass:
         Session.Add("ContactInitialLoad", False)
         If Session("ContactViaLDAP") = "Enabled" Then
             Session.Remove("LDAPContactSearchCriteria")
-            Session.Add("LDAPContactSearchCriteria", "(& (telephoneNumber=" & Phone.Text & "*) )")
+            Session.Add("LDAPContactSearchCriteria", "(& (telephoneNumber=" & EscapeLdapFilterValue(Phone.Text) & "*) )")
             Response.Redirect("LDAPContact.aspx")
         Else
             Session.Add("ContactSearchCriteria", "Phone Like '%" & Replace(Phone.Text, "'", "''") & "%'")
@@ -226,7 +226,7 @@ bypass:
         Session.Add("ContactInitialLoad", False)
         If Session("ContactViaLDAP") = "Enabled" Then
             Session.Remove("LDAPContactSearchCriteria")
-            Session.Add("LDAPContactSearchCriteria", "(& (mail=" & EMail.Text & "*) )")
+            Session.Add("LDAPContactSearchCriteria", "(& (mail=" & EscapeLdapFilterValue(EMail.Text) & "*) )")
             Response.Redirect("LDAPContact.aspx")
         Else
             Session.Add("ContactSearchCriteria", "EMail Like '%" & Replace(EMail.Text, "'", "''") & "%'")
