@@ -14,7 +14,7 @@ Partial Public Class Requisition
 
     Private Sub SiteDropDownList_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SiteDropDownList.SelectedIndexChanged
         ' Errors are trapped only when Tracing is "False". A trapped error jumps to the end label
-        ' and the handler returns silently, possibly with the lists half rebuilt. Otherwise the
+        ' and the handler shows a message, possibly with the lists half rebuilt. Otherwise the
         ' error propagates.
         If Session("Tracing") = "False" Then
             On Error GoTo Err_Page_Load
@@ -87,6 +87,9 @@ Partial Public Class Requisition
         MyComp = Nothing
         SetFocus(Organization)
 Err_Page_Load:
+        If Err.Number <> 0 Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""An error occurred while updating the organization and department lists."", vbExclamation, """ & Session("MsgBoxTitle") & """</script>"
+        End If
     End Sub
 
     Private Sub Organization_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Organization.SelectedIndexChanged
@@ -200,6 +203,9 @@ Err_Page_Load:
         SaveDirtyData()
         Response.Redirect("BusinessUnit.aspx")
 Err_ItemAdd_Click:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""An error occurred while opening the business unit lookup."", vbExclamation, """ & Session("MsgBoxTitle") & """</script>"
+        End If
     End Sub
 
     Protected Sub SiteLookup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SiteLookup.Click
