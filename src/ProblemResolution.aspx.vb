@@ -211,6 +211,8 @@ Public Class ProblemResolution
                 DBID.Text = RecordLockProblemID
 
                 DeleteWorklog.Enabled = True
+                objRsTemp.Close()
+                EasyAccess = Nothing
             End If
 
             If Not IsNothing(Session("RecordLockProblemID")) And Not Page.IsPostBack Then
@@ -856,6 +858,8 @@ ERR_HANDLER:
         objEasyAccess = CreateObject("EasyAccess.biz")
         UpdateResult = objEasyAccess.EAUpdate(ObjectID, "Problem", ObjectPropertiesString, LastModifiedBy, strKeys, Session("LoginType"), Session("LoginID"), Session.SessionID)
         objEasyAccess = Nothing
+
+        Call ClearDirtyData()
 
         WorklogLabel.Text = Application.Item(Session("Language") & " Resolution for Problem") & " " & Session("RecordLockProblemID")
 
