@@ -412,6 +412,7 @@ Partial Public Class Project
         Session.Add("RecordLockProjectID", DBID.Text)
         Response.Redirect("Project.aspx")
 CheckSave:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
         Exit Sub
     End Sub
 
