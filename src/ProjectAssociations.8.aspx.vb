@@ -97,9 +97,12 @@ Partial Public Class ProjectAssociations
         DeletePreSavedCriteria.Text = Application.Item(Session("Language") & (" Delete Criteria"))
         DeleteCriteriaYes.Enabled = False
         DeleteCriteriaNo.Enabled = False
-
+        Exit Sub
 
 Err_Trap:
+        If Not rs Is Nothing AndAlso rs.State <> ObjectStateEnum.adStateClosed Then rs.Close()
+        resultobj = Nothing
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 
@@ -145,7 +148,7 @@ Err_Trap:
         strLoginID = Session.Item("LoginID")
 
         resultobj = CreateObject("EasyAccess.biz")
-        strCriteria = resultobj.EADelete("SearchCriteria", "AgentID = '" & Replace(Session.Item("LoginID"), "'", "''") & "' And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Trim(Replace(PreSavedCriteria.SelectedItem.Text, "'", "''")) & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        strCriteria = resultobj.EADelete("SearchCriteria", "CriteriaID = " & CStr(lCriteriaID) & " And (AgentID = 'Global' or AgentID = '" & Replace(Session.Item("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
         resultobj = Nothing
 
         resultobj = CreateObject("EasyAccess.biz")
@@ -167,10 +170,16 @@ Err_Trap:
         DeletePreSavedCriteria.Text = Application.Item(Session("Language") & (" Delete Criteria"))
         DeleteCriteriaNo.Enabled = False
         DeleteCriteriaYes.Enabled = False
-
+        Exit Sub
 
 Err_Trap:
-
+        If Not rs Is Nothing AndAlso rs.State <> ObjectStateEnum.adStateClosed Then rs.Close()
+        resultobj = Nothing
+        DeletePreSavedCriteria.Enabled = True
+        DeletePreSavedCriteria.Text = Application.Item(Session("Language") & (" Delete Criteria"))
+        DeleteCriteriaNo.Enabled = False
+        DeleteCriteriaYes.Enabled = False
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub DeleteCriteriaNo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteCriteriaNo.Click
