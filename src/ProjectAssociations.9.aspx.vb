@@ -86,8 +86,8 @@ Partial Public Class ProjectAssociations
 
         'SearchCriteria-----------------------------------------------------------
         If Not IsNothing(SearchCriteria.Text) Then
-            Session.Remove("ProjectSearchCriteria")
-            Session.Add("ProjectSearchCriteria", SearchCriteria.Text)
+            Session.Remove("ProjectAssociationSearchText")
+            Session.Add("ProjectAssociationSearchText", SearchCriteria.Text)
         End If
 
         'Presaved Criteria---------------------------------------------------------
@@ -188,8 +188,8 @@ Partial Public Class ProjectAssociations
         End If
 
         'SearchCriteria-----------------------------------------------------------
-        If Not IsNothing(Session.Item("ProjectAssociationSearchCriteria")) Then
-            SearchCriteria.Text = Session.Item("ProjectAssociationSearchCriteria")
+        If Not IsNothing(Session.Item("ProjectAssociationSearchText")) Then
+            SearchCriteria.Text = Session.Item("ProjectAssociationSearchText")
         End If
 
         'Presaved Criteria---------------------------------------------------------
@@ -228,7 +228,7 @@ Partial Public Class ProjectAssociations
         Session.Remove("ProjectEAModule")
 
         'SearchCriteria-----------------------------------------------------------
-        Session.Remove("ProjectSearchCriteria")
+        Session.Remove("ProjectAssociationSearchText")
 
         'Presaved Criteria---------------------------------------------------------
         Session.Remove("ProjectPreSavedCriteria")
