@@ -388,6 +388,19 @@ Public Class ProblemTests
         Assert.Equal("||||", Db(resolution, id))
     End Sub
 
+    <Fact> Public Sub Job10_ResolutionSavedAfterAVisitElsewhereKeepsTheNewValues()
+        Dim s = Login()
+        Dim id = CreateProblem(s, "Revisited " & Stamp())
+        s.GetPage("ProblemResolution.aspx")
+        s.PostBack("ProblemResolution.aspx", F("ProblemDuration", "2.5"), "AddResolution")
+        s.PostBack("ProblemResolution.aspx", Nothing, "Worklogs")
+        s.GetPage("ProblemResolution.aspx")
+        Dim html = s.PostBack("ProblemResolution.aspx", F("ProblemDuration", ""), "AddResolution")
+        Assert.Equal("", WebSession.FormValues(html)("ProblemDuration"))
+        s.PostBack("ProblemResolution.aspx", Nothing, "AddResolution")
+        Assert.Equal("", Db("SELECT coalesce(CallDuration::text, '') FROM Problem WHERE ProblemID = @p0", id))
+    End Sub
+
 
     <Fact> Public Sub Job11_ProblemAuditShowsTheChangesMade()
         Dim s = Login()
