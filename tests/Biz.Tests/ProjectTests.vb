@@ -109,6 +109,15 @@ Public Class ProjectTests
         Assert.Equal("0", Db("SELECT count(*) FROM ProjectWorkLog WHERE ProjectID = @p0", id))
     End Sub
 
+    <Fact> Public Sub ProductTypedStaysWhenTheCompanyChanges()
+        Dim s = Login()
+        CreateProject(s, "PrjT" & Stamp())
+        s.GetPage("Project.aspx")
+        s.PostBack("Project.aspx", F(), "Clear")
+        Dim html = s.PostBack("Project.aspx", F("Tier1", "Widget", "Company", Db("SELECT min(CompanyID) FROM Company WHERE CompanyName = @p0", Company)), Nothing, "Company")
+        Assert.Equal("Widget", WebSession.FormValues(html)("Tier1"))
+    End Sub
+
     <Fact> Public Sub SteeringGroupAddedOnThePageIsTheProjectsCommittee()
         Dim s = Login()
         Dim name = "PrjSC" & Stamp()
@@ -341,6 +350,29 @@ Public Class ProjectTests
         s.PostBack(page, F(), "DeleteAssociation")
         s.PostBack(page, F(), "Yes")
         Assert.Equal("0", Db("SELECT count(*) FROM Association WHERE AssociationID = @p0", CInt(assoc)))
+    End Sub
+
+    <Fact> Public Sub AssociationSearchCriteriaTypedAreKeptOverAVisitElsewhere()
+        Dim s = Login()
+        CreateProject(s, "PrjAK" & Stamp())
+        Dim page = "ProjectAssociations.aspx"
+        s.GetPage(page)
+        s.PostBack(page, F("EAModule", "Change"), Nothing, "EAModule")
+        s.PostBack(page, F("SearchCriteria", "Summary = 'kept'"), Nothing, "LinkButton2")
+        Assert.EndsWith("/ProjectSearch.aspx", s.Url.AbsolutePath)
+        Assert.Equal("Summary = 'kept'", WebSession.FormValues(s.GetPage(page))("SearchCriteria"))
+    End Sub
+
+    <Fact> Public Sub GlobalSavedCriteriaPickedIsDeleted()
+        Dim s = Login()
+        CreateProject(s, "PrjAG" & Stamp())
+        Dim criteria = Db("INSERT INTO SearchCriteria (AgentID, EAModule, Criteria) VALUES ('Global', 'Change', @p0) RETURNING CriteriaID", "ChangeID = -" & Stamp())
+        Dim page = "ProjectAssociations.aspx"
+        s.GetPage(page)
+        s.PostBack(page, F("EAModule", "Change"), Nothing, "EAModule")
+        s.PostBack(page, F("PreSavedCriteria", criteria), "DeletePreSavedCriteria")
+        s.PostBack(page, F("PreSavedCriteria", criteria), "DeleteCriteriaYes")
+        Assert.Equal("0", Db("SELECT count(*) FROM SearchCriteria WHERE CriteriaID = @p0", CInt(criteria)))
     End Sub
 
     ' Posts the page's form with a file in FileInput (content Nothing: no file chosen).
