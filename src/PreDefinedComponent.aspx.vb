@@ -337,7 +337,9 @@ Partial Public Class c
         COM = Nothing
 
         Response.Redirect("PreDefinedComponent.aspx")
+        Exit Sub
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class
