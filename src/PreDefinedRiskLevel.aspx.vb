@@ -324,8 +324,11 @@ PageError:
 
         objDataAdapter.Dispose()
         EAObject = Nothing
+        Exit Sub
 
 PageError:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session.Item("MsgBoxTitle") & """</script>"
+        If Not objDataAdapter Is Nothing Then objDataAdapter.Dispose()
     End Sub
 
     Private Sub MainConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainConsole.Click
@@ -424,7 +427,7 @@ PageError:
         ElseIf Trim(LeadTime.Text) = "" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session.Item("Language") & " Please enter the Lead Time.") & " "", vbInformation, """ & Session.Item("MsgBoxTitle") & """</script>"
             Exit Sub
-        ElseIf Not IsNumeric(Trim(LeadTime.Text)) Then
+        ElseIf Not IsNumeric(Trim(LeadTime.Text)) OrElse Trim(LeadTime.Text) Like "*[!0-9]*" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session.Item("Language") & " Please enter the Lead Time as a whole number.") & " "", vbInformation, """ & Session.Item("MsgBoxTitle") & """</script>"
             Exit Sub
         Else
@@ -456,7 +459,9 @@ PageError:
         BindData()
         SaveRisk.Text = Application.Item(Session.Item("Language") & " Modify")
         DeleteRisk.Enabled = True
+        Exit Sub
 PageError:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session.Item("MsgBoxTitle") & """</script>"
     End Sub
 
     Public Function CheckCriteria(ByVal EAModule As String, ByVal Criteria As String) As Boolean
