@@ -323,6 +323,37 @@ Public Class AdministrationTests
         Assert.True(N("SELECT count(*) FROM Notifications WHERE NotificationID = @p0", CInt(id)) = 0, "notification deleted")
     End Sub
 
+    ' A rule on the approvals of changes takes a criteria on the Approval columns.
+    <Fact> Public Sub NotificationRuleForChangeApprovalsIsSaved()
+        Const P = "Notifications.aspx"
+        Dim subject = Unique("T3 Approval")
+        Dim s = Admin(P)
+        Try
+            Dim html = s.PostBack(P, Fields("NotificationCriteria", "Approval.Status = 'Pending'", "NotifyWhom", "$Approver$", "EmailSubject", subject, "FreeTextBox1", "Please approve", "Modules", "Approval, Change"), "SaveNotification")
+            Assert.DoesNotContain("The Notification Criteria is invalid", html)
+            Assert.True(N("SELECT count(*) FROM Notifications WHERE EMailSubject = @p0 AND EAModule = 'Approval, Change'", subject) = 1, "notification saved")
+        Finally
+            WebSession.DbScalar("DELETE FROM Notifications WHERE EMailSubject = @p0", subject)
+        End Try
+    End Sub
+
+    ' A comment cleared on an existing rule is cleared in the database too.
+    <Fact> Public Sub NotificationCommentClearedIsSavedEmpty()
+        Const P = "Notifications.aspx"
+        Dim subject = Unique("T3 Comment")
+        Dim s = Admin(P)
+        Try
+            s.PostBack(P, Fields("NotificationCriteria", "Summary like 'T3C%'", "NotifyWhom", "t3@localhost", "EmailSubject", subject, "FreeTextBox1", "Body", "Modules", "Incident", "Comment", "first note"), "SaveNotification")
+            Dim id = Q("SELECT NotificationID FROM Notifications WHERE EMailSubject = @p0 AND Comments = 'first note'", subject)
+            Assert.NotEqual("", id)
+            Pick(s, P, s.GetPage(P), id)
+            s.PostBack(P, Fields("Comment", ""), "SaveNotification")
+            Assert.Equal("", Q("SELECT Comments FROM Notifications WHERE NotificationID = @p0", CInt(id)))
+        Finally
+            WebSession.DbScalar("DELETE FROM Notifications WHERE EMailSubject = @p0", subject)
+        End Try
+    End Sub
+
     <Fact> Public Sub EscalationRuleContinuousAndOneTimeIsSavedAndDeleted()
         Const P = "Escalations.aspx"
         Dim subject = Unique("T3 Escalation")
