@@ -353,6 +353,37 @@ Public Class SettingsTests
         End Try
     End Sub
 
+    ' An agent who may post but not modify cannot change another's message he opened.
+    <Fact> Public Sub WhiteboardMessageOpenedWithoutModifyPermissionIsNotChanged()
+        Dim group As Integer
+        Dim marker = "Whiteboard " & Guid.NewGuid().ToString("N").Substring(0, 12)
+        Try
+            Exec("DELETE FROM Agents WHERE AgentID = 't4wbc'")
+            Exec("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language) VALUES ('t4wbc', 'T4 WBC', 'pw', 'Logged Out', 'English')")
+            group = CInt(WebSession.DbScalar("INSERT INTO Groups (GroupName, GroupStatus) VALUES ('T4 Whiteboard Create', 'Active') RETURNING GroupID"))
+            Exec("INSERT INTO GroupPermissions (GroupID, PermissionType, EAModule) SELECT @p0, p, 'Whiteboard' FROM unnest(array['Read','Create']) p", group)
+            Exec("INSERT INTO GroupMembers (GroupID, AgentID) VALUES (@p0, 't4wbc')", group)
+            Dim s = Admin()
+            s.GetPage("Whiteboard.aspx")
+            s.PostBack("Whiteboard.aspx", Fields("AddMessage", marker, "Status", "Current"), "SaveWhiteboard")
+            Dim id = DbText("SELECT WhiteBoardID FROM WhiteBoard WHERE Message = @p0", marker)
+            Assert.NotEqual("", id)
+            Dim r As New WebSession()
+            r.Login("t4wbc", "pw")
+            Dim html = r.GetPage("Whiteboard.aspx")
+            r.PostBack("Whiteboard.aspx", Nothing, Nothing, LinkTarget(html, id))
+            Assert.Equal(marker, WebSession.FormValues(r.GetPage("Whiteboard.aspx"))("AddMessage"))
+            r.PostBack("Whiteboard.aspx", Fields("AddMessage", "changed by t4wbc"), "SaveWhiteboard")
+            Assert.Equal("1", DbText("SELECT count(*) FROM WhiteBoard WHERE WhiteBoardID = @p0 AND Message = @p1", CInt(id), marker))
+        Finally
+            Exec("DELETE FROM WhiteBoard WHERE Message = @p0 OR AgentID = 't4wbc'", marker)
+            Exec("DELETE FROM GroupMembers WHERE AgentID = 't4wbc'")
+            Exec("DELETE FROM GroupPermissions WHERE GroupID = @p0", group)
+            Exec("DELETE FROM Groups WHERE GroupID = @p0", group)
+            Exec("DELETE FROM Agents WHERE AgentID = 't4wbc'")
+        End Try
+    End Sub
+
     <Fact> Public Sub NotepadEntryIsSavedFoundAndDeleted()
         Dim marker = "Note " & Guid.NewGuid().ToString("N").Substring(0, 10)
         Try
