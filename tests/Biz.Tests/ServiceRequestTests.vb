@@ -170,6 +170,22 @@ Public Class ServiceRequestTests
         End Try
     End Sub
 
+    ' Opening a template leaves the lock another login holds on an incident it is editing.
+    <Fact> Public Sub OpeningATemplateLeavesAnotherLoginsIncidentLock()
+        Dim s = Admin()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim template = MakeTemplate(s, "Incident", "Monitor arm " & tag)
+        Dim incident = CInt(WebSession.DbScalar("select coalesce(max(IncidentID), 0) + 100000 from Incident"))
+        WebSession.DbScalar("insert into RecordLock (EAModule, EAModuleID, LockOwner) values ('Incident', @p0, @p1)", incident, "lock" & tag)
+        Try
+            Assert.Contains("Monitor arm " & tag, s.GetPage("PreDefinedServiceRequest.aspx"))
+            Assert.Equal(1L, CLng(WebSession.DbScalar("select count(*) from RecordLock where EAModule = 'Incident' and EAModuleID = @p0 and LockOwner = @p1", incident, "lock" & tag)))
+        Finally
+            WebSession.DbScalar("delete from RecordLock where LockOwner = @p0", "lock" & tag)
+            DropTemplate("Incident", template)
+        End Try
+    End Sub
+
     ' A template is its row's ID negated and -1 is EASave's answer for an expired licence: the next Incident,
     ' Change or Requisition number is never 1 (on a fresh database the first template would be -1).
     <Fact> Public Sub NoTemplateIsReadAsAnExpiredLicence()
