@@ -461,7 +461,7 @@ Partial Public Class ProjectSearch
             ' When GoneOut is "True", the priority, the advanced criteria and the checkbox come
             ' from session values, and the cookie is not read.
             If Session("GoneOut") = "True" Then
-                Priority.SelectedItem.Text = Session("Priority")
+                Priority.SelectedIndex = Priority.Items.IndexOf(Priority.Items.FindByValue(Session("Priority")))
                 AdvancedSearchCriteria.Text = Session("Advanced")
                 SaveSrchCheckBox.Checked = Session("SaveSrch")
             Else
