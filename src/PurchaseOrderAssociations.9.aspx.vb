@@ -74,6 +74,7 @@ Partial Public Class PurchaseOrderAssociations
         DeleteCriteriaYes.Enabled = False
         DeleteCriteriaNo.Enabled = False
 ErrorArea:
+        If Err.Number <> 0 Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 
@@ -136,6 +137,10 @@ ErrorArea:
         End While
         Rs.Close()
         oComp = Nothing
+        DeletePreSavedCriteria.Enabled = True
+        DeletePreSavedCriteria.Text = Application.Item(Session("Language") & " Delete Criteria")
+        DeleteCriteriaYes.Enabled = False
+        DeleteCriteriaNo.Enabled = False
 ErrorArea:
     End Sub
 
