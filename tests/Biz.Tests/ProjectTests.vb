@@ -118,6 +118,34 @@ Public Class ProjectTests
         Assert.Equal("Widget", WebSession.FormValues(html)("Tier1"))
     End Sub
 
+    <Fact> Public Sub SearchPriorityIsKeptAfterVisitingTheAttachments()
+        Dim s = Login()
+        CreateProject(s, "PrjP" & Stamp())
+        s.GetPage("ProjectSearch.aspx")
+        s.PostBack("ProjectSearch.aspx", F("Priority", "2"), "QuickSearch")
+        s.PostBack("ProjectSearch.aspx", F("Priority", "2"), "Attachments")
+        Assert.EndsWith("ProjectAttachments.aspx", s.Url.AbsolutePath)
+        Dim html = s.GetPage("ProjectSearch.aspx")
+        Assert.Equal("2", WebSession.FormValues(html)("Priority"))
+        ' The blank choice (any priority) is still there to pick.
+        Dim priority = Regex.Match(html, "<select[^>]*name=""Priority""[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
+        Assert.Contains("<option value=""""></option>", priority)
+    End Sub
+
+    <Fact> Public Sub ResultClickedAfterSavingAProjectInTheSameSessionOpensIt()
+        Dim s = Login()
+        Dim name = "PrjR" & Stamp()
+        CreateProject(s, name)
+        s.GetPage("ProjectSearch.aspx")
+        Dim html = s.PostBack("ProjectSearch.aspx", F("ProjectName", name), "QuickSearch")
+        Threading.Thread.Sleep(1500)
+        ' The same person saves another project (in another tab) before picking a result.
+        CreateProject(s, "PrjQ" & Stamp())
+        html = s.PostBack("ProjectSearch.aspx", F(), Nothing, WebSession.LinkTarget(html, name))
+        Assert.EndsWith("Project.aspx", s.Url.AbsolutePath)
+        Assert.Contains("value=""" & name & """", html)
+    End Sub
+
     <Fact> Public Sub SteeringGroupAddedOnThePageIsTheProjectsCommittee()
         Dim s = Login()
         Dim name = "PrjSC" & Stamp()
@@ -310,6 +338,18 @@ Public Class ProjectTests
         s.PostBack("ProjectWorklog.aspx", F(), "DeleteWorklog")
         s.PostBack("ProjectWorklog.aspx", F(), "Yes")
         Assert.Equal("0", Db("SELECT count(*) FROM ProjectWorkLog WHERE ProjectWorkLogID = @p0", CInt(entry)))
+    End Sub
+
+    <Fact> Public Sub WorklogAtOvertimeRateReopensAtThatRate()
+        Dim s = Login()
+        CreateProject(s, "PrjO" & Stamp())
+        s.GetPage("ProjectWorklog.aspx")
+        s.PostBack("ProjectWorklog.aspx", F("WorklogEntry", "night shift", "WorklogDuration", "1", "Rate", "Overtime Rate"), "AddWorklog")
+        Dim html = s.GetPage("ProjectWorklog.aspx")
+        html = s.PostBack("ProjectWorklog.aspx", F(), Nothing, FirstRowLink(html, "DataGrid1"))
+        Assert.Contains(">night shift<", html)
+        Assert.Equal("Overtime Rate", WebSession.FormValues(html)("Rate"))
+        Assert.Contains(">Standard Rate<", html)
     End Sub
 
     <Fact> Public Sub TrackingCountsOnlyTheProjectsOwnLateRows()
