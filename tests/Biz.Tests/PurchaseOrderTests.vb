@@ -332,6 +332,24 @@ Public Class PurchaseOrderTests
         Assert.Equal("0", Db("SELECT count(*) FROM Association WHERE AssociationID = @p0", associationId))
     End Sub
 
+    <Fact> Public Sub Job05_SavedCriterionDeletedAfterYesLeavesDeleteReadyForTheNext()
+        Dim s = Login()
+        Dim tag = Stamp()
+        CreateOrder(s, "PO-C" & tag)
+        Dim A = "PurchaseOrderAssociations.aspx"
+        Dim crit = "PurchaseOrderID = " & tag
+        Dim html = s.PostBack("PurchaseOrder.aspx", Nothing, "Associations")
+        html = s.PostBack(A, F("EAModule", "PurchaseOrder"), Nothing, "EAModule")
+        html = s.PostBack(A, F("EAModule", "PurchaseOrder", "SearchCriteria", crit), "SaveCriteria")
+        html = s.PostBack(A, F("PreSavedCriteria", OptionValue(html, "PreSavedCriteria", crit)), "DeletePreSavedCriteria")
+        html = s.PostBack(A, Nothing, "DeleteCriteriaYes")
+        Assert.Equal("0", Db("SELECT count(*) FROM SearchCriteria WHERE Criteria = @p0", crit))
+        Dim button = Regex.Match(html, "<input\b[^>]*\bname=""DeletePreSavedCriteria""[^>]*>").Value
+        Assert.Contains("value=""Delete Criteria""", button)
+        Assert.DoesNotContain("disabled", button)
+        Assert.Contains("disabled", Regex.Match(html, "<input\b[^>]*\bname=""DeleteCriteriaYes""[^>]*>").Value)
+    End Sub
+
     Private Shared Function PostFile(s As WebSession, page As String, html As String, button As String, fileName As String, content As String) As String
         Dim client = CType(GetType(WebSession).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s), Net.Http.HttpClient)
         Dim form = WebSession.FormValues(html)
