@@ -352,6 +352,23 @@ Public Class ProjectTests
         Assert.Contains(">Standard Rate<", html)
     End Sub
 
+    <Fact> Public Sub WorklogDatabasesFollowTheLastPlatformChosen()
+        Dim s = Login()
+        Dim name = "PrjT" & Stamp()
+        CreateProject(s, name)
+        For Each row In {({"P1", "D1"}), ({"P2", "D2"})}
+            Db("INSERT INTO Categorizations (EAModule, Product, Version, Platform, DB) VALUES ('Project', @p0, 'V1', @p1, @p2) RETURNING 1", name, row(0), row(1))
+        Next
+        s.GetPage("ProjectWorklog.aspx")
+        s.PostBack("ProjectWorklog.aspx", F("Tier2", "V1"), Nothing, "Tier2")
+        s.PostBack("ProjectWorklog.aspx", F("Tier3", "P1"), Nothing, "Tier3")
+        Dim html = s.PostBack("ProjectWorklog.aspx", F("Tier3", "P2"), Nothing, "Tier3")
+        Dim databases = Regex.Match(html, "<select[^>]*name=""Tier4""[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
+        Assert.Contains(">D2<", databases)
+        Assert.DoesNotContain(">D1<", databases)
+        Assert.Contains("<option value=""""></option>", databases)
+    End Sub
+
     <Fact> Public Sub TrackingCountsOnlyTheProjectsOwnLateRows()
         Dim s = Login()
         Dim name = "PrjT" & Stamp()
