@@ -89,9 +89,6 @@ Public Class ProjectConsole
 
         If Not IsNothing(Session("ProjectConsoleSearchCriteria")) Then
             BindData()
-            If Not IsNothing(Session("ProjectConsoleDatagridPage")) Then
-                Datagrid4.CurrentPageIndex = Session("ProjectConsoleDatagridPage")
-            End If
         End If
 ErrorHandler:
         If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
@@ -422,8 +419,13 @@ ErrorHandler:
         C7Column.DataField = "C7"
         Datagrid4.Columns.Add(C7Column)
 
-        ' A filter just chosen (its page cleared) starts on the first page.
-        If IsNothing(Session("ProjectConsoleDatagridPage")) Then Datagrid4.CurrentPageIndex = 0
+        ' A filter just chosen (its page cleared) starts on the first page; a saved page is
+        ' restored before the bind when the result still reaches it.
+        If IsNothing(Session("ProjectConsoleDatagridPage")) OrElse Session("ProjectConsoleDatagridPage") * Datagrid4.PageSize >= DS.Tables(0).Rows.Count Then
+            Datagrid4.CurrentPageIndex = 0
+        Else
+            Datagrid4.CurrentPageIndex = Session("ProjectConsoleDatagridPage")
+        End If
         Datagrid4.DataSource = DS.Tables(0)
         Datagrid4.DataBind()
 
@@ -452,9 +454,6 @@ ErrorHandler:
 
         objBiz = Nothing
 
-        If Not IsNothing(Session("ProjectConsoleDatagridPage")) Then
-            Datagrid4.CurrentPageIndex = Session("ProjectConsoleDatagridPage")
-        End If
 ErrorHandler:
     End Sub
 
