@@ -419,9 +419,10 @@ Err_Handler:
                 Session.Remove("SelectedProjectDependencyCriteria")
                 Session.Add("SelectedProjectDependencyCriteria", e.Item.Cells(5).Text)
                 Session.Remove("SelectedProjectDependencyLockDownCriteria")
-                Session.Add("SelectedProjectDependencyLockDownCriteria", e.Item.Cells(6).Text)
+                Session.Add("SelectedProjectDependencyLockDownCriteria", Replace(e.Item.Cells(6).Text, "&nbsp;", ""))
                 Session.Remove("SelectedProjectDependencyMessage")
-                Session.Add("SelectedProjectDependencyMessage", e.Item.Cells(7).Text)
+                Session.Add("SelectedProjectDependencyMessage", Server.HtmlDecode(Replace(e.Item.Cells(7).Text, "&nbsp;", "")))
+                ClearDirtyData()
                 Response.Redirect("ProjectDependencies.aspx")
             End If
 
@@ -593,6 +594,10 @@ Err_Handler:
             MessageColumn.HeaderText = Application.Item(Session("Language") & " Dependency Message")
             MessageColumn.DataField = "DependencyMessage"
             DataGrid1.Columns.Add(MessageColumn)
+
+            For Each objRow As DataRow In objResultsDataSets.Tables(0).Rows
+                If Not IsDBNull(objRow("DependencyMessage")) Then objRow("DependencyMessage") = Server.HtmlEncode(objRow("DependencyMessage"))
+            Next
 
             DataGrid1.DataSource = objResultsDataSets.Tables(0)
             DataGrid1.DataBind()
@@ -852,8 +857,7 @@ Err_Handler:
         objResults = CreateObject("EasyAccess.biz")
 
         If Trim(DBID.Text) = "" Then
-            varReturnValue = objResults.EASave("Dependency", "DependencyID", varFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            DBID.Text = varReturnValue
+            DBID.Text = objResults.EASave("Dependency", "DependencyID", varFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
         Else
             i = DBID.Text
             strUserName = Session("LoginID")
@@ -871,6 +875,7 @@ Err_Handler:
         SaveAssociationType.Text = (Application.Item(Session("Language") & " Modify"))
 
 Err_Handler:
+        If Err.Number <> 0 Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
@@ -890,6 +895,15 @@ Err_Handler:
 
     Private Sub Yes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Yes.Click
         If Session("Tracing") = "False" Then On Error GoTo Err_Handler
+
+        ' Check permissions
+        Dim objBizClass As New bizClass
+        If Not objBizClass.CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Modify", "Project") Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " You do not have permissions to Modify a Project.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            objBizClass = Nothing
+            Exit Sub
+        End If
+        objBizClass = Nothing
 
         ' Delete the record
         Dim objClassName
