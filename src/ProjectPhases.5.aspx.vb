@@ -46,7 +46,7 @@ Partial Public Class ProjectPhases
         ElseIf Trim(Sequence.Text) = "" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item("Item")(Session.Item("Language")) & " Please enter the Sequence. Please use a whole Number."" , vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
-        ElseIf Trim(Sequence.Text) <> "" AndAlso IsNumeric(Sequence.Text) = False Then
+        ElseIf Trim(Sequence.Text) <> "" AndAlso Long.TryParse(Trim(Sequence.Text), 0) = False Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item("Item")(Session.Item("Language")) & " Please enter a Sequence as a whole Number."" , vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             SetFocus(Sequence)
             Exit Sub
@@ -315,11 +315,13 @@ Partial Public Class ProjectPhases
 
             If Trim(Name.Text) <> Session.Item("OriginalPhaseName") Then
                 lists = CreateObject("EasyAccess.biz")
-                myValue = lists.EASQL("Update ProjectItem set ProjectPhase = '" & Replace(Name.Text, "'", "''") & "' Where ProjectPhaseID = " & CLng(DBID.Text), Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+                myValue = lists.EASQL("Update ProjectItem set ProjectPhase = '" & Replace(Trim(Name.Text), "'", "''") & "' Where ProjectPhaseID = " & CLng(DBID.Text), Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
                 lists = Nothing
             End If
 
         End If
+        Session.Remove("OriginalPhaseName")
+        Session.Add("OriginalPhaseName", Trim(Name.Text))
 
         Delete.Text = Application.Item("Item")(Session.Item("Language")) & " Delete"
 
@@ -328,7 +330,9 @@ Partial Public Class ProjectPhases
         No.Enabled = False
 
         BindData()
+        Exit Sub
 errorhandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class
