@@ -230,6 +230,24 @@ Public Class ProjectTests
         Assert.Equal("0", Db("SELECT count(*) FROM ProjectPhase WHERE ProjectPhaseID = @p0", CInt(phase)))
     End Sub
 
+    <Fact> Public Sub PhaseRenamedThenDeletedIsClearedFromItsItems()
+        Dim s = Login()
+        Dim id = CreateProject(s, "PrjPR" & Stamp())
+        s.GetPage("ProjectPhases.aspx")
+        ' A sequence that is no whole number is refused.
+        Assert.Contains("whole Number", Message(s.PostBack("ProjectPhases.aspx", F("Name", "Build", "Sequence", "1,5", "Description", "building"), "Save")))
+        s.PostBack("ProjectPhases.aspx", F("Name", "Build", "Sequence", "1", "Description", "building"), "Save")
+        Dim phase = CInt(Db("SELECT ProjectPhaseID FROM ProjectPhase WHERE ProjectID = @p0", id))
+        Db("INSERT INTO ProjectItem (ProjectID, ItemName, ProjectPhase, ProjectPhaseID) VALUES (@p0, 'in build', 'Build', @p1) RETURNING 1", id, phase)
+        ' Renamed and saved; then deleted while another name is typed in the box.
+        s.PostBack("ProjectPhases.aspx", F("Name", "Construction"), "Save")
+        Assert.Equal("Construction", Db("SELECT ProjectPhase FROM ProjectItem WHERE ProjectID = @p0", id))
+        s.PostBack("ProjectPhases.aspx", F("Name", "Other"), "Delete")
+        s.PostBack("ProjectPhases.aspx", F(), "Yes")
+        Assert.Equal("0", Db("SELECT count(*) FROM ProjectPhase WHERE ProjectPhaseID = @p0", phase))
+        Assert.Equal("", Db("SELECT ProjectPhase FROM ProjectItem WHERE ProjectID = @p0", id))
+    End Sub
+
     <Fact> Public Sub DependencyIsSetAndDeleted()
         Dim s = Login()
         Dim name = "PrjD" & Stamp()
@@ -258,6 +276,32 @@ Public Class ProjectTests
         s.PostBack("ProjectDependencies.aspx", F(), "DeleteAssociationType")
         s.PostBack("ProjectDependencies.aspx", F(), "Yes")
         Assert.Equal("0", Db("SELECT count(*) FROM Dependency WHERE DependencyID = @p0", CInt(dep)))
+    End Sub
+
+    <Fact> Public Sub DependencyIsChangedRightAfterSavingAndAfterReopening()
+        Dim s = Login()
+        Dim name = "PrjDC" & Stamp()
+        Dim id = CreateProject(s, name)
+        Dim first = Db("INSERT INTO ProjectItem (ProjectID, ItemName, Description, Sequence, Tier1) VALUES (@p0, 'First', 'first item', '1', @p1) RETURNING ProjectItemID", id, name)
+        Dim second = Db("INSERT INTO ProjectItem (ProjectID, ItemName, Description, Sequence, Tier1) VALUES (@p0, 'Second', 'second item', '2', @p1) RETURNING ProjectItemID", id, name)
+        s.GetPage("ProjectDependencies.aspx")
+        Dim html = s.PostBack("ProjectDependencies.aspx", F(), "Button4")
+        html = s.PostBack("ProjectDependencies.aspx", F(), Nothing, WebSession.LinkTarget(html, first))
+        s.PostBack("ProjectDependencies.aspx", F(), "Button1")
+        html = s.PostBack("ProjectDependencies.aspx", F(), Nothing, WebSession.LinkTarget(html, second))
+        s.PostBack("ProjectDependencies.aspx", F(), "Button2")
+        s.PostBack("ProjectDependencies.aspx", F("Criteria", "Status = 'Completed'", "Message", "first"), "SaveAssociationType")
+        Dim dep = CInt(Db("SELECT DependencyID FROM Dependency WHERE EAModule = 'Project' AND EAModuleID = @p0", id))
+        ' Changed at once: the new dependency is updated.
+        s.PostBack("ProjectDependencies.aspx", F("Message", "R&D first"), "SaveAssociationType")
+        Assert.Equal("R&D first", Db("SELECT DependencyMessage FROM Dependency WHERE DependencyID = @p0", dep))
+        ' Reopened from the list (no lock-down criteria) and changed: saved, the message kept as it was.
+        html = s.PostBack("ProjectDependencies.aspx", F(), "Button3")
+        s.PostBack("ProjectDependencies.aspx", F(), Nothing, WebSession.LinkTarget(html, CStr(dep)))
+        s.PostBack("ProjectDependencies.aspx", F("Criteria", "Status = 'Closed'"), "SaveAssociationType")
+        Assert.Equal("Status = 'Closed'", Db("SELECT SuccessionCriteria FROM Dependency WHERE DependencyID = @p0", dep))
+        Assert.Equal("R&D first", Db("SELECT DependencyMessage FROM Dependency WHERE DependencyID = @p0", dep))
+        Assert.Equal("", Db("SELECT LockDownCriteria FROM Dependency WHERE DependencyID = @p0", dep))
     End Sub
 
     <Fact> Public Sub PlayerCommitteeMemberAndAssetAreAddedAndRemoved()
@@ -511,6 +555,21 @@ Public Class ProjectTests
         html = s.PostBack("ProjectConsole.aspx", F(), Nothing, WebSession.RowLinkTarget(html, name & " item"))
         Assert.EndsWith("/Project.aspx", s.Url.AbsolutePath)
         Assert.Contains("value=""" & name & """", html)
+    End Sub
+
+    <Fact> Public Sub ConsoleReopensOnThePageLeft()
+        Dim s = Login()
+        Dim name = "PrjCP" & Stamp()
+        Db("INSERT INTO Project (ProjectName, Status) SELECT @p0 || g, 'Proposed' FROM generate_series(1, 11) g RETURNING 1", name & "-")
+        Dim html = s.GetPage("ProjectConsole.aspx")
+        html = s.PostBack("ProjectConsole.aspx", F(), "Button3")
+        html = s.PostBack("ProjectConsole.aspx", F(), Nothing, WebSession.LinkTarget(html, "&gt;"))
+        Assert.Matches("Viewing Page 2 ", html)
+        ' Back on the console later: the same page.
+        s.GetPage("Project.aspx")
+        html = s.GetPage("ProjectConsole.aspx")
+        Assert.Matches("Viewing Page 2 ", html)
+        Assert.Matches("Displaying 11-", html)
     End Sub
 
     ' Rules the jobs rest on.
