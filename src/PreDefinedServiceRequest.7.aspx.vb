@@ -125,7 +125,7 @@ ErrorHandler:
                 End If
             Else
                 If Not IsNothing(Session("AttributeSearchCriteria")) Then
-                    RequestSQL = Session("AttributeSearchCriteria")
+                    RequestSQL = "EAModule = '" & Replace(Session("RecordLockPreDefinedServiceRequestType"), " Request", "") & "' AND EAModuleID = " & Session("RecordLockPreDefinedServiceRequestID")
                     Session.Remove("AttributeSearchCriteria")
                     ' This filter limits the grid to attributes of the locked change request.
                     Session.Add("AttributeSearchCriteria", "EAModule = '" & Replace(Session("RecordLockPreDefinedServiceRequestType"), " Request", "") & "' AND EAModuleID = " & Session("RecordLockPreDefinedServiceRequestID"))
@@ -201,7 +201,10 @@ ErrorHandler:
         RequestDA.Dispose()
         Reference = Nothing
 
+        Exit Sub
+
 ErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
@@ -268,7 +271,7 @@ ErrorHandler:
         UpdateCriteria(4) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
 
         'Check if the attribute already exists
-        If Session("RecordLockServiceRequestAttributeID") = "" Then
+        If Session("RecordLockPreDefinedServiceRequestAttributeID") = "" Then
             Dim Reference As Object
             Reference = CreateObject("BeldaLia.biz")
 
@@ -286,6 +289,8 @@ ErrorHandler:
 
             If ATTRIBUTERecordCount > 0 Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " This Attribute already exists.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+                AttributeRS.Close()
+                Reference = Nothing
                 Exit Sub
             End If
 
@@ -362,13 +367,13 @@ ErrorHandler:
 
             ' On an edit only slots 0 to 4 are filled, because the CreateDate, LastModifiedDate,
             ' Submitter and LastModifiedBy slots are set only in the add branch above.
-            ObjectID = "AttributeID = " & Session("RecordLockServiceRequestAttributeID")
+            ObjectID = "AttributeID = " & Session("RecordLockPreDefinedServiceRequestAttributeID")
 
             Dim AttributeAgentID As String
             AttributeAgentID = Session("LoginID")
 
             Dim HistoricalAttributeID As Long
-            HistoricalAttributeID = Session("RecordLockServiceRequestAttributeID")
+            HistoricalAttributeID = Session("RecordLockPreDefinedServiceRequestAttributeID")
 
             Dim Reference As Object = CreateObject("BeldaLia.biz")
             Dim Result As Long
@@ -409,6 +414,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
