@@ -253,10 +253,10 @@ Partial Public Class PreDefinedServiceRequestSearch
             End If
         ElseIf Session("GoneOut") = "True" Then
             IncidentID.Text = Session("IncidentID")
-            Priority.SelectedItem.Text = Session("Priority")
-            AssignedTo.SelectedItem.Text = Session("AssignedTo")
-            AssignToGroup.SelectedItem.Text = Session("AssignToGroup")
-            StatusDropDownList.SelectedItem.Text = Session("Status")
+            Priority.SelectedIndex = Priority.Items.IndexOf(Priority.Items.FindByValue(Session("Priority")))
+            AssignedTo.SelectedIndex = AssignedTo.Items.IndexOf(AssignedTo.Items.FindByValue(Session("AssignedTo")))
+            AssignToGroup.SelectedIndex = AssignToGroup.Items.IndexOf(AssignToGroup.Items.FindByValue(Session("AssignToGroup")))
+            StatusDropDownList.SelectedIndex = StatusDropDownList.Items.IndexOf(StatusDropDownList.Items.FindByValue(Session("Status")))
             AdvancedSearchCriteria.Text = Session("Advanced")
             DataGrid1.CurrentPageIndex = Session("PreDefinedServiceRequestSearchDatagridPage")
         Else
@@ -268,16 +268,16 @@ Partial Public Class PreDefinedServiceRequestSearch
                     IncidentID.Text = loginCookie.Values("IncidentID")
                 End If
                 If (Not loginCookie.Values("Priority") Is Nothing) And Trim(loginCookie.Values("Priority")) <> "" Then
-                    Priority.SelectedItem.Text = loginCookie.Values("Priority")
+                    Priority.SelectedIndex = Priority.Items.IndexOf(Priority.Items.FindByValue(loginCookie.Values("Priority")))
                 End If
                 If (Not loginCookie.Values("AssignedTo") Is Nothing) And Trim(loginCookie.Values("AssignedTo")) <> "" Then
-                    AssignedTo.SelectedItem.Text = loginCookie.Values("AssignedTo")
+                    AssignedTo.SelectedIndex = AssignedTo.Items.IndexOf(AssignedTo.Items.FindByValue(loginCookie.Values("AssignedTo")))
                 End If
                 If (Not loginCookie.Values("AssignedToGroup") Is Nothing) And Trim(loginCookie.Values("AssignedToGroup")) <> "" Then
-                    AssignToGroup.SelectedItem.Text = loginCookie.Values("AssignedToGroup")
+                    AssignToGroup.SelectedIndex = AssignToGroup.Items.IndexOf(AssignToGroup.Items.FindByValue(loginCookie.Values("AssignedToGroup")))
                 End If
                 If (Not loginCookie.Values("Status") Is Nothing) And Trim(loginCookie.Values("Status")) <> "" Then
-                    StatusDropDownList.SelectedItem.Text = loginCookie.Values("Status")
+                    StatusDropDownList.SelectedIndex = StatusDropDownList.Items.IndexOf(StatusDropDownList.Items.FindByValue(loginCookie.Values("Status")))
                 End If
                 If (Not loginCookie.Values("AdvCriteria") Is Nothing) And Trim(loginCookie.Values("AdvCriteria")) <> "" Then
                     AdvancedSearchCriteria.Text = loginCookie.Values("AdvCriteria")
