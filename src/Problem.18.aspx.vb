@@ -251,9 +251,9 @@ Partial Public Class Problem
 
         strDate = Year(myDate) & "-" & Month(myDate) & "-" & Microsoft.VisualBasic.Day(myDate) & " " & Hour(myDate) & ":" & Minute(myDate) & ":" & Second(myDate)
         If Session("ServerTime") = "Enabled" Then
-            strSQLString(36) = "CreateDate = '" & strDate & "'"
+            strSQLString(38) = "CreateDate = '" & strDate & "'"
         Else
-            strSQLString(36) = "CreateDate = '" & strDate & "'"
+            strSQLString(38) = "CreateDate = '" & strDate & "'"
         End If
 
         If Not IsNothing(Session("ProblemResolution")) Then
@@ -280,7 +280,7 @@ Partial Public Class Problem
             'Set ProblemKnownErrorID with the KnownErrorID.
             Session.Remove("ProblemKnownErrorID")
             Session.Add("ProblemKnownErrorID", lngReturnValue)
-            strLookupValue = ProblemID.Text
+            strLookupValue = lngReturnValue
             strNotifyLoginID = Session("LoginID")
             objSecurity = CreateObject("EasyAccess.biz")
             lngReturnValue = objSecurity.EASQL("Update Problem Set KnownErrorID = " & lngReturnValue & " Where ProblemID = " & Session("RecordLockProblemID"), Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -302,6 +302,7 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 #End Region
 
 
