@@ -103,9 +103,10 @@ Partial Public Class Problem
         SetFocus(Department)
 
         Exit Sub
-' Any error jumps here and the handler ends without a message. The Department list may then hold
+' Any error jumps here and the handler shows its message. The Department list may then hold
 ' only the placeholder or a partial set.
 PROC_ERR:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 
