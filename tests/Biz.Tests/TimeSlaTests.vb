@@ -61,6 +61,17 @@ Public Class TimeSlaTests
         Assert.DoesNotContain(code, html)
     End Sub
 
+    <Fact> Public Sub ATimeCodeSavedTwiceIsModifiedNotAddedAgain()
+        Dim s = Login()
+        Dim code = "TC" & Stamp()
+        s.GetPage("PreDefinedTimeCodes.aspx")
+        s.PostBack("PreDefinedTimeCodes.aspx", F("Product", code, "Description", "Phone support"), "SaveCategorization")
+        ' The button now reads Modify: a second Save with a changed description updates the same time code.
+        s.PostBack("PreDefinedTimeCodes.aspx", F("Description", "Remote support"), "SaveCategorization")
+        Assert.Equal("1|Remote support", Db("SELECT count(*) || '|' || max(Description) FROM TimeCode WHERE Tier1 = @p0", code))
+        Db("DELETE FROM TimeCode WHERE Tier1 = @p0 RETURNING 1", code)
+    End Sub
+
     ''' <summary>A browser session that came from the console (the calendar keeps its referrer as the last page).</summary>
     Private Shared Function LoginFromConsole(Optional user As String = "admin", Optional password As String = "admin") As WebSession
         Dim s As New WebSession()
