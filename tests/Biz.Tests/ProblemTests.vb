@@ -87,6 +87,15 @@ Public Class ProblemTests
         Assert.Equal("admin", Db("SELECT AssignedTo FROM Problem WHERE ProblemID = @p0", id))
     End Sub
 
+    <Fact> Public Sub Rule_StatusReasonKeepsOneBlankChoiceOverPostbacks()
+        Dim s = Login()
+        s.GetPage("Problem.aspx")
+        s.PostBack("Problem.aspx", F("YesReproduce", "on"), Nothing, "YesReproduce")
+        Dim html = s.PostBack("Problem.aspx", F(), Nothing, "YesReproduce")
+        Dim list = Regex.Match(html, "<select[^>]*id=""StatusReason""[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
+        Assert.Equal(1, Regex.Matches(list, "<option[^>]*value=""\s*"">").Count)
+    End Sub
+
 
     <Fact> Public Sub Job02_ProblemIsFoundChangedPrintedAndDeletedAfterYes()
         Dim s = Login()
@@ -148,6 +157,15 @@ Public Class ProblemTests
         s.PostBack("KnownError.aspx", Nothing, "DeleteIncident")
         s.PostBack("KnownError.aspx", Nothing, "YesButton")
         Assert.Equal("0", Db("SELECT count(*) FROM KnownError WHERE KnownErrorID = @p0", keid))
+    End Sub
+
+    <Fact> Public Sub Rule_KnownErrorFromProblemKeepsItsUrgencyAndCreateDate()
+        Dim s = Login()
+        Dim pid = CreateProblem(s, "Fuser hot " & Stamp())
+        s.GetPage("Problem.aspx")
+        s.PostBack("Problem.aspx", F("Urgency", "High"), "CreateKnownError")
+        Dim keid = CInt(Db("SELECT KnownErrorID FROM Problem WHERE ProblemID = @p0", pid))
+        Assert.Equal("High|true", Db("SELECT Urgency || '|' || (CreateDate IS NOT NULL) FROM KnownError WHERE KnownErrorID = @p0", keid))
     End Sub
 
 
