@@ -131,6 +131,18 @@ Public Class ServiceRequestTests
         DropTemplate("Requisition", requisition)
     End Sub
 
+    <Fact> Public Sub ATemplatesCustomFieldIsPickedAndItsValueChanged()
+        Dim s = Admin()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim incident = MakeTemplate(s, "Incident", "Monitor " & tag, "Screen size", "24")
+        Dim html = s.GetPage("PreDefinedServiceRequest.aspx")
+        html = s.PostBack("PreDefinedServiceRequest.aspx", Nothing, Nothing, WebSession.RowLinkTarget(html, "Screen size"))
+        html = s.PostBack("PreDefinedServiceRequest.aspx", Fields("RequestField", "Screen size", "RequestFieldValue", "27"), "SaveAttribute")
+        Assert.DoesNotContain("This Attribute already exists.", html)
+        Assert.Equal("1|27", CStr(WebSession.DbScalar("select count(*) || '|' || max(AttributeValue) from Attribute where EAModule = 'Incident' and EAModuleID = @p0", incident)))
+        DropTemplate("Incident", incident)
+    End Sub
+
     <Fact> Public Sub ARequisitionTemplateListsItsFieldsAndYesDeletesTemplatesWithTheirFields()
         Dim s = Admin()
         Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
