@@ -143,6 +143,16 @@ Public Class ServiceRequestTests
         DropTemplate("Incident", incident)
     End Sub
 
+    <Fact> Public Sub TheTemplateSearchSavedWithItsBoxComesBackSelected()
+        Dim s = Admin()
+        s.GetPage("PreDefinedServiceRequestSearch.aspx")
+        s.PostBack("PreDefinedServiceRequestSearch.aspx", Fields("Priority", "2", "SaveSrchCheckBox", "on"), "QuickSearch")
+        Dim html = s.GetPage("PreDefinedServiceRequestSearch.aspx")
+        Dim list = Regex.Match(html, "<select[^>]*id=""Priority""[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
+        Assert.Matches("<option selected=""selected"" value=""2"">2</option>", list)
+        Assert.Single(Regex.Matches(list, ">2</option>"))
+    End Sub
+
     <Fact> Public Sub ARequisitionTemplateListsItsFieldsAndYesDeletesTemplatesWithTheirFields()
         Dim s = Admin()
         Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
