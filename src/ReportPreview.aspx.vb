@@ -214,6 +214,8 @@ Public Class ReportPreview
                 Session.Add("ReportParameters", rsReport.Fields("ReportParameters").Value)
             End If
         End If
+        rsReport.Close()
+        objReport = Nothing
 
         Dim Packet2 As String
         ' A trailing backslash is ensured before the file name is appended. For example,
@@ -683,8 +685,11 @@ ErrorOccured:
             Packet = Session("ReportsURL")
         End If
 
-        ' The file is loaded from ReportsURL only. This path has no fallback to the Version folder
-        ' under the application.
+        ' The file is loaded from ReportsURL, falling back to the Version folder under the
+        ' application as Page_Load does.
+        If Not System.IO.File.Exists(Packet & Session("ReportFileName")) Then
+            Packet = Server.MapPath(".") & "\" & Session("Version") & "\"
+        End If
         myReportDocument.Load(Packet & Session("ReportFileName"))
 
 
@@ -846,9 +851,9 @@ ErrorOccured:
                 myReportDocument.SetParameterValue("ReportImplementorGroup", Session("ReportImplementorGroup"))
             End If
 
-            ' InStr matches substrings, so ReportImplementorGroup in the parameter list also sets
+            ' ReportImplementorGroup is removed before matching, so it alone does not set
             ' ReportImplementor here.
-            If InStr(Session("ReportParameters"), "ReportImplementor") > 0 Then
+            If InStr(Replace(Session("ReportParameters"), "ReportImplementorGroup", ""), "ReportImplementor") > 0 Then
                 myReportDocument.SetParameterValue("ReportImplementor", Session("ReportImplementor"))
             End If
 
@@ -911,6 +916,8 @@ ErrorOccured:
         Try
             Response.End()
         Finally
+            myReportDocument.Close()
+            myReportDocument.Dispose()
             File.Delete(exportLocation)
         End Try
     End Sub
