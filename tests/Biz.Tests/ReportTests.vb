@@ -191,6 +191,31 @@ Public Class ReportTests
         End Try
     End Sub
 
+    <Fact> Public Sub Job3_ReportWithOnlyTheImplementorGroupIsPreviewedAndExportedWithoutImplementor()
+        Dim s = Login()
+        Dim name = "Report " & Stamp()
+        Dim file = "G" & Stamp() & ".rpt"
+        Upload(s, F("ReportName", name, "EAModule", "Administration", "ReportComment", "made by ReportTests", "ParameterCheckBox$20", "ReportImplementorGroup"), file, "placeholder report " & name, "SaveReport")
+        Dim id = CInt("0" & Db("SELECT max(ReportID) FROM Report WHERE ReportName = @p0", name))
+        Try
+            Assert.Equal("ReportImplementorGroup", Db("SELECT ReportParameters FROM Report WHERE ReportID = @p0", id))
+            Dim html = s.GetPage("ReportSelection.aspx")
+            html = s.PostBack("ReportSelection.aspx", F("EAModule", "Administration"), Nothing, "EAModule")
+            html = s.PostBack("ReportSelection.aspx", Nothing, Nothing, WebSession.LinkTarget(html, id.ToString()))
+            html = s.PostBack("ReportSelection.aspx", F("ReportImplementorGroup", "Administrators"), "AgentReport")
+            Assert.Equal("", Message(html))
+            Assert.EndsWith("ReportPreview.aspx", s.Url.AbsolutePath)
+            Dim form = WebSession.FormValues(html)
+            form("ExportToApplication") = "Microsoft Word"
+            form("PrintReport") = "Export"
+            Dim body = ClientOf(s).PostAsync("ReportPreview.aspx", New Net.Http.FormUrlEncodedContent(form)).Result.Content.ReadAsStringAsync().Result
+            Assert.Contains("ReportImplementorGroup = Administrators", body)
+            Assert.DoesNotContain("ReportImplementor = ", body)
+        Finally
+            DeleteReport(s, id)
+        End Try
+    End Sub
+
     <Fact> Public Sub Job4_ReportViewerRunsOnSelectedRowsAndChartAndSummaryRun()
         Dim summary = "Viewer " & Stamp()
         Dim open = CInt(Db("INSERT INTO Incident (Summary, Status, Priority, StartDate) VALUES (@p0, 'Open', 2, localtimestamp) RETURNING IncidentID", summary))
@@ -224,6 +249,39 @@ Public Class ReportTests
             Assert.Contains("title=""DataSet1_IncidentWorkLog""", html)
         Finally
             Db("DELETE FROM Incident WHERE IncidentID IN (@p0, @p1) RETURNING 1", open, closed)
+        End Try
+    End Sub
+
+    <Fact> Public Sub Job4_ProblemReportByDateKeepsToTheDates()
+        Dim summary = "Viewer " & Stamp()
+        Dim recent = CInt(Db("INSERT INTO Problem (Summary, Status, Priority, StartDate) VALUES (@p0, 'Open', 2, localtimestamp) RETURNING ProblemID", summary))
+        Dim old = CInt(Db("INSERT INTO Problem (Summary, Status, Priority, StartDate) VALUES (@p0, 'Open', 2, localtimestamp - interval '400 days') RETURNING ProblemID", summary))
+        Try
+            Dim s = Login()
+            s.GetPage("ReportViewer.aspx")
+            s.PostBack("ReportViewer.aspx", F("EAModule", "Problem"), Nothing, "EAModule")
+            s.PostBack("ReportViewer.aspx", F("ReportName", "Open Problems by Date"), Nothing, "ReportName")
+            Dim today = DateTime.Now.ToString("M/d/yyyy", Globalization.CultureInfo.InvariantCulture)
+            Dim html = s.PostBack("ReportViewer.aspx", F("SDate", today, "EDate", today, "MaxRecords", "20000"), "ShowReportButton")
+            Assert.Contains("<td>" & recent & "</td><td>Open</td>", html)
+            Assert.DoesNotContain("<td>" & old & "</td>", html)
+        Finally
+            Db("DELETE FROM Problem WHERE ProblemID IN (@p0, @p1) RETURNING 1", recent, old)
+        End Try
+    End Sub
+
+    <Fact> Public Sub Job4_ContactReportRuns()
+        Dim contact = "vc" & Stamp()
+        Db("INSERT INTO Contact (ContactID, FirstName, LastName) VALUES (@p0, 'Viewer', 'Contact') RETURNING 1", contact)
+        Try
+            Dim s = Login()
+            s.GetPage("ReportViewer.aspx")
+            s.PostBack("ReportViewer.aspx", F("EAModule", "Contact"), Nothing, "EAModule")
+            Dim html = s.PostBack("ReportViewer.aspx", F("Column1", "contactid", "MaxRecords", "20000"), "ShowReportButton")
+            Assert.Contains("title=""DataSet1_BizReportData""", html)
+            Assert.Contains("<td>" & contact & "</td>", html)
+        Finally
+            Db("DELETE FROM Contact WHERE ContactID = @p0 RETURNING 1", contact)
         End Try
     End Sub
 
@@ -271,6 +329,40 @@ Public Class ReportTests
             Assert.DoesNotContain("class=""ReportName""", html)
         Finally
             Db("DELETE FROM Report WHERE ReportID = @p0 RETURNING 1", id)
+        End Try
+    End Sub
+
+    <Fact> Public Sub Selection_ChosenReportDeletedMeanwhileStillListsTheReports()
+        Dim s = Login()
+        Dim name = "Report " & Stamp()
+        Dim chosen = SaveReport(s, name & " A", "A" & Stamp() & ".rpt", "Administration")
+        Dim other = SaveReport(s, name & " B", "B" & Stamp() & ".rpt", "Administration")
+        Try
+            Dim html = s.PostBack("ReportSelection.aspx", F("EAModule", "Administration"), Nothing, "EAModule")
+            s.PostBack("ReportSelection.aspx", Nothing, Nothing, WebSession.LinkTarget(html, chosen.ToString()))
+            Db("DELETE FROM Report WHERE ReportID = @p0 RETURNING 1", chosen)
+            html = s.GetPage("ReportSelection.aspx")
+            Assert.Contains("Reports Found", html)
+            Assert.Contains(name & " B", html)
+        Finally
+            Db("DELETE FROM Report WHERE ReportID IN (@p0, @p1) RETURNING 1", chosen, other)
+        End Try
+    End Sub
+
+    <Fact> Public Sub Selection_ModuleChangedDropsTheRowHighlight()
+        Dim s = Login()
+        Dim name = "Report " & Stamp()
+        Dim chosen = SaveReport(s, name, "H" & Stamp() & ".rpt", "Administration")
+        Dim other = CInt(Db("INSERT INTO Report (ReportName, ReportFileName, EAModule, ReportParameters) VALUES (@p0, 'Other.rpt', 'Incident', '') RETURNING ReportID", name & " I"))
+        Try
+            Dim html = s.PostBack("ReportSelection.aspx", F("EAModule", "Administration"), Nothing, "EAModule")
+            html = s.PostBack("ReportSelection.aspx", Nothing, Nothing, WebSession.LinkTarget(html, chosen.ToString()))
+            Assert.Contains("background-color:Gray", html)
+            s.PostBack("ReportSelection.aspx", F("EAModule", "Incident"), Nothing, "EAModule")
+            html = s.GetPage("ReportSelection.aspx")
+            Assert.DoesNotContain("background-color:Gray", html)
+        Finally
+            Db("DELETE FROM Report WHERE ReportID IN (@p0, @p1) RETURNING 1", chosen, other)
         End Try
     End Sub
 
