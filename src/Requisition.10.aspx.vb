@@ -182,7 +182,7 @@ Partial Public Class Requisition
 
         If Not IsNothing(CompanyDropDownList.SelectedItem) Then
             Dim sSelectedValue3 As String
-            If Not IsNothing(ContactID.SelectedItem.Text) Then
+            If Not IsNothing(ContactID.SelectedItem) Then
                 If Trim(ContactID.SelectedItem.Text) = "" Then
                     'Do Nothing
                 Else
@@ -195,6 +195,7 @@ Partial Public Class Requisition
             ContactID.Items.Clear()
             ContactID.Items.Add(sSelectedValue3) 'Add it back in case it's not on the list
             ContactID.Items.Add("")
+            sValue2 = ""
 
             oBiz = CreateObject("BizClass.NET")
             ' Contacts are matched by company name, with quotes doubled as above.
