@@ -126,6 +126,7 @@ ErrorHandler:
         '  Define report to be used
         Dim ReportFolder As String
         Dim rptDoc As New CrystalDecisions.CrystalReports.Engine.ReportDocument
+        Try
 
         ' The folder is normalised to end in a backslash so the file name can be appended
         ' directly.
@@ -202,6 +203,10 @@ ErrorHandler:
         Response.Close()
         ' The temp file is deleted only after the response has been flushed and closed.
         System.IO.File.Delete(TempFileToDelete)
+        Finally
+            rptDoc.Close()
+            rptDoc.Dispose()
+        End Try
 
     End Sub
 
