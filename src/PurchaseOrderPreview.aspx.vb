@@ -231,6 +231,11 @@ Public Class PurchaseOrderPreview
             ShowPreviousPage.Enabled = False
         End If
 
+        'If translations need to occur, do so.
+        If Session("Language") <> "English" And Me.Page.IsPostBack = False Then
+            Translate()
+        End If
+
         'Check to see if this call has any line items
         ds = New DataSet
         ' Each count builds its filter by appending the purchase order ID unquoted, so the ID must
@@ -329,15 +334,22 @@ Public Class PurchaseOrderPreview
         ds.Dispose()
         objBizBiz = Nothing
 
-        'If translations need to occur, do so.
-        If Session("Language") <> "English" And Me.Page.IsPostBack = False Then
-            Translate()
-        End If
-
 ' The normal path also falls through this label, so reaching it does not mean an error occurred.
 HandleErr:
 
 
+    End Sub
+
+    Private Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        CloseReportSource()
+    End Sub
+
+    Private Sub CloseReportSource()
+        Dim lrpt As ReportDocument = TryCast(CrystalReportViewer1.ReportSource, ReportDocument)
+        If lrpt IsNot Nothing Then
+            lrpt.Close()
+            lrpt.Dispose()
+        End If
     End Sub
 
     ''' <summary>
@@ -569,6 +581,7 @@ HandleErr:
             crTable.ApplyLogOnInfo(crTableLogoninfo)
         Next
 
+        CloseReportSource()
         CrystalReportViewer1.ReportSource = rpt
 
 
@@ -846,9 +859,12 @@ HandleErr:
         'Delete the previous report if it exists.
         On Error Resume Next
         System.IO.File.Delete(lcWriteFileName)
-        ' This re-enables HandleErr even when Tracing is not "False". From here on, errors in this
-        ' method are swallowed whatever the tracing setting.
-        On Error GoTo HandleErr
+        ' This restores the error handling chosen by the Tracing setting.
+        If Session("Tracing") = "False" Then
+            On Error GoTo HandleErr
+        Else
+            On Error GoTo 0
+        End If
 
         'Set Disk File options, this is what is done if there is a file already this will write in overwrite mode
         crDiskFileDestinationOptions = New CrystalDecisions.Shared.DiskFileDestinationOptions
@@ -878,6 +894,8 @@ HandleErr:
         rpt.SetParameterValue("ReportPurchaseOrderID", paramRequestPurchaseOrderIDValue)
 
         rpt.Export()
+        rpt.Close()
+        rpt.Dispose()
 
         Response.Clear()
         Response.Buffer = True
