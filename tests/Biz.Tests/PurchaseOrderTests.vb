@@ -208,6 +208,27 @@ Public Class PurchaseOrderTests
         Assert.Equal("1", Db("SELECT count(*) FROM LineItem WHERE PurchaseOrderID = @p0", id))
     End Sub
 
+    ' A cost that is no number is asked for again; a removal answered No can be asked again.
+    <Fact> Public Sub Job02_LineItemCostThatIsNoNumberRefusedAndRemovalAnsweredNo()
+        Dim s = Login()
+        Dim id = CreateOrder(s, "PO-N" & Stamp())
+        Dim L = "PurchaseOrderLineItems.aspx"
+        s.PostBack("PurchaseOrder.aspx", Nothing, "Schedule")
+        Dim html = s.PostBack(L, Nothing, "ShowPOLineItems")
+        html = s.PostBack(L, F("ItemNumber", "PEN", "PartNumber", "P-1", "Status", "Requested", "QuantityRequested", "3", "ItemCost", "two", "Description", "Pens"), "AddLineItem")
+        Assert.Equal("Please enter the Item Cost.", Message(html))
+        Assert.Equal("0", Db("SELECT count(*) FROM LineItem WHERE PurchaseOrderID = @p0", id))
+        s.PostBack(L, F("ItemNumber", "PEN", "PartNumber", "P-1", "Status", "Requested", "QuantityRequested", "3", "ItemCost", "2", "Description", "Pens"), "AddLineItem")
+        html = s.PostBack(L, Nothing, "ShowPOLineItems")
+        html = s.PostBack(L, Nothing, Nothing, WebSession.LinkTarget(html, Db("SELECT LineItemID FROM LineItem WHERE PurchaseOrderID = @p0", id)))
+        s.PostBack(L, Nothing, "RemoveLineItem")
+        html = s.PostBack(L, Nothing, "No")
+        Assert.DoesNotContain("disabled", Regex.Match(html, "<input[^>]*name=""RemoveLineItem""[^>]*>").Value)
+        s.PostBack(L, Nothing, "RemoveLineItem")
+        s.PostBack(L, Nothing, "Yes")
+        Assert.Equal("0", Db("SELECT count(*) FROM LineItem WHERE PurchaseOrderID = @p0", id))
+    End Sub
+
     <Fact> Public Sub Job03_CatalogueItemsFilteredAndAFavouritePicked()
         CatalogueJob("PurchaseOrder.aspx")
     End Sub
@@ -250,6 +271,17 @@ Public Class PurchaseOrderTests
         Assert.Contains(item, html)
         html = s.PostBack(L, F(RowControl(html, item, "CheckBox1"), "on", RowControl(html, item, "TextBox1"), "2"), "AddLineItem")
         Assert.Equal("2|24", Db("SELECT concat_ws('|', QuantityRequested, Amount) FROM LineItem WHERE PurchaseOrderID = @p0 AND ItemNumber = @p1", id, item))
+    End Sub
+
+    ' A received quantity typed with a decimal comma is saved like the other quantities.
+    <Fact> Public Sub Job03_CatalogueItemTakesAReceivedQuantityWithADecimalComma()
+        Dim s = Login()
+        Dim item = "LAMPR" & Stamp()
+        Dim C = "PurchaseOrderCatalogue.aspx"
+        s.GetPage(C)
+        s.PostBack(C, F("ItemNumber", item, "PartNumber", "L-2", "Description", "Desk lamp", "ItemCost", "12", "QuantityReceived", "2,5", "Status", "Catalogue"), "AddToCatalogue")
+        Assert.Equal("2.5", Db("SELECT QuantityReceived FROM LineItem WHERE ItemNumber = @p0 AND LineItemID < 0", item))
+        Db("DELETE FROM LineItem WHERE ItemNumber = @p0 AND LineItemID < 0 RETURNING 1", item)
     End Sub
 
     ''' <summary>Approvals of a new order of page (reached with its tab button) added, decided and deleted.</summary>
@@ -478,6 +510,19 @@ Public Class PurchaseOrderTests
 
     <Fact> Public Sub Job12_ServiceRequestOrderPreviewedPagedExportedPrintedAndEMailed()
         PreviewPrintMailJob("ServiceRequestPurchaseOrder.aspx")
+    End Sub
+
+    ' A French user's preview still counts the order's lines and approvals.
+    <Fact> Public Sub Job07_PreviewInFrenchCountsTheOrdersLinesAndApprovals()
+        Dim s = Login()
+        Dim id = CreateOrder(s, "PO-FR" & Stamp())
+        Db("INSERT INTO LineItem (PurchaseOrderID, EAModule, ItemNumber) VALUES (@p0, 'PurchaseOrder', 'L1'), (@p0, 'PurchaseOrder', 'L2') RETURNING 1", id)
+        Db("INSERT INTO Approval (EAModule, EAModuleID, Status) VALUES ('PurchaseOrder', @p0, 'Pending Approval') RETURNING 1", id)
+        s.PostBack("AgentConsole.aspx", F("Language", "Français"), Nothing, "Language$1")
+        s.GetPage("PurchaseOrder.aspx")
+        Dim html = s.PostBack("PurchaseOrder.aspx", Nothing, "PreviewPurchaseOrderButton")
+        Assert.EndsWith("PurchaseOrderPreview.aspx", s.Url.AbsolutePath)
+        Assert.Equal("2 Lignes|1 Approbation", Field(html, "Button1") & "|" & Field(html, "Approvals"))
     End Sub
 
     ' Job (issue 25): the Preview button of the service-request order's line items shows that order.
