@@ -330,6 +330,13 @@ Public Class RequisitionTests
         Assert.Equal("Please enter the Status.", Message(html))
     End Sub
 
+    <Fact> Public Sub Rule_LogoutFromARequisitionLeadsToTheLoginPage()
+        Dim s = Login()
+        s.GetPage(R)
+        s.PostBack(R, Nothing, "Logout")
+        Assert.EndsWith("/Login.aspx", s.Url.AbsolutePath)
+    End Sub
+
     <Fact> Public Sub Rule_StartNewEmptiesTheForm()
         Dim s = Login()
         Dim id = CreateRequisition(s, "Cleared chairs " & Stamp())
