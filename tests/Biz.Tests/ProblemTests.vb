@@ -270,6 +270,20 @@ Public Class ProblemTests
         Assert.Equal(other & "|same roller", Db("SELECT AssociatedEAModuleID || '|' || Description FROM Association WHERE EAModule = 'KnownError' AND EAModuleID = @p0", id))
     End Sub
 
+    ''' <summary>An association the problem made, opened again: its own ID in its box; Modify keeps the other's.</summary>
+    <Fact> Public Sub Rule_OpenedProblemAssociationKeepsBothIDs()
+        Dim s = Login()
+        Dim other = CreateProblem(s, "Linked " & Stamp())
+        Dim id = CreateProblem(s, "Linking " & Stamp())
+        Const page = "ProblemAssociations.aspx"
+        s.GetPage(page)
+        s.PostBack(page, F("AssociatedEAModule", "Problem", "AssociatedID", id.ToString(), "EAModuleID", other.ToString(),
+                           "AssociationType", "Related To", "Status", "Valid"), "AddAssociation")
+        Assert.Equal(CStr(id), WebSession.FormValues(s.PostBack(page, Nothing, Nothing, "DataGrid1$ctl02$ctl01"))("AssociatedID"))
+        s.PostBack(page, F("Description", "same cause"), "AddAssociation")
+        Assert.Equal(other & "|same cause", Db("SELECT AssociatedEAModuleID || '|' || Description FROM Association WHERE EAModule = 'Problem' AND EAModuleID = @p0", id))
+    End Sub
+
     <Theory>
     <InlineData("Problem")>
     <InlineData("KnownError")>
