@@ -554,8 +554,10 @@ Partial Public Class Problem
 
         ' These Application values are shared by every session of the application. The last
         ' save from any user overwrites them.
+        Application.Lock()
         Application("ProblemDBTimestamp") = Now
         Application("ProblemSubmitterSessionID") = Request("ASP.NET_SessionID")
+        Application.UnLock()
 
         Dim strIncident As Object
         strIncident = ProblemID.Text
@@ -573,7 +575,7 @@ Partial Public Class Problem
         oEA = Nothing
 
         'If Assigned To is blank...
-        If Trim(AssignedTo.SelectedItem.Text) = "" And Session("AgentAssignments") = "Enabled" Then
+        If (IsNothing(AssignedTo.SelectedItem) OrElse Trim(AssignedTo.SelectedItem.Text) = "") And Session("AgentAssignments") = "Enabled" Then
 
             If Not IsNothing(AssignedToGroup.SelectedItem) Then
                 If Trim(AssignedToGroup.SelectedItem.Text) <> "" Then
