@@ -273,6 +273,7 @@ PageError:
         Exit Sub
 
 PageError:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
@@ -373,12 +374,12 @@ PageError:
         RS.Close()
         iReturn = Nothing
 
+PageError:
         DeleteAttachment.Text = Application("Item")(Session("Language") & " Delete Attachment")
         DeleteAttachment.Enabled = True
         DeleteYes.Enabled = False
         DeleteNo.Enabled = False
 
-PageError:
         'trap errors if there is an attempt to delete one that doesn't exist.
         If Err.Number Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application("Item")(Session("Language") & " Please select an Attachment to delete.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
@@ -412,6 +413,7 @@ PageError:
         Return TimeNow
 
 PageError:
+        Return Now
 
     End Function
 
