@@ -22,8 +22,8 @@ Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs
     ' Errors are trapped only when tracing is off; with tracing on they surface normally for
     ' diagnosis.
     If Session("Tracing") = "False" Then
-        ' Any runtime error jumps to the empty handler at the end, so the remaining steps are
-        ' skipped and the page renders as it stands.
+        ' Any runtime error jumps to the handler at the end, so the remaining steps are skipped
+        ' and the page renders as it stands, with the error shown.
         On Error GoTo CustomErrorHandler
     End If
     ' Contact logins never get this page; they are sent back to their console page.
@@ -354,8 +354,9 @@ Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs
 
     End If
 
-' The handler is empty, so a trapped error ends the load without a message.
+' A trapped error ends the load and its description is shown.
 CustomErrorHandler:
+    If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 End Sub
 
 #End Region
