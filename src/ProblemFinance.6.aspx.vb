@@ -223,7 +223,7 @@ Partial Class ProblemFinance
         End If
         EAClass = Nothing
 
-        SaveFinance.Text = Application.Item(Session("Language")) & " Modify"
+        SaveFinance.Text = Application.Item(Session("Language") & " Modify")
 
         EAClass = Nothing
 
