@@ -284,6 +284,24 @@ Public Class ProblemTests
         Assert.Equal(other & "|same cause", Db("SELECT AssociatedEAModuleID || '|' || Description FROM Association WHERE EAModule = 'Problem' AND EAModuleID = @p0", id))
     End Sub
 
+    ''' <summary>Of two saved criteria with one text (the agent's own, another agent's global one), Delete removes the one picked.</summary>
+    <Fact> Public Sub Rule_AssociationCriterionDeleteRemovesOnlyThePickedOne()
+        Dim s = Login()
+        CreateProblem(s, "Criteria " & Stamp())
+        Const page = "ProblemAssociations.aspx"
+        Dim criterion = "Summary = 'Twin " & Stamp() & "'"
+        s.GetPage(page)
+        s.PostBack(page, F("EAModule", "Incident"), Nothing, "EAModule")
+        s.PostBack(page, F("SearchCriteria", criterion), "SaveCriteria")
+        Dim own = Db("SELECT CriteriaID FROM SearchCriteria WHERE AgentID = @p0 AND Criteria = @p1", Agent, criterion)
+        Db("INSERT INTO SearchCriteria (AgentID, EAModule, Criteria) VALUES ('Global', 'Incident', @p0) RETURNING 1", criterion)
+        s.PostBack(page, F("EAModule", "Problem"), Nothing, "EAModule")
+        s.PostBack(page, F("EAModule", "Incident"), Nothing, "EAModule")
+        s.PostBack(page, F("PreSavedCriteria", own), "DeletePreSavedCriteria")
+        s.PostBack(page, F("PreSavedCriteria", own), "DeleteCriteriaYes")
+        Assert.Equal("Global", Db("SELECT string_agg(AgentID, '|') FROM SearchCriteria WHERE Criteria = @p0", criterion))
+    End Sub
+
     <Theory>
     <InlineData("Problem")>
     <InlineData("KnownError")>
@@ -376,6 +394,21 @@ Public Class ProblemTests
         Assert.Equal("0", Db(count, id))
     End Sub
 
+    ''' <summary>The finance grid left on its second page, then another problem's finance: that problem's line is listed.</summary>
+    <Fact> Public Sub Rule_FinanceOfTheNextProblemListedAfterPagingAnother()
+        Dim s = Login()
+        Dim first = CreateProblem(s, "Costly " & Stamp())
+        For i = 1 To 21
+            Db("INSERT INTO Finance (EAModule, EAModuleID, CostAmount, CostCenterName, Description) VALUES ('Problem', @p0, 1, 'Service Desk', @p1) RETURNING 1", first, "part " & i)
+        Next
+        Dim html = s.GetPage("ProblemFinance.aspx")
+        html = s.PostBack("ProblemFinance.aspx", Nothing, Nothing, WebSession.LinkTarget(html, "&gt;"))
+        Assert.Contains("part 21", html)
+        Dim id = CreateProblem(s, "Costed once " & Stamp())
+        Db("INSERT INTO Finance (EAModule, EAModuleID, CostAmount, CostCenterName, Description) VALUES ('Problem', @p0, 5, 'Service Desk', 'one roller') RETURNING 1", id)
+        Assert.Contains("one roller", s.GetPage("ProblemFinance.aspx"))
+    End Sub
+
 
     <Fact> Public Sub Job09_ImpactedAreaSavedAndDeleted()
         Dim s = Login()
@@ -443,6 +476,14 @@ Public Class ProblemTests
         Dim html = s.GetPage("ProblemAudit.aspx")
         Assert.Matches("Summary(</a>)?</td><td>" & Agent & "</td><td>" & summary & "</td><td>" & summary & " changed</td>", html)
         Assert.Matches("Status(</a>)?</td><td>" & Agent & "</td><td>New</td><td>Open</td>", html)
+    End Sub
+
+    <Fact> Public Sub Rule_AuditButtonOnTheProblemAuditStaysOnIt()
+        Dim s = Login()
+        CreateProblem(s, "Audit tab " & Stamp())
+        s.GetPage("ProblemAudit.aspx")
+        s.PostBack("ProblemAudit.aspx", Nothing, "Audit")
+        Assert.EndsWith("ProblemAudit.aspx", s.Url.AbsolutePath)
     End Sub
 
     <Fact> Public Sub Job12_KnownErrorAuditShowsFieldNotificationAndEscalationViews()
