@@ -157,7 +157,7 @@ Partial Public Class Asset
         '' AssignedTo
         If Not IsNothing(Company.SelectedItem) Then
             ' The current assignee's text is kept so the reload does not lose it.
-            If Not IsNothing(AssignedTo.SelectedItem.Text) Then
+            If Not IsNothing(AssignedTo.SelectedItem) Then
                 If Trim(AssignedTo.SelectedItem.Text) <> "" Then
                     SavingAssignedTo = AssignedTo.SelectedItem.Text
                 End If

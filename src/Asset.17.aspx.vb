@@ -106,7 +106,7 @@ Partial Public Class Asset
         oRst.Close()
         oBiz = Nothing
         If Not IsNothing(Me.Company.SelectedItem) Then
-            If Not IsNothing(AssignedTo.SelectedItem.Text) Then
+            If Not IsNothing(AssignedTo.SelectedItem) Then
                 If Not Trim(AssignedTo.SelectedItem.Text) = "" Then
                     strCurrent = AssignedTo.SelectedItem.Text
                 End If

@@ -109,7 +109,7 @@ Partial Public Class Asset
 
         ' Fill the Contacts List
         If Not IsNothing(AssetSite.SelectedItem) Then
-            If Not IsNothing(AssignedTo.SelectedItem.Text) Then
+            If Not IsNothing(AssignedTo.SelectedItem) Then
                 If Trim(AssignedTo.SelectedItem.Text) <> "" Then
                     AssignedTo_Text = AssignedTo.SelectedItem.Text
                 End If
@@ -223,7 +223,7 @@ BarErrorHandler:
 
         ' Fill the Contacts List
         If Not IsNothing(Organization.SelectedItem) Then
-            If Not IsNothing(AssignedTo.SelectedItem.Text) Then
+            If Not IsNothing(AssignedTo.SelectedItem) Then
                 If Trim(AssignedTo.SelectedItem.Text) <> "" Then
                     AssignedTo_Text = AssignedTo.SelectedItem.Text
                 End If

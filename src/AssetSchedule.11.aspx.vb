@@ -197,7 +197,7 @@ Partial Public Class AssetSchedule
         End If
 
         If Not IsNothing(Company.SelectedItem) Then
-            If Not IsNothing(AssignedTo.SelectedItem.Text) Then
+            If Not IsNothing(AssignedTo.SelectedItem) Then
                 If Trim(AssignedTo.SelectedItem.Text) <> "" Then ContactItem = AssignedTo.SelectedItem.Text
             End If
             AssignedTo.Items.Clear()

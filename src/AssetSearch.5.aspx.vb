@@ -66,7 +66,7 @@ Partial Public Class AssetSearch
         End If
 
         'Check if the Advanced Search Criteria and PreSaved Search Criteria are valid
-        If Not IsNothing(PreSavedCriteria.SelectedItem.Text) And Not Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
+        If Not IsNothing(PreSavedCriteria.SelectedItem) AndAlso Not Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
             PreSavedSearchCriteria = PreSavedCriteria.SelectedItem.Text
             objBiz = CreateObject("EasyAccess.biz")
             If Not objBiz.CheckCriteria("Asset", PreSavedSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
@@ -75,7 +75,7 @@ Partial Public Class AssetSearch
                 Exit Sub
             End If
         End If
-        If Not IsNothing(PreSavedCriteria.SelectedItem.Text) And Not Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
+        If Not IsNothing(PreSavedCriteria.SelectedItem) AndAlso Not Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
             If Len(strCriteria) < 1 Then
                 strCriteria = "(" & PreSavedCriteria.SelectedItem.Text & ")"
             Else

@@ -145,7 +145,7 @@ Partial Public Class Agents
         End If
 
         'Manager
-        If IsNothing(Manager.SelectedItem.Text) = False And Manager.SelectedItem.Text <> "" Then
+        If IsNothing(Manager.SelectedItem) = False AndAlso Manager.SelectedItem.Text <> "" Then
             'escape quotes in the text field input so that the SQL statement doesnt fail
             'Single Quote Fix
             Args(6) = "Manager = '" & Replace(Manager.SelectedItem.Text, "'", "''") & "'"

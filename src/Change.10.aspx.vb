@@ -216,7 +216,7 @@ Partial Class Change
         ' *** Setup Contact Drop down List ***
         If Not IsNothing(CompanyDropDownList.SelectedItem) Then
             ' The current contact is carried over only when its text is not blank.
-            If Not IsNothing(ContactID.SelectedItem.Text) Then
+            If Not IsNothing(ContactID.SelectedItem) Then
                 If Trim(ContactID.SelectedItem.Text) <> "" Then
                     strContact = ContactID.SelectedItem.Text
                 End If

@@ -150,7 +150,7 @@ L0:
             Session.Add("ChangeApprovalsApprovalStatus", ApprovalStatus.SelectedItem.Text)
         End If
 
-        If Not IsNothing(Sequence.SelectedItem.Text) Then
+        If Not IsNothing(Sequence.SelectedItem) Then
             Session.Remove("ChangeApprovalsSequence")
             Session.Add("ChangeApprovalsSequence", Sequence.SelectedItem.Text)
         End If

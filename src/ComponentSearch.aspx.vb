@@ -456,7 +456,7 @@ ErrorHandler:
 
 
         'Check to make sure the Predefined Criteria isn't breaking the rules of SQL Where syntax.
-        If IsNothing(PreSavedCriteria.SelectedItem.Text) = False And Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
+        If IsNothing(PreSavedCriteria.SelectedItem) = False AndAlso Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
             Dim PreCriteria As String
             PreCriteria = PreSavedCriteria.SelectedItem.Text
             Dim biz As Object = CreateObject("EasyAccess.biz")
@@ -500,7 +500,7 @@ ErrorHandler:
             End If
         End If
 
-        If IsNothing(PreSavedCriteria.SelectedItem.Text) = False And Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
+        If IsNothing(PreSavedCriteria.SelectedItem) = False AndAlso Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
             If Len(theComponentValue) < 1 Then
                 theComponentValue = "(" & PreSavedCriteria.SelectedItem.Text & ")"
             Else

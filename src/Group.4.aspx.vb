@@ -83,7 +83,7 @@ Partial Public Class Group
         End If
 
 
-        If Not IsNothing(GroupStatus.SelectedItem.Text) Then
+        If Not IsNothing(GroupStatus.SelectedItem) Then
             SQL(2) = "GroupStatus = '" & Replace(GroupStatus.SelectedItem.Text, "'", "''") & "'"
         End If
 

@@ -627,31 +627,31 @@ ErrorHandler:
 
         theValues(0) = "AssignProduct = '" & Replace(Product.SelectedItem.Text, "'", "''") & "'"
 
-        If IsNothing(Version.SelectedItem.Text) = False And Version.SelectedItem.Text <> " " Then
+        If IsNothing(Version.SelectedItem) = False AndAlso Version.SelectedItem.Text <> " " Then
             theValues(1) = "AssignVersion = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'"
         Else
             theValues(1) = "AssignVersion = ''"
         End If
 
-        If IsNothing(Platform.SelectedItem.Text) = False And Platform.SelectedItem.Text <> " " Then
+        If IsNothing(Platform.SelectedItem) = False AndAlso Platform.SelectedItem.Text <> " " Then
             theValues(2) = "AssignPlatform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "'"
         Else
             theValues(2) = "AssignPlatform = ''"
         End If
 
-        If IsNothing(Database.SelectedItem.Text) = False And Database.SelectedItem.Text <> " " Then
+        If IsNothing(Database.SelectedItem) = False AndAlso Database.SelectedItem.Text <> " " Then
             theValues(3) = "AssignDatabase = '" & Replace(Database.SelectedItem.Text, "'", "''") & "'"
         Else
             theValues(3) = "AssignDatabase = ''"
         End If
 
-        If IsNothing(AssignToGroup.SelectedItem.Text) = False And AssignToGroup.SelectedItem.Text <> " " Then
+        If IsNothing(AssignToGroup.SelectedItem) = False AndAlso AssignToGroup.SelectedItem.Text <> " " Then
             theValues(4) = "GroupName = '" & Replace(AssignToGroup.SelectedItem.Text, "'", "''") & "'"
         Else
             theValues(4) = "GroupName = ''"
         End If
 
-        If IsNothing(EAModule.SelectedItem.Text) = False And EAModule.SelectedItem.Text <> "" Then
+        If IsNothing(EAModule.SelectedItem) = False AndAlso EAModule.SelectedItem.Text <> "" Then
             theValues(5) = "EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'"
         Else
             theValues(5) = "EAModule = ''"

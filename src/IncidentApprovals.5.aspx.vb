@@ -128,7 +128,7 @@ ErrorHandler:
             Session.Add("IncidentApprovalsApprovalStatus", ApprovalStatus.SelectedItem.Text)
         End If
 
-        If Not IsNothing(Sequence.SelectedItem.Text) Then
+        If Not IsNothing(Sequence.SelectedItem) Then
             Session.Remove("IncidentApprovalsSequence")
             Session.Add("IncidentApprovalsSequence", Sequence.SelectedItem.Text)
         End If

@@ -188,7 +188,7 @@ Partial Public Class Project
 
         Contact = ""
         If Not IsNothing(Company.SelectedItem) Then
-            If Not IsNothing(AssignedTo.SelectedItem.Text) Then
+            If Not IsNothing(AssignedTo.SelectedItem) Then
                 If Trim(AssignedTo.SelectedItem.Text) <> "" Then
                     ' The previously chosen contact is re-added first, so it is still shown after
                     ' the list is rebuilt, followed by a blank entry.

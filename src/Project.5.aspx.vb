@@ -221,21 +221,21 @@ Partial Public Class Project
             MyArray(0) = "Product" & " = " & "'" & Replace(Tier1.Text, "'", "''") & "'"
             'Make sure this Product Group combination doesn't already exist
             SQLQuery = "Product" & " = " & "'" & Replace(Tier1.Text, "'", "''") & "'"
-            If Not IsNothing(Tier2.SelectedItem.Text) And Trim(Tier2.SelectedItem.Text) <> "" Then
+            If Not IsNothing(Tier2.SelectedItem) AndAlso Trim(Tier2.SelectedItem.Text) <> "" Then
                 MyArray(1) = "Version" & " = " & "'" & Replace(Tier2.SelectedItem.Text, "'", "''") & "'"
                 SQLQuery = SQLQuery & " And " & "Version" & " = " & "'" & Replace(Tier2.SelectedItem.Text, "'", "''") & "'"
             Else
                 MyArray(1) = "Version = ''"
                 SQLQuery = SQLQuery & " And Version" & " = " & "''"
             End If
-            If Not IsNothing(Tier3.SelectedItem.Text) And Trim(Tier3.SelectedItem.Text) <> "" Then
+            If Not IsNothing(Tier3.SelectedItem) AndAlso Trim(Tier3.SelectedItem.Text) <> "" Then
                 MyArray(2) = "Platform" & " = " & "'" & Replace(Tier3.SelectedItem.Text, "'", "''") & "'"
                 SQLQuery = SQLQuery & " And " & " Platform" & " = " & "'" & Replace(Tier3.SelectedItem.Text, "'", "''") & "'"
             Else
                 MyArray(2) = "Platform = ''"
                 SQLQuery = SQLQuery & " And " & " Platform = ''"
             End If
-            If Not IsNothing(Tier4.SelectedItem.Text) And Trim(Tier4.SelectedItem.Text) <> "" Then
+            If Not IsNothing(Tier4.SelectedItem) AndAlso Trim(Tier4.SelectedItem.Text) <> "" Then
                 MyArray(3) = "DB" & " = " & "'" & Replace(Tier4.SelectedItem.Text, "'", "''") & "'"
                 SQLQuery = SQLQuery & " And DB" & " = " & "'" & Replace(Tier4.SelectedItem.Text, "'", "''") & "'"
             Else

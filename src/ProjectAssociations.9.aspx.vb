@@ -61,7 +61,7 @@ Partial Public Class ProjectAssociations
         End If
 
         'Status--------------------------------------------------------------------
-        If Not IsNothing(Status.SelectedItem.Text) Then
+        If Not IsNothing(Status.SelectedItem) Then
             Session.Remove("ProjectAssociatedStatus")
             Session.Add("ProjectAssociatedStatus", Status.SelectedItem.Text)
         End If

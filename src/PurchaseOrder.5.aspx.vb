@@ -386,7 +386,7 @@ PurchaseOrder_Error:
 
 			' The previously chosen contact is kept as the first item so the current choice
 			' survives the reload. A blank item follows it.
-			If IsNothing(SupplierContact.SelectedItem.Text) = False Then
+			If IsNothing(SupplierContact.SelectedItem) = False Then
 				If Trim(SupplierContact.SelectedItem.Text) <> "" Then
 					Notes = SupplierContact.SelectedItem.Text
 				End If

@@ -279,7 +279,7 @@ ErrorHandler:
         ' and then the new supplier's contacts. The kept contact may therefore belong to the
         ' previous supplier.
         If Not (IsNothing(Supplier.SelectedItem)) Then
-            If Not (IsNothing(SupplierContact.SelectedItem.Text)) Then
+            If Not (IsNothing(SupplierContact.SelectedItem)) Then
                 If Not Trim(SupplierContact.SelectedItem.Text) = "" Then
                     ObjContactID = SupplierContact.SelectedItem.Text
                 End If

@@ -1133,7 +1133,7 @@ ProcError:
         If IsNothing(Supplier.SelectedItem) = False Then
             'Clear Bottom fields
             'Clear these so that they load again later in the code.
-            If IsNothing(SupplierContact.SelectedItem.Text) = False AndAlso Trim(SupplierContact.SelectedItem.Text) <> "" Then
+            If IsNothing(SupplierContact.SelectedItem) = False AndAlso Trim(SupplierContact.SelectedItem.Text) <> "" Then
                 ContactID = SupplierContact.SelectedItem.Text
             End If
             SupplierContact.Items.Clear()

@@ -19,7 +19,7 @@ Partial Public Class ReportSelection
         If Session("Tracing") = "False" Then On Error GoTo generalerror
         ' The report list uses a single space as its "nothing chosen" entry. Only that exact text,
         ' or no text, stops the preview here.
-        If IsNothing(ReportList.SelectedItem.Text) Or ReportList.SelectedItem.Text = " " Then
+        If IsNothing(ReportList.SelectedItem) OrElse ReportList.SelectedItem.Text = " " Then
             ' This message is written straight into the response stream. The later messages go
             ' through the ErrorMessage control instead. Both rely on VBScript running in the
             ' browser.

@@ -216,7 +216,7 @@ Partial Public Class Software
         If Not IsNothing(Company.SelectedItem) Then
             Dim AssignedToCurrentValue As String
             ' The previous contact is kept as the first item, but only if its text is not blank.
-            If Not IsNothing(AssignedTo.SelectedItem.Text) AndAlso Trim(AssignedTo.SelectedItem.Text) <> "" Then AssignedToCurrentValue = AssignedTo.SelectedItem.Text
+            If Not IsNothing(AssignedTo.SelectedItem) AndAlso Trim(AssignedTo.SelectedItem.Text) <> "" Then AssignedToCurrentValue = AssignedTo.SelectedItem.Text
             AssignedTo.Items.Clear()
             AssignedTo.Items.Add(AssignedToCurrentValue)
             AssignedTo.Items.Add(" ")

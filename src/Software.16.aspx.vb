@@ -452,7 +452,7 @@ Handler:
         'Check If It Contains Any Items
         If Not IsNothing(Publisher.SelectedItem) Then
             'Copy the selected text since it will be cleared
-            If Not IsNothing(PublisherContact.SelectedItem.Text) Then
+            If Not IsNothing(PublisherContact.SelectedItem) Then
                 If Trim(PublisherContact.SelectedItem.Text) <> "" Then
                     ContactID_Copy = PublisherContact.SelectedItem.Text
                 End If

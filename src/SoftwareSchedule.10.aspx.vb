@@ -319,7 +319,7 @@ Partial Class SoftwareSchedule
 
         If IsNothing(Company.SelectedItem) = False Then
             ' The current assignee text is kept only when it is not blank.
-            If IsNothing(AssignedTo.SelectedItem.Text) = False Then
+            If IsNothing(AssignedTo.SelectedItem) = False Then
                 If Trim(AssignedTo.SelectedItem.Text) <> "" Then
                     AssignedText = AssignedTo.SelectedItem.Text
                 End If

@@ -221,7 +221,7 @@ ErrorHandler:
         rstGeneral = AgentObj.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(ImplementorGroup.SelectedItem.Value, "'", "''") & "' " & _
        "And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        If Not IsNothing(Implementor.SelectedItem.Text) Then
+        If Not IsNothing(Implementor.SelectedItem) Then
             If Not Trim(Implementor.SelectedItem.Text) = "" Then
                 CurrentImplementor = Implementor.SelectedItem.Text
             Else

@@ -173,7 +173,7 @@ Partial Class Task
 
         If Not IsNothing(CompanyDropDownList.SelectedItem) Then
 
-            If Not IsNothing(ContactID.SelectedItem.Text) Then
+            If Not IsNothing(ContactID.SelectedItem) Then
                 If Trim(ContactID.SelectedItem.Text) <> "" Then tempContact = ContactID.SelectedItem.Text
             End If
             ' -- Reload the contact list
