@@ -964,7 +964,7 @@ Partial Public Class Change
 
         ' Lets check AssignedTo just in case we have Agent assignments on
 
-        If Trim(AssignedTo.SelectedItem.Text) = "" And Session("AgentAssignments") = "Enabled" Then
+        If (IsNothing(AssignedTo.SelectedItem) OrElse Trim(AssignedTo.SelectedItem.Text) = "") And Session("AgentAssignments") = "Enabled" Then
 
             ' Lets check for Round Robin variables
 

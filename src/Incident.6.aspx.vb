@@ -446,7 +446,7 @@ Partial Public Class Incident
         ' assign the parent record to the assigned to agent or if the SLA has breached.
         ' assign the parent record if the Assigned To field is blank and the
         ' agent assignments code is enabled.
-        If Trim(AssignedTo.SelectedItem.Text) = "" And Session("AgentAssignments") = "Enabled" Then
+        If (IsNothing(AssignedTo.SelectedItem) OrElse Trim(AssignedTo.SelectedItem.Text) = "") And Session("AgentAssignments") = "Enabled" Then
             If Not IsNothing(AssignedToGroup.SelectedItem) = True Then
                 If Trim(AssignedToGroup.SelectedItem.Text) <> "" Then
                     AssignedGroup = AssignedToGroup.SelectedItem.Text

@@ -330,7 +330,7 @@ Partial Class Requisition
 
         Dim objAssignment As Object
         Dim strAgent As String
-        If AssignedTo.SelectedItem.Text = " " And Session("AgentAssignments") = "Enabled" And IsNothing(AssignedToGroup.SelectedItem.Text) = False And AssignedToGroup.SelectedItem.Text <> " " Then
+        If (IsNothing(AssignedTo.SelectedItem) OrElse AssignedTo.SelectedItem.Text = " ") And Session("AgentAssignments") = "Enabled" And IsNothing(AssignedToGroup.SelectedItem) = False AndAlso AssignedToGroup.SelectedItem.Text <> " " Then
             Dim strAssignmentGroup As String = AssignedToGroup.SelectedItem.Text
             objAssignment = CreateObject("BeldaLia.biz")
             strAgent = objAssignment.AssignToAgent(strRequisitionID, strAssignmentGroup, Session("LoginType"), Session("LoginID"), Session.SessionID)

@@ -923,7 +923,7 @@ Partial Public Class ServiceRequest
 			objBizCommand = Nothing
 			If Not IsNothing(AssignedToGroup.SelectedItem) Then
 				If Trim(AssignedToGroup.SelectedItem.Text) <> "" Then
-					If Trim(AssignedTo.SelectedItem.Text) = "" And Session("AgentAssignments") = "Enabled" Then
+					If (IsNothing(AssignedTo.SelectedItem) OrElse Trim(AssignedTo.SelectedItem.Text) = "") And Session("AgentAssignments") = "Enabled" Then
 
 						ContactName = AssignedToGroup.SelectedItem.Text
 

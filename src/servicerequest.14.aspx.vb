@@ -381,7 +381,7 @@ Partial Public Class ServiceRequest
 
         If IsNothing(AssignedToGroup.SelectedItem) = False And IsNothing(AssignedToGroup.SelectedItem) = False Then
 
-            If Trim(AssignedTo.SelectedItem.Text) = "" And Session("AgentAssignments") = "Enabled" And Trim(AssignedToGroup.SelectedItem.Text) <> "" Then
+            If (IsNothing(AssignedTo.SelectedItem) OrElse Trim(AssignedTo.SelectedItem.Text) = "") And Session("AgentAssignments") = "Enabled" And Trim(AssignedToGroup.SelectedItem.Text) <> "" Then
                 Dim strAssignedToGroupName As String
                 strAssignedToGroupName = AssignedToGroup.SelectedItem.Text
                 objADO = CreateObject("EasyAccess.biz")
