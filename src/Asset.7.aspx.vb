@@ -354,8 +354,10 @@ Partial Public Class Asset
             oBiz = Nothing
         End If
 
+        Application.Lock()
         Application("AssetDBTimestamp") = Now()
         Application("AssetSubmitterSessionID") = Request("ASP.NET_SessionID")
+        Application.UnLock()
 
         Dim sAssetID As Object
         sAssetID = DBID.Text

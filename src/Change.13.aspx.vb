@@ -215,8 +215,10 @@ Partial Class Change
                         'End add audit record
 
                         'Update the Application timestamp for task notifications
+                        Application.Lock()
                         Application("TaskDBTimestamp") = Now()
                         Application("TaskSubmitterSessionID") = Request("ASP.NET_SessionID")
+                        Application.UnLock()
                     End If
                 End If
                 .MoveNext()
@@ -225,8 +227,10 @@ Partial Class Change
         'End of Delete linked tasks
 
         'Update the Application timestamp for change notifications
+        Application.Lock()
         Application("ChangeDBTimestamp") = Now()
         Application("ChangeSubmitterSessionID") = Request("ASP.NET_SessionID")
+        Application.UnLock()
 
         'Reset and go back to change page
         Session.Remove("ChangeSearchDatagridPage")

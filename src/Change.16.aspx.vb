@@ -917,9 +917,11 @@ Partial Public Class Change
 
         ' These are application-wide values shared by every session. Each save overwrites them, so
         ' the last save wins.
+        Application.Lock()
         Application.Item("ChangeDBTimestamp") = Now()
 
         Application.Item("ChangeSubmitterSessionID") = Request.Item("ASP.NET_SessionID")
+        Application.UnLock()
 
         ' This stores the id returned by EASave or EAUpdate. It has to run before the calls below,
         ' because they reuse id for their own return values.

@@ -60,8 +60,10 @@ Partial Class c
         Kill(AttachmentUNC & "\*.*")
         RmDir(AttachmentUNC)
 
+        Application.Lock()
         Application("ComponentDBTimestamp") = Now
         Application("ComponentSubmitterSessionID") = Request("ASP.NET_SessionID")
+        Application.UnLock()
         Yes.Enabled = False
         No.Enabled = False
         DeleteComponent.Text = Application(Session("Language") & " Delete")

@@ -151,8 +151,10 @@ Partial Public Class Incident
 	End If
 
 	'Let the app know that the incident was updated.
+	Application.Lock()
 	Application("IncidentDBTimestamp") = Now
 	Application("IncidentSubmitterSessionID") = Request("ASP.NET_SessionID")
+	Application.UnLock()
 
 	'Navigate to the default page so nothing on the screen can be accidentally updated again.
 	ClearIncident()

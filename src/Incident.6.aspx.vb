@@ -430,8 +430,10 @@ Partial Public Class Incident
         End If
 
         'Added for 892278
+        Application.Lock()
         Application("IncidentDBTimestamp") = Now
         Application("IncidentSubmitterSessionID") = Request("ASP.NET_SessionID")
+        Application.UnLock()
 
         If isNew = -1 Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " Your Current Server License has expired. Please contact your .Biz Administrator.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"

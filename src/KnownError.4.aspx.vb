@@ -297,8 +297,10 @@ Partial Public Class KnownError
             Exit Sub
         End If
 
+        Application.Lock()
         Application("KnownErrorDBTimestamp") = Now()
         Application("KnownErrorSubmitterSessionID") = Request.Item("ASP.NET_SessionID")
+        Application.UnLock()
 
         'check notification criteria
         KnownErrorDBIDReturned = KnownErrorDBID.Text

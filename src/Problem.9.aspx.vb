@@ -136,8 +136,10 @@ Partial Public Class Problem
 		System.IO.Directory.Delete(AttachmentUNC, True)
 
 		' Application state is shared by every session and is set only after the deletes have run.
+		Application.Lock()
 		Application("ProblemDBTimestamp") = Now()
 		Application("ProblemSubmitterSessionID") = Request("ASP.NET_SessionID")
+		Application.UnLock()
 		ClearProblem()
 
 		Session.Remove("ProblemSearchDatagridPage")
