@@ -392,7 +392,9 @@ err_Handler:
         objDateTime = CreateObject("BeldaLia.biz")
         GetServerTime = objDateTime.GetServerTime()
         objDateTime = Nothing
+        Exit Function
 Err_Handler:
+        Return Now
     End Function
     Private Sub MainConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainConsole.Click
         If Session("Tracing") = "False" Then On Error GoTo err_Handler

@@ -505,6 +505,7 @@ Err_Handler:
         oBiz = Nothing
         Exit Function
 Err_Handler:
+        Return Now
     End Function
 
 

@@ -422,8 +422,10 @@ ErrorHandler:
         varReply = objEasy.GetServerTime
         objEasy = Nothing
         GetServerTime = varReply
+        Exit Function
 
 ErrorHandler:
+        Return Now
     End Function
 
     Public Function CheckPermissions(ByVal AgentID As String, ByVal PermissionType As String, ByVal EAModule As String) As Boolean

@@ -534,8 +534,10 @@ EndActivities:
         myADODBConnection = CreateObject("BeldaLia.biz")
         GetServerTime = myADODBConnection.GetServerTime()
         myADODBConnection = Nothing
+        Exit Function
 
 EndActivities:
+        Return Now
 
     End Function
 

@@ -404,6 +404,7 @@ ErrorHandler:
         DateObject = Nothing
         Exit Function
 ErrorHandler:
+        Return Now
     End Function
 
     Private Sub MainConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainConsole.Click

@@ -493,8 +493,10 @@ Err_Handler:
         BizServTemp = CreateObject("BeldaLia.biz")
         GetServerTime = BizServTemp.GetServerTime()
         BizServTemp = Nothing
+        Exit Function
 
 Err_Handler:
+        Return Now
     End Function
     Private Sub MainConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainConsole.Click
 

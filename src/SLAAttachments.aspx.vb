@@ -470,7 +470,7 @@ Err_Logout:
         Exit Function
 
 Err_GetServerTime:
-        Exit Function
+        Return Now
     End Function
 
     Private Sub FrequentlyAsked_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FrequentlyAsked.Click

@@ -747,7 +747,9 @@ Cont:
         obj = CreateObject("EasyAccess.biz")
         GetServerTime = obj.GetServerTime()
         obj = Nothing
+        Exit Function
 Cont:
+        Return Now
 
     End Function
 

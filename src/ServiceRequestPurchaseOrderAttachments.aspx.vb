@@ -399,7 +399,9 @@ ERROR_HANDLER:
         oClass = CreateObject("BeldaLia.biz")
         GetServerTime = oClass.GetServerTime
         oClass = Nothing
+        Exit Function
 ERROR_HANDLER:
+        Return Now
 
 
     End Function

@@ -418,6 +418,7 @@ PageError:
 
 PageError:
         strFirstError = Err.Description
+        Return Now
     End Function
 
     Private Sub MainConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainConsole.Click

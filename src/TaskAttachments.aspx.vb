@@ -398,7 +398,9 @@ ErrorHandler:
         ObjectReference = CreateObject("BeldaLia.biz")
         GetServerTime = ObjectReference.GetServerTime()
         ObjectReference = Nothing
+        Exit Function
 ErrorHandler:
+        Return Now
     End Function
 
     Private Sub MainConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainConsole.Click
