@@ -156,6 +156,7 @@ L0:
         RecordCount = rs.RecordCount
         If RecordCount > 0 Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " The Attribute already exists for this Site. Please specify a unique Attribute.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            rs.Close()
             Exit Sub
         End If
         rs.Close()
