@@ -69,10 +69,12 @@ Public Class PreDefinedRiskLevel
 
         ErrorMessage.Text = ""
 
-        'The PreviousPage variable contains the previous URL
+        'The PreviousPage variable contains the previous URL. A visit referred by this page itself keeps the earlier target.
         If Not Page.IsPostBack Then
-            Session.Remove("LastPage")
-            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString)
+            If Request.UrlReferrer Is Nothing OrElse String.Compare(Request.UrlReferrer.AbsolutePath, Request.Url.AbsolutePath, True) <> 0 Then
+                Session.Remove("LastPage")
+                If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString)
+            End If
         End If
 
         If Session.Item("Language") <> "English" And Not Page.IsPostBack Then
