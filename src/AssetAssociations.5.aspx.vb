@@ -30,6 +30,7 @@ Partial Public Class AssetAssociations
             PageLabel2.Text = ""
 
             Datagrid2.Dispose()
+            Datagrid2.Visible = False
 
             Exit Sub
         End If
@@ -42,6 +43,7 @@ Partial Public Class AssetAssociations
             PageLabel2.Text = ""
 
             Datagrid2.Dispose()
+            Datagrid2.Visible = False
 
             Exit Sub
         Else

@@ -36,6 +36,7 @@ Partial Public Class ChangeAssociations
             NumFoundLabel2.Text = ""
             PageLabel2.Text = ""
             Me.Datagrid2.Dispose()
+            Me.Datagrid2.Visible = False
             Exit Sub
         End If
 
@@ -44,6 +45,7 @@ Partial Public Class ChangeAssociations
             NumFoundLabel2.Text = ""
             PageLabel2.Text = ""
             Me.Datagrid2.Dispose()
+            Me.Datagrid2.Visible = False
             Exit Sub
         End If
 

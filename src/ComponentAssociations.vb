@@ -54,6 +54,7 @@ Partial Class ComponentAssociations
             NumFoundLabel2.Text = ""
             PageLabel2.Text = ""
             Datagrid2.Dispose()
+            Datagrid2.Visible = False
             Exit Sub
 
         End If
@@ -65,6 +66,7 @@ Partial Class ComponentAssociations
             NumFoundLabel2.Text = ""
             PageLabel2.Text = ""
             Datagrid2.Dispose()
+            Datagrid2.Visible = False
             Exit Sub
         Else
 

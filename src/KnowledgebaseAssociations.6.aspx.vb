@@ -76,6 +76,7 @@ Partial Public Class KnowledgebaseAssociations
             NumFoundLabel2.Text = ""
             PageLabel2.Text = ""
             Datagrid2.Dispose()
+            Datagrid2.Visible = False
             Exit Sub
         End If
 
@@ -86,6 +87,7 @@ Partial Public Class KnowledgebaseAssociations
             NumFoundLabel2.Text = ""
             PageLabel2.Text = ""
             Datagrid2.Dispose()
+            Datagrid2.Visible = False
 
             Exit Sub
         End If

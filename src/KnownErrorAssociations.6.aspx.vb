@@ -35,6 +35,7 @@ Partial Public Class KnownErrorAssociations
             NumFoundLabel2.Text = ""
             PageLabel2.Text = ""
             Datagrid2.Dispose()
+            Datagrid2.Visible = False
             Exit Sub
         End If
 

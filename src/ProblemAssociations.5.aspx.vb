@@ -47,6 +47,7 @@ Partial Class ProblemAssociations
             NumFoundLabel2.Text = ""
             PageLabel2.Text = ""
             Datagrid2.Dispose()
+            Datagrid2.Visible = False
             Exit Sub
         End If
 
@@ -56,6 +57,7 @@ Partial Class ProblemAssociations
             NumFoundLabel2.Text = ""
             PageLabel2.Text = ""
             Datagrid2.Dispose()
+            Datagrid2.Visible = False
             Exit Sub
         End If
 

@@ -39,6 +39,7 @@ Partial Class RequisitionAssociations
             Me.NumFoundLabel2.Text = ""
             Me.PageLabel2.Text = ""
             Datagrid2.Dispose()
+            Datagrid2.Visible = False
             Exit Sub
         End If
 
@@ -47,6 +48,7 @@ Partial Class RequisitionAssociations
             Me.NumFoundLabel2.Text = ""
             Me.PageLabel2.Text = ""
             Datagrid2.Dispose()
+            Datagrid2.Visible = False
             Exit Sub
         End If
 

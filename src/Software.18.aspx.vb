@@ -37,6 +37,7 @@ Partial Class SoftwareAssociations
             Me.NumFoundLabel2.Text = ""
             Me.PageLabel2.Text = ""
             Me.Datagrid2.Dispose()
+            Me.Datagrid2.Visible = False
             Exit Sub
         End If
 
@@ -45,6 +46,7 @@ Partial Class SoftwareAssociations
             Me.NumFoundLabel2.Text = ""
             Me.PageLabel2.Text = ""
             Me.Datagrid2.Dispose()
+            Me.Datagrid2.Visible = False
             Exit Sub
         Else
             objMaxRows = Session("MaxRows")
