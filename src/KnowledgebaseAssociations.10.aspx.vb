@@ -53,10 +53,10 @@ Partial Public Class KnowledgebaseAssociations
             CriteriaID = PreSavedCriteria.SelectedItem.Value
             SessionID = Session("LoginID")
             objRecordsets = CreateObject("EasyAccess.biz")
-            ' The delete matches on this user's AgentID and the criteria name, not on CriteriaID.
-            ' A Global entry with the same name is therefore not removed. Single quotes are
-            ' doubled so the text stays inside the quoted SQL literals.
-            Message = objRecordsets.EADelete("SearchCriteria", "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "' And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Trim(Replace(PreSavedCriteria.SelectedItem.Text, "'", "''")) & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            ' The delete matches the selected CriteriaID among the Global entries and this user's
+            ' own for the module. Single quotes are doubled so the text stays inside the quoted
+            ' SQL literals.
+            Message = objRecordsets.EADelete("SearchCriteria", "CriteriaID = " & CStr(CriteriaID) & " And (AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
             objRecordsets = Nothing
             'Save the CriteriaID with the selected item so we can delete the right one
             objRecordsets = CreateObject("EasyAccess.biz")

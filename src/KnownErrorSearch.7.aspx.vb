@@ -79,7 +79,7 @@ ErrorHandler:
         MyCriteriaID = 1
         MyAgentID = Session("LoginID")
         oData = CreateObject("EasyAccess.biz")
-        NewCriteria = oData.EADelete("SearchCriteria", "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "' And Criteria = '" & Trim(Replace(PreSavedCriteria.SelectedItem.Text, "'", "''")) & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        NewCriteria = oData.EADelete("SearchCriteria", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = 'KnownError' And Criteria = '" & Trim(Replace(PreSavedCriteria.SelectedItem.Text, "'", "''")) & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
         oData = Nothing
 
         oCriteria = CreateObject("EasyAccess.biz")

@@ -118,7 +118,7 @@ ErrorArea:
 
         'Delete Criteria
         oComp = CreateObject("EasyAccess.biz")
-        sMsgbox = oComp.EADelete("SearchCriteria", "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "' And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Trim(Replace(PreSavedCriteria.SelectedItem.Text, "'", "''")) & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        sMsgbox = oComp.EADelete("SearchCriteria", "CriteriaID = " & CStr(iCriteriaID) & " And (AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
         oComp = Nothing
 
         'Refresh Values

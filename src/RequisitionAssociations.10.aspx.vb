@@ -110,7 +110,7 @@ lerror:
         lCriteriaID = PreSavedCriteria.SelectedItem.Value
         strLoginID = Session("LoginID")
         sErrorInfo = CreateObject("EasyAccess.biz")
-        strResult = sErrorInfo.EADelete("SearchCriteria", "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "' And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Trim(Replace(PreSavedCriteria.SelectedItem.Text, "'", "''")) & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        strResult = sErrorInfo.EADelete("SearchCriteria", "CriteriaID = " & CStr(lCriteriaID) & " And (AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
         sErrorInfo = Nothing
 
         sErrorInfo = CreateObject("EasyAccess.biz")

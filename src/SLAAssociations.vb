@@ -156,7 +156,7 @@ Else
 	AgentID = Session("LoginID")
 	
 	MyObject = CreateObject("EasyAccess.biz")
-	returnDelete = MyObject.EADelete("SearchCriteria", "AgentID = '" + Replace(Session("LoginID"),"'","''") + "' And EAModule = '" + Replace(EAModule.SelectedItem.Text,"'","''") + "' And Criteria = '" + Trim(Replace(PreSavedCriteria.SelectedItem.Text,"'","''")) +"'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+	returnDelete = MyObject.EADelete("SearchCriteria", "CriteriaID = " + CStr(CriteriaID) + " And (AgentID = 'Global' or AgentID = '" + Replace(Session("LoginID"),"'","''") + "') And EAModule = '" + Replace(EAModule.SelectedItem.Text,"'","''") + "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
 	MyObject = Nothing
 	
 	Biz = CreateObject("EasyAccess.biz")
