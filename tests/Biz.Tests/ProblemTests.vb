@@ -159,6 +159,19 @@ Public Class ProblemTests
         Assert.Equal("0", Db("SELECT count(*) FROM KnownError WHERE KnownErrorID = @p0", keid))
     End Sub
 
+    ''' <summary>A known error search criterion deleted: the agent's incident criterion of the same text stays.</summary>
+    <Fact> Public Sub Rule_KnownErrorSearchCriterionDeleteKeepsTheIncidentOne()
+        Dim s = Login()
+        Dim criterion = "Summary = 'Twin " & Stamp() & "'"
+        Db("INSERT INTO SearchCriteria (AgentID, EAModule, Criteria) VALUES (@p0, 'Incident', @p1) RETURNING 1", Agent, criterion)
+        s.GetPage("KnownErrorSearch.aspx")
+        s.PostBack("KnownErrorSearch.aspx", F("AdvancedSearchCriteria", criterion), "SaveCriteria")
+        Assert.Equal("2", Db("SELECT count(*) FROM SearchCriteria WHERE Criteria = @p0", criterion))
+        s.PostBack("KnownErrorSearch.aspx", F("PreSavedCriteria", criterion), "DeletePreSavedCriteria")
+        s.PostBack("KnownErrorSearch.aspx", F("PreSavedCriteria", criterion), "Yes")
+        Assert.Equal("Incident", Db("SELECT string_agg(EAModule, '|') FROM SearchCriteria WHERE Criteria = @p0", criterion))
+    End Sub
+
     <Fact> Public Sub Rule_KnownErrorFromProblemKeepsItsUrgencyAndCreateDate()
         Dim s = Login()
         Dim pid = CreateProblem(s, "Fuser hot " & Stamp())
