@@ -503,8 +503,9 @@ ErrHandler: '   User pressed Cancel button
                     Session.Add("IncidentSearchResultsTimestamp", Now)
                     NumFoundLabel.Text = "Search Results have been refreshed. Please re-select your entry."
                     NumFoundLabel2.Text = "Search Results have been refreshed. Please re-select your entry."
+                    Exit Sub
                 End If
-            Else
+            End If
                 Dim IncidentIDListString As String
                 IncidentIDListString = DataGrid1.DataKeys(e.Item.ItemIndex)
                 If Left(Session("ConsoleSearchCriteria"), 9) = "Incidents" Then
@@ -522,7 +523,6 @@ ErrHandler: '   User pressed Cancel button
                     Response.Redirect("Incident.aspx")
                 End If
                 Exit Sub
-            End If
         End If
         If e.CommandName = "ChangeID_Click" Then
             Dim IncidentIDListString As String

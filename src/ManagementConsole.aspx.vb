@@ -426,7 +426,7 @@ ErrorHandler:
                         NumFoundLabel.Text = "Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry."
                         Exit Sub
                     End If
-                Else
+                End If
 
                     Dim IncidentID As String = DataGrid1.DataKeys(E.Item.ItemIndex)
 
@@ -450,7 +450,6 @@ ErrorHandler:
                         Response.Redirect("Incident.aspx")
 
                     End If
-                End If
 
             Case "ChangeID_Click"
 

@@ -490,7 +490,7 @@ Exit_Renamed:
                     NumFoundLabel.Text = "Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry."
                     Exit Sub
                 End If
-            Else
+            End If
                 Dim MyAsset As bizClass
                 Dim AssetID As String
                 AssetID = CType(DataGrid1.DataKeys(CType(e.Item.ItemIndex, Integer)), String)
@@ -510,7 +510,6 @@ Exit_Renamed:
                 Session.Add("PreDefinedAsset", True) 'We're clicking on the attributes inherited from an Asset noted by a Predefined Asset template.
 
                 Response.Redirect("Asset.aspx")
-            End If
         End If
 
         If e.CommandName = "Delete_Click" Then 'If they clicked Delete next to a Pre-Defined Asset.

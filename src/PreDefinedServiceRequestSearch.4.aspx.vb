@@ -114,7 +114,7 @@ ErrorHandler:
 					NumFoundLabel.Text = Application.Item(Session("Language") & " Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry.")
 					Exit Sub
 				End If
-			Else
+			End If
 				Call GoneOut()
 				Dim IncidentListID As String = CType(DataGrid1.DataKeys(e.Item.ItemIndex), String)
 				Call ClearDirtyData()
@@ -125,7 +125,6 @@ ErrorHandler:
 				Session.Remove("RecordLockPreDefinedServiceRequestType")
 				Session.Add("RecordLockPreDefinedServiceRequestType", e.Item.Cells(0).Text)
 				Response.Redirect("PreDefinedServiceRequest.aspx")
-			End If
 		End If
 	End Sub
 

@@ -879,7 +879,7 @@ ErrorHandler:
                     NumFoundLabel.Text = Application.Item(Session.Item("Language") & " Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry.")
                     Exit Sub
                 End If
-            Else
+            End If
                 GoneOut()
                 sProblemID = DataGrid1.DataKeys(e.Item.ItemIndex) 'problemid is in the one cell that holds the datakey
 
@@ -891,7 +891,6 @@ ErrorHandler:
                 Session.Remove("RecordLockProblemIDTryAndGetLock")
                 Session.Add("RecordLockProblemIDTryAndGetLock", sProblemID)
                 Response.Redirect("Problem.aspx")
-            End If
 
         End If
         Exit Sub

@@ -424,7 +424,7 @@ ErrorHandler:
                         NumFoundLabel.Text = Application.Item(Session("Language") & " Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry.")
                         Exit Sub
                     End If
-                Else
+                End If
                     ' DataKeys returns EAModuleID because BindData sets DataKeyField to it.
                     ' ItemIndex counts rows on the current grid page only.
                     EAModuleID = DataGrid1.DataKeys.Item(e.Item.ItemIndex)
@@ -437,7 +437,6 @@ ErrorHandler:
                     Session.Remove("RecordLockIncidentIDTryAndGetLock")
                     Session.Add("RecordLockIncidentIDTryAndGetLock", EAModuleID)
                     Response.Redirect("Incident.aspx")
-                End If
             End If
 
             If e.Item.Cells(0).Text = "Problem" Then
@@ -453,7 +452,7 @@ ErrorHandler:
                         NumFoundLabel.Text = Application.Item(Session("Language") & " Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry.")
                         Exit Sub
                     End If
-                Else
+                End If
                     EAModuleID = DataGrid1.DataKeys.Item(e.Item.ItemIndex)
 
                     Call ClearProblemDirtyData()
@@ -465,7 +464,6 @@ ErrorHandler:
                     Session.Remove("RecordLockProblemIDTryAndGetLock")
                     Session.Add("RecordLockProblemIDTryAndGetLock", EAModuleID)
                     Response.Redirect("Problem.aspx")
-                End If
             End If
 
             If e.Item.Cells(0).Text = "KnownError" Then
@@ -481,14 +479,13 @@ ErrorHandler:
                         NumFoundLabel.Text = Application.Item(Session("Language") & " Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry.")
                         Exit Sub
                     End If
-                Else
+                End If
                     EAModuleID = DataGrid1.DataKeys.Item(e.Item.ItemIndex)
 
                     Call ClearKnownErrorDirtyData()
                     Session.Remove("RecordLockKnownErrorIDTryAndGetLock")
                     Session.Add("RecordLockKnownErrorIDTryAndGetLock", EAModuleID)
                     Response.Redirect("KnownError.aspx")
-                End If
             End If
 
             If e.Item.Cells(0).Text = "Change" Then
@@ -530,7 +527,7 @@ ErrorHandler:
                     NumFoundLabel.Text = Application.Item(Session("Language") & " Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry.")
                     Exit Sub
                 End If
-            Else
+            End If
                 EAModuleID = DataGrid1.DataKeys.Item(e.Item.ItemIndex)
 
                 'Clear any Dirty Data
@@ -539,7 +536,6 @@ ErrorHandler:
                 Session.Remove("RecordLockTaskIDTryAndGetLock")
                 Session.Add("RecordLockTaskIDTryAndGetLock", EAModuleID)
                 Response.Redirect("Task.aspx")
-            End If
         End If
 
         If e.Item.Cells(0).Text = "Project" Then
@@ -555,7 +551,7 @@ ErrorHandler:
                     NumFoundLabel.Text = Application.Item(Session("Language") & " Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry.")
                     Exit Sub
                 End If
-            Else
+            End If
                 EAModuleID = DataGrid1.DataKeys.Item(e.Item.ItemIndex)
 
                 'Clear any Dirty Data
@@ -573,7 +569,6 @@ ErrorHandler:
                 ' This grid's page index is passed on for the target page to reuse.
                 Session.Add("ProjectPageIndex", DataGrid1.CurrentPageIndex)
                 Response.Redirect("Project.aspx")
-            End If
         End If
 
         If e.Item.Cells(0).Text = "Asset" Then
@@ -621,7 +616,7 @@ ErrorHandler:
                     NumFoundLabel.Text = Application.Item(Session("Language") & " Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry.")
                     Exit Sub
                 End If
-            Else
+            End If
                 'Clear any Dirty Data
                 Dim bizClass As New bizClass
                 Call bizClass.ClearComponentDirtyData()
@@ -638,7 +633,6 @@ ErrorHandler:
                 Session.Remove("CurrentComponent")
                 Session.Add("CurrentComponent", ComponentID)
                 Response.Redirect("Component.aspx")
-            End If
         End If
 
         If e.Item.Cells(0).Text = "Software" Then
@@ -654,7 +648,7 @@ ErrorHandler:
                     NumFoundLabel.Text = Application.Item(Session("Language") & " Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry.")
                     Exit Sub
                 End If
-            Else
+            End If
                 EAModuleID = DataGrid1.DataKeys.Item(e.Item.ItemIndex)
 
                 'Clear any Dirty Data
@@ -669,7 +663,6 @@ ErrorHandler:
                 Session.Remove("SoftwarePageIndex")
                 Session.Add("SoftwarePageIndex", DataGrid1.CurrentPageIndex)
                 Response.Redirect("Software.aspx")
-            End If
         End If
 
         If e.Item.Cells(0).Text = "Company" Then
@@ -685,7 +678,7 @@ ErrorHandler:
                     NumFoundLabel.Text = Application.Item(Session("Language") & " Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry.")
                     Exit Sub
                 End If
-            Else
+            End If
                 EAModuleID = DataGrid1.DataKeys.Item(e.Item.ItemIndex)
 
                 Session.Remove("HighlightedCompanyID")
@@ -695,7 +688,6 @@ ErrorHandler:
                 Session.Remove("CompanyPageIndex")
                 Session.Add("CompanyPageIndex", DataGrid1.CurrentPageIndex)
                 Response.Redirect("Company.aspx")
-            End If
         End If
 
     End Sub

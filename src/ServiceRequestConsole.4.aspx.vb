@@ -18,8 +18,6 @@ Partial Public Class ServiceRequestConsole
             ' negative and the results are treated as out of date. A negative difference means the
             ' search ran before the application-wide timestamp was last set.
             If DateDiff(DateInterval.Second, AppStartTimestamp, CType(Session.Item("IncidentSearchResultsTimestamp"), DateTime)) < 0 Then
-                ' When this session is the recorded submitter, the list is not refreshed and no
-                ' redirect happens either, because the redirect sits in the Else branch.
                 If (CurrentSession.Equals(Application.Item("IncidentSubmitterSessionID")) = False) Then
                     BindData()
                     Session.Remove("IncidentSearchResultsTimestamp")
@@ -31,7 +29,7 @@ Partial Public Class ServiceRequestConsole
                     NumFoundLabel.Text = Application.Item(Session.Item("Language") & " Sorry, the Search Results were out of date and have been refreshed. Please re-select your entry.")
                     Exit Sub
                 End If
-            Else
+            End If
                 ' DataKeys holds the request ID of the selected row, indexed by ItemIndex.
                 Dim ServiceRequestID As String = DataGrid1.DataKeys.Item(e.Item.ItemIndex)
                 ' All four criteria branches store the same values. Response.Redirect ends the
@@ -105,7 +103,6 @@ Partial Public Class ServiceRequestConsole
                     ClearDirtyData()
                     Response.Redirect("ServiceRequest.aspx")
                 End If
-            End If
         End If
 
         ' Approve button hit
