@@ -340,13 +340,13 @@ Partial Public Class Search
         Else
             'This is used to preserve the search fields when the page has been brought back up.
             If Session("GoneOut") = "True" Then
-                Priority.SelectedItem.Text = Session("Priority")
-                AssignedTo.SelectedItem.Text = Session("AssignedTo")
-                CompanyDropDown.SelectedItem.Text = Session("Company")
-                ContactName.SelectedItem.Text = Session("Contact")
-                AssignToGroup.SelectedItem.Text = Session("AssignToGroup")
+                Priority.SelectedIndex = Priority.Items.IndexOf(Priority.Items.FindByValue(Session("Priority")))
+                AssignedTo.SelectedIndex = AssignedTo.Items.IndexOf(AssignedTo.Items.FindByValue(Session("AssignedTo")))
+                CompanyDropDown.SelectedIndex = CompanyDropDown.Items.IndexOf(CompanyDropDown.Items.FindByValue(Session("Company")))
+                ContactName.SelectedIndex = ContactName.Items.IndexOf(ContactName.Items.FindByValue(Session("Contact")))
+                AssignToGroup.SelectedIndex = AssignToGroup.Items.IndexOf(AssignToGroup.Items.FindByValue(Session("AssignToGroup")))
 
-                Statusdropdownlist.SelectedItem.Text = Session("Status")
+                Statusdropdownlist.SelectedIndex = Statusdropdownlist.Items.IndexOf(Statusdropdownlist.Items.FindByValue(Session("Status")))
                 SDate.Text = Session("SDate")
                 EDate.Text = Session("EDate")
                 AdvancedSearchCriteria.Text = Session("Advanced")
@@ -363,22 +363,22 @@ Partial Public Class Search
                     If (Not (cookie.Values("IncidentID") Is Nothing) And Trim(cookie.Values("IncidentID")) <> "") = True Then
                     End If
                     If (Not (cookie.Values("Priority") Is Nothing) And Trim(cookie.Values("Priority")) <> "") = True Then
-                        Priority.SelectedItem.Text = cookie.Values("Priority")
+                        Priority.SelectedIndex = Priority.Items.IndexOf(Priority.Items.FindByValue(cookie.Values("Priority")))
                     End If
                     If (Not (cookie.Values("AssignedTo") Is Nothing) And Trim(cookie.Values("AssignedTo")) <> "") = True Then
-                        AssignedTo.SelectedItem.Text = cookie.Values("AssignedTo")
+                        AssignedTo.SelectedIndex = AssignedTo.Items.IndexOf(AssignedTo.Items.FindByValue(cookie.Values("AssignedTo")))
                     End If
                     If (Not (cookie.Values("Company") Is Nothing) And Trim(cookie.Values("Company")) <> "") = True Then
-                        CompanyDropDown.SelectedItem.Text = cookie.Values("Company")
+                        CompanyDropDown.SelectedIndex = CompanyDropDown.Items.IndexOf(CompanyDropDown.Items.FindByValue(cookie.Values("Company")))
                     End If
                     If (Not (cookie.Values("ContactName") Is Nothing) And Trim(cookie.Values("ContactName")) <> "") = True Then
-                        ContactName.SelectedItem.Text = cookie.Values("ContactName")
+                        ContactName.SelectedIndex = ContactName.Items.IndexOf(ContactName.Items.FindByValue(cookie.Values("ContactName")))
                     End If
                     If (Not (cookie.Values("AssignedToGroup") Is Nothing) And Trim(cookie.Values("AssignedToGroup")) <> "") = True Then
-                        AssignToGroup.SelectedItem.Text = cookie.Values("AssignedToGroup")
+                        AssignToGroup.SelectedIndex = AssignToGroup.Items.IndexOf(AssignToGroup.Items.FindByValue(cookie.Values("AssignedToGroup")))
                     End If
                     If (Not (cookie.Values("Status") Is Nothing) And Trim(cookie.Values("Status")) <> "") = True Then
-                        Statusdropdownlist.SelectedItem.Text = cookie.Values("Status")
+                        Statusdropdownlist.SelectedIndex = Statusdropdownlist.Items.IndexOf(Statusdropdownlist.Items.FindByValue(cookie.Values("Status")))
                     End If
                     If (Not (cookie.Values("SDate") Is Nothing) And Trim(cookie.Values("SDate")) <> "") = True Then
                         SDate.Text = cookie.Values("SDate")

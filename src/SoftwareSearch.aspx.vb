@@ -532,9 +532,9 @@ Public Class SoftwareSearch
             End If
         Else
             If Session("GoneOut") = "True" Then
-                Priority.SelectedItem.Text = Session("Priority")
+                Priority.SelectedIndex = Priority.Items.IndexOf(Priority.Items.FindByValue(Session("Priority")))
                 AdvancedSearchCriteria.Text = Session("SoftwareSearch_Advanced")
-                SortBy.SelectedItem.Text = Session("SoftwareSearch_SortBy")
+                SortBy.SelectedIndex = SortBy.Items.IndexOf(SortBy.Items.FindByValue(Session("SoftwareSearch_SortBy")))
                 SortOrder.SelectedIndex = Session("SoftwareSearch_SortOrder")
                 SaveSrchCheckBox.Checked = Session("SoftwareSearch_SaveSrch")
 
@@ -580,7 +580,7 @@ Public Class SoftwareSearch
                     End If
 
                     If Not IsNothing(hcSearchInfo.Values("Supplier")) And Not Trim(hcSearchInfo.Values("Supplier")).Length = 0 Then
-                        Supplier.SelectedItem.Text = hcSearchInfo.Values("Supplier")
+                        Supplier.SelectedIndex = Supplier.Items.IndexOf(Supplier.Items.FindByValue(hcSearchInfo.Values("Supplier")))
                     End If
 
                     If Not IsNothing(hcSearchInfo.Values("Priority_Value")) And Not Trim(hcSearchInfo.Values("Priority_Value")).Length = 0 Then
@@ -1954,7 +1954,7 @@ ErrorHandler:
         End If
 
         If IsNothing(Session("SoftwareSearch_Supplier")) = False Then
-            Supplier.SelectedItem.Text = Session("SoftwareSearch_Supplier")
+            Supplier.SelectedIndex = Supplier.Items.IndexOf(Supplier.Items.FindByValue(Session("SoftwareSearch_Supplier")))
         End If
 
         If IsNothing(Session("SoftwareSearch_DBID")) = False Then

@@ -295,8 +295,8 @@ Partial Class TaskSearch
                 Response.Cookies.Set(CookieItem)
             End If
         ElseIf Session("GoneOut") = "True" Then
-            Priority.SelectedItem.Text = Session("Priority")
-            Implementor.SelectedItem.Text = Session("AssignedTo")
+            Priority.SelectedIndex = Priority.Items.IndexOf(Priority.Items.FindByValue(Session("Priority")))
+            Implementor.SelectedIndex = Implementor.Items.IndexOf(Implementor.Items.FindByValue(Session("AssignedTo")))
             SDate.Text = Session("SDate")
             EDate.Text = Session("EDate")
             AdvancedSearchCriteria.Text = Session("Advanced")
@@ -306,11 +306,11 @@ Partial Class TaskSearch
                 SaveSrchCheckBox.Checked = True
 
                 If Not CookieItem.Values("Priority") Is Nothing And Not Trim(CookieItem.Values("Priority")) = "" Then
-                    Priority.SelectedItem.Text = CookieItem.Values("Priority")
+                    Priority.SelectedIndex = Priority.Items.IndexOf(Priority.Items.FindByValue(CookieItem.Values("Priority")))
                 End If
 
                 If Not CookieItem.Values("AssignedTo") Is Nothing And Not Trim(CookieItem.Values("AssignedTo")) = "" Then
-                    Implementor.SelectedItem.Text = CookieItem.Values("AssignedTo")
+                    Implementor.SelectedIndex = Implementor.Items.IndexOf(Implementor.Items.FindByValue(CookieItem.Values("AssignedTo")))
                 End If
 
                 If Not CookieItem.Values("SDate") Is Nothing And Not Trim(CookieItem.Values("SDate")) = "" Then
