@@ -29,6 +29,11 @@ Partial Public Class IncidentAssociations
             Session.Add("CurrentIncident", Session("RecordLockIncidentID"))
         End If
 
+        'Check to see if there are any text areas in this form that need to be translated please update the language files if changes are made.
+        If Session("Language") <> "English" Then
+            Translate()
+        End If
+
         'Get all the associations for the Incident that user selects.
         If Not IsNothing(Session("CurrentIncident")) Then
             'Incident modules for associations
@@ -159,11 +164,6 @@ Partial Public Class IncidentAssociations
 
         If Page.IsPostBack = False Then
             LoadTooltips()
-        End If
-
-        'Check to see if there are any text areas in this form that need to be translated please update the language files if changes are made.
-        If Session("Language") <> "English" Then
-            Translate()
         End If
 
 

@@ -73,6 +73,10 @@ Public Class PreDefinedAsset
 
         End If
 
+        If Session("Language") <> "English" And (Not Page.IsPostBack) Then
+            Translate()
+        End If
+
         If IsNothing(Session("RecordLockAssetID")) = False Then
             Dim MyPurchaseOrderDataSet As DataSet = New DataSet()
 
@@ -241,10 +245,6 @@ Public Class PreDefinedAsset
             End If
             MyAuditDataSet.Dispose()
             ThisAsset = Nothing
-        End If
-
-        If Session("Language") <> "English" And (Not Page.IsPostBack) Then
-            Translate()
         End If
 
         Exit Sub
