@@ -121,6 +121,18 @@ Public Class ProblemTests
         Assert.Equal("0", Db("SELECT count(*) FROM Problem WHERE ProblemID = @p0", id))
     End Sub
 
+    <Fact> Public Sub ResultClickedAfterSavingAProblemInTheSameSessionOpensIt()
+        Dim s = Login()
+        CreateProblem(s, "Plotter stalls " & Stamp())
+        s.GetPage("ProblemSearch.aspx")
+        s.PostBack("ProblemSearch.aspx", F(), "QuickSearch")
+        Threading.Thread.Sleep(1500)
+        ' The same person saves another problem (in another tab) before picking a result.
+        CreateProblem(s, "Plotter jams " & Stamp())
+        s.PostBack("ProblemSearch.aspx", Nothing, Nothing, "DataGrid1$ctl02$ctl00")
+        Assert.EndsWith("/Problem.aspx", s.Url.AbsolutePath)
+    End Sub
+
 
     <Fact> Public Sub Job03_KnownErrorFromProblemFoundBySavedCriterionChangedPrintedDeleted()
         Dim s = Login()
