@@ -303,7 +303,7 @@ ERR_HANDLER:
         Exit Function
 
 ERR_HANDLER:
-        Exit Function
+        Return Now
     End Function
 
     Private Sub MainConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainConsole.Click

@@ -366,7 +366,7 @@ ErrorHandler:
 
         Exit Function
 ErrorHandler:
-        Exit Function
+        Return Now
     End Function
     Private Sub MainConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainConsole.Click
 

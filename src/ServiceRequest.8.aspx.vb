@@ -198,7 +198,7 @@ err_err:
 
     Public Function GetServerTime() As Date
         ' Here errors jump to err_err only when Tracing is "True". In that case the function
-        ' returns the default Date value.
+        ' returns this web server's time.
         If Session("Tracing") = "True" Then On Error GoTo err_err
 
         Dim Biz As Object
@@ -211,6 +211,7 @@ err_err:
 
         Return ReturnDate
 err_err:
+        Return Now
 
     End Function
 

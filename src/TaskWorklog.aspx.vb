@@ -343,6 +343,7 @@ ErrorHandler:
         Lock = Nothing
         Exit Function
 ErrorHandler:
+        Return Now
     End Function
 
 

@@ -808,6 +808,7 @@ ErrorHandler:
         myBiz = Nothing
         Return ServerTime
 ErrorHandler:
+        Return Now
     End Function
     Public Sub LockIncident()
         FirstName.Enabled = False
