@@ -262,8 +262,9 @@ EndofMethod:
         TimeServer = CreateObject("EasyAccess.biz")
         GetServerTime = TimeServer.GetServerTime
         TimeServer = Nothing
+        Exit Function
 EndofMethod:
-
+        Return Now
 
     End Function
     Private Sub MainConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainConsole.Click

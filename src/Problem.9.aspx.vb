@@ -232,7 +232,7 @@ errorhandler:
 	End Sub
 
 	''' <summary>
-	''' If an error is trapped, the function returns the default Date value.
+	''' If an error is trapped, the function returns this web server's time.
 	''' </summary>
 	Function GetServerTime() As Date
 		If Session("Tracing") = "False" Then On Error GoTo errorhandler
@@ -245,7 +245,7 @@ errorhandler:
 		Return Time
 
 errorhandler:
-
+		Return Now
 	End Function
 
 	''' <summary>
