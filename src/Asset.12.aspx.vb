@@ -209,9 +209,11 @@ TrapError:
         RmDir(AssetFolderUNC)
 
         ' set the assets timestamp
+        Application.Lock()
         Application("AssetDBTimestamp") = Now
 
         Application("AssetSubmitterSessionID") = Request("ASP.NET_SessionID")
+        Application.UnLock()
 
         ' clear the info
         Clear_Info()

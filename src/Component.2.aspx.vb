@@ -343,10 +343,12 @@ Partial Class c
             tmpObject1 = Nothing
             'SLA Module
             ' <---------------------------------------------------------------------
+            Application.Lock()
             Application("ComponentDBTimestamp") = Now
             ' The session ID is read from the request collection under the ASP.NET session cookie
             ' name.
             Application("ComponentSubmitterSessionID") = Request("ASP.NET_SessionID")
+            Application.UnLock()
             SaveComponent.Text = Application.Item(Session("Language") & " Modify")
             Session.Remove("ComponentID")
             ' After an update this stores the return value of EAUpdate, not DBID.

@@ -169,8 +169,10 @@ Partial Public Class Incident
         If Session("Language") = "English" Then
             CreateChange.ToolTip = "Click here to view Change " & Resolved & " created by this Incident"
         End If
+        Application.Lock()
         Application("ChangeDBTimestamp") = Now
         Application("ChangeSubmitterSessionID") = Request("ASP.NET_SessionID") ' This variable helps handle concurrency issues if someone open the same record from a different browser. So this variable IDs the user who created the record. 
+        Application.UnLock()
         Session.Remove("RecordLockChangeID")
         Session.Add("RecordLockChangeID", Resolved)
 

@@ -120,8 +120,10 @@ Partial Public Class KnownError
 		RmDir(UNCPath)
 		'End: Coded for Delete Attachment
 
+		Application.Lock()
 		Application("KnownErrorDBTimestamp") = Now
 		Application("KnownErrorSubmitterSessionID") = Request("ASP.NET_SessionID")
+		Application.UnLock()
 
 		' Remove ticket ID added by CRDB39
 		'Remove the datagrid page for the ticket ID after deleting the ticket

@@ -177,8 +177,10 @@ ErrorHandler:
 
             ' These values go into application state, which every session shares. They record when
             ' the purchase order data last changed and which session changed it.
+            Application.Lock()
             Application("PurchaseOrderDBTimestamp") = Now()
             Application("PurchaseOrderSubmitterSessionID") = Request("ASP.NET_SessionID")
+            Application.UnLock()
             Call Clearfields()
             ' The lock entry is removed before the redirect, because Response.Redirect ends the
             ' request and nothing after it runs.

@@ -267,11 +267,13 @@ SkipPurchaseOrder:
         End If
 
         'Set the new timestamp 
+        Application.Lock()
         Application("RequisitionDBTimestamp") = Now
 
         ' Application state is shared by every session, so this holds only the most recent
         ' deleting session.
         Application("RequisitionSubmitterSessionID") = Request("ASP.NET_SessionID")
+        Application.UnLock()
 
         ClearRequisition()
 

@@ -366,8 +366,10 @@ Partial Public Class Software
             oEASave = Nothing
         End If
 
+        Application.Lock()
         Application("SoftwareDBTimestamp") = Now()
         Application("SoftwareSubmitterSessionID") = Request("ASP.NET_SessionID")
+        Application.UnLock()
 
         'Notification
         EARecordID = DBID.Text

@@ -99,8 +99,10 @@ Partial Public Class Task
             bReturn = obj.EASave("Audit", "AuditID", aVals, Session("LoginType"), Session("LoginID"), Session.SessionID)
             obj = Nothing
         End If
+        Application.Lock()
         Application("TaskDBTimestamp") = Now()
         Application("TaskSubmitterSessionID") = Request("ASP.NET_SessionID") 'Cache submitters id
+        Application.UnLock()
 
         'Remove the "TaskSearchDatagridPage" Session Variable
         Session.Remove("TaskSearchDatagridPage")

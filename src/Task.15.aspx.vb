@@ -408,8 +408,10 @@ Partial Public Class Task
         End If
 
         'Update the Task Timestamp
+        Application.Lock()
         Application("TaskDBTimestamp") = Now
         Application("TaskSubmitterSessionID") = Request("ASP.NET_SessionID") 'This is to identify ourself so we don't refresh from the Cache
+        Application.UnLock()
 
         Dim ContactLoginID As String = ""
         Dim TaskId As Object = DBID.Text

@@ -362,8 +362,10 @@ Partial Public Class Asset
                 DataAccess = Nothing
 
                 'Update the Post Table so that subsequent submits do not reinsert if user hits the Save button
+                Application.Lock()
                 Application("AssetDBTimestamp") = Now()
                 Application("AssetSubmitterSessionID") = Request("ASP.NET_SessionID")
+                Application.UnLock()
 
                 SourceID = DBID.Text
                 SourceIDValue = Session("LoginID")
