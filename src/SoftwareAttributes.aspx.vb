@@ -613,6 +613,7 @@ L0:
 
             If iRecCount > 0 Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " This Attribute already exists. Please specify a unique Attribute.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+                objRs.Close()
                 Exit Sub
             Else
 
