@@ -37,9 +37,11 @@ Partial Class AssociationTypes
             Response.Redirect(Session("ConsolePage"))
         End If
         If Not (Page.IsPostBack) Then
-            Session.Remove("LastPage")
-            If Not (IsNothing(Request.UrlReferrer)) Then
-                Session.Add("LastPage", Request.UrlReferrer.ToString)
+            If Request.UrlReferrer Is Nothing OrElse String.Compare(Request.UrlReferrer.AbsolutePath, Request.Url.AbsolutePath, True) <> 0 Then
+                Session.Remove("LastPage")
+                If Not (IsNothing(Request.UrlReferrer)) Then
+                    Session.Add("LastPage", Request.UrlReferrer.ToString)
+                End If
             End If
         End If
         ErrorMessage.Text = ""

@@ -39,8 +39,10 @@ Public Partial Class ChangeContactProfile
         Dim myEasyAccess
 
         If Not Page.IsPostBack Then
-            Session.Remove("LastPage")
-            If Not IsNothing(Request.UrlReferrer) Then Session.Add("LastPage", Request.UrlReferrer.ToString)
+            If Request.UrlReferrer Is Nothing OrElse String.Compare(Request.UrlReferrer.AbsolutePath, Request.Url.AbsolutePath, True) <> 0 Then
+                Session.Remove("LastPage")
+                If Not IsNothing(Request.UrlReferrer) Then Session.Add("LastPage", Request.UrlReferrer.ToString)
+            End If
         End If
 
         If SLA.Items.Count < 1 Then

@@ -121,9 +121,11 @@ Public Class ChangeProfile
         End If
 
         If Not IsPostBack Then
-            Session.Remove("LastPage")
-            If Not Request.UrlReferrer Is Nothing Then
-                Session.Add("LastPage", Request.UrlReferrer.ToString)
+            If Request.UrlReferrer Is Nothing OrElse String.Compare(Request.UrlReferrer.AbsolutePath, Request.Url.AbsolutePath, True) <> 0 Then
+                Session.Remove("LastPage")
+                If Not Request.UrlReferrer Is Nothing Then
+                    Session.Add("LastPage", Request.UrlReferrer.ToString)
+                End If
             End If
         End If
 

@@ -76,9 +76,12 @@ Public Class EAModules
         End If
         ' The referrer is stored only on the first request, so postbacks do not replace it with
         ' this page.
+        ' A visit referred by this page itself keeps the earlier target.
         If Not Page.IsPostBack Then
-            Session.Remove("LastPage")
-            If Not IsNothing(Request.UrlReferrer) Then Session.Add("LastPage", Request.UrlReferrer.ToString())
+            If Request.UrlReferrer Is Nothing OrElse String.Compare(Request.UrlReferrer.AbsolutePath, Request.Url.AbsolutePath, True) <> 0 Then
+                Session.Remove("LastPage")
+                If Not IsNothing(Request.UrlReferrer) Then Session.Add("LastPage", Request.UrlReferrer.ToString())
+            End If
         End If
         Dim rs As New ADODB.Recordset
         Dim bizEasyAccess As Object

@@ -49,8 +49,10 @@ Public Class ProjectDependencies
 
         ' If this is the first time through
         If Not Page.IsPostBack Then
-            Session.Remove("LastPage")
-            If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString())
+            If Request.UrlReferrer Is Nothing OrElse String.Compare(Request.UrlReferrer.AbsolutePath, Request.Url.AbsolutePath, True) <> 0 Then
+                Session.Remove("LastPage")
+                If Not Request.UrlReferrer Is Nothing Then Session.Add("LastPage", Request.UrlReferrer.ToString())
+            End If
         End If
 
         If IsNothing(Session("ProjectDependenciesDatagridType")) Then

@@ -25,7 +25,8 @@ Partial Class Site
 
         ' The referrer is saved only on first load. Referrers from BusinessUnit.aspx are
         ' ignored, so a trip there and back keeps the page that originally opened this one.
-        If Page.IsPostBack = False AndAlso Request.UrlReferrer IsNot Nothing AndAlso InStr(Request.UrlReferrer.ToString, "BusinessUnit.aspx") < 1 Then
+        ' A visit referred by this page itself keeps the earlier target too.
+        If Page.IsPostBack = False AndAlso Request.UrlReferrer IsNot Nothing AndAlso InStr(Request.UrlReferrer.ToString, "BusinessUnit.aspx") < 1 AndAlso String.Compare(Request.UrlReferrer.AbsolutePath, Request.Url.AbsolutePath, True) <> 0 Then
             Session.Remove("LastPage")
             Session.Add("LastPage", Request.UrlReferrer.ToString)
         End If

@@ -40,10 +40,12 @@ Public Class Status
         End If
 
         If Not Page.IsPostBack Then
-            Session.Remove("LastPage")
-            ' Stored only on the first load, so postbacks do not overwrite it; GoBack returns to
-            ' this address.
-            If Not IsNothing(Request.UrlReferrer) Then Session.Add("LastPage", Request.UrlReferrer.ToString)
+            If Request.UrlReferrer Is Nothing OrElse String.Compare(Request.UrlReferrer.AbsolutePath, Request.Url.AbsolutePath, True) <> 0 Then
+                Session.Remove("LastPage")
+                ' Stored only on the first load, so postbacks do not overwrite it; GoBack returns to
+                ' this address.
+                If Not IsNothing(Request.UrlReferrer) Then Session.Add("LastPage", Request.UrlReferrer.ToString)
+            End If
         End If
 
         Dim EAObj

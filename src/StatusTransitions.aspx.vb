@@ -33,10 +33,13 @@ Public Class StatusTransitions
 
         ' The referrer is saved only on the first request. Later postbacks would report this page
         ' itself, and GoBack would then go nowhere useful.
+        ' A visit referred by this page itself keeps the earlier target.
         If Me.Page.IsPostBack = False Then
-            Session.Remove("LastPage")
-            If IsNothing(Request.UrlReferrer) = False Then
-                Session.Add("LastPage", Request.UrlReferrer.ToString)
+            If Request.UrlReferrer Is Nothing OrElse String.Compare(Request.UrlReferrer.AbsolutePath, Request.Url.AbsolutePath, True) <> 0 Then
+                Session.Remove("LastPage")
+                If IsNothing(Request.UrlReferrer) = False Then
+                    Session.Add("LastPage", Request.UrlReferrer.ToString)
+                End If
             End If
         End If
 
