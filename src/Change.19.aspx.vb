@@ -349,6 +349,8 @@ ErrorHandler:
         myReportDocument.SetParameterValue("ReportChangeID", paramDV)
 
         myReportDocument.Export()
+        myReportDocument.Close()
+        myReportDocument.Dispose()
 
         Response.Clear()
         Response.Buffer = True

@@ -64,6 +64,8 @@ Partial Public Class Group
         myReportDocument.SetParameterValue("ReportGroupName", paramDVal)
 
         myReportDocument.Export()
+        myReportDocument.Close()
+        myReportDocument.Dispose()
 
         Response.Clear()
         Response.Buffer = True

@@ -85,6 +85,8 @@ Partial Public Class KnownError
 
             'Export the report
             Report.Export()
+            Report.Close()
+            Report.Dispose()
 
             'Reset the page and write the pdf from the temp directory to the HTTP
             'response stream.

@@ -302,6 +302,14 @@ Err_Handler:
         End If
     End Sub
 
+    Private Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        If TypeOf CrystalReportViewer1.ReportSource Is CrystalDecisions.CrystalReports.Engine.ReportDocument Then
+            Dim myLoadedReport As CrystalDecisions.CrystalReports.Engine.ReportDocument = CType(CrystalReportViewer1.ReportSource, CrystalDecisions.CrystalReports.Engine.ReportDocument)
+            myLoadedReport.Close()
+            myLoadedReport.Dispose()
+        End If
+    End Sub
+
     ''' <summary>
     ''' Returns the result of CheckAdminPermission converted to Boolean. If an error occurs, the
     ''' handler leaves the default False.
@@ -606,6 +614,8 @@ Err_Handler:
         End If
 
         MyReportDocument.Export()
+        MyReportDocument.Close()
+        MyReportDocument.Dispose()
 
         ' Content and headers are cleared so the response holds only the exported file, not the
         ' page markup.

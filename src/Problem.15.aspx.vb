@@ -276,6 +276,8 @@ PROC_ERR:
 
         'now save .PDF file to disk
         report.Export()
+        report.Close()
+        report.Dispose()
 
         'deliver .PDF to user
         Response.Clear()

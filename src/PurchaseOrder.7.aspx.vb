@@ -211,6 +211,8 @@ ErrorHandler:
         myReportDocument.SetParameterValue("ReportPurchaseOrderID", PurchaseOrderValue)
         System.IO.File.Delete(FileName)
         myReportDocument.Export()
+        myReportDocument.Close()
+        myReportDocument.Dispose()
         Return True
     End Function
 

@@ -231,6 +231,8 @@ PROC_EXIT:
         ' Session("RecordLockPurchaseOrderCatalogueID").
         crReportDocument.SetParameterValue("ReportPurchaseOrderID", crParameterDiscreteValue)
         crReportDocument.Export()
+        crReportDocument.Close()
+        crReportDocument.Dispose()
 
         ' Buffered page output is cleared so the response body holds only the PDF bytes.
         Response.Clear()

@@ -297,6 +297,8 @@ EventHandler: Exit Sub
         myReportDocument.SetParameterValue("ReportPurchaseOrderID", PurchaseOrderValue)
         ' Export writes the PDF to strTempFileName, which is then streamed back below.
         myReportDocument.Export()
+        myReportDocument.Close()
+        myReportDocument.Dispose()
 
         ' Any buffered page output is cleared so that the response body holds only the PDF bytes.
         Response.Clear()

@@ -492,6 +492,14 @@ Public Class ReportPreview
 ErrorOccured:
     End Sub
 
+    Private Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        If TypeOf CrystalReportViewer1.ReportSource Is CrystalDecisions.CrystalReports.Engine.ReportDocument Then
+            Dim myLoadedReport As CrystalDecisions.CrystalReports.Engine.ReportDocument = CType(CrystalReportViewer1.ReportSource, CrystalDecisions.CrystalReports.Engine.ReportDocument)
+            myLoadedReport.Close()
+            myLoadedReport.Dispose()
+        End If
+    End Sub
+
     ''' <summary>
     ''' Asks the component whether the current login has admin permission. When tracing is off, any
     ''' error returns False.

@@ -203,6 +203,8 @@ myErrorHandler:
             End If
         End With
         myReportDocument.Export()
+        myReportDocument.Close()
+        myReportDocument.Dispose()
 
         ' Clearing the buffer drops page markup already written, so only the exported file bytes
         ' are sent.

@@ -173,6 +173,8 @@ HandleErr:
             myReportFields.Add(myReportParam)
             myReportDocument.SetParameterValue("ReportIncidentID", myReportValues)
             myReportDocument.Export()
+            myReportDocument.Close()
+            myReportDocument.Dispose()
 
             ' Clearing content and headers keeps page markup out of the downloaded PDF.
             Response.ClearContent()
@@ -250,6 +252,8 @@ HandleErr:
             myReportFields.Add(myReportParam)
             myReportDocument.SetParameterValue("ReportChangeID", myReportValues)
             myReportDocument.Export()
+            myReportDocument.Close()
+            myReportDocument.Dispose()
 
             Response.Clear()
             Response.Buffer = True

@@ -218,6 +218,8 @@ ErrorHandler:
 
         rptReport.SetParameterValue("ReportPurchaseOrderID", ds)
         rptReport.Export()
+        rptReport.Close()
+        rptReport.Dispose()
 
         Response.Clear()
         Response.Buffer = True

@@ -860,6 +860,8 @@ err_Renamed:
         End With
         ' Export writes the file to disk; the response is built from that file afterward.
         ReportDocument.Export()
+        ReportDocument.Close()
+        ReportDocument.Dispose()
 
         ' clear the buffer stream
         Response.ClearContent()

@@ -344,6 +344,8 @@ Partial Public Class TimeCalendar
 
         ' All parameters are set before the export so the report runs with them.
         doc.Export()
+        doc.Close()
+        doc.Dispose()
 
         ' Send the output to the Response stream.
 

@@ -100,6 +100,8 @@ Partial Public Class TimeCalendar
         myReportDocument.SetParameterValue("ReportEndDate", crParameterDiscreteValue3)
 
         myReportDocument.Export()
+        myReportDocument.Close()
+        myReportDocument.Dispose()
 
         ' Clear what the page has buffered so the response holds only the PDF bytes.
         Response.ClearContent()

@@ -761,6 +761,8 @@ ErrorHandler:
         myParameterFields.Add(myParameterField2)
         ReportDocument.SetParameterValue("ReportEndDate", myParameterDiscreteValue3)
         ReportDocument.Export()
+        ReportDocument.Close()
+        ReportDocument.Dispose()
         'The Pdf file is saved on your server where your application is running
         'We will use the Clear() method of the Response object to clear any content
         'that could have been written by previous statements
@@ -899,6 +901,8 @@ ErrorHandler:
         ReportDocument.SetParameterValue("ReportEndDate", myParameterDiscreteValue3)
 
         ReportDocument.Export()
+        ReportDocument.Close()
+        ReportDocument.Dispose()
 
         'The Pdf file is saved on your server where your application is running
         'We will use the Clear() method of the Response object to clear any content
