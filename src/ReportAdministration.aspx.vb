@@ -208,7 +208,7 @@ Public Class ReportAdministration
                     ParameterCheckBox.Items(19).Selected = True
                 If InStr(obj_rs.Fields("ReportParameters").Value, "ReportImplementorGroup") Then _
                     ParameterCheckBox.Items(20).Selected = True
-                If InStr(obj_rs.Fields("ReportParameters").Value, "ReportImplementor") Then _
+                If InStr(Replace(obj_rs.Fields("ReportParameters").Value, "ReportImplementorGroup", ""), "ReportImplementor") Then _
                     ParameterCheckBox.Items(21).Selected = True
                 If InStr(obj_rs.Fields("ReportParameters").Value, "ReportAssetLocation") Then _
                     ParameterCheckBox.Items(22).Selected = True

@@ -445,9 +445,9 @@ Public Class ReportPreview
                 RepParams.Add(ReportImplementorGroup)
             End If
 
-            ' InStr matches substrings, so a parameter list that only names ReportImplementorGroup
-            ' also passes this test, and ReportImplementor is then filled as well.
-            If InStr(Session("ReportParameters"), "ReportImplementor") > 0 Then
+            ' ReportImplementorGroup is removed before matching, so it alone does not fill
+            ' ReportImplementor here.
+            If InStr(Replace(Session("ReportParameters"), "ReportImplementorGroup", ""), "ReportImplementor") > 0 Then
                 ReportImplementor.ParameterFieldName = "ReportImplementor"
                 RepImplementorValue.Value = Session("ReportImplementor")
                 ReportImplementor.CurrentValues.Add(RepImplementorValue)

@@ -490,10 +490,9 @@ errorhandler:
                             ReportImplementorGroup.Enabled = True
                             ReportImplementorGroupLabel.Enabled = True
                         End If
-                        ' InStr matches substrings, so a parameter list that names only
-                        ' ReportImplementorGroup also enables the implementor input. Any token
-                        ' that sits inside a longer one behaves the same way.
-                        intPos = InStr(sqlParams, "ReportImplementor")
+                        ' ReportImplementorGroup is removed before matching, so it alone does not
+                        ' enable the implementor input.
+                        intPos = InStr(Replace(sqlParams, "ReportImplementorGroup", ""), "ReportImplementor")
                         If intPos > 0 Then
                             ReportImplementor.Enabled = True
                             ReportImplementorLabel.Enabled = True
