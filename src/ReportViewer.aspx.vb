@@ -1374,13 +1374,13 @@ Err_Handler:
 
         ' If Start Date is visible then check to see if dates have been entered, if not then send the user a message about the date.
         If SDate.Enabled = True Then
-            If Trim(SDate.Text) = "" Then
+            If Trim(SDate.Text) = "" Or Not IsDate(SDate.Text) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""Please enter the Start Date"", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub
             End If
         End If
         If EDate.Enabled = True Then
-            If Trim(EDate.Text) = "" Then
+            If Trim(EDate.Text) = "" Or Not IsDate(EDate.Text) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""Please enter the End Date"", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub
             End If
@@ -1410,15 +1410,19 @@ Err_Handler:
         If SDate.Enabled = True Then
             SDate2 = SDate.Text
             DateText = Year(SDate2) & "-" & Month(SDate2) & "-" & Day(SDate2) & " 00:00:01"
-            If EAModule.SelectedItem.Text = "Incident" Then
+            If EAModule.SelectedItem.Text = "Incident" Or EAModule.SelectedItem.Text = "Problem" Then
                 Criteria = Criteria + " And StartDate > '" + DateText + "'"
+            ElseIf EAModule.SelectedItem.Text = "Change" Then
+                Criteria = Criteria + " And CreateDate > '" + DateText + "'"
             End If
         End If
         If EDate.Enabled = True Then
             SDate2 = EDate.Text
             DateText = Year(SDate2) & "-" & Month(SDate2) & "-" & Day(SDate2) & " 23:59:59"
-            If EAModule.SelectedItem.Text = "Incident" Then
+            If EAModule.SelectedItem.Text = "Incident" Or EAModule.SelectedItem.Text = "Problem" Then
                 Criteria = Criteria + " And StartDate < '" + DateText + "'"
+            ElseIf EAModule.SelectedItem.Text = "Change" Then
+                Criteria = Criteria + " And CreateDate < '" + DateText + "'"
             End If
         End If
 
