@@ -832,25 +832,24 @@ GoHome:
                     Exit Sub
                 Else
                 End If
-            Else
-                Dim MyIncidentID As String = Datagrid2.DataKeys(e.Item.ItemIndex)
-
-                Session.Remove("RecordLockIncidentIDTryAndGetLock")
-                Session.Add("RecordLockIncidentIDTryAndGetLock", MyIncidentID)
-
-                Session.Remove("IncidentLocked")
-                Session.Remove("HighlightedWorklogEntry")
-                Session.Remove("HighlightedWorklogDate")
-                Session.Remove("HighlightedWorklogDuration")
-                Session.Remove("HighlightedWorklog")
-                Session.Remove("RecordLockWorklogID")
-                Session.Remove("Priority1Redirect")
-                Session.Remove("OpenIncidentRedirect")
-
-                ClearDirtyData()
-
-                Response.Redirect("Incident.aspx")
             End If
+            Dim MyIncidentID As String = Datagrid2.DataKeys(e.Item.ItemIndex)
+
+            Session.Remove("RecordLockIncidentIDTryAndGetLock")
+            Session.Add("RecordLockIncidentIDTryAndGetLock", MyIncidentID)
+
+            Session.Remove("IncidentLocked")
+            Session.Remove("HighlightedWorklogEntry")
+            Session.Remove("HighlightedWorklogDate")
+            Session.Remove("HighlightedWorklogDuration")
+            Session.Remove("HighlightedWorklog")
+            Session.Remove("RecordLockWorklogID")
+            Session.Remove("Priority1Redirect")
+            Session.Remove("OpenIncidentRedirect")
+
+            ClearDirtyData()
+
+            Response.Redirect("Incident.aspx")
         End If
 
         If e.CommandName = "OpenIncidentID_Click" Then
@@ -864,25 +863,24 @@ GoHome:
                     Exit Sub
                 Else
                 End If
-            Else
-                Dim MyIncidentID As String = Datagrid3.DataKeys(e.Item.ItemIndex)
-
-                Session.Remove("RecordLockIncidentIDTryAndGetLock")
-                Session.Add("RecordLockIncidentIDTryAndGetLock", MyIncidentID)
-
-                Session.Remove("IncidentLocked")
-                Session.Remove("HighlightedWorklogEntry")
-                Session.Remove("HighlightedWorklogDate")
-                Session.Remove("HighlightedWorklogDuration")
-                Session.Remove("HighlightedWorklog")
-                Session.Remove("RecordLockWorklogID")
-                Session.Remove("Priority1Redirect")
-                Session.Remove("OpenIncidentRedirect")
-
-                ClearDirtyData()
-
-                Response.Redirect("Incident.aspx")
             End If
+            Dim MyIncidentID As String = Datagrid3.DataKeys(e.Item.ItemIndex)
+
+            Session.Remove("RecordLockIncidentIDTryAndGetLock")
+            Session.Add("RecordLockIncidentIDTryAndGetLock", MyIncidentID)
+
+            Session.Remove("IncidentLocked")
+            Session.Remove("HighlightedWorklogEntry")
+            Session.Remove("HighlightedWorklogDate")
+            Session.Remove("HighlightedWorklogDuration")
+            Session.Remove("HighlightedWorklog")
+            Session.Remove("RecordLockWorklogID")
+            Session.Remove("Priority1Redirect")
+            Session.Remove("OpenIncidentRedirect")
+
+            ClearDirtyData()
+
+            Response.Redirect("Incident.aspx")
         End If
     End Sub
 
