@@ -275,10 +275,9 @@ HandleErr:
         ' Unlike the other handlers, this trap is set whatever the Tracing value is, so a failed
         ' save never reaches the caller.
         On Error GoTo HandleErr
-        ' A list with no selection has a Nothing SelectedItem, so reading its Text raises an error
-        ' and jumps to HandleErr. Every field after that point is then left unsaved, so the order
-        ' of these blocks decides what survives.
-        If Not IsNothing(ContactID.SelectedItem.Text) Then
+        ' A list with no selection has a Nothing SelectedItem, so that field is skipped and the
+        ' later fields are still saved.
+        If Not IsNothing(ContactID.SelectedItem) Then
             Session.Remove("IncidentContactID")
             Session.Add("IncidentContactID", ContactID.SelectedItem.Text)
         End If
@@ -300,7 +299,7 @@ HandleErr:
             Session.Add("IncidentEMail", EMail.Text)
         End If
 
-        If Not IsNothing(CompanyDropDownList.SelectedItem.Text) Then
+        If Not IsNothing(CompanyDropDownList.SelectedItem) Then
             Session.Remove("IncidentCompany")
             Session.Add("IncidentCompany", CompanyDropDownList.SelectedItem.Text)
         End If
@@ -313,7 +312,7 @@ HandleErr:
             Session.Remove("IncidentCity")
             Session.Add("IncidentCity", City.Text)
         End If
-        If Not IsNothing(State.SelectedItem.Text) Then
+        If Not IsNothing(State.SelectedItem) Then
             Session.Remove("IncidentState")
             Session.Add("IncidentState", State.SelectedItem.Text)
         End If
@@ -330,12 +329,12 @@ HandleErr:
 
 
         ' Priority keeps the item Value rather than its display text, unlike the other lists.
-        If Not IsNothing(Priority.SelectedItem.Value) Then
+        If Not IsNothing(Priority.SelectedItem) Then
             Session.Remove("IncidentPriority")
             Session.Add("IncidentPriority", Priority.SelectedItem.Value)
         End If
 
-        If Not IsNothing(Status.SelectedItem.Text) Then
+        If Not IsNothing(Status.SelectedItem) Then
             Session.Remove("IncidentStatus")
             Session.Add("IncidentStatus", Status.SelectedItem.Text)
         End If
@@ -345,32 +344,32 @@ HandleErr:
             Session.Add("IncidentStartdate", StartDate.Text)
         End If
 
-        If Not IsNothing(SLA.SelectedItem.Text) Then
+        If Not IsNothing(SLA.SelectedItem) Then
             Session.Remove("IncidentSLA")
             Session.Add("IncidentSLA", SLA.SelectedItem.Text)
         End If
-        If Not IsNothing(Product.SelectedItem.Text) Then
+        If Not IsNothing(Product.SelectedItem) Then
             Session.Remove("IncidentProduct")
             Session.Add("IncidentProduct", Product.SelectedItem.Text)
         End If
-        If Not IsNothing(Version.SelectedItem.Text) Then
+        If Not IsNothing(Version.SelectedItem) Then
             Session.Remove("IncidentVersion")
             Session.Add("IncidentVersion", Version.SelectedItem.Text)
         End If
-        If Not IsNothing(Platform.SelectedItem.Text) Then
+        If Not IsNothing(Platform.SelectedItem) Then
             Session.Remove("IncidentPlatform")
             Session.Add("IncidentPlatform", Platform.SelectedItem.Text)
         End If
-        If Not IsNothing(Database.SelectedItem.Text) Then
+        If Not IsNothing(Database.SelectedItem) Then
             Session.Remove("IncidentDatabase")
             Session.Add("IncidentDatabase", Database.SelectedItem.Text)
         End If
 
-        If Not IsNothing(AssignedToGroup.SelectedItem.Text) Then
+        If Not IsNothing(AssignedToGroup.SelectedItem) Then
             Session.Remove("IncidentAssignedToGroup")
             Session.Add("IncidentAssignedToGroup", AssignedToGroup.SelectedItem.Text)
         End If
-        If Not IsNothing(AssignedTo.SelectedItem.Text) Then
+        If Not IsNothing(AssignedTo.SelectedItem) Then
             Session.Remove("IncidentAssignedTo")
             Session.Add("IncidentAssignedTo", AssignedTo.SelectedItem.Text)
         End If
@@ -380,7 +379,7 @@ HandleErr:
             Session.Add("IncidentResolutiondate", ResolutionDate.Text)
         End If
 
-        If Not IsNothing(CauseType.SelectedItem.Text) Then
+        If Not IsNothing(CauseType.SelectedItem) Then
             Session.Remove("IncidentCauseType")
             Session.Add("IncidentCauseType", CauseType.SelectedItem.Text)
         End If

@@ -84,7 +84,7 @@ ErrorHandler:
         Dim strLastContactID As String = ""
 
         If Not IsNothing(BillingCompany.SelectedItem) Then
-            If Not IsNothing(BillingAttentionTo.SelectedItem.Text) Then
+            If Not IsNothing(BillingAttentionTo.SelectedItem) Then
                 If Trim(BillingAttentionTo.SelectedItem.Text) <> "" Then
                     strSelected = BillingAttentionTo.SelectedItem.Text
                 End If
