@@ -270,6 +270,24 @@ Public Class ReportTests
         End Try
     End Sub
 
+    <Fact> Public Sub Job4_ProblemChartByDateKeepsToTheDates()
+        Dim summary = "Chart " & Stamp()
+        Dim recent = CInt(Db("INSERT INTO Problem (Summary, Status, Priority, StartDate) VALUES (@p0, 'Open', 2, localtimestamp) RETURNING ProblemID", summary))
+        Dim old = CInt(Db("INSERT INTO Problem (Summary, Status, Priority, StartDate) VALUES (@p0, 'Open', 2, localtimestamp - interval '400 days') RETURNING ProblemID", summary))
+        Try
+            Dim s = Login()
+            s.GetPage("ReportViewer.aspx")
+            s.PostBack("ReportViewer.aspx", F("EAModule", "Problem"), Nothing, "EAModule")
+            s.PostBack("ReportViewer.aspx", F("ReportName", "Open Problems by Date"), Nothing, "ReportName")
+            Dim today = DateTime.Now.ToString("M/d/yyyy", Globalization.CultureInfo.InvariantCulture)
+            Dim html = s.PostBack("ReportViewer.aspx", F("SDate", today, "EDate", today, "MaxRecords", "20000"), "ShowChart")
+            Assert.Contains("<td>" & recent & "</td>", html)
+            Assert.DoesNotContain("<td>" & old & "</td>", html)
+        Finally
+            Db("DELETE FROM Problem WHERE ProblemID IN (@p0, @p1) RETURNING 1", recent, old)
+        End Try
+    End Sub
+
     <Fact> Public Sub Job4_ContactReportRuns()
         Dim contact = "vc" & Stamp()
         Db("INSERT INTO Contact (ContactID, FirstName, LastName) VALUES (@p0, 'Viewer', 'Contact') RETURNING 1", contact)
