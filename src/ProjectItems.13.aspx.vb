@@ -279,9 +279,9 @@ Partial Class ProjectItems
             End If
         End If
 
-        ' TmpTier1 is assigned only when the text is already blank. Otherwise it stays Nothing, so
-        ' any non-blank Tier1 text is overwritten with Nothing.
-        If Trim(Tier1.Text) = "" Then
+        ' A typed Tier1 value is kept, trimmed; a blank field leaves TmpTier1 Nothing and
+        ' Tier1 empty.
+        If Trim(Tier1.Text) <> "" Then
             TmpTier1 = Trim(Tier1.Text)
         End If
         Tier1.Text = TmpTier1
