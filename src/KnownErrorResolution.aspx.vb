@@ -875,6 +875,8 @@ EndofMethod:
         Result = Instance.EAUpdate(ReturnValue, "KnownError", FieldName, UserName, strFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
         Instance = Nothing
 
+        Call ClearDirtyData()
+
 
         WorklogLabel.Text = Application.Item(Session("Language") & " Resolution for Known Error") & " " & Session("RecordLockKnownErrorID")
 
