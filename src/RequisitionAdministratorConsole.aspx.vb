@@ -163,9 +163,6 @@ Public Class RequisitionAdministratorConsole
         'Binding Data to grid
         If Not IsNothing(Session("ProjectConsoleSearchCriteria")) Then
             BindData()
-            If Not IsNothing(Session("ProjectConsoleDatagridPage")) Then
-                Datagrid4.CurrentPageIndex = Session("ProjectConsoleDatagridPage")
-            End If
         End If
 
         Exit Sub
@@ -518,6 +515,12 @@ PageError:
         Datagrid4.Columns.Add(C7)
 
         'Data Bind on reload
+        ' A saved page is restored before the bind when the result still reaches it.
+        If IsNothing(Session("ProjectConsoleDatagridPage")) OrElse Session("ProjectConsoleDatagridPage") * Datagrid4.PageSize >= ds.Tables(0).Rows.Count Then
+            Datagrid4.CurrentPageIndex = 0
+        Else
+            Datagrid4.CurrentPageIndex = Session("ProjectConsoleDatagridPage")
+        End If
         Datagrid4.DataSource = ds.Tables(0)
         Datagrid4.DataBind()
 
@@ -544,11 +547,6 @@ PageError:
 
         adap.Dispose()
         wb = Nothing
-
-        ' Restores the stored page index after the bind.
-        If Not (IsNothing(Session("ProjectConsoleDatagridPage"))) Then
-            Datagrid4.CurrentPageIndex = Session("ProjectConsoleDatagridPage")
-        End If
 
         Exit Sub
 
