@@ -34,11 +34,11 @@ Partial Public Class c
 		If Organization.SelectedItem.Text <> " " Then
 
 			'Set search criteria for DataGrid 
-			Session.Remove("SiteSearchCriteria")
+			Session.Remove("OrganizationSearchCriteria")
 			' The grid gets a substring match, but the record lookup below needs an exact name.
 			' For example, "Acme" lists "Acme Ltd" in the grid but opens no record unless a row is
 			' named exactly "Acme".
-			Session.Add("SiteSearchCriteria", "OrganizationName Like " & "'%" & Replace(Organization.SelectedItem.Text, "'", "''") & "%'")
+			Session.Add("OrganizationSearchCriteria", "OrganizationName Like " & "'%" & Replace(Organization.SelectedItem.Text, "'", "''") & "%'")
 
 			Dim sName As String
 
@@ -96,8 +96,8 @@ ErrorHandler:
 		If Department.SelectedItem.Text <> " " Then
 
 			'Set search criteria for DataGrid
-			Session.Remove("SiteSearchCriteria")
-			Session.Add("SiteSearchCriteria", "DepartmentName Like " & "'%" & Replace(Department.SelectedItem.Text, "'", "''") & "%'")
+			Session.Remove("DepartmentSearchCriteria")
+			Session.Add("DepartmentSearchCriteria", "DepartmentName Like " & "'%" & Replace(Department.SelectedItem.Text, "'", "''") & "%'")
 
 			Dim sName As String
 

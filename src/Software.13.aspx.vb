@@ -69,8 +69,8 @@ Partial Public Class Software
         Dim rs As New ADODB.Recordset
 
         If Organization.SelectedItem.Text <> " " Then
-            Session.Remove("SiteSearchCriteria")
-            Session.Add("SiteSearchCriteria", "OrganizationName Like '%" & Replace(Organization.SelectedItem.Text, "'", "''") & "%'")
+            Session.Remove("OrganizationSearchCriteria")
+            Session.Add("OrganizationSearchCriteria", "OrganizationName Like '%" & Replace(Organization.SelectedItem.Text, "'", "''") & "%'")
             l_OrganizationName = Organization.SelectedItem.Text
             EasyAccess = CreateObject("EasyAccess.biz")
             rs = EasyAccess.EAGet("Organization", "OrganizationID", "OrganizationName = '" & Replace(l_OrganizationName, "'", "''") & "'", 9999, "OrganizationName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
@@ -114,8 +114,8 @@ ErrorHandler:
         Dim rs As New ADODB.Recordset
 
         If Department.SelectedItem.Text <> " " Then
-            Session.Remove("SiteSearchCriteria")
-            Session.Add("SiteSearchCriteria", "DepartmentName Like '%" & Replace(Department.SelectedItem.Text, "'", "''") & "%'")
+            Session.Remove("DepartmentSearchCriteria")
+            Session.Add("DepartmentSearchCriteria", "DepartmentName Like '%" & Replace(Department.SelectedItem.Text, "'", "''") & "%'")
             l_DepartmentName = Department.SelectedItem.Text
             EasyAccess = CreateObject("EasyAccess.biz")
             rs = EasyAccess.EAGet("Department", "DepartmentID", "DepartmentName = '" & Replace(l_DepartmentName, "'", "''") & "'", 9999, "DepartmentName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)

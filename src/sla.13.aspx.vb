@@ -234,8 +234,8 @@ PROC_ERR:
         ' Only the single-space placeholder counts as no selection. In that case any earlier
         ' criteria and RecordLockOrganizationID are left as they were.
         If Me.ProviderOrganization.SelectedItem.Text <> " " Then
-            Session.Remove("SiteSearchCriteria")
-            Session.Add("SiteSearchCriteria", "OrganizationName Like '%" & Replace(Me.ProviderOrganization.SelectedItem.Text, "'", "''") & "%'")
+            Session.Remove("OrganizationSearchCriteria")
+            Session.Add("OrganizationSearchCriteria", "OrganizationName Like '%" & Replace(Me.ProviderOrganization.SelectedItem.Text, "'", "''") & "%'")
             strOrganizationName = Me.ProviderOrganization.SelectedItem.Text
             objBiz = CreateObject("EasyAccess.biz")
             rstOrganizationFields = objBiz.EAGet("Organization" _
@@ -276,8 +276,8 @@ PROC_ERR:
         ' Only the single-space placeholder counts as no selection. In that case any earlier
         ' criteria and RecordLockDepartmentID are left as they were.
         If Me.ProviderDepartment.SelectedItem.Text <> " " Then
-            Session.Remove("SiteSearchCriteria")
-            Session.Add("SiteSearchCriteria", "DepartmentName Like '%" & Replace(Me.ProviderDepartment.SelectedItem.Text, "'", "''") & "%'")
+            Session.Remove("DepartmentSearchCriteria")
+            Session.Add("DepartmentSearchCriteria", "DepartmentName Like '%" & Replace(Me.ProviderDepartment.SelectedItem.Text, "'", "''") & "%'")
             strDepartmentName = Me.ProviderDepartment.SelectedItem.Text
             objBiz = CreateObject("EasyAccess.biz")
             rstDepartmentFields = objBiz.EAGet("Department" _

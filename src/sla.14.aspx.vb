@@ -101,8 +101,8 @@ PROC_ERR:
         Dim myOrg As Recordset = New RecordsetClass
         
         If ReceiverOrganization.SelectedItem.Text <> " " Then
-            Session.Remove("SiteSearchCriteria")
-            Session.Add("SiteSearchCriteria", "OrganizationName Like '%" & Replace(ReceiverOrganization.SelectedItem.Text, "'", "''") & "%'")
+            Session.Remove("OrganizationSearchCriteria")
+            Session.Add("OrganizationSearchCriteria", "OrganizationName Like '%" & Replace(ReceiverOrganization.SelectedItem.Text, "'", "''") & "%'")
             
             OrganizationName = ReceiverOrganization.SelectedItem.Text
             objOrg = CreateObject("EasyAccess.biz")
@@ -138,8 +138,8 @@ PROC_ERR:
 		dim objDepartment as object
         
         If ReceiverDepartment.SelectedItem.Text <> " " Then
-            Session.Remove("SiteSearchCriteria")
-            Session.Add("SiteSearchCriteria", "DepartmentName Like '%" & Replace(ReceiverDepartment.SelectedItem.Text, "'", "''") & "%'")
+            Session.Remove("DepartmentSearchCriteria")
+            Session.Add("DepartmentSearchCriteria", "DepartmentName Like '%" & Replace(ReceiverDepartment.SelectedItem.Text, "'", "''") & "%'")
             
             DepartmentName = ReceiverDepartment.SelectedItem.Text
             objDepartment = CreateObject("EasyAccess.biz")
