@@ -77,7 +77,7 @@ Partial Public Class PurchaseOrderCatalogue
         End If
 
         If Trim(QuantityRequested.Text) <> "" Then
-            Parameter(5) = "QuantityRequested = '" & Replace(QuantityRequested.Text, "'", "''") & "'"
+            Parameter(5) = "QuantityRequested = '" & Replace(Replace(QuantityRequested.Text, ",", "."), "'", "''") & "'"
         Else : Parameter(5) = "QuantityRequested  = NULL"
         End If
         If Trim(ItemCost.Text) <> "" Then
@@ -98,7 +98,7 @@ Partial Public Class PurchaseOrderCatalogue
         Else : Parameter(9) = "ReceivedBy = NULL"
         End If
         If Trim(QuantityReceived.Text) <> "" Then
-            Parameter(10) = "QuantityReceived = '" & Replace(QuantityReceived.Text, "'", "''") & "'"
+            Parameter(10) = "QuantityReceived = '" & Replace(Replace(QuantityReceived.Text, ",", "."), "'", "''") & "'"
         Else : Parameter(10) = "QuantityReceived = NULL"
         End If
         If Trim(ReceivedCost.Text) <> "" Then

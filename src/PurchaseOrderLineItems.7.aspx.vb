@@ -267,7 +267,7 @@ ErrorHandler:
         End If
 
         If Trim(QuantityRequested.Text) <> "" Then
-            Arraylist.SetValue("QuantityRequested = '" + Replace(QuantityRequested.Text, "'", "''") + "'", 5)
+            Arraylist.SetValue("QuantityRequested = '" + Replace(Replace(QuantityRequested.Text, ",", "."), "'", "''") + "'", 5)
         Else
             Arraylist.SetValue("QuantityRequested  = NULL", 5)
         End If
@@ -297,7 +297,7 @@ ErrorHandler:
         End If
 
         If Trim(QuantityReceived.Text) <> "" Then
-            Arraylist.SetValue("QuantityReceived = '" + Replace(QuantityReceived.Text, "'", "''") + "'", 10)
+            Arraylist.SetValue("QuantityReceived = '" + Replace(Replace(QuantityReceived.Text, ",", "."), "'", "''") + "'", 10)
         Else
             Arraylist.SetValue("QuantityReceived = NULL", 10)
         End If

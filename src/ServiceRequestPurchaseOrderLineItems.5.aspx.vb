@@ -244,7 +244,7 @@ ErrorHandler:
         End If
 
         If Trim(QuantityRequested.Text) <> "" Then
-            arSQL(5) = "QuantityRequested = '" & Replace(QuantityRequested.Text, "'", "''") & "'"
+            arSQL(5) = "QuantityRequested = '" & Replace(Replace(QuantityRequested.Text, ",", "."), "'", "''") & "'"
         Else
             arSQL(5) = "QuantityRequested  = NULL"
         End If
@@ -274,7 +274,7 @@ ErrorHandler:
         End If
 
         If Trim(QuantityReceived.Text) <> "" Then
-            arSQL(10) = "QuantityReceived = '" & Replace(QuantityReceived.Text, "'", "''") & "'"
+            arSQL(10) = "QuantityReceived = '" & Replace(Replace(QuantityReceived.Text, ",", "."), "'", "''") & "'"
         Else
             arSQL(10) = "QuantityReceived = NULL"
         End If
