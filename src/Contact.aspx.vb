@@ -274,7 +274,7 @@ ErrorHandler:
                 ' This filter uses the item's display text with a trailing wildcard, while the
                 ' database lookup above uses its value. For example, the text "jsmith" gives "(&
                 ' (sAMAccountName=jsmith*) )".
-                Session.Add("LDAPContactSearchCriteria", "(& (sAMAccountName=" & AssignedTo.SelectedItem.Text & "*) )")
+                Session.Add("LDAPContactSearchCriteria", "(& (sAMAccountName=" & Replace(Replace(Replace(Replace(AssignedTo.SelectedItem.Text, "\", "\5c"), "*", "\2a"), "(", "\28"), ")", "\29") & "*) )")
             End If
             'Send to LDAPContact profile page whether the record is found or not
             Response.Redirect("LDAPContact.aspx")

@@ -150,7 +150,7 @@ ErrorHandler:
         If Session("ContactViaLDAP") = "Enabled" Then
             Session.Remove("LDAPContactSearchCriteria")
             'State Address Search
-            Session.Add("LDAPContactSearchCriteria", "(& (postalCode=" & Replace(Replace(Replace(Zip.Text, "\", "\5c"), "(", "\28"), ")", "\29") & "*) )")
+            Session.Add("LDAPContactSearchCriteria", "(& (postalCode=" & EscapeLdapFilterValue(Zip.Text) & "*) )")
             'Response redirect to LDAP Contact Page
             Response.Redirect("LDAPContact.aspx")
         Else

@@ -164,7 +164,7 @@ PROC_EXIT:
         If Session("ContactViaLDAP") = "Enabled" Then
             Session.Remove("LDAPContactSearchCriteria")
             If Not IsNothing(Me.ContactID.SelectedItem) Then
-                Session.Add("LDAPContactSearchCriteria", "(& (sAMAccountName=" & Me.ContactID.SelectedItem.Text & "*)) ")
+                Session.Add("LDAPContactSearchCriteria", "(& (sAMAccountName=" & EscapeLdapFilterValue(Me.ContactID.SelectedItem.Text) & "*)) ")
             End If
             Response.Redirect("LDAPContact.aspx")
         Else

@@ -114,7 +114,7 @@ bypass:
         If Session("ContactViaLDAP") = "Enabled" Then
             Session.Remove("LDAPContactSearchCriteria")
             If Not IsNothing(ContactID.SelectedItem) Then
-                Session.Add("LDAPContactSearchCriteria", "(& (sAMAccountName=" & ContactID.SelectedItem.Text & "*) )")
+                Session.Add("LDAPContactSearchCriteria", "(& (sAMAccountName=" & EscapeLdapFilterValue(ContactID.SelectedItem.Text) & "*) )")
             End If
             Response.Redirect("LDAPContact.aspx")
         Else
@@ -268,7 +268,7 @@ bypass:
         Session.Remove("CompanyPageIndex")
         If Session("ContactViaLDAP") = "Enabled" Then
             Session.Remove("LDAPContactSearchCriteria")
-            Session.Add("LDAPContactSearchCriteria", "(& (Company=" & CompanyDropDownList.SelectedItem.Text & "*) )")
+            Session.Add("LDAPContactSearchCriteria", "(& (Company=" & EscapeLdapFilterValue(CompanyDropDownList.SelectedItem.Text) & "*) )")
             Response.Redirect("LDAPContact.aspx")
         Else
             Response.Redirect("Company.aspx")
