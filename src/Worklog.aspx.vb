@@ -456,11 +456,11 @@ ErrorHandler:
         'Submit notification if it meets the criteria
 
         Dim obj2 As Object = CreateObject("EasyAccess.biz")
-        Dim NotificationResult As Object = obj2.CheckNotificationCriteria(NewWorklogID, Session("LoginType"), "IncidentWorklog", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim NotificationResult As Object = obj2.CheckNotificationCriteria(NewWorklogID, Session("LoginID"), "IncidentWorklog", Session("LoginType"), Session("LoginID"), Session.SessionID)
         obj2 = Nothing
 
         obj2 = CreateObject("EasyAccess.biz")
-        NotificationResult = obj2.CheckNotificationCriteria(NewWorklogID, Session("LoginType"), "IncidentWorklog, Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        NotificationResult = obj2.CheckNotificationCriteria(NewWorklogID, Session("LoginID"), "IncidentWorklog, Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
         obj2 = Nothing
 
         FreeTextBox1.Text = ""
