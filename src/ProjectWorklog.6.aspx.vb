@@ -136,15 +136,25 @@ End Function
 Sub RestoreDirtyData()
     If Not IsNothing(Session("ProjectWorklogResource")) = True Then
         If Resource.Items.Count < 1 Then Resource.Items.Add(" ")
-        Resource.SelectedIndex = 0
-        ' The saved text is shown by renaming the first item, so the list does not need to contain
-        ' that value. A placeholder item is added first when the list is empty.
-        Resource.SelectedItem.Text = Session("ProjectWorklogResource")
+        ' An item whose text matches the saved text is selected; if none matches, the saved text
+        ' is shown by renaming the first item (a placeholder is added first when the list is empty).
+        Dim AgentItem As ListItem = Resource.Items.FindByText(Session("ProjectWorklogResource"))
+        If AgentItem Is Nothing Then
+            Resource.SelectedIndex = 0
+            Resource.SelectedItem.Text = Session("ProjectWorklogResource")
+        Else
+            Resource.SelectedIndex = Resource.Items.IndexOf(AgentItem)
+        End If
     End If
     If Not IsNothing(Session("ProjectWorklogRate")) = True Then
         If Rate.Items.Count < 1 Then Rate.Items.Add(" ")
-        Rate.SelectedIndex = 0
-        Rate.SelectedItem.Text = Session("ProjectWorklogRate")
+        Dim RateItem As ListItem = Rate.Items.FindByText(Session("ProjectWorklogRate"))
+        If RateItem Is Nothing Then
+            Rate.SelectedIndex = 0
+            Rate.SelectedItem.Text = Session("ProjectWorklogRate")
+        Else
+            Rate.SelectedIndex = Rate.Items.IndexOf(RateItem)
+        End If
     End If
     If Not IsNothing(Session("ProjectWorklogTier3")) = True Then
         If Tier3.Items.Count < 1 Then Tier3.Items.Add(" ")
