@@ -280,8 +280,11 @@ DatabaseSkip:
         System.IO.File.Delete(CrystalTempFileNamePath)
         Response.End()
 
-        ' Error Trap for this Procedure
+        ' Error Trap for this Procedure. The abort raised by Response.End lands here too, so the
+        ' report is closed after the download as well as after an error.
 ErrorHandler:
+        CrystalReport.Close()
+        CrystalReport.Dispose()
 
     End Sub
 
