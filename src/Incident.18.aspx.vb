@@ -344,7 +344,7 @@ ErrorHandler:
             aContact(2) = "LastName = ''"
         End If
         'SET the Contact.CompanyName field
-        If Not IsNothing(CompanyDropDownList.SelectedItem.Text) And CompanyDropDownList.SelectedItem.Text <> "" Then
+        If Not IsNothing(CompanyDropDownList.SelectedItem) AndAlso CompanyDropDownList.SelectedItem.Text <> "" Then
             aContact(3) = "CompanyName = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "'"
         Else
             aContact(3) = "CompanyName = ''"
