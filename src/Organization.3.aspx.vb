@@ -158,7 +158,7 @@ ErrorHandler:
             Session.Remove("LDAPContactSearchCriteria")
             ' The directory search uses the item's display text, not its value, with a
             ' trailing * for a prefix match, e.g. text "abc" gives "(sAMAccountName=abc*) ".
-            If IsNothing(ContactDropDown.SelectedItem) = False Then Session.Add("LDAPContactSearchCriteria", "(sAMAccountName=" & ContactDropDown.SelectedItem.Text & "*) ")
+            If IsNothing(ContactDropDown.SelectedItem) = False Then Session.Add("LDAPContactSearchCriteria", "(sAMAccountName=" & Replace(Replace(Replace(Replace(ContactDropDown.SelectedItem.Text, "\", "\5c"), "*", "\2a"), "(", "\28"), ")", "\29") & "*) ")
             Response.Redirect("LDAPContact.aspx")
         Else
             Response.Redirect("Contact.aspx")

@@ -189,7 +189,7 @@ ErrorHandler:
             If Not IsNothing(ContactDropDown.SelectedItem) Then
                 ' Prefix match on the item's display text, not its value. For example, "jsmi"
                 ' gives "(sAMAccountName=jsmi*) ".
-                Session.Add("LDAPContactSearchCriteria", "(sAMAccountName=" & ContactDropDown.SelectedItem.Text & "*) ")
+                Session.Add("LDAPContactSearchCriteria", "(sAMAccountName=" & Replace(Replace(Replace(Replace(ContactDropDown.SelectedItem.Text, "\", "\5c"), "*", "\2a"), "(", "\28"), ")", "\29") & "*) ")
             End If
             Response.Redirect("LDAPContact.aspx")
         Else
