@@ -170,6 +170,10 @@ PopupErr1:
         If TotalRecords < 20 Then
             DataGrid1.CurrentPageIndex = 0
         End If
+        ' A stored page index past the last page moves the grid to the last page that has rows.
+        If DataGrid1.CurrentPageIndex * DataGrid1.PageSize >= CInt(TotalRecords) Then
+            DataGrid1.CurrentPageIndex = Math.Max(0, (CInt(TotalRecords) - 1) \ DataGrid1.PageSize)
+        End If
         DataGrid1.DataSource = objDS.Tables(0)
         DataGrid1.DataBind()
         If DataGrid1.Items.Count = 0 Then

@@ -28,7 +28,7 @@
     <div><asp:Label ID="CostInformationLabel" runat="server" Text="Cost Information" /></div>
     <div><asp:LinkButton ID="MainConsole" runat="server" Text="Main Console" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>
-    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="FinanceID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
+    <div><asp:DataGrid ID="DataGrid1" runat="server" AllowPaging="True" PageSize="20" AllowSorting="True" AutoGenerateColumns="False" DataKeyField="FinanceID" OnItemCommand="DataGrid1_Click"></asp:DataGrid></div>
     <div><asp:Label ID="NumFoundLabel" runat="server" /></div>
     <div><asp:Button ID="Search" runat="server" Text="Search" /></div>
     <div><asp:Label ID="DBIDLabel" runat="server" Text="DBID" /> <asp:TextBox ID="DBID" runat="server" /></div>

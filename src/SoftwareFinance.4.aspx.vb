@@ -170,6 +170,10 @@ ErrorHandler:
         DataGrid1.Columns.Add(SoftwareFinanceDescription)
 
         If FinanceCount < 10 Then DataGrid1.CurrentPageIndex = 0
+        ' A stored page index past the last page moves the grid to the last page that has rows.
+        If DataGrid1.CurrentPageIndex * DataGrid1.PageSize >= CInt(FinanceCount) Then
+            DataGrid1.CurrentPageIndex = Math.Max(0, (CInt(FinanceCount) - 1) \ DataGrid1.PageSize)
+        End If
         DataGrid1.DataSource = DataSet.Tables(0)
         DataGrid1.DataBind()
 
