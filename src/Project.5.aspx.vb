@@ -402,8 +402,10 @@ Partial Public Class Project
 
         'Stamp all of the Child Worker with the Same Last Modified On Date Time as this record
 
+        Application.Lock()
         Application.Item("ProjectDBTimestamp") = Now()
         Application.Item("ProjectSubmitterSessionID") = Request("ASP.NET_SessionID")
+        Application.UnLock()
         ProjectLabel.Text = Application.Item(Session("Language") & " Project") & " " & Name.Text
         ProjectLabel.ToolTip = Application.Item(Session("Language") & " Project") & " " & Name.Text
 

@@ -883,8 +883,10 @@ Partial Public Class ServiceRequest
 
 			End If
 
+			Application.Lock()
 			Application.Item("ChangeDBTimestamp") = Now()
 			Application.Item("ChangeSubmitterSessionID") = Request("ASP.NET_SessionID")
+			Application.UnLock()
 
 			Session.Add("RecordLockChangeID", NewRecordID)
 

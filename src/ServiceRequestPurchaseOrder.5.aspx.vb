@@ -210,8 +210,10 @@ NoTrace:
             oAccess = Nothing
 
         End If
+        Application.Lock()
         Application.Item("PurchaseOrderDBTimestamp") = Now()
         Application.Item("PurchaseOrderSubmitterSessionID") = Request("ASP.NET_SessionID")
+        Application.UnLock()
         Call Clearfields()
         Session.Remove("RecordLockPurchaseOrderID")
         Response.Redirect("ServiceRequestPurchaseOrder.aspx")

@@ -170,8 +170,10 @@ ErrorHandler:
         RmDir(pFolderPath)
 
         'Cause the search to rerun if we jump over to the SoftwareSearch page...
+        Application.Lock()
         Application.Item("SoftwareDBTimestamp") = Now()
         Application.Item("SoftwareSubmitterSessionID") = Request.Item("ASP.NET_SessionID")
+        Application.UnLock()
 
         ' Clear the fields after the record is deleted.
         Clear_Info()
