@@ -189,8 +189,10 @@ No_Err:
 
         ClearProject()
         Session.Remove("ProjectSearchDatagridPage")
+        Application.Lock()
         Application("ProjectDBTimestamp") = Now
         Application("ProjectSubmitterSessionID") = Request("ASP.NET_SessionID")
+        Application.UnLock()
         Exit Sub
 
 Yes_Err:
