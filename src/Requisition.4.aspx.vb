@@ -122,6 +122,7 @@ Partial Public Class Requisition
         Dim ds As DataSet
         Dim Count As Integer
         Dim WorklogCount As Int32
+        Dim GroupsAdded As Boolean
         ds = New DataSet
         If State.Items.Count < 1 Then
             State.Items.Add(" ")
@@ -186,9 +187,9 @@ Partial Public Class Requisition
             Next
             ds.Dispose()
         End If
-        Version.Items.Add(" ")
-        Platform.Items.Add(" ")
-        Database.Items.Add(" ")
+        If Version.Items.Count < 1 Then Version.Items.Add(" ")
+        If Platform.Items.Count < 1 Then Platform.Items.Add(" ")
+        If Database.Items.Count < 1 Then Database.Items.Add(" ")
         If SLA.Items.Count < 1 Then
             SLA.Items.Add(" ")
             objBizLogicVB = CreateObject("BeldaLia.biz")
@@ -217,15 +218,15 @@ Partial Public Class Requisition
                         CompanyDropDownList.Items.Add(CompanyADORecordset.Fields("CompanyName").Value)
                         CompanyDropDownList.Items(Count).Text = CompanyADORecordset.Fields("CompanyName").Value
                         CompanyDropDownList.Items(Count).Value = CompanyADORecordset.Fields("CompanyName").Value
+                        Count = Count + 1
                     End If
                     CompanyADORecordset.MoveNext()
-                    Count = Count + 1
                 Loop
                 CompanyADORecordset.Close()
                 objBizLogicVB = Nothing
             End If
         Else
-            CompanyDropDownList.Items.Add(" ")
+            If CompanyDropDownList.Items.Count < 1 Then CompanyDropDownList.Items.Add(" ")
         End If
         If Session("LoginType") = "Agent" Then
             If BusinessUnit.Items.Count < 1 Then
@@ -247,7 +248,7 @@ Partial Public Class Requisition
                 objBizLogicVB = Nothing
             End If
         Else
-            BusinessUnit.Items.Add(" ")
+            If BusinessUnit.Items.Count < 1 Then BusinessUnit.Items.Add(" ")
         End If
         If Session("LoginType") = "Agent" Then
             If SiteDropDownList.Items.Count < 1 Then
@@ -269,7 +270,7 @@ Partial Public Class Requisition
                 objBizLogicVB = Nothing
             End If
         Else
-            SiteDropDownList.Items.Add(" ")
+            If SiteDropDownList.Items.Count < 1 Then SiteDropDownList.Items.Add(" ")
         End If
         If Session("LoginType") = "Agent" Then
             If Organization.Items.Count < 1 Then
@@ -291,7 +292,7 @@ Partial Public Class Requisition
                 objBizLogicVB = Nothing
             End If
         Else
-            Organization.Items.Add(" ")
+            If Organization.Items.Count < 1 Then Organization.Items.Add(" ")
         End If
         If Session("LoginType") = "Agent" Then
             If Department.Items.Count < 1 Then
@@ -313,7 +314,7 @@ Partial Public Class Requisition
                 objBizLogicVB = Nothing
             End If
         Else
-            Department.Items.Add(" ")
+            If Department.Items.Count < 1 Then Department.Items.Add(" ")
         End If
         If ContactID.Items.Count < 1 Then
             ContactID.Items.Add(" ")
@@ -518,7 +519,7 @@ Partial Public Class Requisition
             IncidentID.Text = vntIncidentID
             IncidentLabel.Text = "Requisition " & vntIncidentID
             If Not IsDBNull(ADORecordset.Fields("FirstName").Value) Then FirstName.Text = ADORecordset.Fields("FirstName").Value
-            If Not IsDBNull(ADORecordset.Fields("Organization").Value) Then AssignedTo.Items(0).Text = ADORecordset.Fields("AssignedTo").Value
+            If Not IsDBNull(ADORecordset.Fields("AssignedTo").Value) Then AssignedTo.Items(0).Text = ADORecordset.Fields("AssignedTo").Value
             If Not IsDBNull(ADORecordset.Fields("StatusReason").Value) Then StatusReason.Items(0).Text = ADORecordset.Fields("StatusReason").Value
             If Not IsDBNull(ADORecordset.Fields("ApprovalStatus").Value) Then ApprovalStatus.Items(0).Text = ADORecordset.Fields("ApprovalStatus").Value
             If Not IsDBNull(ADORecordset.Fields("Impact").Value) Then Impact.Items(0).Text = ADORecordset.Fields("Impact").Value
@@ -636,6 +637,7 @@ Partial Public Class Requisition
                 DatabaseArray(0) = Replace(Product.SelectedItem.Text, "'", "''")
                 DatabaseArray(1) = Replace(Version.SelectedItem.Text, "'", "''")
                 DatabaseArray(2) = Replace(Platform.SelectedItem.Text, "'", "''")
+                GroupsAdded = True
                 DatabaseArray(3) = ""
                 objBizLogicVB = CreateObject("BeldaLia.biz")
                 DatabaseADORecordset = objBizLogicVB.getDatabaseList("Requisition", DatabaseArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -779,7 +781,7 @@ Partial Public Class Requisition
                 DepartmentADORecordset.Close()
                 objBizLogicVB = Nothing
             End If
-            If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Modify", "Incident") <> True Then
+            If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Modify", "Requisition") <> True Then
                 SaveIncident.Enabled = False
             End If
             Dim CurrentProduct As String
@@ -906,7 +908,7 @@ Partial Public Class Requisition
                 Loop
                 DatabaseADORecordset.Close()
                 objBizLogicVB = Nothing
-                If Session("GroupAssignments") = "Enabled" Then
+                If Session("GroupAssignments") = "Enabled" And Not GroupsAdded Then
                     DatabaseArray(0) = Product.SelectedItem.Value
                     DatabaseArray(1) = Version.SelectedItem.Value
                     DatabaseArray(2) = Platform.SelectedItem.Value
@@ -937,7 +939,7 @@ Partial Public Class Requisition
                 ContactsADORecordset.MoveFirst()
             End If
             Do While Not ContactsADORecordset.EOF
-                If Not IsDBNull(ContactsADORecordset.Fields("Asset")) Then
+                If Not IsDBNull(ContactsADORecordset.Fields("Asset").Value) Then
                     AssetDropDownList.Items.Add(ContactsADORecordset.Fields("Asset").Value)
                 End If
                 ContactsADORecordset.MoveNext()
