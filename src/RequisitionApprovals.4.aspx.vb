@@ -107,7 +107,7 @@ Partial Public Class RequisitionApprovals
                 NumFoundLabel.ForeColor = Color.White
             End If
         Else
-            PageLabel1.Text = Application.Item(Session("Language") & " Viewing Page") & " " & (DataGrid1.CurrentPageIndex + 1) & Application.Item(Session("Language") & "of") & " " & DataGrid1.PageCount
+            PageLabel1.Text = Application.Item(Session("Language") & " Viewing Page") & " " & (DataGrid1.CurrentPageIndex + 1) & " " & Application.Item(Session("Language") & " of") & " " & DataGrid1.PageCount
             PageLabel1.Visible = True
             PageLabel1.ForeColor = Color.White
             DataGrid1.Visible = True
