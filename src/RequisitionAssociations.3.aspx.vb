@@ -92,7 +92,7 @@ Partial Public Class RequisitionAssociations
 
         ' The highlight is applied after BindData, because SelectedItem exists only once rows are
         ' bound. The stored value is used as a row index on the current page.
-        If Not IsNothing(Session("HighlightedRequisitionAssociationID")) Then
+        If Not IsNothing(Session("HighlightedRequisitionAssociationID")) AndAlso CInt(Session("HighlightedRequisitionAssociationID")) < DataGrid1.Items.Count Then
             DataGrid1.SelectedIndex = Session("HighlightedRequisitionAssociationID")
             DataGrid1.SelectedItem.BackColor = Gray
             DataGrid1.SelectedItem.ForeColor = White
@@ -241,6 +241,7 @@ Partial Public Class RequisitionAssociations
         If Not Page.IsPostBack Then RestoreDirtyData()
 
 PROC_ERR:
+        If Err.Number <> 0 Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class
