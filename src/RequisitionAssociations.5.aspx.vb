@@ -161,6 +161,9 @@ Partial Public Class RequisitionAssociations
         objdb = Nothing
 
 ErrorHandler:
+        If Not objrs Is Nothing AndAlso (objrs.State And ObjectStateEnum.adStateOpen) <> 0 Then
+            objrs.Close()
+        End If
     End Sub
     '07/24/2012 - End
 
