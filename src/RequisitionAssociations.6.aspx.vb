@@ -407,7 +407,7 @@ Partial Class RequisitionAssociations
         If ModuleName = "Project" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", ModuleName) = False Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " You do not have permission to read Project Information.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
-                Session.Remove("ProjectAssociationSearchEAModule")
+                Session.Remove("RequisitionAssociationSearchEAModule")
                 Exit Sub
             End If
             SQLstmtDataGrid2 = ModuleName + "ID as C1, ProjectName as C2, ProjectType as C3, Status as C4"
@@ -422,7 +422,7 @@ Partial Class RequisitionAssociations
         If ModuleName = "Software" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Asset") = False Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " You do not have permission to read Asset Information ") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
-                Session.Remove("ProjectAssociationSearchEAModule")
+                Session.Remove("RequisitionAssociationSearchEAModule")
                 Exit Sub
             End If
             SQLstmtDataGrid2 = ModuleName + "ID as C1, SoftwareName as C2, Description as C3, Publisher as C4"
@@ -499,7 +499,7 @@ Partial Class RequisitionAssociations
             Else
                 Me.PageLabel2.Text = Application.Item(Session("Language") & " Viewing Page") & " " & (Datagrid2.CurrentPageIndex + 1) & " " & Application.Item(Session("Language") & " of") & " " & Datagrid2.PageCount
                 Me.PageLabel2.Visible = True
-                Me.PageLabel1.ForeColor = System.Drawing.Color.White
+                Me.PageLabel2.ForeColor = System.Drawing.Color.White
                 Datagrid2.Visible = True
 
                 myFirstItem = (Datagrid2.CurrentPageIndex * 20) + 1
@@ -516,7 +516,7 @@ Partial Class RequisitionAssociations
 
         End If
 
-        If IsNothing(Session("RequisitionHighlightedModuleAssociationID")) = False Then
+        If IsNothing(Session("RequisitionHighlightedModuleAssociationID")) = False AndAlso CInt(Session("RequisitionHighlightedModuleAssociationID")) >= 0 AndAlso CInt(Session("RequisitionHighlightedModuleAssociationID")) < Datagrid2.Items.Count Then
             Datagrid2.SelectedIndex = Session("RequisitionHighlightedModuleAssociationID")
             Datagrid2.SelectedItem.BackColor = System.Drawing.Color.Gray
             Datagrid2.SelectedItem.ForeColor = System.Drawing.Color.White
