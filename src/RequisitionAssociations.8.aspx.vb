@@ -131,6 +131,7 @@ Partial Public Class RequisitionAssociations
         Response.Redirect("RequisitionAssociations.aspx")
         Exit Sub
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & " "", vbCritical, """ & Session.Item("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class
