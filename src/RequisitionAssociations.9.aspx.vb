@@ -135,6 +135,9 @@ ErrorHandler:
         Response.Redirect("RequisitionAssociations.aspx")
 
 ErrorHandler:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""Unable to delete the Association."", vbExclamation, """ & Session("MsgBoxTitle") & """</script>"
+        End If
 
     End Sub
 
@@ -242,6 +245,18 @@ ErrorHandler:
         NumFoundLabel2.Text = ""
 
 ErrorHandler:
+        If Err.Number <> 0 Then
+            PreSavedCriteria.Items.Clear()
+            PreSavedCriteria.Items.Add(" ")
+            Session.Remove("RequisitionAssociationSearchCriteria")
+            Session.Remove("HighlightedRequisitionAssociationID")
+            Session.Remove("RequisitionHighlightedModuleAssociationID")
+            Session.Remove("RequisitionAssociationSearchEAModule")
+            SearchCriteria.Text = ""
+            Datagrid2.Visible = False
+            PageLabel2.Text = ""
+            NumFoundLabel2.Text = ""
+        End If
 
     End Sub
 
