@@ -367,8 +367,10 @@ Partial Public Class RequisitionSearch
         SetLoginView()
 
         '-----------------------------------------------------------------
+        Exit Sub
 
 CatchException:
+        ErrorMessage.Text = "An error occurred while loading the page. Please try again."
     End Sub
 
 End Class
