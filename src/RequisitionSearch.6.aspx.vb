@@ -138,6 +138,10 @@ Partial Public Class RequisitionSearch
 
         DataGrid1.DataSource = objDataSet.Tables(0)
 
+        If IsNothing(Session("RequisitionSearchDatagridPage")) = False Then
+            DataGrid1.CurrentPageIndex = Session("RequisitionSearchDatagridPage")
+        End If
+
         DataGrid1.DataBind()
 
 
@@ -165,10 +169,6 @@ Partial Public Class RequisitionSearch
 
         objDataAdapter.Dispose()
         Form = Nothing
-
-        If IsNothing(Session("RequisitionSearchDatagridPage")) = False Then
-            DataGrid1.CurrentPageIndex = Session("RequisitionSearchDatagridPage")
-        End If
 
         DataGrid1.Columns(Session("RequisitionSearchSortColumnNumber")).HeaderStyle.BackColor = System.Drawing.Color.Gainsboro
         DataGrid1.Columns(Session("RequisitionSearchSortColumnNumber")).ItemStyle.BackColor = System.Drawing.Color.Gainsboro
