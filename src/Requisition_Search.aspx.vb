@@ -69,7 +69,7 @@ Partial Public Class RequisitionSearch
 
         'Adds to Requisitions criteria / compares the Requisition ID text box value with Requisition ID
         If Trim(IncidentID.Text) <> "" Then
-            strCriteria0 = "RequisitionID = " + IncidentID.Text
+            strCriteria0 = strCriteria0 + "RequisitionID = " + IncidentID.Text
         End If
 
         'Adds to strCriteria 1 / Priority Dropdown
@@ -151,10 +151,10 @@ Partial Public Class RequisitionSearch
         If Trim(LastName.Text) <> "" Then
             If strCriteria0 = "" Or strCriteria0 = "Not " Then
                 strCriteria0 = strCriteria0 + "LastName Like '%" + _
-                      Replace(LastName.Text, "'", "''") + "'"
+                      Replace(LastName.Text, "'", "''") + "%'"
             Else
                 strCriteria0 = strCriteria0 + " " + LogicOperator + " LastName Like '%" + _
-                      Replace(LastName.Text, "'", "''") + "'"
+                      Replace(LastName.Text, "'", "''") + "%'"
             End If
         End If
 
@@ -203,7 +203,7 @@ Partial Public Class RequisitionSearch
 
             If strCriteria0 = "" Or strCriteria0 = "Not " Then
                 strCriteria0 = strCriteria0 + "CreateDate >= '" + _
-                  strCriteria1 + "' " + LogicOperator + _
+                  strCriteria1 + "' And" + _
                   " CreateDate <= '" + strCriteria2 + "'"
             Else
                 strCriteria0 = strCriteria0 + " " + LogicOperator + " CreateDate >= '" + _
@@ -235,7 +235,7 @@ Partial Public Class RequisitionSearch
             strCriteria0 = "1=1"
         End If
 
-        If Session("SingleGroupMember") <> False Then
+        If Not IsNothing(Session("SingleGroupMember")) AndAlso CStr(Session("SingleGroupMember")) <> CStr(False) Then
             strCriteria0 = strCriteria0 + " And AssignedToGroup = '" + Replace(Session("SingleGroupMember"), "'", "''") + "'"
         End If
 
