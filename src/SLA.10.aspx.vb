@@ -10,7 +10,7 @@ Partial Class sla
         Dim myKey
         Dim rsList As New ADODB.Recordset
 
-        ' Errors jump to PROC_ERR, which exits silently, only when tracing is off. With tracing on
+        ' Errors jump to PROC_ERR, which shows a message and exits, only when tracing is off. With tracing on
         ' they propagate, so the lists may be left holding only their placeholder.
         If Session("Tracing") = "False" Then On Error GoTo PROC_ERR
 
@@ -117,8 +117,9 @@ Partial Class sla
 PROC_EXIT:
         Exit Sub
 
-' Any error just leaves the handler, with no message to the user.
+' Any error leaves the handler after queuing a message to the user.
 PROC_ERR:
+        ClientScript.RegisterStartupScript(Me.GetType(), "ListLoadError", "alert('The lists could not be loaded. Please try again.');", True)
         Exit Sub
     End Sub
     Private Sub ProviderSite_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ProviderSite.SelectedIndexChanged
@@ -153,10 +154,10 @@ PROC_ERR:
         If Not IsNothing(ProviderSite.SelectedItem) And Trim(mySite) <> "" Then
             myCounter = 0
             myKey = CreateObject("EasyAccess.biz")
-            ' In SQL, AND binds tighter than OR. Rows therefore match on the site name alone, or
-            ' on company plus the business unit and site conditions. No Value is set, so each
+            ' The site-or-company test is bracketed, so the business unit and site conditions
+            ' apply to every row. No Value is set, so each
             ' item's value falls back to its name.
-            rsList = myKey.EAGet("Organization", "OrganizationName", "SiteName = '" & Replace(Trim(mySite), "'", "''") & "' OR CompanyName = '" & Replace(myCompany, "'", "''") & "' and (BusinessUnitName = '" & Replace(myBusinessUnit, "'", "''") & "'OR BusinessUnitName IS NULL) AND (SiteName = '" & Replace(mySite, "'", "''") & "' OR SiteName IS NULL)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rsList = myKey.EAGet("Organization", "OrganizationName", "(SiteName = '" & Replace(Trim(mySite), "'", "''") & "' OR CompanyName = '" & Replace(myCompany, "'", "''") & "') and (BusinessUnitName = '" & Replace(myBusinessUnit, "'", "''") & "'OR BusinessUnitName IS NULL) AND (SiteName = '" & Replace(mySite, "'", "''") & "' OR SiteName IS NULL)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rsList.EOF Then
                 rsList.MoveFirst()
                 While Not rsList.EOF
@@ -197,6 +198,7 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
+        ClientScript.RegisterStartupScript(Me.GetType(), "ListLoadError", "alert('The lists could not be loaded. Please try again.');", True)
         Exit Sub
     End Sub
     Private Sub ProviderOrganization_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ProviderOrganization.SelectedIndexChanged
@@ -252,6 +254,7 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
+        ClientScript.RegisterStartupScript(Me.GetType(), "ListLoadError", "alert('The lists could not be loaded. Please try again.');", True)
         Exit Sub
     End Sub
 End Class
