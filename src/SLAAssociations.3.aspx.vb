@@ -6,7 +6,7 @@ Partial Public Class SLAAssociations
     Public Sub BindData()
 
         ' When tracing is on, errors are not trapped and reach the caller. Otherwise they jump to
-        ' the empty ErrorHandler and the grid is left as it was.
+        ' ErrorHandler, which logs the error and shows a message in place of the grid.
         If Session("Tracing") = "False" Then
             On Error GoTo ErrorHandler 'EventLogging is turned off
         End If
@@ -153,6 +153,10 @@ Partial Public Class SLAAssociations
         Exit Sub
 
 ErrorHandler:
+        System.Diagnostics.Trace.TraceError("SLAAssociations.BindData: " & Err.Number & " " & Err.Description)
+        PageLabel1.Visible = False
+        DataGrid1.Visible = False
+        NumFoundLabel.Text = "The associations could not be loaded."
     End Sub
 
     Private Sub Datagrid2_Paged(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles Datagrid2.PageIndexChanged
