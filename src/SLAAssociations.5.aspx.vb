@@ -111,8 +111,10 @@ Partial Public Class SLAAssociations
         Me.AssociatedEAModule.Enabled = False
 
         Call BindData()
+        Exit Sub
 
 PROC_ERR:
+        Me.ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & "The search could not be completed." & " """ & ", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
 
     End Sub
 
