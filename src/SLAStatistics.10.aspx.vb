@@ -116,7 +116,7 @@ Partial Public Class SLAStatistics
             If Not IsDBNull(o.Fields("SLASLAMeasurement").Value) Then
                 SLASLAMeasurement1 = Replace(o.Fields("SLASLAMeasurement").Value, "'", "''")
             Else
-                SLASLAMeasurement1 = " "
+                SLASLAMeasurement1 = 0
             End If
 
             SLASLAMeasurement1 = SLASLAMeasurement1
@@ -242,9 +242,13 @@ Partial Public Class SLAStatistics
         ' - Week 44 Change
         BindData()
 
-' Normal completion also falls through to this label. The handler is empty, so a caught error ends
-' the click without any message and skips the grid refresh.
+' Normal completion also falls through to this label. The handler only releases the recordset and
+' the business object, so a caught error ends the click without any message and skips the grid refresh.
 ErrorHandler:
+        If Not o Is Nothing Then
+            If o.State <> ObjectStateEnum.adStateClosed Then o.Close()
+        End If
+        oADExt = Nothing
 
     End Sub
 
