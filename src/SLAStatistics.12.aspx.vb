@@ -93,7 +93,7 @@ Partial Public Class SLAStatistics
             If IsDBNull(objRecordset.Fields("SLASLAMeasurement").Value) <> True Then
                 dSLAScore = Replace((objRecordset.Fields("SLASLAMeasurement").Value), "'", "''")
             Else
-                dSLAScore = " "
+                dSLAScore = 0
             End If
 
             If IsDBNull(objRecordset.Fields("SLAMeasurement").Value) <> True Then
@@ -180,6 +180,7 @@ Partial Public Class SLAStatistics
         Call BindData()
 
 CatchException:
+        If Not objRecordset Is Nothing AndAlso objRecordset.State = ADODB.ObjectStateEnum.adStateOpen Then objRecordset.Close()
     End Sub
 
 
