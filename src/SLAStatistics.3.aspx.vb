@@ -243,7 +243,6 @@ Partial Public Class SLAStatistics
                     ComponentID = DataGrid1.DataKeys(e.Item.ItemIndex)
                     Session.Remove("HighlightedComponentID")
                     Session.Add("HighlightedComponentID", e.Item.ItemIndex)
-                    Session.Remove("HighlightedComponentID")
                     Session.Remove("RecordLockComponentIDTryAndGetLock")
                     Session.Add("RecordLockComponentIDTryAndGetLock", ComponentID)
                     Session.Remove("CurrentComponent")
