@@ -260,8 +260,8 @@ Partial Public Class SLAStatistics
 
             If Not (IsNothing(EAModule.SelectedItem)) Then
                 If Not Trim(EAModule.SelectedItem.Text) = "" Then
-                    ' Choosing a module assigns the filter outright instead of appending to it.
-                    sLogic = "SLAMeasurement.EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'"
+                    ' Choosing a module appends its condition to the filter.
+                    sLogic = sLogic & " and SLAMeasurement.EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'"
                 End If
             End If
 
@@ -315,8 +315,9 @@ Partial Public Class SLAStatistics
                 PageLabel1.Text = ""
                 rSLA.Close()
                 obiz = Nothing
-                ' Leaving here skips the grid binding, so the grid keeps whatever it showed
-                ' before, while the agent's stored rows are already gone.
+                ' Leaving here skips the grid binding, so the grid is hidden, as the agent's
+                ' stored rows are already gone.
+                DataGrid1.Visible = False
                 Exit Sub
             End If
 
@@ -369,7 +370,7 @@ Partial Public Class SLAStatistics
                 If Not (IsDBNull(rSLA.Fields("SLASLAMeasurement").Value)) Then
                     SLAMeasurementMSL2A = Replace(rSLA.Fields("SLASLAMeasurement").Value, "'", "''")
                 Else
-                    SLAMeasurementMSL2A = " "
+                    SLAMeasurementMSL2A = 0
                 End If
 
                 If Not (IsDBNull(rSLA.Fields("SLAMeasurement").Value)) Then
@@ -487,6 +488,8 @@ Partial Public Class SLAStatistics
             StatusColumn.DataField = "Status"
             DataGrid1.Columns.Add(StatusColumn)
 
+            'Returning back to the datagrid for detail - so set the DataGrid index
+            If Not IsNothing(Session("SLAStatisticsDatagridPage")) Then DataGrid1.CurrentPageIndex = Session("SLAStatisticsDatagridPage")
             'Bind the DataSource to the new DataGrid
             DataGrid1.DataSource = myDataSet.Tables(0)
             DataGrid1.DataBind()
@@ -518,8 +521,6 @@ Partial Public Class SLAStatistics
 
             myDataAdapter.Dispose()
             obiz = Nothing
-            'Returning back to the datagrid for detail - so set the DataGrid index
-            If Not IsNothing(Session("SLAStatisticsDatagridPage")) Then DataGrid1.CurrentPageIndex = Session("SLAStatisticsDatagridPage")
         End If
 
 ' Reached on any error, so a failure part way leaves labels and grid as far as they had been set.
