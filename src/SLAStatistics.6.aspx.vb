@@ -89,6 +89,7 @@ Partial Public Class SLAStatistics
         rsSla = tempEA.EAGet("SLA, SLAMeasurement", "SLAMeasurement.SLAName, SLAMeasurement.SLAStartDate, SLAMeasurement.SLAEndDate, SLAMeasurement.SLAMeasurement, SLA.SLAMeasurement as SLASLAMeasurement, SLAMeasurement.EAModuleID, SLAMeasurement.EAModule, SLA.Enabled ", strFilter, 100000, "EAModuleID", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rsSla.EOF Then
             NumFoundLabel.Text = Application.Item(Session("Language") & " No records qualified for your SLA Metric Search Criteria.")
+            rsSla.Close()
         Else
             Do Until rsSla.EOF
                 If Not IsDBNull(rsSla.Fields("SLAName").Value) Then
@@ -123,7 +124,7 @@ Partial Public Class SLAStatistics
                 If Not IsDBNull(rsSla.Fields("SLASLAMeasurement").Value) Then
                     strSlaMeasurement = Replace(rsSla.Fields("SLASLAMeasurement").Value, "'", "''")
                 Else
-                    strSlaMeasurement = " "
+                    strSlaMeasurement = 0
                 End If
                 ' The agreement limit is in minutes, as are the stored and the computed outage.
                 If Not IsDBNull(rsSla.Fields("SLAMeasurement").Value) Then
@@ -153,7 +154,7 @@ Partial Public Class SLAStatistics
                 strSQL = strSQL & strSlaName & "','"
                 strSQL = strSQL & strSlaStartDate2 & "','"
                 strSQL = strSQL & strSlaEndDate2 & "',"
-                strSQL = strSQL & strSlaMeasurement & ","
+                strSQL = strSQL & Replace(strSlaMeasurement, ",", ".") & ","
                 ' A comma decimal separator is turned into a dot so the number stays a valid SQL
                 ' literal under a comma-decimal culture; for example, 2,5 becomes 2.5.
                 strSQL = strSQL & Replace(strSLFSlaMeasurement, ",", ".") & ",'"
@@ -188,7 +189,7 @@ Partial Public Class SLAStatistics
                 Do Until rstemp.EOF
 
                     tempEACount = CreateObject("EasyAccess.biz")
-                    rsEACount = tempEACount.EAget("SLAStatistic", "Count(SLAName) as C1", "SLAName = '" & Replace(rstemp.Fields("SLAName").Value, "'", "''") & "'", 1, "Count(SLAName) Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    rsEACount = tempEACount.EAget("SLAStatistic", "Count(SLAName) as C1", "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "' And SLAName = '" & Replace(rstemp.Fields("SLAName").Value, "'", "''") & "'", 1, "Count(SLAName) Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If rsEACount.EOF Then
                         rsEACount.Close()
                         tempEACount = Nothing
@@ -200,7 +201,7 @@ Partial Public Class SLAStatistics
                     rsEACount.Close()
 
                     tempEAFailed = CreateObject("EasyAccess.biz")
-                    rsEACount = tempEAFailed.EAGet("SLAStatistic", "Count(SLAName) as C1", "SLAName = '" & Replace(rstemp.Fields("SLAName").Value, "'", "''") & "' And Status = 'Violation'", 1, "Count(SLAName) Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    rsEACount = tempEAFailed.EAGet("SLAStatistic", "Count(SLAName) as C1", "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "' And SLAName = '" & Replace(rstemp.Fields("SLAName").Value, "'", "''") & "' And Status = 'Violation'", 1, "Count(SLAName) Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If rsEACount.EOF Then
                         rsEACount.Close()
                         Exit Sub
