@@ -125,7 +125,7 @@ Partial Class SLAStatistics
             End If
 
             If IsDBNull(ReadRS.Fields("SLASLAMeasurement").Value) = True Then
-                SLAMeasurement = " "
+                SLAMeasurement = 0
             Else
                 SLAMeasurement = Replace(ReadRS.Fields("SLASLAMeasurement").Value, "'", "''")
             End If
@@ -172,7 +172,7 @@ Partial Class SLAStatistics
                 Else
                     SQL = SQL & "'" & SLAEndDate & "',"
                 End If
-                SQL = SQL & SLAMeasurement & ","
+                SQL = SQL & Replace(SLAMeasurement, ",", ".") & ","
                 ' Commas become dots so a decimal written in a comma locale is still a valid
                 ' SQL number, e.g. 2,5 becomes 2.5.
                 SQL = SQL & Replace(SLAOutage, ",", ".") & ",'"
@@ -198,7 +198,7 @@ Partial Class SLAStatistics
                 Else
                     SQL = SQL & "'" & SLAEndDate & "',"
                 End If
-                SQL = SQL & SLAMeasurement & ","
+                SQL = SQL & Replace(SLAMeasurement, ",", ".") & ","
                 SQL = SQL & Replace(SLAOutage, ",", ".") & ",'"
                 SQL = SQL & EAModuleID & "', '"
                 SQL = SQL & EAModuleName & "', '"
@@ -224,7 +224,7 @@ Partial Class SLAStatistics
                     SQL = SQL & "'" & SLAEndDate & "',"
                 End If
 
-                SQL = SQL & SLAMeasurement & ","
+                SQL = SQL & Replace(SLAMeasurement, ",", ".") & ","
                 SQL = SQL & Replace(SLAOutage, ",", ".") & ",'"
                 SQL = SQL & EAModuleID & "', '"
                 SQL = SQL & EAModuleName & "', '"
