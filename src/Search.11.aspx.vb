@@ -154,7 +154,7 @@ Partial Public Class Search
                 ED = CStr(Year(EndDate)) + "-" + CStr(Month(EndDate)) + "-" + CStr(Day(EndDate)) + " 23:59:59"
                 ED = CStr(ED)
                 If (SearchStr = "") Or (SearchStr = "Not ") Then
-                    SearchStr = SearchStr & "StartDate >= '" & SD & "' " & BooleanStr & " StartDate <= '" & ED & "'"
+                    SearchStr = SearchStr & "(StartDate >= '" & SD & "' And StartDate <= '" & ED & "')"
                 Else
                     SearchStr = SearchStr & " " & BooleanStr & " StartDate >= '" & SD & "' And StartDate <= '" & ED & "'"
                 End If
@@ -162,43 +162,43 @@ Partial Public Class Search
         End If
         'Product
         If Not IsNothing(Me.Product.SelectedItem) AndAlso (Trim(Me.Product.SelectedItem.Text) <> "") Then
-            If Len(SearchStr) < 1 Then
-                SearchStr = "Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "'"
+            If (SearchStr = "") Or (SearchStr = "Not ") Then
+                SearchStr = SearchStr & "Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "'"
             Else
                 SearchStr = SearchStr & " " & BooleanStr & " Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "'"
             End If
         End If
         'Version
         If Not IsNothing(Me.Version.SelectedItem) AndAlso (Trim(Me.Version.SelectedItem.Text) <> "") Then
-            If Len(SearchStr) < 1 Then
-                SearchStr = "Version = '" & Replace(Me.Version.SelectedItem.Text, "'", "''") & "'"
+            If (SearchStr = "") Or (SearchStr = "Not ") Then
+                SearchStr = SearchStr & "Version = '" & Replace(Me.Version.SelectedItem.Text, "'", "''") & "'"
             Else
                 SearchStr = SearchStr & " " & BooleanStr & " Version = '" & Replace(Me.Version.SelectedItem.Text, "'", "''") & "'"
             End If
         End If
         'Platform
         If Not IsNothing(Me.Platform.SelectedItem) AndAlso (Trim(Me.Platform.SelectedItem.Text) <> "") Then
-            If Len(SearchStr) < 1 Then
-                SearchStr = "Platform = '" & Replace(Me.Platform.SelectedItem.Text, "'", "''") & "'"
+            If (SearchStr = "") Or (SearchStr = "Not ") Then
+                SearchStr = SearchStr & "Platform = '" & Replace(Me.Platform.SelectedItem.Text, "'", "''") & "'"
             Else
                 SearchStr = SearchStr & " " & BooleanStr & " Platform = '" & Replace(Me.Platform.SelectedItem.Text, "'", "''") & "'"
             End If
         End If
         'DB
         If Not IsNothing(Me.Database.SelectedItem) AndAlso (Trim(Me.Database.SelectedItem.Text) <> "") Then
-            If Len(SearchStr) < 1 Then
-                SearchStr = "DB = '" & Replace(Me.Database.SelectedItem.Text, "'", "''") & "'"
+            If (SearchStr = "") Or (SearchStr = "Not ") Then
+                SearchStr = SearchStr & "DB = '" & Replace(Me.Database.SelectedItem.Text, "'", "''") & "'"
             Else
                 SearchStr = SearchStr & " " & BooleanStr & " DB = '" & Replace(Me.Database.SelectedItem.Text, "'", "''") & "'"
             End If
         End If
         'Attribute List (Look up)
         If Not IsNothing(AttributesList.SelectedItem) AndAlso (Trim(AttributesList.SelectedItem.Text) <> "") Then
-            If Len(SearchStr) < 1 Then
+            If (SearchStr = "") Or (SearchStr = "Not ") Then
                 If (Trim(ValuesList.SelectedItem.Text) = "") Then
-                    SearchStr = " IncidentID in (Select EAModuleID as IncidentID from Attribute where Attribute = '" & Replace(Me.AttributesList.SelectedItem.Text, "'", "''") & "' and EAModule = 'Incident')"
+                    SearchStr = SearchStr & " IncidentID in (Select EAModuleID as IncidentID from Attribute where Attribute = '" & Replace(Me.AttributesList.SelectedItem.Text, "'", "''") & "' and EAModule = 'Incident')"
                 Else
-                    SearchStr = " IncidentID in (Select EAModuleID as IncidentID from Attribute where Attribute = '" & Replace(Me.AttributesList.SelectedItem.Text, "'", "''") & "' and AttributeValue = '" & Replace(Me.ValuesList.SelectedItem.Text, "'", "''") & "' and EAModule = 'Incident')"
+                    SearchStr = SearchStr & " IncidentID in (Select EAModuleID as IncidentID from Attribute where Attribute = '" & Replace(Me.AttributesList.SelectedItem.Text, "'", "''") & "' and AttributeValue = '" & Replace(Me.ValuesList.SelectedItem.Text, "'", "''") & "' and EAModule = 'Incident')"
                 End If
             ElseIf (Trim(ValuesList.SelectedItem.Text) = "") Then
                 SearchStr = SearchStr & BooleanStr & " IncidentID in (Select EAModuleID as IncidentID from Attribute where Attribute = '" & Replace(Me.AttributesList.SelectedItem.Text, "'", "''") & "' and EAModule = 'Incident')"
@@ -250,10 +250,12 @@ Partial Public Class Search
                 End If
             End If
 
-            If (SearchStr = "") Then
-                SearchStr = " (" & SearchDescription & ") "
-            Else
-                SearchStr = SearchStr & " and (" & SearchDescription & ") "
+            If (SearchDescription <> "") Then
+                If (SearchStr = "") Then
+                    SearchStr = " (" & SearchDescription & ") "
+                Else
+                    SearchStr = SearchStr & " and (" & SearchDescription & ") "
+                End If
             End If
 
         End If
@@ -290,6 +292,9 @@ Partial Public Class Search
         Response.Flush() : Response.SuppressContent = True
         Response.End()
 AUDITERROR:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The export could not be completed. Please check your search criteria and try again."", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+        End If
     End Sub
 
     ' Export helpers: the grid renders outside the form, its links and buttons as plain text.
