@@ -78,7 +78,7 @@ Partial Public Class Search
 
         'IncidentID Search
         If Trim(IncidentID.Text) <> "" Then
-            strBuildCriteria = "IncidentID = " & IncidentID.Text
+            strBuildCriteria = strBuildCriteria & "IncidentID = " & IncidentID.Text
         End If
 
         'Populate Priority
@@ -203,7 +203,7 @@ Partial Public Class Search
             strEDate = Year(svr_DateTime) & "-" & Month(svr_DateTime) & "-" & Day(svr_DateTime) & " " & "23:59:59"
 
             If strBuildCriteria = "" Or strBuildCriteria = "Not " Then
-                strBuildCriteria = strBuildCriteria & "StartDate >= '" & strSDate & "' " & strConjunction & " StartDate <= '" & strEDate & "'"
+                strBuildCriteria = strBuildCriteria & "(StartDate >= '" & strSDate & "' And StartDate <= '" & strEDate & "')"
             Else
                 strBuildCriteria = strBuildCriteria & " " & strConjunction & " StartDate >= '" & strSDate & "' And StartDate <= '" & strEDate & "'"
 
@@ -215,8 +215,8 @@ Partial Public Class Search
         If Not IsNothing(Product.SelectedItem) Then
             If Trim(Product.SelectedItem.Text) <> "" Then
 
-                If Len(strBuildCriteria) < 1 Then
-                    strBuildCriteria = "Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "'"
+                If strBuildCriteria = "" Or strBuildCriteria = "Not " Then
+                    strBuildCriteria = strBuildCriteria & "Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "'"
                 Else
                     strBuildCriteria = strBuildCriteria & " " & strConjunction & " Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "'"
                 End If
@@ -227,8 +227,8 @@ Partial Public Class Search
         'Version
         If Not IsNothing(Version.SelectedItem) Then
             If Trim(Version.SelectedItem.Text) <> "" Then
-                If Len(strBuildCriteria) < 1 Then
-                    strBuildCriteria = "Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'"
+                If strBuildCriteria = "" Or strBuildCriteria = "Not " Then
+                    strBuildCriteria = strBuildCriteria & "Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'"
                 Else
                     strBuildCriteria = strBuildCriteria & " " & strConjunction & " Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'"
                 End If
@@ -237,8 +237,8 @@ Partial Public Class Search
         'Platform
         If Not IsNothing(Platform.SelectedItem) Then
             If Trim(Platform.SelectedItem.Text) <> "" Then
-                If Len(strBuildCriteria) < 1 Then
-                    strBuildCriteria = "Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "'"
+                If strBuildCriteria = "" Or strBuildCriteria = "Not " Then
+                    strBuildCriteria = strBuildCriteria & "Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "'"
                 Else
                     strBuildCriteria = strBuildCriteria & " " & strConjunction & " Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "'"
                 End If
@@ -247,8 +247,8 @@ Partial Public Class Search
         'Database
         If Not IsNothing(Database.SelectedItem) Then
             If Trim(Database.SelectedItem.Text) <> "" Then
-                If Len(strBuildCriteria) < 1 Then
-                    strBuildCriteria = "DB = '" & Replace(Database.SelectedItem.Text, "'", "''") & "'"
+                If strBuildCriteria = "" Or strBuildCriteria = "Not " Then
+                    strBuildCriteria = strBuildCriteria & "DB = '" & Replace(Database.SelectedItem.Text, "'", "''") & "'"
                 Else
                     strBuildCriteria = strBuildCriteria & " " & strConjunction & " DB = '" & Replace(Database.SelectedItem.Text, "'", "''") & "'"
                 End If
@@ -260,11 +260,11 @@ Partial Public Class Search
 
         If Not IsNothing(AttributesList.SelectedItem) Then
             If Trim(AttributesList.SelectedItem.Text) <> "" Then
-                If strBuildCriteria = "" Then
+                If strBuildCriteria = "" Or strBuildCriteria = "Not " Then
                     If Trim(ValuesList.SelectedItem.Text) = "" Then
-                        strBuildCriteria = " IncidentID in (Select EAModuleID as IncidentID from Attribute where Attribute = '" & Replace(AttributesList.SelectedItem.Text, "'", "''") & "' and EAModule = 'Incident')"
+                        strBuildCriteria = strBuildCriteria & " IncidentID in (Select EAModuleID as IncidentID from Attribute where Attribute = '" & Replace(AttributesList.SelectedItem.Text, "'", "''") & "' and EAModule = 'Incident')"
                     Else
-                        strBuildCriteria = " IncidentID in (Select EAModuleID as IncidentID from Attribute where Attribute = '" & Replace(AttributesList.SelectedItem.Text, "'", "''") & "' and AttributeValue = '" & Replace(ValuesList.SelectedItem.Text, "'", "''") & "' and EAModule = 'Incident')"
+                        strBuildCriteria = strBuildCriteria & " IncidentID in (Select EAModuleID as IncidentID from Attribute where Attribute = '" & Replace(AttributesList.SelectedItem.Text, "'", "''") & "' and AttributeValue = '" & Replace(ValuesList.SelectedItem.Text, "'", "''") & "' and EAModule = 'Incident')"
                     End If
                 Else
                     If Trim(ValuesList.SelectedItem.Text) = "" Then
@@ -329,11 +329,13 @@ Partial Public Class Search
             End If
 
 
+            If StrKeyword <> "" Then
             If strBuildCriteria = "" Then
                 strBuildCriteria = " (" & StrKeyword & ") "
             Else
                 strBuildCriteria = strBuildCriteria & " and (" & StrKeyword & ") "
 
+            End If
             End If
         End If
 
