@@ -120,9 +120,6 @@ Partial Class Search
         summaryColumn.DataField = "Summary"
         DataGrid1.Columns.Add(summaryColumn)
 
-        DataGrid1.DataSource = resultDataSet.Tables(0)
-        DataGrid1.DataBind()
-
         numFound = resultDataSet.Tables(0).Rows.Count
 
         If numFound = 0 Then
@@ -131,6 +128,9 @@ Partial Class Search
         End If
 
         If Not IsNothing(Session("SearchDatagridPage")) Then DataGrid1.CurrentPageIndex = Session("SearchDatagridPage")
+
+        DataGrid1.DataSource = resultDataSet.Tables(0)
+        DataGrid1.DataBind()
 
         If DataGrid1.Items.Count = 0 Then
             PageLabel1.Visible = False
