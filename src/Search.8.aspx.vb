@@ -128,7 +128,7 @@ PROC_ERR:
         Dim objBiz As Object
         Dim objEasyBiz As Object
 
-        If IsNothing(PreSavedCriteria.SelectedItem) = True Or Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
+        If IsNothing(PreSavedCriteria.SelectedItem) = True OrElse Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
             DeletePreSavedCriteria.Enabled = True
             DeletePreSavedCriteria.Text = "Delete Criteria"
             Yes.Enabled = False
