@@ -81,6 +81,7 @@ Partial Public Class ChangeAttributes
         No.Enabled = False
         Exit Sub
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Attribute could not be deleted."", vbCritical, """ & Session("MsgBoxTitle") & """" & "</script>"
     End Sub
 
     Private Sub Search_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Search.Click
@@ -109,9 +110,11 @@ AttributeValueCheck:
         End If
 Search:
 
-        ' Only when both boxes are empty does the criteria filter on the current change.
+        ' The criteria always filters on the current change.
         If AttributeSearchCriteria = "" Then
             AttributeSearchCriteria = "EAModule = 'Change' AND EAModuleID = " & Session("RecordLockChangeID")
+        Else
+            AttributeSearchCriteria = "EAModule = 'Change' AND EAModuleID = " & Session("RecordLockChangeID") & " AND (" & AttributeSearchCriteria & ")"
         End If
         ' Remove then Add replaces any earlier criteria stored under the same key.
         Session.Remove("AttributeSearchCriteria")
@@ -145,9 +148,11 @@ ErrorHandler:
         ' SaveDirtyData must come first. Response.Redirect ends the request, so nothing after it
         ' runs.
         Call SaveDirtyData()
+        On Error GoTo 0
         Response.Redirect("ChangeAudit.aspx")
         Exit Sub
 ErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The changes could not be saved."", vbCritical, """ & Session("MsgBoxTitle") & """" & "</script>"
     End Sub
 
     Private Sub No_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles No.Click
