@@ -10,7 +10,7 @@ Partial Class ServiceRequest
     ''' </summary>
     Sub BindData()
         ' The error handler is armed only when tracing is "False". With tracing on, errors
-        ' surface, and with it off any error jumps silently to the end of the method.
+        ' surface, and with it off any error jumps to the end of the method and is shown.
         If Session("Tracing") = "False" Then 'Check for Tracing
             On Error GoTo ErrorHandler
         End If
@@ -142,10 +142,11 @@ Partial Class ServiceRequest
         'Clean-up the objects from memory
         adapter.Dispose()
         objAccess = Nothing
+        Exit Sub
 
-
-' The normal path also falls through to this label, and nothing runs after it.
+' Only errors reach this label, and they are shown in a message.
 ErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     ''' <summary>
@@ -330,8 +331,9 @@ ErrorHandler:
         ' The redirect makes the browser load the page with a fresh GET, so a refresh does not
         ' repeat the save.
         Response.Redirect("ServiceRequest.aspx") 'To avoid error issue with KeepSessionAlive in Masterpage.master
+        Exit Sub
 ErrorHandler:
-
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 
