@@ -14,7 +14,7 @@ Partial Public Class ServiceRequest
 
     Private Sub SaveAttributeButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveAttributeButton.Click
         ' When Tracing is "False", any runtime error jumps to L0 and the rest of the handler,
-        ' including the redirect, is skipped. Otherwise errors propagate.
+        ' including the redirect, is skipped; the error is then shown in a message.
         If Session("Tracing") = "False" Then
             On Error GoTo L0
         End If
@@ -124,6 +124,7 @@ Partial Public Class ServiceRequest
         ' The redirect reloads the page as a GET, so a browser refresh does not repost the save.
         Response.Redirect("ServiceRequest.aspx")
 L0:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub SubmitSurvey_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SubmitSurvey.Click
@@ -241,6 +242,9 @@ L0:
         End If
 ' Error target for the handler. A failure here skips any remaining label and read-only setup.
 L0:
+        If Not IsNothing(StatusRecordSet) AndAlso (StatusRecordSet.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then
+            StatusRecordSet.Close()
+        End If
     End Sub
 
 End Class
