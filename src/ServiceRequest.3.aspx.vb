@@ -70,8 +70,8 @@ Partial Public Class ServiceRequest
     ''' JustLoggedIn session entry is reset to "True" beforehand.
     ''' </summary>
     Private Sub SearchButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SearchButton.Click
-        ' Any error from here on jumps to ErrorCatch, which ends the handler without reporting
-        ' anything. If SaveDirtyData fails, the redirect is skipped and the user stays on this
+        ' Any error from here on jumps to ErrorCatch, which tells the user the Request was not
+        ' saved. If SaveDirtyData fails, the redirect is skipped and the user stays on this
         ' page.
         On Error GoTo ErrorCatch
         Session.Remove("JustLoggedIn")
@@ -88,5 +88,8 @@ Partial Public Class ServiceRequest
         ' This keeps normal flow from falling through into the ErrorCatch label.
         Exit Sub
 ErrorCatch:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ClientScript.RegisterStartupScript(Me.GetType(), "SaveError", "alert('The Request could not be saved. Please try again.');", True)
+        End If
     End Sub
 End Class
