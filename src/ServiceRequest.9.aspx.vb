@@ -174,7 +174,7 @@ Partial Class ServiceRequest
         CompanyDropDownList.Items.Clear()
         ' Only agents get the full company list. Everyone else gets a single blank entry, which
         ' the contact lookups below write into.
-        If (Session("LoginType") = "Agent" Or Session("LDAP-Agent")) Then
+        If (Session("LoginType") = "Agent" Or Session("LoginType") = "LDAP-Agent") Then
             Dim intNoOfCompanies As Integer
             ' The counter tracks the index of the item just added, starting at 1 because the blank
             ' sits at 0. The third company therefore lands at index 3 and gets its Text and its
@@ -356,8 +356,9 @@ Partial Class ServiceRequest
                     If Not ((IsDBNull(oRs.Fields("physicalDeliveryOfficeName").Value))) Then
                         LDAPSite.Text = CType(oRs.Fields("physicalDeliveryOfficeName").Value, String)
                     End If
-                    oDbClass2.Close()
                 End If
+                oRs.Close()
+                oDbClass2.Close()
                 
             End if
             
