@@ -188,9 +188,9 @@ Partial Public Class ServiceRequestConsole
             AssignedToHeader = Application.Item(Session("Language") & " Summary")
             'Use the company of an LDAP contact if one is known
             If Session("LoginType") = "LDAP-Contact" And Not IsNothing(Session("LDAPContactCompany")) Then
-                ' This branch adds no status filter, so change requests of any status are returned
-                ' for an LDAP contact with a known company.
-                WhereClause = "(Company = '" & Replace(Session("LDAPContactCompany"), "'", "''") & "' or (ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'))"
+                ' The company name held for the LDAP contact is used directly, and closed or
+                ' resolved changes are excluded.
+                WhereClause = "(Company = '" & Replace(Session("LDAPContactCompany"), "'", "''") & "' or (ContactID = '" & Replace(Session("LoginID"), "'", "''") & "')) and Status <> 'Closed' And Status <> 'Resolved'"
             Else
                 ' The company is looked up from the Contact row of LoginID. Rows the user raised
                 ' as contact are included either way, and closed or resolved changes are excluded.
@@ -386,7 +386,12 @@ Partial Public Class ServiceRequestConsole
                 DataGrid1.Items(Count).ForeColor = Color.DarkGreen
             End If
         Next
-' Trapped errors resume here and end the method.
+        Exit Sub
+' Trapped errors resume here, show the error and end the method.
 Err_Handler:
+        PageLabel1.Visible = False
+        DataGrid1.Visible = False
+        NumFoundLabel.Text = Err.Description
+        NumFoundLabel.ForeColor = Color.White
     End Sub
 End Class
