@@ -141,7 +141,7 @@ Partial Public Class ServiceRequestPurchaseOrderApprovals : Inherits System.Web.
             End If
         Else
             'Find out what is the number of the first item displayed on the present DataGrid1 page
-            PageLabel1.Text = Application.Item(Session("Language") & " Viewing Page") & " " & DataGrid1.CurrentPageIndex + 1 & Application.Item(Session("Language") & "of") & " " & DataGrid1.PageCount
+            PageLabel1.Text = Application.Item(Session("Language") & " Viewing Page") & " " & DataGrid1.CurrentPageIndex + 1 & Application.Item(Session("Language") & " of") & " " & DataGrid1.PageCount
             PageLabel1.Visible = True
             PageLabel1.ForeColor = Color.White
 
@@ -353,9 +353,12 @@ PROC_ERR:
 
         If (Not IsNothing(ApprovalPhase.SelectedItem)) Then
             ApprovalPhase.Items.Clear()
+            ApprovalPhase.Items.Add(" ")
+            ApprovalPhase.Items(0).Text = ""
         End If
 
         If (Not IsNothing(ApprovalStatus.SelectedItem)) Then
+            ApprovalStatus.Items.Clear()
             ApprovalStatus.Items.Add(" ")
             ApprovalStatus.Items(0).Text = ""
         End If
