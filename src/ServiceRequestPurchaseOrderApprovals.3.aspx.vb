@@ -52,7 +52,8 @@ Partial Public Class ServiceRequestPurchaseOrderApprovals
         Response.Redirect("ServiceRequestPurchaseOrderApprovals.aspx")
         ' Keeps the normal path from running into ErrorHandler.
         Exit Sub
-' Trapped errors end here without being reported.
+' Trapped errors are shown here; ClearFields re-raises its redirect's abort as another error, hence the redirect test.
 ErrorHandler:
+        If Not Response.IsRequestBeingRedirected Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 End Class
