@@ -278,7 +278,7 @@ Partial Public Class ServiceRequestPurchaseOrderLineItems
 
 
 AddLineItemError:
-
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
     End Sub
 
 End Class
