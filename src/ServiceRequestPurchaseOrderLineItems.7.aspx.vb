@@ -21,9 +21,13 @@ Partial Class ServiceRequestPurchaseOrderLineItems
         rs = objBiz.EASelect( _
             "select Distinct Tier3 from LineItem where Tier1 = '" & Replace(ProductDropDown.SelectedItem.Text, "'", "''") & "' and Tier2 = '" & Replace(VersionDropDown.SelectedItem.Text, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        ' No platforms for this product and version: the lists, session flags and grid are left as
-        ' they were.
+        ' No platforms for this product and version: both lists are reset to the blank item, and the
+        ' session flags and grid are left as they were.
         If rs.EOF Then
+            PlatformDropDown.Items.Clear()
+            PlatformDropDown.Items.Add("")
+            DatabaseDropDown.Items.Clear()
+            DatabaseDropDown.Items.Add("")
             rs.Close()
             objBiz = Nothing
             Exit Sub
