@@ -91,6 +91,7 @@ Partial Class ServiceRequestPurchaseOrderLineItems
         Response.Redirect("ServiceRequestPurchaseOrderLineItems.aspx")
 
 GotError:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
         Exit Sub
 
 
