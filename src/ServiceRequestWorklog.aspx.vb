@@ -88,7 +88,7 @@ Inherits System.Web.UI.Page
         Session.Remove("WorklogTimeEntryRedirect")
 
 
-        Dim rsID As VariantType = Session("RecordLockServiceRequestID")
+        Dim rsID As Object = Session("RecordLockServiceRequestID")
         If IsNothing(rsID) = True Then
             Response.Write("<script language=""vbscript"">MsgBox(""You are not currently updating an Incident. Please go to the Search tab to update an Incident, or the Incident tab to create a new one. "")</script>")
             Exit Sub
@@ -156,6 +156,7 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
+        ErrorMessage.Text = Server.HtmlEncode(Err.Description)
         GoTo PROC_EXIT
     End Sub
 #End Region
@@ -467,6 +468,7 @@ PROC_ERR:
 PROC_EXIT:
         Exit Sub
 PROC_ERR:
+        ErrorMessage.Text = Server.HtmlEncode(Err.Description)
         GoTo PROC_EXIT
     End Sub
 
@@ -605,6 +607,10 @@ PROC_ERR:
         BC3.HeaderText = Application.Item(Session("Language") & " Comments")
         BC3.DataField = "C5"
         DataGrid1.Columns.Add(BC3)
+
+        For Each CommentRow As DataRow In DS.Tables(0).Rows
+            If Not IsDBNull(CommentRow("C5")) Then CommentRow("C5") = Server.HtmlEncode(CStr(CommentRow("C5")))
+        Next
 
         DataGrid1.DataSource = DS.Tables(0)
         DataGrid1.DataBind()
