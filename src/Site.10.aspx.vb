@@ -39,7 +39,7 @@ Partial Public Class Site
         If Not IsNothing(Session("SiteZip")) Then Zip.Text = Session("SiteZip")
         If Not IsNothing(Session("SitePhone")) Then Phone.Text = Session("SitePhone")
         If Not IsNothing(Session("SiteFax")) Then Fax.Text = Session("SiteFax")
-        If Not IsNothing(Session("SiteStatus")) Then Status.SelectedItem.Text = Session("SiteStatus") : Status.SelectedIndex = 0
+        If Not IsNothing(Session("SiteStatus")) Then Status.SelectedIndex = 0 : Status.SelectedItem.Text = Session("SiteStatus")
         If Not IsNothing(Session("SiteSLA")) Then SLA.SelectedIndex = 0 : SLA.SelectedItem.Text = Session("SiteSLA")
         If Not IsNothing(Session("SiteComment")) Then Comment.Text = Session("SiteComment")
         If Not IsNothing(Session("SiteStartDate")) Then StartDate.Text = Session("SiteStartDate")
