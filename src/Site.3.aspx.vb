@@ -69,6 +69,7 @@ ErrorHandler:
         Response.Redirect("Contact.aspx")
         Exit Sub
 ErrorHandler:
+        Label1.Text = "The Site could not be saved. Please try again."
     End Sub
 #End Region
 #Region " Private Sub ClearOfficeInfo_Click - Event Handler for Cancel "
