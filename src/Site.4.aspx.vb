@@ -15,7 +15,7 @@ Partial Public Class Site
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
 
-        If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Create", "Contact") = False Then
+        If DBID.Text = "" AndAlso CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Create", "Contact") = False Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " You do not have permission to Create a Site") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If
@@ -219,8 +219,8 @@ Partial Public Class Site
                 obj = CreateObject("EasyAccess.biz")
                 sNewSite = obj.EASQL("Update Contact Set SiteName = '" & Replace(Name.Text, "'", "''") & "' Where SiteID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
                 obj = Nothing
-                Session.Remove("OriginalOrganizationName")
-                Session.Add("OriginalOrganizationName", Name.Text)
+                Session.Remove("OriginalSiteName")
+                Session.Add("OriginalSiteName", Name.Text)
             End If
         End If
 
@@ -238,7 +238,7 @@ Partial Public Class Site
 
 
         SaveOffice.Text = Application.Item(Session("Language") & " Modify")
-        Label1.Text = Application.Item(Session("Language") & " Site") & " " & Name.Text
+        Label1.Text = Application.Item(Session("Language") & " Site") & " " & HttpUtility.HtmlEncode(Name.Text)
         DeleteOffice.Enabled = True
         obj = Nothing
         Call BindData(Session("SiteDatagridType"))
