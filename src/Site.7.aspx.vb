@@ -286,5 +286,11 @@ Partial Public Class Site
         DataGrid1.Columns(Session("SiteSearchSortColumnNumber")).HeaderStyle.BackColor = Drawing.Color.Gainsboro
         DataGrid1.Columns(Session("SiteSearchSortColumnNumber")).ItemStyle.BackColor = Drawing.Color.Gainsboro
 fin:
+        If Err.Number <> 0 Then
+            System.Diagnostics.Trace.TraceError("Site.BindData (" & CStr(SiteDatagridType) & "): " & Err.Number & " " & Err.Description)
+            DataGrid1.Visible = False
+            PageLabel1.Visible = False
+            NumFoundLabel.Text = ""
+        End If
     End Sub
 End Class
