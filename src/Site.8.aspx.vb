@@ -125,7 +125,7 @@ Err_GoBack_Click:
             If strSearchStr = "" Then
                 strSearchStr = "Status = '" & Replace$(Trim(Status.SelectedItem.Value), "'", "''") & "'"
             Else
-                strSearchStr = strSearchStr & strAnd & "Status = '" & Replace$(Trim(Status.SelectedItem.Text), "'", "''") & "'"
+                strSearchStr = strSearchStr & strAnd & "Status = '" & Replace$(Trim(Status.SelectedItem.Value), "'", "''") & "'"
             End If
         End If
 
