@@ -164,6 +164,7 @@ ErrorHandler:
                 ' It is looked up here with a cap of 9999 rows, and only the first row is used.
                 recordSet1 = biz.EAGet("Contact", "Contact_ID", "ContactID = '" & Replace(Me.ContactDropDown.SelectedItem.Value, "'", "''") & "'", 9999, "Contact_ID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
+                Session.Remove("RecordLockContactID")
                 If Not recordSet1.EOF Then
                     recordSet1.MoveFirst()
 
@@ -173,7 +174,7 @@ ErrorHandler:
                 End If
 
                 ' Closed whether or not a row was found. When none is found, RecordLockContactID
-                ' keeps its earlier value.
+                ' is left unset.
                 recordSet1.Close()
                 biz = Nothing
 
