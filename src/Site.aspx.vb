@@ -654,6 +654,8 @@ Partial Class Site
         Exit Sub
 
 Err_Handler:
+        ErrorMessage.Text = Server.HtmlEncode(Err.Description)
+        If Not IsNothing(oRs) Then If oRs.State = ADODB.ObjectStateEnum.adStateOpen Then oRs.Close()
 
     End Sub
 End Class
