@@ -172,6 +172,7 @@ Partial Public Class Software
                         Ws.MoveNext()
                     Loop
                 End If
+                Ws.Close()
             End If
             ' With a company chosen, organizations and departments are left with just the blank
             ' entry.
