@@ -46,9 +46,9 @@ Partial Public Class Software
 
                 If IsDBNull(rsTemp.Fields("ContactID").Value) = False Then
                     ' The query sorts rows by ContactID ascending, so comparing with the previous
-                    ' ID skips repeated IDs. On the first row it compares with the kept selection,
-                    ' so that contact is not listed twice.
-                    If strSelect <> rsTemp.Fields("ContactID").Value Then
+                    ' ID skips repeated IDs. Every row is also compared with the kept selection in
+                    ' the first list item, so that contact is not listed twice.
+                    If strSelect <> rsTemp.Fields("ContactID").Value AndAlso ResellerContact.Items(0).Text <> rsTemp.Fields("ContactID").Value Then
 
                         ResellerContact.Items.Add(rsTemp.Fields("ContactID").Value)
                     End If
@@ -119,7 +119,7 @@ L0:
             While rsTemp.EOF = False
 
                 If IsDBNull(rsTemp.Fields("ContactID").Value) = False Then
-                    If strSelect <> rsTemp.Fields("ContactID").Value Then
+                    If strSelect <> rsTemp.Fields("ContactID").Value AndAlso SupportContact.Items(0).Text <> rsTemp.Fields("ContactID").Value Then
 
                         SupportContact.Items.Add(rsTemp.Fields("ContactID").Value)
                     End If
