@@ -473,6 +473,10 @@ Partial Class SoftwareAssociations
                 objColumn.DataField = "C4"
                 Datagrid2.Columns.Add(objColumn)
 
+                If Not IsNothing(Session("SoftwareAssociationsDatagrid2PageIndex")) Then
+                    Datagrid2.CurrentPageIndex = Session("SoftwareAssociationsDatagrid2PageIndex")
+                End If
+
                 Datagrid2.DataSource = objDataTable.Tables(0)
                 Datagrid2.DataBind()
 
@@ -502,10 +506,6 @@ Partial Class SoftwareAssociations
 
                 objDataSet.Dispose()
                 objValue = Nothing
-            End If
-
-            If Not IsNothing(Session("SoftwareAssociationsDatagrid2PageIndex")) Then
-                Datagrid2.CurrentPageIndex = Session("SoftwareAssociationsDatagrid2PageIndex")
             End If
 
             If Not IsNothing(Session("SoftwareHighlightedModuleAssociationID")) Then
