@@ -190,9 +190,9 @@ Partial Public Class Software
                         EA = Nothing
                     End If
                 End If
-                ' Units with no company are added only when the company entry has a value but
+                ' Units with no company are added only when the company entry has no value and
                 ' blank text.
-                If Company.SelectedItem.Value <> "" Then
+                If Company.SelectedItem.Value = "" Then
                     If Trim(Company.SelectedItem.Text) = "" Then
                         EA = CreateObject("EasyAccess.biz")
                         objCI = EA.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 99999, "BusinessUnitName", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -309,7 +309,7 @@ Partial Public Class Software
                 End If
                 ' This clears whatever the lookups above added, leaving only the blank entry,
                 ' so the saved organization is dropped whenever the condition holds.
-                If (BusinessUnit.SelectedItem.Value = "" Or Company.SelectedItem.Value <> "") And SoftwareSite.SelectedItem.Value = "" Then
+                If (BusinessUnit.SelectedItem.Value <> "" Or Company.SelectedItem.Value <> "") And SoftwareSite.SelectedItem.Value = "" Then
                     Organization.Items.Clear()
                     Organization.Items.Add(New ListItem("", ""))
                 End If
