@@ -79,9 +79,10 @@ errorHandler:
         MyBaseObject = Nothing
 Exit_Handler:
         Exit Function
-' When an error occurs, the function returns the default Date value rather than a server time, so
-' callers cannot tell a failure from a real time.
+' When an error occurs, the function returns this web server's time rather than the default
+' Date value.
 errorHandler:
+        GetServerTime = Now
         Resume Exit_Handler
     End Function
 
