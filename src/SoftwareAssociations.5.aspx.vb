@@ -292,10 +292,13 @@ Partial Public Class SoftwareAssociations
 
         End If
         dataAdapter.Dispose()
+        If MyRecordset.State <> ADODB.ObjectStateEnum.adStateClosed Then MyRecordset.Close()
         EAHelper = Nothing
 
         Exit Sub
 MyErrorHandler:
+        If Not dataAdapter Is Nothing Then dataAdapter.Dispose()
+        If Not MyRecordset Is Nothing AndAlso MyRecordset.State <> ADODB.ObjectStateEnum.adStateClosed Then MyRecordset.Close()
     End Sub
 
     Private Sub Datagrid2_Paged(ByVal sender As Object, ByVal e As DataGridPageChangedEventArgs) Handles Datagrid2.PageIndexChanged
