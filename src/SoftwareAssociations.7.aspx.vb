@@ -144,7 +144,8 @@ Partial Class SoftwareAssociations
         DeleteAssociation.Enabled = True
         Yes.Enabled = False
         No.Enabled = False
-        Response.Redirect("SoftwareAssociations.aspx")
+        Response.Redirect("SoftwareAssociations.aspx", False)
+        Context.ApplicationInstance.CompleteRequest()
 
         Exit Sub
 TRAP_ERR:
