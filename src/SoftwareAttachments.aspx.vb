@@ -108,6 +108,10 @@ Partial Public Class SoftwareAttachments
 
 PageError:
         strFirstError = Err.Description
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = ErrorScript(strFirstError)
+        If Not rs Is Nothing Then
+            If (rs.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then rs.Close()
+        End If
 
     End Sub
 
@@ -169,6 +173,7 @@ PageError:
         Dim strReturnValue As String
         Dim strFileName2 As String
         Dim strUNCName As String
+        Dim blnUnrecorded As Boolean
 
         If Session("Tracing") = "False" Then On Error GoTo PageError
 
@@ -221,6 +226,7 @@ PageError:
             End If
 
             FileInput.PostedFile.SaveAs(strUNCName)
+            blnUnrecorded = True
 
             arrFileInfo(0) = "Software"
             arrFileInfo(1) = Session("RecordLockSoftwareID")
@@ -234,6 +240,7 @@ PageError:
 
             objBiz = CreateObject("BeldaLia.biz")
             strReturnValue = objBiz.saveAttachment(arrFileInfo, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            blnUnrecorded = False
             objBiz = Nothing
 
             AttachmentList.Items.Clear()
@@ -266,6 +273,8 @@ PageError:
 
 PageError:
         strFirstError = Err.Description
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = ErrorScript(strFirstError)
+        If blnUnrecorded Then File.Delete(strUNCName)
 
 
     End Sub
@@ -697,10 +706,9 @@ PageError:
 
         strAttachment = Session("AttachmentSelected")
         strAttachmentURL = Session("AttachmentURL") & "/Software" & Session("RecordLockSoftwareID") & "/" & AttachmentList.SelectedItem.Value
-        strAttachmentURL = Replace(Replace(strAttachmentURL, "\", "\\"), "'", "\'")
 
         Response.Write("<script language='JavaScript'>" & vbLf)
-        Response.Write("window.open('" & strAttachmentURL & "')" & vbLf)
+        Response.Write("window.open('" & JsEncode(strAttachmentURL) & "')" & vbLf)
         Response.Write("</script>" & vbLf)
 
         If Err.Number <> 0 Then
@@ -708,6 +716,24 @@ PageError:
         End If
 
     End Sub
+
+    Private Function ErrorScript(ByVal strText As String) As String
+        strText = Replace(Replace(Replace(strText, """", """"""), vbCr, " "), vbLf, " ")
+        strText = Replace(strText, "<", """ & Chr(60) & """)
+        Return "<script language=""vbscript"">MsgBox """ & strText & """, vbExclamation, """ & Session("MsgBoxTitle") & """</script>"
+    End Function
+
+    Private Function JsEncode(ByVal strText As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each c As Char In strText
+            If Char.IsLetterOrDigit(c) OrElse c = "/"c OrElse c = ":"c OrElse c = "."c OrElse c = "-"c OrElse c = "_"c Then
+                sb.Append(c)
+            Else
+                sb.Append("\u" & AscW(c).ToString("x4"))
+            End If
+        Next
+        Return sb.ToString()
+    End Function
 
     Private Sub HelpLink_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpLink.Click
         Response.Redirect("HelpConsole.aspx")
