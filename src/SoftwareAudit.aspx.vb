@@ -208,6 +208,11 @@ ExitControl:
         Dim dataAdapt As New OleDbDataAdapter
         Dim ds As New DataSet()
         dataAdapt.Fill(ds, adoRs, "Results")
+        Dim auditRow As DataRow
+        For Each auditRow In ds.Tables(0).Rows
+            If Not IsDBNull(auditRow("BeforeValue")) Then auditRow("BeforeValue") = Server.HtmlEncode(CStr(auditRow("BeforeValue")))
+            If Not IsDBNull(auditRow("AfterValue")) Then auditRow("AfterValue") = Server.HtmlEncode(CStr(auditRow("AfterValue")))
+        Next
 
         ' Columns are rebuilt on every bind. Clearing first keeps the grid at exactly these five
         ' columns.
