@@ -14,8 +14,8 @@ Partial Public Class SoftwareFinance
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         'Put user code to initialize the page here
         If Session("Tracing") = "False" Then
-            ' With tracing off, any runtime error below jumps to Err_Renamed and the rest of the
-            ' load is skipped without a message. With tracing on or unset, errors propagate.
+            ' With tracing off, any runtime error below jumps to Err_Renamed, the rest of the
+            ' load is skipped and a message is shown. With tracing on or unset, errors propagate.
             On Error GoTo Err_Renamed
         End If
 
@@ -340,6 +340,9 @@ Partial Public Class SoftwareFinance
 
 ' This is the error target; everything after a failing step is skipped.
 Err_Renamed:
+        If Err.Number <> 0 Then
+            ErrorMessage.Text = "An error occurred while loading this page."
+        End If
 
     End Sub
 
