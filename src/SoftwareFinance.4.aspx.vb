@@ -120,7 +120,8 @@ ErrorHandler:
         oFinances = CreateObject("EasyAccess.biz")
 
         If Session("ShowInDatagrid") = "Available Finances" Then
-            oRSFinances = oFinances.EAGet("Finance", "*", "FinanceID = '' or FinanceID is Null", 9999, "FinanceID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            sSearchCriteria = "FinanceID = '' or FinanceID is Null"
+            oRSFinances = oFinances.EAGet("Finance", "*", sSearchCriteria, 9999, "FinanceID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Else
             oRSFinances = oFinances.EAGet("Finance", "*", sSearchCriteria, 9999, "FinanceID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
