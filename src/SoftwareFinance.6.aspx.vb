@@ -139,8 +139,10 @@ Partial Public Class SoftwareFinance
         Session.Add("SoftwareFinanceSearchCriteria", strSearchString)
         'Rebind page
         BindData()
+        Exit Sub
 
 Err_Search:
+        Response.Write(HttpUtility.HtmlEncode("Search failed: " & Err.Description))
     End Sub
 
 End Class
