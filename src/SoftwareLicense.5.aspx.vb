@@ -42,6 +42,7 @@ Partial Public Class SoftwareLicense
 
 ' A trapped error jumps here and ends the sub, keeping whatever items were already added.
 TurnErrorTrapOn:
+        If Not objRecordSet Is Nothing AndAlso (objRecordSet.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then objRecordSet.Close()
     End Sub
     Public Sub Clear_info()
         If Session.Item("Tracing") = "False" Then On Error GoTo TurnErrorTrapOn
