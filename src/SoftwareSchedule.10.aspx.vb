@@ -247,6 +247,8 @@ Partial Class SoftwareSchedule
                                     RecList.MoveNext()
                                 Loop
                             End If
+                            RecList.Close()
+                            EasyAccess = Nothing
 
                         End If
 
@@ -343,6 +345,7 @@ Partial Class SoftwareSchedule
                                        Session.SessionID)
 
 
+            LastTextT = ""
             If RecList.EOF = False Then RecList.MoveFirst()
             ' A ContactID equal to LastTextT is not added again, so repeated adjacent IDs appear
             ' once.
