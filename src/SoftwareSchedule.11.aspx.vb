@@ -174,11 +174,11 @@ errorhandler:
             rs.Close()
             EAConnection = Nothing
 
-            If Trim(pOrganization) = "" Then
-                Department.Items.Clear()
-                Department.Items.Add(New ListItem("", ""))
-            End If
+        End If
 
+        If Trim(pOrganization) = "" Then
+            Department.Items.Clear()
+            Department.Items.Add(New ListItem("", ""))
         End If
 
 errorhandler:
