@@ -195,7 +195,7 @@ Error_Renamed:
         ' With fewer than ten rows there can be only one page. A page index remembered from a
         ' larger result set is reset here, because an index past the last page would make DataBind
         ' fail.
-        If RecordCount < 10 Then
+        If RecordCount < 10 OrElse DataGrid1.CurrentPageIndex > (RecordCount - 1) \ DataGrid1.PageSize Then
             DataGrid1.CurrentPageIndex = 0
         End If
 
