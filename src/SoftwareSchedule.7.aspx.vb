@@ -62,8 +62,8 @@ ErrorHandler:
     End Sub
 
     ''' <summary>
-    ''' If an error is trapped, the function returns without setting a value, so the caller gets
-    ''' DateTime's default value, not the server time.
+    ''' If an error is trapped, the function returns this web server's time, so the caller never
+    ''' gets DateTime's default value in place of the server time.
     ''' </summary>
     Function GetServerTime() As DateTime
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
@@ -77,6 +77,7 @@ ErrorHandler:
         Exit Function
 
 ErrorHandler:
+        Return Now
 
     End Function
 
