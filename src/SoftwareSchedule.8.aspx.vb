@@ -285,7 +285,9 @@ Partial Class SoftwareSchedule
         Session.Add("RecordLockScheduleID", DBID.Text)
         SaveSchedule.Text = Application.Item(Session("Language") & " Modify")
         Response.Redirect("SoftwareSchedule.aspx")
+        Exit Sub
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " "), "<", " ") & """" & ", vbCritical, """ & Session("MsgBoxTitle") & """" & "</script>"
     End Sub
 
 #End Region
