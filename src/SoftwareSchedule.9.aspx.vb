@@ -29,9 +29,9 @@ Inherits System.Web.UI.Page
         Ob = CreateObject("BeldaLia.biz")
 
         If Not IsNothing(Tier1.SelectedItem.Text) And Not Trim(Tier1.SelectedItem.Value).Length = 0 Then
-            ' AND binds before OR, so the group-membership branch is not limited by EAModule.
+            ' AND binds before OR, so the group-membership branch repeats the EAModule filter.
             ' Quotes are doubled so each value stays inside its SQL string literal.
-            rsData = Ob.EASelect("Select Distinct Version FROM Categorizations WHERE EAModule = 'Asset' AND Product = '" & Replace(Trim(Tier1.SelectedItem.Text), "'", "''") & "' And (Company = '" & Trim(Replace(Company.SelectedItem.Text, "'", "''")) & "' or Company is NULL or Company = '')  or ( Product = '" & Replace(Tier1.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))) ORDER BY Version", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rsData = Ob.EASelect("Select Distinct Version FROM Categorizations WHERE EAModule = 'Asset' AND Product = '" & Replace(Trim(Tier1.SelectedItem.Text), "'", "''") & "' And (Company = '" & Trim(Replace(Company.SelectedItem.Text, "'", "''")) & "' or Company is NULL or Company = '')  or ( EAModule = 'Asset' AND Product = '" & Replace(Tier1.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))) ORDER BY Version", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Else
             ' With no usable product value, only entries with no company, or whose company is one
             ' of the user's groups, are listed.
@@ -100,10 +100,10 @@ PROC_ERR:
             ' Object and Reference Cleanup
             rsData.Close() : Ob = Nothing
         Else
-            'Clear out any Tier2 values.
-            Tier2.Items.Clear()
-            'Add a blank item to Tier2
-            Tier2.Items.Add("")
+            'Clear out any Tier3 values.
+            Tier3.Items.Clear()
+            'Add a blank item to Tier3
+            Tier3.Items.Add("")
 
             'Add the platforms to the dropdown list
             Ob = CreateObject("BeldaLia.biz")
