@@ -44,7 +44,7 @@ Partial Public Class SoftwareSchedule
         If Not IsNothing(Session("SoftwareSchedule_ScheduleDuration")) Then ScheduledDuration.Text = CStr(Session("SoftwareSchedule_Duration"))
         If Not IsNothing(Session("SoftwareSchedule_ActualStartDate")) Then ActualStartDate.Text = CStr(Session("SoftwareSchedule_ActualStartDate"))
         If Not IsNothing(Session("SoftwareSchedule_ActualEndDate")) Then ActualEndDate.Text = CStr(Session("SoftwareSchedule_ActualEndDate"))
-        If Not IsNothing(Session("SoftwareSchedule_ActualDuration")) Then ActualDuration.Text = CStr(Session("SoftwareSchedule_Duration"))
+        If Not IsNothing(Session("SoftwareSchedule_ActualDuration")) Then ActualDuration.Text = CStr(Session("SoftwareSchedule_ActualDuration"))
         If Not IsNothing(Session("SoftwareSchedule_DBID")) Then DBID.Text = CStr(Session("SoftwareSchedule_DBID"))
         If Not IsNothing(Session("SoftwareSchedule_Submitter")) Then Submitter.Text = CStr(Session("SoftwareSchedule_Submitter"))
         If Not IsNothing(Session("SoftwareSchedule_SubmitDate")) Then SubmitDate.Text = CStr(Session("SoftwareSchedule_SubmitDate"))
@@ -261,10 +261,10 @@ Partial Public Class SoftwareSchedule
                     rs.Close()
                     obj = Nothing
                 End If
-                ' With no site value, the list is cut back to the blank entry alone. This also
-                ' drops the restored organization, so no organization can be chosen without a site
-                ' in these cases.
-                If (BusinessUnit.SelectedItem.Value = "" Or Company.SelectedItem.Value <> "") And ScheduleSite.SelectedItem.Value = "" Then
+                ' With a company or unit value but no site value, the list is cut back to the
+                ' blank entry alone. This also drops the restored organization, so no organization
+                ' can be chosen without a site in these cases.
+                If (BusinessUnit.SelectedItem.Value <> "" Or Company.SelectedItem.Value <> "") And ScheduleSite.SelectedItem.Value = "" Then
                     Organization.Items.Clear()
                     Organization.Items.Add(New ListItem("", ""))
                 End If
