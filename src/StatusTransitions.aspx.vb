@@ -318,12 +318,12 @@ NoTrace:
 
         ' A blank From or To status, including the single-space placeholder, is rejected before
         ' anything is written.
-        If Len(Trim(FromStatus.SelectedItem.Text)) = 0 Then
+        If IsNothing(FromStatus.SelectedItem) = True OrElse Len(Trim(FromStatus.SelectedItem.Text)) = 0 Then
             Response.Write("<script language=""vbscript"">MsgBox(""Please enter the From Status."")</script>")
             Exit Sub
         End If
 
-        If Len(Trim(ToStatus.SelectedItem.text)) = 0 Then
+        If IsNothing(ToStatus.SelectedItem) = True OrElse Len(Trim(ToStatus.SelectedItem.text)) = 0 Then
             Response.Write("<script language=""vbscript"">MsgBox(""Please enter the To Status."")</script>")
             Exit Sub
         End If
@@ -388,6 +388,9 @@ NoTrace:
         Response.Redirect("StatusTransitions.aspx")
 
 NoTrace:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            Response.Write("<script language=""vbscript"">MsgBox(""The Status Transition could not be saved."")</script>")
+        End If
     End Sub
 
     ''' <summary>
@@ -422,6 +425,7 @@ NoTrace:
         Session.Remove("HighlightedStatusTransitionID")
         Session.Remove("RecordLockStatusTransitionID")
         Session.Remove("StatusTransitionsPageIndex")
+        DataGrid1.CurrentPageIndex = 0
         SaveAssociationType.Text = "Save Status Transition"
         DeleteAssociationType.Text = "Delete Status Transition"
         Yes.Enabled = False
@@ -451,8 +455,10 @@ NoTrace:
         Dim oRs As ADODB.Recordset
         oRs = New ADODB.Recordset
 
-        ' The status lists are filled only while they are empty. A later module change keeps the
-        ' statuses loaded for the first module chosen.
+        ' The status lists are cleared and refilled, so they always hold the statuses of the
+        ' module now chosen.
+        ToStatus.Items.Clear()
+        FromStatus.Items.Clear()
         If ToStatus.Items.Count < 1 Then
             ' The single-space first item is a placeholder that trims to blank, so Save rejects
             ' it.
