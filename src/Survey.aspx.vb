@@ -354,7 +354,7 @@ Public Class Survey
         End If
         Exit Sub
 ErrorHandler:
-
+        ErrorMessage.Text = Server.HtmlEncode(Err.Description)
     End Sub
     '*
     '*Translate to selected language
@@ -488,7 +488,7 @@ ErrorHandler:
         Dim l As Long
         Dim i As Object
         Dim s As Long
-        Dim iEAModuleID As Integer
+        Dim iEAModuleID As Object
         Dim sEAModule As String
         'Save the first master response table.
         Dim AEAFields(255) As Object
@@ -920,7 +920,7 @@ ErrorHandler:
 
 
 ErrorHandler:
-
+        ErrorMessage.Text = Server.HtmlEncode(Err.Description)
     End Sub
 
     Private Sub Q2C1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Q2C1.CheckedChanged
