@@ -234,7 +234,7 @@ ErrorHandlerExit:
         Button3.Text = Application("Item")(Session("Language") & " Show Low Score Surveys (<50%)")
         Button4.Text = Application("Item")(Session("Language") & " Show Active Surveys")
         Label2.Text = Application("Item")(Session("Language") & " Survey Status")
-        ResponseScore.Text = Application("Item")(Session("Language") & " Response % <")
+        ResponseScoreLabel.Text = Application("Item")(Session("Language") & " Response % <")
         SubmitterLabel.Text = Application("Item")(Session("Language") & " Submitter")
         AssignedToGroupLabel.Text = Application("Item")(Session("Language") & " Assigned To Group")
         Label3.Text = Application("Item")(Session("Language") & " Assigned To")
@@ -354,6 +354,11 @@ ErrorHandlerExit:
         Status.DataField = "SurveyStatus"
         DataGrid1.Columns.Add(Status)
 
+        ' The saved page index is restored before DataBind, so this bind shows the saved page.
+        If Not IsNothing(Session("SurveyConsoleDatagridPage")) Then
+            DataGrid1.CurrentPageIndex = Session("SurveyConsoleDatagridPage")
+        End If
+
         DataGrid1.DataSource = DS.Tables(0)
         DataGrid1.DataBind()
 
@@ -384,12 +389,6 @@ ErrorHandlerExit:
         DS.Dispose()
         BizCL = Nothing
 
-
-        ' The page index is restored after DataBind, so the saved page takes effect on the next
-        ' bind, not the one just done.
-        If Not IsNothing(Session("SurveyConsoleDatagridPage")) Then
-            DataGrid1.CurrentPageIndex = Session("SurveyConsoleDatagridPage")
-        End If
 
 ErrorHandlerExit:
     End Sub
@@ -570,6 +569,7 @@ ErrorHandlerExit:
         'populate the search criteria
         Session.Remove("SearchSurveySearchCriteria")
         Session.Add("SearchSurveySearchCriteria", SearchCriteria)
+        Session("SurveyConsoleDatagridPage") = 0
 
         'fill the datagrid
         BindData()
@@ -610,6 +610,7 @@ ErrorHandlerExit:
         ' The shortcut replaces all criteria; the dropdown and date selections stay on screen but
         ' are not applied.
         Session.Add("SearchSurveySearchCriteria", "ResponsePercentage < 50")
+        Session("SurveyConsoleDatagridPage") = 0
 
         'fill the datagrid
         BindData()
@@ -618,6 +619,7 @@ ErrorHandlerExit:
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         Session.Remove("SearchSurveySearchCriteria")
         Session.Add("SearchSurveySearchCriteria", "SurveyStatus = 'Active'")
+        Session("SurveyConsoleDatagridPage") = 0
 
         'fill the datagrid
         BindData()
@@ -642,6 +644,7 @@ ErrorHandlerExit:
         Session.Remove("SearchSurveySearchCriteria")
         ' Resetting to "1=2" empties the grid until a new search.
         Session.Add("SearchSurveySearchCriteria", "1=2")
+        Session("SurveyConsoleDatagridPage") = 0
 
         'fill the datagrid
         BindData()
