@@ -141,7 +141,7 @@ Public Class SurveyResponse
                 ' Only survey 1 is read. Rows are placed by SurveyQuestionOrder 1 to 10; other
                 ' order values and null orders are ignored. Question11 is never filled here.
                 rs = .EAGet("SurveyQuestion", "SurveyQuestion, SurveyQuestionOrder, QuestionScore", "SurveyID = 1", 1000, "SurveyQuestionID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                rs.MoveFirst()
+                If Not rs.EOF Then rs.MoveFirst()
                 Do While Not rs.EOF
                     If Not IsDBNull(rs.Fields("SurveyQuestionOrder").Value) Then
                         If rs.Fields("SurveyQuestionOrder").Value = 1 Then
@@ -187,7 +187,7 @@ Public Class SurveyResponse
                 ' order. Question 9 has no templates, and only ValueOrder values with a matching
                 ' box are shown.
                 rs = .EAGet("SurveyAnswer", "SurveyAnswer, ValueOrder, SurveyQuestionID, AnswerWeight", "SurveyID = 1", 1000, "SurveyAnswerID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                rs.MoveFirst()
+                If Not rs.EOF Then rs.MoveFirst()
                 Do While Not rs.EOF
                     If Not IsDBNull(rs.Fields("SurveyAnswer").Value) Then
                         If rs.Fields("SurveyQuestionID").Value = 1 Then
@@ -540,7 +540,6 @@ Public Class SurveyResponse
                                     End If
                                 End If
                             End If
-                        End If
                         If rs.Fields("SurveyQuestionID").Value = 6 Then
                             Question6.Text = rs.Fields("Question").Value
                             If Not IsDBNull(rs.Fields("AnswerIndex").Value) Then
@@ -641,7 +640,7 @@ Public Class SurveyResponse
                                     ' Question 10's answer is stored as "<option text>&<contact>"
                                     ' and is split at the first "&". For "Yes&abc", the option box
                                     ' shows "Yes" and EMailPhone shows "abc".
-                                    Q10Answer1.Text = Left(rs.Fields("Answer").Value, InStr(rs.Fields("Answer").Value, "&") - 1)
+                                    Q10Answer1.Text = Left(rs.Fields("Answer").Value, Math.Max(InStr(rs.Fields("Answer").Value, "&") - 1, 0))
                                     EMailPhone.Text = Right(rs.Fields("Answer").Value, Len(rs.Fields("Answer").Value) - InStr(rs.Fields("Answer").Value, "&"))
                                     Q10Answer1.Font.Bold = True
                                     Q10C1.Checked = True
@@ -665,6 +664,7 @@ Public Class SurveyResponse
                                     Q10C3.Enabled = True
                                 End If
                             End If
+                        End If
                         End If
                         rs.MoveNext()
                     Loop
