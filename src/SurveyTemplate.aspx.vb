@@ -60,9 +60,9 @@ Partial Public Class SurveyTemplate
             ' earlier one.
             rstSurvey = objEAData.EAGet("SurveyQuestion", "SurveyQuestion, SurveyQuestionOrder, QuestionScore", "SurveyID = 1", 1000, "SurveyQuestionID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-            ' There is no EOF check before this call. If survey 1 has no question rows, ADO raises
-            ' an error here, and with tracing off that skips the answers and the translation.
-            rstSurvey.MoveFirst()
+            ' MoveFirst is called only when the result has rows. If survey 1 has no question rows,
+            ' the question labels keep what the markup set.
+            If Not rstSurvey.EOF Then rstSurvey.MoveFirst()
 
             Do While Not rstSurvey.EOF
                 ' Rows with a null order, or an order outside 1 to 10, are ignored. SurveyQuestion
@@ -121,9 +121,8 @@ Partial Public Class SurveyTemplate
             ' its text in Question5 but its answers under Q3.
             rstSurvey = objEAData.EAGet("SurveyAnswer", "SurveyAnswer, ValueOrder, SurveyQuestionID, AnswerWeight", "SurveyID = 1", 1000, "SurveyAnswerID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-            ' As with the questions, an empty answer result raises an error here instead of
-            ' exiting.
-            rstSurvey.MoveFirst()
+            ' As with the questions, an empty answer result skips MoveFirst and the loop.
+            If Not rstSurvey.EOF Then rstSurvey.MoveFirst()
 
             Do While Not rstSurvey.EOF
                 ' Only SurveyAnswer is checked for null. A null AnswerWeight on a weighted slot
