@@ -248,6 +248,10 @@ Partial Public Class SurveyTemplate
         RUS = CreateObject("EasyAccess.biz")
         Result = RUS.EAUpdate(RID, "Survey", RQ, LoginID, RecordValuesX, Session("LoginType"), Session("LoginID"), Session.SessionID)
         RUS = Nothing
+        If Not Result Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Survey could not be saved."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
+        End If
         Dim RecordValues(255) As Object
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyQuestion = '" & Replace(Trim(Question1.Text), "'", "''") & "'"
@@ -678,11 +682,14 @@ Partial Public Class SurveyTemplate
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight = 0"
         RQ = "SurveyID = 1 and SurveyQuestionID = 10 and ValueOrder = 3"
-        RID = 33
+        RID = 34
         RUS = CreateObject("EasyAccess.biz")
         Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
         RUS = Nothing
 ErrorHandler:
+        If Err.Number <> 0 Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Survey could not be saved completely."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        End If
     End Sub
 
 End Class
