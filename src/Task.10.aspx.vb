@@ -114,10 +114,10 @@ PROC_ERR:
             Access = CreateObject("BizClass.NET")
             ' Single quotes are doubled so each value stays inside its SQL string literal.
             tds = Access.EAGet("GroupAssignments", "GroupName", "EAModule = 'Task' and AssignProduct = '" & _
-                Trim(Replace(Product.SelectedItem.Text, "'", "''")) & "' and AssignVersion = '" & _
-                Trim(Replace(Version.SelectedItem.Text, "'", "''")) & "' and AssignPlatform = '" & _
-                Trim(Replace(Platform.SelectedItem.Text, "'", "''")) & "' and AssignDatabase = '" & _
-                Trim(Replace(Database.SelectedItem.Text, "'", "''")) & "'", 200, "GroupName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                Replace(CStr(searchResults(0)), "'", "''") & "' and AssignVersion = '" & _
+                Replace(CStr(searchResults(1)), "'", "''") & "' and AssignPlatform = '" & _
+                Replace(CStr(searchResults(2)), "'", "''") & "' and AssignDatabase = '" & _
+                Replace(CStr(searchResults(3)), "'", "''") & "'", 200, "GroupName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Dim tdr0 As DataRow
 
             If tds.Tables(0).Rows.Count = 1 Then
