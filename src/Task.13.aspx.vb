@@ -49,7 +49,7 @@ Partial Class Task
         Phone.Text = ""
         EMail.Text = ""
         ChangeRequestID.Items(0).Text = " "
-        ChangeRequestID.SelectedItem.Text = ""
+        ChangeRequestID.SelectedIndex = 0
         Zip.Text = ""
         State.Items(0).Text = ""
         CompanyDropDownList.Items(0).Text = ""
