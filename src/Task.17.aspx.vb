@@ -25,7 +25,7 @@ Partial Class Task
 
         SaveDirtyData()
 
-        If Trim(AssetDropDownList.SelectedItem.Text) <> "" Then
+        If Not IsNothing(AssetDropDownList.SelectedItem) AndAlso Trim(AssetDropDownList.SelectedItem.Text) <> "" Then
             If Not IsNothing(AssetDropDownList.SelectedItem) Then
                 AssetsCreated = CreateObject("EasyAccess.biz")
 
