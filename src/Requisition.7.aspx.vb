@@ -134,23 +134,23 @@ Partial Class Requisition
         End If
 
 
-        If IsNothing(Status.SelectedItem) = False And Trim(Status.SelectedItem.Text) <> "" Then
+        If IsNothing(Status.SelectedItem) = False AndAlso Trim(Status.SelectedItem.Text) <> "" Then
             ArrData(11) = "Status = '" & Replace(Status.SelectedItem.Text, "'", "''") & "'"
         End If
-        If IsNothing(BusinessUnit.SelectedItem) = False And Trim(BusinessUnit.SelectedItem.Text) <> "" Then
+        If IsNothing(BusinessUnit.SelectedItem) = False AndAlso Trim(BusinessUnit.SelectedItem.Text) <> "" Then
             ArrData(12) = "BusinessUnit = '" & Replace(BusinessUnit.SelectedItem.Text, "'", "''") & "'"
         End If
-        If IsNothing(SiteDropDownList.SelectedItem) = False And Trim(SiteDropDownList.SelectedItem.Text) <> "" Then
+        If IsNothing(SiteDropDownList.SelectedItem) = False AndAlso Trim(SiteDropDownList.SelectedItem.Text) <> "" Then
             ArrData(13) = "Site = '" & Replace(SiteDropDownList.SelectedItem.Text, "'", "''") & "'"
         End If
-        If IsNothing(Organization.SelectedItem) = False And Trim(Organization.SelectedItem.Text) <> "" Then
+        If IsNothing(Organization.SelectedItem) = False AndAlso Trim(Organization.SelectedItem.Text) <> "" Then
             ArrData(14) = "Organization = '" & Replace(Organization.SelectedItem.Text, "'", "''") & "'"
         End If
 
-        If IsNothing(Department.SelectedItem) = False And Trim(Department.SelectedItem.Text) <> "" Then
+        If IsNothing(Department.SelectedItem) = False AndAlso Trim(Department.SelectedItem.Text) <> "" Then
             ArrData(15) = "Department = '" & Replace(Department.SelectedItem.Text, "'", "''") & "'"
         End If
-        If IsNothing(Manager.SelectedItem) = False And Trim(Manager.SelectedItem.Text) <> "" Then
+        If IsNothing(Manager.SelectedItem) = False AndAlso Trim(Manager.SelectedItem.Text) <> "" Then
             ArrData(16) = "Manager = '" & Replace(Manager.SelectedItem.Text, "'", "''") & "'"
         End If
         If IsNothing(StatusReason.SelectedItem) = False Then
@@ -166,7 +166,7 @@ Partial Class Requisition
             ArrData(19) = "SLAName = '" & Replace(SLA.SelectedItem.Text, "'", "''") & "'"
         Else
             ArrData(19) = "SLAName = 'Default SLA'"
-            SLA.Items(0).Text = "Default SLA"
+            SLA.Items.Add("Default SLA")
         End If
         If IsNothing(Product.SelectedItem) = False Then
             If Product.SelectedItem.Value <> " " Then
@@ -254,7 +254,7 @@ Partial Class Requisition
             If IsDate(CompletionDate.Text) Then
                 Dim varDate As String = ""
                 varDate = Year(CompletionDate.Text) & "-" & Month(CompletionDate.Text) & "-" & Day(CompletionDate.Text) & " " & Hour(CompletionDate.Text) & ":" & Minute(CompletionDate.Text) & ":" & Second(CompletionDate.Text)
-                ArrData(45) = "CompletionDate = '" & Trim(varDate) & "'"
+                ArrData(46) = "CompletionDate = '" & Trim(varDate) & "'"
             End If
         End If
         Submitter.Text = Session("LoginID")
