@@ -174,7 +174,7 @@ Partial Public Class Requisition
         If Session("AgentAssignments") = "Enabled" Then
             ' When no agent was kept, two items are the blank and one agent, so index 1 picks that
             ' agent.
-            If AssignedTo.Items.Count = 2 Then
+            If AssignedTo.Items.Count = 2 AndAlso AssignedTo.Items(0).Text = " " Then
                 AssignedTo.SelectedIndex = 1
             End If
         End If
@@ -329,7 +329,7 @@ ErrorHandler:
         End If
 
         If Session("AgentAssignments") = "Enabled" Then
-            If AssignedTo.Items.Count = 2 Then
+            If AssignedTo.Items.Count = 2 AndAlso AssignedTo.Items(0).Text = " " Then
                 AssignedTo.SelectedIndex = 1
             End If
         End If
