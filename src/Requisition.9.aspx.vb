@@ -25,6 +25,8 @@ Partial Public Class Requisition
                 objRecordset = objBizClass.EAGet("Categorizations", "DB", "(EAModule='Requisition' or EAModule = '' or EAModule Is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'  And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "DB Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
 
+            Database.Items.Clear()
+            Database.Items.Add(" ")
             For Each objRow In objRecordset.Tables(0).Rows
                 If Not IsDBNull(objRow("DB")) Then
                     If TempDB1 <> objRow("DB").ToString Then
@@ -65,7 +67,7 @@ Partial Public Class Requisition
                 AssignedToGroup.SelectedIndex = 1
                 objBizClass = CreateObject("BizClass.NET")
                 objRecordset = objBizClass.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                If Not AssignedTo.SelectedItem.Text = " " Then
+                If Not IsNothing(AssignedTo.SelectedItem) AndAlso Not AssignedTo.SelectedItem.Text = " " Then
                     oldValue2 = AssignedTo.SelectedItem.Text
                 Else
                     oldValue2 = ""
