@@ -68,6 +68,7 @@ Partial Class RequisitionSearch
 ' Normal flow also falls through to this label. A trapped error lands here too and returns
 ' whatever StillLoggedIn already holds, which is False unless it was set earlier.
 ErrorHandler:
+        If Not rstValdaLorAgents Is Nothing AndAlso rstValdaLorAgents.State <> ObjectStateEnum.adStateClosed Then rstValdaLorAgents.Close()
 
         Exit Function
 
