@@ -438,4 +438,33 @@ Public Class RequisitionTests
         Assert.Equal({first.ToString(), second.ToString()}, ids(html))
     End Sub
 
+    ' Issue 37: a buyer with only requisition rights saves; Not with an ID leaves that requisition out.
+    <Fact> Public Sub Rule_ABuyerWithOnlyRequisitionRightsSavesARequisition()
+        Db("INSERT INTO Groups (GroupName, GroupStatus) SELECT 'I13Buyers', 'Active' WHERE NOT EXISTS (SELECT 1 FROM Groups WHERE GroupName = 'I13Buyers')")
+        Dim group = CInt(Db("SELECT min(GroupID) FROM Groups WHERE GroupName = 'I13Buyers'"))
+        For Each permission In {"Read", "Create", "Modify"}
+            Db("INSERT INTO GroupPermissions (GroupID, PermissionType, EAModule) SELECT @p0, @p1, 'Requisition' WHERE NOT EXISTS (SELECT 1 FROM GroupPermissions WHERE GroupID = @p0 AND PermissionType = @p1 AND EAModule = 'Requisition')", group, permission)
+        Next
+        Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) SELECT 'i13buyer', 'Issue 13 buyer', 'i13', 'Logged Out', 'English', 'i13buyer@localhost', 'Available' WHERE NOT EXISTS (SELECT 1 FROM Agents WHERE AgentID = 'i13buyer')")
+        Db("UPDATE Agents SET AgentPassword = 'i13', Language = 'English' WHERE AgentID = 'i13buyer'")
+        Db("INSERT INTO GroupMembers (GroupID, AgentID) SELECT @p0, 'i13buyer' WHERE NOT EXISTS (SELECT 1 FROM GroupMembers WHERE GroupID = @p0 AND AgentID = 'i13buyer')", group)
+        Dim b As New WebSession()
+        b.Login("i13buyer", "i13")
+        Dim id = CreateRequisition(b, "Buyer chairs " & Stamp())
+        Dim html = OpenRequisition(b, id)
+        Assert.DoesNotMatch("<input[^>]*name=""SaveIncident""[^>]*disabled", html)
+        b.PostBack(R, F("Summary", "Bought chairs " & id), "SaveIncident")
+        Assert.Equal("Bought chairs " & id & "|i13buyer", Db("SELECT Summary || '|' || LastModifiedBy FROM Requisition WHERE RequisitionID = @p0", id))
+    End Sub
+
+    <Fact> Public Sub Rule_SearchWithNotAndAnIDLeavesThatRequisitionOut()
+        Dim s = Login()
+        Dim id = CreateRequisition(s, "Not these chairs " & Stamp())
+        s.GetPage("RequisitionSearch.aspx")
+        Dim html = s.PostBack("RequisitionSearch.aspx", F("IncidentID", id.ToString(), "NotOperator", "on"), "QuickSearch")
+        Dim ids = Links(html, "DataGrid1").Where(Function(l) Regex.IsMatch(l(0), "ctl(0[2-9]|[1-9]\d)\$ctl00$") AndAlso IsNumeric(l(1))).Select(Function(l) l(1)).ToList()
+        Assert.NotEmpty(ids)
+        Assert.DoesNotContain(id.ToString(), ids)
+    End Sub
+
 End Class
