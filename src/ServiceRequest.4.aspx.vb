@@ -169,7 +169,7 @@ Partial Public Class ServiceRequest
         If Session("AgentAssignments") = "Enabled" Then
             ' With no earlier agent, two items means blank plus one agent, and index 1 selects
             ' that agent. This runs whether or not group assignment is enabled.
-            If AssignedTo.Items.Count = 2 Then
+            If AssignedTo.Items.Count = 2 AndAlso AssignedTo.Items(0).Text = " " Then
                 AssignedTo.SelectedIndex = 1
             End If
         End If
