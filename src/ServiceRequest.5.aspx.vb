@@ -134,7 +134,7 @@ Partial Public Class ServiceRequest
 
             oClass = CreateObject("BizClass.NET")
 
-            dsGetData = oClass.EAGet("GroupAssignments", "GroupName", "EAModule = 'Incident' and AssignProduct = '" & Trim(Replace(Product.SelectedItem.Text, "'", "''")) & "' and AssignVersion = '" & Trim(Replace(Version.SelectedItem.Text, "'", "''")) & "' and AssignPlatform = '' and AssignDatabase = ''", 200, "GroupName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            dsGetData = oClass.EAGet("GroupAssignments", "GroupName", "EAModule = '" & IIf(Session("RecordLockPreDefinedServiceRequestType") = "Incident Request", "Incident", "Change") & "' and AssignProduct = '" & Trim(Replace(Product.SelectedItem.Text, "'", "''")) & "' and AssignVersion = '" & Trim(Replace(Version.SelectedItem.Text, "'", "''")) & "' and AssignPlatform = '' and AssignDatabase = ''", 200, "GroupName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If dsGetData.Tables(0).Rows.Count = 1 Then
                 drRowData = dsGetData.Tables(0).Rows(0)
                 ' Exactly one assignment with empty platform and database makes that group the
@@ -191,7 +191,7 @@ Partial Public Class ServiceRequest
         If Session("AgentAssignments") = "Enabled" Then
             ' With no agent kept, two items are the blank plus the only available agent, so that
             ' agent is selected.
-            If AssignedTo.Items.Count = 2 Then AssignedTo.SelectedIndex = 1
+            If AssignedTo.Items.Count = 2 AndAlso strAssignedTo = "" Then AssignedTo.SelectedIndex = 1
         End If
 
         SetFocus(Platform)
