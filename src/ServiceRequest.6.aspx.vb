@@ -125,7 +125,7 @@ Partial Public Class ServiceRequest
         'to setup Auto assignment
         If Session("GroupAssignments") = "Enabled" Then
 
-            If Not IsNothing(Platform.SelectedItem) AndAlso Platform.SelectedItem.Value <> " " Then
+            If Not IsNothing(Product.SelectedItem) AndAlso Product.SelectedItem.Value <> " " Then
                 RSArray(0) = Product.SelectedItem.Value
             Else
                 RSArray(0) = ""
@@ -179,7 +179,7 @@ Partial Public Class ServiceRequest
             Categorizations = objAL.EAGet(
                 "GroupAssignments",
                 "GroupName",
-                "EAModule = 'Incident' and AssignProduct = '" & Trim(Replace(Product.SelectedItem.Text, "'", "''")) & "' and AssignVersion = '" & Trim(Replace(Version.SelectedItem.Text, "'", "''")) & "' and AssignPlatform = '" & Trim(Replace(Platform.SelectedItem.Text, "'", "''")) & "' and AssignDatabase = ''",
+                "EAModule = '" & If(Session("RecordLockPreDefinedServiceRequestType") = "Incident Request", "Incident", "Change") & "' and AssignProduct = '" & Trim(Replace(Product.SelectedItem.Text, "'", "''")) & "' and AssignVersion = '" & Trim(Replace(Version.SelectedItem.Text, "'", "''")) & "' and AssignPlatform = '" & Trim(Replace(Platform.SelectedItem.Text, "'", "''")) & "' and AssignDatabase = ''",
                 200,
                 "GroupName",
                 Session("LoginType"),
