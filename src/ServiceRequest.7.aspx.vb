@@ -77,6 +77,8 @@ ErrorExit:
         ' If no company matches, the handler returns early. The address fields and the product
         ' list stay as they were.
         If rsCompany.EOF Then
+            rsCompany.Close()
+            obj = Nothing
             Exit Sub
         End If
         ' A null column leaves the existing text in place rather than blanking it.
@@ -117,6 +119,7 @@ ErrorExit:
             ' The query groups and sorts by product, so equal names sit next to each other.
             ' Comparing with the previous row drops repeats, so "Mail", "Mail", "VPN" adds only
             ' Mail and VPN.
+            If oDS.Tables.Count > 0 Then
             For Each oRow In oDS.Tables(0).Rows
                 If IsDBNull(oRow("Product")) Then
                     'dont include what could otherwise be null records
@@ -127,6 +130,7 @@ ErrorExit:
                     sTemp = oRow("Product").ToString()
                 End If
             Next
+            End If
             oDS.Dispose()
             obj = Nothing
         End If
@@ -146,7 +150,7 @@ ErrorExit:
         Dim rs As New ADODB.Recordset
         strResult = Replace(ContactID.SelectedItem.Value, "'", "''")
         obj = CreateObject("EasyAccess.biz")
-        rs = obj.EAget("Contact", "*", "ContactID = '" & Replace(strResult, "'", "''") & "'", 99, "ContactID", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        rs = obj.EAget("Contact", "*", "ContactID = '" & strResult & "'", 99, "ContactID", Session("LoginType"), Session("LoginID"), Session.SessionID)
         ' If the contact is not found, the form is left unchanged.
         If rs.EOF Then
             rs.Close()
@@ -207,7 +211,7 @@ ErrorExit:
     End Sub
 
     Private Sub StartNewIncident_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StartNewIncident.Click
-        If Session("Tracing") = "True" Then
+        If Session("Tracing") = "False" Then
             On Error GoTo ErrorExit
         End If
         If Session("LoggedIn") Is Nothing Then
