@@ -83,7 +83,7 @@ Partial Public Class ServiceRequest
             ' Single quotes are doubled because each value is placed inside a quoted SQL literal.
             ds1 = Biz.EAGet("GroupAssignments" _
            , "GroupName" _
-           , "EAModule = 'Incident' and AssignProduct = '" & Trim(Replace(Product.SelectedItem.Text, "'", "''")) & "' and AssignVersion = '" & Trim(Replace(Version.SelectedItem.Text, "'", "''")) & "' and AssignPlatform = '" & Trim(Replace(Platform.SelectedItem.Text, "'", "''")) & "' and AssignDatabase = '" & Trim(Replace(Database.SelectedItem.Text, "'", "''")) & "'" _
+           , "EAModule = '" & IIf(Session("RecordLockPreDefinedServiceRequestType") = "Incident Request", "Incident", "Change") & "' and AssignProduct = '" & Trim(Replace(Product.SelectedItem.Text, "'", "''")) & "' and AssignVersion = '" & Trim(Replace(Version.SelectedItem.Text, "'", "''")) & "' and AssignPlatform = '" & Trim(Replace(Platform.SelectedItem.Text, "'", "''")) & "' and AssignDatabase = '" & Trim(Replace(Database.SelectedItem.Text, "'", "''")) & "'" _
          , 200 _
          , "GroupName" _
          , Session("LoginType"), Session("LoginID"), _
@@ -197,9 +197,9 @@ err_err:
     End Sub
 
     Public Function GetServerTime() As Date
-        ' Here errors jump to err_err only when Tracing is "True". In that case the function
+        ' Here errors jump to err_err only when Tracing is "False". In that case the function
         ' returns this web server's time.
-        If Session("Tracing") = "True" Then On Error GoTo err_err
+        If Session("Tracing") = "False" Then On Error GoTo err_err
 
         Dim Biz As Object
         Dim ReturnDate As Date
