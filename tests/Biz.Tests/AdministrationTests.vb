@@ -434,4 +434,13 @@ Public Class AdministrationTests
         Assert.Equal("/Status.aspx", s.Url.AbsolutePath)
     End Sub
 
+    <Fact> Public Sub StatusTransitionListsFollowTheModuleChosenLast()
+        Const P = "StatusTransitions.aspx"
+        Dim s = Admin(P)
+        Assert.Contains("Resolved", Options(s.PostBack(P, Fields("EAModule", "Incident"), Nothing, "EAModule"), "ToStatus"))
+        Dim html = s.PostBack(P, Fields("EAModule", "Change"), Nothing, "EAModule")
+        Assert.Contains("Cancelled", Options(html, "ToStatus"))
+        Assert.DoesNotContain("Resolved", Options(html, "FromStatus"))
+    End Sub
+
 End Class
