@@ -514,4 +514,13 @@ Public Class ServiceRequestTests
         a.PostBack("ServiceRequestConsole.aspx", Nothing, Nothing, RowLink(html, "only " & tag, "Approve?"))
         Assert.Equal("Approved", CStr(WebSession.DbScalar("select ApprovalStatus from Incident where IncidentID = @p0", myIncident)))
     End Sub
+    <Fact> Public Sub AWorklogCommentIsShownAsItsText()
+        Dim contact As String = Nothing, incident As Integer
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim c = FileRequest("Mouse request " & tag, contact, incident)
+        OpenFromConsole(c, incident)
+        c.PostBack("ServiceRequest.aspx", Nothing, "Worklogs")
+        Dim html = c.PostBack("ServiceRequestWorklog.aspx", Fields("FreeTextBox1", "Press <Enter> " & tag, "WorklogDuration", "1"), "AddWorklog")
+        Assert.Contains("Press &lt;Enter&gt; " & tag, html)
+    End Sub
 End Class
