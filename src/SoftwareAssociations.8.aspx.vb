@@ -101,6 +101,7 @@ ErrorHandler:
         ' removed session state.
         Response.Redirect ("SoftwareAssociations.aspx")
 ErrorHandler:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Err.Description, """", """"""), vbCrLf, " ") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
         yeser = Nothing
 
         Exit Sub
