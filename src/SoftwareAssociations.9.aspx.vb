@@ -98,7 +98,9 @@ Partial Public Class SoftwareAssociations
             DeleteCriteriaNo.Enabled = False
         End If
 
+        Exit Sub
 ErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """" & "</script>"
         Exit Sub
     End Sub
 
@@ -128,7 +130,7 @@ ErrorHandler:
         Dim EAObject, EAObject1 As Object
         Dim rsCheckCriteria As ADODB.Recordset
 
-        If IsNothing(PreSavedCriteria.SelectedItem) Or Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
+        If IsNothing(PreSavedCriteria.SelectedItem) OrElse Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
             DeletePreSavedCriteria.Enabled = True
             DeletePreSavedCriteria.Text = Application(Session("Language") & " Delete Criteria")
             DeleteCriteriaNo.Enabled = False
@@ -169,8 +171,13 @@ ErrorHandler:
             DeleteCriteriaNo.Enabled = False
             DeleteCriteriaYes.Enabled = False
         End If
-ErrorHandler:
         Exit Sub
+ErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """" & "</script>"
+        DeletePreSavedCriteria.Enabled = True
+        DeletePreSavedCriteria.Text = Application(Session("Language") & " Delete Criteria")
+        DeleteCriteriaNo.Enabled = False
+        DeleteCriteriaYes.Enabled = False
     End Sub
 
     Private Sub DeleteCriteriaNo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteCriteriaNo.Click
