@@ -248,8 +248,10 @@ Partial Class SoftwareFinance
         Session.Add("RecordLockSoftwareFinanceID", DBID.Text)
 
         Response.Redirect("SoftwareFinance.aspx")
+        Exit Sub
 
 Err_Handler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Software Finance entry could not be saved."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 
