@@ -5,7 +5,7 @@ Partial Public Class SoftwareSchedule
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         If Session("Tracing") = "False" Then
             ' Errors are trapped only when Session("Tracing") is exactly "False". Then any runtime
-            ' error jumps to UhOh at the end, which leaves the sub with no message and skips every
+            ' error jumps to UhOh at the end, which shows the error text and skips every
             ' later step. With any other value, errors are raised normally.
             On Error GoTo UhOh
         End If
@@ -154,9 +154,9 @@ Partial Public Class SoftwareSchedule
             eaObj = Nothing
         End If
 
-        Tier2.Items.Add(" ")
-        Tier3.Items.Add(" ")
-        Tier4.Items.Add(" ")
+        If Tier2.Items.Count < 1 Then Tier2.Items.Add(" ")
+        If Tier3.Items.Count < 1 Then Tier3.Items.Add(" ")
+        If Tier4.Items.Count < 1 Then Tier4.Items.Add(" ")
 
         If Company.Items.Count < 1 Then
             ' The blank company item has empty text and value. Other items carry CompanyID as
@@ -579,9 +579,9 @@ Partial Public Class SoftwareSchedule
                                 End If
                                 rsBusinessUnit.MoveNext()
                             Loop
-                            rsBusinessUnit.Close()
-                            eaObj = Nothing
                         End If
+                        rsBusinessUnit.Close()
+                        eaObj = Nothing
                     End If
                 End If
                 If Trim(Company.SelectedItem.Text) = "" And Trim(BusinessUnit.SelectedItem.Text) = "" Then
@@ -703,9 +703,10 @@ Partial Public Class SoftwareSchedule
             DataGrid1.SelectedItem.ForeColor = System.Drawing.Color.White
         End If
 Exit Sub
-' Errors trapped at the top land here. The sub then ends with nothing shown, and any lists, record
+' Errors trapped at the top land here. The error text is shown and the sub ends, and any lists, record
 ' fields or grid not yet filled stay as they were.
 UhOh:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = Server.HtmlEncode(Err.Description)
     End Sub
 
 End Class
