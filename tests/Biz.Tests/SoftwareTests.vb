@@ -435,4 +435,30 @@ Public Class SoftwareTests
         Assert.Equal(id, Field(OpenSoftware(s, id, name), "DBID"))
     End Sub
 
+    ' Issue 37: mends of the Software association and schedule pages.
+
+    <Fact> Public Sub AssociationOpenedForChangeKeepsItsOtherEnd()
+        Dim s = Admin()
+        Dim other = NewSoftware(s, Unique("SWO"), NewVendor())
+        Dim id = OpenNewSoftware(s)
+        Const page = "SoftwareAssociations.aspx"
+        s.GetPage(page)
+        s.PostBack(page, F("AssociatedEAModule", "Software", "AssociatedID", other, "EAModuleID", other,
+                           "AssociationType", "Related To", "Status", "Valid", "Description", "first"), "AddAssociation")
+        s.PostBack(page, Nothing, eventTarget:="DataGrid1$ctl02$ctl01")
+        Assert.Equal("", Msg(s.PostBack(page, F("Description", "changed"), "AddAssociation")))
+        Assert.Equal(other & "|changed", Q("select AssociatedEAModuleID||'|'||Description from Association where EAModule = 'Software' and EAModuleID = " & id))
+    End Sub
+
+    <Fact> Public Sub ScheduleTierListsKeepOneBlankOnPostBack()
+        Dim s = Admin()
+        OpenNewSoftware(s)
+        Const page = "SoftwareSchedule.aspx"
+        s.GetPage(page)
+        s.PostBack(page, F("Name", "x"))
+        Dim html = s.PostBack(page, F("Name", "y"))
+        Dim tier2 = Regex.Match(html, "<select\b[^>]*name=""Tier2""[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
+        Assert.Equal(1, Regex.Matches(tier2, "<option").Count)
+    End Sub
+
 End Class
