@@ -76,7 +76,9 @@ Partial Public Class RequisitionAssociations
         DeletePreSavedCriteria.Text = Application.Item(Session("Language") & " Delete Criteria")
         DeleteCriteriaYes.Enabled = False
         DeleteCriteriaNo.Enabled = False
+        Exit Sub
 lerror:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """" & "</script>"
     End Sub
 
     Private Sub DeletePreSavedCriteria_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeletePreSavedCriteria.Click
@@ -126,7 +128,17 @@ lerror:
         End While
         rstCriteria.Close()
         sErrorInfo = Nothing
+        DeletePreSavedCriteria.Enabled = True
+        DeletePreSavedCriteria.Text = Application.Item(Session("Language") & " Delete Criteria")
+        DeleteCriteriaYes.Enabled = False
+        DeleteCriteriaNo.Enabled = False
+        Exit Sub
 lerror:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """" & "</script>"
+        DeletePreSavedCriteria.Enabled = True
+        DeletePreSavedCriteria.Text = Application.Item(Session("Language") & " Delete Criteria")
+        DeleteCriteriaYes.Enabled = False
+        DeleteCriteriaNo.Enabled = False
     End Sub
 
     Private Sub DeleteCriteriaNo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeleteCriteriaNo.Click
