@@ -43,7 +43,7 @@ Err_Handler:
 
         On Error Resume Next 'missing dirty data, leave the old dirty data intact
 
-        If Not IsNothing(AssociatedEAModule.SelectedItem.Text) Then
+        If Not IsNothing(AssociatedEAModule.SelectedItem) Then
             Session.Remove("RequisitionAssociatedEAModule")
             Session.Add("RequisitionAssociatedEAModule", AssociatedEAModule.SelectedItem.Text)
         End If
@@ -58,12 +58,12 @@ Err_Handler:
             Session.Add("RequisitionAssociatedItem", AssociatedDescription.Text)
         End If
 
-        If Not IsNothing(AssociationType.SelectedItem.Text) Then
+        If Not IsNothing(AssociationType.SelectedItem) Then
             Session.Remove("RequisitionAssociatedType")
             Session.Add("RequisitionAssociatedType", AssociationType.SelectedItem.Text)
         End If
 
-        If Not IsNothing(Status.SelectedItem.Text) Then
+        If Not IsNothing(Status.SelectedItem) Then
             Session.Remove("RequisitionAssociatedStatus")
             Session.Add("RequisitionAssociatedStatus", Status.SelectedItem.Text)
         End If
@@ -78,7 +78,7 @@ Err_Handler:
             Session.Add("RequisitionPrimaryDescription", PrimaryDescription.Text)
         End If
 
-        If Not IsNothing(EAModule.SelectedItem.Text) Then
+        If Not IsNothing(EAModule.SelectedItem) Then
             Session.Remove("RequisitionEAModule")
             Session.Add("RequisitionEAModule", EAModule.SelectedItem.Text)
         End If
@@ -88,7 +88,7 @@ Err_Handler:
             Session.Add("RequisitionSearchCriteria", SearchCriteria.Text)
         End If
 
-        If Not IsNothing(PreSavedCriteria.SelectedItem.Text) Then
+        If Not IsNothing(PreSavedCriteria.SelectedItem) Then
             Session.Remove("RequisitionPreSavedCriteria")
             Session.Add("RequisitionPreSavedCriteria", PreSavedCriteria.SelectedItem.Text)
         End If
