@@ -467,4 +467,35 @@ Public Class RequisitionTests
         Assert.DoesNotContain(id.ToString(), ids)
     End Sub
 
+    <Fact> Public Sub Rule_AssociationsPageLoadsAfterPagingPastTheHighlightedRow()
+        Dim s = Login()
+        Dim id = CInt(Db("INSERT INTO Requisition (Summary, Status) VALUES (@p0, 'New') RETURNING RequisitionID", "Paged associations " & Stamp()))
+        For i = 1 To 11
+            Db("INSERT INTO Association (EAModule, EAModuleID, AssociatedEAModule, AssociatedEAModuleID, Status, PrimaryAssociationType, SecondaryAssociationType) VALUES ('Requisition', @p0, 'Company', @p1, 'Valid', 'Causes', 'Caused By') RETURNING 1", id, i)
+        Next
+        OpenRequisition(s, id)
+        Dim P = "RequisitionAssociations.aspx"
+        Dim html = s.GetPage(P)
+        ' The fifth row chosen on page 1, then page 2 (one row) shown, then the page opened again.
+        html = s.PostBack(P, Nothing, Nothing, Links(html, "DataGrid1").Where(Function(l) l(1) = "Modify")(4)(0))
+        s.PostBack(P, Nothing, Nothing, WebSession.LinkTarget(html, "&gt;"))
+        html = s.GetPage(P)
+        Assert.Equal(Net.HttpStatusCode.OK, s.Status)
+        Assert.Contains("value=""11 Associations""", html)
+    End Sub
+
+    <Fact> Public Sub Rule_DeletingASavedCriteriaResetsItsDeleteButton()
+        Dim s = Login()
+        Dim P = "RequisitionAssociations.aspx"
+        Dim criteria = "CompanyName = 'Criteria " & Stamp() & "'"
+        s.GetPage(P)
+        s.PostBack(P, F("EAModule", "Company"), Nothing, "EAModule")
+        s.PostBack(P, F("SearchCriteria", criteria), "SaveCriteria")
+        Dim id = Db("SELECT max(CriteriaID) FROM SearchCriteria WHERE Criteria = @p0", criteria)
+        s.PostBack(P, F("PreSavedCriteria", id), "DeletePreSavedCriteria")
+        Dim html = s.PostBack(P, Nothing, "DeleteCriteriaYes")
+        Assert.Equal("0", Db("SELECT count(*) FROM SearchCriteria WHERE CriteriaID = @p0", CInt(id)))
+        Assert.Matches("<input[^>]*name=""DeletePreSavedCriteria"" value=""Delete Criteria"" id=", html)
+    End Sub
+
 End Class
