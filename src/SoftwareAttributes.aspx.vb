@@ -489,6 +489,7 @@ L0:
 
         'Normal Searching Criteria
         criteria = "EAModule = 'Software' AND EAModuleID = " & Session("RecordLockSoftwareID")
+        If Not IsNothing(Session("AttributeSearchCriteria")) And Not IsNothing(Session("RecordLockSoftwareID")) Then criteria = Session("AttributeSearchCriteria")
 
         'Open the recordset with the query
         Dim obj As Object = CreateObject("EasyAccess.biz")
