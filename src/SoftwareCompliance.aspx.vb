@@ -414,7 +414,7 @@ err_Renamed:
                     SLAStartDateEnd = Year(SLASLAStartDate) & "-" & Month(SLASLAStartDate) & "-" & Microsoft.VisualBasic.DateAndTime.Day(SLASLAStartDate) & " " & Hour(SLASLAStartDate) & ":" & Minute(SLASLAStartDate) & ":" & Second(SLASLAStartDate)
                 Else
                     SLAStartDateStart = " "
-                    SLAMetricStart = CDate(" ")
+                    SLAMetricStart = Nothing
                     SLAStartDateEnd = " "
                 End If
 
@@ -437,7 +437,7 @@ err_Renamed:
                 If Not (IsDBNull(MyRecordset.Fields("SLASLAMeasurement").Value)) Then
                     SLAMetricTotalMinutes = CDec(Replace(MyRecordset.Fields("SLASLAMeasurement").Value, "'", "''"))
                 Else
-                    SLAMetricTotalMinutes = CDec(" ")
+                    SLAMetricTotalMinutes = 0
 
                 End If
 
@@ -468,13 +468,13 @@ err_Renamed:
                 ' The insert names no columns, so the values must stay in the table's column
                 ' order: name, start, end, allowed minutes, measured minutes, module ID, the fixed
                 ' type 'Incident', status and agent ID. Both Decimal values become text through
-                ' the session culture, so their decimal separator follows Session.LCID.
+                ' the invariant culture, so their decimal separator is always a period.
                 Select1 = "Insert Into SLAStatistic values('"
                 Select1 = Select1 & SLAMetricName & "','"
                 Select1 = Select1 & SLAStartDateStart & "','"
                 Select1 = Select1 & SLAEndDateStart & "',"
-                Select1 = Select1 & SLAMetricTotalMinutes & ","
-                Select1 = Select1 & SLAMetricAfterHoursMinutes & ",'"
+                Select1 = Select1 & SLAMetricTotalMinutes.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+                Select1 = Select1 & SLAMetricAfterHoursMinutes.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",'"
                 Select1 = Select1 & Replace(SLAEAModuleID, "'", "''") & "', 'Incident', '"
                 Select1 = Select1 & SLAMeasurementType & "', '"
                 Select1 = Select1 & Replace(Session("LoginID"), "'", "''") & "')"
