@@ -678,13 +678,13 @@ Partial Public Class Software
                     ' Status selection.
                     StatusReason.Items(0).Text = Recordset.Fields("StatusReason").Value
                     If Not IsNothing(StatusReason.SelectedItem) Then
-                        If Trim(Me.Company.SelectedItem.Text) <> "" Then
+                        If Trim(Status.SelectedItem.Text) <> "" Then
                             Dim objStatusReasonList As Object
                             objStatusReasonList = CreateObject("BeldaLia.biz")
                             StatusReasonRecordset = objStatusReasonList.EAGet("StatusReason", "Reason", "EAModule = 'Software' AND Status = '" & Replace(Status.SelectedItem.Value, "'", "''") & "'", 9999, "Reason Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             i = 1
                             StatusReason.Items.Clear()
-                            StatusReason.Items.Add(" ")
+                            StatusReason.Items.Add(Recordset.Fields("StatusReason").Value)
                             If StatusReasonRecordset.EOF = False Then
                                 StatusReasonRecordset.MoveFirst()
                                 Do While StatusReasonRecordset.EOF = False
@@ -710,7 +710,7 @@ Partial Public Class Software
                     Tier1.Items.Add("")
                     Dim objTier1 As Object
                     objTier1 = CreateObject("BeldaLia.biz", "")
-                    StatusReasonRecordset = objTier1.EAGet("Categorizations", "Product", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '' or Company = '" & Replace(Me.Company.SelectedItem.Value, "'", "''") & "') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    StatusReasonRecordset = objTier1.EAGet("Categorizations", "Product", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '' or Company = '" & Replace(Recordset.Fields("Company").Value & "", "'", "''") & "') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If StatusReasonRecordset.EOF = False Then
                         Do While StatusReasonRecordset.EOF = False
                             If Not IsDBNull(StatusReasonRecordset.Fields("Product").Value) Then
@@ -871,9 +871,9 @@ Partial Public Class Software
                                 End If
                                 FreshCompboxRecordset.MoveNext()
                             Loop
-                            FreshCompboxRecordset.Close()
-                            miscObj = Nothing
                         End If
+                        FreshCompboxRecordset.Close()
+                        miscObj = Nothing
                     End If
                 End If
                 If (Trim(Me.Company.SelectedItem.Text) = "" And Trim(Me.BusinessUnit.SelectedItem.Text) = "") Then
