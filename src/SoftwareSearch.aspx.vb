@@ -387,7 +387,8 @@ Public Class SoftwareSearch
 
                     If Trim(SortBy.SelectedItem.Text).Length = 0 Then
                     Else
-                        hcSearchInfo.Values.Add("SortBy", SortBy.SelectedItem.Value)
+                        hcSearchInfo.Values.Add("SortBy_Text", SortBy.SelectedItem.Text)
+                        hcSearchInfo.Values.Add("SortBy_Value", SortBy.SelectedItem.Value)
                     End If
                     If Trim(SortOrder.SelectedItem.Text).Length = 0 Then
                     Else
@@ -397,8 +398,8 @@ Public Class SoftwareSearch
 
                     If Trim(SortOrder.SelectedItem.Text).Length = 0 Then
                     Else
-                        hcSearchInfo.Values.Add("SortOrder_Text", SortOrder.SelectedItem.Text)
-                        hcSearchInfo.Values.Add("SortOrder_Value", SortOrder.SelectedItem.Value)
+                        hcSearchInfo.Values.Set("SortOrder_Text", SortOrder.SelectedItem.Text)
+                        hcSearchInfo.Values.Set("SortOrder_Value", SortOrder.SelectedItem.Value)
                     End If
 
                     If Trim(Comment.Text).Length = 0 Then
@@ -422,6 +423,12 @@ Public Class SoftwareSearch
                         hcSearchInfo.Values.Remove("SoftwareID")
                     Else
                         hcSearchInfo.Values.Set("SoftwareID", AssetID.Text)
+                    End If
+
+                    If Trim(Location.Text).Length = 0 Then
+                        hcSearchInfo.Values.Remove("Location")
+                    Else
+                        hcSearchInfo.Values.Set("Location", Location.Text)
                     End If
 
                     If Trim(ReceivedDate.Text).Length = 0 Then
@@ -533,10 +540,10 @@ Public Class SoftwareSearch
         Else
             If Session("GoneOut") = "True" Then
                 Priority.SelectedIndex = Priority.Items.IndexOf(Priority.Items.FindByValue(Session("Priority")))
-                AdvancedSearchCriteria.Text = Session("SoftwareSearch_Advanced")
-                SortBy.SelectedIndex = SortBy.Items.IndexOf(SortBy.Items.FindByValue(Session("SoftwareSearch_SortBy")))
-                SortOrder.SelectedIndex = Session("SoftwareSearch_SortOrder")
-                SaveSrchCheckBox.Checked = Session("SoftwareSearch_SaveSrch")
+                AdvancedSearchCriteria.Text = Session("Advanced")
+                SortBy.SelectedIndex = Session("SortBy")
+                SortOrder.SelectedIndex = Session("SortOrder")
+                SaveSrchCheckBox.Checked = Session("SaveSrch")
 
             Else
 
@@ -793,7 +800,9 @@ Public Class SoftwareSearch
             End If
         End If
 
+        Exit Sub
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = Server.HtmlEncode(Err.Description)
     End Sub
 
     Private Sub Translate()
@@ -876,7 +885,7 @@ ErrorHandler:
             On Error GoTo ErrorHandler
         End If
 
-        If IsNothing("StillLoggedIn") Then
+        If StillLoggedIn() = False Then
             Session.Abandon()
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
@@ -922,7 +931,7 @@ ErrorHandler:
             If WhereClause = "" Then
                 WhereClause = "ReceiveDate = '" & SelectString & "'"
             Else
-                WhereClause = WhereClause & AndClause & "ReceiveDate Like '" & SelectString & "'"
+                WhereClause = WhereClause & AndClause & "ReceiveDate = '" & SelectString & "'"
             End If
         End If
         '----------------------------------------------------------------------
@@ -1013,7 +1022,7 @@ ErrorHandler:
         If Trim(Supplier.SelectedItem.Text).Length = 0 Then
         Else
             If WhereClause = "" Then
-                WhereClause = "Publisher Like '" & Replace(Trim(Supplier.SelectedItem.Text), "'", "''") & "%'"
+                WhereClause = "Publisher Like '%" & Replace(Trim(Supplier.SelectedItem.Text), "'", "''") & "%'"
             Else
                 WhereClause = WhereClause & AndClause & "Publisher Like '%" & Replace(Trim(Supplier.SelectedItem.Text), "'", "''") & "%'"
             End If
