@@ -461,4 +461,44 @@ Public Class SoftwareTests
         Assert.Equal(1, Regex.Matches(tier2, "<option").Count)
     End Sub
 
+    ' Issue 37: attribute search, status reasons of an opened software, an attachment name with an apostrophe.
+
+    <Fact> Public Sub AttributeSearchListsOnlyTheMatchingAttributes()
+        Dim s = Admin()
+        Dim id = OpenNewSoftware(s)
+        WebSession.DbScalar("insert into Attribute (EAModule, EAModuleID, Attribute, AttributeValue) values ('Software', " & id & ", 'Seats', '10'), ('Software', " & id & ", 'Language Pack', 'fr')")
+        s.GetPage("SoftwareAttributes.aspx")
+        Dim html = s.PostBack("SoftwareAttributes.aspx", F("Attribute", "Lang"), "Search")
+        Assert.Contains("<td>Language Pack</td>", html)
+        Assert.DoesNotContain("<td>Seats</td>", html)
+    End Sub
+
+    <Fact> Public Sub OpenedSoftwareListsTheStatusReasonsAndKeepsItsOwn()
+        Dim s = Admin()
+        WebSession.DbScalar("insert into StatusReason (EAModule, Status, Reason) values ('Software', 'Deployed', 'Patched')")
+        Try
+            Dim name = Unique("SWR")
+            Dim id = NewSoftware(s, name, NewVendor())
+            Dim html = OpenSoftware(s, id, name)
+            Assert.Contains(">Patched</option>", html)
+            Assert.Equal("Installed", Field(html, "StatusReason"))
+            s.PostBack("Software.aspx", F("Description", "reason kept"), "SaveSoftware")
+            Assert.Equal("Installed", Q("select StatusReason from Software where SoftwareID = " & id))
+        Finally
+            WebSession.DbScalar("delete from StatusReason where EAModule = 'Software' and Reason = 'Patched'")
+        End Try
+    End Sub
+
+    <Fact> Public Sub AttachmentWithAnApostropheOpensItsOwnAddress()
+        Dim s = Admin()
+        Dim id = OpenNewSoftware(s)
+        Const page = "SoftwareAttachments.aspx"
+        Dim name = Unique("o'brien") & ".txt"
+        PostFile(s, page, s.GetPage(page), "AddAttachment", name, "notes")
+        s.GetPage(page)
+        Dim m = Regex.Match(s.PostBack(page, F("AttachmentList", name), "ShowAttachment"), "window\.open\('(.*)'\)")
+        Assert.True(m.Success)
+        Assert.EndsWith("/Software" & id & "/" & name, Regex.Unescape(m.Groups(1).Value))
+    End Sub
+
 End Class
