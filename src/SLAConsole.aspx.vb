@@ -206,6 +206,8 @@ Public Class SLAConsole
             Session.Add("ComponentSearchResultsTimestamp", Now)
             Session.Remove("SoftwareSearchResultsTimestamp")
             Session.Add("SoftwareSearchResultsTimestamp", Now)
+            Session.Remove("CompanySearchResultsTimestamp")
+            Session.Add("CompanySearchResultsTimestamp", Now)
         End If
 
         If Not (Page.IsPostBack) Then
@@ -626,7 +628,6 @@ ErrorHandler:
                 ComponentID = DataGrid1.DataKeys.Item(e.Item.ItemIndex)
                 Session.Remove("HighlightedComponentID")
                 Session.Add("HighlightedComponentID", e.Item.ItemIndex)
-                Session.Remove("HighlightedComponentID")
                 Session.Remove("RecordLockComponentIDTryAndGetLock")
                 Session.Add("RecordLockComponentIDTryAndGetLock", ComponentID)
 
@@ -748,7 +749,7 @@ ErrorHandler:
                 ReminderDate = Year(DateText) & "-" & Month(DateText) & "-" & Day(DateText) & " " & Hour(DateText) & ":" & Minute(DateText) & ":" & Second(DateText)
             Else
                 StartDate = " "
-                StartDateDate = " "
+                StartDateDate = Nothing
                 ReminderDate = " "
             End If
 
@@ -806,8 +807,8 @@ ErrorHandler:
             InsertStatText = InsertStatText & EndDate & "',"
             ' The target and duration are spliced in unquoted as numbers. All the text values have
             ' their single quotes doubled.
-            InsertStatText = InsertStatText & SLAMeasurementfl & ","
-            InsertStatText = InsertStatText & SLADurationfl & ",'"
+            InsertStatText = InsertStatText & SLAMeasurementfl.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+            InsertStatText = InsertStatText & SLADurationfl.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",'"
             InsertStatText = InsertStatText & Replace(EAModuleID, "'", "''") & "', '"
             ' Appending "" turns a DBNull module into an empty string before Replace runs.
             InsertStatText = InsertStatText & Replace(rs.Fields("EAModule").Value & "", "'", "''") & "', '"
@@ -880,6 +881,11 @@ ErrorHandler:
         StatusColumn.DataField = "Status"
         DataGrid1.Columns.Add(StatusColumn)
         DataGrid1.DataSource = ObjDataSet.Tables(0)
+        ' The saved page index is applied before binding. KnownErrors_Click and ImageButton4_Click
+        ' clear it first so a fresh list opens at the first page.
+        If Not IsNothing(Session("SLAConsoleDatagridPage")) Then
+            DataGrid1.CurrentPageIndex = Session("SLAConsoleDatagridPage")
+        End If
         DataGrid1.DataBind()
 
         If DataGrid1.Items.Count = 0 Then
@@ -905,12 +911,6 @@ ErrorHandler:
 
         ObjDataAdapter.Dispose()
         objAE = Nothing
-
-        ' The saved page index is applied after binding. KnownErrors_Click and ImageButton4_Click
-        ' clear it first so a fresh list opens at the first page.
-        If Not IsNothing(Session("SLAConsoleDatagridPage")) Then
-            DataGrid1.CurrentPageIndex = Session("SLAConsoleDatagridPage")
-        End If
 
 ErrorHandler:
     End Sub
