@@ -280,6 +280,9 @@ Err_PageLoad:
         End If
 
 Err_Add:
+        If Err.Number <> 0 Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" The Attachment could not be saved. "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+        End If
     End Sub
 
     Private Sub ShowAttachment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowAttachment.Click
