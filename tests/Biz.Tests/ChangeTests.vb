@@ -644,4 +644,17 @@ Public Class ChangeTests
 
 #End Region
 
+    ' Issue 37: a search on the attributes tab lists only the open change's own attributes.
+    <Fact> Public Sub AnAttributeSearchListsOnlyThisChangesAttributes()
+        Dim s = LoggedIn()
+        Dim name = Unique("Rack"), otherValue = Unique("OtherValue")
+        Dim changeId = NewChange(s, Unique("Searched change"))
+        ' An incident's attribute under the same number and name.
+        WebSession.DbScalar("INSERT INTO Attribute (EAModule, EAModuleID, Attribute, AttributeValue) VALUES ('Incident', @p0, @p1, @p2)", changeId, name, otherValue)
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "Attributes")
+        Dim found = s.PostBack("ChangeAttributes.aspx", Fields("Attribute", name, "AttributeValueTextBox", ""), "Search")
+        Assert.DoesNotContain(otherValue, found)
+    End Sub
+
 End Class
