@@ -483,4 +483,15 @@ Public Class IncidentTests
             Assert.True(found, "no mail to " & address & " in " & mailDir)
         End If
     End Sub
+
+    ' Issue 37: Not with an incident ID finds the other incidents, not that one.
+    <Fact> Public Sub NotWithAnIncidentIdLeavesThatIncidentOut()
+        Dim s = LoggedIn(), t = Tag()
+        Dim id = NewIncident(s, t)
+        s.GetPage("Search.aspx")
+        Dim html = s.PostBack("Search.aspx", Fields("IncidentID", id.ToString(), "NotOperator", "on"), "QuickSearch")
+        Assert.Contains("Displaying", html)
+        Assert.DoesNotMatch(">\s*" & id & "\s*<", html)
+    End Sub
+
 End Class
