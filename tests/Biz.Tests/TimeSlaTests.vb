@@ -591,4 +591,22 @@ Public Class TimeSlaTests
         End Try
     End Sub
 
+    ' Issue 37: the current violations for a module keep the chosen start date.
+    <Fact> Public Sub ViolationsOfAModuleKeepTheChosenDates()
+        Dim s = LoginFromConsole()
+        Dim name = "SLA" & Stamp()
+        Try
+            CreateSla(s, name)
+            s.PostBack("SLA.aspx", F("Measurement", "0"), "SaveSLA")
+            Dim id = NewIncident(s, name)
+            s.GetPage("SLAStatistics.aspx")
+            s.PostBack("SLAStatistics.aspx", F("EAModule", "Incident"), Nothing, "EAModule")
+            Dim html = s.PostBack("SLAStatistics.aspx", F("EAModule", "Incident", "SLA", name, "StartDate", DateTime.Today.AddDays(2).ToString("yyyy-MM-dd")), "ShowSLAViolations")
+            Assert.Contains("There are no SLA Violations that qualify", html)
+            Assert.DoesNotContain(">" & id & "<", Grid(html))
+        Finally
+            RemoveSla(name)
+        End Try
+    End Sub
+
 End Class
