@@ -417,7 +417,7 @@ Partial Public Class Task
         Dim TaskId As Object = DBID.Text
         ContactLoginID = Session("LoginID")
 
-        If Trim(Implementor.SelectedItem.Text) = "" And Session("AgentAssignments") = "Enabled" Then
+        If (IsNothing(Implementor.SelectedItem) OrElse Trim(Implementor.SelectedItem.Text) = "") And Session("AgentAssignments") = "Enabled" Then
             Dim SelectedImplementorGroup As String
             If Not IsNothing(ImplementorGroup.SelectedItem) = True Then
                 If Not Trim(ImplementorGroup.SelectedItem.Text) = "" Then
@@ -502,9 +502,10 @@ Partial Public Class Task
         'Add the current DB ID to the session in case the user decides to leave by clicking on a button on the MasterPage
         Session.Add("RecordLockTaskIDTryAndGetLock", TaskId)
         Response.Redirect("Task.aspx")
-
+        Exit Sub
 
 ErrorHandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 
