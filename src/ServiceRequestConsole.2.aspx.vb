@@ -184,9 +184,9 @@ Partial Class ServiceRequestConsole
                     Session.Remove("LDAPContactCompany")
                 End If
 
-                oCnLDAP.Close()
-
             End If
+            rsSQLLDAP.Close()
+            oCnLDAP.Close()
         End If
 
         If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Approval", "Incident") Or CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Approval", "Change") Or CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Approval", "Requisition") Then
@@ -200,6 +200,7 @@ ErrorHandler:
         If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             If IsNothing(Session("LoggedIn")) Then Response.Redirect("Login.aspx?SessionTimeout=True")
             If Session("LoginType") <> "Contact" And Session("LoginType") <> "LDAP-Contact" AndAlso StillLoggedIn() = False Then Response.Redirect("Login.aspx")
+            ErrorMessage.Text = Server.HtmlEncode(Err.Description)
         End If
         ErrorMessage.Visible = True
     End Sub
