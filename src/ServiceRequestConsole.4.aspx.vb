@@ -224,7 +224,7 @@ Partial Public Class ServiceRequestConsole
             End If
             If e.Item.Cells(0).Text = "Requisition Request" Then
                 objData = CreateObject("EasyAccess.biz")
-                bSendFlag = objData.CheckNotificationCriteria(nApprovalID, sDecidedByID, "Approval, Change", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+                bSendFlag = objData.CheckNotificationCriteria(nApprovalID, sDecidedByID, "Approval, Requisition", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
                 objData = Nothing
             End If
 
@@ -331,7 +331,7 @@ Partial Public Class ServiceRequestConsole
             End If
             If e.Item.Cells(0).Text = "Requisition Request" Then
                 objData = CreateObject("EasyAccess.biz")
-                bSendFlag = objData.CheckNotificationCriteria(nApprovalID, sDecidedByID, "Approval, Change", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+                bSendFlag = objData.CheckNotificationCriteria(nApprovalID, sDecidedByID, "Approval, Requisition", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
                 objData = Nothing
             End If
 
