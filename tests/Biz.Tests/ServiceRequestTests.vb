@@ -523,4 +523,23 @@ Public Class ServiceRequestTests
         Dim html = c.PostBack("ServiceRequestWorklog.aspx", Fields("FreeTextBox1", "Press <Enter> " & tag, "WorklogDuration", "1"), "AddWorklog")
         Assert.Contains("Press &lt;Enter&gt; " & tag, html)
     End Sub
+
+    ' A requisition step approved from the console runs the requisition approval notifications (issue 37).
+    <Fact> Public Sub ApprovingARequisitionStepFromTheConsoleRunsItsApprovalNotification()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim approver As String = Nothing
+        Dim a = NewContact(approver)
+        WebSession.DbScalar("insert into Groups (GroupName, GroupStatus) values (@p0, 'Active')", "SR req approvers " & tag)
+        WebSession.DbScalar("insert into GroupPermissions (GroupID, PermissionType, EAModule) select GroupID, 'Approval', 'Requisition' from Groups where GroupName = @p0", "SR req approvers " & tag)
+        WebSession.DbScalar("insert into GroupMembers (GroupID, AgentID) select GroupID, @p1 from Groups where GroupName = @p0", "SR req approvers " & tag, approver)
+        Dim req = CInt(WebSession.DbScalar("insert into Requisition (Summary, Status, ContactID) values (@p0, 'New', @p1) returning RequisitionID", "Chair " & tag, approver))
+        WebSession.DbScalar("insert into Approval (EAModule, EAModuleID, ApprovalType, ApproverName, Status, Comments, ApprovalDeadline, CreateDate) values ('Requisition', @p0, 'Individual', @p1, 'Pending', @p2, now() + interval '1 day', now())", req, approver, "req " & tag)
+        Dim rule = CInt(WebSession.DbScalar("insert into Notifications (EAModule, NotificationCriteria, NotifyWho, EMailSubject, EMailBody, Enabled) values ('Approval, Requisition', @p0, @p1, 'Approved', 'Approved', 'TRUE') returning NotificationID", "Approval.Comments = 'req " & tag & "'", "req" & tag & "@example.test"))
+        a.GetPage("ServiceRequestConsole.aspx")
+        Dim html = a.PostBack("ServiceRequestConsole.aspx", Fields("ApproverRadioButtonList", "Show my required Approvals"), Nothing, "ApproverRadioButtonList$2")
+        a.PostBack("ServiceRequestConsole.aspx", Nothing, Nothing, RowLink(html, "req " & tag, "Approve?"))
+        WebSession.DbScalar("delete from Notifications where NotificationID = @p0", rule)
+        Assert.Equal("Approved", CStr(WebSession.DbScalar("select Status from Approval where Comments = @p0", "req " & tag)))
+        Assert.Equal("1", CStr(WebSession.DbScalar("select count(*) from NotificationAudit where NotificationID = @p0", rule)))
+    End Sub
 End Class
