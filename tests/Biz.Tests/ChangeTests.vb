@@ -642,6 +642,15 @@ Public Class ChangeTests
         Assert.Equal("0", Scalar("SELECT count(*) FROM Approval WHERE EAModule = 'Change' AND EAModuleID = @p0", changeId))
     End Sub
 
+    ' Starting a new task keeps the change request that was picked in the list (issue 37).
+    <Fact> Public Sub StartingANewTaskKeepsThePickedChangeRequestInTheList()
+        Dim s = LoggedIn()
+        Dim picked = Options(s.GetPage("Task.aspx"), "ChangeRequestID").Last()
+        Assert.NotEqual("", picked.Trim())
+        Dim html = s.PostBack("Task.aspx", Fields("ChangeRequestID", picked), "StartNewTask")
+        Assert.Contains(picked, Options(html, "ChangeRequestID"))
+    End Sub
+
 #End Region
 
     ' Issue 37: a search on the attributes tab lists only the open change's own attributes.
