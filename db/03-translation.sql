@@ -1348,6 +1348,7 @@ INSERT INTO Translation (Language, Caption, Translation) VALUES
 ('English', ' The Advanced Search Critieria is invalid. Please use valid SQL Where clause syntax.', 'The Advanced Search Critieria is invalid. Please use valid SQL Where clause syntax.'),
 ('English', ' The Approval Deadline Date is not a correct Date / Time format. Please use the Calendar to select.', 'The Approval Deadline Date is not a correct Date / Time format. Please use the Calendar to select.'),
 ('English', ' The Asset is currently locked. You will not be able to make changes to this Asset.', 'The Asset is currently locked. You will not be able to make changes to this Asset.'),
+('English', ' The Attachment could not be saved.', 'The Attachment could not be saved.'),
 ('English', ' The Attribute already exists for this Component. Please specify a unique Attribute.', 'The Attribute already exists for this Component. Please specify a unique Attribute.'),
 ('English', ' The Attribute already exists for this Contact. Please specify a unique Attribute.', 'The Attribute already exists for this Contact. Please specify a unique Attribute.'),
 ('English', ' The Attribute already exists for this Site. Please specify a unique Attribute.', 'The Attribute already exists for this Site. Please specify a unique Attribute.'),

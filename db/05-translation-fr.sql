@@ -1350,6 +1350,7 @@ INSERT INTO Translation (Language, Caption, Translation) VALUES
 ('Français', ' The Advanced Search Critieria is invalid. Please use valid SQL Where clause syntax.', 'Les critères de recherche avancée ne sont pas valides. Veuillez utiliser une syntaxe de clause SQL Where valide.'),
 ('Français', ' The Approval Deadline Date is not a correct Date / Time format. Please use the Calendar to select.', 'La date limite d''approbation n''est pas au bon format date / heure. Veuillez utiliser le calendrier pour la sélectionner.'),
 ('Français', ' The Asset is currently locked. You will not be able to make changes to this Asset.', 'L''actif est actuellement verrouillé. Vous ne pourrez pas modifier cet actif.'),
+('Français', ' The Attachment could not be saved.', 'La pièce jointe n''a pas pu être enregistrée.'),
 ('Français', ' The Attribute already exists for this Component. Please specify a unique Attribute.', 'L''attribut existe déjà pour ce composant. Veuillez indiquer un attribut unique.'),
 ('Français', ' The Attribute already exists for this Contact. Please specify a unique Attribute.', 'L''attribut existe déjà pour ce contact. Veuillez indiquer un attribut unique.'),
 ('Français', ' The Attribute already exists for this Site. Please specify a unique Attribute.', 'L''attribut existe déjà pour ce site. Veuillez indiquer un attribut unique.'),

@@ -217,6 +217,7 @@ Err_Handler:
         Dim AttachmentEntry As Object
         Dim RS As ADODB.Recordset
         Dim TimeStamp As String
+        Dim FileSaved As Boolean
 
         If Session("RecordLockSiteID") Is Nothing Then
 
@@ -259,6 +260,7 @@ Err_Handler:
                 End If
 
                 FileInput.PostedFile.SaveAs(FileName)
+                FileSaved = True
 
                 Dim s(2555) as Object
 
@@ -274,6 +276,7 @@ Err_Handler:
 
                 AttachmentEntry = CreateObject("EasyAccess.biz")
                 EAResult = AttachmentEntry.EASave("Attachments", "AttachmentID", s, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                FileSaved = False
                 AttachmentEntry = Nothing
 
                 AttachmentComments.Text = ""
@@ -331,7 +334,13 @@ Err_Handler:
 
         End If
 
+        Exit Sub
+
 Err_Handler:
+        If FileSaved Then
+            System.IO.File.Delete(FileName)
+        End If
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " The Attachment could not be saved.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
     Private Sub DeleteNo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeleteNo.Click
