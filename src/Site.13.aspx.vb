@@ -14,7 +14,7 @@ Partial Public Class Site
     Private Sub DeleteAttributeYes_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeleteAttributeYes.Click
 
         ' Errors are trapped only when Tracing is "False"; otherwise they propagate so they can be
-        ' seen. Err_Handler is empty, so a trapped error silently skips the rest of the handler.
+        ' seen. Err_Handler shows the error text, and a trapped error skips the rest of the handler.
         If Session("Tracing") = "False" Then
             On Error GoTo Err_Handler
         End If
@@ -63,6 +63,7 @@ Partial Public Class Site
         Exit Sub
 
 Err_Handler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     ''' <summary>
@@ -306,6 +307,7 @@ Err_Handler:
         Exit Sub
 
 Err_Handler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
