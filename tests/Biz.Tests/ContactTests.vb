@@ -596,4 +596,31 @@ Public Class ContactTests
         b.Post("LDAPContact.aspx", F("Title", "Lead"), "SaveAgent")
         Assert.Equal("1|Lead", Db("select count(*) || '|' || max(Title) from Agents where AgentID = @p0", "c" & u))
     End Sub
+
+    ' Rule: a site renamed and then renamed back brings its new name to its children both times.
+    <Fact> Public Sub SiteRenamedAndRenamedBackKeepsItsChildrenInStep()
+        Dim b = Admin(), u = Unique()
+        Dim ids = Chain(b, u)
+        FindAndOpen(b, "Site", "Sit" & u)
+        b.Post("Site.aspx", F("Name", "SitNew" & u), "SaveOffice")
+        b.Post("Site.aspx", F("Name", "Sit" & u), "SaveOffice")
+        Assert.Equal("Sit" & u, Db("select SiteName from Department where DepartmentID = @p0", ids(4)))
+    End Sub
+
+    ' Rule: an agent who may modify sites (the Contact module) but not create them changes an existing site.
+    <Fact> Public Sub SiteIsChangedByAnAgentWhoMayModifyButNotCreate()
+        Dim b = Admin(), u = Unique()
+        Dim ids As New List(Of Integer) From {Create(b, "Company", "Com" & u, {})}
+        ids.Add(Create(b, "BusinessUnit", "Bus" & u, ids))
+        ids.Add(Create(b, "Site", "Sit" & u, ids))
+        Db("insert into Agents (AgentID, Name, AgentPassword, Status, Language) values (@p0, 'Site Editor', 'pw', 'Logged Out', 'English')", "se" & u)
+        Dim g = CInt(Db("insert into Groups (GroupName, GroupStatus) values (@p0, 'Active') returning GroupID", "se" & u))
+        Db("insert into GroupMembers (GroupID, AgentID) values (@p0, @p1)", g, "se" & u)
+        Db("insert into GroupPermissions (GroupID, PermissionType, EAModule) values (@p0, 'Read', 'Contact'), (@p0, 'Modify', 'Contact')", g)
+        Dim e As New OrgBrowser()
+        e.Login("se" & u, "pw")
+        FindAndOpen(e, "Site", "Sit" & u)
+        e.Post("Site.aspx", F("Name", "SitNew" & u), "SaveOffice")
+        Assert.Equal("SitNew" & u, Db("select SiteName from Site where SiteID = @p0", ids(2)))
+    End Sub
 End Class
