@@ -392,4 +392,16 @@ Public Class KnowledgeSurveyTests
                      CDec(Db("SELECT ResponseScore FROM SurveyResponse WHERE SurveyResponseID = @p0", id)))
     End Sub
 
+    ' Rule: a new survey search made on a later page of an earlier search lists the new search's rows.
+    <Fact> Public Sub SurveySearchAfterPagingListsTheNewRows()
+        Dim t = Tag()
+        Db("INSERT INTO SurveyResponse (SurveyID, Submitter, SurveyStatus) SELECT 1, @p0, 'Active' FROM generate_series(1, 11)", "pg" & t)
+        Dim one = CInt(Db("INSERT INTO SurveyResponse (SurveyID, Submitter, SurveyStatus) VALUES (1, @p0, 'Active') RETURNING SurveyResponseID", "pq" & t))
+        Dim s = LoggedIn()
+        s.GetPage("SurveySearch.aspx")
+        Assert.Equal(10, GridIds(s.PostBack("SurveySearch.aspx", Fields("Submitter", "pg" & t), "Search")).Count)
+        Assert.Single(GridIds(s.PostBack("SurveySearch.aspx", Nothing, eventTarget:="DataGrid1$ctl13$ctl01")))
+        Assert.Equal({one.ToString()}, GridIds(s.PostBack("SurveySearch.aspx", Fields("Submitter", "pq" & t), "Search")))
+    End Sub
+
 End Class
