@@ -135,7 +135,7 @@ Partial Class KnownError
 
         ' With no earlier agent kept, two items means the blank plus one agent, and index 1 picks
         ' that agent. If an earlier agent was kept and no other agent fits, index 1 is the blank.
-        If Session("AgentAssignments") = "Enabled" And AssignedTo.Items.Count = 2 Then
+        If Session("AgentAssignments") = "Enabled" And AssignedTo.Items.Count = 2 AndAlso AssignedTo.Items(0).Text = " " Then
 
             AssignedTo.SelectedIndex = 1
 

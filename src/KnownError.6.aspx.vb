@@ -128,7 +128,7 @@ Partial Class KnownError
         If Session("AgentAssignments") = "Enabled" Then
             ' With no previous agent, two items are a blank plus the only available agent, which
             ' gets selected.
-            If AssignedTo.Items.Count = 2 Then AssignedTo.SelectedIndex = 1
+            If AssignedTo.Items.Count = 2 AndAlso AssignedTo.Items(0).Text = " " Then AssignedTo.SelectedIndex = 1
         End If
         SetFocus(Platform)
         Exit Sub

@@ -201,7 +201,7 @@ Partial Public Class KnownError
 
             If Session("AgentAssignments") = "Enabled" Then
                 ' Example: blank plus one agent gives two entries, and index 1 selects that agent.
-                If AssignedTo.Items.Count = 2 Then ' If there is only one agent to assign, and Use Assign Agents is on, then make it the default.
+                If AssignedTo.Items.Count = 2 AndAlso AssignedTo.Items(0).Text = " " Then ' If there is only one agent to assign, and Use Assign Agents is on, then make it the default.
                     AssignedTo.SelectedIndex = 1
                 End If
             End If

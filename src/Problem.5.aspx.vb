@@ -202,7 +202,7 @@ Partial Class Problem
         If Session("AgentAssignments") = "Enabled" Then
             ' Two items mean either a blank and a single available agent, which selects that
             ' agent, or the kept agent and a blank, which selects the blank.
-            If AssignedTo.Items.Count = 2 Then
+            If AssignedTo.Items.Count = 2 AndAlso AssignedTo.Items(0).Text = " " Then
                 AssignedTo.SelectedIndex = 1
             End If
         End If

@@ -216,7 +216,7 @@ Partial Public Class Problem
             End If
 
             If Session("AgentAssignments") = "Enabled" Then
-                If AssignedTo.Items.Count = 2 Then
+                If AssignedTo.Items.Count = 2 AndAlso AssignedTo.Items(0).Text = " " Then
                     AssignedTo.SelectedIndex = 1
                 End If
             End If

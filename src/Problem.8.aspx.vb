@@ -144,7 +144,7 @@ Err_StartNewProblem_Click:
         If Session.Item("AgentAssignments") = "Enabled" Then
             ' A count of 2 means there is exactly one real choice, either one agent or only the
             ' previous agent. This check runs even when group assignments are disabled.
-            If AssignedTo.Items.Count = 2 Then AssignedTo.SelectedIndex = 1 'select 2nd entry in AssignedTo dropdownlist; 0 is always blank 
+            If AssignedTo.Items.Count = 2 AndAlso AssignedTo.Items(0).Text = " " Then AssignedTo.SelectedIndex = 1 'select 2nd entry in AssignedTo dropdownlist; 0 is always blank 
         End If
 
         Call SetFocus(Sequence)

@@ -89,7 +89,7 @@ Partial Public Class Requisition
                 objBizClass = Nothing
             End If
 
-            If Session("AgentAssignments") = "Enabled" AndAlso AssignedTo.Items.Count = 2 Then
+            If Session("AgentAssignments") = "Enabled" AndAlso AssignedTo.Items.Count = 2 AndAlso AssignedTo.Items(0).Text = " " Then
                 AssignedTo.SelectedIndex = 1
             End If
         End If

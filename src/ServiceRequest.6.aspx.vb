@@ -246,7 +246,7 @@ Partial Public Class ServiceRequest
 
             'Auto Select - if this is active and there is only 1 then select it
             If Session("AgentAssignments") = "Enabled" Then
-                If AssignedTo.Items.Count = 2 Then
+                If AssignedTo.Items.Count = 2 AndAlso AssignedTo.Items(0).Text = " " Then
                     AssignedTo.SelectedIndex = 1
                 End If
             End If

@@ -141,7 +141,7 @@ Partial Public Class Problem
         If Session("AgentAssignments") = "Enabled" Then
             ' With no earlier agent, two items are the blank entry and one agent, so index 1
             ' selects that agent.
-            If AssignedTo.Items.Count = 2 Then
+            If AssignedTo.Items.Count = 2 AndAlso AssignedTo.Items(0).Text = " " Then
                 AssignedTo.SelectedIndex = 1
             End If
         End If
