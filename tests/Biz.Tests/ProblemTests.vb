@@ -566,6 +566,26 @@ Public Class ProblemTests
         Assert.Equal(Agent, WebSession.FormValues(html)("AssignedTo"))
     End Sub
 
+    ' Issue 37: with agent assignment on, a product change that rebuilds the agent list (the kept agent, then the
+    ' blank) keeps the agent already chosen instead of selecting the blank.
+    <Fact> Public Sub Rule_ProblemAgentStaysPickedWhenTheProductChanges()
+        Dim t = Stamp(), product = "S71P" & t, group = "S71G" & t
+        Db("INSERT INTO Categorizations (Product, Version, Platform, DB, EAModule) VALUES (@p0, '1.0', 'Linux', 'PG', 'Problem') RETURNING 1", product)
+        Dim gid = Db("INSERT INTO Groups (GroupName, GroupStatus) VALUES (@p0, 'Active') RETURNING GroupID", group)
+        Db("INSERT INTO GroupMembers (GroupID, AgentID) VALUES (@p0, @p1) RETURNING 1", CInt(gid), Agent)
+        Dim old = Db("SELECT GroupAssignments || '|' || AgentAssignments FROM EAConfiguration WHERE ConfigurationID = 1").Split("|"c)
+        Dim s As WebSession
+        Try
+            Db("UPDATE EAConfiguration SET GroupAssignments = 'Enabled', AgentAssignments = 'Enabled' WHERE ConfigurationID = 1 RETURNING 1")
+            s = Login()
+        Finally
+            Db("UPDATE EAConfiguration SET GroupAssignments = @p0, AgentAssignments = @p1 WHERE ConfigurationID = 1 RETURNING 1", old(0), old(1))
+        End Try
+        s.PostBack("Problem.aspx", F("AssignedToGroup", group), Nothing, "AssignedToGroup")
+        Dim html = s.PostBack("Problem.aspx", F("AssignedTo", Agent, "Product", product), Nothing, "Product")
+        Assert.Equal(Agent, WebSession.FormValues(html)("AssignedTo"))
+    End Sub
+
     <Fact> Public Sub Rule_ProblemWithStatusResolvedGetsItsResolutionDate()
         Dim s = Login()
         Dim id = CreateProblem(s, "Resolved rule " & Stamp())
