@@ -61,7 +61,7 @@ Partial Public Class Search
         End If
         'Incident ID
         If (Trim(Me.IncidentID.Text) <> "") Then
-            SearchStr = "IncidentID = " & Me.IncidentID.Text & ""
+            SearchStr = SearchStr & "IncidentID = " & Me.IncidentID.Text & ""
         End If
         'Priority
         If (Not IsNothing(Me.Priority.SelectedItem)) AndAlso (Trim(Me.Priority.SelectedItem.Value) <> "") Then
