@@ -212,8 +212,8 @@ Partial Public Class RequisitionSearch
         End If
 
         If Not IsNothing(AdvancedSearchCriteria.Text) And Trim(AdvancedSearchCriteria.Text) <> "" Then
-            If Len(strCriteria0) < 1 Then
-                strCriteria0 = "(" + AdvancedSearchCriteria.Text + ")"
+            If strCriteria0 = "" Or strCriteria0 = "Not " Then
+                strCriteria0 = strCriteria0 + "(" + AdvancedSearchCriteria.Text + ")"
             Else
                 strCriteria0 = strCriteria0 + " " + LogicOperator + " (" + _
                   AdvancedSearchCriteria.Text + ")"
@@ -222,8 +222,8 @@ Partial Public Class RequisitionSearch
 
         If Not IsNothing(PreSavedCriteria) Then
             If Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
-                If Len(strCriteria0) < 1 Then
-                    strCriteria0 = "(" + PreSavedCriteria.SelectedItem.Text + ")"
+                If strCriteria0 = "" Or strCriteria0 = "Not " Then
+                    strCriteria0 = strCriteria0 + "(" + PreSavedCriteria.SelectedItem.Text + ")"
                 Else
                     strCriteria0 = strCriteria0 + " " + LogicOperator + " (" + _
                       PreSavedCriteria.SelectedItem.Text + ")"

@@ -208,8 +208,8 @@ Partial Public Class Search
         End If
         'Preserved Criteria
         If (Not IsNothing(Me.PreSavedCriteria.SelectedItem)) AndAlso (Trim(Me.PreSavedCriteria.SelectedItem.Text) <> "") Then
-            If (SearchStr = "") Then
-                SearchStr = " " & PreSavedCriteria.Text
+            If (SearchStr = "") Or (SearchStr = "Not ") Then
+                SearchStr = SearchStr & " " & PreSavedCriteria.Text
             Else
                 SearchStr = SearchStr & BooleanStr & " " & PreSavedCriteria.Text
             End If

@@ -280,9 +280,9 @@ Partial Public Class Search
 
         If Not IsNothing(PreSavedCriteria.SelectedItem) Then
             If Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
-                If strBuildCriteria = "" Then
+                If strBuildCriteria = "" Or strBuildCriteria = "Not " Then
 
-                    strBuildCriteria = " " & PreSavedCriteria.Text
+                    strBuildCriteria = strBuildCriteria & " " & PreSavedCriteria.Text
                 Else
                     strBuildCriteria = strBuildCriteria & strConjunction & " " & PreSavedCriteria.Text
                 End If
