@@ -365,9 +365,9 @@ L0:
 
         If Trim(LastName.Text) <> "" Then
             If TempCriteria = "" Then
-                TempCriteria = "LastName Like '%" & Replace(LastName.Text, "'", "''", 1) & "'"
+                TempCriteria = "LastName Like '%" & Replace(LastName.Text, "'", "''", 1) & "%'"
             Else
-                TempCriteria = TempCriteria & " And LastName Like '%" & Replace(LastName.Text, "'", "''", 1) & "'"
+                TempCriteria = TempCriteria & " And LastName Like '%" & Replace(LastName.Text, "'", "''", 1) & "%'"
             End If
         End If
 
