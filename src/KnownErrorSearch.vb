@@ -228,7 +228,7 @@ Partial Public Class KnownErrorSearch
             SearchCriteriaString = "1=1"
         End If
 
-        If Session("SingleGroupMember") <> False Then
+        If Not IsNothing(Session("SingleGroupMember")) AndAlso CStr(Session("SingleGroupMember")) <> CStr(False) Then
             SearchCriteriaString = SearchCriteriaString & " And AssignedToGroup = '" & Replace(Session("SingleGroupMember"), "'", "''") & "'"
         End If
 

@@ -147,7 +147,7 @@ Partial Public Class PreDefinedServiceRequestSearch
         If IncidentCriteria = "" Or IncidentCriteria = "Not " Then
             IncidentCriteria = "1=1"
         End If
-        If Session("SingleGroupMember") <> False Then
+        If Not IsNothing(Session("SingleGroupMember")) AndAlso CStr(Session("SingleGroupMember")) <> CStr(False) Then
             IncidentCriteria = IncidentCriteria & " And AssignedToGroup = '" & Replace(Session("SingleGroupMember"), "'", "''") & "'"
         End If
         Session.Remove("gbl_IncidentSearchCriteriaString")
