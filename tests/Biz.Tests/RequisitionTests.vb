@@ -467,6 +467,17 @@ Public Class RequisitionTests
         Assert.DoesNotContain(id.ToString(), ids)
     End Sub
 
+    <Fact> Public Sub Rule_SearchWithNotAndOnlyAdvancedCriteriaLeavesTheMatchOut()
+        Dim s = Login()
+        Dim summary = "Not these desks " & Stamp()
+        Dim id = CreateRequisition(s, summary)
+        s.GetPage("RequisitionSearch.aspx")
+        Dim html = s.PostBack("RequisitionSearch.aspx", F("AdvancedSearchCriteria", "Summary = '" & summary & "'", "NotOperator", "on"), "QuickSearch")
+        Dim ids = Links(html, "DataGrid1").Where(Function(l) Regex.IsMatch(l(0), "ctl(0[2-9]|[1-9]\d)\$ctl00$") AndAlso IsNumeric(l(1))).Select(Function(l) l(1)).ToList()
+        Assert.NotEmpty(ids)
+        Assert.DoesNotContain(id.ToString(), ids)
+    End Sub
+
     <Fact> Public Sub Rule_AssociationsPageLoadsAfterPagingPastTheHighlightedRow()
         Dim s = Login()
         Dim id = CInt(Db("INSERT INTO Requisition (Summary, Status) VALUES (@p0, 'New') RETURNING RequisitionID", "Paged associations " & Stamp()))
