@@ -251,8 +251,8 @@ Partial Public Class Search
             End If
 
             If (SearchDescription <> "") Then
-                If (SearchStr = "") Then
-                    SearchStr = " (" & SearchDescription & ") "
+                If (SearchStr = "") Or (SearchStr = "Not ") Then
+                    SearchStr = SearchStr & " (" & SearchDescription & ") "
                 Else
                     SearchStr = SearchStr & " and (" & SearchDescription & ") "
                 End If

@@ -330,8 +330,8 @@ Partial Public Class Search
 
 
             If StrKeyword <> "" Then
-            If strBuildCriteria = "" Then
-                strBuildCriteria = " (" & StrKeyword & ") "
+            If strBuildCriteria = "" Or strBuildCriteria = "Not " Then
+                strBuildCriteria = strBuildCriteria & " (" & StrKeyword & ") "
             Else
                 strBuildCriteria = strBuildCriteria & " and (" & StrKeyword & ") "
 
