@@ -208,9 +208,9 @@ Partial Class KnownError
         End If
 
         'Add the blank entry to the Version, Platform and Database Drop Down.
-        Version.Items.Add(" ")
-        Platform.Items.Add(" ")
-        Database.Items.Add(" ")
+        If Version.Items.Count < 1 Then Version.Items.Add(" ")
+        If Platform.Items.Count < 1 Then Platform.Items.Add(" ")
+        If Database.Items.Count < 1 Then Database.Items.Add(" ")
 
         '********************Load Vendor SLA Combo Box*********************************
         If VendorSLA.Items.Count < 1 Then
@@ -275,7 +275,7 @@ Partial Class KnownError
                 Obj = Nothing
             End If
         Else
-            CompanyDropDownList.Items.Add(" ")
+            If CompanyDropDownList.Items.Count < 1 Then CompanyDropDownList.Items.Add(" ")
         End If
 
         '******************************Load Group Drop Down*************************************************

@@ -789,7 +789,7 @@ Partial Public Class Task
             rs.Close()
             objBiz = Nothing
         Else
-            Database.Items.Add(" ")
+            If Database.Items.Count < 1 Then Database.Items.Add(" ")
         End If
         SetLoginView()
 
