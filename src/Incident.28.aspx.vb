@@ -100,7 +100,7 @@ Partial Public Class Incident
         arrFields(13) = "Risk = ''"
         If IsNothing(Impact.SelectedItem) = False Then arrFields(14) = "Impact = '" & Replace(Impact.SelectedItem.Text, "'", "''") & "'" Else arrFields(14) = "Impact = ''"
         If IsNothing(Urgency.SelectedItem) = False Then arrFields(15) = "Urgency = '" & Replace(Urgency.SelectedItem.Text, "'", "''") & "'" Else arrFields(15) = "Urgency = ''"
-        If IsNothing(SLA.SelectedItem) = False Then arrFields(16) = "SLA = '" & Replace(SLA.SelectedItem.Text, "'", "''") & "'" Else arrFields(16) = "SLA = 'Default SLA'" : SLA.Items(0).Text = "Default SLA"
+        If IsNothing(SLA.SelectedItem) = False Then arrFields(16) = "SLA = '" & Replace(SLA.SelectedItem.Text, "'", "''") & "'" Else arrFields(16) = "SLA = 'Default SLA'" : SLA.Items.Add("Default SLA")
         If IsNothing(Product.SelectedItem) = False Then
             If Trim(Product.SelectedItem.Text) <> "" Then arrFields(17) = "Tier1 = '" & Replace(Product.SelectedItem.Text, "'", "''") & "'" Else arrFields(17) = "Tier1 = ''"
         End If

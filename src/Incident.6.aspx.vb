@@ -223,7 +223,7 @@ Partial Public Class Incident
             Items(19) = "SLAName = '" & Replace(SLA.SelectedItem.Text, "'", "''") & "'"
         Else
             Items(19) = "SLAName = 'Default SLA'"
-            SLA.Items(0).Text = "Default SLA"
+            SLA.Items.Add("Default SLA")
         End If
 
         If Not IsNothing(Product.SelectedItem) = True Then

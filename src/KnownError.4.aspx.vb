@@ -151,7 +151,7 @@ Partial Public Class KnownError
             KnownErrorFields(9) = "SLAName = '" & Replace(SLA.SelectedItem.Text, "'", "''") & "'"
         Else
             KnownErrorFields(9) = "SLAName = 'Default SLA'"
-            SLA.Items(0).Text = "Default SLA"
+            SLA.Items.Add("Default SLA")
         End If
 
         KnownErrorFields(10) = "Ticket = '" & Replace(Ticket.Text, "'", "''") & "'"

@@ -184,7 +184,7 @@ Partial Public Class Problem
 
         Else
             Condition(9) = "SLAName = 'Default SLA'"
-            SLA.Items(0).Text = "Default SLA"
+            SLA.Items.Add("Default SLA")
         End If
 
         If Not IsNothing(Product.SelectedItem) Then

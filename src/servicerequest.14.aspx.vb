@@ -164,7 +164,7 @@ Partial Public Class ServiceRequest
             wkCustFields(9) = "SLAName = '" & Replace(SLA.SelectedItem.Text, "'", "''") & "'"
         Else
             wkCustFields(9) = "SLAName = 'Default SLA'"
-            SLA.Items(0).Text = "Default SLA"
+            SLA.Items.Add("Default SLA")
         End If
 
         If Not IsNothing(Product.SelectedItem) Then
