@@ -169,6 +169,8 @@ err_handler:
             If Not mrs.EOF Then
                 mrs.MoveFirst()
             End If
+            Database.Items.Clear()
+            Database.Items.Add(" ")
             Do While Not mrs.EOF
                 If Not IsDBNull(mrs.Fields("DB").Value) Then
                     If (lastValue <> mrs.Fields("DB").Value) Then

@@ -1097,6 +1097,8 @@ ProcError:
             ' entries with no company and entries for companies that are groups the login belongs
             ' to.
             oDS = oBizObject.EAGet("Categorizations", "DB", "(EAModule='Requisition' or EAModule = '' or EAModule Is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'  And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "DB Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            Database.Items.Clear()
+            Database.Items.Add(" ")
             For Each oDR In oDS.Tables(0).Rows
                 If IsDBNull(oDR("DB")) = False Then
                     ' Duplicates are removed only when they are next to each other, which relies

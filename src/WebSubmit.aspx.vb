@@ -736,6 +736,8 @@ ErrorHandler:
             myData = CreateObject("EasyAccess.biz")
             myData2 = myData.EAGet("Categorizations", "DB", "Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And (Company = '" & Trim(Replace(CompanyName.Text, "'", "''")) & "' or Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))", 9999, "DB Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not myData2.EOF Then myData2.MoveFirst()
+            Database.Items.Clear()
+            Database.Items.Add(" ")
             Do While Not myData2.EOF
                 If Not IsDBNull(myData2.Fields("DB").Value) Then
                     If strTempDatabase <> myData2.Fields("DB").Value Then
