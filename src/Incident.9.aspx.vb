@@ -170,7 +170,7 @@ Partial Public Class Incident
 
             For Each MyRow In DS.Tables(0).Rows
                 If Not IsDBNull(MyRow("Product")) Then
-                    If Prod <> MyRow("Product").ToString Then
+                    If Prod <> MyRow("Product").ToString AndAlso Product.Items(0).Text <> MyRow("Product").ToString Then
                         Product.Items.Add(MyRow("Product").ToString)
                     End If
                     Prod = MyRow("Product").ToString

@@ -489,13 +489,13 @@ Handler:
             ' Rows where ContactID is null are skipped. A value is added only when it differs from
             ' the value held just before it. With the "ContactID Asc" order, adjacent duplicates
             ' collapse. For example, with the copied value "Ann" and rows Ann, Ann, Bob, only Bob
-            ' is added. A repeat of the copied value that is not adjacent to it can still be
-            ' added.
+            ' is added. Every row is also compared with the copied value in the first item, so
+            ' it is not listed twice.
             Do While Not rsResults.EOF
                 'Trap for undeleted records.
                 If Not IsDBNull(rsResults.Fields("ContactID").Value) Then
                     'If Value is Blank then skip because there would be two blanks.
-                    If ContactID_Copy <> rsResults.Fields("ContactID").Value Then
+                    If ContactID_Copy <> rsResults.Fields("ContactID").Value AndAlso PublisherContact.Items(0).Text <> rsResults.Fields("ContactID").Value Then
                         ' Items added from a string get the same Text and Value. This lets the
                         ' contact buttons test Value and query by Text.
                         PublisherContact.Items.Add(rsResults.Fields("ContactID").Value)
