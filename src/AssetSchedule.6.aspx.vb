@@ -202,9 +202,9 @@ Partial Class AssetSchedule
                     End If
                 End If
 
-                ' A company with a value but no text adds the business units that belong to no
+                ' A company with no value and no text adds the business units that belong to no
                 ' company, meaning CompanyID is 0 or null.
-                If Company.SelectedItem.Value <> "" Then
+                If Company.SelectedItem.Value = "" Then
                     If Trim(Company.SelectedItem.Text) = "" Then
 
                         myVB6Object = CreateObject("EasyAccess.biz")

@@ -257,10 +257,10 @@ Partial Public Class c
                         x = Nothing
                     End If
                 End If
-                ' A company with a value but blank text lists the business units that belong to no
+                ' A company with no value and blank text lists the business units that belong to no
                 ' company, where CompanyID is 0 or null. These rows are appended after any
                 ' name-based rows.
-                If Me.Company.SelectedItem.Value <> "" AndAlso Trim(Me.Company.SelectedItem.Text) = "" Then
+                If Me.Company.SelectedItem.Value = "" AndAlso Trim(Me.Company.SelectedItem.Text) = "" Then
                     x = CreateObject("EasyAccess.biz")
                     rs = x.EAGet( _
                         "BusinessUnit", _

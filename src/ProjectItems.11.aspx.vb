@@ -180,9 +180,9 @@ Partial Class ProjectItems
                     End If
                 End If
                 
-                ' This runs only when the selected company has a value but blank text. The blank
-                ' entry added above has an empty value, so selecting it does not reach this query.
-                If Company.SelectedItem.Value <> "" Then
+                ' This runs only when the selected company has no value and blank text, as the
+                ' blank entry added above has.
+                If Company.SelectedItem.Value = "" Then
                     If Trim(Company.SelectedItem.Text) = "" Then
                         objBiz = CreateObject("EasyAccess.biz")
                         rs2 = objBiz.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 99999, "BusinessUnitName", Session("LoginType"), Session("LoginID"), Session.SessionID)

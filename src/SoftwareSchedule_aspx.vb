@@ -118,9 +118,9 @@ Partial Public Class SoftwareSchedule
                     End If
                 End If
                 ' This branch loads units that belong to no company (ID 0 or null). It runs only
-                ' for a company item whose value is set but whose text is blank. The blank entry
-                ' added above does not qualify, because its value is empty.
-                If Company.SelectedItem.Value <> "" Then
+                ' for a company item whose value and text are blank, as the blank entry added
+                ' above has.
+                If Company.SelectedItem.Value = "" Then
                     If Trim(Company.SelectedItem.Text) = "" Then
                         obj = CreateObject("EasyAccess.biz")
                         rs = obj.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 99999, "BusinessUnitName", Session("LoginType"), Session("LoginID"), Session.SessionID)
