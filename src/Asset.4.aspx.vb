@@ -601,7 +601,7 @@ Inherits System.Web.UI.Page
                     StatusReason.Items(0).Text = rs.Fields("StatusReason").Value
                     'Process StatusReason
                     If Not IsNothing(StatusReason.SelectedItem) Then
-                        If Not Trim(Company.SelectedItem.Text) = "" Then
+                        If Not Trim(Status.SelectedItem.Text) = "" Then
                             tempobj = CreateObject("EasyAccess.biz")
                             rs2 = tempobj.EAGet("StatusReason", "Reason", "EAModule = 'Asset' AND Status = '" & Replace(Status.SelectedItem.Value, "'", "''") & "'", 9999, "Reason Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             ' FoundRowCount starts at 1 here because the blank reason occupies
@@ -609,7 +609,7 @@ Inherits System.Web.UI.Page
                             ' just added.
                             FoundRowCount = 1
                             StatusReason.Items.Clear()
-                            StatusReason.Items.Add(" ")
+                            StatusReason.Items.Add(rs.Fields("StatusReason").Value)
                             If Not rs2.EOF Then
                                 rs2.MoveFirst()
                                 Do While Not rs2.EOF
