@@ -80,6 +80,13 @@ Partial Public Class ChangeApprovals
         Column5.DataField = "DecisionDate"
         DataGrid1.Columns.Add(Column5)
 
+        If Not IsNothing(Session("ChangeApprovalsPageIndex")) Then
+            DataGrid1.CurrentPageIndex = Session("ChangeApprovalsPageIndex")
+        End If
+        ' A stored page index past the last page moves the grid to the last page that has rows.
+        If DataGrid1.CurrentPageIndex * DataGrid1.PageSize >= CInt(NumRecords) Then
+            DataGrid1.CurrentPageIndex = Math.Max(0, (CInt(NumRecords) - 1) \ DataGrid1.PageSize)
+        End If
         DataGrid1.DataSource = MyDataSet.Tables(0)
         DataGrid1.DataBind()
 
@@ -108,9 +115,6 @@ Partial Public Class ChangeApprovals
 
         MyDataSet.Dispose()
         objZero = Nothing
-        If Not IsNothing(Session("ChangeApprovalsPageIndex")) Then
-            DataGrid1.CurrentPageIndex = Session("ChangeApprovalsPageIndex")
-        End If
         Exit Sub
 ErrorHandler:
         Call LogError("Biz.ChangeApprovals.BindData", Err.Description, Err.Number)

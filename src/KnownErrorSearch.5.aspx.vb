@@ -314,8 +314,6 @@ Err_Handler:
         Me.DataGrid1.Columns.Add(SummaryColumn)
 
 
-        Me.DataGrid1.DataSource = SubmitterDS.Tables(0)
-        Me.DataGrid1.DataBind()
         'This line is making sure we are always on the correct page when this datagrid is clicked
         'If this line was not here, we would always be taken back to page one.
         If Not IsNothing(Session("KnownErrorSearchDatagridPage")) Then
@@ -327,6 +325,12 @@ Err_Handler:
             Session.Remove("KnownErrorSearchDatagridPage")
             Session.Add("KnownErrorSearchDatagridPage", 0)
         End If
+        ' A stored page index past the last page moves the grid to the last page that has rows.
+        If Me.DataGrid1.CurrentPageIndex * Me.DataGrid1.PageSize >= CInt(totalcalls) Then
+            Me.DataGrid1.CurrentPageIndex = Math.Max(0, (CInt(totalcalls) - 1) \ Me.DataGrid1.PageSize)
+        End If
+        Me.DataGrid1.DataSource = SubmitterDS.Tables(0)
+        Me.DataGrid1.DataBind()
 
         If Me.DataGrid1.Items.Count = 0 Then
             'If we have no hits then get rid of the paging label 
@@ -356,9 +360,6 @@ Err_Handler:
 
         SubmitterDS.Dispose()
         objBizLogic = Nothing
-        If Not IsNothing(Session("KnownErrorSearchDatagridPage")) Then
-            Me.DataGrid1.CurrentPageIndex = Session("KnownErrorSearchDatagridPage")
-        End If
 
         'Here I am painting the column that the user is sorting by, gray
         Me.DataGrid1.Columns(CInt(Session("KnownErrorSearchSortColumnNumber"))).HeaderStyle.BackColor = Color.Gainsboro

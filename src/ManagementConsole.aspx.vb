@@ -605,6 +605,13 @@ ErrorHandler:
         column7.DataField = "C7"
         DataGrid1.Columns.Add(column7)
 
+        If Not IsNothing(Session("ManagementConsolePageIndex")) Then
+            DataGrid1.CurrentPageIndex = Session("ManagementConsolePageIndex")
+        End If
+        ' A stored page index past the last page moves the grid to the last page that has rows.
+        If DataGrid1.CurrentPageIndex * DataGrid1.PageSize >= CInt(cnt) Then
+            DataGrid1.CurrentPageIndex = Math.Max(0, (CInt(cnt) - 1) \ DataGrid1.PageSize)
+        End If
         DataGrid1.DataSource = ds.Tables(0)
         DataGrid1.DataBind()
 
@@ -639,9 +646,6 @@ ErrorHandler:
 
         ds.Dispose()
         oBiz = Nothing
-        If Not IsNothing(Session("ManagementConsolePageIndex")) Then
-            DataGrid1.CurrentPageIndex = Session("ManagementConsolePageIndex")
-        End If
 ErrorHandler:
     End Sub
 

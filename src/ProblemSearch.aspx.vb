@@ -1002,6 +1002,13 @@ ErrorHandler:
         column7.DataField = "Summary"
         DataGrid1.Columns.Add(column7)
 
+        If Not IsNothing(Session("ProblemSearchDatagridPage")) Then
+            DataGrid1.CurrentPageIndex = Session("ProblemSearchDatagridPage")
+        End If
+        ' A stored page index past the last page moves the grid to the last page that has rows.
+        If DataGrid1.CurrentPageIndex * DataGrid1.PageSize >= CInt(iRows) Then
+            DataGrid1.CurrentPageIndex = Math.Max(0, (CInt(iRows) - 1) \ DataGrid1.PageSize)
+        End If
         DataGrid1.DataSource = dsResults.Tables(0)
         DataGrid1.DataBind()
 
@@ -1029,10 +1036,6 @@ ErrorHandler:
 
         dsResults.Dispose()
         objOO2 = Nothing
-
-        If Not IsNothing(Session("ProblemSearchDatagridPage")) Then
-            DataGrid1.CurrentPageIndex = Session("ProblemSearchDatagridPage")
-        End If
 
         'highlight the sort column here
         DataGrid1.Columns(Session("ProblemSearchSortColumnNumber")).HeaderStyle.BackColor = Color.Gainsboro

@@ -321,6 +321,11 @@ Partial Public Class ServiceRequestConsole
 		End If
 
 		'Bind Grid with Data Source
+		If Not IsNothing(Session("ServiceRequestConsolePageIndex")) Then DataGrid1.CurrentPageIndex = Session("ServiceRequestConsolePageIndex")
+		' A stored page index past the last page moves the grid to the last page that has rows.
+		If DataGrid1.CurrentPageIndex * DataGrid1.PageSize >= CInt(TotalColumns) Then
+		    DataGrid1.CurrentPageIndex = Math.Max(0, (CInt(TotalColumns) - 1) \ DataGrid1.PageSize)
+		End If
 		DataGrid1.DataSource = DSridx.Tables(0)
         DataGrid1.DataBind()
 
@@ -355,7 +360,6 @@ Partial Public Class ServiceRequestConsole
 
         DSridx.Dispose()
 		obj = Nothing
-		If Not IsNothing(Session("ServiceRequestConsolePageIndex")) Then DataGrid1.CurrentPageIndex = Session("ServiceRequestConsolePageIndex")
         ' The sorted column is shaded in both header and cells. The stored number is a grid column
         ' index, not a field name.
         DataGrid1.Columns(Session("ServiceRequestConsoleSearchSortColumnNumber")).HeaderStyle.BackColor = Color.Gainsboro

@@ -540,6 +540,13 @@ err_Renamed:
             Column22.DataField = "Status"
             DataGrid1.Columns.Add(Column22)
 
+            If Not IsNothing(Session("SoftwareComplianceDatagridPage")) Then
+                DataGrid1.CurrentPageIndex = Session("SoftwareComplianceDatagridPage")
+            End If
+            ' A stored page index past the last page moves the grid to the last page that has rows.
+            If DataGrid1.CurrentPageIndex * DataGrid1.PageSize >= CInt(ResultsDataSet.Tables(0).Rows.Count) Then
+                DataGrid1.CurrentPageIndex = Math.Max(0, (CInt(ResultsDataSet.Tables(0).Rows.Count) - 1) \ DataGrid1.PageSize)
+            End If
             Me.DataGrid1.DataSource = ResultsDataSet.Tables(0)
             Me.DataGrid1.DataBind()
 
@@ -564,11 +571,6 @@ err_Renamed:
         End If
 
         Biz = Nothing
-
-        ' A page index set after DataBind only takes effect on the next bind.
-        If Not IsNothing(Session("SoftwareComplianceDatagridPage")) Then
-            DataGrid1.CurrentPageIndex = Session("SoftwareComplianceDatagridPage")
-        End If
 
         Exit Sub
 
