@@ -877,7 +877,6 @@ ErrorHandler:
 
                 Session.Remove("HighlightedComponentID")
                 Session.Add("HighlightedComponentID", e.Item.ItemIndex)
-                Session.Remove("HighlightedComponentID")
                 Session.Remove("RecordLockComponentIDTryAndGetLock")
                 Session.Add("RecordLockComponentIDTryAndGetLock", theComponentValue)
                 Session.Remove("CurrentComponent")

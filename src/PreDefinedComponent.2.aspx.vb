@@ -454,8 +454,6 @@ PageError:
 
                 Session.Add("HighlightedComponentID", e.Item.ItemIndex)
 
-                Session.Remove("HighlightedComponentID")
-
 
                 Session.Remove("RecordLockComponentIDTryAndGetLock")
                 Session.Add("RecordLockComponentIDTryAndGetLock", ComponentID)
