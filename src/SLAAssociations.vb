@@ -178,6 +178,10 @@ Else
 	
 	Recordset.Close
 	Biz = Nothing
+	DeletePreSavedCriteria.Enabled=true
+	DeletePreSavedCriteria.Text = Application.Item(Session("Language") & " Delete Criteria")
+	DeleteCriteriaNo.Enabled=false
+	DeleteCriteriaYes.Enabled=false
 	
 End If
 
