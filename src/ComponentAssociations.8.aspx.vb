@@ -169,7 +169,7 @@ PROC_ERR:
         Dim objEA As Object
 
         ' No Selected Criteria
-        If IsNothing(PreSavedCriteria.SelectedItem) Or Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
+        If IsNothing(PreSavedCriteria.SelectedItem) OrElse Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
 
             DeletePreSavedCriteria.Enabled = True
             DeletePreSavedCriteria.Text = Application(Session("Language") & " Delete Criteria")

@@ -538,7 +538,7 @@ ErrHandler:
         Else
             Fields(1) = "StopEscalationCriteria = ''"
         End If
-        If IsNothing(Modules.SelectedItem) = False And Modules.SelectedItem.Text <> " " Then
+        If IsNothing(Modules.SelectedItem) = False AndAlso Modules.SelectedItem.Text <> " " Then
             Fields(2) = "EAModule = '" & Replace(Modules.SelectedItem.Text, "'", "''") & "'"
         End If
         If IsNothing(EscalateAfter.Text) = False And EscalateAfter.Text <> "" Then

@@ -87,12 +87,12 @@ Partial Public Class Group
             SQL(2) = "GroupStatus = '" & Replace(GroupStatus.SelectedItem.Text, "'", "''") & "'"
         End If
 
-        If Not IsNothing(GroupManager.SelectedItem) And Not (Trim(GroupManager.SelectedItem.Text) = "") Then
+        If Not IsNothing(GroupManager.SelectedItem) AndAlso Not (Trim(GroupManager.SelectedItem.Text) = "") Then
             SQL(3) = "Manager = '" & Replace(GroupManager.SelectedItem.Text, "'", "''") & "'"
         Else
             SQL(3) = "Manager = ''"
         End If
-        If Not IsNothing(GroupLead.SelectedItem) And Not (Trim(GroupLead.SelectedItem.Text) = "") Then
+        If Not IsNothing(GroupLead.SelectedItem) AndAlso Not (Trim(GroupLead.SelectedItem.Text) = "") Then
             SQL(4) = "GroupLead = '" & Replace(GroupLead.SelectedItem.Text, "'", "''") & "'"
         Else
             SQL(4) = "GroupLead = ''"

@@ -130,7 +130,7 @@ Partial Public Class Incident
 
         'Problem
         If (Not IsNothing(Priority.SelectedItem)) AndAlso Trim(Priority.SelectedItem.Value) <> "" Then prbCriteria(7) = "Priority = " & CStr(CLng(Trim(Priority.SelectedItem.Value)))
-        If Not IsNothing(Status.SelectedItem) And Not Trim(Status.SelectedItem.Text) = "" Then prbCriteria(8) = "Status = '" & Replace(Status.SelectedItem.Text, "'", "''") & "'"
+        If Not IsNothing(Status.SelectedItem) AndAlso Not Trim(Status.SelectedItem.Text) = "" Then prbCriteria(8) = "Status = '" & Replace(Status.SelectedItem.Text, "'", "''") & "'"
         If IsNothing(Product.SelectedItem) = False Then
             ' A single space is the blank list entry. It is stored as an empty string rather than
             ' as the space.

@@ -191,7 +191,7 @@ Partial Public Class KnownErrorSearch
                         If Not IsNothing(Manager.SelectedItem.Value) And Trim(Manager.SelectedItem.Value) <> "" Then .Values.Add("Manager", Manager.SelectedItem.Value)
                         If Not IsNothing(AssignToGroup.SelectedItem.Value) And Trim(AssignToGroup.SelectedItem.Value) <> "" Then .Values.Add("AssignedToGroup", AssignToGroup.SelectedItem.Value)
                         If Not IsNothing(Statusdropdownlist.SelectedItem.Value) And Trim(Statusdropdownlist.SelectedItem.Value) <> "" Then .Values.Add("Status", Statusdropdownlist.SelectedItem.Value)
-                        If Not IsNothing(PreSavedCriteria.SelectedItem) And Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then .Values.Add("PreSavedCriteria", PreSavedCriteria.SelectedItem.Text)
+                        If Not IsNothing(PreSavedCriteria.SelectedItem) AndAlso Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then .Values.Add("PreSavedCriteria", PreSavedCriteria.SelectedItem.Text)
                         If Not IsNothing(SDate.Text) And Trim(SDate.Text) <> "" Then .Values.Add("SDate", SDate.Text)
                         If Not IsNothing(EDate.Text) And Trim(EDate.Text) <> "" Then .Values.Add("EDate", EDate.Text)
                         If Not IsNothing(AdvancedSearchCriteria.Text) And Trim(AdvancedSearchCriteria.Text) <> "" Then .Values.Add("AdvCriteria", AdvancedSearchCriteria.Text)
@@ -212,7 +212,7 @@ Partial Public Class KnownErrorSearch
                         If IsNothing(SDate.Text) Or Trim(SDate.Text) = "" Then .Values.Remove("SDate") Else .Values.Set("SDate", SDate.Text)
                         If IsNothing(EDate.Text) Or Trim(EDate.Text) = "" Then .Values.Remove("EDate") Else .Values.Set("EDate", EDate.Text)
                         If IsNothing(AdvancedSearchCriteria.Text) Or Trim(AdvancedSearchCriteria.Text) = "" Then .Values.Remove("AdvCriteria") Else .Values.Set("AdvCriteria", AdvancedSearchCriteria.Text)
-                        If IsNothing(PreSavedCriteria.SelectedItem) Or Trim(PreSavedCriteria.SelectedItem.Text) = "" Then .Values.Remove("PreSavedCriteria") Else .Values.Set("PreSavedCriteria", PreSavedCriteria.SelectedItem.Text)
+                        If IsNothing(PreSavedCriteria.SelectedItem) OrElse Trim(PreSavedCriteria.SelectedItem.Text) = "" Then .Values.Remove("PreSavedCriteria") Else .Values.Set("PreSavedCriteria", PreSavedCriteria.SelectedItem.Text)
                         .Values.Set("SortBy", SortBy.SelectedIndex)
                         .Values.Set("SortOrder", SortOrder.SelectedIndex)
                         .Expires = Date.MaxValue

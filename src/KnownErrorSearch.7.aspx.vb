@@ -68,7 +68,7 @@ ErrorHandler:
         Dim oData, oCriteria As Object
 
 
-        If IsNothing(PreSavedCriteria.SelectedItem) Or Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
+        If IsNothing(PreSavedCriteria.SelectedItem) OrElse Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
             DeletePreSavedCriteria.Enabled = True
             DeletePreSavedCriteria.Text = Application.Item(Session("Language") & " Delete Criteria")
             Yes.Enabled = False

@@ -455,7 +455,7 @@ ErrorHandler:
             saveFields(3) = "EMailBody = ''"
         End If
 
-        If Not IsNothing(Modules.SelectedItem) And Modules.SelectedItem.Text <> " " Then
+        If Not IsNothing(Modules.SelectedItem) AndAlso Modules.SelectedItem.Text <> " " Then
             saveFields(4) = "EAModule = '" & Replace(Modules.SelectedItem.Text, "'", "''") & "'" 'column 5 - item(4)
         Else
             saveFields(4) = "EAModule = ''"

@@ -198,7 +198,7 @@ Partial Public Class PreDefinedServiceRequestSearch
                     If Not IsNothing(StatusDropDownList.SelectedItem.Value) And Trim(StatusDropDownList.SelectedItem.Value) <> "" Then
                         loginCookie.Values.Add("Status", StatusDropDownList.SelectedItem.Value)
                     End If
-                    If Not IsNothing(PreSavedCriteria.SelectedItem) And Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
+                    If Not IsNothing(PreSavedCriteria.SelectedItem) AndAlso Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
                         loginCookie.Values.Add("PreSavedCriteria", PreSavedCriteria.SelectedItem.Text)
                     End If
                     If Not IsNothing(AdvancedSearchCriteria.Text) And Trim(AdvancedSearchCriteria.Text) <> "" Then
@@ -237,7 +237,7 @@ Partial Public Class PreDefinedServiceRequestSearch
                     Else
                         loginCookie.Values.Set("AdvCriteria", AdvancedSearchCriteria.Text)
                     End If
-                    If IsNothing(PreSavedCriteria.SelectedItem) Or Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
+                    If IsNothing(PreSavedCriteria.SelectedItem) OrElse Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
                         loginCookie.Values.Remove("PreSavedCriteria")
                     Else
                         loginCookie.Values.Set("PreSavedCriteria", PreSavedCriteria.SelectedItem.Text)

@@ -173,7 +173,7 @@ Partial Public Class Problem
             End If
         End If
 
-        If Not IsNothing(Status.SelectedItem) And Trim(Status.SelectedItem.Text) <> "" Then
+        If Not IsNothing(Status.SelectedItem) AndAlso Trim(Status.SelectedItem.Text) <> "" Then
             Condition(8) = "Status = '" & Replace(Status.SelectedItem.Text, "'", "''") & "'"
         End If
 

@@ -115,7 +115,7 @@ Err_Handler:
         Dim objRecordset As New ADODB.Recordset
 
 
-        If IsNothing(PreSavedCriteria.SelectedItem) Or Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
+        If IsNothing(PreSavedCriteria.SelectedItem) OrElse Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
             DeletePreSavedCriteria.Enabled = True
             DeletePreSavedCriteria.Text = "Delete Criteria"
             DeleteCriteriaNo.Enabled = False

@@ -250,7 +250,7 @@ Partial Public Class Search
                         cookie.Values.Add("Status", Statusdropdownlist.SelectedItem.Value)
                     End If
                     ' The saved criteria are stored by their display text, not their value.
-                    If (Not IsNothing(PreSavedCriteria.SelectedItem) And Trim(PreSavedCriteria.SelectedItem.Text) <> "") = True Then
+                    If (Not IsNothing(PreSavedCriteria.SelectedItem) AndAlso Trim(PreSavedCriteria.SelectedItem.Text) <> "") = True Then
                         cookie.Values.Add("PreSavedCriteria", PreSavedCriteria.SelectedItem.Text)
                     End If
                     If (Not IsNothing(SDate.Text) And Trim(SDate.Text) <> "") = True Then
@@ -317,7 +317,7 @@ Partial Public Class Search
                     Else
                         cookie.Values.Set("AdvCriteria", AdvancedSearchCriteria.Text)
                     End If
-                    If IsNothing(PreSavedCriteria.SelectedItem) Or Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
+                    If IsNothing(PreSavedCriteria.SelectedItem) OrElse Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
                         cookie.Values.Remove("PreSavedCriteria")
                     Else
                         cookie.Values.Set("PreSavedCriteria", PreSavedCriteria.SelectedItem.Text)

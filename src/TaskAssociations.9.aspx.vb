@@ -130,7 +130,7 @@ Errorhandler:
         Dim CurrentUser As String
         Dim EAContext As Object
         Dim ReturnString As String
-        If IsNothing(PreSavedCriteria.SelectedItem) = True Or Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
+        If IsNothing(PreSavedCriteria.SelectedItem) = True OrElse Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
             DeletePreSavedCriteria.Enabled = True
             DeletePreSavedCriteria.Text = Application.Item(Session("Language") & " Delete Criteria")
             DeleteCriteriaNo.Enabled = False

@@ -32,7 +32,7 @@ Partial Public Class sla
             Exit Sub
         End If
 
-        If EAModule.SelectedItem Is Nothing Or EAModule.SelectedItem.Text = " " Then
+        If EAModule.SelectedItem Is Nothing OrElse EAModule.SelectedItem.Text = " " Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Please select a Module for this Service Level Agreement.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             SetFocus(EAModule)
             Exit Sub
@@ -143,7 +143,7 @@ Partial Public Class sla
             values(2) = "SLAMeasurement = " & Replace(Measurement.Text, ",", ".")
         End If
 
-        If Not IsNothing(EAModule.SelectedItem) And EAModule.SelectedItem.Text <> " " Then
+        If Not IsNothing(EAModule.SelectedItem) AndAlso EAModule.SelectedItem.Text <> " " Then
             values(3) = "EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'"
         Else
             values(3) = "EAModule = ''"
@@ -215,73 +215,73 @@ Partial Public Class sla
             values(14) = "SLASunday = 'FALSE'"
         End If
 
-        If Not IsNothing(ProviderCompany.SelectedItem) And ProviderCompany.SelectedItem.Text <> " " Then
+        If Not IsNothing(ProviderCompany.SelectedItem) AndAlso ProviderCompany.SelectedItem.Text <> " " Then
             values(15) = "ProviderCompany = '" & Replace(ProviderCompany.SelectedItem.Text, "'", "''") & "'"
         Else
             values(15) = "ProviderCompany = ''"
         End If
 
-        If Not IsNothing(ProviderBusinessUnit.SelectedItem) And ProviderBusinessUnit.SelectedItem.Text <> " " Then
+        If Not IsNothing(ProviderBusinessUnit.SelectedItem) AndAlso ProviderBusinessUnit.SelectedItem.Text <> " " Then
             values(16) = "ProviderBusinessUnit = '" & Replace(ProviderBusinessUnit.SelectedItem.Text, "'", "''") & "'"
         Else
             values(16) = "ProviderBusinessUnit = ''"
         End If
 
-        If Not IsNothing(ProviderSite.SelectedItem) And ProviderSite.SelectedItem.Text <> " " Then
+        If Not IsNothing(ProviderSite.SelectedItem) AndAlso ProviderSite.SelectedItem.Text <> " " Then
             values(17) = "ProviderSite = '" & Replace(ProviderSite.SelectedItem.Text, "'", "''") & "'"
         Else
             values(17) = "ProviderSite = ''"
         End If
 
-        If Not IsNothing(ProviderOrganization.SelectedItem) And ProviderOrganization.SelectedItem.Text <> " " Then
+        If Not IsNothing(ProviderOrganization.SelectedItem) AndAlso ProviderOrganization.SelectedItem.Text <> " " Then
             values(18) = "ProviderOrganization = '" & Replace(ProviderOrganization.SelectedItem.Text, "'", "''") & "'"
         Else
             values(18) = "ProviderOrganization = ''"
         End If
 
-        If Not IsNothing(ProviderDepartment.SelectedItem) And ProviderDepartment.SelectedItem.Text <> " " Then
+        If Not IsNothing(ProviderDepartment.SelectedItem) AndAlso ProviderDepartment.SelectedItem.Text <> " " Then
             values(19) = "ProviderDepartment = '" & Replace(ProviderDepartment.SelectedItem.Text, "'", "''") & "'"
         Else
             values(19) = "ProviderDepartment = ''"
         End If
 
-        If Not IsNothing(ProviderContact.SelectedItem) And ProviderContact.SelectedItem.Text <> " " Then
+        If Not IsNothing(ProviderContact.SelectedItem) AndAlso ProviderContact.SelectedItem.Text <> " " Then
             values(20) = "ProviderContact = '" & Replace(ProviderContact.SelectedItem.Text, "'", "''") & "'"
         Else
             values(20) = "ProviderContact = ''"
         End If
 
-        If Not IsNothing(ReceiverCompany.SelectedItem) And ReceiverCompany.SelectedItem.Text <> " " Then
+        If Not IsNothing(ReceiverCompany.SelectedItem) AndAlso ReceiverCompany.SelectedItem.Text <> " " Then
             values(21) = "ReceiverCompany = '" & Replace(ReceiverCompany.SelectedItem.Text, "'", "''") & "'"
         Else
             values(21) = "ReceiverCompany = ''"
         End If
 
-        If Not IsNothing(ReceiverBusinessUnit.SelectedItem) And ReceiverBusinessUnit.SelectedItem.Text <> " " Then
+        If Not IsNothing(ReceiverBusinessUnit.SelectedItem) AndAlso ReceiverBusinessUnit.SelectedItem.Text <> " " Then
             values(22) = "ReceiverBusinessUnit = '" & Replace(ReceiverBusinessUnit.SelectedItem.Text, "'", "''") & "'"
         Else
             values(22) = "ReceiverBusinessUnit = ''"
         End If
 
-        If Not IsNothing(ReceiverSite.SelectedItem) And ReceiverSite.SelectedItem.Text <> " " Then
+        If Not IsNothing(ReceiverSite.SelectedItem) AndAlso ReceiverSite.SelectedItem.Text <> " " Then
             values(23) = "ReceiverSite = '" & Replace(ReceiverSite.SelectedItem.Text, "'", "''") & "'"
         Else
             values(23) = "ReceiverSite = ''"
         End If
 
-        If Not IsNothing(ReceiverOrganization.SelectedItem) And ReceiverOrganization.SelectedItem.Text <> " " Then
+        If Not IsNothing(ReceiverOrganization.SelectedItem) AndAlso ReceiverOrganization.SelectedItem.Text <> " " Then
             values(24) = "ReceiverOrganization = '" & Replace(ReceiverOrganization.SelectedItem.Text, "'", "''") & "'"
         Else
             values(24) = "ReceiverOrganization = ''"
         End If
 
-        If Not IsNothing(ReceiverDepartment.SelectedItem) And ReceiverDepartment.SelectedItem.Text <> " " Then
+        If Not IsNothing(ReceiverDepartment.SelectedItem) AndAlso ReceiverDepartment.SelectedItem.Text <> " " Then
             values(25) = "ReceiverDepartment = '" & Replace(ReceiverDepartment.SelectedItem.Text, "'", "''") & "'"
         Else
             values(25) = "ReceiverDepartment = ''"
         End If
 
-        If Not IsNothing(ReceiverContact.SelectedItem) And ReceiverContact.SelectedItem.Text <> " " Then
+        If Not IsNothing(ReceiverContact.SelectedItem) AndAlso ReceiverContact.SelectedItem.Text <> " " Then
             values(26) = "ReceiverContact = '" & Replace(ReceiverContact.SelectedItem.Text, "'", "''") & "'"
         Else
             values(26) = "ReceiverContact = ''"
