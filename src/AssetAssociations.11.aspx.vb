@@ -8,7 +8,7 @@ Partial Public Class AssetAssociations
         On Error Resume Next
         ' Lists are saved by their Text, and RestoreDirtyData matches that text against item
         ' values, so their items need text equal to value.
-        If Not IsNothing(AssociatedEAModule.SelectedItem.Text) Then
+        If Not IsNothing(AssociatedEAModule.SelectedItem) Then
             Session.Remove("AssetAssociatedEAModule")
             Session.Add("AssetAssociatedEAModule", AssociatedEAModule.SelectedItem.Text)
         End If
@@ -24,11 +24,11 @@ Partial Public Class AssetAssociations
             Session.Remove("AssetPrimaryDescription")
             Session.Add("AssetPrimaryDescription", PrimaryDescription.Text)
         End If
-        If Not IsNothing(AssociationType.SelectedItem.Text) Then
+        If Not IsNothing(AssociationType.SelectedItem) Then
             Session.Remove("AssetAssociatedType")
             Session.Add("AssetAssociatedType", AssociationType.SelectedItem.Text)
         End If
-        If Not IsNothing(Status.SelectedItem.Text) Then
+        If Not IsNothing(Status.SelectedItem) Then
             Session.Remove("AssetAssociatedStatus")
             Session.Add("AssetAssociatedStatus", Status.SelectedItem.Text)
         End If
@@ -38,7 +38,7 @@ Partial Public Class AssetAssociations
         End If
 
         'only the global flag
-        If Not IsNothing(EAModule.SelectedItem.Text) Then
+        If Not IsNothing(EAModule.SelectedItem) Then
             Session.Remove("AssetEAModule")
             Session.Add("AssetEAModule", EAModule.SelectedItem.Text)
         End If
@@ -46,7 +46,7 @@ Partial Public Class AssetAssociations
             Session.Remove("AssetSearchCriteria")
             Session.Add("AssetSearchCriteria", SearchCriteria.Text)
         End If
-        If Not IsNothing(PreSavedCriteria.SelectedItem.Text) Then
+        If Not IsNothing(PreSavedCriteria.SelectedItem) Then
             Session.Remove("AssetPreSavedCriteria")
             Session.Add("AssetPreSavedCriteria", PreSavedCriteria.SelectedItem.Text)
         End If

@@ -40,7 +40,7 @@ Partial Class ComponentAssociations
         'state variables
         '*********************************************************************************
         On Error Resume Next
-        If Not IsNothing(AssociatedEAModule.SelectedItem.Text) Then
+        If Not IsNothing(AssociatedEAModule.SelectedItem) Then
             Session.Remove("ComponentAssociatedEAModule")
             Session.Add("ComponentAssociatedEAModule", AssociatedEAModule.SelectedItem.Text)
         End If
@@ -55,12 +55,12 @@ Partial Class ComponentAssociations
             Session.Add("ComponentAssociatedItem", AssociatedDescription.Text)
         End If
 
-        If Not IsNothing(AssociationType.SelectedItem.Text) Then
+        If Not IsNothing(AssociationType.SelectedItem) Then
             Session.Remove("ComponentAssociatedType")
             Session.Add("ComponentAssociatedType", AssociationType.SelectedItem.Text)
         End If
 
-        If Not IsNothing(Status.SelectedItem.Text) Then
+        If Not IsNothing(Status.SelectedItem) Then
             Session.Remove("ComponentAssociatedStatus")
             Session.Add("ComponentAssociatedStatus", Status.SelectedItem.Text)
         End If
@@ -75,7 +75,7 @@ Partial Class ComponentAssociations
             Session.Add("ComponentPrimaryDescription", PrimaryDescription.Text)
         End If
 
-        If Not IsNothing(EAModule.SelectedItem.Text) Then
+        If Not IsNothing(EAModule.SelectedItem) Then
             Session.Remove("ComponentEAModule")
             Session.Add("ComponentEAModule", EAModule.SelectedItem.Text)
         End If
@@ -85,7 +85,7 @@ Partial Class ComponentAssociations
             Session.Add("ComponentSearchCriteria", SearchCriteria.Text)
         End If
 
-        If Not IsNothing(PreSavedCriteria.SelectedItem.Text) Then
+        If Not IsNothing(PreSavedCriteria.SelectedItem) Then
             Session.Remove("ComponentPreSavedCriteria")
             Session.Add("ComponentPreSavedCriteria", PreSavedCriteria.SelectedItem.Text)
         End If

@@ -252,43 +252,43 @@ ProcedureError:
         End If
 
         'Details Tab
-        If Not IsNothing(CompanyDropDown.SelectedItem.Text) Then
+        If Not IsNothing(CompanyDropDown.SelectedItem) Then
             Session.Remove("ContactCompanyDropDownName")
             Session.Add("ContactCompanyDropDownName", CompanyDropDown.SelectedItem.Text)
         End If
-        If Not IsNothing(CompanyDropDown.SelectedItem.Text) Then
+        If Not IsNothing(CompanyDropDown.SelectedItem) Then
             Session.Remove("ContactCompanyDropDownID")
             Session.Add("ContactCompanyDropDownID", CompanyDropDown.SelectedItem.Value)
         End If
-        If Not IsNothing(SiteDropDown.SelectedItem.Text) Then
+        If Not IsNothing(SiteDropDown.SelectedItem) Then
             Session.Remove("ContactSiteDropDownName")
             Session.Add("ContactSiteDropDownName", SiteDropDown.SelectedItem.Text)
         End If
-        If Not IsNothing(SiteDropDown.SelectedItem.Value) Then
+        If Not IsNothing(SiteDropDown.SelectedItem) Then
             Session.Remove("ContactSiteDropDownID")
             Session.Add("ContactSiteDropDownID", SiteDropDown.SelectedItem.Value)
         End If
-        If Not IsNothing(BusinessUnitDropdown.SelectedItem.Text) Then
+        If Not IsNothing(BusinessUnitDropdown.SelectedItem) Then
             Session.Remove("ContactBusinessUnitDropDownName")
             Session.Add("ContactBusinessUnitDropDownName", BusinessUnitDropdown.SelectedItem.Text)
         End If
-        If Not IsNothing(BusinessUnitDropdown.SelectedItem.Value) Then
+        If Not IsNothing(BusinessUnitDropdown.SelectedItem) Then
             Session.Remove("ContactBusinessUnitDropDownID")
             Session.Add("ContactBusinessUnitDropDownID", BusinessUnitDropdown.SelectedItem.Value)
         End If
-        If Not IsNothing(OrganizationDropDown.SelectedItem.Text) Then
+        If Not IsNothing(OrganizationDropDown.SelectedItem) Then
             Session.Remove("ContactOrganizationDropDownName")
             Session.Add("ContactOrganizationDropDownName", OrganizationDropDown.SelectedItem.Text)
         End If
-        If Not IsNothing(OrganizationDropDown.SelectedItem.Value) Then
+        If Not IsNothing(OrganizationDropDown.SelectedItem) Then
             Session.Remove("ContactOrganizationDropDownID")
             Session.Add("ContactOrganizationDropDownID", OrganizationDropDown.SelectedItem.Value)
         End If
-        If Not IsNothing(DepartmentDropDown.SelectedItem.Text) Then
+        If Not IsNothing(DepartmentDropDown.SelectedItem) Then
             Session.Remove("ContactDepartmentDropDownName")
             Session.Add("ContactDepartmentDropDownName", DepartmentDropDown.SelectedItem.Text)
         End If
-        If Not IsNothing(DepartmentDropDown.SelectedItem.Value) Then
+        If Not IsNothing(DepartmentDropDown.SelectedItem) Then
             Session.Remove("ContactDepartmentDropDownID")
             Session.Add("ContactDepartmentDropDownID", DepartmentDropDown.SelectedItem.Value)
         End If
@@ -300,7 +300,7 @@ ProcedureError:
             Session.Remove("ContactCity")
             Session.Add("ContactCity", City.Text)
         End If
-        If Not IsNothing(State.SelectedItem.Text) Then
+        If Not IsNothing(State.SelectedItem) Then
             Session.Remove("ContactState")
             Session.Add("ContactState", State.SelectedItem.Text)
         End If
@@ -349,7 +349,7 @@ ProcedureError:
             Session.Add("ContactPassword", Password.Text)
         End If
         ' The language choice is kept under ContactSLA, the key that ClearDirtyData removes.
-        If Not IsNothing(DefaultLanguage.SelectedItem.Text) Then
+        If Not IsNothing(DefaultLanguage.SelectedItem) Then
             Session.Remove("ContactSLA")
             Session.Add("ContactSLA", DefaultLanguage.SelectedItem.Text)
         End If

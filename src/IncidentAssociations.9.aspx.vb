@@ -46,7 +46,7 @@ Partial Public Class IncidentAssociations
     End Sub
     Sub SaveDirtyData()
         On Error Resume Next
-        If Not IsNothing(AssociatedEAModule.SelectedItem.Text) Then
+        If Not IsNothing(AssociatedEAModule.SelectedItem) Then
             Session.Remove("IncidentAssociatedEAModule")
             Session.Add("IncidentAssociatedEAModule", AssociatedEAModule.SelectedItem.Text)
         End If
@@ -58,11 +58,11 @@ Partial Public Class IncidentAssociations
             Session.Remove("IncidentAssociatedItem")
             Session.Add("IncidentAssociatedItem", AssociatedDescription.Text)
         End If
-        If Not IsNothing(AssociationType.SelectedItem.Text) Then
+        If Not IsNothing(AssociationType.SelectedItem) Then
             Session.Remove("IncidentAssociatedType")
             Session.Add("IncidentAssociatedType", AssociationType.SelectedItem.Text)
         End If
-        If Not IsNothing(Status.SelectedItem.Text) Then
+        If Not IsNothing(Status.SelectedItem) Then
             Session.Remove("IncidentAssociatedStatus")
             Session.Add("IncidentAssociatedStatus", Status.SelectedItem.Text)
         End If
@@ -74,7 +74,7 @@ Partial Public Class IncidentAssociations
             Session.Remove("IncidentPrimaryDescription")
             Session.Add("IncidentPrimaryDescription", PrimaryDescription.Text)
         End If
-        If Not IsNothing(EAModule.SelectedItem.Text) Then
+        If Not IsNothing(EAModule.SelectedItem) Then
             Session.Remove("IncidentEAModule")
             Session.Add("IncidentEAModule", EAModule.SelectedItem.Text)
         End If
@@ -82,7 +82,7 @@ Partial Public Class IncidentAssociations
             Session.Remove("IncidentSearchCriteria")
             Session.Add("IncidentSearchCriteria", SearchCriteria.Text)
         End If
-        If Not IsNothing(PreSavedCriteria.SelectedItem.Text) Then
+        If Not IsNothing(PreSavedCriteria.SelectedItem) Then
             Session.Remove("IncidentPreSavedCriteria")
             Session.Add("IncidentPreSavedCriteria", PreSavedCriteria.SelectedItem.Text)
         End If

@@ -133,7 +133,7 @@ Err_Handler:
         ' being saved.
         On Error Resume Next
         'Save Dirty Data so can come back to it later!
-        If Not IsNothing(AssociatedEAModule.SelectedItem.Text) Then
+        If Not IsNothing(AssociatedEAModule.SelectedItem) Then
             ' Each key is removed before it is added, so the newest value replaces any older one.
             Session.Remove("KnowledgeBaseAssociatedEAModule")
             Session.Add("KnowledgeBaseAssociatedEAModule", AssociatedEAModule.SelectedItem.Text)
@@ -146,11 +146,11 @@ Err_Handler:
             Session.Remove("KnowledgeBaseAssociatedItem")
             Session.Add("KnowledgeBaseAssociatedItem", AssociatedDescription.Text)
         End If
-        If Not IsNothing(AssociationType.SelectedItem.Text) Then
+        If Not IsNothing(AssociationType.SelectedItem) Then
             Session.Remove("KnowledgeBaseAssociatedType")
             Session.Add("KnowledgeBaseAssociatedType", AssociationType.SelectedItem.Text)
         End If
-        If Not IsNothing(Status.SelectedItem.Text) Then
+        If Not IsNothing(Status.SelectedItem) Then
             Session.Remove("KnowledgeBaseAssociatedStatus")
             Session.Add("KnowledgeBaseAssociatedStatus", Status.SelectedItem.Text)
         End If
@@ -163,7 +163,7 @@ Err_Handler:
             Session.Add("KnowledgeBasePrimaryDescription", PrimaryDescription.Text)
         End If
 
-        If Not IsNothing(EAModule.SelectedItem.Text) Then
+        If Not IsNothing(EAModule.SelectedItem) Then
             Session.Remove("KnowledgeBaseEAModule")
             Session.Add("KnowledgeBaseEAModule", EAModule.SelectedItem.Text)
         End If
@@ -171,7 +171,7 @@ Err_Handler:
             Session.Remove("KnowledgeBaseSearchCriteria")
             Session.Add("KnowledgeBaseSearchCriteria", SearchCriteria.Text)
         End If
-        If Not IsNothing(PreSavedCriteria.SelectedItem.Text) Then
+        If Not IsNothing(PreSavedCriteria.SelectedItem) Then
             Session.Remove("KnowledgeBasePreSavedCriteria")
             Session.Add("KnowledgeBasePreSavedCriteria", PreSavedCriteria.SelectedItem.Text)
         End If

@@ -60,7 +60,7 @@ Partial Class PurchaseOrderAssociations
 
         'Associations Tab
         'must read in value and add to session "title", can not add value directly
-        If IsNothing(AssociatedEAModule.SelectedItem.Text) = False Then
+        If IsNothing(AssociatedEAModule.SelectedItem) = False Then
             Session.Remove("PurchaseOrderAssociatedEAModule")
             Session.Add("PurchaseOrderAssociatedEAModule", AssociatedEAModule.SelectedItem.Text)
         End If
@@ -79,13 +79,13 @@ Partial Class PurchaseOrderAssociations
         End If
 
         'must read in value and add to session "title", can not add value directly
-        If IsNothing(AssociationType.SelectedItem.Text) = False Then
+        If IsNothing(AssociationType.SelectedItem) = False Then
             Session.Remove("PurchaseOrderAssociatedType")
             Session.Add("PurchaseOrderAssociatedType", AssociationType.SelectedItem.Text)
         End If
 
         'must read in value and add to session "title", can not add value directly
-        If IsNothing(Status.SelectedItem.Text) = False Then
+        If IsNothing(Status.SelectedItem) = False Then
             Session.Remove("PurchaseOrderAssociatedStatus")
             Session.Add("PurchaseOrderAssociatedStatus", Status.SelectedItem.Text)
         End If
@@ -103,7 +103,7 @@ Partial Class PurchaseOrderAssociations
 
         'searchcriteria.aspx has been removed, moved to a popup module
         'must read in value and add to session "title", can not add value directly
-        If IsNothing(EAModule.SelectedItem.Text) = False Then
+        If IsNothing(EAModule.SelectedItem) = False Then
             Session.Remove("PurchaseOrderEAModule")
             Session.Add("PurchaseOrderEAModule", EAModule.SelectedItem.Text)
         End If
@@ -115,7 +115,7 @@ Partial Class PurchaseOrderAssociations
         End If
 
         'must read in value and add to session "title", can not add value directly
-        If IsNothing(PreSavedCriteria.SelectedItem.Text) = False Then
+        If IsNothing(PreSavedCriteria.SelectedItem) = False Then
             Session.Remove("PurchaseOrderPreSavedCriteria")
             Session.Add("PurchaseOrderPreSavedCriteria", PreSavedCriteria.SelectedItem.Text)
         End If

@@ -48,7 +48,7 @@ Partial Class SLAAssociations
         '                   Save the 'Dirty' Data - not yet saved to Database
         '**************************************************************************
         'save the dirty data if it exists
-        If IsNothing(AssociatedEAModule.SelectedItem.Text) = False Then
+        If IsNothing(AssociatedEAModule.SelectedItem) = False Then
             Session.Remove("SLAAssociatedEAModule")
             Session.Add("SLAAssociatedEAModule", AssociatedEAModule.SelectedItem.Text)
         End If
@@ -68,12 +68,12 @@ Partial Class SLAAssociations
             Session.Add("SLAPrimaryDescription", PrimaryDescription.Text)
         End If
 
-        If IsNothing(AssociationType.SelectedItem.Text) = False Then
+        If IsNothing(AssociationType.SelectedItem) = False Then
             Session.Remove("SLAAssociatedType")
             Session.Add("SLAAssociatedType", AssociationType.SelectedItem.Text)
         End If
 
-        If IsNothing(Status.SelectedItem.Text) = False Then
+        If IsNothing(Status.SelectedItem) = False Then
             Session.Remove("SLAAssociatedStatus")
             Session.Add("SLAAssociatedStatus", Status.SelectedItem.Text)
         End If
@@ -83,7 +83,7 @@ Partial Class SLAAssociations
             Session.Add("SLAAssociatedDescription", Description.Text)
         End If
 
-        If IsNothing(EAModule.SelectedItem.Text) = False Then
+        If IsNothing(EAModule.SelectedItem) = False Then
             Session.Remove("SLAEAModule")
             Session.Add("SLAEAModule", EAModule.SelectedItem.Text)
         End If
@@ -93,7 +93,7 @@ Partial Class SLAAssociations
             Session.Add("SLASearchCriteria", SearchCriteria.Text)
         End If
 
-        If IsNothing(PreSavedCriteria.SelectedItem.Text) = False Then
+        If IsNothing(PreSavedCriteria.SelectedItem) = False Then
             Session.Remove("SLAPreSavedCriteria")
             Session.Add("SLAPreSavedCriteria", PreSavedCriteria.SelectedItem.Text)
         End If

@@ -219,44 +219,43 @@ ErrorHandler:
             Session.Add("SiteSiteName", Me.Name.Text)
         End If
 
-        ' These checks test the item's text, not SelectedItem. A dropdown with no items raises an
-        ' error at this point instead of being skipped.
-        If Not IsNothing(Me.CompanyDropDown.SelectedItem.Text) Then
+        ' These checks test SelectedItem itself, so a dropdown with no items is skipped.
+        If Not IsNothing(Me.CompanyDropDown.SelectedItem) Then
             Session.Remove("SiteCompanyDropDownName")
             Session.Add("SiteCompanyDropDownName", Me.CompanyDropDown.SelectedItem.Text)
         End If
 
-        If Not IsNothing(Me.CompanyDropDown.SelectedItem.Text) Then
+        If Not IsNothing(Me.CompanyDropDown.SelectedItem) Then
             Session.Remove("SiteCompanyDropDownID")
             Session.Add("SiteCompanyDropDownID", Me.CompanyDropDown.SelectedItem.Value)
         End If
 
-        If Not IsNothing(Me.OrganizationDropDown.SelectedItem.Text) Then
+        If Not IsNothing(Me.OrganizationDropDown.SelectedItem) Then
             Session.Remove("SiteOrganizationsDropDownName")
             Session.Add("SiteOrganizationsDropDownName", Me.OrganizationDropDown.SelectedItem.Text)
         End If
 
-        If Not IsNothing(Me.OrganizationDropDown.SelectedItem.Value) Then
+        If Not IsNothing(Me.OrganizationDropDown.SelectedItem) Then
             Session.Remove("SiteOrganizationsDropDownID")
             Session.Add("SiteOrganizationsDropDownID", Me.OrganizationDropDown.SelectedItem.Value)
         End If
 
-        If Not IsNothing(Me.BusinessUnitDropDown.SelectedItem.Text) Then
+        If Not IsNothing(Me.BusinessUnitDropDown.SelectedItem) Then
             Session.Remove("SiteBusinessUnitDropDownName")
             Session.Add("SiteBusinessUnitDropDownName", Me.BusinessUnitDropDown.SelectedItem.Text)
         End If
 
-        If Not IsNothing(Me.BusinessUnitDropDown.SelectedItem.Value) Then
+        If Not IsNothing(Me.BusinessUnitDropDown.SelectedItem) Then
             Session.Remove("SiteBusinessUnitDropDownID")
             Session.Add("SiteBusinessUnitDropDownID", Me.BusinessUnitDropDown.SelectedItem.Value)
         End If
 
-        If Not IsNothing(Me.DepartmentDropDown.SelectedItem.Text) Then
+        If Not IsNothing(Me.DepartmentDropDown.SelectedItem) Then
             Session.Remove("SiteDepartmentDropDownName")
             Session.Add("SiteDepartmentDropDownName", Me.DepartmentDropDown.SelectedItem.Text)
         End If
 
-        If Not IsNothing(Me.DepartmentDropDown.SelectedItem.Value) Then
+        If Not IsNothing(Me.DepartmentDropDown.SelectedItem) Then
             Session.Remove("SiteDepartmentDropDownID")
             Session.Add("SiteDepartmentDropDownID", Me.DepartmentDropDown.SelectedItem.Value)
         End If
@@ -271,7 +270,7 @@ ErrorHandler:
             Session.Add("SiteCity", Me.City.Text)
         End If
 
-        If Not IsNothing(Me.State.SelectedItem.Text) Then
+        If Not IsNothing(Me.State.SelectedItem) Then
             Session.Remove("SiteState")
             Session.Add("SiteState", Me.State.SelectedItem.Text)
         End If
@@ -296,12 +295,12 @@ ErrorHandler:
             Session.Add("SiteFax", Me.Fax.Text)
         End If
 
-        If Not IsNothing(Me.Status.SelectedItem.Text) Then
+        If Not IsNothing(Me.Status.SelectedItem) Then
             Session.Remove("SiteStatus")
             Session.Add("SiteStatus", Me.Status.SelectedItem.Text)
         End If
 
-        If Not IsNothing(Me.SLA.SelectedItem.Text) Then
+        If Not IsNothing(Me.SLA.SelectedItem) Then
             Session.Remove("SiteSLA")
             Session.Add("SiteSLA", Me.SLA.SelectedItem.Text)
         End If

@@ -93,7 +93,7 @@ ErrorTrap:
         'This procedure may be called if there is no dirty data
         On Error Resume Next
 
-        If (Not IsNothing(AssociatedEAModule.SelectedItem.Text)) Then
+        If (Not IsNothing(AssociatedEAModule.SelectedItem)) Then
             Session.Remove("SoftwareAssociatedEAModule")
             Session.Add("SoftwareAssociatedEAModule", AssociatedEAModule.SelectedItem.Text)
         End If
@@ -110,11 +110,11 @@ ErrorTrap:
             Session.Add("SoftwarePrimaryDescription", PrimaryDescription.Text)
         End If
 
-        If (Not IsNothing(AssociationType.SelectedItem.Text)) Then
+        If (Not IsNothing(AssociationType.SelectedItem)) Then
             Session.Remove("SoftwareAssociatedType")
             Session.Add("SoftwareAssociatedType", AssociationType.SelectedItem.Text)
         End If
-        If (Not IsNothing(Status.SelectedItem.Text)) Then
+        If (Not IsNothing(Status.SelectedItem)) Then
             Session.Remove("SoftwareAssociatedStatus")
             Session.Add("SoftwareAssociatedStatus", Status.SelectedItem.Text)
         End If
@@ -123,7 +123,7 @@ ErrorTrap:
             Session.Add("SoftwareAssociatedDescription", Description.Text)
         End If
 
-        If (Not IsNothing(EAModule.SelectedItem.Text)) Then
+        If (Not IsNothing(EAModule.SelectedItem)) Then
             Session.Remove("SoftwareEAModule")
             Session.Add("SoftwareEAModule", EAModule.SelectedItem.Text)
         End If
@@ -131,7 +131,7 @@ ErrorTrap:
             Session.Remove("SoftwareSearchCriteria")
             Session.Add("SoftwareSearchCriteria", SearchCriteria.Text)
         End If
-        If (Not IsNothing(PreSavedCriteria.SelectedItem.Text)) Then
+        If (Not IsNothing(PreSavedCriteria.SelectedItem)) Then
             Session.Remove("SoftwarePreSavedCriteria")
             Session.Add("SoftwarePreSavedCriteria", PreSavedCriteria.SelectedItem.Text)
         End If

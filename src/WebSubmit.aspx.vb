@@ -939,7 +939,7 @@ ErrorHandler:
     End Function
     Public Sub SaveDirtyData()
         On Error Resume Next
-        If Not IsNothing(ContactID.SelectedItem.Text) Then
+        If Not IsNothing(ContactID.SelectedItem) Then
             Session.Remove("IncidentContactID")
             Session.Add("IncidentContactID", ContactID.SelectedItem.Text)
         End If
@@ -971,7 +971,7 @@ ErrorHandler:
             Session.Remove("IncidentCity")
             Session.Add("IncidentCity", City.Text)
         End If
-        If Not IsNothing(State.SelectedItem.Text) Then
+        If Not IsNothing(State.SelectedItem) Then
             Session.Remove("IncidentState")
             Session.Add("IncidentState", State.SelectedItem.Text)
         End If
@@ -983,11 +983,11 @@ ErrorHandler:
             Session.Remove("IncidentSummary")
             Session.Add("IncidentSummary", Summary.Text)
         End If
-        If Not IsNothing(Priority.SelectedItem.Text) Then
+        If Not IsNothing(Priority.SelectedItem) Then
             Session.Remove("IncidentPriority")
             Session.Add("IncidentPriority", Priority.SelectedItem.Text)
         End If
-        If Not IsNothing(Status.SelectedItem.Text) Then
+        If Not IsNothing(Status.SelectedItem) Then
             Session.Remove("IncidentStatus")
             Session.Add("IncidentStatus", Status.SelectedItem.Text)
         End If
@@ -995,31 +995,31 @@ ErrorHandler:
             Session.Remove("IncidentStartdate")
             Session.Add("IncidentStartdate", StartDate.Text)
         End If
-        If Not IsNothing(SLA.SelectedItem.Text) Then
+        If Not IsNothing(SLA.SelectedItem) Then
             Session.Remove("IncidentSLA")
             Session.Add("IncidentSLA", SLA.SelectedItem.Text)
         End If
-        If Not IsNothing(Product.SelectedItem.Text) Then
+        If Not IsNothing(Product.SelectedItem) Then
             Session.Remove("IncidentProduct")
             Session.Add("IncidentProduct", Product.SelectedItem.Text)
         End If
-        If Not IsNothing(Version.SelectedItem.Text) Then
+        If Not IsNothing(Version.SelectedItem) Then
             Session.Remove("IncidentVersion")
             Session.Add("IncidentVersion", Version.SelectedItem.Text)
         End If
-        If Not IsNothing(Platform.SelectedItem.Text) Then
+        If Not IsNothing(Platform.SelectedItem) Then
             Session.Remove("IncidentPlatform")
             Session.Add("IncidentPlatform", Platform.SelectedItem.Text)
         End If
-        If Not IsNothing(Database.SelectedItem.Text) Then
+        If Not IsNothing(Database.SelectedItem) Then
             Session.Remove("IncidentDatabase")
             Session.Add("IncidentDatabase", Database.SelectedItem.Text)
         End If
-        If Not IsNothing(AssignedToGroup.SelectedItem.Text) Then
+        If Not IsNothing(AssignedToGroup.SelectedItem) Then
             Session.Remove("IncidentAssignedToGroup")
             Session.Add("IncidentAssignedToGroup", AssignedToGroup.SelectedItem.Text)
         End If
-        If Not IsNothing(AssignedTo.SelectedItem.Text) Then
+        If Not IsNothing(AssignedTo.SelectedItem) Then
             Session.Remove("IncidentAssignedTo")
             Session.Add("IncidentAssignedTo", AssignedTo.SelectedItem.Text)
         End If
@@ -1027,7 +1027,7 @@ ErrorHandler:
             Session.Remove("IncidentResolutiondate")
             Session.Add("IncidentResolutiondate", ResolutionDate.Text)
         End If
-        If Not IsNothing(CauseType.SelectedItem.Text) Then
+        If Not IsNothing(CauseType.SelectedItem) Then
             Session.Remove("IncidentCauseType")
             Session.Add("IncidentCauseType", CauseType.SelectedItem.Text)
         End If
