@@ -53,7 +53,7 @@ Public Class ServiceRequestAttachments
         Dim AttachmentRecordset As ADODB.Recordset = New ADODB.Recordset
         vt_RecordID = CType(Session("RecordLockServiceRequestID"), Integer)
 
-        If IsNothing(vt_RecordID) Then
+        If IsNothing(Session("RecordLockServiceRequestID")) Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " You are not currently updating an Incident. Please go to the Search page to update an Incident, or the Incident page to create a new one.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If
@@ -247,7 +247,7 @@ Cont:
             ' Add Attachments
             vt_RecordID = CType(Session("RecordLockServiceRequestID"), Integer)
 
-            If IsNothing(vt_RecordID) Then
+            If IsNothing(Session("RecordLockServiceRequestID")) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " You are not currently updating an Incident. Please go to the Search page to update an Incident, or the Incident page to create a new one.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub
 

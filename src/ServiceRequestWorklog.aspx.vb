@@ -559,7 +559,7 @@ PROC_ERR:
         End If
 
         Dim objRecordSet As New ADODB.Recordset
-        Dim rsID As VariantType = Session("RecordLockServiceRequestID")
+        Dim rsID As Object = Session("RecordLockServiceRequestID")
         If IsNothing(rsID) = True Then
             Exit Sub
         End If
