@@ -53,7 +53,7 @@ Partial Public Class ServiceRequest
         If Session("LoginType") = "Contact" Then
             'get contact information
             objADO = CreateObject("EasyAccess.biz")
-            rstUser = objADO.EAget("Contact", "*", "ContactID = '" & Replace(wkContactID, "'", "''") & "'", 99, "ContactID", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rstUser = objADO.EAget("Contact", "*", "ContactID = '" & wkContactID & "'", 99, "ContactID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             ContactID.Items.Clear()
             ContactID.Items.Add(Session("LoginID"))
