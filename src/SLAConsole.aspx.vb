@@ -773,7 +773,7 @@ ErrorHandler:
             If Microsoft.VisualBasic.IsDBNull(rs.Fields("SLASLAMeasurement").Value) = False Then '9-12-03 !! If Feb Meas is Empty (DBNULL) then setting this variable causes fatal error ignoring this row
                 SLAMeasurementfl = Replace(rs.Fields("SLASLAMeasurement").Value, "'", "''") '9-12-03
             Else
-                SLAMeasurementfl = " "
+                SLAMeasurementfl = 0
             End If
 
             'Setting the SLAMeasurement variable to DBNULL causes error

@@ -351,7 +351,7 @@ Partial Public Class SLAStatistics
                     StartDateCal = Year(CDate(rEndDate)) & "-" & Month(CDate(rEndDate)) & "-" & Day(CDate(rEndDate)) & " " & Hour(CDate(rEndDate)) & ":" & Minute(CDate(rEndDate)) & ":" & Second(CDate(rEndDate))
                 Else
                     SLAMeasurementStartString = " "
-                    SLAMeasurementStart = " "
+                    SLAMeasurementStart = Nothing
                     StartDateCal = " "
                 End If
                 If Not (IsDBNull(rSLA.Fields("SLAEndDate").Value)) Then

@@ -105,7 +105,7 @@ Partial Public Class SLAStatistics
 
                 Else
                     strRowStartDate = " "
-                    strSLFStartDate = " "
+                    strSLFStartDate = Nothing
                     strSlaStartDate2 = " "
                 End If
                 If Not IsDBNull(rsSla.Fields("SLAEndDate").Value) Then
