@@ -473,7 +473,7 @@ Partial Public Class Problem
                 If Trim(CallDuration) = "" Then
                     Condition(51) = "CallDuration = NULL"
                 Else
-                    Condition(51) = "CallDuration = " & CallDuration
+                    Condition(51) = "CallDuration = " & Replace(CallDuration, ",", ".")
                 End If
                 '-----------------------
 

@@ -108,7 +108,7 @@ Partial Public Class Problem
 
                                 ' The outage value is divided by 60 before it is stored. For
                                 ' example, 5400 is stored as 90 and 90 is stored as 1.5.
-                                columns(4) = "CallDuration = " & (callDurationCriteria / 60)
+                                columns(4) = "CallDuration = " & Replace((callDurationCriteria / 60), ",", ".")
 
                                 columns(5) = "ResolutionDate = '" & resolvedDateCriteria & "'"
 

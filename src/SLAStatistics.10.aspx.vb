@@ -161,7 +161,7 @@ Partial Public Class SLAStatistics
                     SQLStatement = SQLStatement & "'" & SLAEndDate & "',"
                 End If
 
-                SQLStatement = SQLStatement & SLASLAMeasurement1 & ","
+                SQLStatement = SQLStatement & Replace(SLASLAMeasurement1, ",", ".") & ","
                 ' Commas become dots so that a comma-decimal culture still yields a SQL number,
                 ' for example 12,5 becomes 12.5.
                 SQLStatement = SQLStatement & Replace(SLAMeasurement, ",", ".") & ",'"
@@ -185,7 +185,7 @@ Partial Public Class SLAStatistics
                     SQLStatement = SQLStatement & "'" & SLAEndDate & "',"
                 End If
 
-                SQLStatement = SQLStatement & SLASLAMeasurement1 & ","
+                SQLStatement = SQLStatement & Replace(SLASLAMeasurement1, ",", ".") & ","
                 SQLStatement = SQLStatement & Replace(SLAMeasurement, ",", ".") & ",'"
 
                 SQLStatement = SQLStatement & EAModuleID & "', '" & Replace(o.Fields("EAModule").Value & "", "'", "''") & "', '" & SLAType & "', '" & Replace(Session("LoginID"), "'", "''") & "')"
@@ -207,7 +207,7 @@ Partial Public Class SLAStatistics
                     SQLStatement = SQLStatement & "'" & SLAEndDate & "',"
                 End If
 
-                SQLStatement = SQLStatement & SLASLAMeasurement1 & ","
+                SQLStatement = SQLStatement & Replace(SLASLAMeasurement1, ",", ".") & ","
                 SQLStatement = SQLStatement & Replace(SLAMeasurement, ",", ".") & ",'"
 
                 SQLStatement = SQLStatement & EAModuleID & "', '" & Replace(o.Fields("EAModule").Value & "", "'", "''") & "', '" & SLAType & "', '" & Replace(Session("LoginID"), "'", "''") & "')"

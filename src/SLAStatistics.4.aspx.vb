@@ -408,8 +408,8 @@ Partial Public Class SLAStatistics
                 sSQL = sSQL & SLAName & "','"
                 sSQL = sSQL & SLAMeasurementStartString & "','"
                 sSQL = sSQL & SLAMeasurementEndString & "',"
-                sSQL = sSQL & SLAMeasurementMSL2A & ","
-                sSQL = sSQL & SLAMeasurement & ",'"
+                sSQL = sSQL & Replace(SLAMeasurementMSL2A, ",", ".") & ","
+                sSQL = sSQL & Replace(SLAMeasurement, ",", ".") & ",'"
                 ' Concatenating with an empty string turns a null module into empty text before
                 ' the quotes are doubled.
                 sSQL = sSQL & Replace(EAModID, "'", "''") & "', '" & Replace(rSLA.Fields("EAModule").Value & "", "'", "''") & "', '" & Status & "', '" & Replace(Session("LoginID"), "'", "''") & "')"

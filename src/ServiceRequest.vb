@@ -519,7 +519,7 @@ Partial Public Class ServiceRequest
 					objBizCommand1 = Nothing
 					Duration.Text = CallDuration / 60.0
 
-					ColumnValues(32) = "CallDuration = " & Duration.Text
+					ColumnValues(32) = "CallDuration = " & Replace(Duration.Text, ",", ".")
 
 				End If
 			End If

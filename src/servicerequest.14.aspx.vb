@@ -318,7 +318,7 @@ Partial Public Class ServiceRequest
 
             Duration.Text = CallResInMinutes / 60
 
-            wkCustFields(34) = "CallDuration = " & Duration.Text
+            wkCustFields(34) = "CallDuration = " & Replace(Duration.Text, ",", ".")
 
         End If
 
