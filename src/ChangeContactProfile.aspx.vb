@@ -78,7 +78,7 @@ Public Partial Class ChangeContactProfile
         If Not myKey Is Nothing And Not Page.IsPostBack Then
             myEasyAccess = CreateObject("EasyAccess.biz") '1.5
             recSet = myEasyAccess.EAGet("Contact", "*", "ContactID = '" & myKey & "'", 9999, "LastName Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID) '3.0
-            If recSet.EOF Then Exit Sub 'suggestion
+            If recSet.EOF Then recSet.Close() : Exit Sub 'suggestion
 
             If Not IsDBNull(recSet.Fields("FirstName").Value) Then FirstName.Text = recSet.Fields("FirstName").Value
             If Not IsDBNull(recSet.Fields("LastName").Value) Then LastName.Text = recSet.Fields("LastName").Value

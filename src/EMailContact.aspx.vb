@@ -260,7 +260,7 @@ Err_Handler:
 
         EMailComp = CreateObject("EasyAccess.biz")
         Recordset = EMailComp.EAGet("EMailSettings", "*", "EMailSettingsID = 1", 1, "EMailSettingsID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        If Recordset.EOF Then Exit Sub
+        If Recordset.EOF Then Recordset.Close() : Exit Sub
         Recordset.MoveFirst()
         If Not (IsDBNull(Recordset.Fields("SMTPServer").Value)) Then System.Web.Mail.SmtpMail.SmtpServer = Recordset.Fields("SMTPServer").Value
         Recordset.Close()

@@ -279,9 +279,9 @@ Public Class escalations
                     End If
                 End If
 
-                rs.Close()
-                biz = Nothing
             End If
+            rs.Close()
+            biz = Nothing
         End If
         ' The page index is restored before BindData so the grid stays on the page the user left
         ' before a redirect.

@@ -172,9 +172,9 @@ ErrorHandler:
                     GroupMembers.Items.Add(New ListItem(recordset1.Fields("AgentID").Value))
                     recordset1.MoveNext()
                 Loop
-                recordset1.Close()
-                as2 = Nothing
             End If
+            recordset1.Close()
+            as2 = Nothing
         End If
 
 

@@ -186,10 +186,10 @@ Public Class groupassignments
                 Loop
                 RS.Close()
                 theRecord = Nothing
-                theRS.Close()
-                EA = Nothing
                 'End of Module & Product sort
             End If
+            theRS.Close()
+            EA = Nothing
         End If
 
         If IsNothing(Session("GroupAssignmentsPageIndex")) = False Then

@@ -591,9 +591,9 @@ Partial Class ProjectItems
                             End If
                             oStyleRs.MoveNext()
                         End While
-                        oStyleRs.Close()
-                        oStyleRsPhase = Nothing
                     End If
+                    oStyleRs.Close()
+                    oStyleRsPhase = Nothing
                 End If
 
 
@@ -705,9 +705,9 @@ Partial Class ProjectItems
                 End If
 
 
-                Recordset1.Close()
-                Obj = Nothing
             End If
+            Recordset1.Close()
+            Obj = Nothing
         End If
 
         If Not Me.Page.IsPostBack Then ' on a postback the lists keep what the user picked

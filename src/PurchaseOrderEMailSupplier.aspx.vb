@@ -233,6 +233,7 @@ ErrorHandler:
         oBiz = CreateObject("EasyAccess.biz")
         RS = oBiz.EAGet("EMailSettings", "*", "EMailSettingsID = 1", 1, "EMailSettingsID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         If RS.EOF Then
+            RS.Close()
             Exit Sub
         Else
             RS.MoveFirst()

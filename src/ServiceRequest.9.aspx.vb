@@ -293,9 +293,9 @@ Partial Class ServiceRequest
                         Organization.Text = CType(oRs.Fields("OrganizationName").Value, String)
                     End If
 
-                    oRs.Close()
-                    vTemp = Nothing
                 End If
+                oRs.Close()
+                vTemp = Nothing
             ElseIf Session("LoginType") = "LDAP-Contact" AND CType(VB.UCase(VB.Trim(Session("LDAPServer"))), String) = VB.UCase(VB.Trim(Session("LDAPAuthenticationServer"))) _
             AND Session("ContactViaLDAP") = "Enabled" Then
                 ContactID.Items.Clear()

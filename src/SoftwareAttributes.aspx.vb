@@ -125,11 +125,11 @@ Partial Public Class SoftwareAttributes
                 If Not IsDBNull(objRs.Fields("LastModifiedDate").Value) Then LastModifiedDate.Text = CType(objRs.Fields("LastModifiedDate").Value, String)
                 If Not IsDBNull(objRs.Fields("Submitter").Value) Then Submitter.Text = CType(objRs.Fields("Submitter").Value, String)
 
-                objRs.Close()
-                obj = Nothing 'clean up the TestObject
 
                 SaveAttribute.Text = Application.Item(Session("Language") & " Modify")
             End If
+            objRs.Close()
+            obj = Nothing 'clean up the TestObject
         End If
 
         If Not Page.IsPostBack And IsNothing(Session("AttributeInitialLoad")) Then

@@ -391,6 +391,7 @@ err_Renamed:
             ' only in browsers that run VBScript.
             If MyRecordset.EOF Then
                 Response.Write("<script language=""vbscript"">MsgBox(""Currently no SLA Violations. "")</script>")
+                MyRecordset.Close()
                 Exit Sub
             End If
 

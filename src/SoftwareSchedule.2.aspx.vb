@@ -682,11 +682,11 @@ Partial Public Class SoftwareSchedule
                     rsBusinessUnit.Close()
                     eaObj = Nothing
                 End If
-                ' The schedule recordset stays open until here because every cascade above still
-                ' reads its fields.
-                rsCustom.Close()
-                eaObj = Nothing
             End If
+            ' The schedule recordset stays open until here because every cascade above still
+            ' reads its fields.
+            rsCustom.Close()
+            eaObj = Nothing
         End If
         ' The default criterion is stored only when none is in the session, so criteria set
         ' earlier in the session are kept. It limits the grid to schedules of the locked software.

@@ -164,9 +164,9 @@ Partial Class Task
                     End If
                     InnerRecordSet.MoveNext()
                 End While
-                InnerRecordSet.Close()
-                EAObj = Nothing
             End If
+            InnerRecordSet.Close()
+            EAObj = Nothing
         End If
         If Trim(CompanyDropDownList.SelectedItem.Text) = "" And Trim(BusinessUnit.SelectedItem.Text) = "" Then
             EAObj = CreateObject("EasyAccess.biz")

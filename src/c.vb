@@ -981,9 +981,9 @@ Partial Public Class c
                                 rs2.MoveNext()
                             Loop
 
-                            rs2.Close()
-                            objEAGet = Nothing
                         End If
+                        rs2.Close()
+                        objEAGet = Nothing
                     End If
                 End If
 
@@ -1001,9 +1001,9 @@ Partial Public Class c
                             rs2.MoveNext()
                         Loop
 
-                        rs2.Close()
-                        objEAGet = Nothing
                     End If
+                    rs2.Close()
+                    objEAGet = Nothing
 
 
                 End If
@@ -1054,9 +1054,9 @@ Partial Public Class c
                             rs2.MoveNext()
                         Loop
 
-                        rs2.Close()
-                        objEAGet = Nothing
                     End If
+                    rs2.Close()
+                    objEAGet = Nothing
 
                 End If
 
@@ -1107,9 +1107,9 @@ Partial Public Class c
                             rs2.MoveNext()
                         Loop
 
-                        rs2.Close()
-                        objEAGet = Nothing
                     End If
+                    rs2.Close()
+                    objEAGet = Nothing
                 End If
             End If
 

@@ -130,9 +130,9 @@ Partial Public Class ServiceRequest
                     wkCustFields(33) = "Organization  = ''"
                 End If
 
-                rstUser.Close()
-                objADO = Nothing
             End If
+            rstUser.Close()
+            objADO = Nothing
         Else
             'is available from before
             wkCustFields(0) = "ContactID = '" & Replace(ContactID.SelectedItem.Value, "'", "''") & "'"
