@@ -8,7 +8,7 @@ Partial Class PurchaseOrderLineItems
         'Put user code to initialize the page here
 
         '0)On Error GoTo ErrorHandler
-        If Session("Tracing") = "True" Then On Error GoTo ErrorHandler
+        If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
 
 
         '1)Initialize features of web page and Message field: 
@@ -195,7 +195,7 @@ Partial Class PurchaseOrderLineItems
 
 
 ' Any error jumps here and skips every remaining step. The handler is only armed when
-' Session("Tracing") is "True"; otherwise errors are not trapped here.
+' Session("Tracing") is "False"; otherwise errors are not trapped here.
 ErrorHandler:
     End Sub
 End Class
