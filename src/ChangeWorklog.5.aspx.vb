@@ -189,7 +189,7 @@ Errorhandler:
             obiz = Nothing
            Exit Function
 Errorhandler:
-        Err.Raise(Err.Number, Err.Source, Err.Description)
+        Return Now
     End Function
     Private Sub MainConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainConsole.Click
         If Session("Tracing") = "False" Then On Error GoTo Errorhandler
