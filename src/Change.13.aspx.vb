@@ -49,13 +49,10 @@ Partial Class Change
         NewID = ParsedChangeID
         'Delete record
         RS = CreateObject("EasyAccess.biz")
-        ' Each result overwrites blnResults. Only this first result is checked, so a failed later
-        ' delete does not stop the later steps.
+        ' Each result overwrites blnResults and is never checked, so a failed delete does not stop
+        ' the later steps.
         blnResults = RS.EADelete("Change", "ChangeID= " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
         RS = Nothing
-        If blnResults = False Then
-            Exit Sub
-        End If
 
         'Delete associated impacted area records
         RS = CreateObject("EasyAccess.biz")

@@ -525,12 +525,6 @@ Err_Handler:
         End If
         MyBizObject = Nothing
 
-        ' If nothing was deleted, the user is told and the form keeps the record.
-        If Not Ret Then
-            ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Impacted Area could not be deleted."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
-            Exit Sub
-        End If
-
         ClearDirtyData()
         ClearFields()
 

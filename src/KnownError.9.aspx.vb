@@ -48,14 +48,10 @@ Partial Public Class KnownError
 		KnownErrorDBIDValue = KnownErrorDBID.Text
 
 		TmpBiz = CreateObject("EasyAccess.biz")
-		' Success is overwritten by each call. A False result from the main delete stops here; a
-		' False result from any later delete does not stop the remaining deletes, the audit or the file removal.
+		' Success is overwritten by each call. A False result from any delete does not stop the
+		' remaining deletes, the audit or the file removal.
 		Success = TmpBiz.EADelete("KnownError", "KnownErrorID = " & KnownErrorDBIDValue, Session("LoginType"), Session("LoginID"), Session.SessionID)
 		TmpBiz = Nothing
-
-		If Success = False Then
-			Exit Sub
-		End If
 
 		TmpBiz = CreateObject("EasyAccess.biz")
 		Success = TmpBiz.EADelete("KnownErrorWorklog", "KnownErrorID = " & KnownErrorDBIDValue, Session("LoginType"), Session("LoginID"), Session.SessionID)
