@@ -38,7 +38,7 @@ errHandler:
 
         Response.Redirect("ChangeAttributes.aspx")
 errHandler:
-        If Err.Number <> 0 Then Throw Err.GetException()
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 

@@ -172,10 +172,10 @@ Partial Public Class c
         ' Exit Sub keeps the normal path from falling through into Err_Handler.
         Exit Sub
 
-' With the handler installed, an error jumps here and is passed on to the page's normal error
-' handling. If SaveDirtyData fails, the redirect is never reached.
+' With the handler installed, an error jumps here and is shown in a message. If SaveDirtyData
+' fails, the redirect is never reached.
 Err_Handler:
-        Throw Err.GetException()
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     ''' <summary>
@@ -197,9 +197,9 @@ Err_Handler:
         ' Exit Sub keeps the normal path out of Err_Handler.
         Exit Sub
 
-' A trapped error is passed on to the page's normal error handling. If the failure came before
-' the redirect, the redirect is not reached.
+' A trapped error is shown in a message. If the failure came before the redirect, the redirect
+' is not reached.
 Err_Handler:
-        Throw Err.GetException()
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 End Class

@@ -27,10 +27,10 @@ Partial Public Class Problem
         ' response, so anything left unsaved here would be lost when the search page opens.
         SaveDirtyData()
         Response.Redirect("ProblemSearch.aspx")
-' With the handler set, an error in the save or the redirect jumps here and is passed on to the
-' caller, so a failed save or navigation is reported rather than ending the procedure quietly.
+' With the handler set, an error in the save or the redirect jumps here and is shown in a message,
+' so a failed save or navigation is reported rather than ending the procedure quietly.
 err_handler:
-        Throw Err.GetException()
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
         Exit Sub
     End Sub
 

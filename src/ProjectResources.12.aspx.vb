@@ -77,7 +77,7 @@ Partial Public Class ProjectResources
         Response.Redirect("ProjectResources.aspx")
 
 ErrorHandler:
-        If Err.Number <> 0 Then Throw Err.GetException()
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
@@ -152,7 +152,7 @@ ErrorHandler:
         Response.Redirect("ProjectResources.aspx")
 
 ErrorHandler:
-        If Err.Number <> 0 Then Throw Err.GetException()
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
@@ -209,7 +209,7 @@ ErrorHandler:
         Response.Redirect("ProjectResources.aspx")
 
 ErrorHandler:
-        If Err.Number <> 0 Then Throw Err.GetException()
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
