@@ -80,7 +80,7 @@ Partial Public Class Asset
         Exit Sub
 
 GeneralError:
-        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " "), "<", " ") & _
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " "), "<", " ") & _
             """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 

@@ -398,7 +398,7 @@ Partial Public Class Asset
         Response.Redirect("Asset.aspx")
         Exit Sub
 ErrorHandler:
-        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session.Item("MsgBoxTitle") & """</script>"
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session.Item("MsgBoxTitle") & """</script>"
         Exit Sub
     End Sub
 End Class

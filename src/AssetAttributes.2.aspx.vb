@@ -295,7 +295,7 @@ Partial Class AssetAttributes
 
 ' A handled error ends here and its description is shown on the page.
 HandleExceptions:
-        ErrorMessage.Text = Err.Description
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = Err.Description
 
     End Sub
 

@@ -341,7 +341,7 @@ Partial Public Class AssetFinance
 
 ' Target of On Error when tracing is off. It shows the error text and ends the handler.
 ExpectedError:
-        If Err.Number <> 0 Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
 
     End Sub
 

@@ -112,7 +112,7 @@ Partial Class AssociationTypes
         End If
         Exit Sub
 PageError:
-        ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""An error occurred while loading Association Types.  "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""An error occurred while loading Association Types.  "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
         Exit Sub
     End Sub
 

@@ -1047,7 +1047,7 @@ Partial Public Class Change
 
 ErrorHandler:
 
-        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Err.Description, """", """"""), vbCrLf, " ") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Err.Description, """", """"""), vbCrLf, " ") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
 
 
     End Sub

@@ -192,7 +192,7 @@ Partial Public Class ChangeAssociations
         Response.Redirect("ChangeAssociations.aspx")
 
 NextStep:
-        If Err.Number <> 0 Then
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             ErrorMessage.Text = ("<script language=""vbscript"">MsgBox  "" " & "The Association could not be saved. Please try again." & " "", vbCritical, """ & Session.Item("MsgBoxTitle") & """</script>")
         End If
 

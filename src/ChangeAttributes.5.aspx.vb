@@ -146,14 +146,14 @@ Partial Public Class ChangeAttributes
         Response.Redirect("ChangeAttributes.aspx")
 
 ErrorHandler:
-        If Err.Number <> 0 Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Attribute could not be saved."", vbCritical, """ & Session("MsgBoxTitle") & """" & "</script>"
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Attribute could not be saved."", vbCritical, """ & Session("MsgBoxTitle") & """" & "</script>"
     End Sub
     Protected Sub TasksButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TasksButton.Click
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         SaveDirtyData()
         Response.Redirect("ChangeTasks.aspx")
 ErrorHandler:
-        If Err.Number <> 0 Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The changes could not be saved."", vbCritical, """ & Session("MsgBoxTitle") & """" & "</script>"
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The changes could not be saved."", vbCritical, """ & Session("MsgBoxTitle") & """" & "</script>"
     End Sub
     Protected Sub Attributes_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Attributes.Click
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler

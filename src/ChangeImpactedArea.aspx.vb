@@ -124,7 +124,7 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
-        ErrorMessage.Text = "<script language=" & Chr(34) & "vbscript" & Chr(34) & ">" & _
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=" & Chr(34) & "vbscript" & Chr(34) & ">" & _
             "MsgBox  " & Chr(34) & " " & Replace(Replace(Replace(Err.Description, Chr(34), "'"), vbCr, " "), vbLf, " ") & " " & Chr(34) & ", vbCritical, " & Chr(34) & Session("MsgBoxTitle") & Chr(34) & "</script>"
         If Session("Tracing") = "True" Then
             Call LogError("Biz.ChangeImpactedAreas.Yes_Click", Err.Description, Err.Number)
@@ -304,7 +304,7 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
-        ErrorMessage.Text = "<script language=" & Chr(34) & "vbscript" & Chr(34) & ">" & _
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=" & Chr(34) & "vbscript" & Chr(34) & ">" & _
             "MsgBox  " & Chr(34) & " " & Replace(Replace(Replace(Err.Description, Chr(34), "'"), vbCr, " "), vbLf, " ") & " " & Chr(34) & ", vbCritical, " & Chr(34) & Session("MsgBoxTitle") & Chr(34) & "</script>"
         If Session("Tracing") = "True" Then
             Call LogError("Biz.ChangeImpactedAreas.SaveImpactedArea_Click", Err.Description, Err.Number)

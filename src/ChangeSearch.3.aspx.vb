@@ -585,7 +585,7 @@ Partial Public Class ChangeSearch
 
         Exit Sub
 PageError:
-        ErrorMessage.Text = Err.Description
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = Err.Description
     End Sub
 
 

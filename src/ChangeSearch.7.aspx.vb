@@ -19,7 +19,7 @@ Partial Class ChangeSearch
         Exit Sub
 
 ErrorHandler:
-        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub Associations_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Associations.Click
@@ -31,7 +31,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub 'Associations_Click
 
     Private Sub ChangeConsole_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChangeConsole.Click
@@ -44,7 +44,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub ImpactedAreas_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ImpactedAreas.Click
@@ -58,7 +58,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub 'ImpactedAreas_Click
 
     Private Sub Worklogs_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Worklogs.Click
@@ -72,7 +72,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub Finances_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Finances.Click
@@ -85,7 +85,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub Attachments_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Attachments.Click
@@ -97,7 +97,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub Audit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Audit.Click
@@ -109,7 +109,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub Product_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Product.SelectedIndexChanged
@@ -380,7 +380,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""The change data could not be saved. Please try again. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Protected Sub AttributesList_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles AttributesList.SelectedIndexChanged

@@ -371,7 +371,7 @@ Partial Class ChangeWorklog
 
 ' Errors trapped above land here, and the rest of the load is skipped.
 PageError:
-        ErrorMessage.Text = Server.HtmlEncode(Err.Description)
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = Server.HtmlEncode(Err.Description)
 
     End Sub
 

@@ -418,7 +418,7 @@ error_:
         Exit Sub
 
 error_:
-        ErrorMessage.Text = Server.HtmlEncode(Err.Description)
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = Server.HtmlEncode(Err.Description)
 
     End Sub
 

@@ -362,7 +362,7 @@ Partial Class c
         Exit Sub
 ' This is the error target. Reaching it shows the error description in a message box.
 L0:
-        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """" + _
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """" + _
         ", vbCritical, """ & Session("MsgBoxTitle") & """" + "</script>"
     End Sub
 

@@ -190,7 +190,7 @@ Partial Public Class ComponentAssociations
 
 Err_Handler:
         ' Only an error jump ends here; the message is shown and any open recordset is closed.
-        ErrorMessage.Text = Err.Description
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = Err.Description
         If Not IsNothing(rs) AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
         Exit Sub 'avoid bad data when an error occurs
 

@@ -132,7 +132,7 @@ Partial Public Class ComponentAssociations
         ErrorHandler:
         Dim DeleteFailedMessage As Object = Application.Item(Session.Item("Language") & " The Association could not be deleted.")
         If IsNothing(DeleteFailedMessage) Then DeleteFailedMessage = "The Association could not be deleted."
-        ErrorMessage.Text = ("<script language=""vbscript"">MsgBox """ & DeleteFailedMessage & """, vbInformation, """ & Session.Item("MsgBoxTitle") & """</script>")
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = ("<script language=""vbscript"">MsgBox """ & DeleteFailedMessage & """, vbInformation, """ & Session.Item("MsgBoxTitle") & """</script>")
         Exit Sub
     End Sub
 

@@ -281,7 +281,7 @@ Show_error:
         Exit Sub
 
 Show_error:
-        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbExclamation, """ & Session("MsgBoxTitle") & """</script>"
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbExclamation, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 

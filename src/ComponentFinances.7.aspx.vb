@@ -241,7 +241,7 @@ Partial Public Class ComponentFinances
         Response.Redirect("ComponentFinances.aspx")
         Exit Sub
 TracingHandler:
-        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Err.Description, """", "'"), vbCrLf, " ") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Err.Description, """", "'"), vbCrLf, " ") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 

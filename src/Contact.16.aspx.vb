@@ -346,7 +346,7 @@ ERROR_HANDLER:
 
 ERROR_HANDLER:
         'exit sub
-        If Err.Number <> 0 Then
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
         End If
     End Sub
