@@ -28,7 +28,7 @@ Partial Class f
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
 
-        If CheckPermissions(Session("LoginID"), "Create", "Contact") = False Then
+        If DBID.Text = "" AndAlso CheckPermissions(Session("LoginID"), "Create", "Contact") = False Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " You do not have permission to Create an Organization") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If

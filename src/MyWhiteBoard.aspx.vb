@@ -268,7 +268,7 @@ L0:
         End If
 
         'Verify the user has permission to create a new message
-        If CheckPermissions(Replace(CStr(Session("LoginID")), "'", "''"), "Create", "Whiteboard") = False Then
+        If WhiteboardID.Text = "" AndAlso CheckPermissions(Replace(CStr(Session("LoginID")), "'", "''"), "Create", "Whiteboard") = False Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " You do not have permission to create Whiteboard Messages") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If

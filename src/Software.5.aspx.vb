@@ -29,7 +29,7 @@ Partial Public Class Software
         Dim EANewVariant
         Dim MLBoolean As Boolean
 
-        If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Create", "Asset") = False Then
+        If DBID.Text = "" AndAlso CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Create", "Asset") = False Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " You do not have permission to create a Software record.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If
