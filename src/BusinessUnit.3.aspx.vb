@@ -291,7 +291,7 @@ Partial Public Class BusinessUnit
 
                 If Not IsDBNull(RST.Fields("BusinessUnitName").Value) Then
                     Name.Text = RST.Fields("BusinessUnitName").Value
-                    Label1.Text = Application.Item(Session("Language") & " Business Unit") & " " & RST.Fields("BusinessUnitName").Value
+                    Label1.Text = Application.Item(Session("Language") & " Business Unit") & " " & Server.HtmlEncode(RST.Fields("BusinessUnitName").Value)
                     Session.Remove("OriginalBusinessUnitName")
                     ' The name as loaded is kept in session for later requests. It is replaced
                     ' each time a record loads.

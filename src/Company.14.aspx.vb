@@ -296,7 +296,7 @@ Partial Public Class f : Inherits System.Web.UI.Page
                     Name.Text = oRs.Fields("OrganizationName").Value
                     ' With Language "English" and name "Acme", the heading is the "English
                     ' Organization" text followed by " Acme".
-                    Label1.Text = Application.Item(Session("Language") & " Organization") & " " & oRs.Fields("OrganizationName").Value
+                    Label1.Text = Application.Item(Session("Language") & " Organization") & " " & Server.HtmlEncode(oRs.Fields("OrganizationName").Value)
                     Session.Remove("OriginalOrganizationName")
                     ' Keeps the name as loaded, separate from the editable Name box.
                     Session.Add("OriginalOrganizationName", oRs.Fields("OrganizationName").Value)

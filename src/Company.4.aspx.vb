@@ -267,7 +267,7 @@ Partial Public Class Company
         Notification = Nothing
 
         SaveCompany.Text = Application.Item(Session("Language") & " Modify")
-        Label1.Text = Name.Text
+        Label1.Text = Server.HtmlEncode(Name.Text)
         EASelas = Nothing
 
         BindData(Session("CompanyDatagridType"))

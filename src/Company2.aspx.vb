@@ -257,7 +257,7 @@ Partial Public Class Company
 
             If lobjRecordset.EOF = False Then
                 If IsDBNull(lobjRecordset("CompanyName").Value) = False Then Name.Text = lobjRecordset("CompanyName").Value
-                If IsDBNull(lobjRecordset("CompanyName").Value) = False Then Label1.Text = lobjRecordset("CompanyName").Value
+                If IsDBNull(lobjRecordset("CompanyName").Value) = False Then Label1.Text = Server.HtmlEncode(lobjRecordset("CompanyName").Value)
                 ' Remove then Add keeps exactly one entry, holding the name of the company
                 ' most recently loaded by this session.
                 If IsDBNull(lobjRecordset("CompanyName").Value) = False Then

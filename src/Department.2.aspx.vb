@@ -331,7 +331,7 @@ Partial Public Class Department
                 If Not IsDBNull(DepartmentRS.Fields("CompanyID").Value) Then CompanyID = DepartmentRS.Fields("CompanyID").Value
                 If Not IsDBNull(DepartmentRS.Fields("DepartmentName").Value) Then
                     Name.Text = DepartmentRS.Fields("DepartmentName").Value
-                    Label1.Text = DepartmentRS.Fields("DepartmentName").Value
+                    Label1.Text = Server.HtmlEncode(DepartmentRS.Fields("DepartmentName").Value)
                     Session.Remove("OriginalDepartmentName")
                     Session.Add("OriginalDepartmentName", DepartmentRS.Fields("DepartmentName").Value)
                 End If

@@ -252,7 +252,7 @@ Partial Public Class Department
         End If
         udf = Nothing
         SaveDepartment.Text = Application.Item(Session("Language") & " Modify")
-        Label1.Text = Name.Text
+        Label1.Text = Server.HtmlEncode(Name.Text)
         DeleteDepartment.Enabled = True
         BindData(Session("DepartmentDatagridType"))
         Exit Sub

@@ -282,7 +282,7 @@ Partial Class f
         oNotify = Nothing
 
         SaveCompany.Text = Application.Item(Session("Language") & " Modify")
-        Label1.Text = Application.Item(Session("Language") & " Organization") & " " & Name.Text
+        Label1.Text = Application.Item(Session("Language") & " Organization") & " " & Server.HtmlEncode(Name.Text)
         DeleteCompany.Enabled = True
 
         oApp = Nothing

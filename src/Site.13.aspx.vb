@@ -149,7 +149,7 @@ Err_Handler:
             ValuesList.Items.Add("")
         End If
 
-        Label1.Text = Application(Session("Language") & " Site") & " " & Name.Text
+        Label1.Text = Application(Session("Language") & " Site") & " " & Server.HtmlEncode(Name.Text)
 
         Exit Sub
 
@@ -302,7 +302,7 @@ Err_Handler:
 
         BindData(Session("SiteDatagridType"))
 
-        Label1.Text = "Site " & Name.Text
+        Label1.Text = "Site " & Server.HtmlEncode(Name.Text)
 
         Exit Sub
 

@@ -318,7 +318,7 @@ ErrorHandler:
 
         ' The heading key is the language plus " Site". For example, Language "English" looks up
         ' "English Site", followed by the site name.
-        Label1.Text = Application.Item(Session("Language") & " Site") & " " & Name.Text
+        Label1.Text = Application.Item(Session("Language") & " Site") & " " & Server.HtmlEncode(Name.Text)
 
 ErrorHandler:
     End Sub
@@ -386,7 +386,7 @@ ErrorHandler:
         AttachmentComment.Visible = False
         Attachments.Enabled = True
 
-        Label1.Text = Application.Item(Session("Language") & " Site") & " " & Name.Text
+        Label1.Text = Application.Item(Session("Language") & " Site") & " " & Server.HtmlEncode(Name.Text)
     End Sub
 
     Private Sub AttributesButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AttributesButton.Click
@@ -428,7 +428,7 @@ ErrorHandler:
         AttachmentComments.Visible = False
         AttachmentComment.Visible = False
         Attachments.Enabled = True
-        Label1.Text = "Site " & Name.Text
+        Label1.Text = "Site " & Server.HtmlEncode(Name.Text)
     End Sub
 
     Private Sub Attachments_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Attachments.Click
@@ -472,7 +472,7 @@ ErrorHandler:
         Session.Remove ("SitePageIndex")
         BindData(Session("SiteDatagridType"))
 
-        Label1.Text = "Site " & Name.Text
+        Label1.Text = "Site " & Server.HtmlEncode(Name.Text)
     End Sub
 
     Private Sub ClearAttribute_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearAttribute.Click

@@ -234,7 +234,7 @@ Partial Class Site
                     Name.Text = oRs.Fields("SiteName").Value
                     ' Captions are looked up by language plus label. For example, Language
                     ' "French" reads the key "French Site".
-                    Label1.Text = Application.Item(Session("Language") & " Site") & " " & oRs.Fields("SiteName").Value
+                    Label1.Text = Application.Item(Session("Language") & " Site") & " " & Server.HtmlEncode(oRs.Fields("SiteName").Value)
                     ' The site name is recorded exactly as it was loaded from the database.
                     Session.Remove("OriginalSiteName")
                     Session.Add("OriginalSiteName", oRs.Fields("SiteName").Value)
