@@ -182,9 +182,13 @@ ErrorHandler:
         NewBiz = CreateObject("EasyAccess.biz")
         rsNewBiz = NewBiz.getPlatformList("Change", VersionArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        ' When no platforms are found, the existing Platform and Database lists are kept
-        ' unchanged.
+        ' When no platforms are found, the Platform and Database lists are reset to the blank
+        ' item.
         If rsNewBiz.EOF Then
+            Platform.Items.Clear()
+            Platform.Items.Add(" ")
+            Database.Items.Clear()
+            Database.Items.Add(" ")
             'Close the record set
             rsNewBiz.Close()
             'Garbage collection after all updates are done.
@@ -240,6 +244,8 @@ ErrorHandler:
         rsNewBiz = NewBiz.getDatabaseList("Change", DBArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If rsNewBiz.EOF Then
+            Database.Items.Clear()
+            Database.Items.Add(" ")
             'Close the record set
             rsNewBiz.Close()
             'Garbage collection after all updates are done.

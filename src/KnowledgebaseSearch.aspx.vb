@@ -1331,6 +1331,10 @@ UnexpectedError:
         BizObj = CreateObject("EasyAccess.biz")
         ConfigurationSettings = BizObj.getPlatformList("Incident", TNewDelimited, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         If ConfigurationSettings.EOF Then
+            Tier3.Items.Clear()
+            Tier3.Items.Add(" ")
+            Tier4.Items.Clear()
+            Tier4.Items.Add(" ")
             ConfigurationSettings.Close()
             BizObj = Nothing
             Exit Sub
@@ -1378,6 +1382,8 @@ UnexpectedError:
         BizObj = CreateObject("EasyAccess.biz")
         ConfigurationSettings = BizObj.getDatabaseList("Incident", TNewDelimited, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         If ConfigurationSettings.EOF Then
+            Tier4.Items.Clear()
+            Tier4.Items.Add(" ")
             ConfigurationSettings.Close()
             BizObj = Nothing
             Exit Sub

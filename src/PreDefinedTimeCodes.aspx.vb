@@ -479,9 +479,13 @@ TRAP:
         oConsole = CreateObject("EasyAccess.biz")
         rstSearch = oConsole.EAGet("TimeCode", "Tier3", "Tier1 = '" & Replace(ProductDropDown.SelectedItem.Text, "'", "''") & "' and Tier2 = '" & Replace(VersionDropDown.SelectedItem.Text, "'", "''") & "' Group By Tier3", 99999, "Tier3 Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        ' If the chosen Tier1 and Tier2 have no Tier3 values, the Tier3 and Tier4 lists are left
-        ' as they were.
+        ' If the chosen Tier1 and Tier2 have no Tier3 values, the Tier3 and Tier4 lists are reset
+        ' to the blank item.
         If rstSearch.EOF Then
+            PlatformDropDown.Items.Clear()
+            PlatformDropDown.Items.Add(" ")
+            DatabaseDropDown.Items.Clear()
+            DatabaseDropDown.Items.Add(" ")
             rstSearch.Close()
             oConsole = Nothing
             Exit Sub
@@ -526,8 +530,10 @@ TRAP:
         oConsole = CreateObject("EasyAccess.biz")
         rstSearch = oConsole.EAGet("TimeCode", "Tier4", "Tier1 = '" & Replace(ProductDropDown.SelectedItem.Text, "'", "''") & "' And Tier2 = '" & Replace(VersionDropDown.SelectedItem.Text, "'", "''") & "' and Tier3 = '" & Replace(PlatformDropDown.SelectedItem.Text, "'", "''") & "' Group by Tier4", 99999, "Tier4 Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        ' If there are no Tier4 values, the Tier4 list is left as it was.
+        ' If there are no Tier4 values, the Tier4 list is reset to the blank item.
         If rstSearch.EOF Then
+            DatabaseDropDown.Items.Clear()
+            DatabaseDropDown.Items.Add(" ")
             rstSearch.Close()
             oConsole = Nothing
             Exit Sub

@@ -1346,6 +1346,10 @@ ErrorHandler:
 
         'Following bullet proofs the list to make sure the methods worked OK
         If objRS.EOF = True Then
+            Me.Platform.Items.Clear()
+            Me.Platform.Items.Add(" ")
+            Me.Database.Items.Clear()
+            Me.Database.Items.Add(" ")
             objRS.Close()
             objOO = Nothing
             Exit Sub
@@ -1391,6 +1395,8 @@ ErrorHandler:
         objRS = objOO.getDatabaseList("Incident", vRecord, Session("LoginType"), Session("LoginID"), Session.SessionID)
         'Following bullet proofs the list to make sure the methods worked OK
         If objRS.EOF = True Then
+            Me.Database.Items.Clear()
+            Me.Database.Items.Add(" ")
             objRS.Close()
             objOO = Nothing
             Exit Sub

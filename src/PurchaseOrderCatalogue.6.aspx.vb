@@ -355,9 +355,13 @@ PROC_EXIT:
         Dim objConfig As Object = CreateObject("EasyAccess.biz")
         rs = objConfig.EASelect("select Distinct Tier3 from LineItem where Tier1 = '" + Replace(ProductDropDown.SelectedItem.Text, "'", "''") + "' and Tier2 = '" + Replace(VersionDropDown.SelectedItem.Text, "'", "''") + "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        ' When no platforms match, the handler returns before clearing the lists. Platform and
-        ' database choices stay as they were and Version.Text is not updated.
+        ' When no platforms match, both lists are reset to the blank item and the handler returns;
+        ' Version.Text is not updated.
         If rs.EOF Then
+            PlatformDropDown.Items.Clear()
+            PlatformDropDown.Items.Add("")
+            DatabaseDropDown.Items.Clear()
+            DatabaseDropDown.Items.Add("")
             rs.Close()
             objConfig = Nothing
             Exit Sub
@@ -414,9 +418,11 @@ PROC_EXIT:
         Dim objConfig As Object = CreateObject("EasyAccess.biz")
         rs = objConfig.EASelect("select Distinct Tier4 from LineItem where Tier1 = '" + Replace(ProductDropDown.SelectedItem.Text, "'", "''") + "' and Tier2 = '" + Replace(VersionDropDown.SelectedItem.Text, "'", "''") + "' and Tier3 = '" + Replace(PlatformDropDown.SelectedItem.Text, "'", "''") + "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        ' When no databases match, the handler returns early. The database list and Platform.Text
-        ' stay unchanged.
+        ' When no databases match, the database list is reset to the blank item and the handler
+        ' returns early; Platform.Text stays unchanged.
         If rs.EOF Then
+            DatabaseDropDown.Items.Clear()
+            DatabaseDropDown.Items.Add("")
             rs.Close()
             objConfig = Nothing
             Exit Sub

@@ -22,9 +22,13 @@ Partial Public Class PurchaseOrderLineItems
             objRecordset = .EASelect("select Distinct Tier3 from LineItem where Tier1 = '" & Replace(Me.ProductDropDown.SelectedItem.Text, "'", "''") & "' and Tier2 = '" & Replace(Me.VersionDropDown.SelectedItem.Text, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End With
 
-        ' An empty result leaves both lower lists, the session flags and the grid as they
-        ' were.
+        ' An empty result resets both lower lists to the blank entry and leaves the session
+        ' flags and the grid as they were.
         If objRecordset.EOF = True Then
+            PlatformDropDown.Items.Clear()
+            PlatformDropDown.Items.Add("")
+            DatabaseDropDown.Items.Clear()
+            DatabaseDropDown.Items.Add("")
             objRecordset.Close()
             obj = Nothing
             Exit Sub
@@ -96,6 +100,8 @@ Error_Handler:
         End With
 
         If objRecordset.EOF = True Then
+            DatabaseDropDown.Items.Clear()
+            DatabaseDropDown.Items.Add("")
             objRecordset.Close()
             obj = Nothing
             Exit Sub

@@ -76,8 +76,14 @@ L0:
         Report = CreateObject("EasyAccess.biz")
         recSet = Report.getPlatformList(EAModule.SelectedItem.Text, reportCodeSnippet, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        ' An empty platform list returns early and leaves tiers 3 and 4 as they were, not cleared.
+        ' An empty platform list resets tiers 3 and 4 to their blank items and returns early.
         If recSet.EOF Then
+            ReportTier3.Items.Clear()
+            ReportTier3.Items.Add("")
+            ReportTier3.Items.Add(" ")
+            ReportTier4.Items.Clear()
+            ReportTier4.Items.Add("")
+            ReportTier4.Items.Add(" ")
             recSet.Close()
             Report = Nothing
             Exit Sub
@@ -124,8 +130,11 @@ L0:
         Report = CreateObject("EasyAccess.biz")
         recSet = Report.getDatabaseList(EAModule.SelectedItem.Text, reportCodeSnippet, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        ' An empty database list returns early and leaves tier 4 unchanged.
+        ' An empty database list resets tier 4 to its blank items and returns early.
         If recSet.EOF Then
+            ReportTier4.Items.Clear()
+            ReportTier4.Items.Add("")
+            ReportTier4.Items.Add(" ")
             recSet.Close()
             Report = Nothing
             Exit Sub

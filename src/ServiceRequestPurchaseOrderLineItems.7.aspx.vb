@@ -90,8 +90,11 @@ ErrorTrap:
         rs = objBiz.EASelect( _
             "select Distinct Tier4 from LineItem where Tier1 = '" & Replace(ProductDropDown.SelectedItem.Text, "'", "''") & "' and Tier2 = '" & Replace(VersionDropDown.SelectedItem.Text, "'", "''") & "' and Tier3 = '" & Replace(PlatformDropDown.SelectedItem.Text, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        ' No databases for this platform: the lists, session flags and grid are left unchanged.
+        ' No databases for this platform: the database list is reset to the blank item, and the
+        ' session flags and grid are left unchanged.
         If rs.EOF Then
+            DatabaseDropDown.Items.Clear()
+            DatabaseDropDown.Items.Add("")
             rs.Close()
             objBiz = Nothing
             Exit Sub

@@ -175,6 +175,10 @@ ProductChangeErr:
         objSearch = CreateObject("EasyAccess.biz")
         rsResults = objSearch.getPlatformList("Change", searchArgs, Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rsResults.EOF Then
+            Me.Platform.Items.Clear()
+            Me.Platform.Items.Add(" ")
+            Me.Database.Items.Clear()
+            Me.Database.Items.Add(" ")
             rsResults.Close()
             objSearch = Nothing
             Exit Sub

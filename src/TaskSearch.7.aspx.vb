@@ -279,8 +279,12 @@ ErrorHandler:
         arOptValues(3) = " "
         objBiz = CreateObject("EasyAccess.biz")
         Rs = objBiz.getPlatformList("Change", arOptValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        ' If no platforms come back, the Platform and Database lists keep their current items.
+        ' If no platforms come back, the Platform and Database lists are reset to the blank item.
         If Rs.EOF Then
+            Platform.Items.Clear()
+            Platform.Items.Add(" ")
+            Database.Items.Clear()
+            Database.Items.Add(" ")
             Rs.Close()
             objBiz = Nothing
             Exit Sub
@@ -320,8 +324,10 @@ ErrorHandler:
         arOptValues(3) = ""
         objBiz = CreateObject("EasyAccess.biz")
         Rs = objBiz.getDatabaseList("Change", arOptValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        ' If no databases come back, the Database list keeps its current items.
+        ' If no databases come back, the Database list is reset to the blank item.
         If Rs.EOF Then
+            Database.Items.Clear()
+            Database.Items.Add(" ")
             Rs.Close()
             objBiz = Nothing
             Exit Sub

@@ -563,6 +563,10 @@ PageError:
         objRs = objBiz.getPlatformList(EAModule.SelectedItem.Text, arrParams, CType(Session("LoginType"), String), CType(Session("LoginID"), String), Session.SessionID)
 
         If objRs.EOF Then
+            PlatformDropDown.Items.Clear()
+            PlatformDropDown.Items.Add("")
+            DatabaseDropDown.Items.Clear()
+            DatabaseDropDown.Items.Add("")
             objRs.Close()
             objBiz = Nothing
             Exit Sub
@@ -623,6 +627,8 @@ PageError:
         objRs = objBiz.getDatabaseList(EAModule.SelectedItem.Text, arrParams, CType(Session("LoginType"), String), CType(Session("LoginID"), String), Session.SessionID)
 
         If objRs.EOF Then
+            DatabaseDropDown.Items.Clear()
+            DatabaseDropDown.Items.Add("")
             objRs.Close()
             objBiz = Nothing
             Exit Sub
