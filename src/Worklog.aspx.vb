@@ -580,9 +580,9 @@ ErrorHandler:
             Session.Remove("HighlightedWorklogDuration")
             Session.Add("HighlightedWorklogDuration", e.Item.Cells(3).Text)
             Session.Remove("HighlightedWorklogEntry")
-            Session.Add("HighlightedWorklogEntry", e.Item.Cells(4).Text)
+            Session.Add("HighlightedWorklogEntry", Server.HtmlDecode(e.Item.Cells(4).Text))
             Session.Remove("IncidentWorklogEntry")
-            Session.Add("IncidentWorklogEntry", e.Item.Cells(4).Text)
+            Session.Add("IncidentWorklogEntry", Server.HtmlDecode(e.Item.Cells(4).Text))
             Session.Remove("IncidentWorklogDuration")
             Session.Add("IncidentWorklogDuration", e.Item.Cells(3).Text)
             Session.Remove("IncidentWorklogDate")
@@ -655,6 +655,10 @@ ErrorHandler:
         datagridtextcolumn.DataField = "Comments"
         datagridtextcolumn.ItemStyle.Width = System.Web.UI.WebControls.Unit.Pixel(400)
         DataGrid1.Columns.Add(datagridtextcolumn)
+
+        For Each CommentRow As DataRow In ds.Tables(0).Rows
+            If Not IsDBNull(CommentRow("Comments")) Then CommentRow("Comments") = Server.HtmlEncode(CStr(CommentRow("Comments")))
+        Next
 
         DataGrid1.DataSource = ds.Tables(0)
         DataGrid1.DataBind()
