@@ -593,12 +593,12 @@ Partial Public Class Change
                     'Q002 Start
                     Product.Items.Clear()
                     ' The list was just cleared, so it is always rebuilt here. Products of the
-                    ' selected company also qualify. When the record has a Tier1 value, this list
+                    ' change's company also qualify. When the record has a Tier1 value, this list
                     ' is replaced again further down.
                     If Product.Items.Count < 1 Then
                         Product.Items.Add("")
                         objAttributeClass = CreateObject("EasyAccess.biz")
-                        objRecordset2 = objAttributeClass.EAGet("Categorizations", "Product", "(EAModule = 'Change' or EAModule is Null or EAModule = '') and (Company is NULL or Company = '' or Company = '" & Replace(CompanyDropDownList.SelectedItem.Value, "'", "''") & "' or Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        objRecordset2 = objAttributeClass.EAGet("Categorizations", "Product", "(EAModule = 'Change' or EAModule is Null or EAModule = '') and (Company is NULL or Company = '' or Company = '" & Replace(objRecordset.Fields("Company").Value & "", "'", "''") & "' or Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                         If Not objRecordset2.EOF Then
                             objRecordset2.MoveFirst()
                             Do While Not objRecordset2.EOF
