@@ -623,4 +623,22 @@ Public Class ContactTests
         e.Post("Site.aspx", F("Name", "SitNew" & u), "SaveOffice")
         Assert.Equal("SitNew" & u, Db("select SiteName from Site where SiteID = @p0", ids(2)))
     End Sub
+
+    ' Rule: an agent who may modify organisations (the Contact module) but not create them changes an existing organisation.
+    <Fact> Public Sub OrganizationIsChangedByAnAgentWhoMayModifyButNotCreate()
+        Dim b = Admin(), u = Unique()
+        Dim ids As New List(Of Integer) From {Create(b, "Company", "Com" & u, {})}
+        ids.Add(Create(b, "BusinessUnit", "Bus" & u, ids))
+        ids.Add(Create(b, "Site", "Sit" & u, ids))
+        ids.Add(Create(b, "Organization", "Org" & u, ids))
+        Db("insert into Agents (AgentID, Name, AgentPassword, Status, Language) values (@p0, 'Org Editor', 'pw', 'Logged Out', 'English')", "oe" & u)
+        Dim g = CInt(Db("insert into Groups (GroupName, GroupStatus) values (@p0, 'Active') returning GroupID", "oe" & u))
+        Db("insert into GroupMembers (GroupID, AgentID) values (@p0, @p1)", g, "oe" & u)
+        Db("insert into GroupPermissions (GroupID, PermissionType, EAModule) values (@p0, 'Read', 'Contact'), (@p0, 'Modify', 'Contact')", g)
+        Dim e As New OrgBrowser()
+        e.Login("oe" & u, "pw")
+        FindAndOpen(e, "Organization", "Org" & u)
+        e.Post("Organization.aspx", F("Name", "OrgNew" & u), "SaveCompany")
+        Assert.Equal("OrgNew" & u, Db("select OrganizationName from Organization where OrganizationID = @p0", ids(3)))
+    End Sub
 End Class
