@@ -778,7 +778,7 @@ Partial Public Class Agents
         BindData()
         ' This session value is a row index on the current grid page, not an agent ID. It is
         ' applied after BindData because binding rebuilds the rows and would drop the colours.
-        If Not IsNothing(Session("HighlightedAgentID")) Then
+        If Not IsNothing(Session("HighlightedAgentID")) AndAlso CInt(Session("HighlightedAgentID")) < DataGrid1.Items.Count Then
             DataGrid1.SelectedIndex = Session("HighlightedAgentID")
             DataGrid1.SelectedItem.BackColor = Drawing.Color.Gray
             DataGrid1.SelectedItem.ForeColor = Drawing.Color.White

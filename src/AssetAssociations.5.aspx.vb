@@ -618,7 +618,7 @@ Partial Public Class AssetAssociations
             oObject = Nothing
         End If
 
-        If Not IsNothing(Session("AssetHighlightedModuleAssociationID")) Then
+        If Not IsNothing(Session("AssetHighlightedModuleAssociationID")) AndAlso CInt(Session("AssetHighlightedModuleAssociationID")) < Datagrid2.Items.Count Then
 
             Datagrid2.SelectedIndex = Session("AssetHighlightedModuleAssociationID")
 

@@ -529,7 +529,7 @@ Partial Public Class ChangeAssociations
             Datagrid2.CurrentPageIndex = Session("ChangeAssociationsDatagrid2PageIndex")
         End If
 
-        If Not IsNothing(Session("ChangeHighlightedModuleAssociationID")) Then
+        If Not IsNothing(Session("ChangeHighlightedModuleAssociationID")) AndAlso CInt(Session("ChangeHighlightedModuleAssociationID")) < Datagrid2.Items.Count Then
             Datagrid2.SelectedIndex = Session("ChangeHighlightedModuleAssociationID")
             Datagrid2.SelectedItem.BackColor = Drawing.Color.Gray
             Datagrid2.SelectedItem.ForeColor = Drawing.Color.White

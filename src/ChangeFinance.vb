@@ -296,7 +296,7 @@ Partial Public Class ChangeFinance
         BindData()
 
         'highlight the selected row in the datagrid
-        If Not IsNothing(Session("HighlightedChangeFinanceID")) Then
+        If Not IsNothing(Session("HighlightedChangeFinanceID")) AndAlso CInt(Session("HighlightedChangeFinanceID")) < DataGrid1.Items.Count Then
             ' This session value is used as a row index within the current grid page, not as a
             ' FinanceID.
             DataGrid1.SelectedIndex = Session("HighlightedChangeFinanceID")

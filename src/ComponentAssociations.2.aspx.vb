@@ -122,7 +122,7 @@ Partial Public Class ComponentAssociations
 
         ' The highlight is applied after BindData because binding rebuilds the grid items and
         ' would drop the colours.
-        If Not IsNothing(Session("HighlightedComponentAssociationID")) Then
+        If Not IsNothing(Session("HighlightedComponentAssociationID")) AndAlso CInt(Session("HighlightedComponentAssociationID")) < DataGrid1.Items.Count Then
             DataGrid1.SelectedIndex = Session("HighlightedComponentAssociationID")
             DataGrid1.SelectedItem.BackColor = System.Drawing.Color.Gray
             DataGrid1.SelectedItem.ForeColor = System.Drawing.Color.White

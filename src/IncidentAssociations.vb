@@ -229,7 +229,7 @@ Partial Public Class IncidentAssociations
         Call BindData()
 
         'Highlight the selected datagrid row
-        If Not IsNothing(Session("HighlightedIncidentAssociationID")) Then
+        If Not IsNothing(Session("HighlightedIncidentAssociationID")) AndAlso CInt(Session("HighlightedIncidentAssociationID")) < DataGrid1.Items.Count Then
             ' The session value is used as a row index into the current grid page. It must be set
             ' after BindData, because SelectedItem is Nothing when the index has no row.
             DataGrid1.SelectedIndex = Session("HighlightedIncidentAssociationID")

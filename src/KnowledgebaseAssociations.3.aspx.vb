@@ -130,7 +130,7 @@ Partial Public Class KnowledgebaseAssociations
 
         ' The selection is applied after BindData because the grid has no rows to select before
         ' binding. The stored value is a row index within the current page.
-        If Not IsNothing(Session("HighlightedKnowledgeBaseAssociationID")) Then
+        If Not IsNothing(Session("HighlightedKnowledgeBaseAssociationID")) AndAlso CInt(Session("HighlightedKnowledgeBaseAssociationID")) < DataGrid1.Items.Count Then
             DataGrid1.SelectedIndex = Session("HighlightedKnowledgeBaseAssociationID")
             DataGrid1.SelectedItem.BackColor = System.Drawing.Color.Gray
             DataGrid1.SelectedItem.ForeColor = System.Drawing.Color.White

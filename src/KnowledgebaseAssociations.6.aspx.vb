@@ -792,7 +792,7 @@ Partial Public Class KnowledgebaseAssociations
 
 
 		'***If user positioned himself on a record, reflect that position as a selected/highlighted row
-		If Not IsNothing(Session("KnowledgeBaseHighlightedModuleAssociationID")) Then
+		If Not IsNothing(Session("KnowledgeBaseHighlightedModuleAssociationID")) AndAlso CInt(Session("KnowledgeBaseHighlightedModuleAssociationID")) < Datagrid2.Items.Count Then
 			' SelectedIndex is an index into the rows of the current page, not a record ID. If the
 			' stored value is not a row on the page just bound, SelectedItem is Nothing and the
 			' next line raises an error. That error reaches ErrorTrap only when tracing is off.

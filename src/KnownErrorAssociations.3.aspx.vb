@@ -128,7 +128,7 @@ Partial Public Class KnownErrorAssociations
         BindData()
 
         'If somehow we have a highlighted row set it here
-        If Not IsNothing(Session("HighlightedKnownErrorAssociationID")) Then
+        If Not IsNothing(Session("HighlightedKnownErrorAssociationID")) AndAlso CInt(Session("HighlightedKnownErrorAssociationID")) < DataGrid1.Items.Count Then
             ' The stored value is a row position within the current grid page. It is applied after
             ' BindData, since SelectedItem exists only once rows are bound.
             DataGrid1.SelectedIndex = Session("HighlightedKnownErrorAssociationID")

@@ -126,7 +126,7 @@ Public Class PreDefinedCosts
 
         ' The stored value is an item index within the grid page, not a cost ID. It is applied
         ' after BindData because binding recreates the grid items.
-        If IsNothing(Session.Item("HighlightedPreDefinedCostID")) = False Then
+        If IsNothing(Session.Item("HighlightedPreDefinedCostID")) = False AndAlso CInt(Session.Item("HighlightedPreDefinedCostID")) < DataGrid1.Items.Count Then
             DataGrid1.SelectedIndex = Session.Item("HighlightedPreDefinedCostID")
             DataGrid1.SelectedItem.BackColor = System.Drawing.Color.Gray
             DataGrid1.SelectedItem.ForeColor = System.Drawing.Color.White

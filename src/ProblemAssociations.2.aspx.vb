@@ -100,7 +100,7 @@ Partial Public Class ProblemAssociations
         If Not IsNothing(Session("ProblemAssociationsPageIndex")) Then DataGrid1.CurrentPageIndex = Session("ProblemAssociationsPageIndex")
 
         BindData()
-        If Not IsNothing(Session("HighlightedProblemAssociationID")) Then
+        If Not IsNothing(Session("HighlightedProblemAssociationID")) AndAlso CInt(Session("HighlightedProblemAssociationID")) < DataGrid1.Items.Count Then
             ' This session value is used as a row index on the current grid page, not a database
             ' ID. It must fall within that page's rows, or SelectedItem is Nothing.
             DataGrid1.SelectedIndex = Session("HighlightedProblemAssociationID")

@@ -106,7 +106,7 @@ Partial Public Class ProjectAssociations
         BindData()
 
         'IF THERE IS A HIGHLIGHTED ROW THAT FIRES FROM ON ANOTHER PAGE, HIGHLIGHT THE ROW AND MAKE THE DATASESSION EQUAL TO THE VALUE BEING SENT FROM THE OTHER PAGE
-        If Not IsNothing(Session("HighlightedProjectAssociationID")) Then
+        If Not IsNothing(Session("HighlightedProjectAssociationID")) AndAlso CInt(Session("HighlightedProjectAssociationID")) < DataGrid1.Items.Count Then
             ' This has to follow BindData, because SelectedItem exists only once the grid has rows
             ' for that index.
             DataGrid1.SelectedIndex = Session("HighlightedProjectAssociationID")

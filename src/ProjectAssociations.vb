@@ -501,7 +501,7 @@ Partial Public Class ProjectAssociations
             EAObject = Nothing
         End If
 
-        If IsNothing(Session("ProjectHighlightedModuleAssociationID")) = False Then
+        If IsNothing(Session("ProjectHighlightedModuleAssociationID")) = False AndAlso CInt(Session("ProjectHighlightedModuleAssociationID")) < Datagrid2.Items.Count Then
             Datagrid2.SelectedIndex = Session("ProjectHighlightedModuleAssociationID")
             Datagrid2.SelectedItem.BackColor = Drawing.Color.Gray
             Datagrid2.SelectedItem.ForeColor = Drawing.Color.White

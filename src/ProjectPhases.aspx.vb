@@ -168,7 +168,7 @@ Partial Class ProjectPhases
             DataGrid1.CurrentPageIndex = Session("ProjectPhasePageIndex")
         End If
         BindData()
-        If Not (IsNothing(Session("HighlightedProjectPhaseID"))) Then
+        If Not (IsNothing(Session("HighlightedProjectPhaseID"))) AndAlso CInt(Session("HighlightedProjectPhaseID")) < DataGrid1.Items.Count Then
             ' The highlight is applied after BindData because binding recreates the grid items.
             ' The stored value is a row index within the current page.
             DataGrid1.SelectedIndex = Session("HighlightedProjectPhaseID")

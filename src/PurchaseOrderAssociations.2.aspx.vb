@@ -133,7 +133,7 @@ Partial Public Class PurchaseOrderAssociations
         'Datagrid
         Call BindData()
 
-        If Not IsNothing(Session("HighlightedPurchaseOrderAssociationID")) Then
+        If Not IsNothing(Session("HighlightedPurchaseOrderAssociationID")) AndAlso CInt(Session("HighlightedPurchaseOrderAssociationID")) < Me.DataGrid1.Items.Count Then
             ' This must come after BindData, because SelectedItem refers to the rows just bound on
             ' the current page.
             Me.DataGrid1.SelectedIndex = Session("HighlightedPurchaseOrderAssociationID")

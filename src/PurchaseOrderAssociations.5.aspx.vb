@@ -442,7 +442,7 @@ Partial Class PurchaseOrderAssociations
             dbProvider = Nothing
         End If
         'Highlight the row that was selected and give it a gray color
-        If IsNothing(Session("PurchaseOrderHighlightedModuleAssociationID")) = False Then
+        If IsNothing(Session("PurchaseOrderHighlightedModuleAssociationID")) = False AndAlso CInt(Session("PurchaseOrderHighlightedModuleAssociationID")) < Datagrid2.Items.Count Then
             Datagrid2.SelectedIndex = Session("PurchaseOrderHighlightedModuleAssociationID")
             Datagrid2.SelectedItem.BackColor = System.Drawing.Color.Gray
             Datagrid2.SelectedItem.ForeColor = System.Drawing.Color.White

@@ -167,7 +167,7 @@ Partial Public Class SLAAssociations
 
 
         ' Remember what row was selected in the data grid and show it.
-        If Not IsNothing(Session("HighlightedSLAAssociationID")) Then
+        If Not IsNothing(Session("HighlightedSLAAssociationID")) AndAlso CInt(Session("HighlightedSLAAssociationID")) < DataGrid1.Items.Count Then
             ' The stored value is used as a row position on the current grid page. The highlight
             ' colours are then applied to that row.
             DataGrid1.SelectedIndex = Session("HighlightedSLAAssociationID")

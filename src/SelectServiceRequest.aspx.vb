@@ -71,7 +71,7 @@ Public Class SelectServiceRequest
 
         BindData()
 
-        If Not IsNothing(Session("HighlightedQuickTicketID")) Then
+        If Not IsNothing(Session("HighlightedQuickTicketID")) AndAlso CInt(Session("HighlightedQuickTicketID")) < DataGrid1.Items.Count Then
             ' The stored value is a row index within the current page, taken from
             ' e.Item.ItemIndex, not a record ID. It is applied after BindData because SelectedItem
             ' only exists once rows are bound.

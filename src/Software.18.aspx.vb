@@ -508,7 +508,7 @@ Partial Class SoftwareAssociations
                 objValue = Nothing
             End If
 
-            If Not IsNothing(Session("SoftwareHighlightedModuleAssociationID")) Then
+            If Not IsNothing(Session("SoftwareHighlightedModuleAssociationID")) AndAlso CInt(Session("SoftwareHighlightedModuleAssociationID")) < Datagrid2.Items.Count Then
                 Datagrid2.SelectedIndex = Session("SoftwareHighlightedModuleAssociationID")
                 Datagrid2.SelectedItem.BackColor = System.Drawing.Color.Gray
                 Datagrid2.SelectedItem.ForeColor = System.Drawing.Color.White

@@ -123,7 +123,7 @@ Partial Public Class SoftwareAssociations
 
         BindData()
 
-        If Not IsNothing(Session("HighlightedSoftwareAssociationID")) Then
+        If Not IsNothing(Session("HighlightedSoftwareAssociationID")) AndAlso CInt(Session("HighlightedSoftwareAssociationID")) < DataGrid1.Items.Count Then
             ' The highlight is applied after binding, because SelectedItem refers to the rows just
             ' bound.
             DataGrid1.SelectedIndex = Session("HighlightedSoftwareAssociationID")

@@ -118,7 +118,7 @@ Partial Class TaskAssociations
 
            ' The stored value is used as a row index on DataGrid1's current page. It must be set
            ' after BindData so that SelectedItem refers to a bound row.
-           If Not IsNothing(Session("HighlightedTaskAssociationID")) Then
+           If Not IsNothing(Session("HighlightedTaskAssociationID")) AndAlso CInt(Session("HighlightedTaskAssociationID")) < DataGrid1.Items.Count Then
                DataGrid1.SelectedIndex = Session("HighlightedTaskAssociationID")
                DataGrid1.SelectedItem.BackColor = System.Drawing.Color.Gray
                DataGrid1.SelectedItem.ForeColor = System.Drawing.Color.White

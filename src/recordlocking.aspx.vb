@@ -140,7 +140,7 @@ Public Class recordlocking
 
         'If the user clicks the highlighted recordlock row while on the record locking page, 
         'highlight the recordlock row again after the page loads for clarity.
-        If Not IsNothing(Session.Item("HighlightedRecordLockID")) Then
+        If Not IsNothing(Session.Item("HighlightedRecordLockID")) AndAlso CInt(Session.Item("HighlightedRecordLockID")) < DataGrid1.Items.Count Then
             ' The session value is an item index on the current page, not a record lock ID. It
             ' only matches the intended row while the page index and row order stay the same.
             DataGrid1.SelectedIndex = Session.Item("HighlightedRecordLockID")
