@@ -60,6 +60,9 @@ Partial Public Class AgentConsole
         End If
 
 
+        If Not IsNothing(Session("AgentConsolePageIndex")) Then
+            DataGrid1.CurrentPageIndex = Session("AgentConsolePageIndex")
+        End If
         Dim eaObjectEasyAdmin
         eaObjectEasyAdmin = CreateObject("BizClass.NET")
 
@@ -178,6 +181,8 @@ Partial Public Class AgentConsole
             dbc2.DataField = "C7"
             dbc2.SortExpression = "C7"
             DataGrid1.Columns.Add(dbc2)
+            ' A stored page index past the last page moves the grid to the last page that has rows.
+            If DataGrid1.CurrentPageIndex * DataGrid1.PageSize >= CInt(intCount) Then DataGrid1.CurrentPageIndex = Math.Max(0, (CInt(intCount) - 1) \ DataGrid1.PageSize)
             DataGrid1.DataSource = ds.Tables(0)
             DataGrid1.DataBind()
 
@@ -260,6 +265,7 @@ Partial Public Class AgentConsole
             dbcB6.DataField = "C2"
             dbcB6.SortExpression = "C2"
             DataGrid1.Columns.Add(dbcB6)
+            If DataGrid1.CurrentPageIndex * DataGrid1.PageSize >= CInt(intCount) Then DataGrid1.CurrentPageIndex = Math.Max(0, (CInt(intCount) - 1) \ DataGrid1.PageSize)
             DataGrid1.DataSource = recaset.Tables(0)
             DataGrid1.DataBind()
 
@@ -340,6 +346,7 @@ Partial Public Class AgentConsole
             dbcB10.DataField = "C2"
             dbcB10.SortExpression = "C2"
             DataGrid1.Columns.Add(dbcB10)
+            If DataGrid1.CurrentPageIndex * DataGrid1.PageSize >= CInt(intCount) Then DataGrid1.CurrentPageIndex = Math.Max(0, (CInt(intCount) - 1) \ DataGrid1.PageSize)
             DataGrid1.DataSource = rs2.Tables(0)
             DataGrid1.DataBind()
             DataGrid1.DataSource = rs2.Tables(0)
@@ -375,10 +382,6 @@ Partial Public Class AgentConsole
         End If
         ds.Dispose()
         eaObjectEasyAdmin = Nothing
-
-        If Not IsNothing(Session("AgentConsolePageIndex")) Then
-            DataGrid1.CurrentPageIndex = Session("AgentConsolePageIndex")
-        End If
 
         ' The sort column is shaded by index, so the stored number must refer to the same
         ' column order that was just built.
