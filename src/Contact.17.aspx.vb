@@ -143,7 +143,7 @@ ErrorHandler:
         Response.Write("<script language='JavaScript'>" & vbLf)
         ' The URL is encoded before it goes inside the single-quoted JavaScript string, so a quote
         ' or backslash in a file name cannot end the string.
-        Response.Write("window.open('" & JavaScriptStringEncode(AttachmentsURL) & "')" & vbLf)
+        Response.Write("window.open('" & HttpUtility.JavaScriptStringEncode(AttachmentsURL) & "')" & vbLf)
         Response.Write("</script>" & vbLf)
 
 
@@ -155,19 +155,6 @@ ErrorHandler:
             Exit Sub
         End If
     End Sub
-
-    Private Shared Function JavaScriptStringEncode(ByVal value As String) As String
-        If value Is Nothing Then Return ""
-        Dim sb As New System.Text.StringBuilder(value.Length)
-        For Each c As Char In value
-            If Char.IsLetterOrDigit(c) OrElse "/:.-_~?=%+, ".IndexOf(c) >= 0 Then
-                sb.Append(c)
-            Else
-                sb.Append("\u" & AscW(c).ToString("x4"))
-            End If
-        Next
-        Return sb.ToString()
-    End Function
 
     ''' <summary>
     ''' Selection, paging and sort state belong to the previous grid view, so they are cleared

@@ -708,7 +708,7 @@ PageError:
         strAttachmentURL = Session("AttachmentURL") & "/Software" & Session("RecordLockSoftwareID") & "/" & AttachmentList.SelectedItem.Value
 
         Response.Write("<script language='JavaScript'>" & vbLf)
-        Response.Write("window.open('" & JsEncode(strAttachmentURL) & "')" & vbLf)
+        Response.Write("window.open('" & HttpUtility.JavaScriptStringEncode(strAttachmentURL) & "')" & vbLf)
         Response.Write("</script>" & vbLf)
 
         If Err.Number <> 0 Then
@@ -721,18 +721,6 @@ PageError:
         strText = Replace(Replace(Replace(strText, """", """"""), vbCr, " "), vbLf, " ")
         strText = Replace(strText, "<", """ & Chr(60) & """)
         Return "<script language=""vbscript"">MsgBox """ & strText & """, vbExclamation, """ & Session("MsgBoxTitle") & """</script>"
-    End Function
-
-    Private Function JsEncode(ByVal strText As String) As String
-        Dim sb As New System.Text.StringBuilder
-        For Each c As Char In strText
-            If Char.IsLetterOrDigit(c) OrElse c = "/"c OrElse c = ":"c OrElse c = "."c OrElse c = "-"c OrElse c = "_"c Then
-                sb.Append(c)
-            Else
-                sb.Append("\u" & AscW(c).ToString("x4"))
-            End If
-        Next
-        Return sb.ToString()
     End Function
 
     Private Sub HelpLink_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpLink.Click
