@@ -69,7 +69,7 @@ Partial Class Task
         CityLabel.Text = Application(Session("Language") & " City")
 
 
-        ChangeDescriptionLabel.text = Application(Session("Language") & " Change Request Description")
+        ChangeDescriptionLabel.text = Application(Session("Language") & " Task Description")
         TaskStatusLabel.text = Application(Session("Language") & " Status")
         StatusReasonLabel.text = Application(Session("Language") & " Status Reason")
         ChangeRequestIDLabel.text = Application(Session("Language") & " Change Request ID")
