@@ -335,7 +335,6 @@ Partial Public Class Task
                 End If
                 iRs2.Close()
                 iRs = Nothing
-                Organization.Items.Add(New ListItem("", ""))
             End If
         End If
         If Not IsNothing(Session("TaskDepartment")) Then
