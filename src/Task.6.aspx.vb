@@ -107,7 +107,7 @@ Partial Public Class Task
                 objSearch = CreateObject("EasyAccess.biz")
                 rsResults = objSearch.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(Me.ImplementorGroup.SelectedItem.Text, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-                If Trim(Me.ImplementorGroup.Items.Item(0).Text) <> "" Then
+                If Trim(Me.Implementor.Items.Item(0).Text) <> "" Then
                     groupString = Me.Implementor.Items(0).Text
                 Else
                     groupString = ""
