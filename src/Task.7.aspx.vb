@@ -42,7 +42,7 @@ Partial Public Class Task
         If Rs.EOF = True Then
             Rs.Close()
             oDB = Nothing
-            Exit Sub
+            GoTo PlatformGroups
         End If
 
         Database.Items.Clear()
@@ -61,6 +61,7 @@ Partial Public Class Task
         Rs.Close()
         oDB = Nothing
 
+PlatformGroups:
         If Session("GroupAssignments") = "Enabled" Then
             If Not IsNothing(Product.SelectedItem) Then
                 args(0) = Trim(Product.SelectedItem.Text)
