@@ -180,6 +180,7 @@ Partial Class Task
             ContactID.Items.Clear()
             ContactID.Items.Add(tempContact)
             ContactID.Items.Add(" ")
+            AddItem = ""
 
             Biz = CreateObject("EasyAccess.biz")
             rst = Biz.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
