@@ -172,6 +172,8 @@ Partial Public Class c
 						Results.MoveNext()
 					Loop
 				End If
+				Results.Close()
+				EAObj = Nothing
 			End If
 
 			' Organization and department are reduced to their placeholder. They are not filtered
