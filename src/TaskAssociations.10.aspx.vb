@@ -153,7 +153,6 @@ Err_Renamed:
             ' First - Pre-Saved Search Criteria
             objEA = objTemp.EAGet("SearchCriteria", _
                                   "Criteria, CriteriaID", _
-                                  0, _
                                   "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", _
                                   999, _
                                   "Criteria Asc", _
