@@ -143,8 +143,8 @@ Partial Class TaskAssociations
     Public Sub BindData()
         If Session("Tracing") = "False" Then
             ' The error trap is set only when Tracing is exactly "False". Then any runtime error,
-            ' such as a task ID that fails to parse, jumps to the label at the end and skips the
-            ' rest of the binding. With any other value, errors propagate.
+            ' such as a task ID that fails to parse, jumps to the label near the end, skips the
+            ' rest of the binding and shows the error. With any other value, errors propagate.
             On Error GoTo TravelToTracingPage
         End If
         '****************************************************
@@ -301,12 +301,19 @@ Partial Class TaskAssociations
             NumFoundLabel.Text = Application.Item(Session("Language") & " Displaying") & " " & CalcNumShowing1 & "-" & CalcNumShowing2 & " " & Application.Item(Session("Language") & " Of") & " " & iRecCount
             NumFoundLabel.ForeColor = System.Drawing.Color.White
         End If
+TravelToTracingPage:
+        If Err.Number <> 0 Then
+            PageLabel1.Visible = False
+            DataGrid1.Visible = False
+            NumFoundLabel.Text = Err.Description
+            NumFoundLabel.ForeColor = System.Drawing.Color.White
+        End If
         '***************************************
         'ok, lets clean up everything
         '***************************************
-        mrstAdapt.Dispose()
+        If Not Incident Is Nothing AndAlso Incident.State = ADODB.ObjectStateEnum.adStateOpen Then Incident.Close()
+        If Not mrstAdapt Is Nothing Then mrstAdapt.Dispose()
         Fact = Nothing
-TravelToTracingPage:
     End Sub
 
     ''' <summary>
