@@ -492,7 +492,7 @@ Partial Class TaskAssociations
                     NumFoundLabel2.ForeColor = System.Drawing.Color.White
                 End If
             Else
-                PageLabel2.Text = Application.Item(Session("Language") & " Viewing Page") & " " & Datagrid2.CurrentPageIndex + 1 & " " & Application.Item(Session("Language") & " Of") & " " & DataGrid1.PageCount
+                PageLabel2.Text = Application.Item(Session("Language") & " Viewing Page") & " " & Datagrid2.CurrentPageIndex + 1 & " " & Application.Item(Session("Language") & " Of") & " " & Datagrid2.PageCount
                 PageLabel2.Visible = True
                 PageLabel2.ForeColor = System.Drawing.Color.White
                 Datagrid2.Visible = True
