@@ -49,7 +49,7 @@ Partial Class TaskAssociations
                 End If
             End If
         End If
-        If Trim(SearchCriteria.Text) <> "" Then
+        If Trim(SearchCriteria.Text) <> "" And Criteria = "" Then
             If Len(Criteria) > 0 Then
                 Criteria = Criteria + " And (" + SearchCriteria.Text + ")"
             Else
@@ -110,8 +110,10 @@ Partial Class TaskAssociations
         EAModuleID.Enabled = False
         AssociatedEAModule.Enabled = False
         Call BindData()
+        Exit Sub
 
 DisplayErrorMsg:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Err.Description, """", "'"), vbCrLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class
