@@ -167,8 +167,10 @@ Partial Class TaskAssociations
 		Yes.Enabled = False
 		No.Enabled = False
 		Response.Redirect("TaskAssociations.aspx")
+		Exit Sub
 
 NoTrace:
+		If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & " "", vbInformation, """ & Session.Item("MsgBoxTitle") & """</script>"
 	End Sub
 
 End Class
