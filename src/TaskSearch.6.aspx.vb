@@ -74,7 +74,7 @@ Partial Public Class TaskSearch
 
 		If ((Session("LoginType") = "Agent" Or Session("LoginType") = "LDAP-Agent") And Session("IsAdmin") = False) _
 			And Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Global View", "Change") Then
-			SearchCriteria = SearchCriteria & " and ((AssignedTo = '" & Replace(Session("LoginID"), "'", "''") & "') " _
+			SearchCriteria = "(" & SearchCriteria & ") and ((AssignedTo = '" & Replace(Session("LoginID"), "'", "''") & "') " _
 				& "or ((AssignedToGroup = '' or AssignedToGroup is Null) and (AssignedTo = '' or AssignedTo is Null)) " _
 				& "or (AssignedToGroup in (select GroupName from Groups where GroupID in " _
 				& "(Select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))"
@@ -313,6 +313,7 @@ ErrorHandler:
 		objCOM = Nothing
 
 ErrorHandler:
+		If Not myDataSet Is Nothing AndAlso myDataSet.State <> ADODB.ObjectStateEnum.adStateClosed Then myDataSet.Close()
 		Exit Function
 
 	End Function
