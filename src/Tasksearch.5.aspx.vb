@@ -39,7 +39,7 @@ Partial Public Class TaskSearch
         '******************** Make query
         If Not IsNothing(AdvancedSearchCriteria.Text) And Not Trim(AdvancedSearchCriteria.Text) = "" Then
             If Len(strCriteria) < 1 Then
-                strCriteria = AdvancedSearchCriteria.Text
+                strCriteria = "(" & AdvancedSearchCriteria.Text & ")"
             Else
                 strCriteria += " And (" & AdvancedSearchCriteria.Text & ")"
             End If
@@ -180,9 +180,9 @@ Partial Public Class TaskSearch
                 strGreaterThanOrEqual = strResult
 
                 If strCriteria = "" Or strCriteria = "Not " Then
-                    strCriteria += "StartDate = '" & strGreaterThanOrEqual & "'"
+                    strCriteria += "StartDate >= '" & strGreaterThanOrEqual & "'"
                 Else
-                    strCriteria += " And (StartDate = '" & strGreaterThanOrEqual & "')"
+                    strCriteria += " And (StartDate >= '" & strGreaterThanOrEqual & "')"
                 End If
             End If
         End If
@@ -191,13 +191,13 @@ Partial Public Class TaskSearch
         If Not IsNothing(EDate) Then
             If Not Trim(EDate.Text) = "" Then
                 dtmDate = CDate(EDate.Text)
-                strResult = Year(dtmDate) & "-" & Month(dtmDate) & "-" & Day(dtmDate)
+                strResult = Year(dtmDate) & "-" & Month(dtmDate) & "-" & Day(dtmDate) & " 23:59:59"
                 strLessThanOrEqual = strResult
 
                 If strCriteria = "" Or strCriteria = "Not " Then
-                    strCriteria += "CompletionDate = '" & strLessThanOrEqual & "'"
+                    strCriteria += "CompletionDate <= '" & strLessThanOrEqual & "'"
                 Else
-                    strCriteria += " And (CompletionDate = '" & strLessThanOrEqual & "')"
+                    strCriteria += " And (CompletionDate <= '" & strLessThanOrEqual & "')"
                 End If
             End If
         End If
@@ -217,8 +217,10 @@ Partial Public Class TaskSearch
         '*********************** End paging stuff
 
         BindData()
+        Exit Sub
 
 Err_Handler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Public Sub PopulateTable()
@@ -384,6 +386,7 @@ Err_Handler:
             Attachments.Enabled = True
             Me.Task.Enabled = True
             Me.Change.Enabled = True
+            Me.Audit.Enabled = True
             Associations.Enabled = True
         End If
 Err_Handler:
