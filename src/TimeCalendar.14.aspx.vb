@@ -21,8 +21,8 @@ Partial Public Class TimeCalendar
     End Sub
 
     Protected Sub ShowChangeSchedule_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowChangeSchedule.Click
-        ' When Tracing is "False", any runtime error jumps to ErrorHandler and the click ends
-        ' silently; otherwise errors propagate.
+        ' When Tracing is "False", any runtime error jumps to ErrorHandler and is reported
+        ' to the user; otherwise errors propagate.
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
 
         ' Quotes in the login ID are doubled first; a refusal stops before any schedule loads.
@@ -37,9 +37,11 @@ Partial Public Class TimeCalendar
 
         Session.Remove("TimeCalendarResults")
         Session.Add("TimeCalendarResults", "Planned Changes")
+        Exit Sub
 
-' Also reached on success.
+' Reached only when an error is trapped.
 ErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Err.Description, """", """"""), vbCrLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     ''' <summary>
