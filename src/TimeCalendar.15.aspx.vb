@@ -28,9 +28,11 @@ Partial Public Class TimeCalendar
         ' Records the current view before the schedule loads.
         Session.Add("TimeCalendarResults", "My Schedule")
         LoadMySchedule()
+        Exit Sub
 
-' Reached after success and after a trapped error; either way the sub just ends.
+' Reached only after a trapped error; the recorded view is cleared so it matches the page.
 LocalErrorHandler:
+        Session.Remove("TimeCalendarResults")
     End Sub
 
     ' My schedule: the changes planned for each day of the month that are assigned to the signed-in agent.
