@@ -242,7 +242,7 @@ Partial Public Class TimeCalendar
         adoRs = CreateObject("EasyAccess.biz")
         ' Totals the hours per agent and day. For example, 1.5 from a time entry and 2 from a task
         ' worklog on the same day give a single summary row of 3.5.
-        num = adoRs.EASQL("Insert into TimeEntryDataSummary (C1, C2, C3) Select Distinct C1, C2, Sum(C3) as C3 from TimeEntryData Group By C1, C2", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        num = adoRs.EASQL("Insert into TimeEntryDataSummary (C1, C2, C3) Select Distinct C1, C2, Sum(C3) as C3 from TimeEntryData where C1 = '" & Replace(CStr(Session("LoginID")), "'", "''") & "' Group By C1, C2", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         adoRs = Nothing
 
@@ -279,6 +279,8 @@ Partial Public Class TimeCalendar
             ' The error is shown through a client-side VBScript message box, and nothing is
             ' exported.
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " The Report File could not be located. Please check your Report Configuration or contact your .Biz Administrator.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+            doc.Close()
+            doc.Dispose()
             Exit Sub
         End If
 
@@ -346,6 +348,7 @@ Partial Public Class TimeCalendar
         doc.Export()
         doc.Close()
         doc.Dispose()
+        doc = Nothing
 
         ' Send the output to the Response stream.
 
@@ -367,8 +370,13 @@ Partial Public Class TimeCalendar
         Response.SuppressContent = True
         Response.End()
 
-' When the handler is armed, any error jumps here and the sub ends with no message and no PDF.
+' When the handler is armed, any error jumps here and the sub ends with a message and no PDF.
 PrintTimesheet_Click_Err_Handler:
+        If Not doc Is Nothing Then
+            doc.Close()
+            doc.Dispose()
+        End If
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Err.Description, """", """"""), vbCrLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 End Class
