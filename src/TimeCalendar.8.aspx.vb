@@ -215,7 +215,7 @@ Partial Class TimeCalendar
         ' Collapses the staging rows into one row per login and day, with the hours summed. For
         ' example, 1.5 from TimeEntry plus 2.25 from IncidentWorklog on the same day gives C3 =
         ' 3.75.
-        o = obj.EASQL("Insert into TimeEntryDataSummary (C1, C2, C3) Select Distinct C1, C2, Sum(C3) as C3 from TimeEntryData Group By C1, C2", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        o = obj.EASQL("Insert into TimeEntryDataSummary (C1, C2, C3) Select Distinct C1, C2, Sum(C3) as C3 from TimeEntryData where C1 = '" & Replace(Session("LoginID"), "'", "''") & "' Group By C1, C2", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         obj = Nothing
 
