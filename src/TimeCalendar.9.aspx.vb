@@ -385,13 +385,13 @@ Partial Public Class TimeCalendar
         Me.C56TotalHours.Visible = True
         Me.C57TotalHours.Visible = True
         If C61Panel.Visible Then
-            Me.C61TotalHours.Visible = True
-            Me.C62TotalHours.Visible = True
-            Me.C63TotalHours.Visible = True
-            Me.C64TotalHours.Visible = True
-            Me.C65TotalHours.Visible = True
-            Me.C66TotalHours.Visible = True
-            Me.C67TotalHours.Visible = True
+            Me.C61TotalHours.Visible = CInt(Me.C61.Text) > 14
+            Me.C62TotalHours.Visible = CInt(Me.C62.Text) > 14
+            Me.C63TotalHours.Visible = CInt(Me.C63.Text) > 14
+            Me.C64TotalHours.Visible = CInt(Me.C64.Text) > 14
+            Me.C65TotalHours.Visible = CInt(Me.C65.Text) > 14
+            Me.C66TotalHours.Visible = CInt(Me.C66.Text) > 14
+            Me.C67TotalHours.Visible = CInt(Me.C67.Text) > 14
         End If
 
         ' Bold left from an earlier display is cleared on all 42 hours labels, so no day stands
