@@ -240,11 +240,11 @@ Err_Handler:
             rst.Close()
             Obj = Nothing
 
-            If Trim(Organ) = "" Then
-                Department.Items.Clear()
-                Department.Items.Add(New ListItem("", ""))
-            End If
+        End If
 
+        If Trim(Organ) = "" Then
+            Department.Items.Clear()
+            Department.Items.Add(New ListItem("", ""))
         End If
         SetFocus(Department)
 
