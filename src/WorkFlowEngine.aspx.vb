@@ -366,6 +366,9 @@ Session.Add("RecordLockRequisitionApprovalID", DBID.Text)
 Response.Redirect("RequisitionApprovals.aspx")
 
 ErrorHandler:
+If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+    ErrorMessage.Text = "<script language=" & CHR(34) & "vbscript" & CHR(34) & ">MsgBox " & CHR(34) & Replace(Replace(Err.Description, CHR(34), "'"), vbCrLf, " ") & CHR(34) & ", vbCritical, " & CHR(34) & Session("MsgBoxTitle") & CHR(34) & "" & "</script>"
+End If
 End Sub
 
 End Class
