@@ -55,7 +55,7 @@
     <div><asp:Button ID="Attributes" runat="server" Text="Request Fields" /></div>
     <div><asp:LinkButton ID="HelpLink" runat="server" Text="Help" /></div>
     <div><asp:Label ID="Label1" runat="server" Text="Make Worklog Available to..." /></div>
-    <div><span class="cap">Worklog Type</span> <asp:RadioButtonList ID="WorklogType" runat="server" RepeatDirection="Horizontal"><asp:ListItem Selected="True">Agents Only</asp:ListItem><asp:ListItem>Contact and Agents</asp:ListItem></asp:RadioButtonList></div>
+    <div><span class="cap">Worklog Type</span> <asp:RadioButtonList ID="WorklogType" runat="server" RepeatDirection="Horizontal"><asp:ListItem>Contact and Agents</asp:ListItem><asp:ListItem Selected="True">Agents Only</asp:ListItem></asp:RadioButtonList></div>
     <div><span class="cap">Free Text Box 1</span> <FTB:FreeTextBox ID="FreeTextBox1" runat="server" /></div>
   </form>
 </body>

@@ -309,7 +309,7 @@ Public Class Worklog
         End If
 
         If Not Page.IsPostBack AndAlso Not IsNothing(Session("RecordLockWorklogID")) Then
-            If Session("RecordLockWorklogID") > 0 Then
+            If Session("RecordLockWorklogID") < 0 Then
                 WorklogType.Items(0).Selected = True
                 WorklogType.Items(1).Selected = False
             Else
@@ -417,7 +417,7 @@ ErrorHandler:
                 Dim EAObject = CreateObject("BizClass.NET")
                 NewWorklogID = EAObject.EASave("IncidentWorkLog", "WorkLogID", updateString, Session("LoginType"), Session("LoginID"), Session.SessionID)
                 EAObject = Nothing
-                If WorklogType.SelectedItem.Text = "Contact and Agents" And NewWorklogID > 0 Then
+                If WorklogType.SelectedIndex = 0 And NewWorklogID > 0 Then
                     Dim obj As Object = CreateObject("BizClass.NET")
                     Dim dataset As Object
                     dataset = obj.EASQL("Update IncidentWorkLog Set WorkLogID = -" & NewWorklogID & " Where WorkLogID = " & NewWorklogID & " And IncidentID = " & Session("RecordLockIncidentID"), Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -437,7 +437,7 @@ ErrorHandler:
                 EAObject = Nothing
                 NewWorklogID = UpdateSourceSystem
 
-                If WorklogType.SelectedItem.Text = "Contact and Agents" Then
+                If WorklogType.SelectedIndex = 0 Then
                     If WorklogID.Text > 0 Then
                         Dim obj As Object = CreateObject("BizClass.NET")
                         NewWorklogID = obj.EASQL("Update IncidentWorkLog Set WorkLogID = -" & WorklogID.Text & " Where WorkLogID = " & WorklogID.Text & " And IncidentID = " & Session("RecordLockIncidentID"), Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -492,6 +492,7 @@ ErrorHandler:
 
         Exit Sub
 ErrorHandler:
+        Me.ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & """, vbInformation, """ & Session("MsgBoxTitle") & """" & "</" & "script>"
     End Sub
 
     Private Sub Logout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logout.Click

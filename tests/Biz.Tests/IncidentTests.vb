@@ -494,4 +494,17 @@ Public Class IncidentTests
         Assert.DoesNotMatch(">\s*" & id & "\s*<", html)
     End Sub
 
+    ' Job: a worklog is shown to contacts only when "Contacts and Agents" is chosen, in English and in French.
+    <Fact> Public Sub WorklogIsMadeAvailableToContactsAsChosenInEnglishAndFrench()
+        Dim s = LoggedIn(), t = Tag()
+        Dim id = NewIncident(s, t)
+        s.GetPage("Incident.aspx")
+        s.PostBack("Incident.aspx", Nothing, "Worklogs")
+        s.PostBack("Worklog.aspx", Fields("FreeTextBox1", "Agents " & t, "WorklogType", "Agents Only"), "AddWorklog")
+        s.PostBack("AgentConsole.aspx", Fields("Language", "Français"), Nothing, "Language$1")
+        s.GetPage("Worklog.aspx")
+        s.PostBack("Worklog.aspx", Fields("FreeTextBox1", "Contacts " & t, "WorklogType", "Contacts et agents"), "AddWorklog")
+        Assert.Equal("1|-1", CStr(Db("SELECT string_agg(sign(WorkLogID)::text, '|' ORDER BY Comments) FROM IncidentWorkLog WHERE IncidentID = @p0", id)))
+    End Sub
+
 End Class
