@@ -189,6 +189,10 @@ ErrorHandler:
 			Response.Redirect("Login.aspx")
 		End If
 
+		If Session("IsAdmin") = False Then
+			Exit Sub
+		End If
+
 		Dim lngReteurnVal As Object
 
 		Dim oRst As New ADODB.Recordset
@@ -219,6 +223,7 @@ ErrorHandler:
 		Exit Sub
 
 ErrorHandler:
+		If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then Response.Write("<script language=""vbscript"">MsgBox(""" & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """)</script>")
 		Exit Sub
 	End Sub
 
@@ -230,6 +235,10 @@ ErrorHandler:
 
 		If Session("LoggedIn") Is Nothing Then
 			Response.Redirect("Login.aspx")
+		End If
+
+		If Session("IsAdmin") = False Then
+			Exit Sub
 		End If
 
 		'Adds the Selected Field to the audit list
@@ -282,12 +291,12 @@ ErrorHandler:
 		lngReteurnVal = oConn.EASave("AuditFields", "FieldAuditID", strWhere, Session("LoginType"), Session("LoginID"), Session.SessionID)
 		oConn = Nothing
 
-		BindData()
-
 		'Set the Datagrid Page Index if they campe back to this page
 		Session.Remove("AuditingPageIndex")
 		Session.Add("AuditingPageIndex", 0)
 		DataGrid1.CurrentPageIndex = 0
+
+		BindData()
 
 		'********************************Remove the Highlighted Listing ID
 		Session.Remove("HighlightedAuditID")
@@ -295,6 +304,7 @@ ErrorHandler:
 		Exit Sub
 
 ErrorHandler:
+		If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then Response.Write("<script language=""vbscript"">MsgBox(""" & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """)</script>")
 		Exit Sub
 	End Sub
 
