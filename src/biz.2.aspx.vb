@@ -404,6 +404,7 @@ Public Class bizClass
         End If
 
         Session.Remove("RecordLockAssetIDTryAndGetLock")
+        Session.Remove("RecordLockAssetID")
         Session.Remove("AssetID")
         Session.Remove("AssetAssetID")
         Session.Remove("AssetComment")
@@ -763,6 +764,7 @@ Public Class bizClass
         End If
 
         Session.Remove("RecordLockKBID")
+        Session.Remove("RecordLockKnowledgebaseID")
         Session.Remove("KnowledgebaseSummary")
         Session.Remove("KnowledgebaseDetails")
         Session.Remove("KnowledgebaseURL")
@@ -1595,6 +1597,7 @@ NextStep:
         Session.Remove("RequisitionWorklogLastModifiedBy")
         Session.Remove("RequisitionWorklogWorkLogID")
         Session.Remove("RecordLockRequisitionWorkLogID")
+        Session.Remove("RecordLockRequisitionID")
 
     End Sub
 
@@ -1696,7 +1699,7 @@ NextStep:
             ' text Status='Closed' counts as unset and stores the marker string instead. For
             ' example, PurgeCriteria = "Status='Closed'" gives AttachmentURL
             ' "_ERROR_No_Attachment_URL_Defined_".
-            If Not IsDBNull(.Fields("PurgeCriteria").Value) And .Fields("PurgeCriteria").Value <> "" And .Fields("PurgeCriteria").Value <> "Status='Closed'" Then
+            If Not IsDBNull(.Fields("PurgeCriteria").Value) AndAlso .Fields("PurgeCriteria").Value <> "" AndAlso .Fields("PurgeCriteria").Value <> "Status='Closed'" Then
                 Session.Add("AttachmentURL", .Fields("PurgeCriteria").Value)
             Else
                 Session.Add("AttachmentURL", "_ERROR_No_Attachment_URL_Defined_")
