@@ -62,6 +62,7 @@ Public Class email
                         EVFrs.MoveFirst()
                         If IsDBNull(EVFrs.Fields("DeliveryMethod").Value) = False Then DeliveryMethod.Items(0).Text = EVFrs.Fields("DeliveryMethod").Value
                         If IsDBNull(EVFrs.Fields("OperatingSystem").Value) = False Then OperatingSystem.Items(0).Text = EVFrs.Fields("OperatingSystem").Value
+                        If IsDBNull(EVFrs.Fields("EMailSubmission").Value) = False Then EmailSubmission.Items(0).Text = EVFrs.Fields("EMailSubmission").Value
                         If IsDBNull(EVFrs.Fields("SMTPServer").Value) = False Then SMTPServer.Text = EVFrs.Fields("SMTPServer").Value
                         If IsDBNull(EVFrs.Fields("PickupDirectory").Value) = False Then PickupDirectory.Text = EVFrs.Fields("PickupDirectory").Value
                         If IsDBNull(EVFrs.Fields("FromEMailAddress").Value) = False Then FromEmailAddress.Text = EVFrs.Fields("FromEMailAddress").Value
@@ -159,7 +160,7 @@ L0:
             Exit Sub
         End If
 
-        If IsNumeric(PollingInterval.Text) = False Then
+        If IsNumeric(PollingInterval.Text) = False OrElse System.Text.RegularExpressions.Regex.IsMatch(Trim(PollingInterval.Text), "^[0-9]+$") = False Then
             PollingInterval.Text = "65"
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Polling Interval  must be a whole number and can be a maximum of 65 seconds. "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
             Exit Sub
@@ -178,6 +179,7 @@ L0:
         ValueList(4) = "PollingInterval = " & Me.PollingInterval.Text
         ValueList(5) = "OperatingSystem = '" & Me.OperatingSystem.SelectedItem.Text & "'"
         ValueList(6) = "AdminEMailAddress = '" & Replace(Me.AdminEMail.Text, "'", "''") & "'"
+        If Not Me.EmailSubmission.SelectedItem.Text = " " Then ValueList(7) = "EMailSubmission = '" & Me.EmailSubmission.SelectedItem.Text & "'"
         Dim SessionID As Object
         Dim LoginID As String
         Dim dbaction As Object
@@ -199,7 +201,7 @@ L0:
             EVGc = Nothing
             Dim EVSQLc As Object = CreateObject("EasyAccess.biz")
             dbaction = EVSQLc.EASQL("Insert into EMailSettings (EMailSettingsID, DeliveryMethod, SMTPServer, PickupDirectory, FromEMailAddress, AdminEMailAddress, OperatingSystem, PollingInterval, EMailSubmission, LotusNotesMailDatabase, LotusNotesServer) values (" & ID & ", '" _
-                                    & Me.DeliveryMethod.SelectedItem.Text & "', '" & Replace(Me.SMTPServer.Text, "'", "''") & "', '" & Replace(Me.PickupDirectory.Text, "'", "''") & "', '" & Replace(Me.FromEmailAddress.Text, "'", "''") & "', '" & Replace(Me.AdminEMail.Text, "'", "''") & "', '" & Me.OperatingSystem.SelectedItem.Text & "', " & Me.PollingInterval.Text & ", '" & "Disabled" & "', '" & "" & "', '" & "" & "')", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                                    & Me.DeliveryMethod.SelectedItem.Text & "', '" & Replace(Me.SMTPServer.Text, "'", "''") & "', '" & Replace(Me.PickupDirectory.Text, "'", "''") & "', '" & Replace(Me.FromEmailAddress.Text, "'", "''") & "', '" & Replace(Me.AdminEMail.Text, "'", "''") & "', '" & Me.OperatingSystem.SelectedItem.Text & "', " & Me.PollingInterval.Text & ", '" & IIf(Me.EmailSubmission.SelectedItem.Text = " ", "Disabled", Me.EmailSubmission.SelectedItem.Text) & "', '" & "" & "', '" & "" & "')", Session("LoginType"), Session("LoginID"), Session.SessionID)
             EVSQLc = Nothing
             Session.Remove("RecordLockEMailSettingsID")
             Session.Add("RecordLockEMailSettingsID", ID)
