@@ -87,7 +87,7 @@ Partial Public Class PreDefinedServiceRequestSearch
         End If
 
 
-        If Not IsNothing(PreSavedCriteria) AndAlso Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
+        If Not IsNothing(PreSavedCriteria) AndAlso Not IsNothing(PreSavedCriteria.SelectedItem) AndAlso Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
             If Len(IncidentCriteria) < 1 Then
                 IncidentCriteria = "(" & PreSavedCriteria.SelectedItem.Text & ")"
             Else
