@@ -30,6 +30,7 @@ Partial Public Class ReportSelection
             ' two.
             ReportsURL = Session("ReportsURL")
         End If
+        Session("ReportsURL") = ReportsURL
 
     End Sub
 
