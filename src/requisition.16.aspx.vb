@@ -304,8 +304,6 @@ Partial Class Requisition
                 End If
                 viewRs.Close()
                 viewObj = Nothing
-
-                Organization.Items.Add(New ListItem("", ""))
             End If
         End If
 
@@ -346,9 +344,13 @@ Partial Class Requisition
             End If
         End If
 
-' Reached both after normal completion and from an error. Nothing runs here, so a trapped error
-' ends the method without any message.
+' Reached both after normal completion and from an error. Only an open recordset is closed here,
+' so a trapped error ends the method without any message.
 ErrorHandler:
+        If Not IsNothing(viewRs) Then
+            If viewRs.State = ADODB.ObjectStateEnum.adStateOpen Then viewRs.Close()
+        End If
+        viewObj = Nothing
     End Sub
 
 
