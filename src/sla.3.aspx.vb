@@ -473,7 +473,7 @@ Partial Public Class sla
                         If Trim(ProviderCompany.SelectedItem.Text) <> "" Then
                             Dim CRS
                             CRS = CreateObject("EasyAccess.biz")
-                            ID = CRS.EAget("BusinessUnit", "BusinessUnitName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Value, "'", "''") & "'", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                            ID = CRS.EAget("BusinessUnit", "BusinessUnitName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Text, "'", "''") & "'", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
                             ProviderBusinessUnit.Items.Clear()
@@ -494,9 +494,9 @@ Partial Public Class sla
                         End If
 
                         CRS1 = CreateObject("EasyAccess.biz")
-                        ID = CRS1.EAget("Site", "SiteName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Value, "'", "''") & "' AND BusinessUnitID IS NULL", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        ID = CRS1.EAget("Site", "SiteName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Text, "'", "''") & "' AND BusinessUnitID IS NULL", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                         rs2 = ID
-                        counter = 0
+                        counter = ProviderSite.Items.Count - 1
                         If Not rs2.EOF Then
                             rs2.MoveFirst()
                             While Not rs2.EOF
@@ -512,9 +512,9 @@ Partial Public Class sla
                         CRS1 = Nothing
 
                         CRS1 = CreateObject("EasyAccess.biz")
-                        ID = CRS1.EAget("Organization", "OrganizationName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Value, "'", "''") & "' AND BusinessUnitID IS NULL AND SiteID IS NULL", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        ID = CRS1.EAget("Organization", "OrganizationName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Text, "'", "''") & "' AND BusinessUnitID IS NULL AND SiteID IS NULL", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                         rs2 = ID
-                        counter = 0
+                        counter = ProviderOrganization.Items.Count - 1
                         If Not rs2.EOF Then
                             rs2.MoveFirst()
                             While Not rs2.EOF
@@ -531,9 +531,9 @@ Partial Public Class sla
 
                     End If
                     CRS1 = CreateObject("EasyAccess.biz")
-                    ID = CRS1.EAget("Department", "DepartmentName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Value, "'", "''") & "' AND BusinessUnitID IS NULL AND SiteID IS NULL and OrganizationID IS NULL", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    ID = CRS1.EAget("Department", "DepartmentName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Text, "'", "''") & "' AND BusinessUnitID IS NULL AND SiteID IS NULL and OrganizationID IS NULL", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     rs2 = ID
-                    counter = 0
+                    counter = ProviderDepartment.Items.Count - 1
                     If Not rs2.EOF Then
                         rs2.MoveFirst()
                         While Not rs2.EOF
@@ -555,7 +555,7 @@ Partial Public Class sla
                         If Trim(ProviderBusinessUnit.SelectedItem.Text) <> "" Then
                             Dim ARS5
                             ARS5 = CreateObject("EasyAccess.biz")
-                            ID = ARS5.EAget("Site", "SiteName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Value, "'", "''") & "' And BusinessUnitName = '" & Replace(ProviderBusinessUnit.SelectedItem.Value, "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                            ID = ARS5.EAget("Site", "SiteName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Text, "'", "''") & "' And BusinessUnitName = '" & Replace(ProviderBusinessUnit.SelectedItem.Text, "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
                             ProviderSite.Items.Clear()
@@ -677,7 +677,7 @@ Partial Public Class sla
                         If Trim(ReceiverCompany.SelectedItem.Text) <> "" Then
                             Dim ARS9
                             ARS9 = CreateObject("EasyAccess.biz")
-                            ID = ARS9.EAget("BusinessUnit", "BusinessUnitName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Value, "'", "''") & "'", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                            ID = ARS9.EAget("BusinessUnit", "BusinessUnitName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Text, "'", "''") & "'", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
                             ReceiverBusinessUnit.Items.Clear()
@@ -697,9 +697,9 @@ Partial Public Class sla
                             ARS9 = Nothing
                         End If
                         CRS2 = CreateObject("EasyAccess.biz")
-                        ID = CRS2.EAget("Site", "SiteName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Value, "'", "''") & "' AND BusinessUnitID IS NULL", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        ID = CRS2.EAget("Site", "SiteName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Text, "'", "''") & "' AND BusinessUnitID IS NULL", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                         rs2 = ID
-                        counter = 0
+                        counter = ReceiverSite.Items.Count - 1
                         If Not rs2.EOF Then
                             rs2.MoveFirst()
                             While Not rs2.EOF
@@ -715,9 +715,9 @@ Partial Public Class sla
                         CRS2 = Nothing
 
                         CRS2 = CreateObject("EasyAccess.biz")
-                        ID = CRS2.EAget("Organization", "OrganizationName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Value, "'", "''") & "' AND BusinessUnitID IS NULL AND SiteID IS NULL", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        ID = CRS2.EAget("Organization", "OrganizationName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Text, "'", "''") & "' AND BusinessUnitID IS NULL AND SiteID IS NULL", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                         rs2 = ID
-                        counter = 0
+                        counter = ReceiverOrganization.Items.Count - 1
                         If Not rs2.EOF Then
                             rs2.MoveFirst()
                             While Not rs2.EOF
@@ -734,9 +734,9 @@ Partial Public Class sla
 
                     End If
                     CRS2 = CreateObject("EasyAccess.biz")
-                    ID = CRS2.EAget("Department", "DepartmentName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Value, "'", "''") & "' AND BusinessUnitID IS NULL AND SiteID IS NULL and OrganizationID IS NULL", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    ID = CRS2.EAget("Department", "DepartmentName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Text, "'", "''") & "' AND BusinessUnitID IS NULL AND SiteID IS NULL and OrganizationID IS NULL", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     rs2 = ID
-                    counter = 0
+                    counter = ReceiverDepartment.Items.Count - 1
                     If Not rs2.EOF Then
                         rs2.MoveFirst()
                         While Not rs2.EOF

@@ -609,4 +609,22 @@ Public Class TimeSlaTests
         End Try
     End Sub
 
+    ' Issue 39: an SLA opened with a provider company lists the company's own sites beside the sites of no company.
+    <Fact> Public Sub OpenedSlaListsItsProviderCompanysSites()
+        Dim s = Login()
+        Dim name = "SLA" & Stamp(), own = "Site" & Stamp(), loose = own & "x"
+        Try
+            EnsureAcme()
+            WebSession.DbScalar("INSERT INTO Site (SiteName, CompanyID, CompanyName) SELECT @p0, CompanyID, CompanyName FROM Company WHERE CompanyName = 'Acme Corp'", own)
+            WebSession.DbScalar("INSERT INTO Site (SiteName) VALUES (@p0)", loose)
+            Dim id = CreateSla(s, name)
+            Dim sites = Regex.Match(OpenSla(s, id), "<select[^>]*name=""ProviderSite"".*?</select>", RegexOptions.Singleline).Value
+            Assert.Contains(">" & own & "<", sites)
+            Assert.Contains(">" & loose & "<", sites)
+        Finally
+            WebSession.DbScalar("DELETE FROM Site WHERE SiteName IN (@p0, @p1)", own, loose)
+            RemoveSla(name)
+        End Try
+    End Sub
+
 End Class
