@@ -49,7 +49,7 @@ Partial Public Class sla
 
     Private Sub Yes_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Yes.Click
         ' When tracing is not "False", errors are raised instead of caught. When it is "False",
-        ' any failure jumps to the empty handler and ends the delete at that step.
+        ' any failure jumps to the handler, which reports it and ends the delete at that step.
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         Dim SLAID As Long
         ' The id is concatenated into the filter strings below, so deleting stops unless the text
@@ -155,8 +155,14 @@ Partial Public Class sla
         ' The redirect loads the page afresh. What it shows depends on the session entries removed
         ' above.
         Response.Redirect("SLA.aspx")
-' The label only exits, so a caught error leaves earlier deletions in place.
+        Exit Sub
+' A caught error is reported and Delete is rearmed; earlier deletions stay in place.
 ErrorHandler:
+        ErrorMessage.Text = "<script language=" & Chr(34) & "vbscript" & Chr(34) & ">MsgBox " & " " & Chr(34) & " " & Replace(Replace(Err.Description, Chr(34), "'"), vbCrLf, " ") & " " & Chr(34) & ", vbExclamation, " & Chr(34) & Session("MsgBoxTitle") & Chr(34) & "</script>"
+        DeleteSLA.Text = Application("Item")(Session("Language") & " Delete")
+        DeleteSLA.Enabled = True
+        Yes.Enabled = False
+        No.Enabled = False
 
     End Sub
 
