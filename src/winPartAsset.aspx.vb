@@ -377,8 +377,10 @@ Partial Public Class Asset
             End If
 
         End If
+        Exit Sub
 ErrorHandler:
         'Have to handle errors mainly when the Tracing is not on.
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class
