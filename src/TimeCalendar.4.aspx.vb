@@ -717,21 +717,20 @@ Partial Public Class TimeCalendar
                 C66Panel.BackColor = Drawing.Color.Gainsboro
                 C67Panel.BackColor = Drawing.Color.Gainsboro
             Else
-                C51.Text = Frequency + 23
-                C52.Text = Frequency + 24
-                C53.Text = Frequency + 25
-                C54.Text = Frequency + 26
-                C55.Text = Frequency + 27
-                C56.Text = Frequency + 28
-                C57.Text = Frequency + 29
-                C61.Text = CountMonth(Month(MyDate) - 1)
-                C62.Text = "1"
-                C63.Text = "2"
-                C64.Text = "3"
-                C65.Text = "4"
-                C66.Text = "5"
-                C67.Text = "6"
-                C62Panel.BackColor = Drawing.Color.Gainsboro
+                C51.Text = Frequency + 22
+                C52.Text = Frequency + 23
+                C53.Text = Frequency + 24
+                C54.Text = Frequency + 25
+                C55.Text = Frequency + 26
+                C56.Text = Frequency + 27
+                C57.Text = Frequency + 28
+                C61.Text = CountMonth(Month(MyDate) - 1) - 1
+                C62.Text = CountMonth(Month(MyDate) - 1)
+                C63.Text = "1"
+                C64.Text = "2"
+                C65.Text = "3"
+                C66.Text = "4"
+                C67.Text = "5"
                 C63Panel.BackColor = Drawing.Color.Gainsboro
                 C64Panel.BackColor = Drawing.Color.Gainsboro
                 C65Panel.BackColor = Drawing.Color.Gainsboro
@@ -893,7 +892,7 @@ Partial Public Class TimeCalendar
                 If Val(C21.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C21Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C31.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C31Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C41.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C41Panel.BackColor = Drawing.Color.LightSteelBlue
-                If Val(C51.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C51Panel.BackColor = Drawing.Color.LightSteelBlue
+                If Val(C51.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) And Val(C51.Text) > 8 Then C51Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C61.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) And Val(C61.Text) > 8 Then C61Panel.BackColor = Drawing.Color.LightSteelBlue
             End If
             If Weekday(Now, FirstDayOfWeek.Sunday) = 2 Then
@@ -901,7 +900,7 @@ Partial Public Class TimeCalendar
                 If Val(C22.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C22Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C32.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C32Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C42.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C42Panel.BackColor = Drawing.Color.LightSteelBlue
-                If Val(C52.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C52Panel.BackColor = Drawing.Color.LightSteelBlue
+                If Val(C52.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) And Val(C52.Text) > 8 Then C52Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C62.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) And Val(C12.Text) > 8 Then C62Panel.BackColor = Drawing.Color.LightSteelBlue
             End If
             If Weekday(Now, FirstDayOfWeek.Sunday) = 3 Then
@@ -909,7 +908,7 @@ Partial Public Class TimeCalendar
                 If Val(C23.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C23Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C33.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C33Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C43.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C43Panel.BackColor = Drawing.Color.LightSteelBlue
-                If Val(C53.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C53Panel.BackColor = Drawing.Color.LightSteelBlue
+                If Val(C53.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) And Val(C53.Text) > 8 Then C53Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C63.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) And Val(C13.Text) > 8 Then C63Panel.BackColor = Drawing.Color.LightSteelBlue
             End If
             If Weekday(Now, FirstDayOfWeek.Sunday) = 4 Then
@@ -917,7 +916,7 @@ Partial Public Class TimeCalendar
                 If Val(C24.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C24Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C34.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C34Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C44.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C44Panel.BackColor = Drawing.Color.LightSteelBlue
-                If Val(C54.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C54Panel.BackColor = Drawing.Color.LightSteelBlue
+                If Val(C54.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) And Val(C54.Text) > 8 Then C54Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C64.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) And Val(C14.Text) > 8 Then C64Panel.BackColor = Drawing.Color.LightSteelBlue
             End If
             If Weekday(Now, FirstDayOfWeek.Sunday) = 5 Then
@@ -925,7 +924,7 @@ Partial Public Class TimeCalendar
                 If Val(C25.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C25Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C35.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C35Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C45.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C45Panel.BackColor = Drawing.Color.LightSteelBlue
-                If Val(C55.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C55Panel.BackColor = Drawing.Color.LightSteelBlue
+                If Val(C55.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) And Val(C55.Text) > 8 Then C55Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C65.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) And Val(C15.Text) > 8 Then C65Panel.BackColor = Drawing.Color.LightSteelBlue
             End If
             If Weekday(Now, FirstDayOfWeek.Sunday) = 6 Then
@@ -933,7 +932,7 @@ Partial Public Class TimeCalendar
                 If Val(C26.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C26Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C36.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C36Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C46.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C46Panel.BackColor = Drawing.Color.LightSteelBlue
-                If Val(C56.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C56Panel.BackColor = Drawing.Color.LightSteelBlue
+                If Val(C56.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) And Val(C56.Text) > 8 Then C56Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C66.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) And Val(C16.Text) > 8 Then C66Panel.BackColor = Drawing.Color.LightSteelBlue
             End If
             If Weekday(Now, FirstDayOfWeek.Sunday) = 7 Then
@@ -941,7 +940,7 @@ Partial Public Class TimeCalendar
                 If Val(C27.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C27Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C37.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C37Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C47.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C47Panel.BackColor = Drawing.Color.LightSteelBlue
-                If Val(C57.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) Then C57Panel.BackColor = Drawing.Color.LightSteelBlue
+                If Val(C57.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) And Val(C57.Text) > 8 Then C57Panel.BackColor = Drawing.Color.LightSteelBlue
                 If Val(C67.Text) = DatePart(DateInterval.Day, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) And Val(C17.Text) > 8 Then C67Panel.BackColor = Drawing.Color.LightSteelBlue
             End If
         End If
