@@ -113,6 +113,7 @@ Partial Public Class TimeCalendar
 
         System.IO.File.Delete(strExportFile)
 TracingON:
+        If Err.Number <> 0 AndAlso Not myReportDocument Is Nothing Then myReportDocument.Close() : myReportDocument.Dispose()
     End Sub
 
     Private Sub SearchButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SearchButton.Click
