@@ -609,6 +609,21 @@ Public Class TimeSlaTests
         End Try
     End Sub
 
+    ''' <summary>A 31-day month that starts on a Saturday in a common year shows all its days: 23 stands in row 5,
+    ''' 30 and 31 in row 6.</summary>
+    <Fact> Public Sub LongMonthStartingOnSaturdayShowsEveryDay()
+        Dim s = LoginFromConsole()
+        Dim shown = New DateTime(DateTime.Today.Year, DateTime.Today.Month, 1), back = 0
+        Do Until DateTime.DaysInMonth(shown.Year, shown.Month) = 31 AndAlso shown.DayOfWeek = DayOfWeek.Saturday AndAlso Not DateTime.IsLeapYear(shown.Year)
+            shown = shown.AddMonths(-1) : back += 1
+        Loop
+        Dim html = s.GetPage("TimeCalendar.aspx")
+        For i = 1 To back : html = s.PostBack("TimeCalendar.aspx", Nothing, "PreviousMonth") : Next
+        Assert.Equal(MonthOf(shown), MonthShown(html))
+        Assert.Equal("C51", Cell(html, 23))
+        Assert.Equal("C62", Cell(html, 31))
+    End Sub
+
     ' Issue 39: an SLA opened with a provider company lists the company's own sites beside the sites of no company.
     <Fact> Public Sub OpenedSlaListsItsProviderCompanysSites()
         Dim s = Login()
