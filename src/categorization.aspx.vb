@@ -295,6 +295,7 @@ PageError:
         Session.Remove("CategorizationSortColumn")
         Session.Add("CategorizationSortColumn", e.SortExpression)
         Session.Remove("CategorizationSortColumnNumber")
+        Session.Remove("HighlightedCategorizationID")
         If CType(Session("CategorizationSortColumn"), String) = "CategorizationID" Then
             Session.Add("CategorizationSortColumnNumber", 0)
         End If
@@ -569,6 +570,7 @@ PageError:
             DatabaseDropDown.Items.Add("")
             objRs.Close()
             objBiz = Nothing
+            Version.Text = VersionDropDown.SelectedItem.Value
             Exit Sub
         End If
 
@@ -631,6 +633,7 @@ PageError:
             DatabaseDropDown.Items.Add("")
             objRs.Close()
             objBiz = Nothing
+            Platform.Text = PlatformDropDown.SelectedItem.Value
             Exit Sub
         End If
 
