@@ -115,7 +115,7 @@ Public Class recordlocking
                 Else
                     RecordLockTimeoutInterval.Text = rsAdministrator.Fields.Item("LockTimeout").Value
                 End If
-                If IsDBNull(rsAdministrator.Fields.Item("RecordLocking")) Then
+                If IsDBNull(rsAdministrator.Fields.Item("RecordLocking").Value) Then
                 Else
                     ' The setting is stored as the string "TRUE" or "FALSE". Index 0 is the Yes
                     ' option, which matches how SaveRecordLockConfig_Click writes the value back.
@@ -158,6 +158,7 @@ L0:
         ' Load has already bound the grid with the old index, so the new index is set and the grid
         ' is bound again.
         DataGrid1.CurrentPageIndex = e.NewPageIndex
+        Session.Remove("HighlightedRecordLockID")
         'Added Temporarily to fix navigation bug from Queue/Object Pages to their lists.
         Session.Remove("RecordLockingPageIndex")
         Session.Add("RecordLockingPageIndex", DataGrid1.CurrentPageIndex)
@@ -249,6 +250,7 @@ L0:
         btnLockTimeCol.ItemStyle.Width = Unit.Pixel(200)
         DataGrid1.Columns.Add(btnLockTimeCol)
 
+        If DataGrid1.CurrentPageIndex * DataGrid1.PageSize >= objDataSet.Tables(0).Rows.Count Then DataGrid1.CurrentPageIndex = 0
         'We bind the data from our dataset to the DataGrid
         DataGrid1.DataSource = objDataSet.Tables(0)
         DataGrid1.DataBind()
