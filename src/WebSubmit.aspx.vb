@@ -376,7 +376,7 @@ ErrorHandler:
             Dim Approver As String = Session("LoginID")
             Dim StrResult As String
             myLoginData = Microsoft.VisualBasic.Interaction.CreateObject("BizClass.NET")
-            StrResult = myLoginData.AssignToAgent("Incident", RealIncidentID, AssignedToGroup.SelectedItem.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            If Not IsNothing(AssignedToGroup.SelectedItem) Then StrResult = myLoginData.AssignToAgent("Incident", RealIncidentID, AssignedToGroup.SelectedItem.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
             myLoginData = Nothing
 
             'Get User Notifications
@@ -405,7 +405,7 @@ ErrorHandler:
             Dim Approver As String = Session("LoginID")
             Dim StrResult As String
             myLoginData = Microsoft.VisualBasic.Interaction.CreateObject("BizClass.NET")
-            StrResult = myLoginData.AssignToAgent("Change", RealIncidentID, AssignedToGroup.SelectedItem.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            If Not IsNothing(AssignedToGroup.SelectedItem) Then StrResult = myLoginData.AssignToAgent("Change", RealIncidentID, AssignedToGroup.SelectedItem.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
             myLoginData = Nothing
 
             'Get User Notifications
@@ -492,7 +492,9 @@ ErrorHandler:
         ClearIncident()
 
         ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""Thank you. Your Service Request has been submitted for processing. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        Exit Sub
 ErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
     Private Sub Product_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Product.SelectedIndexChanged
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
@@ -900,6 +902,7 @@ ErrorHandler:
         CompanyName.Text = ""
         Zip.Text = ""
         State.Items(0).Text = ""
+        State.SelectedIndex = 0
         Summary.Text = ""
         Priority.Items(0).Text = " "
         Priority.SelectedIndex = 0
