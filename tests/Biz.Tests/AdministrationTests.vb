@@ -443,4 +443,21 @@ Public Class AdministrationTests
         Assert.DoesNotContain("Resolved", Options(html, "FromStatus"))
     End Sub
 
+    <Fact> Public Sub CategorizationTakesAChosenVersionThatHasNoPlatforms()
+        Const P = "Categorization.aspx"
+        Dim product = Unique("T6Cat")
+        WebSession.DbScalar("INSERT INTO Categorizations (Product, Version, Platform, DB, Company, EAModule) VALUES (@p0, 'v1', 'Lin', 'PG', '', 'Incident'), (@p0, 'v2', '', '', '', 'Incident')", product)
+        Try
+            Dim s = Admin(P)
+            s.PostBack(P, Fields("EAModule", "Incident"), Nothing, "EAModule")
+            s.PostBack(P, Fields("ProductDropDown", product), Nothing, "ProductDropDown")
+            s.PostBack(P, Fields("VersionDropDown", "v1"), Nothing, "VersionDropDown")
+            s.PostBack(P, Fields("VersionDropDown", "v2"), Nothing, "VersionDropDown")
+            s.PostBack(P, Fields("Platform", "Win"), "SaveCategorization")
+            Assert.True(N("SELECT count(*) FROM Categorizations WHERE Product = @p0 AND Version = 'v2' AND Platform = 'Win'", product) = 1, "saved with v2")
+        Finally
+            WebSession.DbScalar("DELETE FROM Categorizations WHERE Product = @p0", product)
+        End Try
+    End Sub
+
 End Class

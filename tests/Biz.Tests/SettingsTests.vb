@@ -636,4 +636,32 @@ Public Class SettingsTests
         End Try
     End Sub
 
+    <Fact> Public Sub EMailSubmissionChoiceIsSaved()
+        Try
+            Dim s = Admin()
+            s.GetPage("email.aspx")
+            s.PostBack("email.aspx", Fields("DeliveryMethod", "SMTP-Port25", "SMTPServer", "127.0.0.78", "FromEmailAddress", "t@localhost", "PollingInterval", "30", "EmailSubmission", "Enabled"), "ModifyEmailSettings")
+            Assert.Equal("Enabled", DbText("SELECT EMailSubmission FROM EMailSettings WHERE SMTPServer = '127.0.0.78'"))
+        Finally
+            Exec("DELETE FROM EMailSettings WHERE SMTPServer = '127.0.0.78'")
+        End Try
+    End Sub
+
+    <Fact> Public Sub RecordLockListShowsAgainWhenItsLastPageIsGone()
+        Exec("INSERT INTO RecordLock (EAModule, EAModuleID, LockOwner) SELECT 'T6Page', -6100 - g, 'admin' FROM generate_series(1, 41) g")
+        Try
+            Dim s = Admin()
+            Dim html = s.GetPage("RecordLocking.aspx")
+            Dim pager = Regex.Match(html, "__doPostBack\(&#39;(DataGrid1[^&]*)&#39;,&#39;&#39;\)""[^>]*>&gt;</a>")
+            While pager.Success
+                html = s.PostBack("RecordLocking.aspx", Nothing, Nothing, pager.Groups(1).Value)
+                pager = Regex.Match(html, "__doPostBack\(&#39;(DataGrid1[^&]*)&#39;,&#39;&#39;\)""[^>]*>&gt;</a>")
+            End While
+            Exec("DELETE FROM RecordLock WHERE EAModule = 'T6Page' AND EAModuleID < -6101")
+            Assert.Contains("Viewing Page 1 of", s.GetPage("RecordLocking.aspx"))
+        Finally
+            Exec("DELETE FROM RecordLock WHERE EAModule = 'T6Page'")
+        End Try
+    End Sub
+
 End Class
