@@ -107,7 +107,7 @@ Partial Public Class Task
             rs.Close()
             objBiz = Nothing
         End If
-        StatusReason.Items.Add(" ")
+        If StatusReason.Items.Count < 1 Then StatusReason.Items.Add(" ")
 
         If Priority.Items.Count < 1 Then
             Priority.Items.Add(" ")
@@ -793,6 +793,7 @@ Partial Public Class Task
         End If
         SetLoginView()
 
+        Dim selectedAsset As String = AssetDropDownList.SelectedValue
         AssetDropDownList.Items.Clear()
         AssetDropDownList.Items.Add(" ")
         objBiz = CreateObject("BeldaLia.biz")
@@ -808,6 +809,7 @@ Partial Public Class Task
             AssetDropDownList.Items.Add(rs.Fields("Asset").Value)
             rs.MoveNext()
         End While
+        If Not IsNothing(AssetDropDownList.Items.FindByValue(selectedAsset)) Then AssetDropDownList.SelectedValue = selectedAsset
 
         rs.Close()
         objBiz = Nothing
