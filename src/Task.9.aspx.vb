@@ -40,6 +40,7 @@ Partial Class Task
         RecordSet = EAObj.getContact(ContactIDValue, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If RecordSet.EOF = True Then
+            RecordSet.Close()
             Exit Sub
         Else
             RecordSet.MoveFirst()
