@@ -666,4 +666,20 @@ Public Class ChangeTests
         Assert.DoesNotContain(otherValue, found)
     End Sub
 
+    ' Issue 39: the asset picked on a task (from its contact's assets) is the one saved.
+    <Fact> Public Sub TheAssetPickedOnATaskIsSaved()
+        Dim s = LoggedIn()
+        Dim contact = "i39c" & Guid.NewGuid().ToString("N").Substring(0, 8), asset = Unique("Laptop")
+        WebSession.DbScalar("INSERT INTO Contact (ContactID, FirstName, LastName, Phone, EMail, CompanyName) VALUES (@p0, 'Ann', 'Lee', '555-0101', 'ann@example.com', '')", contact)
+        WebSession.DbScalar("INSERT INTO Asset (Asset, AssetName, Owner) VALUES (@p0, @p0, @p1)", asset, contact)
+        Dim changeId = NewChange(s, Unique("Asset change"))
+        OpenChange(s, changeId)
+        s.PostBack("Change.aspx", Nothing, "CreateTask")
+        Assert.Contains(asset, Options(s.PostBack("Task.aspx", Fields("ContactID", contact), eventTarget:="ContactID"), "AssetDropDownList"))
+        Dim f = TaskFields(changeId, Unique("Asset task"))
+        f("AssetDropDownList") = asset
+        Dim id = CInt(Field(s.PostBack("Task.aspx", f, "SaveTask"), "DBID"))
+        Assert.Equal(asset, Scalar("SELECT TaskAssetID FROM Task WHERE TaskID = @p0", id))
+    End Sub
+
 End Class
