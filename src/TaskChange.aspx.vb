@@ -117,8 +117,8 @@ Public Class TaskChange
 
         '********************* Error Handling *******************************
 ErrorHandler:
-        ' When trapping is on, any runtime error above lands here. The method then ends without
-        ' rethrowing, and the rest of the page lifecycle carries on.
+        ' When trapping is on, any runtime error above lands here. The method shows the error and
+        ' ends without rethrowing, and the rest of the page lifecycle carries on.
         Dim message, vbcrlf
         vbcrlf = ControlChars.CrLf
         message = "An error has occured in the application. " & vbcrlf
@@ -127,6 +127,7 @@ ErrorHandler:
         message = message & "The error Souce is: " & Err.Source & vbcrlf
         message = message & "The error Help Context is: " & CStr(Err.HelpContext) & vbcrlf
         message = message & "The error Help File is: " & Err.HelpFile & vbcrlf
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
 
     End Sub
@@ -751,6 +752,7 @@ ErrorHandler:
         message = message & "The error Souce is: " & Err.Source & vbcrlf
         message = message & "The error Help Context is: " & CStr(Err.HelpContext) & vbcrlf
         message = message & "The error Help File is: " & Err.HelpFile & vbcrlf
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
     Private Sub ChangeConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChangeConsole.Click
@@ -1015,7 +1017,7 @@ ErrorHandler:
         objBiz = Interaction.CreateObject("EasyAccess.biz")
         'Function EAUpdate(ByVal DBID As String, ByVal SourceTable As String, ByVal Criteria As String, ByVal Submitter As String,  ByVal EAKeyArray As Object, ByVal AgentDBC As String, ByVal LoginID As String, ByVal SessionID As String) As String
         objUpdateReturnValue = objBiz.EAUpdate(strRecordLockTaskID, "Task", strSearchCriteria, LoggedInID, EAKeyArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        ' If EAUpdate raises under trapping, the lines below are skipped and Yes/No stay enabled.
+        ' If EAUpdate raises under trapping, the lines below are skipped, Yes/No stay enabled and the error is shown.
         objBiz = ""
 
         '*** Refresh Lists
@@ -1038,6 +1040,7 @@ ErrorHandler:
         message = message & "The error Souce is: " & Err.Source & vbcrlf
         message = message & "The error Help Context is: " & CStr(Err.HelpContext) & vbcrlf
         message = message & "The error Help File is: " & Err.HelpFile & vbcrlf
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
     ''' <summary>
     ''' There is no Handles clause; it only rebinds.
