@@ -380,12 +380,12 @@ Partial Class TaskSearch
                 End If
             End If
 
-            'If the User entered a valid Start and End date (ie: July 17 and July 18) Then  
+            'If the User entered a valid Start and/or End date (ie: July 17 and July 18) Then  
             '   override the time selection.  The start date will begin at 12:00am and the end
             '   date will end at 11:59:59pm of that day.  If the start and end date are the
             '   same value, then these values represent the time range between 12:00:00 am -
             '   11:59:59pm of that day.
-            If (IsDate(SDate.Text) And IsDate(EDate.Text)) Then
+            If ((IsDate(SDate.Text) Or SDate.Text = "") And (IsDate(EDate.Text) Or EDate.Text = "")) Then
                 CurrentDt = CDate(NewDateString)
 
                 SDateString = CStr(DateAndTime.Year(CurrentDt)) & "-" & CStr(DateAndTime.Month(CurrentDt)) & "-" & CStr(DateAndTime.Day(CurrentDt)) & " 00:00:01"
