@@ -321,6 +321,7 @@ ErrorHandler:
 
         Exit Sub
 ErrorHandler:
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", "'"), vbCr, " "), vbLf, " ") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
     Private Sub Logout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logout.Click
@@ -402,6 +403,7 @@ ErrorHandler:
             Session.Add("HighlightedTaskWorklog", e.Item.ItemIndex)
             Session.Remove("RecordLockTaskWorklogID")
             Session.Add("RecordLockTaskWorklogID", ChangeID)
+            Session.Remove("TaskWorklogWorklogID")
             Session.Remove("HighlightedTaskWorklogDate")
             Session.Add("HighlightedTaskWorklogDate", e.Item.Cells(1).Text)
             Session.Remove("HighlightedTaskWorklogDuration")
