@@ -682,4 +682,22 @@ Public Class ChangeTests
         Assert.Equal(asset, Scalar("SELECT TaskAssetID FROM Task WHERE TaskID = @p0", id))
     End Sub
 
+    ' Issue 39: a worklog picked after coming back to the task's worklogs is the one saved, not the one picked before leaving.
+    <Fact> Public Sub TheWorklogPickedAfterComingBackIsTheOneSaved()
+        Dim s = LoggedIn()
+        Dim taskId = NewTask(s, NewChange(s, Unique("Worklog pick change")), Unique("Worklog pick task"))
+        s.PostBack("Task.aspx", Nothing, "Worklog")
+        s.PostBack("TaskWorklog.aspx", Fields("WorklogEntry", "First entry", "WorklogDuration", "1"), "AddWorklog")
+        Dim listed = s.PostBack("TaskWorklog.aspx", Fields("WorklogEntry", "Second entry", "WorklogDuration", "2"), "AddWorklog")
+        Dim first = Scalar("SELECT min(TaskWorkLogID) FROM TaskWorkLog WHERE TaskID = @p0", taskId)
+        Dim second = Scalar("SELECT max(TaskWorkLogID) FROM TaskWorkLog WHERE TaskID = @p0", taskId)
+        s.PostBack("TaskWorklog.aspx", Nothing, eventTarget:=LinkTarget(listed, first))
+        s.PostBack("TaskWorklog.aspx", Nothing, "Associations")
+        listed = s.GetPage("TaskWorklog.aspx")
+        s.PostBack("TaskWorklog.aspx", Nothing, eventTarget:=LinkTarget(listed, second))
+        s.PostBack("TaskWorklog.aspx", Fields("WorklogEntry", "Second entry (changed)"), "AddWorklog")
+        Assert.Equal("First entry", Scalar("SELECT Comments FROM TaskWorkLog WHERE TaskWorkLogID = @p0", CInt(first)))
+        Assert.Equal("Second entry (changed)", Scalar("SELECT Comments FROM TaskWorkLog WHERE TaskWorkLogID = @p0", CInt(second)))
+    End Sub
+
 End Class
