@@ -700,4 +700,14 @@ Public Class ChangeTests
         Assert.Equal("Second entry (changed)", Scalar("SELECT Comments FROM TaskWorkLog WHERE TaskWorkLogID = @p0", CInt(second)))
     End Sub
 
+    ' Issue 39: the task search's Start Date finds a task that starts later that day.
+    <Fact> Public Sub TheTaskSearchFindsATaskByItsStartDay()
+        Dim s = LoggedIn()
+        Dim summary = Unique("Start day task")
+        NewTask(s, NewChange(s, Unique("Start day change")), summary)
+        s.GetPage("TaskSearch.aspx")
+        Dim found = s.PostBack("TaskSearch.aspx", Fields("AdvancedSearchCriteria", "Summary = '" & summary & "'", "SDate", "12/20/2026"), "QuickSearch")
+        Assert.Contains("Displaying 1-1 of 1", found)
+    End Sub
+
 End Class
