@@ -1126,7 +1126,9 @@ Partial Public Class c
         If Not rs.EOF Then
             Do While Not (rs.EOF)
 
-                Tier2.Items.Add(New ListItem(rs.Fields("Version").Value, rs.Fields("Version").Value))
+                If Tier2.Items.FindByValue(rs.Fields("Version").Value) Is Nothing Then
+                    Tier2.Items.Add(New ListItem(rs.Fields("Version").Value, rs.Fields("Version").Value))
+                End If
                 rs.MoveNext()
             Loop
         End If
@@ -1135,11 +1137,13 @@ Partial Public Class c
 
         'Populate Platform Drop Down List
         objEAGet = CreateObject("BeldaLia.biz")
-        rs = (objEAGet.EAget("Categorizations", "Platform, CategorizationID, EAModule", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) AND Platform = '" & Replace(Trim(Tier2.SelectedItem.Text), "'", "''") & "'", 99999, "Version", Session("LoginType"), Session("LoginID"), Session.SessionID))
+        rs = (objEAGet.EAget("Categorizations", "Platform, CategorizationID, EAModule", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) AND Version = '" & Replace(Trim(Tier2.SelectedItem.Text), "'", "''") & "'", 99999, "Version", Session("LoginType"), Session("LoginID"), Session.SessionID))
         If Not rs.EOF Then
             Do While Not (rs.EOF)
 
-                Tier3.Items.Add(New ListItem(rs.Fields("Platform").Value, rs.Fields("Platform").Value))
+                If Tier3.Items.FindByValue(rs.Fields("Platform").Value) Is Nothing Then
+                    Tier3.Items.Add(New ListItem(rs.Fields("Platform").Value, rs.Fields("Platform").Value))
+                End If
                 rs.MoveNext()
             Loop
         End If
@@ -1149,11 +1153,13 @@ Partial Public Class c
         'Populate DB Drop Down List
         objEAGet = CreateObject("BeldaLia.biz")
 
-        rs = (objEAGet.EAget("Categorizations", "DB, CategorizationID, EAModule", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) AND Version = '" & Replace(Trim(Tier3.SelectedItem.Text), "'", "''") & "'", 99999, "Version", Session("LoginType"), Session("LoginID"), Session.SessionID))
+        rs = (objEAGet.EAget("Categorizations", "DB, CategorizationID, EAModule", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) AND Platform = '" & Replace(Trim(Tier3.SelectedItem.Text), "'", "''") & "'", 99999, "Version", Session("LoginType"), Session("LoginID"), Session.SessionID))
 
         If Not rs.EOF Then
             Do While Not rs.EOF
-                Tier4.Items.Add(New ListItem(rs.Fields("DB").Value, rs.Fields("DB").Value))
+                If Tier4.Items.FindByValue(rs.Fields("DB").Value) Is Nothing Then
+                    Tier4.Items.Add(New ListItem(rs.Fields("DB").Value, rs.Fields("DB").Value))
+                End If
 
                 rs.MoveNext()
             Loop
