@@ -128,9 +128,10 @@ Partial Public Class f
         Session.Add("OrganizationDatagridType", "JournalEntries")
         Session.Remove("OrganizationPageIndex")
         BindData(Session("OrganizationDatagridType"))
+        Exit Sub
 
 ErrorHandler:
-        Exit Sub
+        ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 
@@ -179,8 +180,8 @@ ErrorHandler:
 
     Private Sub DeleteJournalEntryYes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteJournalEntryYes.Click
 
-        ' As in the save handler, errors skip the session and form reset only when Tracing is
-        ' "False".
+        ' As in the save handler, errors skip the session reset and show a message only when
+        ' Tracing is "False".
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
 
         Dim DefaultJournalEntry As String
@@ -217,9 +218,16 @@ ErrorHandler:
         ' Unlike save, this rebinds whatever list type is current rather than forcing journal
         ' entries.
         BindData(Session("OrganizationDatagridType"))
+        Exit Sub
 
 ErrorHandler:
-        Exit Sub
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & " "", vbCritical, """ & Session("MsgBoxTitle") & """</script>"
+            DeleteJournalEntry.Text = Application.Item(Session("Language") & " Delete Entry")
+            DeleteJournalEntry.Enabled = True
+            DeleteJournalEntryNo.Enabled = False
+            DeleteJournalEntryYes.Enabled = False
+        End If
     End Sub
 
     Private Sub ShowOpenIncidents_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowOpenIncidents.Click
