@@ -39,6 +39,7 @@ Partial Public Class f
         Dim objData() As Object
         Dim oSaveBiz As Object
         Dim sNow As String
+        Dim FileSaved As Boolean
 
         rsAttachments = New ADODB.Recordset
 
@@ -69,6 +70,7 @@ Partial Public Class f
         End If
 
         FileInput.PostedFile.SaveAs(sAttachmentFullPathname)
+        FileSaved = True
 
         ReDim objData(2555)
 
@@ -83,6 +85,7 @@ Partial Public Class f
 
         oSaveBiz = CreateObject("EasyAccess.biz")
         iAttachmentID = oSaveBiz.EASave("Attachments", "AttachmentID", objData, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        FileSaved = False
         oSaveBiz = Nothing
 
         AttachmentComments.Text = ""
@@ -131,6 +134,10 @@ Partial Public Class f
         BindData(Session("OrganizationDatagridType"))
 
 ErrorHandler:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " The Attachment could not be saved.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            If FileSaved Then File.Delete(sAttachmentFullPathname)
+        End If
     End Sub
 
     Private Sub DeleteNo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteNo.Click
@@ -196,11 +203,10 @@ ErrorHandler:
         Session.Remove("OrganizationPageIndex")
         BindData(Session("OrganizationDatagridType"))
 
-        If Err.Number <> 0 Then
+ErrorHandler:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Please select an Attachment to delete.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
         End If
-
-ErrorHandler:
     End Sub
 
     Private Sub DeleteAttachment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteAttachment.Click
