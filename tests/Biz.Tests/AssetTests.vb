@@ -757,4 +757,20 @@ Public Class AssetTests
         Assert.Equal("Ct" & u, Q("select Owner from Asset where Asset = @p0", tag))
     End Sub
 
+    <Fact> Public Sub ComponentTierListsOfferEachEntryOnceAfterPostbacks()
+        Dim s = Admin()
+        Dim p = Unique("CP")
+        Q("insert into Categorizations (Product, Version, Platform, DB, Company, EAModule) values (@p0, 'V9', 'Plat9', 'Db9', '', 'Asset')", p)
+        Try
+            s.GetPage("Component.aspx")
+            s.PostBack("Component.aspx", Nothing, "ClearButton")
+            s.PostBack("Component.aspx", F("Tier1", p), eventTarget:="Tier1")
+            s.PostBack("Component.aspx", F("Tier2", "V9"), eventTarget:="Tier2")
+            Dim html = s.PostBack("Component.aspx", F("Tier3", "Plat9"), eventTarget:="Tier3")
+            Assert.Single(Regex.Matches(html, ">V9</option>"))
+        Finally
+            Q("delete from Categorizations where Product = @p0", p)
+        End Try
+    End Sub
+
 End Class
