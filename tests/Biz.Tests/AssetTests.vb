@@ -773,4 +773,15 @@ Public Class AssetTests
         End Try
     End Sub
 
+    <Fact> Public Sub BlankOrganisationEmptiesTheComponentDepartments()
+        Dim s = Admin()
+        Dim u = DateTime.Now.Ticks.ToString().Substring(9)
+        Dim cid = NewOrganisation(u)
+        s.GetPage("Component.aspx")
+        s.PostBack("Component.aspx", Nothing, "ClearButton")
+        Assert.Contains(">De" & u & "<", Cascade(s, "Component.aspx", "ComponentSite", cid, u))
+        Dim html = s.PostBack("Component.aspx", F("Organization", "0"), eventTarget:="Organization")
+        Assert.DoesNotContain(">De" & u & "<", html)
+    End Sub
+
 End Class
