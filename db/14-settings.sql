@@ -53,9 +53,10 @@ ALTER TABLE IncidentWorklog ADD COLUMN IF NOT EXISTS WorklogDate timestamp;
 -- Incident columns the consoles, monitors and WebSubmit read or write.
 ALTER TABLE Incident ADD COLUMN IF NOT EXISTS ResolutionDate timestamp;
 
--- Task columns the Alternate Management Console lists.
+-- Task columns the Alternate Management Console lists, and the group the task search's visibility clause reads.
 ALTER TABLE Task ADD COLUMN IF NOT EXISTS AssignedTo varchar(100);
 ALTER TABLE Task ADD COLUMN IF NOT EXISTS CompletionDate timestamp;
+ALTER TABLE Task ADD COLUMN IF NOT EXISTS AssignedToGroup varchar(100);
 
 -- Incident and Change columns the public web form (WebSubmit.aspx) writes.
 ALTER TABLE Incident ADD COLUMN IF NOT EXISTS Address varchar(500);
