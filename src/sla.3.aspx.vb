@@ -583,7 +583,7 @@ Partial Public Class sla
                         If Trim(ProviderSite.SelectedItem.Text) <> "" Then
                             Dim ARS6
                             ARS6 = CreateObject("EasyAccess.biz")
-                            ID = ARS6.EAget("Organization", "OrganizationName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Value, "'", "''") & "' And BusinessUnitName = '" & Replace(ProviderBusinessUnit.SelectedItem.Value, "'", "''") & "' and SiteName = '" & Replace(ProviderSite.SelectedItem.Value, "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                            ID = ARS6.EAget("Organization", "OrganizationName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Text, "'", "''") & "' And BusinessUnitName = '" & Replace(ProviderBusinessUnit.SelectedItem.Text, "'", "''") & "' and SiteName = '" & Replace(ProviderSite.SelectedItem.Text, "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
                             ProviderOrganization.Items.Clear()
@@ -612,7 +612,7 @@ Partial Public Class sla
                         If Trim(ProviderOrganization.SelectedItem.Text) <> "" Then
                             Dim ARS7
                             ARS7 = CreateObject("EasyAccess.biz")
-                            ID = ARS7.EAget("Department", "DepartmentName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Value, "'", "''") & "' And BusinessUnitName = '" & Replace(ProviderBusinessUnit.SelectedItem.Value, "'", "''") & "' AND SiteName = '" & Replace(ProviderSite.SelectedItem.Value, "'", "''") & "'AND OrganizationName = '" & Replace(ProviderOrganization.SelectedItem.Value, "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                            ID = ARS7.EAget("Department", "DepartmentName", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Text, "'", "''") & "' And BusinessUnitName = '" & Replace(ProviderBusinessUnit.SelectedItem.Text, "'", "''") & "' AND SiteName = '" & Replace(ProviderSite.SelectedItem.Text, "'", "''") & "'AND OrganizationName = '" & Replace(ProviderOrganization.SelectedItem.Text, "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
                             ProviderDepartment.Items.Clear()
@@ -640,7 +640,7 @@ Partial Public Class sla
                         If Trim(ProviderDepartment.SelectedItem.Text) <> "" Then
                             Dim ARS8
                             ARS8 = CreateObject("EasyAccess.biz")
-                            ID = ARS8.EAget("Contact", "ContactID", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Value, "'", "''") & "' And BusinessUnitName = '" & Replace(ProviderBusinessUnit.SelectedItem.Value, "'", "''") & "' and SiteName = '" & Replace(ProviderSite.SelectedItem.Value, "'", "''") & "' AND OrganizationName = '" & Replace(ProviderOrganization.SelectedItem.Value, "'", "''") & "' AND DepartmentName = '" & Replace(ProviderDepartment.SelectedItem.Value, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                            ID = ARS8.EAget("Contact", "ContactID", "CompanyName = '" & Replace(ProviderCompany.SelectedItem.Text, "'", "''") & "' And BusinessUnitName = '" & Replace(ProviderBusinessUnit.SelectedItem.Text, "'", "''") & "' and SiteName = '" & Replace(ProviderSite.SelectedItem.Text, "'", "''") & "' AND OrganizationName = '" & Replace(ProviderOrganization.SelectedItem.Text, "'", "''") & "' AND DepartmentName = '" & Replace(ProviderDepartment.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
                             ProviderContact.Items.Clear()
@@ -758,7 +758,7 @@ Partial Public Class sla
                         If Trim(ReceiverBusinessUnit.SelectedItem.Text) <> "" Then
                             Dim ARS5
                             ARS5 = CreateObject("EasyAccess.biz")
-                            ID = ARS5.EAget("Site", "SiteName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Value, "'", "''") & "' And BusinessUnitName = '" & Replace(ReceiverBusinessUnit.SelectedItem.Value, "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                            ID = ARS5.EAget("Site", "SiteName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Text, "'", "''") & "' And BusinessUnitName = '" & Replace(ReceiverBusinessUnit.SelectedItem.Text, "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
                             ReceiverSite.Items.Clear()
@@ -786,7 +786,7 @@ Partial Public Class sla
                         If Trim(ReceiverSite.SelectedItem.Text) <> "" Then
                             Dim ARS6
                             ARS6 = CreateObject("EasyAccess.biz")
-                            ID = ARS6.EAget("Organization", "OrganizationName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Value, "'", "''") & "' And BusinessUnitName = '" & Replace(ReceiverBusinessUnit.SelectedItem.Value, "'", "''") & "' and SiteName = '" & Replace(ReceiverSite.SelectedItem.Value, "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                            ID = ARS6.EAget("Organization", "OrganizationName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Text, "'", "''") & "' And BusinessUnitName = '" & Replace(ReceiverBusinessUnit.SelectedItem.Text, "'", "''") & "' and SiteName = '" & Replace(ReceiverSite.SelectedItem.Text, "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
                             ReceiverOrganization.Items.Clear()
@@ -814,7 +814,7 @@ Partial Public Class sla
                         If Trim(ReceiverOrganization.SelectedItem.Text) <> "" Then
                             Dim ARS7
                             ARS7 = CreateObject("EasyAccess.biz")
-                            ID = ARS7.EAget("Department", "DepartmentName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Value, "'", "''") & "' And BusinessUnitName = '" & Replace(ReceiverBusinessUnit.SelectedItem.Value, "'", "''") & "' AND SiteName = '" & Replace(ReceiverSite.SelectedItem.Value, "'", "''") & "'AND OrganizationName = '" & Replace(ReceiverOrganization.SelectedItem.Value, "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                            ID = ARS7.EAget("Department", "DepartmentName", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Text, "'", "''") & "' And BusinessUnitName = '" & Replace(ReceiverBusinessUnit.SelectedItem.Text, "'", "''") & "' AND SiteName = '" & Replace(ReceiverSite.SelectedItem.Text, "'", "''") & "'AND OrganizationName = '" & Replace(ReceiverOrganization.SelectedItem.Text, "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
                             ReceiverDepartment.Items.Clear()
@@ -842,7 +842,7 @@ Partial Public Class sla
                         If Trim(ReceiverDepartment.SelectedItem.Text) <> "" Then
                             Dim ARS8
                             ARS8 = CreateObject("EasyAccess.biz")
-                            ID = ARS8.EAget("Contact", "ContactID", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Value, "'", "''") & "' And BusinessUnitName = '" & Replace(ReceiverBusinessUnit.SelectedItem.Value, "'", "''") & "' and SiteName = '" & Replace(ReceiverSite.SelectedItem.Value, "'", "''") & "' AND OrganizationName = '" & Replace(ReceiverOrganization.SelectedItem.Value, "'", "''") & "' AND DepartmentName = '" & Replace(ReceiverDepartment.SelectedItem.Value, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                            ID = ARS8.EAget("Contact", "ContactID", "CompanyName = '" & Replace(ReceiverCompany.SelectedItem.Text, "'", "''") & "' And BusinessUnitName = '" & Replace(ReceiverBusinessUnit.SelectedItem.Text, "'", "''") & "' and SiteName = '" & Replace(ReceiverSite.SelectedItem.Text, "'", "''") & "' AND OrganizationName = '" & Replace(ReceiverOrganization.SelectedItem.Text, "'", "''") & "' AND DepartmentName = '" & Replace(ReceiverDepartment.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                             rs2 = ID
                             counter = 1
                             ReceiverContact.Items.Clear()

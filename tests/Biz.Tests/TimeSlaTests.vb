@@ -642,4 +642,27 @@ Public Class TimeSlaTests
         End Try
     End Sub
 
+    ' Issue 39: an SLA opened with a receiver business unit lists the unit's sites.
+    <Fact> Public Sub OpenedSlaListsItsReceiverBusinessUnitsSites()
+        Dim s = Login()
+        Dim name = "SLA" & Stamp(), unit = "BU" & Stamp(), site = "Site" & Stamp()
+        Try
+            EnsureAcme()
+            WebSession.DbScalar("INSERT INTO BusinessUnit (BusinessUnitName, CompanyID, CompanyName) SELECT @p0, CompanyID, CompanyName FROM Company WHERE CompanyName = 'Acme Corp'", unit)
+            WebSession.DbScalar("INSERT INTO Site (SiteName, CompanyID, CompanyName, BusinessUnitID, BusinessUnitName) SELECT @p0, CompanyID, CompanyName, BusinessUnitID, BusinessUnitName FROM BusinessUnit WHERE BusinessUnitName = @p1", site, unit)
+            Dim html = s.GetPage("SLA.aspx")
+            Dim acme = OptionValue(html, "ReceiverCompany", "Acme Corp")
+            html = s.PostBack("SLA.aspx", F("ReceiverCompany", acme), Nothing, "ReceiverCompany")
+            s.PostBack("SLA.aspx", F("ReceiverBusinessUnit", OptionValue(html, "ReceiverBusinessUnit", unit)), Nothing, "ReceiverBusinessUnit")
+            Dim id = InputValue(s.PostBack("SLA.aspx", SlaFields(name), "SaveSLA"), "dbid")
+            Assert.Equal(unit, Db("SELECT ReceiverBusinessUnit FROM SLA WHERE SLAID = @p0", CInt(id)))
+            Dim sites = Regex.Match(OpenSla(s, id), "<select[^>]*name=""ReceiverSite"".*?</select>", RegexOptions.Singleline).Value
+            Assert.Contains(">" & site & "<", sites)
+        Finally
+            WebSession.DbScalar("DELETE FROM Site WHERE SiteName = @p0", site)
+            WebSession.DbScalar("DELETE FROM BusinessUnit WHERE BusinessUnitName = @p0", unit)
+            RemoveSla(name)
+        End Try
+    End Sub
+
 End Class
