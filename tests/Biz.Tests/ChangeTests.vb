@@ -710,4 +710,23 @@ Public Class ChangeTests
         Assert.Contains("Displaying 1-1 of 1", found)
     End Sub
 
+    ' Issue 39: an agent who may read Change but lacks Global View finds his own and unassigned tasks, not another's.
+    <Fact> Public Sub TheTaskSearchOfAnAgentWithoutGlobalViewListsHisOwnAndUnassignedTasks()
+        Dim reader = "i8reader", summary = Unique("Reader task")
+        WebSession.DbScalar("DELETE FROM Agents WHERE AgentID = @p0", reader)
+        WebSession.DbScalar("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress) VALUES (@p0, @p0, 'pw', 'Logged Out', 'English', @p0 || '@localhost')", reader)
+        WebSession.DbScalar("INSERT INTO Groups (GroupName, GroupStatus) SELECT 'I8 Change Readers', 'Active' WHERE NOT EXISTS (SELECT 1 FROM Groups WHERE GroupName = 'I8 Change Readers')")
+        WebSession.DbScalar("INSERT INTO GroupMembers (GroupID, AgentID) SELECT GroupID, @p0 FROM Groups WHERE GroupName = 'I8 Change Readers' ON CONFLICT DO NOTHING", reader)
+        WebSession.DbScalar("INSERT INTO GroupPermissions (GroupID, PermissionType, EAModule) SELECT GroupID, 'Read', 'Change' FROM Groups WHERE GroupName = 'I8 Change Readers' ON CONFLICT DO NOTHING")
+        WebSession.DbScalar("INSERT INTO Task (Summary, Status, AssignedTo) VALUES (@p0 || ' other', 'New', 'admin'), (@p0 || ' mine', 'New', @p1), (@p0 || ' open', 'New', NULL)", summary, reader)
+        Dim s As New WebSession()
+        s.Login(reader, "pw")
+        s.GetPage("TaskSearch.aspx")
+        Dim found = s.PostBack("TaskSearch.aspx", Fields("AdvancedSearchCriteria", "Summary like '" & summary & " %'"), "QuickSearch")
+        Dim grid = Regex.Match(found, "<table[^>]*id=""DataGrid1"".*?</table>", RegexOptions.Singleline).Value
+        Assert.Contains(summary & " mine", grid)
+        Assert.Contains(summary & " open", grid)
+        Assert.DoesNotContain(summary & " other", grid)
+    End Sub
+
 End Class
