@@ -35,7 +35,7 @@ Partial Public Class AssetAssociations
                 End If
             End If
         End If
-        If Trim(SearchCriteria.Text) <> "" Then
+        If Trim(SearchCriteria.Text) <> "" And PreSavedSearch = "" Then
             If Len(PreSavedSearch) > 0 Then
                 PreSavedSearch = PreSavedSearch & " And (" & SearchCriteria.Text & ")"
             Else

@@ -43,7 +43,7 @@ Partial Public Class ComponentAssociations
         End If
 
 
-        If Trim(SearchCriteria.Text) <> "" Then
+        If Trim(SearchCriteria.Text) <> "" And strGeneratedSearchCriteria = "" Then
             If Len(strGeneratedSearchCriteria) > 0 Then
                 strGeneratedSearchCriteria = strGeneratedSearchCriteria & " And (" & SearchCriteria.Text + ")"
             Else

@@ -44,7 +44,7 @@ Partial Class KnowledgebaseAssociations
             End If
         End If
 
-        If Trim(SearchCriteria.Text) <> "" Then
+        If Trim(SearchCriteria.Text) <> "" And BV = "" Then
             If Len(BV) > 0 Then
                 BV = BV & " And (" & SearchCriteria.Text & ")"
             Else

@@ -39,7 +39,7 @@ Partial Public Class KnownErrorAssociations
 
             End If
         End If
-        If Trim(SearchCriteria.Text) <> "" Then
+        If Trim(SearchCriteria.Text) <> "" And vPreCriteria = "" Then
             If Len(vPreCriteria) > 0 Then
                 vPreCriteria = vPreCriteria & " And (" & SearchCriteria.Text & ")"
             Else

@@ -40,7 +40,7 @@ Partial Public Class ProblemAssociations
                 End If
             End If
         End If
-        If Trim(SearchCriteria.Text) <> "" Then
+        If Trim(SearchCriteria.Text) <> "" And vSearchCriteria = "" Then
             If Len(vSearchCriteria) > 0 Then
                 vSearchCriteria = vSearchCriteria & " And (" & SearchCriteria.Text & ")"
             Else

@@ -36,7 +36,7 @@ Partial Class PurchaseOrderAssociations
             End If
         End If
 
-        If Trim(SearchCriteria.Text) <> "" Then
+        If Trim(SearchCriteria.Text) <> "" And FinalSearchCriteria = "" Then
             If Len(FinalSearchCriteria) > 0 Then
                 FinalSearchCriteria = FinalSearchCriteria & " And (" & SearchCriteria.Text & ")"
             Else
