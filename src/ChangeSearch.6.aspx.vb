@@ -43,7 +43,7 @@ Partial Class ChangeSearch
         End If
         MaxRows = Session("MaxRows")
         If (Session("LoginType") = "Agent" Or Session("LoginType") = "LDAP-Agent") And Session("IsAdmin") = False And CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Global View", "Change") = False Then 'Private view only
-            strSearchCriteria = strSearchCriteria & " and ((AssignedTo = '" & Replace(Session("LoginID"), "'", "''") & "') or ((AssignedToGroup = '' or AssignedToGroup is Null) and (AssignedTo = '' or AssignedTo is Null)) or (AssignedToGroup in (select GroupName from Groups where GroupID in (Select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))"
+            strSearchCriteria = "(" & strSearchCriteria & ") and ((AssignedTo = '" & Replace(Session("LoginID"), "'", "''") & "') or ((AssignedToGroup = '' or AssignedToGroup is Null) and (AssignedTo = '' or AssignedTo is Null)) or (AssignedToGroup in (select GroupName from Groups where GroupID in (Select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))"
         End If
         D = CreateObject("BizClass.NET") 'Calls class that processes stored procedures
         ds = D.EAGet("Change", "*", "(" & strSearchCriteria & ") and ChangeID > 0", MaxRows, Session("ChangeSearchSortColumn") & " " & Session("ChangeSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
