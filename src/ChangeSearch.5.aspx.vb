@@ -198,9 +198,9 @@ Partial Class ChangeSearch
                     Month(ActualDateValue) & "-" & _
                     DatePart("d", ActualDateValue)
                 If CriteriaString = "" Or CriteriaString = "Not " Then
-                    CriteriaString = CriteriaString & "ActualStartDate = '" & ActualDate & "'"
+                    CriteriaString = CriteriaString & "ActualStartDate >= '" & ActualDate & "'"
                 Else
-                    CriteriaString = CriteriaString & " And (ActualStartDate = '" & ActualDate & "')"
+                    CriteriaString = CriteriaString & " And (ActualStartDate >= '" & ActualDate & "')"
                 End If
             End If
         End If
@@ -211,12 +211,12 @@ Partial Class ChangeSearch
                 CompletionDateValue = EDate.Text
                 CompletionDate = Year(CompletionDateValue) & "-" & _
                     Month(CompletionDateValue) & "-" & _
-                    DatePart("d", CompletionDateValue)
+                    DatePart("d", CompletionDateValue) & " 23:59:59"
 
                 If CriteriaString = "" Or CriteriaString = "Not " Then
-                    CriteriaString = CriteriaString & "CompletionDate = '" & CompletionDate & "'"
+                    CriteriaString = CriteriaString & "CompletionDate <= '" & CompletionDate & "'"
                 Else
-                    CriteriaString = CriteriaString & " And (CompletionDate = '" & CompletionDate & "')"
+                    CriteriaString = CriteriaString & " And (CompletionDate <= '" & CompletionDate & "')"
                 End If
 
             End If

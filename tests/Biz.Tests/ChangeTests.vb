@@ -729,4 +729,16 @@ Public Class ChangeTests
         Assert.DoesNotContain(summary & " other", grid)
     End Sub
 
+    ' Issue 39: the change search's Start Date finds a change that starts later that day.
+    <Fact> Public Sub TheChangeSearchFindsAChangeByItsStartDay()
+        Dim s = LoggedIn()
+        Dim summary = Unique("Start day change")
+        NewChange(s, summary)
+        s.GetPage("Change.aspx")
+        s.PostBack("Change.aspx", Fields("ActualStartDate", "12/20/2026 10:00:00 PM"), "SaveChange")
+        s.GetPage("ChangeSearch.aspx")
+        Dim found = s.PostBack("ChangeSearch.aspx", Fields("AdvancedSearchCriteria", "Summary = '" & summary & "'", "SDate", "12/20/2026"), "QuickSearch")
+        Assert.Contains("Displaying 1-1 of 1", found)
+    End Sub
+
 End Class
