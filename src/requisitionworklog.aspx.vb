@@ -99,8 +99,8 @@ Public Class RequisitionWorklog
             DeleteWorklog.Enabled = True
         End If
 
-        If Not IsNothing(Session.Item("WorklogSelectionPageIndex")) Then
-            DataGrid1.CurrentPageIndex = Session.Item("WorklogSelectionPageIndex")
+        If Not IsNothing(Session.Item("RequisitionWorklogPageIndex")) Then
+            DataGrid1.CurrentPageIndex = Session.Item("RequisitionWorklogPageIndex")
         End If
         ds = New DataSet
 
@@ -373,7 +373,9 @@ ErrorHandler:
             TempObject = Session.Item("RecordLockRequisitionID")
             BindData()
         End If
+        Exit Sub
 ErrorHandler:
+        ErrorMessage.Text = "<script language=" & Chr(34) & "vbscript" & Chr(34) & ">MsgBox  " & Chr(34) & " " & Replace(Replace(Replace(Err.Description, Chr(34), "'"), vbCr, " "), vbLf, " ") & " " & Chr(34) & ", vbInformation, " & Chr(34) & Session.Item("MsgBoxTitle") & Chr(34) & "</script>"
         Exit Sub
     End Sub
 
@@ -555,6 +557,7 @@ ErrorHandler:
         vColumn4.DataField = "Comments"
         DataGrid1.Columns.Add(vColumn4)
 
+        If DataGrid1.CurrentPageIndex * DataGrid1.PageSize >= ds.Tables(0).Rows.Count Then DataGrid1.CurrentPageIndex = 0
         DataGrid1.DataSource = ds.Tables(0)
         DataGrid1.DataBind()
 
@@ -665,6 +668,7 @@ ErrorHandler:
         BindData()
         Exit Sub
 ErrorHandler:
+        ErrorMessage.Text = "<script language=" & Chr(34) & "vbscript" & Chr(34) & ">MsgBox  " & Chr(34) & " " & Replace(Replace(Replace(Err.Description, Chr(34), "'"), vbCr, " "), vbLf, " ") & " " & Chr(34) & ", vbInformation, " & Chr(34) & Session.Item("MsgBoxTitle") & Chr(34) & "</script>"
         Exit Sub
     End Sub
 

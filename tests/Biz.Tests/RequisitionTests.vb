@@ -509,4 +509,18 @@ Public Class RequisitionTests
         Assert.Matches("<input[^>]*name=""DeletePreSavedCriteria"" value=""Delete Criteria"" id=", html)
     End Sub
 
+    ' Job: a worklog chosen on the grid's second page is shown with that page still open.
+    <Fact> Public Sub Job04_WorklogChosenOnTheSecondPageKeepsThatPage()
+        Dim s = Login()
+        Dim id = CreateRequisition(s, "Paged worklogs " & Stamp())
+        Dim P = "RequisitionWorklog.aspx"
+        Db("INSERT INTO RequisitionWorkLog (RequisitionID, Comments, HoursWorked, WorkLogDate, Agent) SELECT @p0, 'call ' || g, 1, timestamp '2024-01-01' + g * interval '1 day', @p1 FROM generate_series(1, 11) g", id, Agent)
+        Dim oldest = Db("SELECT min(RequisitionWorkLogID) FROM RequisitionWorkLog WHERE RequisitionID = @p0", id)
+        Dim html = s.GetPage(P)
+        html = s.PostBack(P, Nothing, Nothing, Links(html, "DataGrid1").First(Function(l) l(1) = "&gt;")(0))
+        html = s.PostBack(P, Nothing, Nothing, Links(html, "DataGrid1").First(Function(l) l(1) = oldest)(0))
+        Assert.Equal(oldest, Field(html, "WorklogID"))
+        Assert.Contains(Links(html, "DataGrid1"), Function(l) l(1) = oldest)
+    End Sub
+
 End Class
