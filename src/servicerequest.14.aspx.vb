@@ -212,7 +212,7 @@ Partial Public Class ServiceRequest
         End If
 
         'reload groups
-        If Trim(AssignedToGroup.SelectedItem.Text) = "" AndAlso Session("GroupAssignments") = "Enabled" Then
+        If (IsNothing(AssignedToGroup.SelectedItem) OrElse Trim(AssignedToGroup.SelectedItem.Text) = "") AndAlso Session("GroupAssignments") = "Enabled" Then
             Dim sProduct() As Object
             ReDim sProduct(4)
             If Not IsNothing(Product.SelectedItem) AndAlso Product.SelectedItem.Value <> " " Then
@@ -454,6 +454,8 @@ Partial Public Class ServiceRequest
 
 Return
 errorhandler:
+        If Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
+        If Not rstUser Is Nothing AndAlso rstUser.State <> 0 Then rstUser.Close()
     End Sub
 
 End Class
