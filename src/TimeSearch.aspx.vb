@@ -489,7 +489,7 @@ ErrorHandler:
         MyRecordset.Close()
         DBObject = Nothing
         DBObject = CreateObject("EasyAccess.biz")
-        DBObject.EASQL("Insert into TimeEntryDataSummary (C1, C2, C3) Select Distinct C1, C2, Sum(C3) as C3 from TimeEntryData Group By C1, C2", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        DBObject.EASQL("Insert into TimeEntryDataSummary (C1, C2, C3) Select Distinct C1, C2, Sum(C3) as C3 from TimeEntryData where C1 = '" & Replace(Session("LoginID"), "'", "''") & "' Group By C1, C2", Session("LoginType"), Session("LoginID"), Session.SessionID)
         DBObject = Nothing
         DBObject = CreateObject("EasyAccess.biz")
         If Trim(AgentCriteria3).Length > 0 Then
