@@ -364,6 +364,7 @@ ErrorHandler:
 
         Exit Sub
 ErrorHandler:
+        If Err.Number <> 0 AndAlso Not myReportDocument Is Nothing Then myReportDocument.Close() : myReportDocument.Dispose()
         ErrorHandlerForm(sender, e)
     End Sub
 #End Region

@@ -76,6 +76,7 @@ Partial Public Class Group
         Response.End()
 
 ErrorHandler:
+        If Err.Number <> 0 AndAlso Not myReportDocument Is Nothing Then myReportDocument.Close() : myReportDocument.Dispose()
     End Sub
 
     Private Sub AdministratorConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AdministratorConsole.Click

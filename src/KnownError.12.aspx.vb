@@ -102,6 +102,7 @@ Partial Public Class KnownError
         End If
 
 ErrorHandler:
+        If Err.Number <> 0 AndAlso Not Report Is Nothing Then Report.Close() : Report.Dispose()
 
     End Sub
 

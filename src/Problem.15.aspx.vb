@@ -293,6 +293,7 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
+        If Err.Number <> 0 AndAlso Not report Is Nothing Then report.Close() : report.Dispose()
         ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Err.Description & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
         GoTo PROC_EXIT
     End Sub

@@ -245,6 +245,7 @@ PROC_EXIT:
 
 
 PROC_EXIT:
+        If Err.Number <> 0 AndAlso Not crReportDocument Is Nothing Then crReportDocument.Close() : crReportDocument.Dispose()
         Exit Sub
 
     End Sub

@@ -311,7 +311,8 @@ EventHandler: Exit Sub
         Response.End()
 
 
-EventHandler: Exit Sub
+EventHandler:
+        If Err.Number <> 0 AndAlso Not myReportDocument Is Nothing Then myReportDocument.Close() : myReportDocument.Dispose()
     End Sub
 
     '***********************************************************************************************************************************

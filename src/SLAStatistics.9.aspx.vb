@@ -238,6 +238,7 @@ myErrorHandler:
         Response.End()
 
 myErrorHandler:
+        If Err.Number <> 0 AndAlso Not myReportDocument Is Nothing Then myReportDocument.Close() : myReportDocument.Dispose()
     End Sub 'PrintReport_Click
 
 End Class 'SLAStatistics

@@ -88,6 +88,7 @@ HandleErr:
     End Function
 
     Private Sub PrintIncident_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PrintIncident.Click
+        Dim myReportDocument As ReportDocument
 
         If Session("Tracing") = "False" Then
             On Error GoTo HandleErr
@@ -102,7 +103,7 @@ HandleErr:
             Dim myTableLogOnInfos As New TableLogOnInfos
             Dim myTableLogOnInfo As New TableLogOnInfo
             Dim myConnectionInfo As New ConnectionInfo
-            Dim myReportDocument As New ReportDocument
+            myReportDocument = New ReportDocument
             Dim myPath As String
 
 
@@ -195,7 +196,7 @@ HandleErr:
             Dim myTableLogOnInfos As New TableLogOnInfos
             Dim myTableLogOnInfo As New TableLogOnInfo
             Dim myConnectionInfo As New ConnectionInfo
-            Dim myReportDocument As New ReportDocument
+            myReportDocument = New ReportDocument
             Dim myPath As String
 
             If Right(Session("ReportsURL"), 1) <> "\" Then
@@ -267,6 +268,7 @@ HandleErr:
         End If
 
 HandleErr:
+        If Err.Number <> 0 AndAlso Not myReportDocument Is Nothing Then myReportDocument.Close() : myReportDocument.Dispose()
         ''Return to call form
         Exit Sub
     End Sub

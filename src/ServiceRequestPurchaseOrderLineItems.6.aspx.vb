@@ -232,6 +232,7 @@ ErrorHandler:
         Response.End()
 
 ErrorHandler:
+        If Err.Number <> 0 AndAlso Not rptReport Is Nothing Then rptReport.Close() : rptReport.Dispose()
 
     End Sub
 
