@@ -49,7 +49,7 @@ Partial Public Class Change
             If databaseRS.EOF Then
                 databaseRS.Close()
                 bizObj1 = Nothing
-                Exit Sub
+                GoTo PlatformGroups
             Else
                 Database.Items.Clear()
                 Database.Items.Add(" ") 'add an empty list item
@@ -71,6 +71,7 @@ Partial Public Class Change
             bizObj1 = Nothing
         End If ' not isnothing
 
+PlatformGroups:
         'Group Assignments
         If Session("GroupAssignments") = "Enabled" Then
 
