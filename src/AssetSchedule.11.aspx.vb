@@ -203,6 +203,7 @@ Partial Public Class AssetSchedule
             AssignedTo.Items.Clear()
             AssignedTo.Items.Add(ContactItem)
             AssignedTo.Items.Add(" ")
+            SQL = ""
             objScreen = CreateObject("EasyAccess.biz")
             Rs = objScreen.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Company.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not Rs.EOF Then

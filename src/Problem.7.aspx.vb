@@ -194,6 +194,7 @@ Partial Public Class Problem
             Me.ContactID.Items.Clear()
             Me.ContactID.Items.Add(ContactVal)
             Me.ContactID.Items.Add(" ")
+            strProduct = ""
             objEasyAccess = CreateObject("EasyAccess.biz")
             Recs = objEasyAccess.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Me.CompanyDropDownList.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Recs.EOF = False Then

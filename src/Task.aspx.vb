@@ -228,6 +228,7 @@ Partial Public Class c
 			AssignedTo.Items.Clear()
 			AssignedTo.Items.Add(PrevAssignedTo)
 			AssignedTo.Items.Add(" ")
+			CurrValue = ""
 			EAObj = CreateObject("EasyAccess.biz")
 			Results = EAObj.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(company.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 			If Not Results.EOF Then
