@@ -915,7 +915,7 @@ Inherits System.Web.UI.Page
                         End If
                         tempobj2.Close()
                         tempobj = Nothing
-                        Department.Items.Add(New ListItem("", ""))
+                        AssignedTo.Items.Add(New ListItem("", ""))
                     End If 'Process Department SelectedItem
                 End If 'Process Organization SelectedItem
             Else

@@ -309,9 +309,6 @@ Partial Public Class Incident
                 Next
                 MyDS.Dispose()
                 MyObj = Nothing
-                ' The organization list ends with a second blank entry, in addition to the one in
-                ' second position.
-                Organization.Items.Add(New ListItem("", ""))
             End If
         End If
         '****************************************************************************

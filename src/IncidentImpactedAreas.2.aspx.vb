@@ -239,7 +239,7 @@ ErrorHandler:
                 End If
 
                 ' sCon is Nothing only if no earlier block added a condition; the query is then
-                ' skipped and the list keeps only the saved value and blanks.
+                ' skipped and the list keeps only the saved value and blank.
                 If Not IsNothing(sCon) Then
                     o = CreateObject("BizClass.NET")
                     DS = o.EAGet("Organization", "OrganizationName", sCon, 99999, "OrganizationName", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -251,7 +251,6 @@ ErrorHandler:
                     DS.Dispose()
                     o = Nothing
                 End If
-                Organization.Items.Add(New ListItem("", ""))
             End If
         End If
         If Not IsNothing(Session.Item("IncidentImpactedAreaDepartment")) Then

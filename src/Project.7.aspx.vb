@@ -178,8 +178,6 @@ Partial Class Project
                 End If
                 cmbrs.Close()
                 obj = Nothing
-                ' This adds a second blank entry, placed after the loaded organization names.
-                Organization.Items.Add(New ListItem("", ""))
             End If
         End If
 

@@ -379,8 +379,7 @@ Partial Public Class Asset
                     'Add a first place holder so that the selected pulldown wont be just giving 
                     Organization.Items.Add(New ListItem(Session("AssetOrganization"), Session("AssetOrganization")))
                 End If
-                ' This blank entry comes second, after the saved organization; another blank is
-                ' added at the end after loading.
+                ' This blank entry comes second, after the saved organization.
                 Organization.Items.Add(New ListItem("", ""))  'Add: put a top blank line
 
                 'Make the OrganizationFilter
@@ -417,10 +416,6 @@ Partial Public Class Asset
                 End With
 
                 ocn_GlobalRestore = Nothing
-
-                ' This second blank entry puts an empty choice at the bottom of the Organization
-                ' list as well.
-                Organization.Items.Add(New ListItem("", ""))  'Add: put a top blank line
 
             End If
         End If
