@@ -113,10 +113,9 @@ Public Class escalations
         If Session("LoggedIn") Is Nothing Then
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
-        ' For non-administrators the response ends here, so nothing below runs or renders.
+        ' For non-administrators the load stops here; the handlers that change data check again.
         If Session("IsAdmin") = False Then
             Response.Write("<script language=""vbscript"">MsgBox(""You must be an EasyAccess Administrator to view this page."")</script>")
-            Response.End()
             Exit Sub
         End If
         If StillLoggedIn() = False Then
@@ -467,6 +466,7 @@ ErrHandler:
         If IsNothing(Session("LoginID")) Then
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
+        If Session("IsAdmin") = False Then Exit Sub
         If EscalationStartCriteria.Text = "" Then
             Response.Write("<script language=""vbscript"">MsgBox(""Please enter the Escalation Start Criteria."")</script>")
             Exit Sub
@@ -673,6 +673,7 @@ ErrHandler:
         If Session.Item("Tracing") = "False" Then
             On Error GoTo ErrHandler
         End If
+        If Session("IsAdmin") = False Then Exit Sub
 
         Dim ReturnValue As Object
         Dim biz As Object = CreateObject("EasyAccess.biz")
