@@ -77,7 +77,7 @@ Partial Class KnownError
 
         ' This is the only StatusReason item added here. Item 0 must exist before the record's
         ' StatusReason is written into it.
-        StatusReason.Items.Add(" ")
+        If StatusReason.Items.Count < 1 Then StatusReason.Items.Add(" ")
 
 
         '*******************Load Priority Dropdown*********************
