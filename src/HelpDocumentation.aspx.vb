@@ -246,12 +246,10 @@ PROC_EXIT:
         DeleteYes.Enabled = False
         DeleteNo.Enabled = False
 
-        If Err.Number <> 0 Then
-            ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " Please select an Attachment to delete.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
-            GoTo PROC_EXIT
-        End If
-
 PROC_EXIT:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " Please select an Attachment to delete.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+        End If
 
     End Sub
 
