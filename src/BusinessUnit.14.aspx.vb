@@ -31,6 +31,7 @@ Partial Public Class BusinessUnit
         Dim CriteriaArray() As Object
         Dim AttachmentID As Object
         Dim NowStr As String
+        Dim FileSaved As Boolean
         ' Determine file name of user's source file.
         FileNm = FileInput.PostedFile.FileName
         Str = FileNm
@@ -59,6 +60,7 @@ Partial Public Class BusinessUnit
             Directory.CreateDirectory(Session.Item("AttachmentUNC") & "\BusinessUnit" & Session("RecordLockBusinessUnitID"))
         End If
         FileInput.PostedFile.SaveAs(FileNm)
+        FileSaved = True
         ReDim CriteriaArray(2555)
         Dim UploadTime As Date = Date.Now()
         NowStr = Year(UploadTime) & "-" & Month(UploadTime) & "-" & Day(UploadTime) & " " & Hour(UploadTime) & ":" & Minute(UploadTime) & ":" & Second(UploadTime)
@@ -70,6 +72,7 @@ Partial Public Class BusinessUnit
         CriteriaArray(5) = "Comments = '" & Replace(AttachmentComments.Text, "'", "''") & "'"
         NewAttachment = CreateObject("EasyAccess.biz")
         AttachmentID = NewAttachment.EASave("Attachments", "AttachmentID", CriteriaArray, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+        FileSaved = False
         NewAttachment = Nothing
         AttachmentComments.Text = ""
         JournalEntry.Visible = False
@@ -110,6 +113,10 @@ Partial Public Class BusinessUnit
         Session.Remove("BusinessUnitPageIndex")
         BindData(Session.Item("BusinessUnitDatagridType"))
 errorhandler:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session.Item("Language") & " The Attachment could not be saved.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            If FileSaved Then File.Delete(FileNm)
+        End If
     End Sub
 
     Private Sub DeleteNo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeleteNo.Click
