@@ -60,6 +60,7 @@ Skip:
             Session.Add("HighlightedChangeWorklog", e.Item.ItemIndex)
             Session.Remove("RecordLockChangeWorklogID")
             Session.Add("RecordLockChangeWorklogID", key)
+            Session.Remove("ChangeWorklogWorklogID")
             Session.Remove("HighlightedChangeWorklogDate")
             ' Cells 1, 3 and 4 are the Date, Duration and Comments columns in the order
             ' BindData adds them, so reordering those columns changes what is copied here.

@@ -423,6 +423,7 @@ ErrorHandler:
             Session.Add("ProblemHighlightedWorklog", e.Item.ItemIndex)
             Session.Remove("RecordLockProblemWorklogID")
             Session.Add("RecordLockProblemWorklogID", id)
+            Session.Remove("ProblemWorklogWorklogID")
 
             Session.Remove("ProblemHighlightedWorklogDate")
             Session.Add("ProblemHighlightedWorklogDate", e.Item.Cells(1).Text)
