@@ -460,4 +460,18 @@ Public Class AdministrationTests
         End Try
     End Sub
 
+    ' Issue 39: an agent who is no administrator is told off by the escalations page and cannot delete an escalation there.
+    <Fact> Public Sub EscalationIsNotDeletedByAnAgentWhoIsNoAdministrator()
+        Const P = "Escalations.aspx"
+        WebSession.DbScalar("INSERT INTO Agents (AgentID, Name, AgentPassword, AgentStatus, Status, EMailAddress) VALUES ('t5agent', 'T5 Agent', 'pw', 'Available', 'Logged Out', 't5agent@localhost') ON CONFLICT DO NOTHING")
+        Dim id = CInt(WebSession.DbScalar("INSERT INTO Escalations (StartEscalationCriteria, EAModule, Enabled) VALUES ('Status = ''Open''', 'Incident', 'FALSE') RETURNING EscalationID"))
+        Dim agent As New WebSession()
+        agent.Login("t5agent", "pw")
+        Assert.Contains("You must be an EasyAccess Administrator", agent.GetPage(P))
+        agent.PostBack(P, Fields("dbid", CStr(id)), "DeleteEscalation")
+        agent.PostBack(P, Fields("dbid", CStr(id)), "Yes")
+        Assert.True(N("SELECT count(*) FROM Escalations WHERE EscalationID = @p0", id) = 1, "escalation kept")
+        WebSession.DbScalar("DELETE FROM Escalations WHERE EscalationID = @p0", id)
+    End Sub
+
 End Class
