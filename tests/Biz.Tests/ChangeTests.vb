@@ -741,4 +741,22 @@ Public Class ChangeTests
         Assert.Contains("Displaying 1-1 of 1", found)
     End Sub
 
+    ' Issue 39: the change worklog picked after coming back is the one saved, not the one picked before.
+    <Fact> Public Sub TheChangeWorklogPickedAfterComingBackIsTheOneSaved()
+        Dim s = LoggedIn()
+        Dim changeId = NewChange(s, Unique("Change worklog pick"))
+        s.PostBack("Change.aspx", Nothing, "Worklogs")
+        s.PostBack("ChangeWorklog.aspx", Fields("WorklogEntry", "First entry", "WorklogDuration", "1"), "AddWorklog")
+        Dim listed = s.PostBack("ChangeWorklog.aspx", Fields("WorklogEntry", "Second entry", "WorklogDuration", "2"), "AddWorklog")
+        Dim first = Scalar("SELECT min(ChangeWorkLogID) FROM ChangeWorkLog WHERE ChangeID = @p0", changeId)
+        Dim second = Scalar("SELECT max(ChangeWorkLogID) FROM ChangeWorkLog WHERE ChangeID = @p0", changeId)
+        s.PostBack("ChangeWorklog.aspx", Nothing, eventTarget:=LinkTarget(listed, first))
+        s.PostBack("ChangeWorklog.aspx", Nothing, "ApprovalsButton")
+        listed = s.GetPage("ChangeWorklog.aspx")
+        s.PostBack("ChangeWorklog.aspx", Nothing, eventTarget:=LinkTarget(listed, second))
+        s.PostBack("ChangeWorklog.aspx", Fields("WorklogEntry", "Second entry (changed)"), "AddWorklog")
+        Assert.Equal("First entry", Scalar("SELECT Comments FROM ChangeWorkLog WHERE ChangeWorkLogID = @p0", CInt(first)))
+        Assert.Equal("Second entry (changed)", Scalar("SELECT Comments FROM ChangeWorkLog WHERE ChangeWorkLogID = @p0", CInt(second)))
+    End Sub
+
 End Class
