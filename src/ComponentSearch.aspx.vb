@@ -534,31 +534,31 @@ ErrorHandler:
 
         If Trim(ReceivedDate.Text).Length <> 0 Then
             DateValue = ReceivedDate.Text
-            strDateValue = Year(DateValue) & "-" & Month(DateValue) & "-" & Day(DateValue) & " 00:00:00"
+            strDateValue = Year(DateValue) & "-" & Month(DateValue) & "-" & Day(DateValue)
             If theComponentValue = "" Then
-                theComponentValue = "ReceivedDate = '" & strDateValue & "'"
+                theComponentValue = "ReceivedDate >= '" & strDateValue & "' And ReceivedDate <= '" & strDateValue & " 23:59:59'"
             Else
-                theComponentValue = theComponentValue + [Operator] & "ReceivedDate = '" & strDateValue & "'"
+                theComponentValue = theComponentValue + [Operator] & "ReceivedDate >= '" & strDateValue & "' And ReceivedDate <= '" & strDateValue & " 23:59:59'"
             End If
         End If
 
         If Trim(DeployedDate.Text).Length <> 0 Then
             DateValue = DeployedDate.Text
-            strDateValue = Year(DateValue) & "-" & Month(DateValue) & "-" & Day(DateValue) & " 00:00:00"
+            strDateValue = Year(DateValue) & "-" & Month(DateValue) & "-" & Day(DateValue)
             If theComponentValue = "" Then
-                theComponentValue = "DeployedDate = '" & strDateValue & "'"
+                theComponentValue = "DeployedDate >= '" & strDateValue & "' And DeployedDate <= '" & strDateValue & " 23:59:59'"
             Else
-                theComponentValue = theComponentValue + [Operator] & "DeployedDate = '" & strDateValue & "'"
+                theComponentValue = theComponentValue + [Operator] & "DeployedDate >= '" & strDateValue & "' And DeployedDate <= '" & strDateValue & " 23:59:59'"
             End If
         End If
 
         If Trim(AvailabilityDate.Text).Length <> 0 Then
             DateValue = AvailabilityDate.Text
-            strDateValue = Year(DateValue) & "-" & Month(DateValue) & "-" & Day(DateValue) & " 00:00:00"
+            strDateValue = Year(DateValue) & "-" & Month(DateValue) & "-" & Day(DateValue)
             If theComponentValue = "" Then
-                theComponentValue = "AvailabilityDate = '" & strDateValue & "'"
+                theComponentValue = "AvailabilityDate >= '" & strDateValue & "' And AvailabilityDate <= '" & strDateValue & " 23:59:59'"
             Else
-                theComponentValue = theComponentValue + [Operator] & "AvailabilityDate = '" & strDateValue & "'"
+                theComponentValue = theComponentValue + [Operator] & "AvailabilityDate >= '" & strDateValue & "' And AvailabilityDate <= '" & strDateValue & " 23:59:59'"
             End If
         End If
         If Trim(AdvancedSearchCriteria.Text).Length <> 0 Then

@@ -1088,12 +1088,12 @@ UnexpectedError:
             'assign value in textbox into a *temp* var.
             KBDateString = KBDate.Text
 
-            WorkDateTime1String = Year(KBDateString) & "-" & Month(KBDateString) & "-" & Day(KBDateString) & " 00:00:00"
+            WorkDateTime1String = Year(KBDateString) & "-" & Month(KBDateString) & "-" & Day(KBDateString)
 
             If Len(SearchString) > 1 And SearchString <> "Not " Then
-                SearchString = SearchString & " " & LogicalSearchString & " KBDate = '" & WorkDateTime1String & "'"
+                SearchString = SearchString & " " & LogicalSearchString & " (KBDate >= '" & WorkDateTime1String & "' And KBDate <= '" & WorkDateTime1String & " 23:59:59')"
             Else
-                SearchString = DateCriteria & " KBDate = '" & WorkDateTime1String & "'"
+                SearchString = DateCriteria & " (KBDate >= '" & WorkDateTime1String & "' And KBDate <= '" & WorkDateTime1String & " 23:59:59')"
             End If
         End If
 

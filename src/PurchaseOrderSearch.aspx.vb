@@ -374,17 +374,16 @@ ProcError:
             End If
             SearchDate = OrderDate.Text
             dtADate = CDate(SearchDate)
-            ' Month and day are not zero-padded, so the fifth of July gives "-7-5 00:00:00". With
-            ' an equality test, only rows whose stored value is exactly midnight of that day
-            ' match.
-            SearchDate = Year(dtADate) & "-" & Month(dtADate) & "-" & Day(dtADate) & " 00:00:00"
+            ' Month and day are not zero-padded, so the fifth of July gives "-7-5". Rows stored at
+            ' any time of that day match.
+            SearchDate = Year(dtADate) & "-" & Month(dtADate) & "-" & Day(dtADate)
             'need to change from date to character string for compare
             DateFrom = SearchDate
             'special case for a single date lookup
             If SearchCriteriaString = "" Then
-                SearchCriteriaString = "OrderDate = '" & SearchDate & "'"
+                SearchCriteriaString = "OrderDate >= '" & SearchDate & "' And OrderDate <= '" & SearchDate & " 23:59:59'"
             Else
-                SearchCriteriaString = SearchCriteriaString & " and OrderDate = '" & SearchDate & "'"
+                SearchCriteriaString = SearchCriteriaString & " and OrderDate >= '" & SearchDate & "' And OrderDate <= '" & SearchDate & " 23:59:59'"
             End If
         End If
         If ReceivingDate.Text <> "" Or ReceivingDate.Text <> "" Then
@@ -396,16 +395,16 @@ ProcError:
             End If
             SearchDate = ReceivingDate.Text
             dtDDate = CDate(SearchDate)
-            ' The received date is normalised the same way as the order date: midnight of the
-            ' chosen day, with an exact match.
-            SearchDate = Year(dtDDate) & "-" & Month(dtDDate) & "-" & Day(dtDDate) & " 00:00:00"
+            ' The received date is matched the same way as the order date: any time of the
+            ' chosen day.
+            SearchDate = Year(dtDDate) & "-" & Month(dtDDate) & "-" & Day(dtDDate)
             'need to change from date to character string for compare
             DateFrom = SearchDate
             'special case for a single date lookup
             If SearchCriteriaString = "" Then
-                SearchCriteriaString = "ReceivingDate = '" & SearchDate & "'"
+                SearchCriteriaString = "ReceivingDate >= '" & SearchDate & "' And ReceivingDate <= '" & SearchDate & " 23:59:59'"
             Else
-                SearchCriteriaString = SearchCriteriaString & " and ReceivingDate = '" & SearchDate & "'"
+                SearchCriteriaString = SearchCriteriaString & " and ReceivingDate >= '" & SearchDate & "' And ReceivingDate <= '" & SearchDate & " 23:59:59'"
             End If
         End If
         ' A search with no filters set is stored as "1=1", which returns every order up to

@@ -440,9 +440,8 @@ PageError:
             End If
         End If
 
-        ' Dates are matched with equality against midnight of that day, written without zero
-        ' padding. Day 7 of month 3 of year Y becomes "Y-3-7 00:00:00". Only values stored with no
-        ' time part can match.
+        ' Dates are matched from midnight to 23:59:59 of that day, written without zero padding.
+        ' Day 7 of month 3 of year Y becomes "Y-3-7".
         If Me.OrderDate.Text <> "" Or Me.OrderDate.Text <> "" Then
             If (IsNothing(OrderDate) = False) AndAlso ((IsDate(OrderDate.Text) = False) And Me.OrderDate.Text <> "") Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " The Order Date is not a correct Date / Time format. Please use the Calendar to select.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
@@ -456,14 +455,14 @@ PageError:
             ' days for different locales.
             Dim datDate1 As Date = CDate(strDate1)
 
-            strDate1Formatted = Year(datDate1) & "-" & Month(datDate1) & "-" & Day(datDate1) & " 00:00:00"
+            strDate1Formatted = Year(datDate1) & "-" & Month(datDate1) & "-" & Day(datDate1)
 
             strDate1 = strDate1Formatted
 
             If SQLProductString = "" Then
-                SQLProductString = "OrderDate = '" & strDate1 & "'"
+                SQLProductString = "OrderDate >= '" & strDate1 & "' And OrderDate <= '" & strDate1 & " 23:59:59'"
             Else
-                SQLProductString = SQLProductString & " and OrderDate = '" & strDate1 & "'"
+                SQLProductString = SQLProductString & " and OrderDate >= '" & strDate1 & "' And OrderDate <= '" & strDate1 & " 23:59:59'"
             End If
         End If
         If Me.ReceivingDate.Text <> "" Or Me.ReceivingDate.Text <> "" Then
@@ -478,14 +477,14 @@ PageError:
 
             Dim datDate1 As Date = CDate(strDate1)
 
-            strDate1Formatted = Year(datDate1) & "-" & Month(datDate1) & "-" & Day(datDate1) & " 00:00:00"
+            strDate1Formatted = Year(datDate1) & "-" & Month(datDate1) & "-" & Day(datDate1)
 
             strDate1 = strDate1Formatted
 
             If SQLProductString = "" Then
-                SQLProductString = "ReceivingDate = '" & strDate1 & "'"
+                SQLProductString = "ReceivingDate >= '" & strDate1 & "' And ReceivingDate <= '" & strDate1 & " 23:59:59'"
             Else
-                SQLProductString = SQLProductString & " and ReceivingDate = '" & strDate1 & "'"
+                SQLProductString = SQLProductString & " and ReceivingDate >= '" & strDate1 & "' And ReceivingDate <= '" & strDate1 & " 23:59:59'"
             End If
         End If
 

@@ -927,11 +927,11 @@ ErrorHandler:
         If Trim(ReceivedDate.Text).Length = 0 Then
         Else
             D = CDate(ReceivedDate.Text)
-            SelectString = Year(D) & "-" & Month(D) & "-" & Day(D) & " 00:00:00"
+            SelectString = Year(D) & "-" & Month(D) & "-" & Day(D)
             If WhereClause = "" Then
-                WhereClause = "ReceiveDate = '" & SelectString & "'"
+                WhereClause = "ReceiveDate >= '" & SelectString & "' And ReceiveDate <= '" & SelectString & " 23:59:59'"
             Else
-                WhereClause = WhereClause & AndClause & "ReceiveDate = '" & SelectString & "'"
+                WhereClause = WhereClause & AndClause & "ReceiveDate >= '" & SelectString & "' And ReceiveDate <= '" & SelectString & " 23:59:59'"
             End If
         End If
         '----------------------------------------------------------------------
@@ -947,11 +947,11 @@ ErrorHandler:
         If Trim(DeployedDate.Text).Length = 0 Then
         Else
             D = CDate(DeployedDate.Text)
-            SelectString = Year(D) & "-" & Month(D) & "-" & Day(D) & " 00:00:00"
+            SelectString = Year(D) & "-" & Month(D) & "-" & Day(D)
             If WhereClause = "" Then
-                WhereClause = "InstallDate = '" & SelectString & "'"
+                WhereClause = "InstallDate >= '" & SelectString & "' And InstallDate <= '" & SelectString & " 23:59:59'"
             Else
-                WhereClause = WhereClause & AndClause & "InstallDate = '" & SelectString & "'"
+                WhereClause = WhereClause & AndClause & "InstallDate >= '" & SelectString & "' And InstallDate <= '" & SelectString & " 23:59:59'"
             End If
         End If
         '----------------------------------------------------------------------
@@ -967,11 +967,11 @@ ErrorHandler:
         If Trim(SupportDate.Text).Length = 0 Then
         Else
             D = CDate(SupportDate.Text)
-            SelectString = Year(D) & "-" & Month(D) & "-" & Day(D) & " 00:00:00"
+            SelectString = Year(D) & "-" & Month(D) & "-" & Day(D)
             If WhereClause = "" Then
-                WhereClause = "AuditDate = '" & SelectString & "'"
+                WhereClause = "AuditDate >= '" & SelectString & "' And AuditDate <= '" & SelectString & " 23:59:59'"
             Else
-                WhereClause = WhereClause & AndClause & "AuditDate = '" & SelectString & "'"
+                WhereClause = WhereClause & AndClause & "AuditDate >= '" & SelectString & "' And AuditDate <= '" & SelectString & " 23:59:59'"
             End If
         End If
 
