@@ -40,7 +40,7 @@ Partial Public Class Change
             End If
 
             ' When no platform matches, the Platform and Database lists are reset to a blank entry
-            ' and the method returns. The group lists keep their old items.
+            ' and the group lists are refreshed below.
             If settingsRS.EOF Then
                 Platform.Items.Clear()
                 Platform.Items.Add(" ")
@@ -48,7 +48,7 @@ Partial Public Class Change
                 Database.Items.Add(" ")
                 settingsRS.Close()
                 agntObj = Nothing
-                Exit Sub
+                GoTo VersionGroups
             End If
 
             Platform.Items.Clear()
@@ -77,6 +77,7 @@ Partial Public Class Change
             agntObj = Nothing
         End If
 
+VersionGroups:
         If Session("GroupAssignments") = "Enabled" Then
             Dim pDataRR As ADODB.Recordset
             Dim pDataR As System.Data.DataRow
