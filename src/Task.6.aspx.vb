@@ -181,7 +181,7 @@ ProductChangeErr:
             Me.Database.Items.Add(" ")
             rsResults.Close()
             objSearch = Nothing
-            Exit Sub
+            GoTo VersionGroups
         End If
 
         Me.Platform.Items.Clear()
@@ -207,6 +207,7 @@ ProductChangeErr:
 
         ' If Group Assignment is enabled, populate the Implementor Group DropDown with valid Groups for this Product/Version
 
+VersionGroups:
         If Session("GroupAssignments") = "Enabled" Then
 
             If Not IsNothing(Me.Product.SelectedItem) AndAlso Me.Product.SelectedItem.Value <> " " Then
