@@ -192,10 +192,10 @@ Partial Public Class ProjectSearch
                       CType(Month(CType(Deadline.Text, Date)), String) + "-" + _
                       CType(Day(CType(Deadline.Text, Date)), String)
             If sqlwhere = "" Then
-                sqlwhere = "Deadline = '" + Trim(textand) + "'"
+                sqlwhere = "Deadline >= '" + Trim(textand) + "' And Deadline <= '" + Trim(textand) + " 23:59:59'"
 
             Else
-                sqlwhere = sqlwhere + temptext + "Deadline = '" + Trim(textand) + "'"
+                sqlwhere = sqlwhere + temptext + "Deadline >= '" + Trim(textand) + "' And Deadline <= '" + Trim(textand) + " 23:59:59'"
             End If
         End If
 
@@ -206,10 +206,10 @@ Partial Public Class ProjectSearch
                       CType(Month(CType(AuditDate.Text, Date)), String) + "-" + _
                       CType(Day(CType(AuditDate.Text, Date)), String)
             If sqlwhere = "" Then
-                sqlwhere = "AuditDate = '" + Trim(textand) + "'"
+                sqlwhere = "AuditDate >= '" + Trim(textand) + "' And AuditDate <= '" + Trim(textand) + " 23:59:59'"
 
             Else
-                sqlwhere = sqlwhere + temptext + "AuditDate = '" + Trim(textand) + "'"
+                sqlwhere = sqlwhere + temptext + "AuditDate >= '" + Trim(textand) + "' And AuditDate <= '" + Trim(textand) + " 23:59:59'"
             End If
         End If
 
