@@ -45,7 +45,7 @@ Partial Public Class ChangeAssociations
                 End If
             End If
         End If
-        If Not Trim(SearchCriteria.Text) = "" Then
+        If Not Trim(SearchCriteria.Text) = "" And SQLWhere = "" Then
             If Len(SQLWhere) > 0 Then
                 SQLWhere = SQLWhere & " And (" & SearchCriteria.Text & ")"
             Else

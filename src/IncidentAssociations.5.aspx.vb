@@ -46,7 +46,7 @@ Partial Public Class IncidentAssociations
                 End If
             End If
         End If
-        If (trim(Me.SearchCriteria.Text) = "") = False Then
+        If (trim(Me.SearchCriteria.Text) = "") = False And SearchCriteria2 = "" Then
             If Len(SearchCriteria2) > 0 Then
                 SearchCriteria2 = SearchCriteria2 + " And (" & Me.SearchCriteria.Text & ")"
             Else

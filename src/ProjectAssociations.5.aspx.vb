@@ -48,7 +48,7 @@ Partial Class ProjectAssociations
                 End If
             End If
         End If
-        If Not Trim(SearchCriteria.Text) = "" Then
+        If Not Trim(SearchCriteria.Text) = "" And PresavedSearchCriteria = "" Then
             If Len(PresavedSearchCriteria) > 0 Then
                 PresavedSearchCriteria = PresavedSearchCriteria & " And (" & SearchCriteria.Text & ")"
             Else

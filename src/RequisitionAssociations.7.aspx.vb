@@ -40,7 +40,7 @@ Partial Public Class RequisitionAssociations
                 End If
             End If
         End If
-        If (Trim(SearchCriteria.Text) <> "") Then
+        If (Trim(SearchCriteria.Text) <> "") And UserCriteria = "" Then
             If Len(UserCriteria) > 0 Then
                 UserCriteria = UserCriteria & " And (" & SearchCriteria.Text & ")"
             Else

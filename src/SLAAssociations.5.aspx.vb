@@ -46,7 +46,7 @@ Partial Public Class SLAAssociations
             End If
         End If
 
-        If Not (Trim(Me.SearchCriteria.Text) = "") Then
+        If Not (Trim(Me.SearchCriteria.Text) = "") And WhereClause = "" Then
             If Len(WhereClause) > 0 Then
                 WhereClause = WhereClause & " And (" & Me.SearchCriteria.Text & ")"
             Else

@@ -48,7 +48,7 @@ Partial Public Class SoftwareAssociations
             'First, check if any search criteria were entered. If not, keep going. If yes, check if there were pre-defined conditions before adding it to the search criteria.
         End If
 
-        If Not Trim(SearchCriteria.Text) = "" Then
+        If Not Trim(SearchCriteria.Text) = "" And Criteria = "" Then
             If Len(Criteria) > 0 Then
                 Criteria = Criteria & " And (" & SearchCriteria.Text & ")"
             Else
