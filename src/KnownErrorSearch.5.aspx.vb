@@ -225,7 +225,7 @@ Err_Handler:
         ' skip this filter.
         If (Session("LoginType") = "Agent" Or Session("LoginType") = "LDAP-Agent") And Session("IsAdmin") = False Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''", Compare:=vbBinaryCompare), "Global View", "Incident") = False Then
-                SqlString &= " and ((AssignedTo = '" & Replace(Session("LoginID"), "'", "''", Compare:=vbBinaryCompare) & _
+                SqlString = "(" & SqlString & ") and ((AssignedTo = '" & Replace(Session("LoginID"), "'", "''", Compare:=vbBinaryCompare) & _
                     "') or ((AssignedToGroup = '' or AssignedToGroup is Null) and (AssignedTo = '' or AssignedTo is Null)) or (AssignedToGroup in (select GroupName from Groups where GroupID in (Select GroupID from GroupMembers where AgentID = '" & _
                     Replace(Session("LoginID"), "'", "''", Compare:=vbBinaryCompare) & "'))))"
             End If

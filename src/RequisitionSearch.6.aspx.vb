@@ -38,7 +38,7 @@ Partial Public Class RequisitionSearch
         End If
 
         If (Session("LoginType") = "Agent" Or Session("LoginType") = "LDAP-Agent") And Session("IsAdmin") = False And CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Global View", "Incident") = False Then
-            SearchCriteriaString = SearchCriteriaString & " and ((AssignedTo = '" & Replace(Session("LoginID"), "'", "''") & "') or ((AssignedToGroup = '' or AssignedToGroup is Null) and (AssignedTo = '' or AssignedTo is Null)) or (AssignedToGroup in (select GroupName from Groups where GroupID in (Select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))"
+            SearchCriteriaString = "(" & SearchCriteriaString & ") and ((AssignedTo = '" & Replace(Session("LoginID"), "'", "''") & "') or ((AssignedToGroup = '' or AssignedToGroup is Null) and (AssignedTo = '' or AssignedTo is Null)) or (AssignedToGroup in (select GroupName from Groups where GroupID in (Select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))"
         End If
 
         SearchCriteriaString = SearchCriteriaString & " And RequisitionID > 0"

@@ -52,7 +52,7 @@ Partial Class Search
         If IsNothing(Session("SearchSortColumnNumber")) Then Session.Add("SearchSortColumnNumber", 0)
 
         If (Session("LoginType") = "Agent" Or Session("LoginType") = "LDAP-Agent") And Session("IsAdmin") = False And Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Global View", "Incident") Then
-            conn = conn & " and ((AssignedTo = '" & Replace(Session("LoginID"), "'", "''") & "') or ((AssignedToGroup = '' or AssignedToGroup is Null) and (AssignedTo = '' or AssignedTo is Null)) or (AssignedToGroup in (select GroupName from Groups where GroupID in (Select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))"
+            conn = "(" & conn & ") and ((AssignedTo = '" & Replace(Session("LoginID"), "'", "''") & "') or ((AssignedToGroup = '' or AssignedToGroup is Null) and (AssignedTo = '' or AssignedTo is Null)) or (AssignedToGroup in (select GroupName from Groups where GroupID in (Select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))"
         End If
 
         conn = conn + " And IncidentID > 0"
