@@ -44,7 +44,7 @@ Partial Class ChangeSearch
 
         If Not IsNothing(AdvancedSearchCriteria.Text) And Trim(AdvancedSearchCriteria.Text) <> "" Then
             If Len(CriteriaString) < 1 Then
-                CriteriaString = AdvancedSearchCriteria.Text
+                CriteriaString = "(" & AdvancedSearchCriteria.Text & ")"
             Else
                 CriteriaString = CriteriaString & " And (" & AdvancedSearchCriteria.Text & ")"
             End If

@@ -218,7 +218,7 @@ Partial Public Class ProjectSearch
                 sqlwhere = Trim(AdvancedSearchCriteria.Text)
 
             Else
-                sqlwhere = sqlwhere + temptext + Trim(AdvancedSearchCriteria.Text)
+                sqlwhere = sqlwhere + temptext + "(" + Trim(AdvancedSearchCriteria.Text) + ")"
             End If
         End If
 

@@ -982,9 +982,9 @@ ErrorHandler:
         If Trim(AdvancedSearchCriteria.Text).Length = 0 Then
         Else
             If WhereClause = "" Then
-                WhereClause = Trim(AdvancedSearchCriteria.Text)
+                WhereClause = "(" & Trim(AdvancedSearchCriteria.Text) & ")"
             Else
-                WhereClause = WhereClause & AndClause & Trim(AdvancedSearchCriteria.Text)
+                WhereClause = WhereClause & AndClause & "(" & Trim(AdvancedSearchCriteria.Text) & ")"
             End If
         End If
 
