@@ -694,49 +694,27 @@ Partial Public Class TimeCalendar
         ' Frequency + 30 needs a 31-day month starting on a Saturday (Frequency 1). It is the only
         ' layout that puts two days of the month in row 6.
         If Frequency + 30 = CountMonth(Month(MyDate) - 1) Then
-            If CountMonth(1) = 29 Then
-                ' Row 5 continues straight from row 4. C61 and C62 take the last two days, and row
-                ' 6 is greyed from C63.
-                C51.Text = Frequency + 22
-                C52.Text = Frequency + 23
-                C53.Text = Frequency + 24
-                C54.Text = Frequency + 25
-                C55.Text = Frequency + 26
-                C56.Text = Frequency + 27
-                C57.Text = Frequency + 28
-                C61.Text = CountMonth(Month(MyDate) - 1) - 1
-                C62.Text = CountMonth(Month(MyDate) - 1)
-                C63.Text = "1"
-                C64.Text = "2"
-                C65.Text = "3"
-                C66.Text = "4"
-                C67.Text = "5"
-                C63Panel.BackColor = Drawing.Color.Gainsboro
-                C64Panel.BackColor = Drawing.Color.Gainsboro
-                C65Panel.BackColor = Drawing.Color.Gainsboro
-                C66Panel.BackColor = Drawing.Color.Gainsboro
-                C67Panel.BackColor = Drawing.Color.Gainsboro
-            Else
-                C51.Text = Frequency + 22
-                C52.Text = Frequency + 23
-                C53.Text = Frequency + 24
-                C54.Text = Frequency + 25
-                C55.Text = Frequency + 26
-                C56.Text = Frequency + 27
-                C57.Text = Frequency + 28
-                C61.Text = CountMonth(Month(MyDate) - 1) - 1
-                C62.Text = CountMonth(Month(MyDate) - 1)
-                C63.Text = "1"
-                C64.Text = "2"
-                C65.Text = "3"
-                C66.Text = "4"
-                C67.Text = "5"
-                C63Panel.BackColor = Drawing.Color.Gainsboro
-                C64Panel.BackColor = Drawing.Color.Gainsboro
-                C65Panel.BackColor = Drawing.Color.Gainsboro
-                C66Panel.BackColor = Drawing.Color.Gainsboro
-                C67Panel.BackColor = Drawing.Color.Gainsboro
-            End If
+            ' Row 5 continues straight from row 4. C61 and C62 take the last two days, and row
+            ' 6 is greyed from C63.
+            C51.Text = Frequency + 22
+            C52.Text = Frequency + 23
+            C53.Text = Frequency + 24
+            C54.Text = Frequency + 25
+            C55.Text = Frequency + 26
+            C56.Text = Frequency + 27
+            C57.Text = Frequency + 28
+            C61.Text = CountMonth(Month(MyDate) - 1) - 1
+            C62.Text = CountMonth(Month(MyDate) - 1)
+            C63.Text = "1"
+            C64.Text = "2"
+            C65.Text = "3"
+            C66.Text = "4"
+            C67.Text = "5"
+            C63Panel.BackColor = Drawing.Color.Gainsboro
+            C64Panel.BackColor = Drawing.Color.Gainsboro
+            C65Panel.BackColor = Drawing.Color.Gainsboro
+            C66Panel.BackColor = Drawing.Color.Gainsboro
+            C67Panel.BackColor = Drawing.Color.Gainsboro
         End If
 
         ' Month names are application-level strings keyed by the session language, a space, and
