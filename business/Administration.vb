@@ -1,4 +1,4 @@
-' The administration pages' own methods (issue 3): groups, their members and permissions.
+' The administration pages' own methods: groups, their members and permissions.
 ' Tables: Groups, GroupMembers, GroupPermissions (db/01-core.sql), columns added in
 ' db/13-administration.sql. The pages pass login IDs with their quotes doubled for SQL text; Unquote
 ' undoes that and the values are bound as @p0.. parameters.

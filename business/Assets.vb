@@ -1,4 +1,4 @@
-' The business-layer methods only the asset and component pages call (issue 9): read an asset,
+' The business-layer methods only the asset and component pages call: read an asset,
 ' delete an asset, its components or a component.
 ' Where clauses come from the pages as SQL text (given SQL, used as is); ids go in as parameters.
 

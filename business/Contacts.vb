@@ -1,4 +1,4 @@
-' Business-layer methods of the contact pages (issue 5): Contact, LDAPContact.
+' Business-layer methods of the contact pages: Contact, LDAPContact.
 ' A contact's login is its ContactID; contacts are members of group 4 (saveGroupMember on save).
 
 Partial Public Class EasyAccessBiz

@@ -1,4 +1,4 @@
-' Issue 16's business methods: the knowledge base entries the KB pages (and the problem and known error
+' The business methods for the knowledge base entries the KB pages (and the problem and known error
 ' pages that create an entry) read, save and delete.
 Partial Public Class EasyAccessBiz
 

@@ -1,4 +1,4 @@
-' The business-layer methods only the Problem and KnownError pages (issue 7) call.
+' The business-layer methods only the Problem and KnownError pages call.
 Partial Public Class EasyAccessBiz
 
     ''' <summary>

@@ -1,4 +1,4 @@
-' Business-layer methods only the requisition pages call (issue 13).
+' Business-layer methods only the requisition pages call.
 Partial Public Class EasyAccessBiz
 
     ' The requisition search's contact list: FirstName and LastName of the contacts matching Where

@@ -1,7 +1,7 @@
 Imports System.Data
 
 ''' <summary>
-''' Business-layer methods only the service-request pages call (issue 11): the request
+''' Business-layer methods only the service-request pages call: the request
 ''' templates' record (an Incident row, its ID negative for a template) and its removal.
 ''' </summary>
 Partial Public Class EasyAccessBiz

@@ -1,4 +1,4 @@
-' Issue 4's business methods: administration, settings and the user's own pages.
+' The business methods of the administration, settings and the user's own pages.
 Partial Public Class EasyAccessBiz
 
 #Region " Record lock policy "

@@ -1,4 +1,4 @@
--- Administration, people and routing (issue 3): the tables and columns the administration pages
+-- Administration, people and routing: the tables and columns the administration pages
 -- use beyond db/01-core.sql and db/04-lists.sql: groups, assignments, categorizations, statuses,
 -- association types, modules, notifications, escalations and audited fields.
 -- Names are spelled as the code spells them. Loaded after 04-lists.sql; it can be run again.

@@ -1,4 +1,4 @@
--- Issue 4: administration, settings and the user's own pages; the monitors and management consoles;
+-- Administration, settings and the user's own pages; the monitors and management consoles;
 -- public web submission. Tables and columns these pages use beyond db/01-core.sql and db/04-lists.sql.
 -- Names as the code spells them. It can be run again.
 

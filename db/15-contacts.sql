@@ -1,4 +1,4 @@
--- Part: contacts and the organisation (issue 5): Company, BusinessUnit, Site, Organization, Department,
+-- Part: contacts and the organisation: Company, BusinessUnit, Site, Organization, Department,
 -- Contact, and the record tabs these pages share (JournalEntry, Association, PreDefinedAttribute), the
 -- columns the contact pages read from the related work tables, and IncidentWorkLog (EMailContact).
 -- Re-runnable: CREATE TABLE IF NOT EXISTS with the key, then ADD COLUMN IF NOT EXISTS.

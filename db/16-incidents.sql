@@ -1,4 +1,4 @@
--- Part: incidents (issue 6). The incident record and its tabs (work log, attachments, approvals,
+-- Part: incidents. The incident record and its tabs (work log, attachments, approvals,
 -- attributes, impacted areas, associations, resolution), the incident console, quick tickets
 -- (Incident rows with negative IDs) and the incident search. Re-runnable: columns are added with
 -- ADD COLUMN IF NOT EXISTS; those that 01-core.sql or an earlier part declares are not repeated.

@@ -1,4 +1,4 @@
--- Problems and known errors (issue 7): the tables and columns the Problem and KnownError pages and
+-- Problems and known errors: the tables and columns the Problem and KnownError pages and
 -- their tabs (worklog, attachments, associations, finance, impacted areas, resolution, audit, searches)
 -- use beyond db/01-core.sql and db/04-lists.sql. Names are spelled as the code spells them; dates the
 -- code writes as 'y-m-d h:m:s' text are timestamps. Loaded after 04-lists.sql; it can be run again.

@@ -1,4 +1,4 @@
--- Issue 8: changes and tasks. Tables and columns the Change, Task, ChangeApprovals, *Associations,
+-- Changes and tasks. Tables and columns the Change, Task, ChangeApprovals, *Associations,
 -- *Attachments, ChangeAttributes, *Audit, ChangeConsole, ChangeFinance, ChangeImpactedAreas,
 -- ChangeSearch, TaskSearch, *Worklog, TaskChange and PreDefinedRiskLevel pages read and write,
 -- named as the code spells them; text the code quotes is varchar/text, numbers it writes unquoted

@@ -1,4 +1,4 @@
--- Assets and components (issue 9): the asset and component records, their tabs (finance, schedule,
+-- Assets and components: the asset and component records, their tabs (finance, schedule,
 -- associations, attributes, licences), the lists their pages pick from, and the templates
 -- (rows with negative ids). Re-runnable: every table is created with its key only if missing, and
 -- each column is added if missing, so other parts may share a table.

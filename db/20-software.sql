@@ -1,4 +1,4 @@
--- Software (issue 10): the software product record, its licences (IndividualLicense) and the lists
+-- Software: the software product record, its licences (IndividualLicense) and the lists
 -- the software pages pick from. The tabs (Finance, Attribute, Schedule, Association, Attachments,
 -- Audit) use the shared tables of the other parts with EAModule = 'Software'.
 -- Re-runnable: each table is created with its key only if missing, each column added if missing.

@@ -1,4 +1,4 @@
--- Part: service requests (issue 11). Re-runnable: tables are created if missing, columns added if missing.
+-- Part: service requests. Re-runnable: tables are created if missing, columns added if missing.
 -- Request templates are rows with negative IDs in Incident, Change or Requisition (Inbound = 'ServiceRequest').
 
 ALTER TABLE Requisition

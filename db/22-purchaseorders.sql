@@ -1,4 +1,4 @@
--- Purchase orders (issue 12): the tables and columns the PurchaseOrder and ServiceRequestPurchaseOrder pages and
+-- Purchase orders: the tables and columns the PurchaseOrder and ServiceRequestPurchaseOrder pages and
 -- their tabs (line items, catalogue, approvals, associations, attachments, preview, e-mail to the supplier,
 -- searches) use beyond db/01-core.sql and db/04-lists.sql. Names as the code spells them; dates the code writes
 -- as 'y-m-d h:m:s' text are timestamps; numbers it writes unquoted or compares are numeric. Re-runnable.

@@ -1,4 +1,4 @@
--- Requisitions (issue 13): the columns the requisition pages read and write beyond db/01-core.sql's
+-- Requisitions: the columns the requisition pages read and write beyond db/01-core.sql's
 -- Requisition, and the worklog, approval, association, attachment and purchase-order columns they use.
 -- Re-runnable.
 

@@ -1,4 +1,4 @@
--- Part: issue 15, time and SLAs (TimeCalendar, TimeDayTimer, TimeSearch, PreDefinedTimeCodes, SLA pages).
+-- Part: time and SLAs (TimeCalendar, TimeDayTimer, TimeSearch, PreDefinedTimeCodes, SLA pages).
 -- Re-runnable: tables are created and columns added if missing; those an earlier file declares are not repeated.
 
 -- Day planner slots (TimeDayTimer): one row per filled slot of a login's day; the day is midnight.

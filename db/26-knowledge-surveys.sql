@@ -1,4 +1,4 @@
--- Issue 16: knowledge base and surveys. Re-runnable.
+-- Knowledge base and surveys. Re-runnable.
 
 -- Knowledge base entries (the incident part creates the table with the columns it writes).
 ALTER TABLE KnowledgeBase

@@ -1,4 +1,4 @@
--- Issue 17: reports. Re-runnable.
+-- Reports. Re-runnable.
 
 -- The Crystal report catalogue (ReportAdministration saves it, ReportSelection and ReportPreview read
 -- it): the .rpt file's name in the reports folder (ReportSettings.ReportPath), the module it belongs

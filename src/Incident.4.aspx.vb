@@ -704,7 +704,7 @@ Partial Public Class Incident
                 Session.Remove("CurrentIncidentID")
                 Session.Add("CurrentIncidentID", objIncidentDR("IncidentID").ToString)
             End If
-            'Incident Problem Issue 5 - Check for ProblemID on load of Incident.ASPX
+            'Check for ProblemID on load of Incident.ASPX
             If IsDBNull(objIncidentDR("ProblemID").ToString) Then
             Else
                 ' Only a numeric ProblemID turns the button into a link to that problem and stores

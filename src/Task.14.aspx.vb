@@ -8,14 +8,12 @@ Partial Class Task
 
     Private Sub LinkButton3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LinkButton3.Click
 
-        'Issue 544 add code
         If Session("Tracing") = "False" Then
             ' Errors are trapped only when Tracing is exactly "False". Any failure then jumps
             ' to L0, skips the redirect and leaves the user on this page. Otherwise errors
             ' propagate.
             On Error GoTo L0
         End If
-        'End Issue 544
 
         ClearDirtyData()
 
@@ -30,11 +28,9 @@ L0:
 
     Private Sub MainConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainConsole.Click
 
-        'Issue 544 add code
         If Session("Tracing") = "False" Then
             On Error GoTo L0
         End If
-        'End Issue 544
 
         SaveDirtyData()
 
@@ -49,11 +45,9 @@ L0:
 
     Private Sub ChangeButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChangeButton.Click
 
-        'Issue 544 add code
         If Session("Tracing") = "False" Then
             On Error GoTo L0
         End If
-        'End Issue 544
 
         SaveDirtyData()
 

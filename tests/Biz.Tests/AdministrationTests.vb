@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>Issue 3: the administration pages (groups, assignments, categorizations, statuses, notifications,
+''' <summary>The administration pages (groups, assignments, categorizations, statuses, notifications,
 ''' escalations, auditing), each job from the login page as the administrator.</summary>
 Public Class AdministrationTests
 
@@ -79,7 +79,7 @@ Public Class AdministrationTests
         Assert.Contains("already exists", s.PostBack(P, Fields("SelectModule", "Administration", "SelectPermission", "Delete"), "AddPermissiontoGroup"))
         s.PostBack(P, Fields("GroupPermissions", "Delete - Administration"), "DeletePermissionfromGroup")
         Assert.DoesNotContain("Delete - Administration", Options(s.PostBack(P, Fields("GroupPermissions", "Delete - Administration"), "YesDeletePermission"), "GroupPermissions"))
-        ' The print gives the report stand-in's PDF, and nothing of the page after it (issue 26).
+        ' The print gives the report stand-in's PDF, and nothing of the page after it.
         Dim pdf = s.PostBack(P, Nothing, "PrintGroupInfo")
         Assert.StartsWith("%PDF", pdf)
         Assert.EndsWith("%%EOF" & vbLf, pdf)
@@ -460,7 +460,7 @@ Public Class AdministrationTests
         End Try
     End Sub
 
-    ' Issue 39: an agent who is no administrator is told off by the escalations page and cannot delete an escalation there.
+    ' An agent who is no administrator is told off by the escalations page and cannot delete an escalation there.
     <Fact> Public Sub EscalationIsNotDeletedByAnAgentWhoIsNoAdministrator()
         Const P = "Escalations.aspx"
         WebSession.DbScalar("INSERT INTO Agents (AgentID, Name, AgentPassword, AgentStatus, Status, EMailAddress) VALUES ('t5agent', 'T5 Agent', 'pw', 'Available', 'Logged Out', 't5agent@localhost') ON CONFLICT DO NOTHING")

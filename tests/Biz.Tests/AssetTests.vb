@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>Assets and components (issue 9): each job from the login page, then the rules they rest on.</summary>
+''' <summary>Assets and components: each job from the login page, then the rules they rest on.</summary>
 Public Class AssetTests
 
     Private Shared Function F(ParamArray kv() As String) As Dictionary(Of String, String)

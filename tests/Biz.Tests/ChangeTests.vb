@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>Issue 8: changes and tasks, their tabs, the change console, change and task search, risk levels.</summary>
+''' <summary>Changes and tasks, their tabs, the change console, change and task search, risk levels.</summary>
 Public Class ChangeTests
 
 #Region " Helpers "
@@ -642,7 +642,7 @@ Public Class ChangeTests
         Assert.Equal("0", Scalar("SELECT count(*) FROM Approval WHERE EAModule = 'Change' AND EAModuleID = @p0", changeId))
     End Sub
 
-    ' Starting a new task keeps the change request that was picked in the list (issue 37).
+    ' Starting a new task keeps the change request that was picked in the list.
     <Fact> Public Sub StartingANewTaskKeepsThePickedChangeRequestInTheList()
         Dim s = LoggedIn()
         Dim picked = Options(s.GetPage("Task.aspx"), "ChangeRequestID").Last()
@@ -653,7 +653,7 @@ Public Class ChangeTests
 
 #End Region
 
-    ' Issue 37: a search on the attributes tab lists only the open change's own attributes.
+    ' A search on the attributes tab lists only the open change's own attributes.
     <Fact> Public Sub AnAttributeSearchListsOnlyThisChangesAttributes()
         Dim s = LoggedIn()
         Dim name = Unique("Rack"), otherValue = Unique("OtherValue")
@@ -666,7 +666,7 @@ Public Class ChangeTests
         Assert.DoesNotContain(otherValue, found)
     End Sub
 
-    ' Issue 39: the asset picked on a task (from its contact's assets) is the one saved.
+    ' The asset picked on a task (from its contact's assets) is the one saved.
     <Fact> Public Sub TheAssetPickedOnATaskIsSaved()
         Dim s = LoggedIn()
         Dim contact = "i39c" & Guid.NewGuid().ToString("N").Substring(0, 8), asset = Unique("Laptop")
@@ -682,7 +682,7 @@ Public Class ChangeTests
         Assert.Equal(asset, Scalar("SELECT TaskAssetID FROM Task WHERE TaskID = @p0", id))
     End Sub
 
-    ' Issue 39: a worklog picked after coming back to the task's worklogs is the one saved, not the one picked before leaving.
+    ' A worklog picked after coming back to the task's worklogs is the one saved, not the one picked before leaving.
     <Fact> Public Sub TheWorklogPickedAfterComingBackIsTheOneSaved()
         Dim s = LoggedIn()
         Dim taskId = NewTask(s, NewChange(s, Unique("Worklog pick change")), Unique("Worklog pick task"))
@@ -700,7 +700,7 @@ Public Class ChangeTests
         Assert.Equal("Second entry (changed)", Scalar("SELECT Comments FROM TaskWorkLog WHERE TaskWorkLogID = @p0", CInt(second)))
     End Sub
 
-    ' Issue 39: the task search's Start Date finds a task that starts later that day.
+    ' The task search's Start Date finds a task that starts later that day.
     <Fact> Public Sub TheTaskSearchFindsATaskByItsStartDay()
         Dim s = LoggedIn()
         Dim summary = Unique("Start day task")
@@ -710,7 +710,7 @@ Public Class ChangeTests
         Assert.Contains("Displaying 1-1 of 1", found)
     End Sub
 
-    ' Issue 39: an agent who may read Change but lacks Global View finds his own and unassigned tasks, not another's.
+    ' An agent who may read Change but lacks Global View finds his own and unassigned tasks, not another's.
     <Fact> Public Sub TheTaskSearchOfAnAgentWithoutGlobalViewListsHisOwnAndUnassignedTasks()
         Dim reader = "i8reader", summary = Unique("Reader task")
         WebSession.DbScalar("DELETE FROM Agents WHERE AgentID = @p0", reader)
@@ -729,7 +729,7 @@ Public Class ChangeTests
         Assert.DoesNotContain(summary & " other", grid)
     End Sub
 
-    ' Issue 39: the change search's Start Date finds a change that starts later that day.
+    ' The change search's Start Date finds a change that starts later that day.
     <Fact> Public Sub TheChangeSearchFindsAChangeByItsStartDay()
         Dim s = LoggedIn()
         Dim summary = Unique("Start day change")
@@ -741,7 +741,7 @@ Public Class ChangeTests
         Assert.Contains("Displaying 1-1 of 1", found)
     End Sub
 
-    ' Issue 39: the change worklog picked after coming back is the one saved, not the one picked before.
+    ' The change worklog picked after coming back is the one saved, not the one picked before.
     <Fact> Public Sub TheChangeWorklogPickedAfterComingBackIsTheOneSaved()
         Dim s = LoggedIn()
         Dim changeId = NewChange(s, Unique("Change worklog pick"))

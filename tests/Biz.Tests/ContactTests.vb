@@ -374,7 +374,7 @@ Public Class ContactTests
         TabsAddAndDelete(b, "Contact.aspx", "Contact", CInt(id), "SaveAttribute", u)
     End Sub
 
-    ' Job (issue 25): a signed-in contact lists their own open incidents, then only the open priority 1 ones, from their
+    ' Job: a signed-in contact lists their own open incidents, then only the open priority 1 ones, from their
     ' profile page's two links (ContactSearch.aspx), and opens one as a request.
     <Fact> Public Sub ContactListsOwnOpenAndPriority1IncidentsAndOpensOne()
         Dim u = Unique()
@@ -397,7 +397,7 @@ Public Class ContactTests
     End Sub
 
     ' Job: a contact is e-mailed with an attachment from its incident: the mail reaches the loopback
-    ' SMTP server and a work-log entry is written. The way in is the Incident page (issue 6).
+    ' SMTP server and a work-log entry is written. The way in is the Incident page.
     <Fact> Public Sub ContactIsEMailedWithAnAttachment()
         Dim b = Admin(), u = Unique()
         CreateContact(b, Chain(b, u), "c" & u, "L" & u)
@@ -406,7 +406,7 @@ Public Class ContactTests
         Assert.Contains("mail " & u, b.Post("Contact.aspx", target:="ShowOpenIncidents"))
         b.GridClick("Contact.aspx")
         Assert.Equal("/Incident.aspx", b.Url.AbsolutePath)
-        Assert.True(b.Status = HttpStatusCode.OK, "the incident opens on Incident.aspx (issue 6's page)")
+        Assert.True(b.Status = HttpStatusCode.OK, "the incident opens on Incident.aspx")
         b.Post("Incident.aspx", button:="EMailContact")
         Assert.EndsWith("/EMailContact.aspx", b.Url.AbsolutePath)
         b.Upload("EMailContact.aspx", Nothing, "AddAttachment", "FileInput", "att" & u & ".txt", "attached " & u)
@@ -465,7 +465,7 @@ Public Class ContactTests
         Assert.Contains("Please enter the E-Mail Address", c.Post("ChangeContactProfile.aspx", F("Email", ""), "SaveSettings"))
     End Sub
 
-    ' Job: the contact changes their own password, from their profile page through Change Password (issue 3's page).
+    ' Job: the contact changes their own password, from their profile page through Change Password.
     <Fact> Public Sub ContactChangesOwnPassword()
         Dim a = Admin(), u = Unique()
         CreateContact(a, Chain(a, u), "c" & u, "L" & u)

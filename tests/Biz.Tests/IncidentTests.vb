@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>Issue 6: the incident record and its tabs, the console, quick tickets and the incident search.</summary>
+''' <summary>The incident record and its tabs, the console, quick tickets and the incident search.</summary>
 Public Class IncidentTests
 
     Private Shared ReadOnly Rnd As New Random()
@@ -90,7 +90,7 @@ Public Class IncidentTests
         Assert.Equal(group & "|admin|" & contact, CStr(Db("SELECT AssignedToGroup || '|' || AssignedTo || '|' || ContactID FROM Incident WHERE Summary = @p0", "Printer on fire " & t)))
     End Sub
 
-    ' Issue 33: a company change keeps the chosen contact once, the contact lookup lists only the matching contacts,
+    ' A company change keeps the chosen contact once, the contact lookup lists only the matching contacts,
     ' and postbacks add no further blanks to the version list.
     <Fact> Public Sub ContactListKeepsTheChosenContactOnceAndTheLookupFilters()
         Dim s = LoggedIn(), t = Tag(), company = "I33Co" & t
@@ -107,7 +107,7 @@ Public Class IncidentTests
         Assert.Single(Options(html, "Version").Where(Function(o) o.Trim() = ""))
     End Sub
 
-    ' Issue 22: in English the page captions each field beside it, and its buttons say what they do.
+    ' In English the page captions each field beside it, and its buttons say what they do.
     <Fact> Public Sub IncidentPageShowsItsEnglishCaptions()
         Dim html = LoggedIn().GetPage("Incident.aspx")
         Assert.Matches(">First Name</span>\s*<input[^>]*name=""FirstName""", html)
@@ -123,7 +123,7 @@ Public Class IncidentTests
         AssertMsgBox(html, "The IncidentID must be Numeric.")
         html = s.PostBack("Search.aspx", Fields("IncidentID", "", "LastName", "Lee" & t), "QuickSearch")
         Assert.Matches(">\s*" & id & "\s*<", html)
-        Assert.DoesNotContain("MsgBox", html) ' the refusal's message is not kept for later postbacks (issue 26)
+        Assert.DoesNotContain("MsgBox", html) ' the refusal's message is not kept for later postbacks
         html = s.PostBack("Search.aspx", Fields("LastName", "Lee" & t), "ExportToExcel")
         Assert.Contains("<table", html)
         Assert.Matches(">\s*" & id & "\s*<", html)
@@ -484,7 +484,7 @@ Public Class IncidentTests
         End If
     End Sub
 
-    ' Issue 37: Not with an incident ID finds the other incidents, not that one.
+    ' Not with an incident ID finds the other incidents, not that one.
     <Fact> Public Sub NotWithAnIncidentIdLeavesThatIncidentOut()
         Dim s = LoggedIn(), t = Tag()
         Dim id = NewIncident(s, t)

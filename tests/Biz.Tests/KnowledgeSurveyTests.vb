@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>Issue 16: the knowledge base (entries, search, keywords, resolution, associations, attachments) and surveys.</summary>
+''' <summary>The knowledge base (entries, search, keywords, resolution, associations, attachments) and surveys.</summary>
 Public Class KnowledgeSurveyTests
 
     Private Shared ReadOnly Rnd As New Random()

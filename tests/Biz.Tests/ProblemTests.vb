@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>Problems and known errors (issue 7): one test a job of the issue, then the rules they rest on.</summary>
+''' <summary>Problems and known errors: one test a job, then the rules they rest on.</summary>
 Public Class ProblemTests
 
     Private Shared Function F(ParamArray pairs() As String) As Dictionary(Of String, String)
@@ -21,7 +21,7 @@ Public Class ProblemTests
 
     Private Shared Function Login() As WebSession
         If Db("SELECT count(*) FROM Agents WHERE AgentID = @p0", Agent) = "0" Then
-            Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) VALUES (@p0, 'Issue 7 tester', 'i7', 'Logged Out', 'English', 'i7tester@localhost', 'Available') RETURNING 1", Agent)
+            Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) VALUES (@p0, 'Problem tester', 'i7', 'Logged Out', 'English', 'i7tester@localhost', 'Available') RETURNING 1", Agent)
         End If
         Db("UPDATE Agents SET AgentPassword = 'i7', Language = 'English' WHERE AgentID = @p0 RETURNING 1", Agent)
         If Db("SELECT count(*) FROM GroupMembers WHERE GroupID = 1 AND AgentID = @p0", Agent) = "0" Then
@@ -72,7 +72,7 @@ Public Class ProblemTests
         Return html
     End Function
 
-    <Fact> Public Sub Job01_ProblemIsCreatedReproducibleCategorisedAssigned()
+    <Fact> Public Sub ProblemIsCreatedReproducibleCategorisedAssigned()
         Dim s = Login()
         s.GetPage("Problem.aspx")
         Dim html = s.PostBack("Problem.aspx", F("FirstName", "Pat", "LastName", "Tester", "Phone", "555", "Status", "New", "Priority", "3", "Summary", ""), "SaveIncident")
@@ -97,7 +97,7 @@ Public Class ProblemTests
     End Sub
 
 
-    <Fact> Public Sub Job02_ProblemIsFoundChangedPrintedAndDeletedAfterYes()
+    <Fact> Public Sub ProblemIsFoundChangedPrintedAndDeletedAfterYes()
         Dim s = Login()
         Dim summary = "Scanner fails " & Stamp()
         Dim id = CreateProblem(s, summary)
@@ -134,7 +134,7 @@ Public Class ProblemTests
     End Sub
 
 
-    <Fact> Public Sub Job03_KnownErrorFromProblemFoundBySavedCriterionChangedPrintedDeleted()
+    <Fact> Public Sub KnownErrorFromProblemFoundBySavedCriterionChangedPrintedDeleted()
         Dim s = Login()
         Dim summary = "Toner smears " & Stamp()
         Dim pid = CreateProblem(s, summary)
@@ -213,7 +213,7 @@ Public Class ProblemTests
         Return CInt(Db("SELECT max(IncidentID) FROM Incident WHERE Summary = @p0", summary))
     End Function
 
-    <Fact> Public Sub Job04_ProblemFromIncidentRelatedIncidentsResolvedWithIt()
+    <Fact> Public Sub ProblemFromIncidentRelatedIncidentsResolvedWithIt()
         Dim s = Login()
         Dim t = Stamp()
         Dim a = CreateIncident(s, "Paper feed A " & t)
@@ -239,7 +239,7 @@ Public Class ProblemTests
     <Theory>
     <InlineData("Problem")>
     <InlineData("KnownError")>
-    Public Sub Job05_AssociationAddedOpenedDeleted(record As String)
+    Public Sub AssociationAddedOpenedDeleted(record As String)
         Dim s = Login()
         Dim other = CreateProblem(s, "Associated " & Stamp())
         Dim id = If(record = "Problem", CreateProblem(s, "Associating " & Stamp()), CreateKnownError(s, "Associating " & Stamp()))
@@ -263,7 +263,7 @@ Public Class ProblemTests
     End Sub
 
 
-    ''' <summary>A pick in the tab's own search fills the record's ID and the picked one's, and Add saves with no typing (issue 26).</summary>
+    ''' <summary>A pick in the tab's own search fills the record's ID and the picked one's, and Add saves with no typing.</summary>
     <Theory>
     <InlineData("Problem")>
     <InlineData("KnownError")>
@@ -330,7 +330,7 @@ Public Class ProblemTests
     <Theory>
     <InlineData("Problem")>
     <InlineData("KnownError")>
-    Public Sub Job06_WorklogAddedChangedDeleted(record As String)
+    Public Sub WorklogAddedChangedDeleted(record As String)
         Dim s = Login()
         Dim id = If(record = "Problem", CreateProblem(s, "Worklogged " & Stamp()), CreateKnownError(s, "Worklogged " & Stamp()))
         Dim page = record & "Worklog.aspx"
@@ -375,7 +375,7 @@ Public Class ProblemTests
     <Theory>
     <InlineData("Problem")>
     <InlineData("KnownError")>
-    Public Sub Job07_AttachmentUploadedShownDownloadedDeleted(record As String)
+    Public Sub AttachmentUploadedShownDownloadedDeleted(record As String)
         Dim s = Login()
         Dim id = If(record = "Problem", CreateProblem(s, "Attached " & Stamp()), CreateKnownError(s, "Attached " & Stamp()))
         Dim page = record & "Attachments.aspx"
@@ -399,7 +399,7 @@ Public Class ProblemTests
     End Sub
 
 
-    <Fact> Public Sub Job08_FinanceLineSavedAndRemoved()
+    <Fact> Public Sub FinanceLineSavedAndRemoved()
         Dim s = Login()
         Dim id = CreateProblem(s, "Costed " & Stamp())
         Dim count = "SELECT count(*) FROM Finance WHERE EAModule = 'Problem' AND EAModuleID = @p0"
@@ -435,7 +435,7 @@ Public Class ProblemTests
     End Sub
 
 
-    <Fact> Public Sub Job09_ImpactedAreaSavedAndDeleted()
+    <Fact> Public Sub ImpactedAreaSavedAndDeleted()
         Dim s = Login()
         Dim id = CreateProblem(s, "Impacting " & Stamp())
         Dim count = "SELECT count(*) FROM ImpactedArea WHERE EAModule = 'Problem' AND EAModuleID = @p0"
@@ -459,7 +459,7 @@ Public Class ProblemTests
     <Theory>
     <InlineData("Problem")>
     <InlineData("KnownError")>
-    Public Sub Job10_ResolutionSavedAndWiped(record As String)
+    Public Sub ResolutionSavedAndWiped(record As String)
         Dim s = Login()
         Dim id = If(record = "Problem", CreateProblem(s, "Resolving " & Stamp()), CreateKnownError(s, "Resolving " & Stamp()))
         Dim page = record & "Resolution.aspx"
@@ -478,7 +478,7 @@ Public Class ProblemTests
         Assert.Equal("||||", Db(resolution, id))
     End Sub
 
-    <Fact> Public Sub Job10_ResolutionSavedAfterAVisitElsewhereKeepsTheNewValues()
+    <Fact> Public Sub ResolutionSavedAfterAVisitElsewhereKeepsTheNewValues()
         Dim s = Login()
         Dim id = CreateProblem(s, "Revisited " & Stamp())
         s.GetPage("ProblemResolution.aspx")
@@ -492,7 +492,7 @@ Public Class ProblemTests
     End Sub
 
 
-    <Fact> Public Sub Job11_ProblemAuditShowsTheChangesMade()
+    <Fact> Public Sub ProblemAuditShowsTheChangesMade()
         Dim s = Login()
         Dim summary = "Audited " & Stamp()
         Dim id = CreateProblem(s, summary)
@@ -511,7 +511,7 @@ Public Class ProblemTests
         Assert.EndsWith("ProblemAudit.aspx", s.Url.AbsolutePath)
     End Sub
 
-    <Fact> Public Sub Job12_KnownErrorAuditShowsFieldNotificationAndEscalationViews()
+    <Fact> Public Sub KnownErrorAuditShowsFieldNotificationAndEscalationViews()
         Dim s = Login()
         Dim summary = "Audited KE " & Stamp()
         Dim id = CreateKnownError(s, summary)
@@ -566,7 +566,7 @@ Public Class ProblemTests
         Assert.Equal(Agent, WebSession.FormValues(html)("AssignedTo"))
     End Sub
 
-    ' Issue 37: with agent assignment on, a product change that rebuilds the agent list (the kept agent, then the
+    ' With agent assignment on, a product change that rebuilds the agent list (the kept agent, then the
     ' blank) keeps the agent already chosen instead of selecting the blank.
     <Fact> Public Sub Rule_ProblemAgentStaysPickedWhenTheProductChanges()
         Dim t = Stamp(), product = "S71P" & t, group = "S71G" & t

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>Projects (issue 14): one test a job of the issue, then the rules they rest on.</summary>
+''' <summary>Projects: one test a job, then the rules they rest on.</summary>
 Public Class ProjectTests
 
     Private Shared Function F(ParamArray pairs() As String) As Dictionary(Of String, String)
@@ -20,7 +20,7 @@ Public Class ProjectTests
 
     Private Shared Function Login() As WebSession
         If Db("SELECT count(*) FROM Agents WHERE AgentID = @p0", Agent) = "0" Then
-            Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) VALUES (@p0, 'Issue 14 tester', 'i14', 'Logged Out', 'English', 'i14tester@localhost', 'Available') RETURNING 1", Agent)
+            Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) VALUES (@p0, 'Project tester', 'i14', 'Logged Out', 'English', 'i14tester@localhost', 'Available') RETURNING 1", Agent)
         End If
         Db("UPDATE Agents SET AgentPassword = 'i14', Language = 'English' WHERE AgentID = @p0 RETURNING 1", Agent)
         If Db("SELECT count(*) FROM GroupMembers WHERE GroupID = 1 AND AgentID = @p0", Agent) = "0" Then
@@ -306,7 +306,7 @@ Public Class ProjectTests
 
     <Fact> Public Sub PlayerCommitteeMemberAndAssetAreAddedAndRemoved()
         Dim s = Login()
-        Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status) SELECT 'i14member', 'Issue 14 member', 'i14', 'Logged Out' WHERE NOT EXISTS (SELECT 1 FROM Agents WHERE AgentID = 'i14member') RETURNING 1")
+        Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status) SELECT 'i14member', 'Project member', 'i14', 'Logged Out' WHERE NOT EXISTS (SELECT 1 FROM Agents WHERE AgentID = 'i14member') RETURNING 1")
         Dim name = "PrjR" & Stamp()
         Dim id = CreateProject(s, name)
         Dim asset = "AST" & Stamp()

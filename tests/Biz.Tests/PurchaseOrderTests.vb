@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>Purchase orders (issue 12): one test a job of the issue, then the rules they rest on.</summary>
+''' <summary>Purchase orders: one test a job, then the rules they rest on.</summary>
 Public Class PurchaseOrderTests
 
     Private Shared Function F(ParamArray pairs() As String) As Dictionary(Of String, String)
@@ -43,7 +43,7 @@ Public Class PurchaseOrderTests
     ''' <summary>A logged-in agent of the Administrators group whose browser sends a Referer.</summary>
     Private Shared Function Login(Optional referer As String = "Console.aspx") As WebSession
         If Db("SELECT count(*) FROM Agents WHERE AgentID = @p0", Agent) = "0" Then
-            Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) VALUES (@p0, 'Issue 12 tester', 'i12', 'Logged Out', 'English', 'i12tester@localhost', 'Available') RETURNING 1", Agent)
+            Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) VALUES (@p0, 'Purchase order tester', 'i12', 'Logged Out', 'English', 'i12tester@localhost', 'Available') RETURNING 1", Agent)
         End If
         Db("UPDATE Agents SET AgentPassword = 'i12', Language = 'English' WHERE AgentID = @p0 RETURNING 1", Agent)
         If Db("SELECT count(*) FROM GroupMembers WHERE GroupID = 1 AND AgentID = @p0", Agent) = "0" Then
@@ -91,11 +91,11 @@ Public Class PurchaseOrderTests
         Return CInt(Db("SELECT max(PurchaseOrderID) FROM PurchaseOrder WHERE PurchaseOrder = @p0", number))
     End Function
 
-    <Fact> Public Sub Job01_OrderIsCreatedFoundChangedAndDeletedWithItsLines()
+    <Fact> Public Sub OrderIsCreatedFoundChangedAndDeletedWithItsLines()
         OrderJob("PurchaseOrder.aspx")
     End Sub
 
-    <Fact> Public Sub Job12_ServiceRequestOrderIsCreatedFoundChangedAndDeletedWithItsLines()
+    <Fact> Public Sub ServiceRequestOrderIsCreatedFoundChangedAndDeletedWithItsLines()
         OrderJob("ServiceRequestPurchaseOrder.aspx")
     End Sub
 
@@ -158,11 +158,11 @@ Public Class PurchaseOrderTests
         Return ""
     End Function
 
-    <Fact> Public Sub Job02_LineItemsAddedFromCatalogueAndByHandRemovedTotalsFollow()
+    <Fact> Public Sub LineItemsAddedFromCatalogueAndByHandRemovedTotalsFollow()
         LineItemsJob("PurchaseOrder.aspx")
     End Sub
 
-    <Fact> Public Sub Job12_ServiceRequestOrderLineItemsAddedFromCatalogueAndByHandRemoved()
+    <Fact> Public Sub ServiceRequestOrderLineItemsAddedFromCatalogueAndByHandRemoved()
         LineItemsJob("ServiceRequestPurchaseOrder.aspx")
     End Sub
 
@@ -209,7 +209,7 @@ Public Class PurchaseOrderTests
     End Sub
 
     ' A cost that is no number is asked for again; a removal answered No can be asked again.
-    <Fact> Public Sub Job02_LineItemCostThatIsNoNumberRefusedAndRemovalAnsweredNo()
+    <Fact> Public Sub LineItemCostThatIsNoNumberRefusedAndRemovalAnsweredNo()
         Dim s = Login()
         Dim id = CreateOrder(s, "PO-N" & Stamp())
         Dim L = "PurchaseOrderLineItems.aspx"
@@ -229,11 +229,11 @@ Public Class PurchaseOrderTests
         Assert.Equal("0", Db("SELECT count(*) FROM LineItem WHERE PurchaseOrderID = @p0", id))
     End Sub
 
-    <Fact> Public Sub Job03_CatalogueItemsFilteredAndAFavouritePicked()
+    <Fact> Public Sub CatalogueItemsFilteredAndAFavouritePicked()
         CatalogueJob("PurchaseOrder.aspx")
     End Sub
 
-    <Fact> Public Sub Job12_ServiceRequestOrderCatalogueFilteredAndAFavouritePicked()
+    <Fact> Public Sub ServiceRequestOrderCatalogueFilteredAndAFavouritePicked()
         CatalogueJob("ServiceRequestPurchaseOrder.aspx")
     End Sub
 
@@ -274,7 +274,7 @@ Public Class PurchaseOrderTests
     End Sub
 
     ' A received quantity typed with a decimal comma is saved like the other quantities.
-    <Fact> Public Sub Job03_CatalogueItemTakesAReceivedQuantityWithADecimalComma()
+    <Fact> Public Sub CatalogueItemTakesAReceivedQuantityWithADecimalComma()
         Dim s = Login()
         Dim item = "LAMPR" & Stamp()
         Dim C = "PurchaseOrderCatalogue.aspx"
@@ -298,7 +298,7 @@ Public Class PurchaseOrderTests
         Dim approvalId = CInt(Db("SELECT max(ApprovalID) FROM Approval WHERE EAModule = 'PurchaseOrder' AND EAModuleID = @p0", id))
         Assert.Equal("Individual|" & Agent & "|Pending Approval", Db("SELECT concat_ws('|', ApprovalType, ApproverName, Status) FROM Approval WHERE ApprovalID = @p0", approvalId))
         Assert.Equal("Pending Approval", Db("SELECT ApprovalStatus FROM PurchaseOrder WHERE PurchaseOrderID = @p0", id))
-        ' Clear comes back to the page (issue 26).
+        ' Clear comes back to the page.
         Assert.Contains(">" & approvalId & "<", s.PostBack(A, Nothing, "ClearApproval"))
         Assert.Equal(Net.HttpStatusCode.OK, s.Status)
         ' Opened from the grid and decided by its approver.
@@ -310,7 +310,7 @@ Public Class PurchaseOrderTests
         html = s.PostBack(A, F("ApprovalStatus", "Approved"), "SaveApproval")
         Assert.Equal("Approved|" & Agent, Db("SELECT concat_ws('|', Status, DecidedBy) FROM Approval WHERE ApprovalID = @p0", approvalId))
         Assert.Equal("Approved", Db("SELECT ApprovalStatus FROM PurchaseOrder WHERE PurchaseOrderID = @p0", id))
-        ' Deleted after Yes, kept after No (issue 26).
+        ' Deleted after Yes, kept after No.
         s.PostBack(A, Nothing, "DeleteApproval")
         Assert.Contains(">" & approvalId & "<", s.PostBack(A, Nothing, "No"))
         Assert.Equal(Net.HttpStatusCode.OK, s.Status)
@@ -320,11 +320,11 @@ Public Class PurchaseOrderTests
         Assert.Equal("0", Db("SELECT count(*) FROM Approval WHERE ApprovalID = @p0", approvalId))
     End Sub
 
-    <Fact> Public Sub Job04_ApprovalsAddedDecidedAndDeleted()
+    <Fact> Public Sub ApprovalsAddedDecidedAndDeleted()
         ApprovalsJob("PurchaseOrder.aspx", "Approvals")
     End Sub
 
-    <Fact> Public Sub Job12_ServiceRequestOrderApprovalsAddedDecidedAndDeleted()
+    <Fact> Public Sub ServiceRequestOrderApprovalsAddedDecidedAndDeleted()
         ApprovalsJob("ServiceRequestPurchaseOrder.aspx", "Associations")
     End Sub
 
@@ -332,7 +332,7 @@ Public Class PurchaseOrderTests
         Return Regex.Matches(html, "__doPostBack\(&#39;(" & grid & "[^&]+)&#39;,&#39;&#39;\)""[^>]*>\s*([^<]*)<").Cast(Of Match)().Select(Function(m) {m.Groups(1).Value, m.Groups(2).Value.Trim()}).ToList()
     End Function
 
-    <Fact> Public Sub Job05_AssociationAddedOpenedAndDeleted()
+    <Fact> Public Sub AssociationAddedOpenedAndDeleted()
         Dim s = Login()
         Dim tag = Stamp()
         Dim other = CreateOrder(s, "PO-X" & tag)
@@ -364,7 +364,7 @@ Public Class PurchaseOrderTests
         Assert.Equal("0", Db("SELECT count(*) FROM Association WHERE AssociationID = @p0", associationId))
     End Sub
 
-    <Fact> Public Sub Job05_SavedCriterionDeletedAfterYesLeavesDeleteReadyForTheNext()
+    <Fact> Public Sub SavedCriterionDeletedAfterYesLeavesDeleteReadyForTheNext()
         Dim s = Login()
         Dim tag = Stamp()
         CreateOrder(s, "PO-C" & tag)
@@ -423,11 +423,11 @@ Public Class PurchaseOrderTests
         Assert.Equal("0", Db("SELECT count(*) FROM Attachments WHERE EAModule = 'PurchaseOrder' AND EAModuleID = @p0", id))
     End Sub
 
-    <Fact> Public Sub Job06_FileAttachedShownSavedToDiskAndDeleted()
+    <Fact> Public Sub FileAttachedShownSavedToDiskAndDeleted()
         AttachmentsJob("PurchaseOrder.aspx")
     End Sub
 
-    <Fact> Public Sub Job12_ServiceRequestOrderFileAttachedShownSavedToDiskAndDeleted()
+    <Fact> Public Sub ServiceRequestOrderFileAttachedShownSavedToDiskAndDeleted()
         AttachmentsJob("ServiceRequestPurchaseOrder.aspx")
     End Sub
 
@@ -504,16 +504,16 @@ Public Class PurchaseOrderTests
         Assert.Equal("sup@i12.test", Field(html, "EMailAddress"))
     End Sub
 
-    <Fact> Public Sub Job07_OrderPreviewedPagedExportedPrintedAndEMailedToTheSupplier()
+    <Fact> Public Sub OrderPreviewedPagedExportedPrintedAndEMailedToTheSupplier()
         PreviewPrintMailJob("PurchaseOrder.aspx")
     End Sub
 
-    <Fact> Public Sub Job12_ServiceRequestOrderPreviewedPagedExportedPrintedAndEMailed()
+    <Fact> Public Sub ServiceRequestOrderPreviewedPagedExportedPrintedAndEMailed()
         PreviewPrintMailJob("ServiceRequestPurchaseOrder.aspx")
     End Sub
 
     ' A French user's preview still counts the order's lines and approvals.
-    <Fact> Public Sub Job07_PreviewInFrenchCountsTheOrdersLinesAndApprovals()
+    <Fact> Public Sub PreviewInFrenchCountsTheOrdersLinesAndApprovals()
         Dim s = Login()
         Dim id = CreateOrder(s, "PO-FR" & Stamp())
         Db("INSERT INTO LineItem (PurchaseOrderID, EAModule, ItemNumber) VALUES (@p0, 'PurchaseOrder', 'L1'), (@p0, 'PurchaseOrder', 'L2') RETURNING 1", id)
@@ -525,8 +525,8 @@ Public Class PurchaseOrderTests
         Assert.Equal("2 Lignes|1 Approbation", Field(html, "Button1") & "|" & Field(html, "Approvals"))
     End Sub
 
-    ' Job (issue 25): the Preview button of the service-request order's line items shows that order.
-    <Fact> Public Sub Job25_ServiceRequestOrderPreviewShowsTheOpenOrder()
+    ' Job: the Preview button of the service-request order's line items shows that order.
+    <Fact> Public Sub ServiceRequestOrderPreviewShowsTheOpenOrder()
         Dim s = Login()
         Dim id = CreateOrder(s, "PO-V" & Stamp(), "ServiceRequestPurchaseOrder.aspx")
         s.GetPage("ServiceRequestPurchaseOrderLineItems.aspx")

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>Reports (issue 17): one test a job of the issue, then the rules they rest on.</summary>
+''' <summary>Reports: one test a job, then the rules they rest on.</summary>
 Public Class ReportTests
 
     Private Shared Function F(ParamArray pairs() As String) As Dictionary(Of String, String)
@@ -34,7 +34,7 @@ Public Class ReportTests
 
     Private Shared Function Login() As WebSession
         If Db("SELECT count(*) FROM Agents WHERE AgentID = @p0", Agent) = "0" Then
-            Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) VALUES (@p0, 'Issue 17 tester', 'i17', 'Logged Out', 'English', 'i17tester@localhost', 'Available') RETURNING 1", Agent)
+            Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) VALUES (@p0, 'Report tester', 'i17', 'Logged Out', 'English', 'i17tester@localhost', 'Available') RETURNING 1", Agent)
         End If
         Db("UPDATE Agents SET AgentPassword = 'i17', Language = 'English' WHERE AgentID = @p0 RETURNING 1", Agent)
         If Db("SELECT count(*) FROM GroupMembers WHERE GroupID = 1 AND AgentID = @p0", Agent) = "0" Then
@@ -97,7 +97,7 @@ Public Class ReportTests
         Return s.PostBack("ReportAdministration.aspx", Nothing, "Yes")
     End Function
 
-    <Fact> Public Sub Job1_ReportIsSavedWithUploadedFileListedAndDeleted()
+    <Fact> Public Sub ReportIsSavedWithUploadedFileListedAndDeleted()
         Dim s = Login()
         Dim name = "Report " & Stamp()
         Dim html = Upload(s, F("ReportName", "", "EAModule", "Incident"), "Blank.rpt", "x", "SaveReport")
@@ -113,7 +113,7 @@ Public Class ReportTests
         Assert.DoesNotContain(name, html)
     End Sub
 
-    <Fact> Public Sub Job2_ReportConfigurationIsSavedAndReadBack()
+    <Fact> Public Sub ReportConfigurationIsSavedAndReadBack()
         Dim before = {Db("SELECT ReportServerName FROM ReportSettings WHERE ReportSettingsID = 1"), Db("SELECT ReportDBLoginID FROM ReportSettings WHERE ReportSettingsID = 1"),
                       Db("SELECT ReportDBLoginIDPassword FROM ReportSettings WHERE ReportSettingsID = 1"), Db("SELECT ReportPath FROM ReportSettings WHERE ReportSettingsID = 1")}
         Try
@@ -139,7 +139,7 @@ Public Class ReportTests
         End Try
     End Sub
 
-    <Fact> Public Sub Job3_ReportIsChosenPreviewedPagedAndExported()
+    <Fact> Public Sub ReportIsChosenPreviewedPagedAndExported()
         Dim s = Login()
         Dim name = "Report " & Stamp()
         Dim file = "P" & Stamp() & ".rpt"
@@ -191,7 +191,7 @@ Public Class ReportTests
         End Try
     End Sub
 
-    <Fact> Public Sub Job3_ReportWithOnlyTheImplementorGroupIsPreviewedAndExportedWithoutImplementor()
+    <Fact> Public Sub ReportWithOnlyTheImplementorGroupIsPreviewedAndExportedWithoutImplementor()
         Dim s = Login()
         Dim name = "Report " & Stamp()
         Dim file = "G" & Stamp() & ".rpt"
@@ -216,7 +216,7 @@ Public Class ReportTests
         End Try
     End Sub
 
-    <Fact> Public Sub Job4_ReportViewerRunsOnSelectedRowsAndChartAndSummaryRun()
+    <Fact> Public Sub ReportViewerRunsOnSelectedRowsAndChartAndSummaryRun()
         Dim summary = "Viewer " & Stamp()
         Dim open = CInt(Db("INSERT INTO Incident (Summary, Status, Priority, StartDate) VALUES (@p0, 'Open', 2, localtimestamp) RETURNING IncidentID", summary))
         Dim closed = CInt(Db("INSERT INTO Incident (Summary, Status, Priority, StartDate) VALUES (@p0, 'Closed', 2, localtimestamp) RETURNING IncidentID", summary))
@@ -252,7 +252,7 @@ Public Class ReportTests
         End Try
     End Sub
 
-    <Fact> Public Sub Job4_ProblemReportByDateKeepsToTheDates()
+    <Fact> Public Sub ProblemReportByDateKeepsToTheDates()
         Dim summary = "Viewer " & Stamp()
         Dim recent = CInt(Db("INSERT INTO Problem (Summary, Status, Priority, StartDate) VALUES (@p0, 'Open', 2, localtimestamp) RETURNING ProblemID", summary))
         Dim old = CInt(Db("INSERT INTO Problem (Summary, Status, Priority, StartDate) VALUES (@p0, 'Open', 2, localtimestamp - interval '400 days') RETURNING ProblemID", summary))
@@ -270,7 +270,7 @@ Public Class ReportTests
         End Try
     End Sub
 
-    <Fact> Public Sub Job4_ProblemChartByDateKeepsToTheDates()
+    <Fact> Public Sub ProblemChartByDateKeepsToTheDates()
         Dim summary = "Chart " & Stamp()
         Dim recent = CInt(Db("INSERT INTO Problem (Summary, Status, Priority, StartDate) VALUES (@p0, 'Open', 2, localtimestamp) RETURNING ProblemID", summary))
         Dim old = CInt(Db("INSERT INTO Problem (Summary, Status, Priority, StartDate) VALUES (@p0, 'Open', 2, localtimestamp - interval '400 days') RETURNING ProblemID", summary))
@@ -288,7 +288,7 @@ Public Class ReportTests
         End Try
     End Sub
 
-    <Fact> Public Sub Job4_ContactReportRuns()
+    <Fact> Public Sub ContactReportRuns()
         Dim contact = "vc" & Stamp()
         Db("INSERT INTO Contact (ContactID, FirstName, LastName) VALUES (@p0, 'Viewer', 'Contact') RETURNING 1", contact)
         Try

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>Requisitions (issue 13): one test a job of the issue, then the rules they rest on.</summary>
+''' <summary>Requisitions: one test a job, then the rules they rest on.</summary>
 Public Class RequisitionTests
 
     Private Shared Function F(ParamArray pairs() As String) As Dictionary(Of String, String)
@@ -44,7 +44,7 @@ Public Class RequisitionTests
 
     Private Shared Function Login() As WebSession
         If Db("SELECT count(*) FROM Agents WHERE AgentID = @p0", Agent) = "0" Then
-            Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) VALUES (@p0, 'Issue 13 tester', 'i13', 'Logged Out', 'English', 'i13tester@localhost', 'Available') RETURNING 1", Agent)
+            Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) VALUES (@p0, 'Requisition tester', 'i13', 'Logged Out', 'English', 'i13tester@localhost', 'Available') RETURNING 1", Agent)
         End If
         Db("UPDATE Agents SET AgentPassword = 'i13', Language = 'English' WHERE AgentID = @p0 RETURNING 1", Agent)
         If Db("SELECT count(*) FROM GroupMembers WHERE GroupID = 1 AND AgentID = @p0", Agent) = "0" Then
@@ -101,7 +101,7 @@ Public Class RequisitionTests
         Return html
     End Function
 
-    <Fact> Public Sub Job01_RequisitionCreatedFoundChangedPrintedDeletedWithItsTabs()
+    <Fact> Public Sub RequisitionCreatedFoundChangedPrintedDeletedWithItsTabs()
         Dim s = Login()
         Dim summary = "Chairs " & Stamp()
         ' The mistake: no summary.
@@ -148,7 +148,7 @@ Public Class RequisitionTests
         Return CInt(Field(html, "DBID"))
     End Function
 
-    <Fact> Public Sub Job02_ApprovalAddedDecidedDeleted()
+    <Fact> Public Sub ApprovalAddedDecidedDeleted()
         Dim s = Login()
         Dim id = CreateRequisition(s, "Approved chairs " & Stamp())
         s.GetPage(A)
@@ -175,7 +175,7 @@ Public Class RequisitionTests
         Assert.Equal("0", Db("SELECT count(*) FROM Approval WHERE ApprovalID = @p0", approval))
     End Sub
 
-    <Fact> Public Sub Job03_AssociationAddedOpenedDeleted()
+    <Fact> Public Sub AssociationAddedOpenedDeleted()
         Dim s = Login()
         Dim id = CreateRequisition(s, "Associated chairs " & Stamp())
         Dim company = Db("SELECT min(CompanyID) FROM Company WHERE CompanyName = 'Requisition Supplies'")
@@ -204,7 +204,7 @@ Public Class RequisitionTests
         Assert.Equal("0", Db("SELECT count(*) FROM Association WHERE AssociationID = @p0", association))
     End Sub
 
-    <Fact> Public Sub Job04_WorklogAddedChangedDeleted()
+    <Fact> Public Sub WorklogAddedChangedDeleted()
         Dim s = Login()
         Dim id = CreateRequisition(s, "Logged chairs " & Stamp())
         Dim P = "RequisitionWorklog.aspx"
@@ -243,7 +243,7 @@ Public Class RequisitionTests
         End Using
     End Function
 
-    <Fact> Public Sub Job05_FileAttachedShownSavedDeleted()
+    <Fact> Public Sub FileAttachedShownSavedDeleted()
         Dim s = Login()
         Dim id = CreateRequisition(s, "Attached chairs " & Stamp())
         Dim P = "RequisitionAttachments.aspx"
@@ -266,7 +266,7 @@ Public Class RequisitionTests
         Assert.Equal("0", Db("SELECT count(*) FROM Attachments WHERE EAModule = 'Requisition' AND EAModuleID = @p0", id))
     End Sub
 
-    <Fact> Public Sub Job06_PurchaseOrdersAndLineItemsListedAndOrderCreated()
+    <Fact> Public Sub PurchaseOrdersAndLineItemsListedAndOrderCreated()
         Dim s = Login()
         Dim id = CreateRequisition(s, "Ordered chairs " & Stamp())
         ' An order made for the requisition on the order page, and its line.
@@ -289,7 +289,7 @@ Public Class RequisitionTests
         If s.Status = Net.HttpStatusCode.OK Then Assert.Equal(id.ToString(), Field(html, "RequisitionID"))
     End Sub
 
-    <Fact> Public Sub Job07_ConsoleOpensFromRequisitionLinksFiltersAndGrid()
+    <Fact> Public Sub ConsoleOpensFromRequisitionLinksFiltersAndGrid()
         Dim s = Login()
         Dim name = "Req console " & Stamp()
         Dim project = Db("INSERT INTO Project (ProjectName, Status, Manager, Owner, ProposedEnd) VALUES (@p0, 'Proposed', 'admin', 'admin', now() - interval '2 days') RETURNING ProjectID", name)
@@ -409,7 +409,7 @@ Public Class RequisitionTests
             End If
         Next
         If Db("SELECT count(*) FROM Agents WHERE AgentID = 'i13buyer'") = "0" Then
-            Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) VALUES ('i13buyer', 'Issue 13 buyer', 'i13', 'Logged Out', 'English', 'i13buyer@localhost', 'Available') RETURNING 1")
+            Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) VALUES ('i13buyer', 'Requisition buyer', 'i13', 'Logged Out', 'English', 'i13buyer@localhost', 'Available') RETURNING 1")
         End If
         Db("UPDATE Agents SET AgentPassword = 'i13', Language = 'English' WHERE AgentID = 'i13buyer' RETURNING 1")
         If Db("SELECT count(*) FROM GroupMembers WHERE GroupID = @p0 AND AgentID = 'i13buyer'", group) = "0" Then
@@ -438,14 +438,14 @@ Public Class RequisitionTests
         Assert.Equal({first.ToString(), second.ToString()}, ids(html))
     End Sub
 
-    ' Issue 37: a buyer with only requisition rights saves; Not with an ID leaves that requisition out.
+    ' A buyer with only requisition rights saves; Not with an ID leaves that requisition out.
     <Fact> Public Sub Rule_ABuyerWithOnlyRequisitionRightsSavesARequisition()
         Db("INSERT INTO Groups (GroupName, GroupStatus) SELECT 'I13Buyers', 'Active' WHERE NOT EXISTS (SELECT 1 FROM Groups WHERE GroupName = 'I13Buyers')")
         Dim group = CInt(Db("SELECT min(GroupID) FROM Groups WHERE GroupName = 'I13Buyers'"))
         For Each permission In {"Read", "Create", "Modify"}
             Db("INSERT INTO GroupPermissions (GroupID, PermissionType, EAModule) SELECT @p0, @p1, 'Requisition' WHERE NOT EXISTS (SELECT 1 FROM GroupPermissions WHERE GroupID = @p0 AND PermissionType = @p1 AND EAModule = 'Requisition')", group, permission)
         Next
-        Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) SELECT 'i13buyer', 'Issue 13 buyer', 'i13', 'Logged Out', 'English', 'i13buyer@localhost', 'Available' WHERE NOT EXISTS (SELECT 1 FROM Agents WHERE AgentID = 'i13buyer')")
+        Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language, EMailAddress, AgentStatus) SELECT 'i13buyer', 'Requisition buyer', 'i13', 'Logged Out', 'English', 'i13buyer@localhost', 'Available' WHERE NOT EXISTS (SELECT 1 FROM Agents WHERE AgentID = 'i13buyer')")
         Db("UPDATE Agents SET AgentPassword = 'i13', Language = 'English' WHERE AgentID = 'i13buyer'")
         Db("INSERT INTO GroupMembers (GroupID, AgentID) SELECT @p0, 'i13buyer' WHERE NOT EXISTS (SELECT 1 FROM GroupMembers WHERE GroupID = @p0 AND AgentID = 'i13buyer')", group)
         Dim b As New WebSession()
@@ -510,7 +510,7 @@ Public Class RequisitionTests
     End Sub
 
     ' Job: a worklog chosen on the grid's second page is shown with that page still open.
-    <Fact> Public Sub Job04_WorklogChosenOnTheSecondPageKeepsThatPage()
+    <Fact> Public Sub WorklogChosenOnTheSecondPageKeepsThatPage()
         Dim s = Login()
         Dim id = CreateRequisition(s, "Paged worklogs " & Stamp())
         Dim P = "RequisitionWorklog.aspx"

@@ -524,7 +524,7 @@ Public Class ServiceRequestTests
         Assert.Contains("Press &lt;Enter&gt; " & tag, html)
     End Sub
 
-    ' A requisition step approved from the console runs the requisition approval notifications (issue 37).
+    ' A requisition step approved from the console runs the requisition approval notifications.
     <Fact> Public Sub ApprovingARequisitionStepFromTheConsoleRunsItsApprovalNotification()
         Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
         Dim approver As String = Nothing

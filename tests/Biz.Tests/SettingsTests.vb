@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>
-''' Issue 4: administration, settings and the user's own pages, the monitors and management consoles,
+''' Administration, settings and the user's own pages, the monitors and management consoles,
 ''' public web submission. Each test works from the login page as admin (or a user it makes) on the
 ''' started program, and puts shared rows it changes back as they were.
 ''' </summary>

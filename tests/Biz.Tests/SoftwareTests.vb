@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>Software (issue 10): each job from the login page, then the rules they rest on.</summary>
+''' <summary>Software: each job from the login page, then the rules they rest on.</summary>
 Public Class SoftwareTests
 
     Private Shared Function F(ParamArray kv() As String) As Dictionary(Of String, String)
@@ -435,7 +435,7 @@ Public Class SoftwareTests
         Assert.Equal(id, Field(OpenSoftware(s, id, name), "DBID"))
     End Sub
 
-    ' Issue 37: mends of the Software association and schedule pages.
+    ' The Software association and schedule pages.
 
     <Fact> Public Sub AssociationOpenedForChangeKeepsItsOtherEnd()
         Dim s = Admin()
@@ -461,7 +461,7 @@ Public Class SoftwareTests
         Assert.Equal(1, Regex.Matches(tier2, "<option").Count)
     End Sub
 
-    ' Issue 37: attribute search, status reasons of an opened software, an attachment name with an apostrophe.
+    ' Attribute search, status reasons of an opened software, an attachment name with an apostrophe.
 
     <Fact> Public Sub AttributeSearchListsOnlyTheMatchingAttributes()
         Dim s = Admin()

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>Time and SLAs (issue 15): one test a job of the issue, then the rules they rest on.</summary>
+''' <summary>Time and SLAs: one test a job, then the rules they rest on.</summary>
 Public Class TimeSlaTests
 
     Private Shared Function F(ParamArray pairs() As String) As Dictionary(Of String, String)
@@ -41,7 +41,7 @@ Public Class TimeSlaTests
         Return Net.WebUtility.HtmlDecode(Regex.Match(tag, "value=""([^""]*)""").Groups(1).Value)
     End Function
 
-    <Fact> Public Sub Job01_TimeCodeIsSavedAndDeleted()
+    <Fact> Public Sub TimeCodeIsSavedAndDeleted()
         Dim s = Login()
         Dim code = "TC" & Stamp()
         s.GetPage("PreDefinedTimeCodes.aspx")
@@ -102,7 +102,7 @@ Public Class TimeSlaTests
         Return d.ToString("MMMM yyyy", Globalization.CultureInfo.InvariantCulture)
     End Function
 
-    <Fact> Public Sub Job02_CalendarMonthsViewsAndDayPlanner()
+    <Fact> Public Sub CalendarMonthsViewsAndDayPlanner()
         Dim s = LoginFromConsole()
         Dim today = DateTime.Now
         Dim day = If(today.Day > 25, 20, today.Day + 2)
@@ -134,7 +134,7 @@ Public Class TimeSlaTests
         WebSession.DbScalar("DELETE FROM DayTimer WHERE LoginID = 'admin' AND DayTimerDate = @p0", planned)
     End Sub
 
-    <Fact> Public Sub Job03_ChangeScheduleAndMySchedule()
+    <Fact> Public Sub ChangeScheduleAndMySchedule()
         Dim s = LoginFromConsole()
         Dim today = DateTime.Now
         Dim day = If(today.Day > 25, 21, today.Day + 1)
@@ -163,7 +163,7 @@ Public Class TimeSlaTests
         End Try
     End Sub
 
-    <Fact> Public Sub Job04_TimeIsSearchedByAgentAndDatesAndPrinted()
+    <Fact> Public Sub TimeIsSearchedByAgentAndDatesAndPrinted()
         Dim s = LoginFromConsole()
         Dim d0 = New DateTime(2026, 3, 10)
         WebSession.DbScalar("DELETE FROM DayTimer WHERE LoginID = 'admin' AND DayTimerDate = @p0", d0)
@@ -232,7 +232,7 @@ Public Class TimeSlaTests
         Return InputValue(html, "dbid")
     End Function
 
-    <Fact> Public Sub Job05_SlaIsCreatedWithHolidaysChangedAndDeleted()
+    <Fact> Public Sub SlaIsCreatedWithHolidaysChangedAndDeleted()
         Dim s = Login()
         Dim name = "SLA " & Stamp()
         EnsureAcme()
@@ -288,7 +288,7 @@ Public Class TimeSlaTests
         WebSession.DbScalar("DELETE FROM SLA WHERE SLAName = @p0", name)
     End Sub
 
-    <Fact> Public Sub Job06_IncidentUnderSlaShowsOnConsoleAndInStatistics()
+    <Fact> Public Sub IncidentUnderSlaShowsOnConsoleAndInStatistics()
         Dim s = LoginFromConsole()
         Dim name = "SLA" & Stamp()
         Try
@@ -377,7 +377,7 @@ Public Class TimeSlaTests
         Return s.PostBack("SLA.aspx", Nothing, Nothing, WebSession.LinkTarget(html, id))
     End Function
 
-    <Fact> Public Sub Job07_SlaAssociationIsAddedOpenedAndDeleted()
+    <Fact> Public Sub SlaAssociationIsAddedOpenedAndDeleted()
         Dim s = Login()
         Dim name = "SLA" & Stamp()
         Try
@@ -430,7 +430,7 @@ Public Class TimeSlaTests
         Return response.Content.ReadAsStringAsync().Result
     End Function
 
-    <Fact> Public Sub Job08_FileIsAttachedToSlaShownSavedAndDeleted()
+    <Fact> Public Sub FileIsAttachedToSlaShownSavedAndDeleted()
         Dim s = Login()
         Dim name = "SLA" & Stamp()
         Dim file = "terms" & Stamp() & ".txt"
@@ -558,7 +558,7 @@ Public Class TimeSlaTests
         End Try
     End Sub
 
-    ''' <summary>Issue 24: a day's total on the calendar opens the entries behind it (planner slots and a work log of
+    ''' <summary>A day's total on the calendar opens the entries behind it (planner slots and a work log of
     ''' an agent of its own, so no other test's hours fall on the day); a day with nothing says so.</summary>
     <Fact> Public Sub ReportedHoursListTheEntriesBehindTheCalendarsDayTotal()
         WebSession.DbScalar("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language) SELECT 't24agent', 'Hours Tester', 'pw', 'Logged Out', 'English' " &
@@ -591,7 +591,7 @@ Public Class TimeSlaTests
         End Try
     End Sub
 
-    ' Issue 37: the current violations for a module keep the chosen start date.
+    ' The current violations for a module keep the chosen start date.
     <Fact> Public Sub ViolationsOfAModuleKeepTheChosenDates()
         Dim s = LoginFromConsole()
         Dim name = "SLA" & Stamp()
@@ -624,7 +624,7 @@ Public Class TimeSlaTests
         Assert.Equal("C62", Cell(html, 31))
     End Sub
 
-    ' Issue 39: an SLA opened with a provider company lists the company's own sites beside the sites of no company.
+    ' An SLA opened with a provider company lists the company's own sites beside the sites of no company.
     <Fact> Public Sub OpenedSlaListsItsProviderCompanysSites()
         Dim s = Login()
         Dim name = "SLA" & Stamp(), own = "Site" & Stamp(), loose = own & "x"
@@ -642,7 +642,7 @@ Public Class TimeSlaTests
         End Try
     End Sub
 
-    ' Issue 39: an SLA opened with a receiver business unit lists the unit's sites.
+    ' An SLA opened with a receiver business unit lists the unit's sites.
     <Fact> Public Sub OpenedSlaListsItsReceiverBusinessUnitsSites()
         Dim s = Login()
         Dim name = "SLA" & Stamp(), unit = "BU" & Stamp(), site = "Site" & Stamp()
