@@ -4,8 +4,8 @@
 Partial Public Class EasyAccessBiz
 
     ''' <summary>
-    ''' True when a contact with this ContactID exists. Contact.7 hands the ID quoted for SQL
-    ''' (' doubled), LDAPContact.4 as typed; both come down to the same text.
+    ''' True when a contact with this ContactID exists. Contact.SaveButton hands the ID quoted for SQL
+    ''' (' doubled), LDAPContact.SaveButton as typed; both come down to the same text.
     ''' </summary>
     Public Function checkContactIDExists(ByVal ContactID As Object, ByVal ParamArray Context() As Object) As Boolean
         Dim n As Object = SqlServer.Scalar("SELECT count(*) FROM Contact WHERE ContactID = @p0", Unquote(ContactID))

@@ -25,8 +25,8 @@ Partial Public Class EasyAccessBiz
     ''' <summary>
     ''' SELECT TOP maxRows fields FROM table WHERE where ORDER BY orderBy, built from the pieces as
     ''' given (fields may carry "... from X union select ..."). The usual call is (table, fields,
-    ''' where, maxRows, orderBy, context); some pages leave arguments out (Company.7: where, , 9999,
-    ''' order) or put a 0 before the where clause (TaskAssociations.10), so the pieces are read from
+    ''' where, maxRows, orderBy, context); some pages leave arguments out (Company.BindData: where, , 9999,
+    ''' order) or put a 0 before the where clause (TaskAssociations.DirtyData), so the pieces are read from
     ''' the arguments in order.
     ''' </summary>
     Public Overridable Function EAGet(ByVal Table As Object, ByVal Fields As Object, ByVal ParamArray Args() As Object) As Object

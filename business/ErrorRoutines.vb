@@ -270,7 +270,7 @@ Public NotInheritable Class Utils
     End Sub
 End Class
 
-' EA.Error: only created (Company.7), never called.
+' EA.Error: only created (Company.BindData), never called.
 Namespace Global.EA
     Public Class [Error]
     End Class

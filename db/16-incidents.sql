@@ -3,7 +3,7 @@
 -- (Incident rows with negative IDs) and the incident search. Re-runnable: columns are added with
 -- ADD COLUMN IF NOT EXISTS; those that 01-core.sql or an earlier part declares are not repeated.
 
--- The incident record (Incident.6 SaveIncident, Incident.4 Page_Load, IncidentResolution, QuickTicket).
+-- The incident record (Incident.SaveButton SaveIncident, Incident.PageLoad Page_Load, IncidentResolution, QuickTicket).
 ALTER TABLE Incident
     ADD COLUMN IF NOT EXISTS StatusReason varchar(255),
     ADD COLUMN IF NOT EXISTS Manager varchar(255),

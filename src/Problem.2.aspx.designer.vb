@@ -1,4 +1,0 @@
-Partial Public Class Problem
-    Inherits System.Web.UI.Page
-
-End Class

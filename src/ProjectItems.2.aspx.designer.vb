@@ -1,4 +1,0 @@
-Partial Public Class ProjectItems
-    Inherits System.Web.UI.Page
-
-End Class

@@ -1,4 +1,0 @@
-Partial Public Class ProjectResources
-    Inherits System.Web.UI.Page
-
-End Class

@@ -1,4 +1,0 @@
-Partial Public Class ServiceRequestPurchaseOrder
-    Inherits System.Web.UI.Page
-
-End Class

@@ -1,4 +1,0 @@
-Partial Public Class SurveyTemplate
-    Inherits System.Web.UI.Page
-
-End Class

@@ -1,4 +1,0 @@
-Partial Public Class Task
-    Inherits System.Web.UI.Page
-
-End Class

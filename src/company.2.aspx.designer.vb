@@ -1,6 +1,0 @@
-Imports System.Web
-
-Partial Public Class Company
-    Inherits System.Web.UI.Page
-
-End Class
