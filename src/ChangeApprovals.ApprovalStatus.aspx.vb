@@ -6,7 +6,7 @@ Partial Public Class ChangeApprovals
             On Error GoTo PROC_ERR
         End If
 
-        Dim oaspr As New ADODB.Recordset
+        Dim rejectionReasons As New ADODB.Recordset
 
         Dim MyValueKeysArray(255) As Object
         Dim DBConnectionString As String
@@ -24,18 +24,18 @@ Partial Public Class ChangeApprovals
             RejectionReason.Items.Add(" ")
 
             con = CreateObject("EasyAccess.biz")
-            oaspr = con.eaget("RejectionReason", "RejectionReason", "EAModule='Approval'", 9999, "RejectionReasonID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rejectionReasons = con.eaget("RejectionReason", "RejectionReason", "EAModule='Approval'", 9999, "RejectionReasonID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-            If Not oaspr.EOF Then
-                oaspr.MoveFirst()
+            If Not rejectionReasons.EOF Then
+                rejectionReasons.MoveFirst()
             End If
 
-            While Not oaspr.EOF
-                RejectionReason.Items.Add(oaspr.Fields("RejectionReason").Value)
-                oaspr.MoveNext()
+            While Not rejectionReasons.EOF
+                RejectionReason.Items.Add(rejectionReasons.Fields("RejectionReason").Value)
+                rejectionReasons.MoveNext()
             End While
 
-            oaspr.Close()
+            rejectionReasons.Close()
             con = Nothing
 
         End If
