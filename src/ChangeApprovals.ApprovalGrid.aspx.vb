@@ -24,8 +24,8 @@ Partial Public Class ChangeApprovals
         End If
 
         Dim MyDataSet As DataSet = New DataSet()
-        Dim objZero = CreateObject("BizClass.NET")
-        MyDataSet = objZero.EAGet("Approval", "*", "EAModuleID= " & RecordLockChangeID & " And EAModule = 'Change'", 999, "Sequence Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim bizObject = CreateObject("BizClass.NET")
+        MyDataSet = bizObject.EAGet("Approval", "*", "EAModuleID= " & RecordLockChangeID & " And EAModule = 'Change'", 999, "Sequence Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Dim NumRecords
         NumRecords = MyDataSet.Tables(0).Rows.Count  ' Get number of records found for display on page.
         DataGrid1.Columns.Clear()
@@ -114,7 +114,7 @@ Partial Public Class ChangeApprovals
         End If
 
         MyDataSet.Dispose()
-        objZero = Nothing
+        bizObject = Nothing
         Exit Sub
 ErrorHandler:
         Call LogError("Biz.ChangeApprovals.BindData", Err.Description, Err.Number)
@@ -152,10 +152,10 @@ ErrorHandler:
         End If
         EAType = "ApprovalID = " & DBID.Text
         EAID = DBID.Text
-        Dim objZero
-        objZero = CreateObject("EasyAccess.biz")
-        EAReturn = objZero.EAUpdate(EAID, "Approval", EAType, EAIssue, EAField, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        objZero = Nothing
+        Dim bizObject
+        bizObject = CreateObject("EasyAccess.biz")
+        EAReturn = bizObject.EAUpdate(EAID, "Approval", EAType, EAIssue, EAField, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         DecisionDate.Text = Trim(EADate)
         Exit Sub
 ErrorHandler:
