@@ -10,7 +10,7 @@ Partial Public Class ChangeImpactedAreas
 
     Private Sub Company_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Company.SelectedIndexChanged
         Dim Filter As String
-        Dim TmpUsr As Object
+        Dim bizObject As Object
         Dim TmpRecordset As ADODB.Recordset
 
       ' When Tracing is exactly "False", any error jumps to EndFunc and leaves the lists partly
@@ -52,8 +52,8 @@ Partial Public Class ChangeImpactedAreas
         BusinessUnit.Items(0).Text = " "
         BusinessUnit.Items(0).Value = 0
         TmpCounter = 0
-        TmpUsr = CreateObject("EasyAccess.biz")
-        TmpRecordset = TmpUsr.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", Filter, 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        TmpRecordset = bizObject.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", Filter, 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If Not TmpRecordset.EOF Then
             TmpRecordset.MoveFirst()
@@ -72,7 +72,7 @@ Partial Public Class ChangeImpactedAreas
 
         ' The recordset is closed before the variable is reused for the next list.
         TmpRecordset.Close()
-        TmpUsr = Nothing
+        bizObject = Nothing
 
         'Perform Sites
     If Not IsNothing(Me.Company.SelectedItem) Then
@@ -88,8 +88,8 @@ Partial Public Class ChangeImpactedAreas
         ImpactedAreaSite.Items(0).Text = " "
         ImpactedAreaSite.Items(0).Value = 0
         TmpCounter = 0
-        TmpUsr = CreateObject("EasyAccess.biz")
-    TmpRecordset = TmpUsr.EAGet("Site", "SiteID, SiteName", Filter, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+    TmpRecordset = bizObject.EAGet("Site", "SiteID, SiteName", Filter, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If Not TmpRecordset.EOF Then
             TmpRecordset.MoveFirst()
@@ -105,7 +105,7 @@ Partial Public Class ChangeImpactedAreas
         End If
 
     TmpRecordset.Close()
-    TmpUsr = Nothing
+    bizObject = Nothing
 
     If ImpactedAreaSite.Items.Count < 1 Then
       ImpactedAreaSite.Items.Add(New System.Web.UI.WebControls.ListItem(" ", 0))
@@ -124,8 +124,8 @@ Partial Public Class ChangeImpactedAreas
     Organization.Items(0).Text = " "
     Organization.Items(0).Value = 0
     TmpCounter = 0
-    TmpUsr = CreateObject("EasyAccess.biz")
-    TmpRecordset = TmpUsr.EAGet("Organization", "OrganizationID, OrganizationName", Filter, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+    bizObject = CreateObject("EasyAccess.biz")
+    TmpRecordset = bizObject.EAGet("Organization", "OrganizationID, OrganizationName", Filter, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
     If Not TmpRecordset.EOF Then
       TmpRecordset.MoveFirst()
@@ -141,7 +141,7 @@ Partial Public Class ChangeImpactedAreas
     End If
 
     TmpRecordset.Close()
-    TmpUsr = Nothing
+    bizObject = Nothing
 
     If Organization.Items.Count < 1 Then
       Organization.Items.Add(New System.Web.UI.WebControls.ListItem(" ", 0))
@@ -160,8 +160,8 @@ Partial Public Class ChangeImpactedAreas
         Department.Items(0).Text = " "
         Department.Items(0).Value = 0
         TmpCounter = 0
-        TmpUsr = CreateObject("EasyAccess.biz")
-        TmpRecordset = TmpUsr.EAGet("Department", "DepartmentID, DepartmentName", Filter, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        TmpRecordset = bizObject.EAGet("Department", "DepartmentID, DepartmentName", Filter, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If Not TmpRecordset.EOF Then
             TmpRecordset.MoveFirst()
@@ -177,7 +177,7 @@ Partial Public Class ChangeImpactedAreas
         End If
 
         TmpRecordset.Close()
-        TmpUsr = Nothing
+        bizObject = Nothing
 
 ' Target for any error when tracing is off, so later lists are then not refilled.
 EndFunc:
