@@ -24,7 +24,7 @@ Partial Public Class PurchaseOrderLineItems
         Dim rs As New ADODB.Recordset
         Dim datagriditem As DataGridItem
         Dim CheckBox1 As System.Web.UI.WebControls.CheckBox
-        Dim lngniCount As Integer
+        Dim loginNumericID As Integer
         Dim lngLineItemID As Long
         Dim checkedstate As Boolean
 
@@ -110,8 +110,8 @@ Partial Public Class PurchaseOrderLineItems
             '** then go to the agent or contact object and instantiate the object in order to get a valid
             '** Agent ID or Contact ID
             '**
-            lngniCount = 0
-            ' lngniCount ends up holding the last non-null ID the query returns. If nothing
+            loginNumericID = 0
+            ' loginNumericID ends up holding the last non-null ID the query returns. If nothing
             ' matches, it stays 0, and the deletes below then filter on EAModuleID = 0.
             If Session.Item("LoginType") = "Agent" Or Session.Item("LoginType") = "LDAP-Agent" Then
                 objUser = CreateObject("EasyAccess.biz")
@@ -120,7 +120,7 @@ Partial Public Class PurchaseOrderLineItems
                 rs = objUser.EAGet("Agents", "AgentIDInt", "AgentID = '" & Replace(Session.Item("LoginID"), "'", "''") & "'", 1, "AgentIDInt Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
                 Do While Not rs.EOF
                     If Not IsDBNull(rs.Fields("AgentIDInt").Value) Then
-                        lngniCount = rs.Fields("AgentIDInt").Value
+                        loginNumericID = rs.Fields("AgentIDInt").Value
                     End If
                     rs.MoveNext()
                 Loop
@@ -132,7 +132,7 @@ Partial Public Class PurchaseOrderLineItems
                 rs = objUser.EAGet("Contact", "Contact_ID", "ContactID = '" & Replace(Session.Item("LoginID"), "'", "''") & "'", 1, "Contact_ID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
                 Do While Not rs.EOF
                     If Not IsDBNull(rs.Fields("Contact_ID").Value) Then
-                        lngniCount = rs.Fields("Contact_ID").Value
+                        loginNumericID = rs.Fields("Contact_ID").Value
                     End If
                     rs.MoveNext()
                 Loop
@@ -158,9 +158,9 @@ Partial Public Class PurchaseOrderLineItems
                             ' In this branch only the association linking the ticked line item to
                             ' the current agent or contact is deleted. The LineItem row itself
                             ' stays.
-                            strErrorMsg = objEA.EADelete("Association", "AssociatedEAModule = 'LineItem' and AssociatedEAModuleID = " & lngLineItemID.ToString() & " and EAModule = 'Agent' and EAModuleID = " & lngniCount, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+                            strErrorMsg = objEA.EADelete("Association", "AssociatedEAModule = 'LineItem' and AssociatedEAModuleID = " & lngLineItemID.ToString() & " and EAModule = 'Agent' and EAModuleID = " & loginNumericID, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
                         Else
-                            strErrorMsg = objEA.EADelete("Association", "AssociatedEAModule = 'LineItem' and AssociatedEAModuleID = " & lngLineItemID.ToString() & " and EAModule = 'Contact' and EAModuleID = " & lngniCount, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+                            strErrorMsg = objEA.EADelete("Association", "AssociatedEAModule = 'LineItem' and AssociatedEAModuleID = " & lngLineItemID.ToString() & " and EAModule = 'Contact' and EAModuleID = " & loginNumericID, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
                         End If
                         objEA = Nothing
                     End If
