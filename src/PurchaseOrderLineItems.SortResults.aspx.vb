@@ -79,9 +79,9 @@ errhandler:
 
         ' This object is created late-bound from its ProgID, so a missing or failing component
         ' shows up only at run time.
-        Dim xt As Object = CreateObject("EasyAccess.biz")
-        dtServerTime = xt.GetServerTime
-        xt = Nothing
+        Dim bizObject As Object = CreateObject("EasyAccess.biz")
+        dtServerTime = bizObject.GetServerTime
+        bizObject = Nothing
 
         Return dtServerTime
 
