@@ -12,7 +12,7 @@ Partial Class PurchaseOrderAssociations
 
     Public Sub BindData2()
         Dim fld1Name, fld2Name, fld3Name, fld4Name As String
-        Dim fld2mask As String
+        Dim selectColumns As String
         Dim dbProvider, pGArray As Object
         Dim rst As ADODB.Recordset
         Dim col1 As ButtonColumn
@@ -56,7 +56,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = thisAppName & "ID as C1, Summary as C2, ContactID as C3, Status as C4"
+            selectColumns = thisAppName & "ID as C1, Summary as C2, ContactID as C3, Status as C4"
             fld1Name = Application.Item(Session("Language") & " IncidentID")
             fld2Name = Application.Item(Session("Language") & " Summary")
             fld3Name = Application.Item(Session("Language") & " ContactID")
@@ -70,7 +70,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = thisAppName & "ID as C1, Summary as C2, ContactID as C3, Status as C4"
+            selectColumns = thisAppName & "ID as C1, Summary as C2, ContactID as C3, Status as C4"
             fld1Name = Application.Item(Session("Language") & " ProblemID")
             fld2Name = Application.Item(Session("Language") & " Summary")
             fld3Name = Application.Item(Session("Language") & " ContactID")
@@ -83,7 +83,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = thisAppName & "ID as C1, Summary as C2, ContactID as C3, Status as C4"
+            selectColumns = thisAppName & "ID as C1, Summary as C2, ContactID as C3, Status as C4"
             fld1Name = Application.Item(Session("Language") & " KnownErrorID")
             fld2Name = Application.Item(Session("Language") & " Summary")
             fld3Name = Application.Item(Session("Language") & " ContactID")
@@ -96,7 +96,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = thisAppName & "ID as C1, AssetName as C2, Asset as C3, Owner as C4"
+            selectColumns = thisAppName & "ID as C1, AssetName as C2, Asset as C3, Owner as C4"
             fld1Name = Application.Item(Session("Language") & " AssetID")
             fld2Name = Application.Item(Session("Language") & " Asset Name")
             fld3Name = Application.Item(Session("Language") & " Asset")
@@ -111,7 +111,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = thisAppName & "ID as C1, Component as C2, ComponentName as C3, Status as C4"
+            selectColumns = thisAppName & "ID as C1, Component as C2, ComponentName as C3, Status as C4"
             fld1Name = Application.Item(Session("Language") & " ComponentID")
             fld2Name = Application.Item(Session("Language") & " Component")
             fld3Name = Application.Item(Session("Language") & " Name")
@@ -125,7 +125,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = thisAppName & "ID as C1, Status as C2, ContactID as C3, Summary as C4"
+            selectColumns = thisAppName & "ID as C1, Status as C2, ContactID as C3, Summary as C4"
             fld1Name = Application.Item(Session("Language") & " ChangeID")
             fld2Name = Application.Item(Session("Language") & " Status")
             fld3Name = Application.Item(Session("Language") & " ContactID")
@@ -139,7 +139,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = thisAppName & "ID as C1, Status as C2, ContactID as C3, Summary as C4"
+            selectColumns = thisAppName & "ID as C1, Status as C2, ContactID as C3, Summary as C4"
             fld1Name = Application.Item(Session("Language") & " TaskID")
             fld2Name = Application.Item(Session("Language") & " Status")
             fld3Name = Application.Item(Session("Language") & " ContactID")
@@ -153,7 +153,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = thisAppName & "_ID as C1, ContactID as C2, FirstName as C3, LastName as C4"
+            selectColumns = thisAppName & "_ID as C1, ContactID as C2, FirstName as C3, LastName as C4"
             fld1Name = Application.Item(Session("Language") & " ID")
             fld2Name = Application.Item(Session("Language") & " ContactID")
             fld3Name = Application.Item(Session("Language") & " Firstname")
@@ -166,7 +166,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = thisAppName & "ID as C1, CompanyName as C2, City as C3, StateProv as C4"
+            selectColumns = thisAppName & "ID as C1, CompanyName as C2, City as C3, StateProv as C4"
             fld1Name = Application.Item(Session("Language") & " ID")
             fld2Name = Application.Item(Session("Language") & " CompanyName")
             fld3Name = Application.Item(Session("Language") & " City")
@@ -179,7 +179,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = thisAppName & "ID as C1, PurchaseOrder as C2, Status as C3, Supplier as C4"
+            selectColumns = thisAppName & "ID as C1, PurchaseOrder as C2, Status as C3, Supplier as C4"
             fld1Name = Application.Item(Session("Language") & " ID")
             fld2Name = Application.Item(Session("Language") & " PurchaseOrder")
             fld3Name = Application.Item(Session("Language") & " Status")
@@ -192,7 +192,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = "KBID as C1, KBSummary as C2, KBStatus as C3, KBDescription as C4"
+            selectColumns = "KBID as C1, KBSummary as C2, KBStatus as C3, KBDescription as C4"
             fld1Name = Application.Item(Session("Language") & " ID")
             fld2Name = Application.Item(Session("Language") & " Summary")
             fld3Name = Application.Item(Session("Language") & " Status")
@@ -205,7 +205,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = "WhiteBoardID as C1, PostingDate as C2, Status as C3, Message as C4"
+            selectColumns = "WhiteBoardID as C1, PostingDate as C2, Status as C3, Message as C4"
             fld1Name = Application.Item(Session("Language") & " ID")
             fld2Name = Application.Item(Session("Language") & " Posting Date")
             fld3Name = Application.Item(Session("Language") & " Status")
@@ -213,7 +213,7 @@ Partial Class PurchaseOrderAssociations
             pGArray = "WhiteBoardID Desc"
         End If
         If thisAppName = "SLA" Then
-            fld2mask = "SLAID as C1, SLAName as C2, Enabled as C3, EAModule as C4"
+            selectColumns = "SLAID as C1, SLAName as C2, Enabled as C3, EAModule as C4"
             fld1Name = Application.Item(Session("Language") & " ID")
             fld2Name = Application.Item(Session("Language") & " SLAName")
             fld3Name = Application.Item(Session("Language") & " Enabled")
@@ -226,7 +226,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = "WorkLogID as C1, WorkLogDate as C2, Agent as C3, Comments as C4"
+            selectColumns = "WorkLogID as C1, WorkLogDate as C2, Agent as C3, Comments as C4"
             fld1Name = Application.Item(Session("Language") & " ID")
             fld2Name = Application.Item(Session("Language") & " Worklog Date")
             fld3Name = Application.Item(Session("Language") & " Agent")
@@ -239,7 +239,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = "TaskWorkLogID as C1, WorkLogDate as C2, Agent as C3, Comments as C4"
+            selectColumns = "TaskWorkLogID as C1, WorkLogDate as C2, Agent as C3, Comments as C4"
             fld1Name = Application.Item(Session("Language") & " ID")
             fld2Name = Application.Item(Session("Language") & " Worklog Date")
             fld3Name = Application.Item(Session("Language") & " Agent")
@@ -252,7 +252,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = "ChangeWorkLogID as C1, WorkLogDate as C2, Agent as C3, Comments as C4"
+            selectColumns = "ChangeWorkLogID as C1, WorkLogDate as C2, Agent as C3, Comments as C4"
             fld1Name = Application.Item(Session("Language") & " ID")
             fld2Name = Application.Item(Session("Language") & " WorkLogDate")
             fld3Name = Application.Item(Session("Language") & " Agent")
@@ -265,7 +265,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = "ProblemWorklogID as C1, WorkLogDate as C2, Agent as C3, Comments as C4"
+            selectColumns = "ProblemWorklogID as C1, WorkLogDate as C2, Agent as C3, Comments as C4"
             fld1Name = Application.Item(Session("Language") & " ID")
             fld2Name = Application.Item(Session("Language") & " WorkLogDate")
             fld3Name = Application.Item(Session("Language") & " Agent")
@@ -278,7 +278,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = "KnownErrorWorklogID as C1, WorkLogDate as C2, Agent as C3, Comments as C4"
+            selectColumns = "KnownErrorWorklogID as C1, WorkLogDate as C2, Agent as C3, Comments as C4"
             fld1Name = Application.Item(Session("Language") & " ID")
             fld2Name = Application.Item(Session("Language") & " WorkLogDate")
             fld3Name = Application.Item(Session("Language") & " Agent")
@@ -291,7 +291,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = thisAppName & "ID as C1, SurveyName as C2, SurveyStatus as C3, SurveyModule as C4"
+            selectColumns = thisAppName & "ID as C1, SurveyName as C2, SurveyStatus as C3, SurveyModule as C4"
             fld1Name = Application.Item(Session("Language") & " ID")
             fld2Name = Application.Item(Session("Language") & " SurveyName")
             fld3Name = Application.Item(Session("Language") & " Status")
@@ -304,7 +304,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = thisAppName & "ID as C1, SiteName as C2, CompanyName as C3, BusinessUnitName as C4"
+            selectColumns = thisAppName & "ID as C1, SiteName as C2, CompanyName as C3, BusinessUnitName as C4"
             fld1Name = Application.Item(Session("Language") & " ID")
             fld2Name = Application.Item(Session("Language") & " Name")
             fld3Name = Application.Item(Session("Language") & " Parent Company")
@@ -317,7 +317,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = thisAppName & "ID as C1, BusinessUnitName as C2, CompanyName as C3, StreetAddress as C4"
+            selectColumns = thisAppName & "ID as C1, BusinessUnitName as C2, CompanyName as C3, StreetAddress as C4"
             fld1Name = Application.Item(Session("Language") & " ID")
             fld2Name = Application.Item(Session("Language") & " Name")
             fld3Name = Application.Item(Session("Language") & " Parent Company")
@@ -331,7 +331,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = thisAppName & "ID as C1, OrganizationName as C2, CompanyName as C3, BusinessUnitName as C4"
+            selectColumns = thisAppName & "ID as C1, OrganizationName as C2, CompanyName as C3, BusinessUnitName as C4"
             fld1Name = Application.Item(Session("Language") & " ID")
             fld2Name = Application.Item(Session("Language") & " Name")
             fld3Name = Application.Item(Session("Language") & " Parent Company")
@@ -344,7 +344,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = thisAppName & "ID as C1, DepartmentName as C2, CompanyName as C3, BusinessUnitName as C4"
+            selectColumns = thisAppName & "ID as C1, DepartmentName as C2, CompanyName as C3, BusinessUnitName as C4"
             fld1Name = Application.Item(Session("Language") & " ID")
             fld2Name = Application.Item(Session("Language") & " Name")
             fld3Name = Application.Item(Session("Language") & " Parent Company")
@@ -357,7 +357,7 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = thisAppName & "ID as C1, ProjectName as C2, ProjectType as C3, Status as C4"
+            selectColumns = thisAppName & "ID as C1, ProjectName as C2, ProjectType as C3, Status as C4"
             fld1Name = Application.Item(Session("Language") & " ID")
             fld2Name = Application.Item(Session("Language") & " Name")
             fld3Name = Application.Item(Session("Language") & " Type")
@@ -370,19 +370,19 @@ Partial Class PurchaseOrderAssociations
                 Session.Remove("PurchaseOrderAssociationSearchEAModule")
                 Exit Sub
             End If
-            fld2mask = thisAppName & "ID as C1, SoftwareName as C2, Description as C3, Publisher as C4"
+            selectColumns = thisAppName & "ID as C1, SoftwareName as C2, Description as C3, Publisher as C4"
             fld1Name = Application.Item(Session("Language") & " ID")
             fld2Name = Application.Item(Session("Language") & " Name")
             fld3Name = Application.Item(Session("Language") & " Description")
             fld4Name = Application.Item(Session("Language") & " Publisher")
             pGArray = "SoftwareName Asc"
         End If
-        If fld2mask = "" Then
+        If selectColumns = "" Then
             Exit Sub
         End If
         If Trim(thisAppName) <> "" Then
             dbProvider = CreateObject("EasyAccess.biz")
-            rst = dbProvider.EAGet(thisAppName, fld2mask, criteriaString, Session("MaxRows"), pGArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rst = dbProvider.EAGet(thisAppName, selectColumns, criteriaString, Session("MaxRows"), pGArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
             RecordCount = rst.RecordCount
             dataAdapter = New System.Data.OleDb.OleDbDataAdapter
             myDataSet = New System.Data.DataSet
