@@ -13,7 +13,7 @@ Partial Class PurchaseOrderAssociations
     Public Sub BindData2()
         Dim fld1Name, fld2Name, fld3Name, fld4Name As String
         Dim selectColumns As String
-        Dim dbProvider, pGArray As Object
+        Dim dbProvider, sortOrder As Object
         Dim rst As ADODB.Recordset
         Dim col1 As ButtonColumn
         Dim col2, col3, col4 As BoundColumn
@@ -61,7 +61,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " Summary")
             fld3Name = Application.Item(Session("Language") & " ContactID")
             fld4Name = Application.Item(Session("Language") & " Status")
-            pGArray = "IncidentID Desc"
+            sortOrder = "IncidentID Desc"
             criteriaString = "(" & criteriaString & ")" & " And IncidentID > 0"
         End If
         If thisAppName = "Problem" Then
@@ -75,7 +75,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " Summary")
             fld3Name = Application.Item(Session("Language") & " ContactID")
             fld4Name = Application.Item(Session("Language") & " Status")
-            pGArray = "ProblemID Desc"
+            sortOrder = "ProblemID Desc"
         End If
         If thisAppName = "KnownError" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Incident") = False Then
@@ -88,7 +88,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " Summary")
             fld3Name = Application.Item(Session("Language") & " ContactID")
             fld4Name = Application.Item(Session("Language") & " Status")
-            pGArray = "KnownErrorID Desc"
+            sortOrder = "KnownErrorID Desc"
         End If
         If thisAppName = "Asset" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", thisAppName) = False Then
@@ -101,7 +101,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " Asset Name")
             fld3Name = Application.Item(Session("Language") & " Asset")
             fld4Name = Application.Item(Session("Language") & " Owner")
-            pGArray = "AssetID Desc"
+            sortOrder = "AssetID Desc"
 
             criteriaString = "(" & criteriaString & ")" & " And AssetID > 0"
         End If
@@ -116,7 +116,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " Component")
             fld3Name = Application.Item(Session("Language") & " Name")
             fld4Name = Application.Item(Session("Language") & " Status")
-            pGArray = "ComponentID Desc"
+            sortOrder = "ComponentID Desc"
             criteriaString = "(" & criteriaString & ")" & " And ComponentID > 0"
         End If
         If thisAppName = "Change" Then
@@ -130,7 +130,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " Status")
             fld3Name = Application.Item(Session("Language") & " ContactID")
             fld4Name = Application.Item(Session("Language") & " Summary")
-            pGArray = "ChangeID Desc"
+            sortOrder = "ChangeID Desc"
             criteriaString = "(" & criteriaString & ")" & " And ChangeID > 0"
         End If
         If thisAppName = "Task" Then
@@ -144,7 +144,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " Status")
             fld3Name = Application.Item(Session("Language") & " ContactID")
             fld4Name = Application.Item(Session("Language") & " Summary")
-            pGArray = "TaskID Desc"
+            sortOrder = "TaskID Desc"
             criteriaString = "(" & criteriaString & ")" & " And TaskID > 0"
         End If
         If thisAppName = "Contact" Then
@@ -158,7 +158,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " ContactID")
             fld3Name = Application.Item(Session("Language") & " Firstname")
             fld4Name = Application.Item(Session("Language") & " LastName")
-            pGArray = "ContactID Asc"
+            sortOrder = "ContactID Asc"
         End If
         If thisAppName = "Company" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") = False Then
@@ -171,7 +171,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " CompanyName")
             fld3Name = Application.Item(Session("Language") & " City")
             fld4Name = Application.Item(Session("Language") & " State/Prov")
-            pGArray = "CompanyName Asc"
+            sortOrder = "CompanyName Asc"
         End If
         If thisAppName = "PurchaseOrder" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Requisition") = False Then
@@ -184,7 +184,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " PurchaseOrder")
             fld3Name = Application.Item(Session("Language") & " Status")
             fld4Name = Application.Item(Session("Language") & " Supplier")
-            pGArray = "PurchaseOrder Desc"
+            sortOrder = "PurchaseOrder Desc"
         End If
         If thisAppName = "KnowledgeBase" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Incident") = False Then
@@ -197,7 +197,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " Summary")
             fld3Name = Application.Item(Session("Language") & " Status")
             fld4Name = Application.Item(Session("Language") & " Description")
-            pGArray = "KBID Desc"
+            sortOrder = "KBID Desc"
         End If
         If thisAppName = "WhiteBoard" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", thisAppName) = False Then
@@ -210,7 +210,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " Posting Date")
             fld3Name = Application.Item(Session("Language") & " Status")
             fld4Name = Application.Item(Session("Language") & " Message")
-            pGArray = "WhiteBoardID Desc"
+            sortOrder = "WhiteBoardID Desc"
         End If
         If thisAppName = "SLA" Then
             selectColumns = "SLAID as C1, SLAName as C2, Enabled as C3, EAModule as C4"
@@ -218,7 +218,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " SLAName")
             fld3Name = Application.Item(Session("Language") & " Enabled")
             fld4Name = Application.Item(Session("Language") & " SLA Module")
-            pGArray = "SLAID Asc"
+            sortOrder = "SLAID Asc"
         End If
         If thisAppName = "IncidentWorkLog" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Incident") = False Then
@@ -231,7 +231,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " Worklog Date")
             fld3Name = Application.Item(Session("Language") & " Agent")
             fld4Name = Application.Item(Session("Language") & " Comments")
-            pGArray = "WorkLogID Desc"
+            sortOrder = "WorkLogID Desc"
         End If
         If thisAppName = "TaskWorkLog" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Change") = False Then
@@ -244,7 +244,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " Worklog Date")
             fld3Name = Application.Item(Session("Language") & " Agent")
             fld4Name = Application.Item(Session("Language") & " Comments")
-            pGArray = "TaskWorkLogID Desc"
+            sortOrder = "TaskWorkLogID Desc"
         End If
         If thisAppName = "ChangeWorkLog" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Change") = False Then
@@ -257,7 +257,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " WorkLogDate")
             fld3Name = Application.Item(Session("Language") & " Agent")
             fld4Name = Application.Item(Session("Language") & " Comments")
-            pGArray = "ChangeWorkLogID Desc"
+            sortOrder = "ChangeWorkLogID Desc"
         End If
         If thisAppName = "ProblemWorklog" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Incident") = False Then
@@ -270,7 +270,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " WorkLogDate")
             fld3Name = Application.Item(Session("Language") & " Agent")
             fld4Name = Application.Item(Session("Language") & " Comments")
-            pGArray = "ProblemWorklogID Desc"
+            sortOrder = "ProblemWorklogID Desc"
         End If
         If thisAppName = "KnownErrorWorklog" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Incident") = False Then
@@ -283,7 +283,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " WorkLogDate")
             fld3Name = Application.Item(Session("Language") & " Agent")
             fld4Name = Application.Item(Session("Language") & " Comments")
-            pGArray = "KnownErrorWorklogID Desc"
+            sortOrder = "KnownErrorWorklogID Desc"
         End If
         If thisAppName = "Survey" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", thisAppName) = False Then
@@ -296,7 +296,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " SurveyName")
             fld3Name = Application.Item(Session("Language") & " Status")
             fld4Name = Application.Item(Session("Language") & " Module")
-            pGArray = "SurveyID Asc"
+            sortOrder = "SurveyID Asc"
         End If
         If thisAppName = "Site" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") = False Then
@@ -309,7 +309,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " Name")
             fld3Name = Application.Item(Session("Language") & " Parent Company")
             fld4Name = Application.Item(Session("Language") & " BusinessUnitName")
-            pGArray = "SiteName Asc"
+            sortOrder = "SiteName Asc"
         End If
         If thisAppName = "BusinessUnit" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") = False Then
@@ -322,7 +322,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " Name")
             fld3Name = Application.Item(Session("Language") & " Parent Company")
             fld4Name = Application.Item(Session("Language") & " Street Address")
-            pGArray = "BusinessUnitName Asc"
+            sortOrder = "BusinessUnitName Asc"
         End If
 
         If thisAppName = "Organization" Then
@@ -336,7 +336,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " Name")
             fld3Name = Application.Item(Session("Language") & " Parent Company")
             fld4Name = Application.Item(Session("Language") & " BusinessUnitName")
-            pGArray = "OrganizationName Asc"
+            sortOrder = "OrganizationName Asc"
         End If
         If thisAppName = "Department" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") = False Then
@@ -349,7 +349,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " Name")
             fld3Name = Application.Item(Session("Language") & " Parent Company")
             fld4Name = Application.Item(Session("Language") & " Parent Business Unit")
-            pGArray = "DepartmentName Asc"
+            sortOrder = "DepartmentName Asc"
         End If
         If thisAppName = "Project" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Project") = False Then
@@ -362,7 +362,7 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " Name")
             fld3Name = Application.Item(Session("Language") & " Type")
             fld4Name = Application.Item(Session("Language") & " Status")
-            pGArray = "ProjectName Asc"
+            sortOrder = "ProjectName Asc"
         End If
         If thisAppName = "Software" Then
             If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Asset") = False Then
@@ -375,14 +375,14 @@ Partial Class PurchaseOrderAssociations
             fld2Name = Application.Item(Session("Language") & " Name")
             fld3Name = Application.Item(Session("Language") & " Description")
             fld4Name = Application.Item(Session("Language") & " Publisher")
-            pGArray = "SoftwareName Asc"
+            sortOrder = "SoftwareName Asc"
         End If
         If selectColumns = "" Then
             Exit Sub
         End If
         If Trim(thisAppName) <> "" Then
             dbProvider = CreateObject("EasyAccess.biz")
-            rst = dbProvider.EAGet(thisAppName, selectColumns, criteriaString, Session("MaxRows"), pGArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rst = dbProvider.EAGet(thisAppName, selectColumns, criteriaString, Session("MaxRows"), sortOrder, Session("LoginType"), Session("LoginID"), Session.SessionID)
             RecordCount = rst.RecordCount
             dataAdapter = New System.Data.OleDb.OleDbDataAdapter
             myDataSet = New System.Data.DataSet
