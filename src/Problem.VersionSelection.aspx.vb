@@ -8,7 +8,7 @@ Partial Class Problem
         Dim ds As DataSet
         Dim dr As DataRow
         Dim strAssignedString As String
-        Dim nmvcEASearchArray(4) As Object
+        Dim categorizationValues(4) As Object
 
 
         'Error handling levels
@@ -82,29 +82,29 @@ Partial Class Problem
         If Session("GroupAssignments") = "Enabled" Then
             'set the array of assigned product, version, platform, and database
             If Not IsNothing(Product.SelectedItem) AndAlso Product.SelectedItem.Value <> " " Then
-                nmvcEASearchArray(0) = Product.SelectedItem.Value
+                categorizationValues(0) = Product.SelectedItem.Value
             Else
-                nmvcEASearchArray(0) = ""
+                categorizationValues(0) = ""
             End If
 
             If Not IsNothing(Version.SelectedItem) AndAlso Version.SelectedItem.Value <> " " Then
-                nmvcEASearchArray(1) = Version.SelectedItem.Value
+                categorizationValues(1) = Version.SelectedItem.Value
             Else
-                nmvcEASearchArray(1) = ""
+                categorizationValues(1) = ""
             End If
 
             ' The platform and database lists were just rebuilt with only the blank selected, so
             ' these two entries end up empty.
             If Not IsNothing(Platform.SelectedItem) AndAlso Platform.SelectedItem.Value <> " " Then
-                nmvcEASearchArray(2) = Platform.SelectedItem.Value
+                categorizationValues(2) = Platform.SelectedItem.Value
             Else
-                nmvcEASearchArray(2) = ""
+                categorizationValues(2) = ""
             End If
 
             If Not IsNothing(Database.SelectedItem) AndAlso Database.SelectedItem.Value <> " " Then
-                nmvcEASearchArray(3) = Database.SelectedItem.Value
+                categorizationValues(3) = Database.SelectedItem.Value
             Else
-                nmvcEASearchArray(3) = ""
+                categorizationValues(3) = ""
             End If
 
             If Not IsNothing(AssignedToGroup.SelectedItem) Then
@@ -112,7 +112,7 @@ Partial Class Problem
             End If
 
             objEasy = CreateObject("EasyAccess.biz")
-            objRs = objEasy.getAssignToGroup("Problem", nmvcEASearchArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            objRs = objEasy.getAssignToGroup("Problem", categorizationValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             AssignedToGroup.Items.Clear()
             ' The two blank entries are placeholders. Index 0 may be renamed below and suggested
