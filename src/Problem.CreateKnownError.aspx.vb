@@ -28,9 +28,9 @@ Partial Public Class Problem
 
         If CreateKnownError.Text <> Application.Item(Session("Language") & " Create Known Error") Then
             SaveDirtyData()
-            Dim ClearEnvironmentVariables As bizClass = New bizClass
-            ClearEnvironmentVariables.ClearKnownErrorDirtyData()
-            ClearEnvironmentVariables = Nothing
+            Dim bizHelper As bizClass = New bizClass
+            bizHelper.ClearKnownErrorDirtyData()
+            bizHelper = Nothing
 
             'Force the ReleaseProblemRecordLock routine below to remove the record lock based upon the KnownErrorID used as the ProblemID:
             Session.Remove("RecordLockKnownErrorIDTryAndGetLock")
