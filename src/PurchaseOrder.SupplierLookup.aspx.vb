@@ -73,7 +73,6 @@ ErrorTrap:
 
         If Session.Item("Tracing") = "False" Then On Error GoTo ErrorTrap
         Dim dstContact As DataSet
-        Dim lngClosingTimeCriteriaAttentionTo As Long = 0
         Dim objContact As Object
         Dim drwContact As DataRow
         Dim strLastContactID As String = ""
