@@ -86,7 +86,7 @@ Public Class SurveySearch
             End If
         End If
 
-        Dim EA As ADODB.Recordset = New ADODB.Recordset
+        Dim lookupRows As ADODB.Recordset = New ADODB.Recordset
 
         ErrorMessage.Text = ""
 
@@ -106,104 +106,104 @@ Public Class SurveySearch
         End If
 
         If AssignedTo.Items.Count < 1 Then
-            Dim EA2
+            Dim bizObject
 
-            EA2 = CreateObject("EasyAccess.biz")
-            EA = EA2.getAgents(Session("LoginType"), Session("LoginID"), Session.SessionID)
-            EA.Sort = "AgentID Asc"
+            bizObject = CreateObject("EasyAccess.biz")
+            lookupRows = bizObject.getAgents(Session("LoginType"), Session("LoginID"), Session.SessionID)
+            lookupRows.Sort = "AgentID Asc"
 
             AssignedTo.Items.Add("")
 
             ' MoveFirst is skipped on an empty recordset, because ADO raises an error there.
-            If (Not EA.EOF) Then EA.MoveFirst()
+            If (Not lookupRows.EOF) Then lookupRows.MoveFirst()
 
-            While (Not EA.EOF)
+            While (Not lookupRows.EOF)
                 ' Null IDs are skipped so no blank entries appear after the leading blank one.
-                If Not IsDBNull(EA.Fields("AgentID").Value) Then
-                    AssignedTo.Items.Add(EA.Fields("AgentID").Value)
+                If Not IsDBNull(lookupRows.Fields("AgentID").Value) Then
+                    AssignedTo.Items.Add(lookupRows.Fields("AgentID").Value)
                 End If
-                EA.MoveNext()
+                lookupRows.MoveNext()
             End While
 
-            EA.Close()
-            EA2 = Nothing
+            lookupRows.Close()
+            bizObject = Nothing
         End If
 
 
         If AssignedToGroup.Items.Count < 1 Then
-            Dim EA2
+            Dim bizObject
 
-            EA2 = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
 
-            EA = EA2.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
+            lookupRows = bizObject.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-            EA.Sort = "GroupName Asc"
+            lookupRows.Sort = "GroupName Asc"
 
             AssignedToGroup.Items.Add("")
 
-            If (Not EA.EOF) Then EA.MoveFirst()
+            If (Not lookupRows.EOF) Then lookupRows.MoveFirst()
 
-            While (Not EA.EOF)
-                If Not IsDBNull(EA.Fields("GroupName").Value) Then
-                    AssignedToGroup.Items.Add(EA.Fields("GroupName").Value)
+            While (Not lookupRows.EOF)
+                If Not IsDBNull(lookupRows.Fields("GroupName").Value) Then
+                    AssignedToGroup.Items.Add(lookupRows.Fields("GroupName").Value)
                 End If
-                EA.MoveNext()
+                lookupRows.MoveNext()
             End While
 
-            EA.Close()
-            EA2 = Nothing
+            lookupRows.Close()
+            bizObject = Nothing
         End If
 
         If Status.Items.Count < 1 Then
 
-            Dim EA2
+            Dim bizObject
 
-            EA2 = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
 
-            EA = EA2.getStatusList("Survey", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            lookupRows = bizObject.getStatusList("Survey", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             ' Status starts with a space, not an empty string. Search trims the text, so both mean
             ' no filter.
             Status.Items.Add(" ")
 
-            If (Not EA.EOF) Then EA.MoveFirst()
+            If (Not lookupRows.EOF) Then lookupRows.MoveFirst()
 
-            While (Not EA.EOF)
-                If Not IsDBNull(EA.Fields("Status").Value) Then
-                    Status.Items.Add(EA.Fields("Status").Value)
+            While (Not lookupRows.EOF)
+                If Not IsDBNull(lookupRows.Fields("Status").Value) Then
+                    Status.Items.Add(lookupRows.Fields("Status").Value)
                 End If
-                EA.MoveNext()
+                lookupRows.MoveNext()
             End While
 
-            EA.Close()
-            EA2 = Nothing
+            lookupRows.Close()
+            bizObject = Nothing
 
         End If
 
         If Submitter.Items.Count < 1 Then
 
-            Dim EA2
+            Dim bizObject
 
-            EA2 = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
 
             ' The criteria text ends with a Group By on Submitter, so the rows come back grouped
             ' per submitter.
-            EA = EA2.EAGet("SurveyResponse", "Submitter", "1=1 Group By Submitter ", Session("MaxRows"), "Submitter Asc", Session("LoginType"), _
+            lookupRows = bizObject.EAGet("SurveyResponse", "Submitter", "1=1 Group By Submitter ", Session("MaxRows"), "Submitter Asc", Session("LoginType"), _
                     Session("LoginID"), Session.SessionID)
 
             Submitter.Items.Add("")
 
-            If (Not EA.EOF) Then EA.MoveFirst()
+            If (Not lookupRows.EOF) Then lookupRows.MoveFirst()
 
-            While (Not EA.EOF)
-                If Not IsDBNull(EA.Fields("Submitter").Value) Then
-                    Submitter.Items.Add(EA.Fields("Submitter").Value)
+            While (Not lookupRows.EOF)
+                If Not IsDBNull(lookupRows.Fields("Submitter").Value) Then
+                    Submitter.Items.Add(lookupRows.Fields("Submitter").Value)
                 End If
-                EA.MoveNext()
+                lookupRows.MoveNext()
             End While
 
-            EA.Close()
-            EA2 = Nothing
+            lookupRows.Close()
+            bizObject = Nothing
         End If
 
 
