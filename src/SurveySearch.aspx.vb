@@ -414,18 +414,18 @@ ErrorHandlerExit:
 
     Public Function CheckPermissions(ByVal AgentID As String, ByVal PermissionType As String, ByVal EAModule As String) As Boolean
         Dim EA As Boolean
-        Dim EA2
+        Dim bizObject
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandlerExit
 
         ' For LDAP logins, the login type itself is passed as AgentID for the permission check.
         If Session("LoginType") = "LDAP-Agent" Then AgentID = "LDAP-Agent"
         If Session("LoginType") = "LDAP-Contact" Then AgentID = "LDAP-Contact"
 
-        EA2 = CreateObject("EasyAccess.biz")
-        EA = EA2.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        EA = bizObject.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
         ' If an error jumps to the exit, the function returns False, the Boolean default.
         CheckPermissions = EA
-        EA2 = Nothing
+        bizObject = Nothing
 
 ErrorHandlerExit:
     End Function
