@@ -413,7 +413,6 @@ ErrorHandlerExit:
     End Sub
 
     Public Function CheckPermissions(ByVal AgentID As String, ByVal PermissionType As String, ByVal EAModule As String) As Boolean
-        Dim EA As Boolean
         Dim bizObject
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandlerExit
 
@@ -422,9 +421,8 @@ ErrorHandlerExit:
         If Session("LoginType") = "LDAP-Contact" Then AgentID = "LDAP-Contact"
 
         bizObject = CreateObject("EasyAccess.biz")
-        EA = bizObject.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        CheckPermissions = bizObject.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
         ' If an error jumps to the exit, the function returns False, the Boolean default.
-        CheckPermissions = EA
         bizObject = Nothing
 
 ErrorHandlerExit:
