@@ -10,7 +10,7 @@ Partial Class Change
         If Session("Tracing") = "False" Then
             On Error GoTo PROC_ERR
         End If
-        Dim RS As Object
+        Dim bizObject As Object
         Dim NewID As Object
         Dim blnResults As Boolean
         Dim SearchString As String
@@ -33,11 +33,11 @@ Partial Class Change
         End If
 
         'Check permissions
-        RS = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' The first argument has quotes doubled for use in a filter. The later arguments pass the
         ' login unchanged.
-        blnResults = RS.CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Delete", "Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RS = Nothing
+        blnResults = bizObject.CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Delete", "Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         ' A denied user gets both buttons disabled and no redirect, so the request cannot be
         ' repeated from this page.
         If blnResults = False Then
@@ -48,36 +48,36 @@ Partial Class Change
 
         NewID = ParsedChangeID
         'Delete record
-        RS = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' Each result overwrites blnResults and is never checked, so a failed delete does not stop
         ' the later steps.
-        blnResults = RS.EADelete("Change", "ChangeID= " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RS = Nothing
+        blnResults = bizObject.EADelete("Change", "ChangeID= " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Delete associated impacted area records
-        RS = CreateObject("EasyAccess.biz")
-        blnResults = RS.EADelete("ImpactedArea", "EAModule = 'Change' and EAModuleID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        blnResults = bizObject.EADelete("ImpactedArea", "EAModule = 'Change' and EAModuleID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         '***Delete associated Approval records
-        RS = CreateObject("EasyAccess.biz")
-        blnResults = RS.EADelete("Approval", "EAModule = 'Change' and EAModuleID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        blnResults = bizObject.EADelete("Approval", "EAModule = 'Change' and EAModuleID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         '***Delete associated worklog records
-        RS = CreateObject("EasyAccess.biz")
-        blnResults = RS.EADelete("ChangeWorklog", "ChangeID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        blnResults = bizObject.EADelete("ChangeWorklog", "ChangeID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         '***End delete associated records***
         '***Delete associated finance records***
-        RS = CreateObject("EasyAccess.biz")
-        blnResults = RS.EADelete("Finance", "EAModule = 'Change' and EAModuleID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        blnResults = bizObject.EADelete("Finance", "EAModule = 'Change' and EAModuleID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         '***End delete associated finance records***
         '***Delete associated association records***
         SearchString = "(EAModule = 'Change' and EAModuleID = " & NewID & ") or (AssociatedEAModule = 'Change' and AssociatedEAModuleID = " & NewID & ")"
-        RS = CreateObject("EasyAccess.biz")
-        blnResults = RS.EADelete("Association", SearchString, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        blnResults = bizObject.EADelete("Association", SearchString, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         '***End delete associated association records***
 
         'Add audit record
@@ -92,16 +92,16 @@ Partial Class Change
             ' Date parts are not zero-padded, so a time of 9:07:02 is written as 9:7:2.
             Dim dtAuditNow As Date = Now()
             SearchArray(5) = "AuditDate = '" & Year(dtAuditNow) & "-" & Month(dtAuditNow) & "-" & Day(dtAuditNow) & " " & Hour(dtAuditNow) & ":" & Minute(dtAuditNow) & ":" & Second(dtAuditNow) & "'"
-            RS = CreateObject("EasyAccess.biz")
-            blnResults = RS.EASave("Audit", "AuditID", SearchArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            RS = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            blnResults = bizObject.EASave("Audit", "AuditID", SearchArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
         'End add audit record
 
         'Delete Attachment records
-        RS = CreateObject("EasyAccess.biz")
-        blnResults = RS.EADelete("Attachments", "EAModule = 'Change' And EAModuleID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        blnResults = bizObject.EADelete("Attachments", "EAModule = 'Change' And EAModuleID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         strAttachmentUNC = Session("AttachmentUNC")
         'Delete actual attachments - will cause error in IIS log if none, but suppress with on error resume next
         On Error Resume Next
@@ -141,42 +141,42 @@ Partial Class Change
                     If IsNumeric(rsTemp.Fields("TaskID").Value) Then
                         NewTaskID = rsTemp.Fields("TaskID").Value
                         'Delete task record
-                        RS = CreateObject("EasyAccess.biz")
-                        blnResults = RS.EADelete("Task", "TaskID = " & CStr(NewTaskID), Session("LoginType"), Session("LoginID"), Session.SessionID)
-                        RS = Nothing
+                        bizObject = CreateObject("EasyAccess.biz")
+                        blnResults = bizObject.EADelete("Task", "TaskID = " & CStr(NewTaskID), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        bizObject = Nothing
 
                         '***Delete associated worklog records
-                        RS = CreateObject("EasyAccess.biz")
-                        blnResults = RS.EADelete("TaskWorklog", "TaskID = " & CStr(NewTaskID), Session("LoginType"), Session("LoginID"), Session.SessionID)
-                        RS = Nothing
+                        bizObject = CreateObject("EasyAccess.biz")
+                        blnResults = bizObject.EADelete("TaskWorklog", "TaskID = " & CStr(NewTaskID), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        bizObject = Nothing
                         '***End delete associated records***
                         SearchString = "(EAModule = 'Task' and EAModuleID = " & CStr(NewTaskID) & ") or (AssociatedEAModule = 'Task' and AssociatedEAModuleID = " & CStr(NewTaskID) & ")"
-                        RS = CreateObject("EasyAccess.biz")
-                        blnResults = RS.EADelete("Association", SearchString, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                        RS = Nothing
+                        bizObject = CreateObject("EasyAccess.biz")
+                        blnResults = bizObject.EADelete("Association", SearchString, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        bizObject = Nothing
 
                         'Delete SLAMeasurement records
-                        RS = CreateObject("BizClass.NET")
+                        bizObject = CreateObject("BizClass.NET")
                         ' These three tables are cleared with raw SQL through BizClass.NET rather
                         ' than EADelete.
-                        blnResults = RS.EASQL("Delete From SLAMeasurement Where EAModuleID = " & CStr(NewTaskID) & " And EAModule = 'Task'", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                        RS = Nothing
+                        blnResults = bizObject.EASQL("Delete From SLAMeasurement Where EAModuleID = " & CStr(NewTaskID) & " And EAModule = 'Task'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        bizObject = Nothing
 
                         'Delete EscalationAudit records
-                        RS = CreateObject("BizClass.NET")
-                        blnResults = RS.EASQL("Delete From EscalationAudit Where EAModuleID = " & CStr(NewTaskID) & " And EAModule = 'Task'", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                        RS = Nothing
+                        bizObject = CreateObject("BizClass.NET")
+                        blnResults = bizObject.EASQL("Delete From EscalationAudit Where EAModuleID = " & CStr(NewTaskID) & " And EAModule = 'Task'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        bizObject = Nothing
 
                         'Delete NotificationAudit records
-                        RS = CreateObject("BizClass.NET")
-                        blnResults = RS.EASQL("Delete From NotificationAudit Where EAModuleID = " & CStr(NewTaskID) & " And EAModule = 'Task'", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                        RS = Nothing
+                        bizObject = CreateObject("BizClass.NET")
+                        blnResults = bizObject.EASQL("Delete From NotificationAudit Where EAModuleID = " & CStr(NewTaskID) & " And EAModule = 'Task'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        bizObject = Nothing
                         'Done with deleteing SLAMeasurement and audit records
 
                         'Delete attachment records
-                        RS = CreateObject("EasyAccess.biz")
-                        blnResults = RS.EADelete("Attachments", "EAModule = 'Task' And EAModuleID = " & CStr(NewTaskID), Session("LoginType"), Session("LoginID"), Session.SessionID)
-                        RS = Nothing
+                        bizObject = CreateObject("EasyAccess.biz")
+                        blnResults = bizObject.EADelete("Attachments", "EAModule = 'Task' And EAModuleID = " & CStr(NewTaskID), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        bizObject = Nothing
                         strAttachmentUNC = Session("AttachmentUNC")
                         'Build the attachment folder path - suppress errors with on error resume next
                         On Error Resume Next
@@ -205,9 +205,9 @@ Partial Class Change
                             SearchArray(4) = "EAModule = 'Task'"
                             Dim dtAuditNow As Date = Now()
                             SearchArray(5) = "AuditDate = '" & Year(dtAuditNow) & "-" & Month(dtAuditNow) & "-" & Day(dtAuditNow) & " " & Hour(dtAuditNow) & ":" & Minute(dtAuditNow) & ":" & Second(dtAuditNow) & "'"
-                            RS = CreateObject("EasyAccess.biz")
-                            blnResults = RS.EASave("Audit", "AuditID", SearchArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                            RS = Nothing
+                            bizObject = CreateObject("EasyAccess.biz")
+                            blnResults = bizObject.EASave("Audit", "AuditID", SearchArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                            bizObject = Nothing
                         End If
                         'End add audit record
 
