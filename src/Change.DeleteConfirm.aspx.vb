@@ -11,7 +11,6 @@ Partial Class Change
             On Error GoTo PROC_ERR
         End If
         Dim bizObject As Object
-        Dim NewID As Object
         Dim blnResults As Boolean
         Dim SearchString As String
         Dim strAttachmentUNC As String
@@ -46,35 +45,34 @@ Partial Class Change
             Exit Sub
         End If
 
-        NewID = ParsedChangeID
         'Delete record
         bizObject = CreateObject("EasyAccess.biz")
         ' Each result overwrites blnResults and is never checked, so a failed delete does not stop
         ' the later steps.
-        blnResults = bizObject.EADelete("Change", "ChangeID= " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        blnResults = bizObject.EADelete("Change", "ChangeID= " & ParsedChangeID, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
 
         'Delete associated impacted area records
         bizObject = CreateObject("EasyAccess.biz")
-        blnResults = bizObject.EADelete("ImpactedArea", "EAModule = 'Change' and EAModuleID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        blnResults = bizObject.EADelete("ImpactedArea", "EAModule = 'Change' and EAModuleID = " & ParsedChangeID, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
 
         '***Delete associated Approval records
         bizObject = CreateObject("EasyAccess.biz")
-        blnResults = bizObject.EADelete("Approval", "EAModule = 'Change' and EAModuleID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        blnResults = bizObject.EADelete("Approval", "EAModule = 'Change' and EAModuleID = " & ParsedChangeID, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
         '***Delete associated worklog records
         bizObject = CreateObject("EasyAccess.biz")
-        blnResults = bizObject.EADelete("ChangeWorklog", "ChangeID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        blnResults = bizObject.EADelete("ChangeWorklog", "ChangeID = " & ParsedChangeID, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
         '***End delete associated records***
         '***Delete associated finance records***
         bizObject = CreateObject("EasyAccess.biz")
-        blnResults = bizObject.EADelete("Finance", "EAModule = 'Change' and EAModuleID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        blnResults = bizObject.EADelete("Finance", "EAModule = 'Change' and EAModuleID = " & ParsedChangeID, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
         '***End delete associated finance records***
         '***Delete associated association records***
-        SearchString = "(EAModule = 'Change' and EAModuleID = " & NewID & ") or (AssociatedEAModule = 'Change' and AssociatedEAModuleID = " & NewID & ")"
+        SearchString = "(EAModule = 'Change' and EAModuleID = " & ParsedChangeID & ") or (AssociatedEAModule = 'Change' and AssociatedEAModuleID = " & ParsedChangeID & ")"
         bizObject = CreateObject("EasyAccess.biz")
         blnResults = bizObject.EADelete("Association", SearchString, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
@@ -84,7 +82,7 @@ Partial Class Change
         If Session("Auditing") = "Enabled" Then
             ' Only slots 0 to 5 are filled. The rest stay Nothing.
             Dim SearchArray(255) As Object
-            SearchArray(0) = "ID = " & NewID
+            SearchArray(0) = "ID = " & ParsedChangeID
             SearchArray(1) = "AuditField = 'Delete Change'"
             SearchArray(2) = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             SearchArray(3) = "Action = 'Delete'"
@@ -100,7 +98,7 @@ Partial Class Change
 
         'Delete Attachment records
         bizObject = CreateObject("EasyAccess.biz")
-        blnResults = bizObject.EADelete("Attachments", "EAModule = 'Change' And EAModuleID = " & NewID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        blnResults = bizObject.EADelete("Attachments", "EAModule = 'Change' And EAModuleID = " & ParsedChangeID, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
         strAttachmentUNC = Session("AttachmentUNC")
         'Delete actual attachments - will cause error in IIS log if none, but suppress with on error resume next
@@ -108,9 +106,9 @@ Partial Class Change
         ' This avoids a doubled separator. "X:\Att" and "X:\Att\" both give "X:\Att\Change42" for
         ' change 42.
         If Right(strAttachmentUNC, 1) = "\" Then
-            strAttachmentUNC = strAttachmentUNC & "Change" & NewID
+            strAttachmentUNC = strAttachmentUNC & "Change" & ParsedChangeID
         Else
-            strAttachmentUNC = strAttachmentUNC & "\Change" & NewID
+            strAttachmentUNC = strAttachmentUNC & "\Change" & ParsedChangeID
         End If
         ' Files must go before RmDir, which only removes an empty folder. A subfolder left inside
         ' makes RmDir fail silently.
@@ -124,7 +122,7 @@ Partial Class Change
         Dim TaskRS As Object
         TaskRS = CreateObject("EasyAccess.biz")
         ' At most 99999 linked tasks are returned, oldest TaskID first.
-        rsTemp = TaskRS.EAGet("Task", "TaskID", "EAModule='Change' and EAModuleID = " & NewID, 99999, "TaskID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        rsTemp = TaskRS.EAGet("Task", "TaskID", "EAModule='Change' and EAModuleID = " & ParsedChangeID, 99999, "TaskID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         With rsTemp
             ' With no linked tasks, MoveFirst raises an error. The Resume Next above skips it, and
             ' the loop sees EOF straight away.
