@@ -119,10 +119,10 @@ Partial Class Change
         'Delete linked tasks
         Dim NewTaskID As Integer
         Dim rsTemp As New ADODB.Recordset
-        Dim TaskRS As Object
-        TaskRS = CreateObject("EasyAccess.biz")
+        Dim lookupBizObject As Object
+        lookupBizObject = CreateObject("EasyAccess.biz")
         ' At most 99999 linked tasks are returned, oldest TaskID first.
-        rsTemp = TaskRS.EAGet("Task", "TaskID", "EAModule='Change' and EAModuleID = " & ParsedChangeID, 99999, "TaskID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        rsTemp = lookupBizObject.EAGet("Task", "TaskID", "EAModule='Change' and EAModuleID = " & ParsedChangeID, 99999, "TaskID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         With rsTemp
             ' With no linked tasks, MoveFirst raises an error. The Resume Next above skips it, and
             ' the loop sees EOF straight away.
