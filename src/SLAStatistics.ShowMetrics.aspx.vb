@@ -21,9 +21,9 @@ Partial Public Class SLAStatistics
         Dim strRowStartDate As String
         Dim strSlaStartDate2 As String
         Dim strEndDate As String
-        Dim strSLFStartDate As DateTime
+        Dim outageStartDate As DateTime
         Dim strEndDate2 As String
-        Dim strSLFEndDate As DateTime
+        Dim outageEndDate As DateTime
         Dim strSlaEndDate2 As String
         Dim strSlaMeasurement As Decimal
         Dim strSLFSlaMeasurement As Decimal
@@ -100,25 +100,25 @@ Partial Public Class SLAStatistics
                 If Not IsDBNull(rsSla.Fields("SLAStartDate").Value) Then
                     strEndDate = rsSla.Fields("SLAStartDate").Value
                     strRowStartDate = Year(CDate(strEndDate)) & "-" & Month(CDate(strEndDate)) & "-" & Microsoft.VisualBasic.DateAndTime.Day(CDate(strEndDate)) & " " & Microsoft.VisualBasic.DateAndTime.Hour(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Second(CDate(strEndDate))
-                    strSLFStartDate = Year(CDate(strEndDate)) & "-" & Month(CDate(strEndDate)) & "-" & Microsoft.VisualBasic.DateAndTime.Day(CDate(strEndDate)) & " " & Microsoft.VisualBasic.DateAndTime.Hour(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Second(CDate(strEndDate))
+                    outageStartDate = Year(CDate(strEndDate)) & "-" & Month(CDate(strEndDate)) & "-" & Microsoft.VisualBasic.DateAndTime.Day(CDate(strEndDate)) & " " & Microsoft.VisualBasic.DateAndTime.Hour(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Second(CDate(strEndDate))
                     strSlaStartDate2 = Year(CDate(strEndDate)) & "-" & Month(CDate(strEndDate)) & "-" & Microsoft.VisualBasic.DateAndTime.Day(CDate(strEndDate)) & " " & Microsoft.VisualBasic.DateAndTime.Hour(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Second(CDate(strEndDate))
 
                 Else
                     strRowStartDate = " "
-                    strSLFStartDate = Nothing
+                    outageStartDate = Nothing
                     strSlaStartDate2 = " "
                 End If
                 If Not IsDBNull(rsSla.Fields("SLAEndDate").Value) Then
                     strEndDate = rsSla.Fields("SLAEndDate").Value
                     strEndDate2 = Year(CDate(strEndDate)) & "-" & Month(CDate(strEndDate)) & "-" & Microsoft.VisualBasic.DateAndTime.Day(CDate(strEndDate)) & " " & Microsoft.VisualBasic.DateAndTime.Hour(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Second(CDate(strEndDate))
-                    strSLFEndDate = Year(CDate(strEndDate)) & "-" & Month(CDate(strEndDate)) & "-" & Microsoft.VisualBasic.DateAndTime.Day(CDate(strEndDate)) & " " & Microsoft.VisualBasic.DateAndTime.Hour(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Second(CDate(strEndDate))
+                    outageEndDate = Year(CDate(strEndDate)) & "-" & Month(CDate(strEndDate)) & "-" & Microsoft.VisualBasic.DateAndTime.Day(CDate(strEndDate)) & " " & Microsoft.VisualBasic.DateAndTime.Hour(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Second(CDate(strEndDate))
                     strSlaEndDate2 = Year(CDate(strEndDate)) & "-" & Month(CDate(strEndDate)) & "-" & Microsoft.VisualBasic.DateAndTime.Day(CDate(strEndDate)) & " " & Microsoft.VisualBasic.DateAndTime.Hour(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Second(CDate(strEndDate))
                 Else
                     ' A measurement with no end date is treated as still open and is measured up
                     ' to the current time.
                     strEndDate = Now
                     strEndDate2 = Year(CDate(strEndDate)) & "-" & Month(CDate(strEndDate)) & "-" & Microsoft.VisualBasic.DateAndTime.Day(CDate(strEndDate)) & " " & Microsoft.VisualBasic.DateAndTime.Hour(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Second(CDate(strEndDate))
-                    strSLFEndDate = Year(CDate(strEndDate)) & "-" & Month(CDate(strEndDate)) & "-" & Microsoft.VisualBasic.DateAndTime.Day(CDate(strEndDate)) & " " & Microsoft.VisualBasic.DateAndTime.Hour(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Second(CDate(strEndDate))
+                    outageEndDate = Year(CDate(strEndDate)) & "-" & Month(CDate(strEndDate)) & "-" & Microsoft.VisualBasic.DateAndTime.Day(CDate(strEndDate)) & " " & Microsoft.VisualBasic.DateAndTime.Hour(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Second(CDate(strEndDate))
                     strSlaEndDate2 = Year(CDate(strEndDate)) & "-" & Month(CDate(strEndDate)) & "-" & Microsoft.VisualBasic.DateAndTime.Day(CDate(strEndDate)) & " " & Microsoft.VisualBasic.DateAndTime.Hour(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Second(CDate(strEndDate))
                 End If
                 If Not IsDBNull(rsSla.Fields("SLASLAMeasurement").Value) Then
@@ -132,7 +132,7 @@ Partial Public Class SLAStatistics
                 Else
                     ' A measurement row with no stored value gets its outage from CalculateOutage
                     ' over that row's start and end.
-                    tempOutage = tempEA.CalculateOutage(strSLFStartDate, strSLFEndDate, strSlaName)
+                    tempOutage = tempEA.CalculateOutage(outageStartDate, outageEndDate, strSlaName)
                     strSLFSlaMeasurement = tempOutage
                 End If
 
