@@ -25,7 +25,7 @@ Partial Public Class SLAStatistics
         Dim strEndDate2 As String
         Dim outageEndDate As DateTime
         Dim strSlaEndDate2 As String
-        Dim strSlaMeasurement As Decimal
+        Dim slaLimit As Decimal
         Dim strSLFSlaMeasurement As Decimal
         Dim strEAModuleID As String
         Dim strSQL As String
@@ -122,9 +122,9 @@ Partial Public Class SLAStatistics
                     strSlaEndDate2 = Year(CDate(strEndDate)) & "-" & Month(CDate(strEndDate)) & "-" & Microsoft.VisualBasic.DateAndTime.Day(CDate(strEndDate)) & " " & Microsoft.VisualBasic.DateAndTime.Hour(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Minute(CDate(strEndDate)) & ":" & Microsoft.VisualBasic.DateAndTime.Second(CDate(strEndDate))
                 End If
                 If Not IsDBNull(rsSla.Fields("SLASLAMeasurement").Value) Then
-                    strSlaMeasurement = Replace(rsSla.Fields("SLASLAMeasurement").Value, "'", "''")
+                    slaLimit = Replace(rsSla.Fields("SLASLAMeasurement").Value, "'", "''")
                 Else
-                    strSlaMeasurement = 0
+                    slaLimit = 0
                 End If
                 ' The agreement limit is in minutes, as are the stored and the computed outage.
                 If Not IsDBNull(rsSla.Fields("SLAMeasurement").Value) Then
@@ -144,7 +144,7 @@ Partial Public Class SLAStatistics
 
                 ' The comparison is strict, so an outage equal to the limit counts as a Violation;
                 ' for example, a limit of 120 and an outage of 120 gives Violation.
-                If strSLFSlaMeasurement < strSlaMeasurement Then
+                If strSLFSlaMeasurement < slaLimit Then
                     Status2 = "Within"
                 Else
                     Status2 = "Violation"
@@ -154,7 +154,7 @@ Partial Public Class SLAStatistics
                 strSQL = strSQL & strSlaName & "','"
                 strSQL = strSQL & strSlaStartDate2 & "','"
                 strSQL = strSQL & strSlaEndDate2 & "',"
-                strSQL = strSQL & Replace(strSlaMeasurement, ",", ".") & ","
+                strSQL = strSQL & Replace(slaLimit, ",", ".") & ","
                 ' A comma decimal separator is turned into a dot so the number stays a valid SQL
                 ' literal under a comma-decimal culture; for example, 2,5 becomes 2.5.
                 strSQL = strSQL & Replace(strSLFSlaMeasurement, ",", ".") & ",'"
