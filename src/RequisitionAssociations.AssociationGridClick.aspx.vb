@@ -174,71 +174,71 @@ debugend:
             ' For this command the data key is the target record type, not an ID. The ID comes
             ' from cell 2. The type also names the session lock keys and the target page, for
             ' example "Change" gives RecordLockChangeID and Change.aspx.
-            Dim TargetPrimaryKey As String = DataGrid1.DataKeys(e.Item.ItemIndex)
+            Dim targetModule As String = DataGrid1.DataKeys(e.Item.ItemIndex)
             Dim TargetValue As String = e.Item.Cells(2).Text
             ' Only the listed types have their unsaved edits cleared. Any other type still
             ' navigates, without clearing.
-            If TargetPrimaryKey = "Incident" Then
+            If targetModule = "Incident" Then
                 Dim aobjBizClass As New bizClass
                 aobjBizClass.ClearIncidentDirtyData()
                 aobjBizClass = Nothing
             End If
 
-            If TargetPrimaryKey = "Problem" Then
+            If targetModule = "Problem" Then
                 Dim aobjBizClass As New bizClass
                 aobjBizClass.ClearProblemDirtyData()
                 aobjBizClass = Nothing
             End If
 
-            If TargetPrimaryKey = "KnownError" Then
+            If targetModule = "KnownError" Then
                 Dim aobjBizClass As New bizClass
                 aobjBizClass.ClearKnownErrorDirtyData()
                 aobjBizClass = Nothing
             End If
 
-            If TargetPrimaryKey = "Change" Then
+            If targetModule = "Change" Then
                 Dim aobjBizClass As New bizClass
                 aobjBizClass.ClearChangeDirtyData()
                 aobjBizClass = Nothing
             End If
 
-            If TargetPrimaryKey = "Task" Then
+            If targetModule = "Task" Then
                 Dim aobjBizClass As New bizClass
                 aobjBizClass.ClearTaskDirtyData()
                 aobjBizClass = Nothing
             End If
 
-            If TargetPrimaryKey = "Asset" Then
+            If targetModule = "Asset" Then
                 Dim aobjBizClass As New bizClass
                 aobjBizClass.ClearAssetDirtyData()
                 aobjBizClass = Nothing
             End If
 
-            If TargetPrimaryKey = "Component" Then
+            If targetModule = "Component" Then
                 Dim aobjBizClass As New bizClass
                 aobjBizClass.ClearComponentDirtyData()
                 aobjBizClass = Nothing
             End If
 
-            If TargetPrimaryKey = "Software" Then
+            If targetModule = "Software" Then
                 Dim aobjBizClass As New bizClass
                 aobjBizClass.ClearSoftwareDirtyData()
                 aobjBizClass = Nothing
             End If
 
-            If TargetPrimaryKey = "Requisition" Then
+            If targetModule = "Requisition" Then
                 Dim aobjBizClass As New bizClass
                 aobjBizClass.ClearRequisitionDirtyData()
                 aobjBizClass = Nothing
             End If
 
-            If TargetPrimaryKey = "PurchaseOrder" Then
+            If targetModule = "PurchaseOrder" Then
                 Dim aobjBizClass As New bizClass
                 aobjBizClass.ClearPurchaseOrderDirtyData()
                 aobjBizClass = Nothing
             End If
 
-            If TargetPrimaryKey = "Project" Then
+            If targetModule = "Project" Then
                 Dim aobjBizClass As New bizClass
                 aobjBizClass.ClearProjectDirtyData()
                 aobjBizClass = Nothing
@@ -248,13 +248,13 @@ debugend:
             ' RecordLockProblemID. The stored page index is dropped, so this page opens at its
             ' default page on return.
             Session.Remove("RequisitionAssociationsPageIndex")
-            Session.Remove("RecordLock" + TargetPrimaryKey + "IDTryAndGetLock")
-            Session.Add("RecordLock" + TargetPrimaryKey + "IDTryAndGetLock", TargetValue)
+            Session.Remove("RecordLock" + targetModule + "IDTryAndGetLock")
+            Session.Add("RecordLock" + targetModule + "IDTryAndGetLock", TargetValue)
 
-            Session.Remove("RecordLock" + TargetPrimaryKey + "ID")
-            Session.Add("RecordLock" + TargetPrimaryKey + "ID", TargetValue)
+            Session.Remove("RecordLock" + targetModule + "ID")
+            Session.Add("RecordLock" + targetModule + "ID", TargetValue)
 
-            Response.Redirect(TargetPrimaryKey + ".aspx")
+            Response.Redirect(targetModule + ".aspx")
         End If
 
     End Sub
