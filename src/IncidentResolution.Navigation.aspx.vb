@@ -65,12 +65,12 @@ ErrorHandler:
         End If
         Dim User As String
         Dim updatestring(255)
-        Dim Q As String
+        Dim lastModifiedText As String
         Dim DBIDstring As String
         Dim RecordID
-        Dim EAX
+        Dim bizObject
         Dim Result
-        Dim Y As Date
+        Dim currentTime As Date
         updatestring(0) = "ResolutionSummary = ''"
         updatestring(1) = "WorkAround = ''"
         updatestring(2) = "KnownError = ''"
@@ -80,17 +80,17 @@ ErrorHandler:
         updatestring(6) = "ClosureSource = ''"
         updatestring(7) = "ResolutionDate = NULL"
         updatestring(8) = "WorkAroundDate = NULL"
-        Y = Now()
-        Q = Year(Y) & "-" & Month(Y) & "-" & Day(Y) & " " & Hour(Y) & ":" & Minute(Y)
-        updatestring(9) = "LastModifiedDate = '" & Q & "'"
+        currentTime = Now()
+        lastModifiedText = Year(currentTime) & "-" & Month(currentTime) & "-" & Day(currentTime) & " " & Hour(currentTime) & ":" & Minute(currentTime)
+        updatestring(9) = "LastModifiedDate = '" & lastModifiedText & "'"
         updatestring(10) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
         User = Session("LoginID")
         DBIDstring = "IncidentID = " & Val(DBID.Text)
         RecordID = DBID.Text
-        EAX = CreateObject("BizClass.NET")
-        Result = EAX.EAUpdate(RecordID, "Incident", DBIDstring, User, updatestring, _
+        bizObject = CreateObject("BizClass.NET")
+        Result = bizObject.EAUpdate(RecordID, "Incident", DBIDstring, User, updatestring, _
             Session("LoginType"), Session("LoginID"), Session.SessionID)
-        EAX = Nothing
+        bizObject = Nothing
         ClearDirtyData()
         DeleteWorklog.Text = Application(Session("Language") & " Delete Resolution")
         DeleteWorklog.Enabled = False
