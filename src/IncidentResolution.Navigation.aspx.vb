@@ -157,13 +157,13 @@ ErrorHandler:
         If Session("LoginType") = "LDAP-Contact" Then
             AgentID = "LDAP-Contact"
         End If
-        Dim EAX
-        EAX = CreateObject("BizClass.NET")
+        Dim bizObject
+        bizObject = CreateObject("BizClass.NET")
         Dim CheckResult As Boolean
-        CheckResult = EAX.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), _
+        CheckResult = bizObject.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), _
             Session.SessionID)
         CheckPermissions = CheckResult
-        EAX = Nothing
+        bizObject = Nothing
 ErrorHandler:
     End Function
 
