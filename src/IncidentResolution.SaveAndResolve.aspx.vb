@@ -17,7 +17,7 @@ Partial Public Class IncidentResolution
         Dim do1date As DateTime
         Dim do2date As DateTime
         Dim DOsla As String
-        Dim test2 As DateTime
+        Dim currentTime As DateTime
         Dim CountAssignments As Object
         Dim OutageReply As Object
         Dim SessionRecordLockError As Object
@@ -131,12 +131,12 @@ Partial Public Class IncidentResolution
         End If
 
         Dim LastModifiedDateString As String
-        test2 = Now()
-        LastModifiedDateString = CStr(Year(test2)) + "-" + _
-            CStr(Month(test2)) + "-" + _
-            CStr(Day(test2)) + " " + _
-            (CStr(Hour(test2)) + ":" _
-            + CStr(Minute(test2)))
+        currentTime = Now()
+        LastModifiedDateString = CStr(Year(currentTime)) + "-" + _
+            CStr(Month(currentTime)) + "-" + _
+            CStr(Day(currentTime)) + " " + _
+            (CStr(Hour(currentTime)) + ":" _
+            + CStr(Minute(currentTime)))
         arrListFields(9) = "LastModifiedDate = '" & LastModifiedDateString & "'"
         arrListFields(10) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
         arrListFields(11) = "Status = 'Resolved'"
