@@ -10,9 +10,9 @@ Partial Class ServiceRequestPurchaseOrderLineItems
 
     Protected Sub Yes_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Yes.Click
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
-        Dim dSubmit As String
+        Dim deleteResult As String
         Dim AgentCounter As Integer
-        Dim objectTemp
+        Dim bizObject
         Dim rdoContact As New ADODB.Recordset
 
         Yes.Enabled = False
@@ -20,10 +20,10 @@ Partial Class ServiceRequestPurchaseOrderLineItems
 
         If Session("ShowMyFavorites") = False Then
 
-            objectTemp = CreateObject("EasyAccess.Biz")
-            dSubmit = objectTemp.EADelete("LineItem", "LineItemID = " & Session("SelectedLineItem"), _
+            bizObject = CreateObject("EasyAccess.Biz")
+            deleteResult = bizObject.EADelete("LineItem", "LineItemID = " & Session("SelectedLineItem"), _
                                          Session("LoginType"), Session("LoginID"), Session.SessionID)
-            objectTemp = Nothing
+            bizObject = Nothing
 
             If Session("ShowItemCatalogue") = False Then
                 ClearFields()
@@ -79,8 +79,8 @@ Partial Class ServiceRequestPurchaseOrderLineItems
 
             If (Session("LoginType") = "Agent" Or Session("LoginType") = "LDAP-Agent") Then
                 ' Code added to implement LDAP login
-                objectTemp = CreateObject("EasyAccess.biz")
-                rdoContact = objectTemp.EAGet("Agents", "AgentIDInt", "AgentID = '" & _
+                bizObject = CreateObject("EasyAccess.biz")
+                rdoContact = bizObject.EAGet("Agents", "AgentIDInt", "AgentID = '" & _
                     Replace(Session("LoginID"), "'", "''") & "'", 1, "AgentIDInt Asc", _
                     Session("LoginType"), Session("LoginID"), Session.SessionID)
                 Do While rdoContact.EOF = False
@@ -91,10 +91,10 @@ Partial Class ServiceRequestPurchaseOrderLineItems
                 Loop
 
                 rdoContact.Close()
-                objectTemp = Nothing
+                bizObject = Nothing
             Else
-                objectTemp = CreateObject("EasyAccess.biz")
-                rdoContact = objectTemp.EAGet("Contact", "Contact_ID", "ContactID = '" & _
+                bizObject = CreateObject("EasyAccess.biz")
+                rdoContact = bizObject.EAGet("Contact", "Contact_ID", "ContactID = '" & _
                     Replace(Session("LoginID"), "'", "''") & "'", 1, "Contact_ID Asc", _
                     Session("LoginType"), Session("LoginID"), Session.SessionID)
                 Do While rdoContact.EOF = False
@@ -105,7 +105,7 @@ Partial Class ServiceRequestPurchaseOrderLineItems
                 Loop
 
                 rdoContact.Close()
-                objectTemp = Nothing
+                bizObject = Nothing
             End If
 
             If atleastonechecked = True Then
@@ -113,21 +113,21 @@ Partial Class ServiceRequestPurchaseOrderLineItems
                     chkbox = CType(dr.FindControl("CheckBox1"), CheckBox)
 
                     If chkbox.Checked = True Then
-                        objectTemp = CreateObject("EasyAccess.biz")
+                        bizObject = CreateObject("EasyAccess.biz")
                         If Session("LoginType") = "Agent" Or Session("LoginType") = "LDAP-Agent" Then
                             ' Code added to implement LDAP login
-                            dSubmit = objectTemp.EADelete("Association", "AssociatedEAModule = " & _
+                            deleteResult = bizObject.EADelete("Association", "AssociatedEAModule = " & _
                                 "'LineItem'" & " and AssociatedEAModuleID = " & dr.Cells(8).Text & _
                                 " and EAModule = 'Agent' and EAModuleID = " & CStr(AgentCounter), _
                                 Session("LoginType"), Session("LoginID"), Session.SessionID)
                         Else
-                            dSubmit = objectTemp.EADelete("Association", "AssociatedEAModule = " & _
+                            deleteResult = bizObject.EADelete("Association", "AssociatedEAModule = " & _
                                 "'LineItem'" & " and AssociatedEAModuleID = " & dr.Cells(8).Text & _
                                 " and EAModule = 'Contact' and EAModuleID = " & CStr(AgentCounter), _
                                 Session("LoginType"), Session("LoginID"), Session.SessionID)
                         End If
 
-                        objectTemp = Nothing
+                        bizObject = Nothing
                     End If
                 Next
             End If
