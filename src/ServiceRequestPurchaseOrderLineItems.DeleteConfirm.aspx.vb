@@ -244,7 +244,7 @@ ErrorHandler:
 
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
 
-        Dim objectTemp
+        Dim bizObject
         Dim rsProductCatalogue As New ADODB.Recordset
         Dim strProductName As String
 
@@ -263,9 +263,9 @@ ErrorHandler:
             GoTo SkipSelect
         End If
 
-        objectTemp = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
 
-        rsProductCatalogue = objectTemp.EASelect("select Distinct Tier2 from LineItem where Tier1 = '" & _
+        rsProductCatalogue = bizObject.EASelect("select Distinct Tier2 from LineItem where Tier1 = '" & _
             Replace(ProductDropDown.SelectedItem.Text, "'", "''") & "'", _
             Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -282,7 +282,7 @@ ErrorHandler:
             rsProductCatalogue.MoveNext()
         Loop
         rsProductCatalogue.Close()
-        objectTemp = Nothing
+        bizObject = Nothing
 
 SkipSelect:
         ' Item Catalogue
