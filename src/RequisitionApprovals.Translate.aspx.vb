@@ -21,8 +21,6 @@ Partial Public Class RequisitionApprovals
 		If Session("Tracing") = "False" Then
 			On Error GoTo NextSub
 		End If
-		Dim Mypage As String = Request.ServerVariables("SCRIPT_NAME")
-		Dim n As String = System.IO.Path.GetFileNameWithoutExtension(Mypage)
 		' Captions are looked up in Application under "<Language> <Phrase>"; with Language
 		' "English" this reads the key "English Requisition Approvals".
 		WorklogLabel.text = Application(Session("Language") & " Requisition Approvals")
