@@ -36,8 +36,8 @@ Partial Public Class AgentConsole
         GroupLabel = ""
         Dim t As Integer
         Dim rstResults As New ADODB.Recordset()
-        Dim adotest As New OleDbDataAdapter()
-        Dim recaset As New DataSet()
+        Dim recordsetAdapter As New OleDbDataAdapter()
+        Dim resultsDataSet As New DataSet()
 
         Dim pageSize, sField, sOrder
         pageSize = Session("MaxRows")
@@ -216,7 +216,7 @@ Partial Public Class AgentConsole
             intCount = rstResults.RecordCount
             ' The ADODB recordset is copied into a DataSet table named "Results", and the grid
             ' binds to that table.
-            adotest.Fill(recaset, rstResults, "Results")
+            recordsetAdapter.Fill(resultsDataSet, rstResults, "Results")
 
             DataGrid1.Columns.Clear()
 
@@ -266,7 +266,7 @@ Partial Public Class AgentConsole
             dbcB6.SortExpression = "C2"
             DataGrid1.Columns.Add(dbcB6)
             If DataGrid1.CurrentPageIndex * DataGrid1.PageSize >= CInt(intCount) Then DataGrid1.CurrentPageIndex = Math.Max(0, (CInt(intCount) - 1) \ DataGrid1.PageSize)
-            DataGrid1.DataSource = recaset.Tables(0)
+            DataGrid1.DataSource = resultsDataSet.Tables(0)
             DataGrid1.DataBind()
 
         End If 'endif all activities
@@ -293,7 +293,7 @@ Partial Public Class AgentConsole
             rstResults = rsResults
             intCount = rstResults.RecordCount
             Dim rs2 As New DataSet
-            adotest.Fill(rs2, rstResults, "Results")
+            recordsetAdapter.Fill(rs2, rstResults, "Results")
 
             DataGrid1.Columns.Clear()
 
