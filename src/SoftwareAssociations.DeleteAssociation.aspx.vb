@@ -57,7 +57,7 @@ ErrorHandler:
     Private Sub Yes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Yes.Click
         Dim AssociationId As String
         Dim WhereClause As String
-        Dim yeser As Object
+        Dim bizObject As Object
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
 
         ' An expired session is sent to login before any delete is attempted.
@@ -66,8 +66,8 @@ ErrorHandler:
         ' The record to delete comes from the session lock, not from the form, so it is the
         ' association most recently selected.
         WhereClause = "AssociationID = " & Session("RecordLockSoftwareAssociationID")
-        yeser = CreateObject("EasyAccess.biz")
-        AssociationId = yeser.EADelete("Association", WhereClause, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        AssociationId = bizObject.EADelete("Association", WhereClause, Session("LoginType"), Session("LoginID"), Session.SessionID)
         Session.Remove("HighlightedSoftwareAssociationID")
         Session.Remove("RecordLockSoftwareAssociationID")
         Session.Remove("SoftwareHighlightedModuleAssociationID")
@@ -102,7 +102,7 @@ ErrorHandler:
         Response.Redirect ("SoftwareAssociations.aspx")
 ErrorHandler:
         If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Err.Description, """", """"""), vbCrLf, " ") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
-        yeser = Nothing
+        bizObject = Nothing
 
         Exit Sub
     End Sub
