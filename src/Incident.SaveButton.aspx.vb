@@ -49,7 +49,7 @@ Partial Public Class Incident
         Dim OutageEndDate As DateTime
         Dim CalcSLA As String
         Dim OutageStartDate As DateTime
-        Dim vOA As Object
+        Dim outageBizObject As Object
         Dim IncidentDBID As VariantType
         Dim LoggedInUser As String
         Dim Assigned As String
@@ -349,9 +349,9 @@ Partial Public Class Incident
                 OutageEndDate = ResolutionDate.Text
                 CalcSLA = SLA.SelectedItem.Value
                 If (CalcSLA = " ") Then CalcSLA = "Default SLA"
-                vOA = CreateObject("EasyAccess.biz")
-                OutageDuration = vOA.CalculateOutage(OutageStartDate, OutageEndDate, CalcSLA)
-                vOA = Nothing
+                outageBizObject = CreateObject("EasyAccess.biz")
+                OutageDuration = outageBizObject.CalculateOutage(OutageStartDate, OutageEndDate, CalcSLA)
+                outageBizObject = Nothing
                 Duration.Text = OutageDuration / 60
                 Items(43) = "CallDuration = " & Replace(Duration.Text, ",", ".")
             End If
