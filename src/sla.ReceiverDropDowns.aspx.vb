@@ -40,7 +40,7 @@ Partial Public Class sla
         Dim Company As String = Me.ReceiverCompany.SelectedItem.Text
         Dim Site As String = Me.ReceiverSite.SelectedItem.Text
 
-        Dim eaCaCls As Object
+        Dim bizObject As Object
 
         ' SET ORGANIZATION IN THE RECEIVER DD
         Me.ReceiverOrganization.Items.Clear()
@@ -66,11 +66,11 @@ Partial Public Class sla
             ' which keeps Countr and the item index in step.
             Countr = 0
 
-            eaCaCls = CreateObject("EasyAccess.biz") 'Get an instance of the component
+            bizObject = CreateObject("EasyAccess.biz") 'Get an instance of the component
 
             ' Single quotes are doubled so a name such as St John's becomes 'St John''s' inside
             ' the filter literal.
-            eaRst = eaCaCls.EAGet("Organization", "OrganizationName", "SiteName = '" & Replace(Trim(Site), "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            eaRst = bizObject.EAGet("Organization", "OrganizationName", "SiteName = '" & Replace(Trim(Site), "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not eaRst.EOF Then
                 eaRst.MoveFirst()
@@ -84,16 +84,16 @@ Partial Public Class sla
                 End While
             End If
             eaRst.Close()
-            eaCaCls = Nothing
+            bizObject = Nothing
         End If
 
         ' POPULATE RECEIVER DEPARTMENT
         If Not IsNothing(Me.ReceiverSite.SelectedItem.Text) And Trim(Site) <> "" Then
             Countr = 0
 
-            eaCaCls = CreateObject("EasyAccess.biz") 'Get an instance of the component
+            bizObject = CreateObject("EasyAccess.biz") 'Get an instance of the component
 
-            eaRst = eaCaCls.EAGet("Department", "DepartmentID, DepartmentName", "SiteName = '" & Replace(Trim(Site), "'", "''") & "' AND OrganizationID = 0", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            eaRst = bizObject.EAGet("Department", "DepartmentID, DepartmentName", "SiteName = '" & Replace(Trim(Site), "'", "''") & "' AND OrganizationID = 0", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not eaRst.EOF Then
                 eaRst.MoveFirst()
@@ -110,7 +110,7 @@ Partial Public Class sla
                 End While
             End If
             eaRst.Close()
-            eaCaCls = Nothing
+            bizObject = Nothing
         End If
 
         ' Focus moves to the next list down.
@@ -138,7 +138,7 @@ Nexts:
         Dim Site As String = Me.ReceiverSite.SelectedItem.Text
         Dim Organization As String = Me.ReceiverOrganization.SelectedItem.Text
 
-        Dim eaCaCls As Object
+        Dim bizObject As Object
 
         ' SET DEPARTMENT IN THE RECEIVER DD
         Me.ReceiverDepartment.Items.Clear()
@@ -154,11 +154,11 @@ Nexts:
         If Not IsNothing(Me.ReceiverOrganization.SelectedItem) And Trim(Organization) <> "" Then
             Countr = 0
 
-            eaCaCls = CreateObject("EasyAccess.biz") 'Get an instance of the component
+            bizObject = CreateObject("EasyAccess.biz") 'Get an instance of the component
 
             ' Items added here get only text, so their Value is the department name, not a
             ' DepartmentID as in the site and business-unit handlers.
-            eaRst = eaCaCls.EAGet("Department", "DepartmentName", "OrganizationName = '" & Replace(Trim(Organization), "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            eaRst = bizObject.EAGet("Department", "DepartmentName", "OrganizationName = '" & Replace(Trim(Organization), "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not eaRst.EOF Then
                 eaRst.MoveFirst()
@@ -172,7 +172,7 @@ Nexts:
                 End While
             End If
             eaRst.Close()
-            eaCaCls = Nothing
+            bizObject = Nothing
         End If
 
         SetFocus(Me.ReceiverDepartment)
@@ -195,7 +195,7 @@ Nexti:
         End If
 
         Dim eaRst As New ADODB.Recordset
-        Dim eaCaCls As Object
+        Dim bizObject As Object
         Dim Countr As Object
         Countr = 0
 
@@ -226,9 +226,9 @@ Nexti:
         ' POPULATE RECEIVER SITE
         If Not IsNothing(Me.ReceiverBusinessUnit.SelectedItem) And Trim(BusinessUnit) <> "" Then
             Countr = 0
-            eaCaCls = CreateObject("EasyAccess.biz") 'Get an instance of the component
+            bizObject = CreateObject("EasyAccess.biz") 'Get an instance of the component
 
-            eaRst = eaCaCls.EAGet("Site", "SiteName", "BusinessUnitName = '" & Replace(BusinessUnit, "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            eaRst = bizObject.EAGet("Site", "SiteName", "BusinessUnitName = '" & Replace(BusinessUnit, "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             ' SET SiteName IN THE RECEIVER DD
             If Not eaRst.EOF Then
@@ -243,18 +243,18 @@ Nexti:
                 End While
             End If
             eaRst.Close()
-            eaCaCls = Nothing
+            bizObject = Nothing
         End If
 
         ' POPULATE RECEIVER ORGANIZATION
         If Not IsNothing(Me.ReceiverBusinessUnit.SelectedItem) And Trim(BusinessUnit) <> "" Then
             Countr = 0
 
-            eaCaCls = CreateObject("EasyAccess.biz") 'Get an instance of the component
+            bizObject = CreateObject("EasyAccess.biz") 'Get an instance of the component
 
             ' Organizations are filled together with sites, so they can be chosen before any site
             ' is picked.
-            eaRst = eaCaCls.EAGet("Organization", "OrganizationID, OrganizationName", "BusinessUnitName = '" & Replace(Trim(BusinessUnit), "'", "''") & "' AND  SiteID=0", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            eaRst = bizObject.EAGet("Organization", "OrganizationID, OrganizationName", "BusinessUnitName = '" & Replace(Trim(BusinessUnit), "'", "''") & "' AND  SiteID=0", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not eaRst.EOF Then
                 eaRst.MoveFirst()
@@ -269,7 +269,7 @@ Nexti:
                 End While
             End If
             eaRst.Close()
-            eaCaCls = Nothing
+            bizObject = Nothing
 
             ' POPULATE RECEIVER DEPARTMENT
 
@@ -277,9 +277,9 @@ Nexti:
 
             ' Departments share the organization guard, so when a business unit is chosen,
             ' organizations and departments fill in the same pass.
-            eaCaCls = CreateObject("EasyAccess.biz") 'Get an instance of the component
+            bizObject = CreateObject("EasyAccess.biz") 'Get an instance of the component
 
-            eaRst = eaCaCls.EAGet("Department", "DepartmentID, DepartmentName", "BusinessUnitName = '" & Replace(Trim(BusinessUnit), "'", "''") & "' AND OrganizationID = 0 AND SiteID = 0", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            eaRst = bizObject.EAGet("Department", "DepartmentID, DepartmentName", "BusinessUnitName = '" & Replace(Trim(BusinessUnit), "'", "''") & "' AND OrganizationID = 0 AND SiteID = 0", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not eaRst.EOF Then
                 eaRst.MoveFirst()
@@ -294,7 +294,7 @@ Nexti:
                 End While
             End If
             eaRst.Close()
-            eaCaCls = Nothing
+            bizObject = Nothing
 
         End If
 
