@@ -31,8 +31,8 @@ Partial Public Class sla
         End If
 
         Dim eaRst As New ADODB.Recordset
-        Dim Countr As Object
-        Countr = 0
+        Dim itemIndex As Object
+        itemIndex = 0
 
         ' SelectedItem is Nothing when a list has no selection. Reading .Text then raises, which
         ' ends at Nexts when errors are trapped.
@@ -61,10 +61,10 @@ Partial Public Class sla
 
         ' POPULATE RECEIVER ORGANIZATION
         If Not IsNothing(Me.ReceiverSite.SelectedItem) And Trim(Site) <> "" Then
-            ' Countr mirrors the index of the item just added. The blank sits at 0, so two
+            ' itemIndex mirrors the index of the item just added. The blank sits at 0, so two
             ' non-null rows land at 1 and 2. Rows with a null name are skipped without counting,
-            ' which keeps Countr and the item index in step.
-            Countr = 0
+            ' which keeps itemIndex in step with the list.
+            itemIndex = 0
 
             bizObject = CreateObject("EasyAccess.biz") 'Get an instance of the component
 
@@ -76,9 +76,9 @@ Partial Public Class sla
                 eaRst.MoveFirst()
                 While Not eaRst.EOF
                     If Not IsDBNull(eaRst.Fields("OrganizationName").Value) Then
-                        Countr = Countr + 1
+                        itemIndex = itemIndex + 1
                         Me.ReceiverOrganization.Items.Add(eaRst.Fields("OrganizationName").Value)
-                        Me.ReceiverOrganization.Items(Countr).Text = eaRst.Fields("OrganizationName").Value
+                        Me.ReceiverOrganization.Items(itemIndex).Text = eaRst.Fields("OrganizationName").Value
                     End If
                     eaRst.MoveNext()
                 End While
@@ -89,7 +89,7 @@ Partial Public Class sla
 
         ' POPULATE RECEIVER DEPARTMENT
         If Not IsNothing(Me.ReceiverSite.SelectedItem.Text) And Trim(Site) <> "" Then
-            Countr = 0
+            itemIndex = 0
 
             bizObject = CreateObject("EasyAccess.biz") 'Get an instance of the component
 
@@ -99,12 +99,12 @@ Partial Public Class sla
                 eaRst.MoveFirst()
                 While Not eaRst.EOF
                     If Not IsDBNull(eaRst.Fields("DepartmentName").Value) Then
-                        Countr = Countr + 1
+                        itemIndex = itemIndex + 1
                         Me.ReceiverDepartment.Items.Add(eaRst.Fields("DepartmentName").Value)
-                        Me.ReceiverDepartment.Items(Countr).Text = eaRst.Fields("DepartmentName").Value
+                        Me.ReceiverDepartment.Items(itemIndex).Text = eaRst.Fields("DepartmentName").Value
                         ' Department items filled here carry DepartmentID as their value, while
                         ' the text shows the name.
-                        Me.ReceiverDepartment.Items(Countr).Value = eaRst.Fields("DepartmentID").Value
+                        Me.ReceiverDepartment.Items(itemIndex).Value = eaRst.Fields("DepartmentID").Value
                     End If
                     eaRst.MoveNext()
                 End While
@@ -130,8 +130,8 @@ Nexts:
         End If
 
         Dim eaRst As New ADODB.Recordset
-        Dim Countr As Object
-        Countr = 0
+        Dim itemIndex As Object
+        itemIndex = 0
 
         Dim BusinessUnit As String = Me.ReceiverBusinessUnit.SelectedItem.Text
         Dim Company As String = Me.ReceiverCompany.SelectedItem.Text
@@ -152,7 +152,7 @@ Nexts:
 
         ' POPULATE RECEIVER DEPARTMENT
         If Not IsNothing(Me.ReceiverOrganization.SelectedItem) And Trim(Organization) <> "" Then
-            Countr = 0
+            itemIndex = 0
 
             bizObject = CreateObject("EasyAccess.biz") 'Get an instance of the component
 
@@ -164,9 +164,9 @@ Nexts:
                 eaRst.MoveFirst()
                 While Not eaRst.EOF
                     If Not IsDBNull(eaRst.Fields("DepartmentName").Value) Then
-                        Countr = Countr + 1
+                        itemIndex = itemIndex + 1
                         Me.ReceiverDepartment.Items.Add(eaRst.Fields("DepartmentName").Value)
-                        Me.ReceiverDepartment.Items(Countr).Text = eaRst.Fields("DepartmentName").Value
+                        Me.ReceiverDepartment.Items(itemIndex).Text = eaRst.Fields("DepartmentName").Value
                     End If
                     eaRst.MoveNext()
                 End While
@@ -196,8 +196,8 @@ Nexti:
 
         Dim eaRst As New ADODB.Recordset
         Dim bizObject As Object
-        Dim Countr As Object
-        Countr = 0
+        Dim itemIndex As Object
+        itemIndex = 0
 
         Dim BusinessUnit As String = Me.ReceiverBusinessUnit.SelectedItem.Text
         Dim Company As String = Me.ReceiverCompany.SelectedItem.Text
@@ -225,7 +225,7 @@ Nexti:
 
         ' POPULATE RECEIVER SITE
         If Not IsNothing(Me.ReceiverBusinessUnit.SelectedItem) And Trim(BusinessUnit) <> "" Then
-            Countr = 0
+            itemIndex = 0
             bizObject = CreateObject("EasyAccess.biz") 'Get an instance of the component
 
             eaRst = bizObject.EAGet("Site", "SiteName", "BusinessUnitName = '" & Replace(BusinessUnit, "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -235,9 +235,9 @@ Nexti:
                 eaRst.MoveFirst()
                 While Not eaRst.EOF
                     If Not IsDBNull(eaRst.Fields("SiteName").Value) Then
-                        Countr = Countr + 1
+                        itemIndex = itemIndex + 1
                         Me.ReceiverSite.Items.Add(eaRst.Fields("SiteName").Value)
-                        Me.ReceiverSite.Items(Countr).Text = eaRst.Fields("SiteName").Value
+                        Me.ReceiverSite.Items(itemIndex).Text = eaRst.Fields("SiteName").Value
                     End If
                     eaRst.MoveNext()
                 End While
@@ -248,7 +248,7 @@ Nexti:
 
         ' POPULATE RECEIVER ORGANIZATION
         If Not IsNothing(Me.ReceiverBusinessUnit.SelectedItem) And Trim(BusinessUnit) <> "" Then
-            Countr = 0
+            itemIndex = 0
 
             bizObject = CreateObject("EasyAccess.biz") 'Get an instance of the component
 
@@ -260,10 +260,10 @@ Nexti:
                 eaRst.MoveFirst()
                 While Not eaRst.EOF
                     If Not IsDBNull(eaRst.Fields("OrganizationName").Value) Then
-                        Countr = Countr + 1
+                        itemIndex = itemIndex + 1
                         Me.ReceiverOrganization.Items.Add(eaRst.Fields("OrganizationName").Value)
-                        Me.ReceiverOrganization.Items(Countr).Text = eaRst.Fields("OrganizationName").Value
-                        Me.ReceiverOrganization.Items(Countr).Value = eaRst.Fields("OrganizationID").Value
+                        Me.ReceiverOrganization.Items(itemIndex).Text = eaRst.Fields("OrganizationName").Value
+                        Me.ReceiverOrganization.Items(itemIndex).Value = eaRst.Fields("OrganizationID").Value
                     End If
                     eaRst.MoveNext()
                 End While
@@ -273,7 +273,7 @@ Nexti:
 
             ' POPULATE RECEIVER DEPARTMENT
 
-            Countr = 0
+            itemIndex = 0
 
             ' Departments share the organization guard, so when a business unit is chosen,
             ' organizations and departments fill in the same pass.
@@ -285,10 +285,10 @@ Nexti:
                 eaRst.MoveFirst()
                 While Not eaRst.EOF
                     If Not IsDBNull(eaRst.Fields("DepartmentName").Value) Then
-                        Countr = Countr + 1
+                        itemIndex = itemIndex + 1
                         Me.ReceiverDepartment.Items.Add(eaRst.Fields("DepartmentName").Value)
-                        Me.ReceiverDepartment.Items(Countr).Text = eaRst.Fields("DepartmentName").Value
-                        Me.ReceiverDepartment.Items(Countr).Value = eaRst.Fields("DepartmentID").Value
+                        Me.ReceiverDepartment.Items(itemIndex).Text = eaRst.Fields("DepartmentName").Value
+                        Me.ReceiverDepartment.Items(itemIndex).Value = eaRst.Fields("DepartmentID").Value
                     End If
                     eaRst.MoveNext()
                 End While
