@@ -203,10 +203,10 @@ Partial Class ProblemFinance
             Dim IDString As String
             IDString = "FinanceID = " & CLng(DBID.Text)
             LoginName = Replace(Trim(Session("LoginID")), "'", "''")
-            Dim IncidentIID As Long
-            IncidentIID = DBID.Text
+            Dim financeID As Long
+            financeID = DBID.Text
             EAClass = CreateObject("EasyAccess.biz")
-            Changes = EAClass.EAUpdate(IncidentIID, "Finance", IDString, LoginName, Elements, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            Changes = EAClass.EAUpdate(financeID, "Finance", IDString, LoginName, Elements, Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
 
 
