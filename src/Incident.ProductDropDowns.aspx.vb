@@ -16,7 +16,7 @@ Partial Class Incident
         Dim versionRow As DataRow
         Dim assigned As DataRow
         Dim lastVersion As String
-        Dim cmdSubgroup As String
+        Dim currentAssignee As String
 
         'get the current logged in agent 
         If Session("LoggedIn") Is Nothing Then
@@ -168,16 +168,16 @@ Partial Class Incident
                 ' The current agent is read before the list is cleared so the choice survives the
                 ' rebuild, even when that agent is not in the group.
                 If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
-                    cmdSubgroup = AssignedTo.SelectedItem.Text
+                    currentAssignee = AssignedTo.SelectedItem.Text
                 Else
-                    cmdSubgroup = ""
+                    currentAssignee = ""
                 End If
 
                 AssignedTo.Items.Clear()
 
                 'Keep the currently selected agent at the top of the list
-                If cmdSubgroup <> "" Then
-                    AssignedTo.Items.Add(cmdSubgroup)
+                If currentAssignee <> "" Then
+                    AssignedTo.Items.Add(currentAssignee)
                 End If
 
                 ' With a kept agent the list starts with that agent and then the blank; without
@@ -187,7 +187,7 @@ Partial Class Incident
                 For Each assigned In l_rstAssignTo.Tables(0).Rows
                     ' The kept agent is already at the top and is skipped here so it is not listed
                     ' twice.
-                    If assigned.Item("AgentID").ToString <> cmdSubgroup Then
+                    If assigned.Item("AgentID").ToString <> currentAssignee Then
                         AssignedTo.Items.Add(assigned.Item("AgentID").ToString)
                     End If
                 Next
@@ -232,7 +232,7 @@ PageError:
         Dim platformRow As DataRow
         Dim assigned As DataRow
         Dim lastPlatform As String
-        Dim cmdSubgroup As String
+        Dim currentAssignee As String
 
         'get the current logged in agent 
         If Session("LoggedIn") Is Nothing Then
@@ -373,16 +373,16 @@ PageError:
                                                   Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                 If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
-                    cmdSubgroup = AssignedTo.SelectedItem.Text
+                    currentAssignee = AssignedTo.SelectedItem.Text
                 Else
-                    cmdSubgroup = ""
+                    currentAssignee = ""
                 End If
 
                 AssignedTo.Items.Clear()
 
                 'Keep the currently selected agent at the top of the list
-                If cmdSubgroup <> "" Then
-                    AssignedTo.Items.Add(cmdSubgroup)
+                If currentAssignee <> "" Then
+                    AssignedTo.Items.Add(currentAssignee)
                 End If
 
                 AssignedTo.Items.Add(" ")
@@ -396,7 +396,7 @@ PageError:
                 End If
 
                 For Each assigned In l_rstAssignTo.Tables(0).Rows
-                    If assigned.Item("AgentID").ToString <> cmdSubgroup Then
+                    If assigned.Item("AgentID").ToString <> currentAssignee Then
                         AssignedTo.Items.Add(assigned.Item("AgentID").ToString)
                     End If
                 Next
