@@ -150,16 +150,16 @@ Partial Class ComponentAssociations
         '******************************************************
         'Load Pre Saved Criteria
         '******************************************************
-        Dim udtGetCriteria As Object
+        Dim bizObject As Object
         Dim rs As New ADODB.Recordset
         ' Criteria are reloaded only when a module is chosen. Otherwise PreSavedCriteria keeps
         ' whatever items it already had.
         If Trim(EAModule.SelectedItem.Text) <> "" Then
-            udtGetCriteria = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' Single quotes in the login and module name are doubled so they stay inside the SQL
             ' string literals. For example, a'b becomes 'a''b'. The rows returned are the user's
             ' own criteria plus those marked Global, for the selected module only.
-            rs = udtGetCriteria.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             PreSavedCriteria.Items.Clear()
             ' The blank first entry means no saved criteria are picked by default. Restoring the
             ' saved name later falls back to this entry when no item matches it.
@@ -177,7 +177,7 @@ Partial Class ComponentAssociations
                 rs.MoveNext()
             Loop
             rs.Close()
-            udtGetCriteria = Nothing
+            bizObject = Nothing
         End If
 
         If Not IsNothing(Session("ComponentSearchCriteria")) Then
