@@ -8,7 +8,7 @@ Partial Class KnowledgebaseAssociations
         If Session("Tracing") = "False" Then On Error GoTo TheEnd
 
         Dim [Module] As String
-        Dim BV As String
+        Dim whereClause As String
         Dim oGet As Object
         Dim GoAhead As Boolean
         GoAhead = True
@@ -23,43 +23,43 @@ Partial Class KnowledgebaseAssociations
         End If
 
         [Module] = EAModule.SelectedItem.Text
-        BV = ""
+        whereClause = ""
 
         If Not IsNothing(PreSavedCriteria.SelectedItem) Then
             If Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
 
                 If Trim(SearchCriteria.Text) <> "" Then
-                    BV = "(" & SearchCriteria.Text & ")"
+                    whereClause = "(" & SearchCriteria.Text & ")"
                 Else
-                    BV = "1=1"
+                    whereClause = "1=1"
                 End If
 
                 If Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
-                    If Len(BV) > 0 Then
-                        BV = BV & " And (" & PreSavedCriteria.SelectedItem.Text & ")"
+                    If Len(whereClause) > 0 Then
+                        whereClause = whereClause & " And (" & PreSavedCriteria.SelectedItem.Text & ")"
                     Else
-                        BV = "(" & PreSavedCriteria.SelectedItem.Text & ")"
+                        whereClause = "(" & PreSavedCriteria.SelectedItem.Text & ")"
                     End If
                 End If
             End If
         End If
 
-        If Trim(SearchCriteria.Text) <> "" And BV = "" Then
-            If Len(BV) > 0 Then
-                BV = BV & " And (" & SearchCriteria.Text & ")"
+        If Trim(SearchCriteria.Text) <> "" And whereClause = "" Then
+            If Len(whereClause) > 0 Then
+                whereClause = whereClause & " And (" & SearchCriteria.Text & ")"
             Else
-                BV = SearchCriteria.Text
+                whereClause = SearchCriteria.Text
             End If
         End If
 
-        If BV = "" Then
-            BV = "1=1"
+        If whereClause = "" Then
+            whereClause = "1=1"
             Session.Remove("KnowledgeBaseAssociationSearchCriteria")
             Session.Add("KnowledgeBaseAssociationSearchCriteria", "1=1")
             GoAhead = True
         Else
             oGet = CreateObject("EasyAccess.biz")
-            GoAhead = oGet.CheckCriteria([Module], BV, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            GoAhead = oGet.CheckCriteria([Module], whereClause, Session("LoginType"), Session("LoginID"), Session.SessionID)
             oGet = Nothing
 
             If GoAhead = False Then
@@ -69,7 +69,7 @@ Partial Class KnowledgebaseAssociations
                 Exit Sub
             Else
                 Session.Remove("KnowledgeBaseAssociationSearchCriteria")
-                Session.Add("KnowledgeBaseAssociationSearchCriteria", BV)
+                Session.Add("KnowledgeBaseAssociationSearchCriteria", whereClause)
             End If
         End If
         If GoAhead = True Then
