@@ -27,8 +27,6 @@ Partial Public Class PreDefinedServiceRequest
         Dim Fields(255) As Object
 
         Dim CIDisApp As Object
-        Dim pRsCIsApp As ADODB.Recordset
-        pRsCIsApp = New ADODB.Recordset
         Dim Tables As Object
 
         If Not IsNothing(Priority.SelectedItem) Then
