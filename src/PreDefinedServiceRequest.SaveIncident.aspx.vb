@@ -26,7 +26,7 @@ Partial Public Class PreDefinedServiceRequest
         Dim Results As Object
         Dim Fields(255) As Object
 
-        Dim CIDisApp As Object
+        Dim updateBizObject As Object
         Dim Tables As Object
 
         If Not IsNothing(Priority.SelectedItem) Then
@@ -181,9 +181,9 @@ Partial Public Class PreDefinedServiceRequest
             Else
                 Tables = "IncidentID = " & Val(Me.IncidentID.Text)
                 IDCounter = Me.IncidentID.Text
-                CIDisApp = CreateObject("EasyAccess.biz")
-                Results = CIDisApp.EAUpdate(IDCounter, "Incident", Tables, LoginID, Fields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                CIDisApp = Nothing
+                updateBizObject = CreateObject("EasyAccess.biz")
+                Results = updateBizObject.EAUpdate(IDCounter, "Incident", Tables, LoginID, Fields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                updateBizObject = Nothing
             End If
 
             IncidentIDValue = Me.IncidentID.Text
@@ -213,9 +213,9 @@ Partial Public Class PreDefinedServiceRequest
             Else
                 Tables = "ChangeID = " & Val(Me.IncidentID.Text)
                 IDCounter = Me.IncidentID.Text
-                CIDisApp = CreateObject("EasyAccess.biz")
-                Results = CIDisApp.EAUpdate(IDCounter, "Change", Tables, LoginID, Fields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                CIDisApp = Nothing
+                updateBizObject = CreateObject("EasyAccess.biz")
+                Results = updateBizObject.EAUpdate(IDCounter, "Change", Tables, LoginID, Fields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                updateBizObject = Nothing
             End If
             Me.RequestFieldsHeaderLabel.Enabled = False
             Me.RequestFieldLabel.Enabled = False
@@ -248,9 +248,9 @@ Partial Public Class PreDefinedServiceRequest
             Else
                 Tables = "RequisitionID = " & Val(Me.IncidentID.Text)
                 IDCounter = Me.IncidentID.Text
-                CIDisApp = CreateObject("EasyAccess.biz")
-                Results = CIDisApp.EAUpdate(IDCounter, "Requisition", Tables, LoginID, Fields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                CIDisApp = Nothing
+                updateBizObject = CreateObject("EasyAccess.biz")
+                Results = updateBizObject.EAUpdate(IDCounter, "Requisition", Tables, LoginID, Fields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                updateBizObject = Nothing
             End If
             Me.RequestFieldsHeaderLabel.Enabled = False
             Me.RequestFieldLabel.Enabled = False
