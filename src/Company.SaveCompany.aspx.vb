@@ -18,7 +18,7 @@ Partial Public Class Company
         Dim rsTemp As Recordset
         Dim Values() As Object
         Dim CurrentDate As String
-        Dim EASelas As Object
+        Dim bizObject As Object
         If Session("Tracing") = "False" Then
             On Error GoTo ErrorHandler
         End If
@@ -194,8 +194,8 @@ Partial Public Class Company
                 Exit Sub
             End If
 
-            EASelas = CreateObject("EasyAccess.biz")
-            Result = EASelas.EASave("Company", "CompanyID", Values, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            Result = bizObject.EASave("Company", "CompanyID", Values, Session("LoginType"), Session("LoginID"), Session.SessionID)
             DBID.Text = Result
             JournalEntry.Visible = True
             SaveJournal.Visible = True
@@ -229,30 +229,30 @@ Partial Public Class Company
 
             LoginID = Replace(Session("LoginID"), "'", "''")
             RecordNumber = CType(DBID.Text, Integer)
-            EASelas = CreateObject("EasyAccess.biz")
-            Result = EASelas.EAUpdate(RecordNumber, "Company", CompanyID, LoginID, Values, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            Result = bizObject.EAUpdate(RecordNumber, "Company", CompanyID, LoginID, Values, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-            EASelas = Nothing
+            bizObject = Nothing
             'CRM The following lines of code were inserted as a work around to keep all places a record is referenced name consistent
             'It is true this could have been done with joins but since the Company Name is normalized it would have not given the
             'total solution
             ' If no company name changes are made then assume this is ok and do nothing
             If Session("OriginalCompanyName") <> Trim(Name.Text) Then
-                EASelas = CreateObject("EasyAccess.biz")
-                Result = EASelas.EASQL("Update BusinessUnit Set CompanyName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
-                EASelas = Nothing
-                EASelas = CreateObject("EasyAccess.biz")
-                Result = EASelas.EASQL("Update Site Set CompanyName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
-                EASelas = Nothing
-                EASelas = CreateObject("EasyAccess.biz")
-                Result = EASelas.EASQL("Update Organization Set CompanyName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
-                EASelas = Nothing
-                EASelas = CreateObject("EasyAccess.biz")
-                Result = EASelas.EASQL("Update Department Set CompanyName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
-                EASelas = Nothing
-                EASelas = CreateObject("EasyAccess.biz")
-                Result = EASelas.EASQL("Update Contact Set CompanyName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
-                EASelas = Nothing
+                bizObject = CreateObject("EasyAccess.biz")
+                Result = bizObject.EASQL("Update BusinessUnit Set CompanyName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
+                bizObject = CreateObject("EasyAccess.biz")
+                Result = bizObject.EASQL("Update Site Set CompanyName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
+                bizObject = CreateObject("EasyAccess.biz")
+                Result = bizObject.EASQL("Update Organization Set CompanyName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
+                bizObject = CreateObject("EasyAccess.biz")
+                Result = bizObject.EASQL("Update Department Set CompanyName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
+                bizObject = CreateObject("EasyAccess.biz")
+                Result = bizObject.EASQL("Update Contact Set CompanyName = '" & Replace(Trim(Name.Text), "'", "''") & "' Where CompanyID = " & CInt(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
                 Session.Remove("OriginalCompanyName")
                 Session.Add("OriginalCompanyName", Trim(Name.Text))
             End If
@@ -268,7 +268,7 @@ Partial Public Class Company
 
         SaveCompany.Text = Application.Item(Session("Language") & " Modify")
         Label1.Text = Server.HtmlEncode(Name.Text)
-        EASelas = Nothing
+        bizObject = Nothing
 
         BindData(Session("CompanyDatagridType"))
         Exit Sub
