@@ -30,9 +30,9 @@ Partial Class Task
             ' the filter.
             sSql = "LockOwner = '" & VB.Replace(Session("LoginID"), "'", "''") & "' and EAModule = 'Task' and EAModuleID = " & RecordLockTaskID
 
-            Dim foo As Object = CreateObject("BizClass.NET")
-            Dim deleteResult As Object = foo.EADelete("RecordLock", sSql, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            foo = Nothing
+            Dim recordLockBizObject As Object = CreateObject("BizClass.NET")
+            Dim deleteResult As Object = recordLockBizObject.EADelete("RecordLock", sSql, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            recordLockBizObject = Nothing
         End If
 
 
