@@ -398,12 +398,12 @@ Partial Public Class Task
         Else
 
             Dim ParsedTaskID As Long = Long.Parse(Trim(DBID.Text), Globalization.NumberStyles.Integer, Globalization.CultureInfo.InvariantCulture)
-            Dim UpdateThisTaskID As Object = "TaskID = " & ParsedTaskID.ToString(Globalization.CultureInfo.InvariantCulture)
+            Dim taskWhereClause As Object = "TaskID = " & ParsedTaskID.ToString(Globalization.CultureInfo.InvariantCulture)
             Dim UpdateThisTaskIDNoName As Object = ParsedTaskID.ToString(Globalization.CultureInfo.InvariantCulture)
             Dim oBiz3 = CreateObject("EasyAccess.biz")
 
 
-            results = oBiz3.EAUpdate(UpdateThisTaskIDNoName, "Task", UpdateThisTaskID, loginid, attributestring, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            results = oBiz3.EAUpdate(UpdateThisTaskIDNoName, "Task", taskWhereClause, loginid, attributestring, Session("LoginType"), Session("LoginID"), Session.SessionID)
             oBiz3 = Nothing
         End If
 
