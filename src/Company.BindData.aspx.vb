@@ -19,7 +19,7 @@ Partial Class Company
         Dim ObjectCompany As Object
         Dim ObjectErrorHandler As New EA.Error
         Dim DatabaseAdapter As OleDb.OleDbDataAdapter
-        Dim RecordsetCompanies As New Recordset
+        Dim resultsRecordset As New Recordset
         Dim DataSet As DataSet
         Dim C6 As String
         Dim C7 As String
@@ -34,7 +34,7 @@ Partial Class Company
         ObjectCompany = CreateObject("EasyAccess.biz")
 
         If CompanyDatagridType = "Attachments" Then
-            RecordsetCompanies = ObjectCompany.EAGet("Attachments", "AttachmentID as C1, Comments as C2, FileName as C3, FileDate as C4, FileSize as C5", "EAModule = 'Company' and EAModuleID = " & Session("RecordLockCompanyID"), , 9999, "Comments Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            resultsRecordset = ObjectCompany.EAGet("Attachments", "AttachmentID as C1, Comments as C2, FileName as C3, FileDate as C4, FileSize as C5", "EAModule = 'Company' and EAModuleID = " & Session("RecordLockCompanyID"), , 9999, "Comments Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             C6 = Application.Item(Session("Language") & " AttachmentID")
             C7 = Application.Item(Session("Language") & " Comment")
             C8 = Application.Item(Session("Language") & " File Name")
@@ -44,7 +44,7 @@ Partial Class Company
         End If
 
         If CompanyDatagridType = "Attributes" Then
-            RecordsetCompanies = ObjectCompany.EAGet("Attribute", "AttributeID as C1, Attribute as C2, AttributeValue as C3, Submitter as C4, CreateDate as C5", "EAModule = 'Company' and EAModuleID = " & Session("RecordLockCompanyID"), , 9999, "Attribute Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            resultsRecordset = ObjectCompany.EAGet("Attribute", "AttributeID as C1, Attribute as C2, AttributeValue as C3, Submitter as C4, CreateDate as C5", "EAModule = 'Company' and EAModuleID = " & Session("RecordLockCompanyID"), , 9999, "Attribute Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             C6 = Application.Item(Session("Language") & " AttributeID")
             C7 = Application.Item(Session("Language") & " Attribute")
             C8 = Application.Item(Session("Language") & " Value")
@@ -54,7 +54,7 @@ Partial Class Company
         End If
 
         If CompanyDatagridType = "Company" Then
-            RecordsetCompanies = ObjectCompany.EAGet("Company", "CompanyID as C1, CompanyName as C2, StreetAddress as C3, City as C4, Phone as C5", Session("CompanySearchCriteria"), , 9999, "CompanyName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            resultsRecordset = ObjectCompany.EAGet("Company", "CompanyID as C1, CompanyName as C2, StreetAddress as C3, City as C4, Phone as C5", Session("CompanySearchCriteria"), , 9999, "CompanyName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             C6 = Application.Item(Session("Language") & " CompanyID")
             C7 = Application.Item(Session("Language") & " CompanyName")
             C8 = Application.Item(Session("Language") & " Street Address")
@@ -64,7 +64,7 @@ Partial Class Company
         End If
 
         If CompanyDatagridType = "JournalEntries" Then
-            RecordsetCompanies = ObjectCompany.EAGet("JournalEntry", "JournalEntryID as C1, JournalEntry as C2, Agent as C3, JournalEntryDate as C4, '' as C5", "EAModule = 'Company' and EAModuleID = " & Session("RecordLockCompanyID"), , 9999, "JournalEntryID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            resultsRecordset = ObjectCompany.EAGet("JournalEntry", "JournalEntryID as C1, JournalEntry as C2, Agent as C3, JournalEntryDate as C4, '' as C5", "EAModule = 'Company' and EAModuleID = " & Session("RecordLockCompanyID"), , 9999, "JournalEntryID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             C6 = Application.Item(Session("Language") & " JournalEntryID")
             C7 = Application.Item(Session("Language") & " Journal Entry")
             C8 = Application.Item(Session("Language") & " Agent")
@@ -74,7 +74,7 @@ Partial Class Company
         End If
 
         If CompanyDatagridType = "Open Incidents" Then
-            RecordsetCompanies = ObjectCompany.EAGet("Incident", "IncidentID as C1, FirstName + ' ' + LastName as C2, Status as C3, Priority as C4, Summary as C5", "CompanyName = '" & Replace(Me.Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Resolved') and IncidentID > 0", , Session("MaxRows"), "IncidentID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            resultsRecordset = ObjectCompany.EAGet("Incident", "IncidentID as C1, FirstName + ' ' + LastName as C2, Status as C3, Priority as C4, Summary as C5", "CompanyName = '" & Replace(Me.Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Resolved') and IncidentID > 0", , Session("MaxRows"), "IncidentID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             C6 = Application.Item(Session("Language") & " IncidentID")
             C7 = Application.Item(Session("Language") & " Contact")
             C8 = Application.Item(Session("Language") & " Status")
@@ -84,7 +84,7 @@ Partial Class Company
         End If
 
         If CompanyDatagridType = "Change Requests" Then
-            RecordsetCompanies = ObjectCompany.EAGet("Change", "ChangeID as C1, FirstName + ' ' + LastName as C2, Status as C3, Priority as C4, Summary as C5", "Company = '" & Replace(Me.Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Cancelled' and Status <> 'Completed') and ChangeID > 0", , Session("MaxRows"), "ChangeID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            resultsRecordset = ObjectCompany.EAGet("Change", "ChangeID as C1, FirstName + ' ' + LastName as C2, Status as C3, Priority as C4, Summary as C5", "Company = '" & Replace(Me.Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Cancelled' and Status <> 'Completed') and ChangeID > 0", , Session("MaxRows"), "ChangeID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             C6 = Application.Item(Session("Language") & " ChangeID")
             C7 = Application.Item(Session("Language") & " Contact")
             C8 = Application.Item(Session("Language") & " Status")
@@ -94,7 +94,7 @@ Partial Class Company
         End If
 
         If CompanyDatagridType = "Projects" Then
-            RecordsetCompanies = ObjectCompany.EAGet("Project", "ProjectID as C1, Status as C2, Priority as C3, Manager as C4, Comments as C5", "CompanyName = '" & Replace(Me.Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Cancelled' and Status <> 'Completed')", , Session("MaxRows"), "ProjectID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            resultsRecordset = ObjectCompany.EAGet("Project", "ProjectID as C1, Status as C2, Priority as C3, Manager as C4, Comments as C5", "CompanyName = '" & Replace(Me.Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Cancelled' and Status <> 'Completed')", , Session("MaxRows"), "ProjectID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             C6 = Application.Item(Session("Language") & " ProjectID")
             C7 = Application.Item(Session("Language") & " Status")
             C8 = Application.Item(Session("Language") & " Priority")
@@ -104,7 +104,7 @@ Partial Class Company
         End If
 
         If CompanyDatagridType = "Assets" Then
-            RecordsetCompanies = ObjectCompany.EAGet("Asset", "AssetID as C1, Asset as C2, Owner as C3, Location as C4, Comments as C5", "Company = '" & Replace(Me.Name.Text, "'", "''") & "' And AssetID > 0", , Session("MaxRows"), "AssetID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            resultsRecordset = ObjectCompany.EAGet("Asset", "AssetID as C1, Asset as C2, Owner as C3, Location as C4, Comments as C5", "Company = '" & Replace(Me.Name.Text, "'", "''") & "' And AssetID > 0", , Session("MaxRows"), "AssetID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             C6 = Application.Item(Session("Language") & " AssetID")
             C7 = Application.Item(Session("Language") & " Asset")
             C8 = Application.Item(Session("Language") & " Owner")
@@ -114,7 +114,7 @@ Partial Class Company
         End If
 
         If CompanyDatagridType = "Audit" Then
-            RecordsetCompanies = ObjectCompany.EAGet("Audit", "AuditField as C1, AgentID as C2, BeforeValue as C3, AfterValue as C4, AuditDate as C5", "EAModule = 'Company' and ID = " & Session("RecordLockCompanyID"), , Session("MaxRows"), "AuditDate Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            resultsRecordset = ObjectCompany.EAGet("Audit", "AuditField as C1, AgentID as C2, BeforeValue as C3, AfterValue as C4, AuditDate as C5", "EAModule = 'Company' and ID = " & Session("RecordLockCompanyID"), , Session("MaxRows"), "AuditDate Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             C6 = Application.Item(Session("Language") & " AuditField")
             C7 = Application.Item(Session("Language") & " AgentID")
             C8 = Application.Item(Session("Language") & " BeforeValue")
@@ -124,7 +124,7 @@ Partial Class Company
         End If
 
         If CompanyDatagridType = "Categorizations" Then
-            RecordsetCompanies = ObjectCompany.EAGet("Categorizations", "CategorizationID as C1, Product as C2, Version as C3, Platform as C4, DB as C5", "Company = '" & Replace(Me.Name.Text, "'", "''") & "'", , Session("MaxRows"), "CategorizationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            resultsRecordset = ObjectCompany.EAGet("Categorizations", "CategorizationID as C1, Product as C2, Version as C3, Platform as C4, DB as C5", "Company = '" & Replace(Me.Name.Text, "'", "''") & "'", , Session("MaxRows"), "CategorizationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             C6 = Application.Item(Session("Language") & " CategorizationID")
             C7 = Application.Item(Session("Language") & " Tier1")
             C8 = Application.Item(Session("Language") & " Tier2")
@@ -134,7 +134,7 @@ Partial Class Company
         End If
 
         If CompanyDatagridType = "Associations" Then
-            RecordsetCompanies = ObjectCompany.EAGet("Association", "AssociationID as C1, PrimaryAssociationType as C2, EAModule as C3, EAModuleID as C4, Status as C5 from Association where (AssociatedEAModule = 'Company' and AssociatedEAModuleID = " & Session("RecordLockCompanyID") & ") union select AssociationID as C1, SecondaryAssociationType as C2, AssociatedEAModule as C3, AssociatedEAModuleID as C4, Status as C5", "(EAModule = 'Company' and EAModuleID = " & Session("RecordLockCompanyID") & ")", , Session("MaxRows"), "AssociationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            resultsRecordset = ObjectCompany.EAGet("Association", "AssociationID as C1, PrimaryAssociationType as C2, EAModule as C3, EAModuleID as C4, Status as C5 from Association where (AssociatedEAModule = 'Company' and AssociatedEAModuleID = " & Session("RecordLockCompanyID") & ") union select AssociationID as C1, SecondaryAssociationType as C2, AssociatedEAModule as C3, AssociatedEAModuleID as C4, Status as C5", "(EAModule = 'Company' and EAModuleID = " & Session("RecordLockCompanyID") & ")", , Session("MaxRows"), "AssociationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             C6 = Application.Item(Session("Language") & " AssociationID")
             C7 = Application.Item(Session("Language") & " Association Type")
             C8 = Application.Item(Session("Language") & " EAModule")
@@ -145,17 +145,17 @@ Partial Class Company
 
         'Bind Recordset to Grid
 
-        RowTotal = RecordsetCompanies.RecordCount
+        RowTotal = resultsRecordset.RecordCount
 
         If IsNothing(Session("CompanySearchSortOrder")) Then Session.Add("CompanySearchSortOrder", "Asc")
         If IsNothing(Session("CompanySearchSortColumn")) Then Session.Add("CompanySearchSortColumn", "C1")
         If IsNothing(Session("CompanySearchSortColumnNumber")) Then Session.Add("CompanySearchSortColumnNumber", 0)
 
-        RecordsetCompanies.Sort = Session("CompanySearchSortColumn") & " " & Session("CompanySearchSortOrder")
+        resultsRecordset.Sort = Session("CompanySearchSortColumn") & " " & Session("CompanySearchSortOrder")
 
         DatabaseAdapter = New OleDb.OleDbDataAdapter
         DataSet = New DataSet
-        DatabaseAdapter.Fill(DataSet, RecordsetCompanies, "Results")
+        DatabaseAdapter.Fill(DataSet, resultsRecordset, "Results")
 
         Me.DataGrid1.Columns.Clear()
 
