@@ -62,8 +62,8 @@ ErrorTrap:
 
         ' Single quotes are doubled because the ID is embedded in a quoted filter string.
         wrkAgentID = Replace(Session("LoginID"), "'", "''")
-        Dim EAGet As Object = CreateObject("EasyAccess.biz")
-        StillLoggedInRS = EAGet.EAGet("Agents", "Status", "AgentID ='" & _
+        Dim bizObject As Object = CreateObject("EasyAccess.biz")
+        StillLoggedInRS = bizObject.EAGet("Agents", "Status", "AgentID ='" & _
                   wrkAgentID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         ' If no Agents row matches, the same ID is looked up in LDAPLogin before the session is
         ' treated as ended.
@@ -72,9 +72,9 @@ ErrorTrap:
             ' The first recordset is closed and a new object created before the LDAPLogin query
             ' reuses the variable.
             StillLoggedInRS.Close()
-            EAGet = Nothing
-            EAGet = CreateObject("EasyAccess.biz")
-            StillLoggedInRS = EAGet.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & _
+            bizObject = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            StillLoggedInRS = bizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & _
                       wrkAgentID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If StillLoggedInRS.EOF = True Then
                 StillLoggedIn = False
@@ -101,7 +101,7 @@ ErrorTrap:
         End If
         StillLoggedInRS.Close()
 
-        EAGet = Nothing
+        bizObject = Nothing
 
 L0:
     End Function
