@@ -269,10 +269,10 @@ ErrorTrap:
         sqlstmt = "EAModule = 'Problem' AND EAModuleID = " & Session("RecordLockProblemID")
 
         Dim maxrows As Object = Session("MaxRows")
-        Dim EAGet As Object = CreateObject("EasyAccess.biz")
+        Dim bizObject As Object = CreateObject("EasyAccess.biz")
         ' C1 and C6 are both ImpactedAreaID. C1 feeds the clickable column and C6 the hidden one.
         ' At most 9999 rows are fetched.
-        ImpactedAreaRS = EAGet.EAGet("ImpactedArea", "ImpactedAreaID as C1, Company as C2, BusinessUnit as C3, Status as C4, Description as C5, ImpactedAreaID as C6", sqlstmt, 9999, "ImpactedAreaID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        ImpactedAreaRS = bizObject.EAGet("ImpactedArea", "ImpactedAreaID as C1, Company as C2, BusinessUnit as C3, Status as C4, Description as C5, ImpactedAreaID as C6", sqlstmt, 9999, "ImpactedAreaID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         ' This is the total across all pages, not the rows on the current page.
         rowcount = ImpactedAreaRS.RecordCount
 
@@ -364,7 +364,7 @@ ErrorTrap:
 
         MyDA.Dispose()
 
-        EAGet = Nothing
+        bizObject = Nothing
 
 L0:
     End Sub
