@@ -18,7 +18,7 @@ Partial Public Class IncidentImpactedAreas
 		' propagate to the page.
 		If Session("Tracing") = "False" Then On Error GoTo ErrorHandler 
 
-		Dim DSi As DataSet
+		Dim lookupRows As DataSet
 		Dim DRow As DataRow
 		Dim i As Object
 		Dim iBizObject As Object
@@ -56,12 +56,12 @@ Partial Public Class IncidentImpactedAreas
         iBizObject = CreateObject("BizClass.NET")
         ' Returns rows matching the WHERE clause in Tmp, sorted by name, with the caller's login
         ' type, login ID and session ID passed along.
-        DSi = iBizObject.EAGet("Organization", _
+        lookupRows = iBizObject.EAGet("Organization", _
                               "OrganizationID, OrganizationName", _
                               Tmp, 9999, "OrganizationName Asc", _
                               Session("LoginType"), Session("LoginID"), _
                               Session.SessionID)
-        For Each DRow In DSi.Tables(0).Rows
+        For Each DRow In lookupRows.Tables(0).Rows
             If IsDBNull(DRow.Item("OrganizationName")) Then
             Else
                 i = i + 1
@@ -70,7 +70,7 @@ Partial Public Class IncidentImpactedAreas
                 Organization.Items(i).Value = DRow.Item("OrganizationID").ToString
             End If
         Next
-        DSi.Dispose()
+        lookupRows.Dispose()
         iBizObject = Nothing
 
         ' Departments use the same filter as organizations, so they cover the whole company, unit
@@ -80,12 +80,12 @@ Partial Public Class IncidentImpactedAreas
         Department.Items.Add(New ListItem("", ""))
         i = 0
         iBizObject = CreateObject("BizClass.NET")
-        DSi = iBizObject.EAGet("Department", _
+        lookupRows = iBizObject.EAGet("Department", _
                               "DepartmentID, DepartmentName", _
                               Tmp, 9999, "DepartmentName Asc", _
                               Session("LoginType"), Session("LoginID"), _
                               Session.SessionID)
-        For Each DRow In DSi.Tables(0).Rows
+        For Each DRow In lookupRows.Tables(0).Rows
             If IsDBNull(DRow.Item("DepartmentName")) Then
             Else
                 i = i + 1
@@ -94,7 +94,7 @@ Partial Public Class IncidentImpactedAreas
                 Department.Items(i).Value = DRow.Item("DepartmentID").ToString
             End If
         Next
-        DSi.Dispose()
+        lookupRows.Dispose()
         iBizObject = Nothing
 
         Exit Sub
