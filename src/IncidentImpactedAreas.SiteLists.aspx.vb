@@ -22,28 +22,28 @@ Partial Public Class IncidentImpactedAreas
 		Dim DRow As DataRow
 		Dim i As Object
 		Dim iBizObject As Object
-		Dim Tmp As String
+		Dim whereClause As String
 
         'Format the WHERE clause
         If Trim(Company.SelectedItem.Text) = "" Then 
             ' A blank company matches only rows that have no company, stored as either 0 or Null.
-            Tmp = " (CompanyID = 0 or CompanyID is Null) "
+            whereClause = " (CompanyID = 0 or CompanyID is Null) "
         Else
             ' Single quotes are doubled so a name containing one stays inside the SQL string
             ' literal, e.g. A'B becomes 'A''B'.
-            Tmp = " CompanyName = '" & Replace(Company.SelectedItem.Text, "'", "''") & "'"
+            whereClause = " CompanyName = '" & Replace(Company.SelectedItem.Text, "'", "''") & "'"
         End If
 
         If Trim(BusinessUnit.SelectedItem.Text) = "" Then
-            Tmp = Tmp & " and (BusinessUnitID = 0 or BusinessUnitID is Null) "
+            whereClause = whereClause & " and (BusinessUnitID = 0 or BusinessUnitID is Null) "
         Else
-            Tmp = Tmp & " and BusinessUnitName = '" & Replace(BusinessUnit.SelectedItem.Text, "'", "''") & "'"
+            whereClause = whereClause & " and BusinessUnitName = '" & Replace(BusinessUnit.SelectedItem.Text, "'", "''") & "'"
         End If
 
 
         ' A blank site adds no site condition here, whereas Organization_SelectedIndexChanged
         ' limits a blank site to rows that have no site.
-        If Trim(ImpactedAreaSite.SelectedItem.Text) = "" Then Else Tmp = Tmp & " and SiteName = '" & Replace(ImpactedAreaSite.SelectedItem.Text, "'", "''") & "'"
+        If Trim(ImpactedAreaSite.SelectedItem.Text) = "" Then Else whereClause = whereClause & " and SiteName = '" & Replace(ImpactedAreaSite.SelectedItem.Text, "'", "''") & "'"
         Organization.Items.Clear()
         ' Index 0 is a blank choice with value 0, so fetched rows start at index 1 and i always
         ' holds the index of the item just added.
@@ -54,11 +54,11 @@ Partial Public Class IncidentImpactedAreas
 
         i = 0
         iBizObject = CreateObject("BizClass.NET")
-        ' Returns rows matching the WHERE clause in Tmp, sorted by name, with the caller's login
+        ' Returns rows matching whereClause, sorted by name, with the caller's login
         ' type, login ID and session ID passed along.
         lookupRows = iBizObject.EAGet("Organization", _
                               "OrganizationID, OrganizationName", _
-                              Tmp, 9999, "OrganizationName Asc", _
+                              whereClause, 9999, "OrganizationName Asc", _
                               Session("LoginType"), Session("LoginID"), _
                               Session.SessionID)
         For Each DRow In lookupRows.Tables(0).Rows
@@ -82,7 +82,7 @@ Partial Public Class IncidentImpactedAreas
         iBizObject = CreateObject("BizClass.NET")
         lookupRows = iBizObject.EAGet("Department", _
                               "DepartmentID, DepartmentName", _
-                              Tmp, 9999, "DepartmentName Asc", _
+                              whereClause, 9999, "DepartmentName Asc", _
                               Session("LoginType"), Session("LoginID"), _
                               Session.SessionID)
         For Each DRow In lookupRows.Tables(0).Rows
