@@ -106,7 +106,7 @@ ErrorHandler:
 		' Same error rule as the site handler: when tracing is off, failures end the handler
 		' silently.
 		If Session("Tracing") = "False" Then On Error GoTo ErrorHandler 
-		Dim DSi As DataSet
+		Dim departments As DataSet
 		Dim DRow As DataRow
 		Dim i As Object
 		Dim iBizObject As Object
@@ -148,12 +148,12 @@ ErrorHandler:
 
         i = 0
         iBizObject = CreateObject("BizClass.NET")
-        DSi = iBizObject.EAGet("Department", _
+        departments = iBizObject.EAGet("Department", _
                               "DepartmentID, DepartmentName", _
                               Tmp, 9999, "DepartmentName Asc", _
                               Session("LoginType"), Session("LoginID"), _
                               Session.SessionID)
-        For Each DRow In DSi.Tables(0).Rows
+        For Each DRow In departments.Tables(0).Rows
             If IsDBNull(DRow.Item("DepartmentName")) Then
             Else
                 i = i + 1
@@ -162,7 +162,7 @@ ErrorHandler:
                 Department.Items(i).Value = DRow.Item("DepartmentID").ToString
             End If
         Next
-        DSi.Dispose()
+        departments.Dispose()
         iBizObject = Nothing
 
 		Exit Sub
