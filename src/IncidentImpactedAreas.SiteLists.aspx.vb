@@ -110,7 +110,7 @@ ErrorHandler:
 		Dim DRow As DataRow
 		Dim i As Object
 		Dim iBizObject As Object
-		Dim Tmp As Object
+		Dim whereClause As Object
 
 
         ' An expired session is sent to login before any control is read.
@@ -119,26 +119,26 @@ ErrorHandler:
         End If
         'Format the WHERE clause
         If Trim(Company.SelectedItem.Text) = "" Then
-            Tmp = " (CompanyID = 0 or CompanyID is Null) "
+            whereClause = " (CompanyID = 0 or CompanyID is Null) "
         Else
-            Tmp = " CompanyName = '" & Replace(Company.SelectedItem.Text, "'", "''") & "'"
+            whereClause = " CompanyName = '" & Replace(Company.SelectedItem.Text, "'", "''") & "'"
         End If
 
         If Trim(BusinessUnit.SelectedItem.Text) = "" Then
-            Tmp = Tmp & " and (BusinessUnitID = 0 or BusinessUnitID is Null) "
+            whereClause = whereClause & " and (BusinessUnitID = 0 or BusinessUnitID is Null) "
         Else
-            Tmp = Tmp & " and BusinessUnitName = '" & Replace(BusinessUnit.SelectedItem.Text, "'", "''") & "'"
+            whereClause = whereClause & " and BusinessUnitName = '" & Replace(BusinessUnit.SelectedItem.Text, "'", "''") & "'"
         End If
 
 		If Trim(ImpactedAreaSite.SelectedItem.Text) = "" Then
 			' Here a blank site narrows the list to rows that have no site.
-			Tmp = Tmp & " and (SiteID = 0 or SiteID is Null) "
+			whereClause = whereClause & " and (SiteID = 0 or SiteID is Null) "
 		Else
-			Tmp = Tmp & " and SiteName = '" & Replace(ImpactedAreaSite.SelectedItem.Text, "'", "''") & "'"
+			whereClause = whereClause & " and SiteName = '" & Replace(ImpactedAreaSite.SelectedItem.Text, "'", "''") & "'"
 		End If
 
         ' The organization condition is added only when one is chosen.
-        If Trim(Organization.SelectedItem.Text) = "" Then Else Tmp = Tmp & " and OrganizationName = '" & Replace(Organization.SelectedItem.Text, "'", "''") & "'"
+        If Trim(Organization.SelectedItem.Text) = "" Then Else whereClause = whereClause & " and OrganizationName = '" & Replace(Organization.SelectedItem.Text, "'", "''") & "'"
 
         Department.Items.Clear()
         Department.Items.Add(" ")
@@ -150,7 +150,7 @@ ErrorHandler:
         iBizObject = CreateObject("BizClass.NET")
         departments = iBizObject.EAGet("Department", _
                               "DepartmentID, DepartmentName", _
-                              Tmp, 9999, "DepartmentName Asc", _
+                              whereClause, 9999, "DepartmentName Asc", _
                               Session("LoginType"), Session("LoginID"), _
                               Session.SessionID)
         For Each DRow In departments.Tables(0).Rows
