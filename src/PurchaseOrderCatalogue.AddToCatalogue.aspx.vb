@@ -52,7 +52,7 @@ ErrorHandler:
         Else
             On Error GoTo ErrorHandler
         End If
-        Dim ws As String
+        Dim lineItemWhereClause As String
         Dim strDate As String
         Dim retVal As Object
 
@@ -215,14 +215,14 @@ ErrorHandler:
                     Exit Sub
                 End If
                 ' The where clause uses the parsed number, not the raw text.
-                ws = "LineItemID = " & lineItemNumber.ToString(System.Globalization.CultureInfo.InvariantCulture)
+                lineItemWhereClause = "LineItemID = " & lineItemNumber.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
                 Dim LineItemID As Object
                 LineItemID = DBID.Text
 
                 Dim oLineItem
                 oLineItem = CreateObject("EasyAccess.biz")
-                retVal = oLineItem.EAUpdate(LineItemID, "LineItem", ws, Session("LoginID"), cValue, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                retVal = oLineItem.EAUpdate(LineItemID, "LineItem", lineItemWhereClause, Session("LoginID"), cValue, Session("LoginType"), Session("LoginID"), Session.SessionID)
                 oLineItem = Nothing
             End If
 
