@@ -25,14 +25,14 @@ Partial Public Class PreDefinedServiceRequest
         End If
 
         Dim OK As Object
-        Dim sc As String
+        Dim attributeWhereClause As String
         Dim ObjRs As New ADODB.Recordset
 
         ' The delete filter is built from the attribute ID held in session when the attribute was
         ' selected, not from anything posted with this click.
-        sc = "AttributeID = " & Session("RecordLockPreDefinedServiceRequestAttributeID")
+        attributeWhereClause = "AttributeID = " & Session("RecordLockPreDefinedServiceRequestAttributeID")
 
-        OK = CreateObject("EasyAccess.biz").EADelete("Attribute", sc, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        OK = CreateObject("EasyAccess.biz").EADelete("Attribute", attributeWhereClause, Session("LoginType"), Session("LoginID"), Session.SessionID)
         ObjRs = Nothing
 
         BindData()
