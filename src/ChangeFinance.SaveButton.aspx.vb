@@ -20,7 +20,7 @@ Partial Public Class ChangeFinance
         Dim oBizObject As Object
         '*****************************************************************************************
 
-        Dim cAcl As String
+        Dim submitterLoginID As String
         Dim lDBID As Object
         Dim vOut1 As String
         Dim vOut2 As String
@@ -203,9 +203,9 @@ Partial Public Class ChangeFinance
 
             X = CLng(DBID.Text)
             vOut1 = "FinanceID = " & CStr(X)
-            cAcl = Replace(Trim(Session("LoginID")), "'", "''") ' ByRef cAcl As String
+            submitterLoginID = Replace(Trim(Session("LoginID")), "'", "''")
             oSaveObject = CreateObject("EasyAccess.biz")
-            lDBID = oSaveObject.EAUpdate(X, "Finance", vOut1, cAcl, Input, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            lDBID = oSaveObject.EAUpdate(X, "Finance", vOut1, submitterLoginID, Input, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         End If
         vOut2 = Session("LoginID")
