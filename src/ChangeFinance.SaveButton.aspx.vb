@@ -22,7 +22,7 @@ Partial Public Class ChangeFinance
 
         Dim submitterLoginID As String
         Dim lDBID As Object
-        Dim vOut1 As String
+        Dim financeWhereClause As String
         Dim vOut2 As String
         Dim X As Long
         Dim rst As ADODB.Recordset
@@ -202,10 +202,10 @@ Partial Public Class ChangeFinance
         Else
 
             X = CLng(DBID.Text)
-            vOut1 = "FinanceID = " & CStr(X)
+            financeWhereClause = "FinanceID = " & CStr(X)
             submitterLoginID = Replace(Trim(Session("LoginID")), "'", "''")
             oSaveObject = CreateObject("EasyAccess.biz")
-            lDBID = oSaveObject.EAUpdate(X, "Finance", vOut1, submitterLoginID, Input, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            lDBID = oSaveObject.EAUpdate(X, "Finance", financeWhereClause, submitterLoginID, Input, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         End If
         vOut2 = Session("LoginID")
