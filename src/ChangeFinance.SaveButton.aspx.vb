@@ -23,7 +23,7 @@ Partial Public Class ChangeFinance
         Dim submitterLoginID As String
         Dim lDBID As Object
         Dim financeWhereClause As String
-        Dim vOut2 As String
+        Dim loginID As String
         Dim X As Long
         Dim rst As ADODB.Recordset
         Dim cWorkDate As String
@@ -208,10 +208,10 @@ Partial Public Class ChangeFinance
             lDBID = oSaveObject.EAUpdate(X, "Finance", financeWhereClause, submitterLoginID, Input, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         End If
-        vOut2 = Session("LoginID")
+        loginID = Session("LoginID")
         oEABiz = DBID.Text
         oBizObject = CreateObject("EasyAccess.biz")
-        vExactConflict = oBizObject.CheckNotificationCriteria(oEABiz, vOut2, "Finance", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        vExactConflict = oBizObject.CheckNotificationCriteria(oEABiz, loginID, "Finance", Session("LoginType"), Session("LoginID"), Session.SessionID)
         oBizObject = Nothing
         oBizObject = CreateObject("EasyAccess.biz")
         lDBID = oBizObject.checkSLA(oEABiz, "Finance", Session("LoginType"), Session("LoginID"), Session.SessionID)
