@@ -24,7 +24,7 @@ Partial Public Class ChangeFinance
         Dim lDBID As Object
         Dim financeWhereClause As String
         Dim loginID As String
-        Dim X As Long
+        Dim financeID As Long
         Dim rst As ADODB.Recordset
         Dim cWorkDate As String
         Dim Input() As Object
@@ -201,11 +201,11 @@ Partial Public Class ChangeFinance
             DBID.Text = lDBID
         Else
 
-            X = CLng(DBID.Text)
-            financeWhereClause = "FinanceID = " & CStr(X)
+            financeID = CLng(DBID.Text)
+            financeWhereClause = "FinanceID = " & CStr(financeID)
             submitterLoginID = Replace(Trim(Session("LoginID")), "'", "''")
             oSaveObject = CreateObject("EasyAccess.biz")
-            lDBID = oSaveObject.EAUpdate(X, "Finance", financeWhereClause, submitterLoginID, Input, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            lDBID = oSaveObject.EAUpdate(financeID, "Finance", financeWhereClause, submitterLoginID, Input, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         End If
         loginID = Session("LoginID")
