@@ -28,7 +28,7 @@ Partial Public Class ChangeFinance
         Dim rst As ADODB.Recordset
         Dim cWorkDate As String
         Dim Input() As Object
-        Dim oEABiz As Object
+        Dim financeRecordID As Object
         Dim oSaveObject As Object
         Dim PurchaseDateStamp As String
         'Create permission
@@ -209,12 +209,12 @@ Partial Public Class ChangeFinance
 
         End If
         loginID = Session("LoginID")
-        oEABiz = DBID.Text
+        financeRecordID = DBID.Text
         oBizObject = CreateObject("EasyAccess.biz")
-        vExactConflict = oBizObject.CheckNotificationCriteria(oEABiz, loginID, "Finance", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        vExactConflict = oBizObject.CheckNotificationCriteria(financeRecordID, loginID, "Finance", Session("LoginType"), Session("LoginID"), Session.SessionID)
         oBizObject = Nothing
         oBizObject = CreateObject("EasyAccess.biz")
-        lDBID = oBizObject.checkSLA(oEABiz, "Finance", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        lDBID = oBizObject.checkSLA(financeRecordID, "Finance", Session("LoginType"), Session("LoginID"), Session.SessionID)
         oBizObject = Nothing
 
         SaveFinance.Text = Application.Item(Session("Language") & " Modify")
