@@ -84,15 +84,15 @@ Partial Class KnownErrorSearch
         objComment = Nothing
 
 
-        Dim Pronun2
+        Dim statusBizObject
         Dim Agent2 As String
 
         Agent2 = Replace(Session("LoginID"), "'", "''")
-        Pronun2 = CreateObject("EasyAccess.biz")
-        With Pronun2
+        statusBizObject = CreateObject("EasyAccess.biz")
+        With statusBizObject
             ReturnValue = .SaveAgentStatus(Agent2, "Logged Out", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End With
-        Pronun2 = Nothing
+        statusBizObject = Nothing
 
         ' Both calls above read LoginID, LoginType and SessionID from the session, so they must
         ' run before it is abandoned.
