@@ -85,12 +85,12 @@ Partial Class KnownErrorSearch
 
 
         Dim statusBizObject
-        Dim Agent2 As String
+        Dim escapedLoginID As String
 
-        Agent2 = Replace(Session("LoginID"), "'", "''")
+        escapedLoginID = Replace(Session("LoginID"), "'", "''")
         statusBizObject = CreateObject("EasyAccess.biz")
         With statusBizObject
-            ReturnValue = .SaveAgentStatus(Agent2, "Logged Out", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            ReturnValue = .SaveAgentStatus(escapedLoginID, "Logged Out", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End With
         statusBizObject = Nothing
 
