@@ -19,7 +19,7 @@ Partial Class RequisitionSearch
 
         Dim fldAgentID As String
 
-        Dim rstValdaLorAgents As Recordset
+        Dim agentStatus As Recordset
         Dim objValdaLorAgent As Object
 
         ' Single quotes are doubled so the ID can sit inside the quoted literal of the filter
@@ -27,48 +27,48 @@ Partial Class RequisitionSearch
         fldAgentID = Replace(CType(Session("LoginID"), String), "'", "''")
 
         objValdaLorAgent = CreateObject("EasyAccess.biz")
-        rstValdaLorAgents = objValdaLorAgent.EAGet("Agents", "Status", "AgentID ='" & fldAgentID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        agentStatus = objValdaLorAgent.EAGet("Agents", "Status", "AgentID ='" & fldAgentID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         ' No local agent row, so the ID is looked up as a directory login instead.
-        If rstValdaLorAgents.EOF = True Then
+        If agentStatus.EOF = True Then
             StillLoggedIn = False
-            rstValdaLorAgents.Close()
+            agentStatus.Close()
             objValdaLorAgent = Nothing
 
             ' A fresh object is used for the second lookup.
             objValdaLorAgent = CreateObject("EasyAccess.biz")
-            rstValdaLorAgents = objValdaLorAgent.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & fldAgentID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-            If rstValdaLorAgents.EOF = True Then
+            agentStatus = objValdaLorAgent.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & fldAgentID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            If agentStatus.EOF = True Then
                 StillLoggedIn = False
             Else
                 ' Only the exact text "Logged Out" counts as logged out. Any other status counts
                 ' as logged in.
-                If Not IsDBNull(rstValdaLorAgents.Fields("Status").Value) AndAlso rstValdaLorAgents.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(agentStatus.Fields("Status").Value) AndAlso agentStatus.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True
                 End If
             End If
         Else
-            rstValdaLorAgents.MoveFirst()
+            agentStatus.MoveFirst()
             ' A local agent with a null Status is treated as logged out.
-            If IsDBNull(rstValdaLorAgents.Fields("Status").Value) = True Then
+            If IsDBNull(agentStatus.Fields("Status").Value) = True Then
                 StillLoggedIn = False
             Else
-                If rstValdaLorAgents.Fields("Status").Value = "Logged Out" Then
+                If agentStatus.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True
                 End If
             End If
         End If
-        rstValdaLorAgents.Close()
+        agentStatus.Close()
         objValdaLorAgent = Nothing
 
 ' Normal flow also falls through to this label. A trapped error lands here too and returns
 ' whatever StillLoggedIn already holds, which is False unless it was set earlier.
 ErrorHandler:
-        If Not rstValdaLorAgents Is Nothing AndAlso rstValdaLorAgents.State <> ObjectStateEnum.adStateClosed Then rstValdaLorAgents.Close()
+        If Not agentStatus Is Nothing AndAlso agentStatus.State <> ObjectStateEnum.adStateClosed Then agentStatus.Close()
 
         Exit Function
 
