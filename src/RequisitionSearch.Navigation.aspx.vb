@@ -20,24 +20,24 @@ Partial Class RequisitionSearch
         Dim fldAgentID As String
 
         Dim agentStatus As Recordset
-        Dim objValdaLorAgent As Object
+        Dim bizObject As Object
 
         ' Single quotes are doubled so the ID can sit inside the quoted literal of the filter
         ' string. For example, ab'c becomes ab''c.
         fldAgentID = Replace(CType(Session("LoginID"), String), "'", "''")
 
-        objValdaLorAgent = CreateObject("EasyAccess.biz")
-        agentStatus = objValdaLorAgent.EAGet("Agents", "Status", "AgentID ='" & fldAgentID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        agentStatus = bizObject.EAGet("Agents", "Status", "AgentID ='" & fldAgentID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         ' No local agent row, so the ID is looked up as a directory login instead.
         If agentStatus.EOF = True Then
             StillLoggedIn = False
             agentStatus.Close()
-            objValdaLorAgent = Nothing
+            bizObject = Nothing
 
             ' A fresh object is used for the second lookup.
-            objValdaLorAgent = CreateObject("EasyAccess.biz")
-            agentStatus = objValdaLorAgent.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & fldAgentID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            agentStatus = bizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & fldAgentID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If agentStatus.EOF = True Then
                 StillLoggedIn = False
             Else
@@ -63,7 +63,7 @@ Partial Class RequisitionSearch
             End If
         End If
         agentStatus.Close()
-        objValdaLorAgent = Nothing
+        bizObject = Nothing
 
 ' Normal flow also falls through to this label. A trapped error lands here too and returns
 ' whatever StillLoggedIn already holds, which is False unless it was set earlier.
