@@ -17,17 +17,17 @@ Partial Class RequisitionSearch
             On Error GoTo ErrorHandler
         End If
 
-        Dim fldAgentID As String
+        Dim escapedLoginID As String
 
         Dim agentStatus As Recordset
         Dim bizObject As Object
 
         ' Single quotes are doubled so the ID can sit inside the quoted literal of the filter
         ' string. For example, ab'c becomes ab''c.
-        fldAgentID = Replace(CType(Session("LoginID"), String), "'", "''")
+        escapedLoginID = Replace(CType(Session("LoginID"), String), "'", "''")
 
         bizObject = CreateObject("EasyAccess.biz")
-        agentStatus = bizObject.EAGet("Agents", "Status", "AgentID ='" & fldAgentID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        agentStatus = bizObject.EAGet("Agents", "Status", "AgentID ='" & escapedLoginID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         ' No local agent row, so the ID is looked up as a directory login instead.
         If agentStatus.EOF = True Then
@@ -37,7 +37,7 @@ Partial Class RequisitionSearch
 
             ' A fresh object is used for the second lookup.
             bizObject = CreateObject("EasyAccess.biz")
-            agentStatus = bizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & fldAgentID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            agentStatus = bizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & escapedLoginID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If agentStatus.EOF = True Then
                 StillLoggedIn = False
             Else
