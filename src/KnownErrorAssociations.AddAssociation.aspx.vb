@@ -11,7 +11,7 @@ Partial Class KnownErrorAssociations
     End If
 
     Dim strwhere(255) As Object
-    Dim vntData, objRate, obj2Rate As Object
+    Dim vntData, objRate, lookupBizObject As Object
     Dim dtmCreateDate As String
 
     Dim objRS As New ADODB.Recordset
@@ -69,8 +69,8 @@ Partial Class KnownErrorAssociations
 
         'Check whether the Association being added already exists before saving it (Clearly identifies the duplicate)
         If Trim(AssociationDBID.Text) = "" Then
-          obj2Rate = CreateObject("EasyAccess.biz")
-          objRS = obj2Rate.EAGet( _
+          lookupBizObject = CreateObject("EasyAccess.biz")
+          objRS = lookupBizObject.EAGet( _
               "Association", _
               "AssociationID", _
               "PrimaryAssociationType = '" & Replace(AssociationType.SelectedItem.Value, "'", "''") & "' And " & _
@@ -86,12 +86,12 @@ Partial Class KnownErrorAssociations
               Session("LoginID"), Session.SessionID)
           If Not objRS.EOF() = True Then
             objRS.Close()
-            obj2Rate = Nothing
+            lookupBizObject = Nothing
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " There is already an Association with the same values. Please specify a unique Association.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
           End If
           objRS.Close()
-          obj2Rate = Nothing
+          lookupBizObject = Nothing
           strwhere(10) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
           strwhere(11) = "CreateDate = '" & dtmCreateDate & "'"
 
@@ -106,8 +106,8 @@ Partial Class KnownErrorAssociations
 
         Else
           'Check whether the Association being updated already exists before updating it (Clearly identifies the duplicate)
-          obj2Rate = CreateObject("EasyAccess.biz")
-          objRS = obj2Rate.EAGet( _
+          lookupBizObject = CreateObject("EasyAccess.biz")
+          objRS = lookupBizObject.EAGet( _
           "Association", _
           "AssociationID", _
           "(PrimaryAssociationType = '" & Replace(AssociationType.SelectedItem.Value, "'", "''") & "' And " & _
@@ -123,12 +123,12 @@ Partial Class KnownErrorAssociations
           Session("LoginID"), Session.SessionID)
           If Not objRS.EOF() = True Then
             objRS.Close()
-            obj2Rate = Nothing
+            lookupBizObject = Nothing
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " There is already an Association with the same values. Please specify a unique Association.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
           End If
           objRS.Close()
-          obj2Rate = Nothing
+          lookupBizObject = Nothing
           strwhere(10) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
           strwhere(11) = "LastModifiedDate = '" & dtmCreateDate & "'"
 
