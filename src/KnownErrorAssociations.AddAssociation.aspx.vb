@@ -11,7 +11,7 @@ Partial Class KnownErrorAssociations
     End If
 
     Dim strwhere(255) As Object
-    Dim vntData, objRate, lookupBizObject As Object
+    Dim vntData, bizObject, lookupBizObject As Object
     Dim dtmCreateDate As String
 
     Dim objRS As New ADODB.Recordset
@@ -95,14 +95,14 @@ Partial Class KnownErrorAssociations
           strwhere(10) = "Submitter = '" & Replace(Session("LoginID"), "'", "''") & "'"
           strwhere(11) = "CreateDate = '" & dtmCreateDate & "'"
 
-          objRate = CreateObject("EasyAccess.biz")
-          vntData = objRate.EASave( _
+          bizObject = CreateObject("EasyAccess.biz")
+          vntData = bizObject.EASave( _
               "Association", _
               "AssociationID", _
               strwhere, _
               Session("LoginType"), _
               Session("LoginID"), Session.SessionID)
-          objRate = Nothing
+          bizObject = Nothing
 
         Else
           'Check whether the Association being updated already exists before updating it (Clearly identifies the duplicate)
@@ -132,14 +132,14 @@ Partial Class KnownErrorAssociations
           strwhere(10) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
           strwhere(11) = "LastModifiedDate = '" & dtmCreateDate & "'"
 
-          objRate = CreateObject("EasyAccess.biz")
-          vntData = objRate.EAUpdate( _
+          bizObject = CreateObject("EasyAccess.biz")
+          vntData = bizObject.EAUpdate( _
               AssociationDBID.Text, _
               "Association", _
               "AssociationID = " & CLng(AssociationDBID.Text), _
               Session("LoginID"), strwhere, Session("LoginType"), _
               Session("LoginID"), Session.SessionID)
-          objRate = Nothing
+          bizObject = Nothing
 
         End If
 
