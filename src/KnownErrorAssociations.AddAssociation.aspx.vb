@@ -11,7 +11,7 @@ Partial Class KnownErrorAssociations
     End If
 
     Dim strwhere(255) As Object
-    Dim vntData, bizObject, lookupBizObject As Object
+    Dim associationID, bizObject, lookupBizObject As Object
     Dim dtmCreateDate As String
 
     Dim objRS As New ADODB.Recordset
@@ -96,7 +96,7 @@ Partial Class KnownErrorAssociations
           strwhere(11) = "CreateDate = '" & dtmCreateDate & "'"
 
           bizObject = CreateObject("EasyAccess.biz")
-          vntData = bizObject.EASave( _
+          associationID = bizObject.EASave( _
               "Association", _
               "AssociationID", _
               strwhere, _
@@ -133,7 +133,7 @@ Partial Class KnownErrorAssociations
           strwhere(11) = "LastModifiedDate = '" & dtmCreateDate & "'"
 
           bizObject = CreateObject("EasyAccess.biz")
-          vntData = bizObject.EAUpdate( _
+          associationID = bizObject.EAUpdate( _
               AssociationDBID.Text, _
               "Association", _
               "AssociationID = " & CLng(AssociationDBID.Text), _
@@ -143,7 +143,7 @@ Partial Class KnownErrorAssociations
 
         End If
 
-        AssociationDBID.Text = vntData
+        AssociationDBID.Text = associationID
 
         Session.Remove("KnownErrorHighlightedModuleAssociationID")
         Session.Remove("KnownErrorAssociationSearchCriteria")
