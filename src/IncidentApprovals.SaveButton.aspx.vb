@@ -44,7 +44,7 @@ Partial Public Class IncidentApprovals
         Dim strStatus As String
         Dim blnOKToSend As Boolean
         Dim dtrApprovals As DataRow
-        Dim psstApprovalID As Object
+        Dim approvalWhereClause As Object
         Dim strModule As String
         Dim strModuleID As Object
         Dim varFields() As Object
@@ -158,11 +158,11 @@ Partial Public Class IncidentApprovals
             DBID.Text = psst
             ApprovalsLabel.Text = Application.Item(Session("Language") & " Approval") & " " & psst & Application.Item(Session("Language") & " For Incident") & " " & Session("RecordLockIncidentID")
         Else
-            psstApprovalID = "ApprovalID = " & Val(DBID.Text)
+            approvalWhereClause = "ApprovalID = " & Val(DBID.Text)
             ApprovalID = DBID.Text
             Dim objIncidentUpdate As Object
             objIncidentUpdate = CreateObject("BizClass.NET")
-            psst = objIncidentUpdate.EAUpdate(ApprovalID, "Approval", psstApprovalID, LoginID, strFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            psst = objIncidentUpdate.EAUpdate(ApprovalID, "Approval", approvalWhereClause, LoginID, strFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
             objIncidentUpdate = Nothing
         End If
 
