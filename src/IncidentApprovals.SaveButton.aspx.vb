@@ -39,7 +39,7 @@ Partial Public Class IncidentApprovals
 
         Dim strFields(255) As Object
         Dim dstApprovals As DataSet
-        Dim psst, ApprovalID As Object
+        Dim saveResult, ApprovalID As Object
         Dim LoginID As String
         Dim strStatus As String
         Dim blnOKToSend As Boolean
@@ -153,16 +153,16 @@ Partial Public Class IncidentApprovals
         If Trim(DBID.Text) = "" Then
             Dim objApproval As Object
             objApproval = CreateObject("BizClass.NET")
-            psst = objApproval.EASave("Approval", "ApprovalID", strFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            saveResult = objApproval.EASave("Approval", "ApprovalID", strFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
             objApproval = Nothing
-            DBID.Text = psst
-            ApprovalsLabel.Text = Application.Item(Session("Language") & " Approval") & " " & psst & Application.Item(Session("Language") & " For Incident") & " " & Session("RecordLockIncidentID")
+            DBID.Text = saveResult
+            ApprovalsLabel.Text = Application.Item(Session("Language") & " Approval") & " " & saveResult & Application.Item(Session("Language") & " For Incident") & " " & Session("RecordLockIncidentID")
         Else
             approvalWhereClause = "ApprovalID = " & Val(DBID.Text)
             ApprovalID = DBID.Text
             Dim objIncidentUpdate As Object
             objIncidentUpdate = CreateObject("BizClass.NET")
-            psst = objIncidentUpdate.EAUpdate(ApprovalID, "Approval", approvalWhereClause, LoginID, strFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            saveResult = objIncidentUpdate.EAUpdate(ApprovalID, "Approval", approvalWhereClause, LoginID, strFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
             objIncidentUpdate = Nothing
         End If
 
@@ -210,7 +210,7 @@ Partial Public Class IncidentApprovals
         objApprovals = Nothing
 
         objApprovals = CreateObject("BizClass.NET")
-        psst = objApprovals.EASQL("Update Incident Set Status = '" & strStatus & "' Where IncidentID = " & Session("RecordLockIncidentID"), Session("LoginType"), Session("LoginID"), Session.SessionID)
+        saveResult = objApprovals.EASQL("Update Incident Set Status = '" & strStatus & "' Where IncidentID = " & Session("RecordLockIncidentID"), Session("LoginType"), Session("LoginID"), Session.SessionID)
         objApprovals = Nothing
 
         'If Audit Trail is enabled - audit the Status
@@ -227,7 +227,7 @@ Partial Public Class IncidentApprovals
             varFields(7) = "AfterValue = '" & strStatus & "'"
 
             objApprovals = CreateObject("BizClass.NET")
-            psst = objApprovals.EASave("Audit", "AuditID", varFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            saveResult = objApprovals.EASave("Audit", "AuditID", varFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
             objApprovals = Nothing
         End If
 
