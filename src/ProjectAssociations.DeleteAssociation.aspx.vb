@@ -41,7 +41,7 @@ Partial Public Class ProjectAssociations
         ' control falls to Err_Handler without assigning a result, so the function returns False
         ' and any failure counts as a refusal.
         If Session("Tracing") = "False" Then On Error GoTo Err_Handler
-        Dim ctlCP As Object
+        Dim bizObject As Object
         Dim bAllowed As Boolean
 
         ' LDAP logins are checked under their login type as the agent, not under the individual
@@ -54,10 +54,10 @@ Partial Public Class ProjectAssociations
             AgentID = "LDAP-Contact"
         End If
 
-        ctlCP = CreateObject("EasyAccess.biz")
-        bAllowed = ctlCP.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        bAllowed = bizObject.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
         CheckPermissions = bAllowed
-        ctlCP = Nothing
+        bizObject = Nothing
         Exit Function
 Err_Handler:
     End Function
