@@ -65,7 +65,7 @@ Err_Handler:
     Private Sub Yes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Yes.Click
         If Session("Tracing") = "False" Then On Error GoTo Err_Handler
         Dim iResult As String
-        Dim ctlUI As Object
+        Dim bizObject As Object
         Dim rsData As New ADODB.Recordset
         Dim strOrder, strCriteria As String
 
@@ -84,9 +84,9 @@ Err_Handler:
         ' The delete targets the association ID saved in session when the row was selected, not
         ' anything posted with this click.
         strCriteria = "AssociationID = " & Session("RecordLockProjectAssociationID")
-        ctlUI = CreateObject("EasyAccess.biz")
-        iResult = ctlUI.EADelete("Association", strCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        ctlUI = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        iResult = bizObject.EADelete("Association", strCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         ' Highlight, lock, search, paging and sort state are dropped so the reloaded page does not
         ' point at the deleted row.
         Session.Remove("HighlightedProjectAssociationID")
