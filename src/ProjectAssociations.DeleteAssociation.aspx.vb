@@ -163,14 +163,14 @@ Err_Handler:
 
     Private Sub EAModule_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EAModule.SelectedIndexChanged
         If Session("Tracing") = "False" Then On Error GoTo Err_Handler
-        Dim ctlUI As Object
+        Dim bizObject As Object
         Dim rsData As New ADODB.Recordset
 
         If Trim(EAModule.SelectedItem.Text) <> "" Then
-            ctlUI = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' Quotes are doubled because both values sit inside SQL string literals. Rows match
             ' global criteria or the user's own for this module, with at most 999 sorted by name.
-            rsData = ctlUI.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, , "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rsData = bizObject.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, , "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             PreSavedCriteria.Items.Clear()
             ' A blank first entry lets index 0 mean that no saved criteria is chosen.
             PreSavedCriteria.Items.Add(" ")
@@ -187,7 +187,7 @@ Err_Handler:
                 rsData.MoveNext()
             Loop
             rsData.Close()
-            ctlUI = Nothing
+            bizObject = Nothing
         End If
         ' Changing module makes the previous search, highlight and results invalid, so they are
         ' cleared and the new module name is stored.
