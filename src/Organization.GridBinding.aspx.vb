@@ -22,10 +22,10 @@ Partial Public Class f
 
         If OrganizationDatagridType = "Clear" Then GoTo lastline
 
-        Dim fbs = CreateObject("EasyAccess.biz")
+        Dim bizObject = CreateObject("EasyAccess.biz")
 
         If OrganizationDatagridType = "Attachments" Then
-            rs = fbs.EAGet("Attachments", "AttachmentID as C1, Comments as C2, FileName as C3, FileDate as C4, FileSize as C5", "EAModule = 'Organization' and EAModuleID = " & Session("RecordLockOrganizationID"), 9999, "Comments Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("Attachments", "AttachmentID as C1, Comments as C2, FileName as C3, FileDate as C4, FileSize as C5", "EAModule = 'Organization' and EAModuleID = " & Session("RecordLockOrganizationID"), 9999, "Comments Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             DataGridHeader1 = Application.Item(Session("Language") & " AttachmentID")
             DataGridHeader2 = Application.Item(Session("Language") & " Comment")
             DataGridHeader3 = Application.Item(Session("Language") & " File Name")
@@ -35,7 +35,7 @@ Partial Public Class f
         End If
 
         If OrganizationDatagridType = "Attributes" Then
-            rs = fbs.EAGet("Attribute", "AttributeID as C1, Attribute as C2, AttributeValue as C3, Submitter as C4, CreateDate as C5", "EAModule = 'Organization' and EAModuleID = " & Session("RecordLockOrganizationID"), 9999, "Attribute Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("Attribute", "AttributeID as C1, Attribute as C2, AttributeValue as C3, Submitter as C4, CreateDate as C5", "EAModule = 'Organization' and EAModuleID = " & Session("RecordLockOrganizationID"), 9999, "Attribute Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             DataGridHeader1 = Application.Item(Session("Language") & " AttributeID")
             DataGridHeader2 = Application.Item(Session("Language") & " Attribute")
             DataGridHeader3 = Application.Item(Session("Language") & " Value")
@@ -45,7 +45,7 @@ Partial Public Class f
         End If
 
         If OrganizationDatagridType = "Organization" Then
-            rs = fbs.EAGet("Organization", "OrganizationID as C1, OrganizationName as C2, StreetAddress as C3, City as C4, Phone as C5", Session("OrganizationSearchCriteria"), 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("Organization", "OrganizationID as C1, OrganizationName as C2, StreetAddress as C3, City as C4, Phone as C5", Session("OrganizationSearchCriteria"), 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             DataGridHeader1 = Application.Item(Session("Language") & " OrganizationID")
             DataGridHeader2 = Application.Item(Session("Language") & " Organization Name")
             DataGridHeader3 = Application.Item(Session("Language") & " Street Address")
@@ -55,7 +55,7 @@ Partial Public Class f
         End If
 
         If OrganizationDatagridType = "JournalEntries" Then
-            rs = fbs.EAGet("JournalEntry", "JournalEntryID as C1, JournalEntry as C2, Agent as C3, JournalEntryDate as C4, '' as C5", "EAModule = 'Organization' and EAModuleID = " & Session("RecordLockOrganizationID"), 9999, "JournalEntryID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("JournalEntry", "JournalEntryID as C1, JournalEntry as C2, Agent as C3, JournalEntryDate as C4, '' as C5", "EAModule = 'Organization' and EAModuleID = " & Session("RecordLockOrganizationID"), 9999, "JournalEntryID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             DataGridHeader1 = Application.Item(Session("Language") & " JournalEntryID")
             DataGridHeader2 = Application.Item(Session("Language") & " Journal Entry")
             DataGridHeader3 = Application.Item(Session("Language") & " Agent")
@@ -66,9 +66,9 @@ Partial Public Class f
 
         If OrganizationDatagridType = "Open Incidents" Then
             If Session("Version") = "MSSQL" Then
-                rs = fbs.EAGet("Incident", "IncidentID as C1, FirstName + ' ' + LastName as C2, Status as C3, Priority as C4, Summary as C5", "Organization = '" & Replace(Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Resolved') and IncidentID > 0", Session("MaxRows"), "IncidentID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                rs = bizObject.EAGet("Incident", "IncidentID as C1, FirstName + ' ' + LastName as C2, Status as C3, Priority as C4, Summary as C5", "Organization = '" & Replace(Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Resolved') and IncidentID > 0", Session("MaxRows"), "IncidentID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
-                rs = fbs.EAGet("Incident", "IncidentID as C1, FirstName || ' ' || LastName as C2, Status as C3, Priority as C4, Summary as C5", "Organization = '" & Replace(Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Resolved') and IncidentID > 0", Session("MaxRows"), "IncidentID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                rs = bizObject.EAGet("Incident", "IncidentID as C1, FirstName || ' ' || LastName as C2, Status as C3, Priority as C4, Summary as C5", "Organization = '" & Replace(Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Resolved') and IncidentID > 0", Session("MaxRows"), "IncidentID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
             DataGridHeader1 = Application.Item(Session("Language") & " IncidentID")
             DataGridHeader2 = Application.Item(Session("Language") & " Contact")
@@ -80,9 +80,9 @@ Partial Public Class f
 
         If OrganizationDatagridType = "Change Requests" Then
             If Session("Version") = "MSSQL" Then
-                rs = fbs.EAGet("Change", "ChangeID as C1, FirstName + ' ' + LastName as C2, Status as C3, Priority as C4, Summary as C5", "Organization = '" & Replace(Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Cancelled' and Status <> 'Completed') and ChangeID > 0", Session("MaxRows"), "ChangeID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                rs = bizObject.EAGet("Change", "ChangeID as C1, FirstName + ' ' + LastName as C2, Status as C3, Priority as C4, Summary as C5", "Organization = '" & Replace(Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Cancelled' and Status <> 'Completed') and ChangeID > 0", Session("MaxRows"), "ChangeID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
-                rs = fbs.EAGet("Change", "ChangeID as C1, FirstName || ' ' || LastName as C2, Status as C3, Priority as C4, Summary as C5", "Organization = '" & Replace(Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Cancelled' and Status <> 'Completed') and ChangeID > 0", Session("MaxRows"), "ChangeID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                rs = bizObject.EAGet("Change", "ChangeID as C1, FirstName || ' ' || LastName as C2, Status as C3, Priority as C4, Summary as C5", "Organization = '" & Replace(Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Cancelled' and Status <> 'Completed') and ChangeID > 0", Session("MaxRows"), "ChangeID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
             DataGridHeader1 = Application.Item(Session("Language") & " ChangeID")
             DataGridHeader2 = Application.Item(Session("Language") & " Contact")
@@ -93,7 +93,7 @@ Partial Public Class f
         End If
 
         If OrganizationDatagridType = "Projects" Then
-            rs = fbs.EAGet("Project", "ProjectID as C1, Status as C2, Priority as C3, Manager as C4, Comments as C5", "OrganizationName = '" & Replace(Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Cancelled' and Status <> 'Completed')", Session("MaxRows"), "ProjectID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("Project", "ProjectID as C1, Status as C2, Priority as C3, Manager as C4, Comments as C5", "OrganizationName = '" & Replace(Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Cancelled' and Status <> 'Completed')", Session("MaxRows"), "ProjectID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             DataGridHeader1 = Application.Item(Session("Language") & " ProjectID")
             DataGridHeader2 = Application.Item(Session("Language") & " Status")
             DataGridHeader3 = Application.Item(Session("Language") & " Priority")
@@ -103,7 +103,7 @@ Partial Public Class f
         End If
 
         If OrganizationDatagridType = "Assets" Then
-            rs = fbs.EAGet("Asset", "AssetID as C1, Asset as C2, Owner as C3, Location as C4, Comments as C5", "Organization = '" & Replace(Name.Text, "'", "''") & "' and AssetID > 0", Session("MaxRows"), "AssetID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("Asset", "AssetID as C1, Asset as C2, Owner as C3, Location as C4, Comments as C5", "Organization = '" & Replace(Name.Text, "'", "''") & "' and AssetID > 0", Session("MaxRows"), "AssetID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             DataGridHeader1 = Application.Item(Session("Language") & " AssetID")
             DataGridHeader2 = Application.Item(Session("Language") & " Asset")
             DataGridHeader3 = Application.Item(Session("Language") & " Owner")
@@ -113,7 +113,7 @@ Partial Public Class f
         End If
 
         If OrganizationDatagridType = "Audit" Then
-            rs = fbs.EAGet("Audit", "AuditField as C1, AgentID as C2, BeforeValue as C3, AfterValue as C4, AuditDate as C5", "EAModule = 'Organization' and ID = " & Session("RecordLockOrganizationID"), Session("MaxRows"), "AuditDate Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("Audit", "AuditField as C1, AgentID as C2, BeforeValue as C3, AfterValue as C4, AuditDate as C5", "EAModule = 'Organization' and ID = " & Session("RecordLockOrganizationID"), Session("MaxRows"), "AuditDate Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             DataGridHeader1 = Application.Item(Session("Language") & " AuditField")
             DataGridHeader2 = Application.Item(Session("Language") & " AgentID")
             DataGridHeader3 = Application.Item(Session("Language") & " BeforeValue")
@@ -123,7 +123,7 @@ Partial Public Class f
         End If
 
         If OrganizationDatagridType = "Categorizations" Then
-            rs = fbs.EAGet("Categorizations", "CategorizationID as C1, Product as C2, Version as C3, Platform as C4, DB as C5", "Organization = '" & Replace(Name.Text, "'", "''") & "'", Session("MaxRows"), "CategorizationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("Categorizations", "CategorizationID as C1, Product as C2, Version as C3, Platform as C4, DB as C5", "Organization = '" & Replace(Name.Text, "'", "''") & "'", Session("MaxRows"), "CategorizationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             DataGridHeader1 = Application.Item(Session("Language") & " CategorizationID")
             DataGridHeader2 = Application.Item(Session("Language") & " Tier1")
             DataGridHeader3 = Application.Item(Session("Language") & " Tier2")
@@ -133,7 +133,7 @@ Partial Public Class f
         End If
 
         If OrganizationDatagridType = "Associations" Then
-            rs = fbs.EAGet("Association", "AssociationID as C1, PrimaryAssociationType as C2, EAModule as C3, EAModuleID as C4, Status as C5 from Association where (AssociatedEAModule = 'Organization' and AssociatedEAModuleID = " & Session("RecordLockOrganizationID") & ") union select AssociationID as C1, SecondaryAssociationType as C2, AssociatedEAModule as C3, AssociatedEAModuleID as C4, Status as C5", "(EAModule = 'Organization' and EAModuleID = " & Session("RecordLockOrganizationID") & ")", Session("MaxRows"), "AssociationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("Association", "AssociationID as C1, PrimaryAssociationType as C2, EAModule as C3, EAModuleID as C4, Status as C5 from Association where (AssociatedEAModule = 'Organization' and AssociatedEAModuleID = " & Session("RecordLockOrganizationID") & ") union select AssociationID as C1, SecondaryAssociationType as C2, AssociatedEAModule as C3, AssociatedEAModuleID as C4, Status as C5", "(EAModule = 'Organization' and EAModuleID = " & Session("RecordLockOrganizationID") & ")", Session("MaxRows"), "AssociationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             DataGridHeader1 = Application.Item(Session("Language") & " AssociationID")
             DataGridHeader2 = Application.Item(Session("Language") & " Association Type")
             DataGridHeader3 = Application.Item(Session("Language") & " EAModule")
@@ -218,7 +218,7 @@ Partial Public Class f
             NumFoundLabel.ForeColor = System.Drawing.Color.White
         End If
         da.Dispose()
-        fbs = Nothing
+        bizObject = Nothing
 
         If Not IsNothing(Session("OrganizationPageIndex")) Then
             DataGrid1.CurrentPageIndex = Session("OrganizationPageIndex")
