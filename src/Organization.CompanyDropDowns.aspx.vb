@@ -23,22 +23,22 @@ Partial Public Class f
 
         Dim BizzObj As Object
         Dim rs As New ADODB.Recordset
-        Dim ft As Object
+        Dim itemIndex As Object
         Dim BoxValue As String
         Dim CountBox1 As Integer
-        ft = 0
+        itemIndex = 0
 
         If IsNothing(CompanyDropDown.SelectedItem) = False Then
             If Trim(CompanyDropDown.SelectedItem.Text) = "" Then
                 BusinessUnitDropDown.Items.Clear()
                 BusinessUnitDropDown.Items.Add(" ")
                 BusinessUnitDropDown.Items(0).Text = " "
-                ' Index 0 is the placeholder with value 0. ft counts only the rows actually added,
-                ' so Items(ft) is always the item just appended. Rows with a null name are skipped
-                ' without advancing ft.
+                ' Index 0 is the placeholder with value 0. itemIndex counts only the rows actually added,
+                ' so Items(itemIndex) is always the item just appended. Rows with a null name are skipped
+                ' without advancing itemIndex.
                 BusinessUnitDropDown.Items(0).Value = 0
 
-                ft = 0
+                itemIndex = 0
                 BizzObj = CreateObject("EasyAccess.biz")
                 ' A blank company shows only business units with no company assigned.
                 rs = BizzObj.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -46,10 +46,10 @@ Partial Public Class f
                     rs.MoveFirst()
                     While Not rs.EOF
                         If IsDBNull(rs.Fields("BusinessUnitName").Value) = False Then
-                            ft = ft + 1
+                            itemIndex = itemIndex + 1
                             BusinessUnitDropDown.Items.Add(rs.Fields("BusinessUnitName").Value)
-                            BusinessUnitDropDown.Items(ft).Text = rs.Fields("BusinessUnitName").Value()
-                            BusinessUnitDropDown.Items(ft).Value = rs.Fields("BusinessUnitID").Value()
+                            BusinessUnitDropDown.Items(itemIndex).Text = rs.Fields("BusinessUnitName").Value()
+                            BusinessUnitDropDown.Items(itemIndex).Value = rs.Fields("BusinessUnitID").Value()
                         End If
 
                         rs.MoveNext()
@@ -63,7 +63,7 @@ Partial Public Class f
                 SiteDropDown.Items(0).Text = " "
                 SiteDropDown.Items(0).Value = 0
 
-                ft = 0
+                itemIndex = 0
                 BizzObj = CreateObject("EasyAccess.biz")
                 ' With no company chosen, only sites tied to neither a company nor a business unit
                 ' are offered.
@@ -72,10 +72,10 @@ Partial Public Class f
                     rs.MoveFirst()
                     While Not rs.EOF
                         If IsDBNull(rs.Fields("SiteName").Value) = False Then
-                            ft = ft + 1
+                            itemIndex = itemIndex + 1
                             SiteDropDown.Items.Add(rs.Fields("SiteName").Value)
-                            SiteDropDown.Items(ft).Text = rs.Fields("SiteName").Value()
-                            SiteDropDown.Items(ft).Value = rs.Fields("SiteID").Value()
+                            SiteDropDown.Items(itemIndex).Text = rs.Fields("SiteName").Value()
+                            SiteDropDown.Items(itemIndex).Value = rs.Fields("SiteID").Value()
                         End If
 
                         rs.MoveNext()
@@ -102,17 +102,17 @@ Partial Public Class f
                 BusinessUnitDropDown.Items(0).Text = " "
                 BusinessUnitDropDown.Items(0).Value = 0
 
-                ft = 0
+                itemIndex = 0
                 BizzObj = CreateObject("EasyAccess.biz")
                 rs = BizzObj.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = " & IdValue(CompanyDropDown.SelectedItem.Value), 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If rs.EOF = False Then
                     rs.MoveFirst()
                     While Not rs.EOF
                         If IsDBNull(rs.Fields("BusinessUnitName").Value) = False Then
-                            ft = ft + 1
+                            itemIndex = itemIndex + 1
                             BusinessUnitDropDown.Items.Add(rs.Fields("BusinessUnitName").Value)
-                            BusinessUnitDropDown.Items(ft).Text = rs.Fields("BusinessUnitName").Value()
-                            BusinessUnitDropDown.Items(ft).Value = rs.Fields("BusinessUnitID").Value()
+                            BusinessUnitDropDown.Items(itemIndex).Text = rs.Fields("BusinessUnitName").Value()
+                            BusinessUnitDropDown.Items(itemIndex).Value = rs.Fields("BusinessUnitID").Value()
                         End If
 
                         rs.MoveNext()
