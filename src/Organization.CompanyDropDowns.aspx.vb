@@ -166,11 +166,11 @@ ErrorHandler:
 
         Dim BizzObj As Object
         Dim rs As New ADODB.Recordset
-        Dim ft As Object
+        Dim itemIndex As Object
         Dim iCompanyID, iBusinessUnitID As String
         Dim BoxValue As String
         Dim CountBox1 As Integer
-        ft = 0
+        itemIndex = 0
         iBusinessUnitID = BusinessUnitDropDown.SelectedItem.Value
 
         ' A business unit value of 0 is the placeholder. In that case the site list is kept as it
@@ -183,7 +183,7 @@ ErrorHandler:
             SiteDropDown.Items(0).Text = " "
             SiteDropDown.Items(0).Value = 0
 
-            ft = 0
+            itemIndex = 0
             BizzObj = CreateObject("EasyAccess.biz")
             ' Only sites of the selected business unit are shown, regardless of company.
             rs = BizzObj.EAGet("Site", "SiteID, SiteName", "BusinessUnitID = " & IdValue(iBusinessUnitID), 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -191,10 +191,10 @@ ErrorHandler:
                 rs.MoveFirst()
                 While Not rs.EOF
                     If IsDBNull(rs.Fields("SiteName").Value) = False Then
-                        ft = ft + 1
+                        itemIndex = itemIndex + 1
                         SiteDropDown.Items.Add(rs.Fields("SiteName").Value)
-                        SiteDropDown.Items(ft).Text = rs.Fields("SiteName").Value()
-                        SiteDropDown.Items(ft).Value = rs.Fields("SiteID").Value()
+                        SiteDropDown.Items(itemIndex).Text = rs.Fields("SiteName").Value()
+                        SiteDropDown.Items(itemIndex).Value = rs.Fields("SiteID").Value()
                     End If
 
                     rs.MoveNext()
