@@ -8,8 +8,8 @@ Partial Public Class Asset
 
         Dim ItemID As Long
         Dim SearchText As String
-        Dim Categ As Object
-        Dim Conts As Recordset
+        Dim bizObject As Object
+        Dim departments As Recordset
         Dim Where As String
 
         If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") = False Then
@@ -18,7 +18,7 @@ Partial Public Class Asset
             Exit Sub
         End If
 
-        Conts = New Recordset()
+        departments = New Recordset()
         Where = ""
         If Department.SelectedItem.Text <> " " Then
             If Trim$(Company.SelectedItem.Text) <> "" Then
@@ -57,20 +57,20 @@ Partial Public Class Asset
             Session.Add("DepartmentSearchCriteria", "DepartmentName Like '%" & Replace(Department.SelectedItem.Text, "'", "''") & "%'")
 
             SearchText = Department.SelectedItem.Text
-            Categ = CreateObject("EasyAccess.biz")
-            Conts = Categ.EAGet("Department", "DepartmentID", Where, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), _
+            bizObject = CreateObject("EasyAccess.biz")
+            departments = bizObject.EAGet("Department", "DepartmentID", Where, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), _
             Session.SessionID)
-            If Conts.EOF = False Then
-                Conts.MoveFirst()
-                ItemID = Conts.Fields("DepartmentID").Value
+            If departments.EOF = False Then
+                departments.MoveFirst()
+                ItemID = departments.Fields("DepartmentID").Value
 
                 Session.Remove("RecordLockDepartmentID")
                 Session.Add("RecordLockDepartmentID", ItemID)
 
             End If
-            Conts.Close()
+            departments.Close()
 
-            Categ = Nothing
+            bizObject = Nothing
         End If
 
         Session.Remove("DepartmentInitialLoad")
