@@ -29,9 +29,9 @@ Partial Public Class Software
         If IsNothing(Session("LoggedIn")) Then Response.Redirect("Login.aspx?SessionTimeout=True")
 
         Dim OpenValue As String
-        Dim Ws As New ADODB.Recordset
-        Dim X As Object, I As Object
-        I = 0
+        Dim lookupRows As New ADODB.Recordset
+        Dim bizObject As Object, itemIndex As Object
+        itemIndex = 0
         OpenValue = ""
 
         ' A blank company name means no company is chosen, so each list is filled with entries
@@ -41,44 +41,44 @@ Partial Public Class Software
             BusinessUnit.Items.Add(" ")
             BusinessUnit.Items(0).Text = " "
             BusinessUnit.Items(0).Value = 0
-            I = 0
-            X = CreateObject("EasyAccess.biz")
-            Ws = X.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-            If Not Ws.EOF Then
-                Ws.MoveFirst()
-                Do While Not Ws.EOF
-                    If Not IsDBNull(Ws.Fields("BusinessUnitName").Value) Then
-                        I = I + 1
-                        BusinessUnit.Items.Add(Ws.Fields("BusinessUnitName").Value)
-                        BusinessUnit.Items(I).Text = Ws.Fields("BusinessUnitName").Value
-                        BusinessUnit.Items(I).Value = Ws.Fields("BusinessUnitID").Value
+            itemIndex = 0
+            bizObject = CreateObject("EasyAccess.biz")
+            lookupRows = bizObject.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            If Not lookupRows.EOF Then
+                lookupRows.MoveFirst()
+                Do While Not lookupRows.EOF
+                    If Not IsDBNull(lookupRows.Fields("BusinessUnitName").Value) Then
+                        itemIndex = itemIndex + 1
+                        BusinessUnit.Items.Add(lookupRows.Fields("BusinessUnitName").Value)
+                        BusinessUnit.Items(itemIndex).Text = lookupRows.Fields("BusinessUnitName").Value
+                        BusinessUnit.Items(itemIndex).Value = lookupRows.Fields("BusinessUnitID").Value
                     End If
-                    Ws.MoveNext()
+                    lookupRows.MoveNext()
                 Loop
             End If
-            Ws.Close()
-            X = Nothing
+            lookupRows.Close()
+            bizObject = Nothing
             SoftwareSite.Items.Clear()
             SoftwareSite.Items.Add(" ")
             SoftwareSite.Items(0).Text = " "
             SoftwareSite.Items(0).Value = 0
-            I = 0
-            X = CreateObject("EasyAccess.biz")
-            Ws = X.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-            If Not Ws.EOF Then
-                Ws.MoveFirst()
-                Do While Not Ws.EOF
-                    If Not IsDBNull(Ws.Fields("SiteName").Value) Then
-                        I = I + 1
-                        SoftwareSite.Items.Add(Ws.Fields("SiteName").Value)
-                        SoftwareSite.Items(I).Text = Ws.Fields("SiteName").Value
-                        SoftwareSite.Items(I).Value = Ws.Fields("SiteID").Value
+            itemIndex = 0
+            bizObject = CreateObject("EasyAccess.biz")
+            lookupRows = bizObject.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            If Not lookupRows.EOF Then
+                lookupRows.MoveFirst()
+                Do While Not lookupRows.EOF
+                    If Not IsDBNull(lookupRows.Fields("SiteName").Value) Then
+                        itemIndex = itemIndex + 1
+                        SoftwareSite.Items.Add(lookupRows.Fields("SiteName").Value)
+                        SoftwareSite.Items(itemIndex).Text = lookupRows.Fields("SiteName").Value
+                        SoftwareSite.Items(itemIndex).Value = lookupRows.Fields("SiteID").Value
                     End If
-                    Ws.MoveNext()
+                    lookupRows.MoveNext()
                 Loop
             End If
-            Ws.Close()
-            X = Nothing
+            lookupRows.Close()
+            bizObject = Nothing
             If SoftwareSite.Items.Count < 1 Then
                 SoftwareSite.Items.Add(New ListItem(" ", 0))
             End If
@@ -86,23 +86,23 @@ Partial Public Class Software
             Organization.Items.Add(" ")
             Organization.Items(0).Text = " "
             Organization.Items(0).Value = 0
-            I = 0
-            X = CreateObject("EasyAccess.biz")
-            Ws = X.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-            If Not Ws.EOF Then
-                Ws.MoveFirst()
-                Do While Not Ws.EOF
-                    If Not IsDBNull(Ws.Fields("OrganizationName").Value) Then
-                        I = I + 1
-                        Organization.Items.Add(Ws.Fields("OrganizationName").Value)
-                        Organization.Items(I).Text = Ws.Fields("OrganizationName").Value
-                        Organization.Items(I).Value = Ws.Fields("OrganizationID").Value
+            itemIndex = 0
+            bizObject = CreateObject("EasyAccess.biz")
+            lookupRows = bizObject.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            If Not lookupRows.EOF Then
+                lookupRows.MoveFirst()
+                Do While Not lookupRows.EOF
+                    If Not IsDBNull(lookupRows.Fields("OrganizationName").Value) Then
+                        itemIndex = itemIndex + 1
+                        Organization.Items.Add(lookupRows.Fields("OrganizationName").Value)
+                        Organization.Items(itemIndex).Text = lookupRows.Fields("OrganizationName").Value
+                        Organization.Items(itemIndex).Value = lookupRows.Fields("OrganizationID").Value
                     End If
-                    Ws.MoveNext()
+                    lookupRows.MoveNext()
                 Loop
             End If
-            Ws.Close()
-            X = Nothing
+            lookupRows.Close()
+            bizObject = Nothing
             If Organization.Items.Count < 1 Then
                 Organization.Items.Add(New ListItem(" ", 0))
             End If
@@ -110,23 +110,23 @@ Partial Public Class Software
             Department.Items.Add(" ")
             Department.Items(0).Text = " "
             Department.Items(0).Value = 0
-            I = 0
-            X = CreateObject("EasyAccess.biz")
-            Ws = X.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-            If Not Ws.EOF Then
-                Ws.MoveFirst()
-                Do While Not Ws.EOF
-                    If Not IsDBNull(Ws.Fields("DepartmentName").Value) Then
-                        I = I + 1
-                        Department.Items.Add(Ws.Fields("DepartmentName").Value)
-                        Department.Items(I).Text = Ws.Fields("DepartmentName").Value
-                        Department.Items(I).Value = Ws.Fields("DepartmentID").Value
+            itemIndex = 0
+            bizObject = CreateObject("EasyAccess.biz")
+            lookupRows = bizObject.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            If Not lookupRows.EOF Then
+                lookupRows.MoveFirst()
+                Do While Not lookupRows.EOF
+                    If Not IsDBNull(lookupRows.Fields("DepartmentName").Value) Then
+                        itemIndex = itemIndex + 1
+                        Department.Items.Add(lookupRows.Fields("DepartmentName").Value)
+                        Department.Items(itemIndex).Text = lookupRows.Fields("DepartmentName").Value
+                        Department.Items(itemIndex).Value = lookupRows.Fields("DepartmentID").Value
                     End If
-                    Ws.MoveNext()
+                    lookupRows.MoveNext()
                 Loop
             End If
-            Ws.Close()
-            X = Nothing
+            lookupRows.Close()
+            bizObject = Nothing
             If Department.Items.Count < 1 Then
                 Department.Items.Add(New ListItem(" ", 0))
             End If
@@ -138,41 +138,41 @@ Partial Public Class Software
             BusinessUnit.Items.Add(" ")
             BusinessUnit.Items(0).Text = " "
             BusinessUnit.Items(0).Value = 0
-            I = 0
-            X = CreateObject("EasyAccess.biz")
+            itemIndex = 0
+            bizObject = CreateObject("EasyAccess.biz")
             ' Matching is on the company name, not its ID. Doubling single quotes keeps a name
             ' such as O'Brien inside the SQL literal.
-            Ws = X.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyName = '" & Replace(Trim(Company.SelectedItem.Text), "'", "''") & "'", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-            If Not Ws.EOF Then
-                Ws.MoveFirst()
-                Do While Not Ws.EOF
-                    If Not IsDBNull(Ws.Fields("BusinessUnitName").Value) Then
-                        I = I + 1
-                        BusinessUnit.Items.Add(Ws.Fields("BusinessUnitName").Value)
-                        BusinessUnit.Items(I).Text = Ws.Fields("BusinessUnitName").Value
-                        BusinessUnit.Items(I).Value = Ws.Fields("BusinessUnitID").Value
+            lookupRows = bizObject.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyName = '" & Replace(Trim(Company.SelectedItem.Text), "'", "''") & "'", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            If Not lookupRows.EOF Then
+                lookupRows.MoveFirst()
+                Do While Not lookupRows.EOF
+                    If Not IsDBNull(lookupRows.Fields("BusinessUnitName").Value) Then
+                        itemIndex = itemIndex + 1
+                        BusinessUnit.Items.Add(lookupRows.Fields("BusinessUnitName").Value)
+                        BusinessUnit.Items(itemIndex).Text = lookupRows.Fields("BusinessUnitName").Value
+                        BusinessUnit.Items(itemIndex).Value = lookupRows.Fields("BusinessUnitID").Value
                     End If
-                    Ws.MoveNext()
+                    lookupRows.MoveNext()
                 Loop
             End If
-            Ws.Close()
-            X = Nothing
+            lookupRows.Close()
+            bizObject = Nothing
             SoftwareSite.Items.Clear()
             ' The blank site entry here has an empty value, whereas the other lists use 0.
             SoftwareSite.Items.Add(New ListItem("", ""))
             If Not IsNothing(Company.SelectedItem) AndAlso Trim(Company.SelectedItem.Text) <> "" Then
-                X = CreateObject("EasyAccess.biz")
+                bizObject = CreateObject("EasyAccess.biz")
                 ' Only sites tied to the company but not to a business unit are listed.
-                Ws = X.EAGet("Site", "SiteID, SiteName", "(CompanyName = '" & Replace(Trim(Company.SelectedItem.Text), "'", "''") & "') and (BusinessUnitID = 0 or BusinessUnitID Is Null)", 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                If Not Ws.EOF Then
-                    Do While Not Ws.EOF
-                        If Not IsDBNull(Ws.Fields("SiteName").Value) And Not IsDBNull(Ws.Fields("SiteID").Value) Then
-                            SoftwareSite.Items.Add(New ListItem(Ws.Fields("SiteName").Value, Ws.Fields("SiteID").Value))
+                lookupRows = bizObject.EAGet("Site", "SiteID, SiteName", "(CompanyName = '" & Replace(Trim(Company.SelectedItem.Text), "'", "''") & "') and (BusinessUnitID = 0 or BusinessUnitID Is Null)", 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                If Not lookupRows.EOF Then
+                    Do While Not lookupRows.EOF
+                        If Not IsDBNull(lookupRows.Fields("SiteName").Value) And Not IsDBNull(lookupRows.Fields("SiteID").Value) Then
+                            SoftwareSite.Items.Add(New ListItem(lookupRows.Fields("SiteName").Value, lookupRows.Fields("SiteID").Value))
                         End If
-                        Ws.MoveNext()
+                        lookupRows.MoveNext()
                     Loop
                 End If
-                Ws.Close()
+                lookupRows.Close()
             End If
             ' With a company chosen, organizations and departments are left with just the blank
             ' entry.
@@ -195,23 +195,23 @@ Partial Public Class Software
         Tier1.Items.Add(" ")
         OpenValue = ""
         If Not IsNothing(Company.SelectedItem) Then
-            X = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' The lookup keeps products for the Asset module or no module, and for the chosen
             ' company, no company, or a group the logged-in agent belongs to. Group by returns
             ' each product once.
-            Ws = X.EAGet("Categorizations", "Product", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) And (Company = '" & Replace(Company.SelectedItem.Text, "'", "''") & "' or (Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))) Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-            If Not Ws.EOF Then Ws.MoveFirst()
-            Do While Not Ws.EOF
-                If Not IsDBNull(Ws.Fields("Product").Value) Then
+            lookupRows = bizObject.EAGet("Categorizations", "Product", "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) And (Company = '" & Replace(Company.SelectedItem.Text, "'", "''") & "' or (Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))) Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            If Not lookupRows.EOF Then lookupRows.MoveFirst()
+            Do While Not lookupRows.EOF
+                If Not IsDBNull(lookupRows.Fields("Product").Value) Then
                     ' This only skips a value that equals the one just before it, so it relies on
                     ' the ascending sort order.
-                    If Not OpenValue = Ws.Fields("Product").Value Then Tier1.Items.Add(Ws.Fields("Product").Value)
-                    OpenValue = Ws.Fields("Product").Value
+                    If Not OpenValue = lookupRows.Fields("Product").Value Then Tier1.Items.Add(lookupRows.Fields("Product").Value)
+                    OpenValue = lookupRows.Fields("Product").Value
                 End If
-                Ws.MoveNext()
+                lookupRows.MoveNext()
             Loop
-            Ws.Close()
-            X = Nothing
+            lookupRows.Close()
+            bizObject = Nothing
         End If
         ' Load Assigned To (Contact) values depending on the company SelectedItem
         If Not IsNothing(Company.SelectedItem) Then
@@ -221,18 +221,18 @@ Partial Public Class Software
             AssignedTo.Items.Clear()
             AssignedTo.Items.Add(AssignedToCurrentValue)
             AssignedTo.Items.Add(" ")
-            X = CreateObject("EasyAccess.biz")
-            Ws = X.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Company.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-            If Not Ws.EOF Then Ws.MoveFirst()
-            Do While Not Ws.EOF
-                If Not IsDBNull(Ws.Fields("ContactID").Value) Then
-                    If Not OpenValue = Ws.Fields("ContactID").Value Then AssignedTo.Items.Add(Ws.Fields("ContactID").Value)
-                    OpenValue = Ws.Fields("ContactID").Value
+            bizObject = CreateObject("EasyAccess.biz")
+            lookupRows = bizObject.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Company.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            If Not lookupRows.EOF Then lookupRows.MoveFirst()
+            Do While Not lookupRows.EOF
+                If Not IsDBNull(lookupRows.Fields("ContactID").Value) Then
+                    If Not OpenValue = lookupRows.Fields("ContactID").Value Then AssignedTo.Items.Add(lookupRows.Fields("ContactID").Value)
+                    OpenValue = lookupRows.Fields("ContactID").Value
                 End If
-                Ws.MoveNext()
+                lookupRows.MoveNext()
             Loop
-            Ws.Close()
-            X = Nothing
+            lookupRows.Close()
+            bizObject = Nothing
         End If
         ' Focus moves to the business unit list, the first list refilled from the company.
         SetFocus(BusinessUnit)
