@@ -153,23 +153,21 @@ Partial Public Class Asset
         CompanyListItem = New ListItem("", "")
         Company.Items.Add(CompanyListItem)
 
-        Dim bb
-        bb = CreateObject("EasyAccess.biz")
+        Dim companyBizObject
+        companyBizObject = CreateObject("EasyAccess.biz")
 
-        Dim bc As Object
+        Dim companies As Recordset
         ' Company is cleared first, so each call leaves one blank entry and one copy of the
         ' companies.
-        bc = bb.EAget("Company", "CompanyID, CompanyName", "1=1", 99999, "CompanyName", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        Dim bRS As Recordset
-        bRS = bc
+        companies = companyBizObject.EAget("Company", "CompanyID, CompanyName", "1=1", 99999, "CompanyName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        While (Not bRS.EOF)
-            CompanyListItem = New ListItem(bRS.Fields("CompanyName").Value, bRS.Fields("CompanyID").Value)
+        While (Not companies.EOF)
+            CompanyListItem = New ListItem(companies.Fields("CompanyName").Value, companies.Fields("CompanyID").Value)
             Company.Items.Add(CompanyListItem)
-            bRS.MoveNext()
+            companies.MoveNext()
         End While
-        bRS.Close()
-        bb = Nothing
+        companies.Close()
+        companyBizObject = Nothing
 
         Dim p As Integer
 
