@@ -311,37 +311,33 @@ Partial Public Class Asset
         ' The leading blank entry means no assignee is selected by default.
         AssignedTo.Items.Add(" ")
 
-        Dim y As Object
-        y = CreateObject("EasyAccess.biz")
+        Dim contactBizObject As Object
+        contactBizObject = CreateObject("EasyAccess.biz")
 
-        Dim z As RecordSet
+        Dim contacts As RecordSet
         ' A Contact login sees only its own ID in the assignee list. Every other login type gets
         ' all contacts.
         If Session("LoginType") = "Contact" Then
 
-            Dim tempContactList As Object
-            tempContactList = y.getContactList("ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
-            z = tempContactList
+            contacts = contactBizObject.getContactList("ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Else
-            Dim tempContactList As Object
-            tempContactList = y.getContactList("1=1", Session("LoginType"), Session("LoginID"), Session.SessionID)
-            z = tempContactList
+            contacts = contactBizObject.getContactList("1=1", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
 
 
         ' The recordset is sorted by ContactID before the list is filled, so the list follows that
         ' order.
-        z.Sort = "ContactID Asc"
+        contacts.Sort = "ContactID Asc"
         ' MoveFirst is guarded because ADO raises an error when MoveFirst is called on an empty
         ' recordset.
-        If Not z.EOF Then z.MoveFirst()
-        Do Until z.EOF
-            AssignedTo.Items.Add(New ListItem(z.Fields("ContactID").Value))
-            z.MoveNext()
+        If Not contacts.EOF Then contacts.MoveFirst()
+        Do Until contacts.EOF
+            AssignedTo.Items.Add(New ListItem(contacts.Fields("ContactID").Value))
+            contacts.MoveNext()
         Loop
-        z.Close()
+        contacts.Close()
 
-        y = Nothing
+        contactBizObject = Nothing
 
         Session.Remove("RecordLockAssetIDTryAndGetLock")
         Session.Remove("RecordlockAssetID")
