@@ -152,7 +152,7 @@ Partial Class TaskAssociations
         'this is the primary Grid. It is filled with everything that is associated to the current Task
         '
         '****************************************************
-        Dim Incident As New ADODB.Recordset
+        Dim associationRows As New ADODB.Recordset
 
         '*************************************************
         '
@@ -164,15 +164,15 @@ Partial Class TaskAssociations
         Dim TaskID As String = Long.Parse(CStr(Session("RecordLockTaskID")), System.Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture).ToString(System.Globalization.CultureInfo.InvariantCulture)
 
         'get the records associated with this task ADO-like disconnected recordset
-        Dim SQLAssociatedIncidents As String = " (EAModule = 'Task' And EAModuleID = " & TaskID & ") "
+        Dim whereClause As String = " (EAModule = 'Task' And EAModuleID = " & TaskID & ") "
 
         ' The criteria starts as a bare condition and then unions a second select. A union pairs
         ' columns by position, so that select and the field list passed to EAGet must keep the
         ' same nine columns in the same order: C1 to C8, then CreateDate.
-        SQLAssociatedIncidents &= " Union "
+        whereClause &= " Union "
 
         'This SQL Statement will get us all of the Relevant Associations to this task period.
-        SQLAssociatedIncidents &= "Select AssociationID as C1, PrimaryAssociationType as C2, EAModule as C3, EAModuleID as C4,  PrimaryDescription as C5, Status as C6, 'Modify' as C7, 'Primary' as C8, CreateDate " & _
+        whereClause &= "Select AssociationID as C1, PrimaryAssociationType as C2, EAModule as C3, EAModuleID as C4,  PrimaryDescription as C5, Status as C6, 'Modify' as C7, 'Primary' as C8, CreateDate " & _
                                   " from Association where ( AssociatedEAModule = 'Task' And AssociatedEAModuleID = " & TaskID & ")"
 
         'get max rows
@@ -182,17 +182,17 @@ Partial Class TaskAssociations
 
         Dim Fact As Object
         Fact = CreateObject("EasyAccess.biz")
-        Incident = Fact.EAGet("Association", "AssociationID as C1, SecondaryAssociationType as C2, AssociatedEAModule as C3, AssociatedEAModuleID as C4, SecondaryDescription as C5, Status as C6, 'Modify' as C7, 'Secondary' as C8, CreateDate ", SQLAssociatedIncidents, MaxRows, "C3, CreateDate Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        associationRows = Fact.EAGet("Association", "AssociationID as C1, SecondaryAssociationType as C2, AssociatedEAModule as C3, AssociatedEAModuleID as C4, SecondaryDescription as C5, Status as C6, 'Modify' as C7, 'Secondary' as C8, CreateDate ", whereClause, MaxRows, "C3, CreateDate Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         Dim iRecCount As Object
-        iRecCount = Incident.RecordCount
+        iRecCount = associationRows.RecordCount
 
         Dim mrstAdapt As New System.Data.OleDb.OleDbDataAdapter
         Dim dsPageInfo As New Data.DataSet
 
         ' Fill copies the ADO recordset into a DataSet table named "Results", and the grid binds
         ' to the first table.
-        mrstAdapt.Fill(dsPageInfo, Incident, "Results")
+        mrstAdapt.Fill(dsPageInfo, associationRows, "Results")
 
         ' Columns are cleared and rebuilt on every bind, so repeated calls do not add duplicate
         ' columns.
@@ -311,7 +311,7 @@ TravelToTracingPage:
         '***************************************
         'ok, lets clean up everything
         '***************************************
-        If Not Incident Is Nothing AndAlso Incident.State = ADODB.ObjectStateEnum.adStateOpen Then Incident.Close()
+        If Not associationRows Is Nothing AndAlso associationRows.State = ADODB.ObjectStateEnum.adStateOpen Then associationRows.Close()
         If Not mrstAdapt Is Nothing Then mrstAdapt.Dispose()
         Fact = Nothing
     End Sub
