@@ -180,19 +180,19 @@ Partial Class TaskAssociations
         ' MaxRows caps the rows EAGet returns, so the record count shown later cannot exceed it.
         MaxRows = Session("MaxRows")
 
-        Dim Fact As Object
-        Fact = CreateObject("EasyAccess.biz")
-        associationRows = Fact.EAGet("Association", "AssociationID as C1, SecondaryAssociationType as C2, AssociatedEAModule as C3, AssociatedEAModuleID as C4, SecondaryDescription as C5, Status as C6, 'Modify' as C7, 'Secondary' as C8, CreateDate ", whereClause, MaxRows, "C3, CreateDate Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim bizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
+        associationRows = bizObject.EAGet("Association", "AssociationID as C1, SecondaryAssociationType as C2, AssociatedEAModule as C3, AssociatedEAModuleID as C4, SecondaryDescription as C5, Status as C6, 'Modify' as C7, 'Secondary' as C8, CreateDate ", whereClause, MaxRows, "C3, CreateDate Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         Dim iRecCount As Object
         iRecCount = associationRows.RecordCount
 
-        Dim mrstAdapt As New System.Data.OleDb.OleDbDataAdapter
+        Dim adapter As New System.Data.OleDb.OleDbDataAdapter
         Dim dsPageInfo As New Data.DataSet
 
         ' Fill copies the ADO recordset into a DataSet table named "Results", and the grid binds
         ' to the first table.
-        mrstAdapt.Fill(dsPageInfo, associationRows, "Results")
+        adapter.Fill(dsPageInfo, associationRows, "Results")
 
         ' Columns are cleared and rebuilt on every bind, so repeated calls do not add duplicate
         ' columns.
@@ -312,8 +312,8 @@ TravelToTracingPage:
         'ok, lets clean up everything
         '***************************************
         If Not associationRows Is Nothing AndAlso associationRows.State = ADODB.ObjectStateEnum.adStateOpen Then associationRows.Close()
-        If Not mrstAdapt Is Nothing Then mrstAdapt.Dispose()
-        Fact = Nothing
+        If Not adapter Is Nothing Then adapter.Dispose()
+        bizObject = Nothing
     End Sub
 
     ''' <summary>
