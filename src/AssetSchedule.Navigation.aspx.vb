@@ -25,9 +25,9 @@ Partial Public Class AssetSchedule
         ' text leaves 0, so the filter becomes "ScheduleID = 0".
         Long.TryParse(DBID.Text, scheduleIDValue)
         Dim sql As String = "ScheduleID = " & scheduleIDValue.ToString()
-        Dim MTS = CreateObject("EasyAccess.biz")
-        result = MTS.EADelete("Schedule", sql, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        MTS = Nothing
+        Dim bizObject = CreateObject("EasyAccess.biz")
+        result = bizObject.EADelete("Schedule", sql, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         Clear_Info()
         BindData()
@@ -63,9 +63,9 @@ L0:
         If Session("Tracing") = "False" Then
             On Error GoTo L0
         End If
-        Dim MTS = CreateObject("EasyAccess.biz")
-        Dim serverTime As Date = MTS.GetServerTime
-        MTS = Nothing
+        Dim bizObject = CreateObject("EasyAccess.biz")
+        Dim serverTime As Date = bizObject.GetServerTime
+        bizObject = Nothing
         Return serverTime
 ' On a trapped error nothing is returned, so the caller gets the default Date.
 L0:
