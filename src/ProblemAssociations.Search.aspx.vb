@@ -53,10 +53,10 @@ Partial Public Class ProblemAssociations
             Session.Add("ProblemAssociationSearchCriteria", "1=1")
             vErrorFlag = True
         Else
-            Dim cms As Object
-            cms = CreateObject("EasyAccess.biz")
-            vErrorFlag = cms.CheckCriteria(vModuleName, vSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            cms = Nothing
+            Dim bizObject As Object
+            bizObject = CreateObject("EasyAccess.biz")
+            vErrorFlag = bizObject.CheckCriteria(vModuleName, vSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
             If vErrorFlag = False Then
                 Session.Remove("ProblemAssociationSearchCriteria")
                 Session.Add("ProblemAssociationSearchCriteria", "1=2")
