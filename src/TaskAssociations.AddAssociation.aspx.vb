@@ -18,7 +18,7 @@ Partial Class TaskAssociations
 
 		Dim QueryString(255) As Object
 		Dim ReturnMessage As Object
-		Dim cFW As Object
+		Dim bizObject As Object
 		Dim oRs As New ADODB.Recordset
 		Dim ModifiedDate As String
 		Dim AssociationKey As Long
@@ -80,19 +80,19 @@ Partial Class TaskAssociations
 		If Trim(AssociationDBID.Text) = "" Then
 
 			'Test whether or not Association already exists. If it does, exit.
-			cFW = CreateObject("EasyAccess.biz")
-			With cFW
+			bizObject = CreateObject("EasyAccess.biz")
+			With bizObject
 				oRs = .EAGet("Association", "AssociationID", "PrimaryAssociationType = '" & Replace(AssociationType.SelectedItem.Value, "'", "''") & "' And SecondaryAssociationType = '" & Replace(AssociationType.SelectedItem.Text, "'", "''") & "' And EAModule = 'Task' And EAModuleID = " & Session("RecordLockTaskID") & " And AssociatedEAModuleID = " & EAModuleID.Text & " And AssociatedEAModule = '" & Replace(AssociatedEAModule.SelectedItem.Text, "'", "''") & "' And Status = '" & Replace(Status.SelectedItem.Text, "'", "''") & "' ", 1, "AssociationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 			End With
 
 			If Not oRs.EOF() Then
 				oRs.Close()
-				cFW = Nothing
+				bizObject = Nothing
 				ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session.Item("Language") & " There is already an Association with the same values. Please specify a unique Association.") & " "", vbInformation, """ & Session.Item("MsgBoxTitle") & """</script>"
 				Exit Sub
 			End If
 			oRs.Close()
-			cFW = Nothing
+			bizObject = Nothing
 			'----------------------------------------------------------------------------
 
 			'Userinformation Enhancement
@@ -100,30 +100,30 @@ Partial Class TaskAssociations
 			QueryString(11) = "CreateDate = '" & ModifiedDate & "'"
 			'--------------------------------
 
-			cFW = CreateObject("EasyAccess.biz")
-			With cFW
+			bizObject = CreateObject("EasyAccess.biz")
+			With bizObject
 				ReturnMessage = .EASave("Association", "AssociationID", QueryString, Session("LoginType"), Session("LoginID"), Session.SessionID)
 			End With
-			cFW = Nothing
+			bizObject = Nothing
 		Else
 			If Not Long.TryParse(Trim(AssociationDBID.Text), AssociationKey) Then
 				ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session.Item("Language") & " Please select a valid Association to update.") & " "", vbInformation, """ & Session.Item("MsgBoxTitle") & """</script>"
 				Exit Sub
 			End If
 
-			cFW = CreateObject("EasyAccess.biz")
-			With cFW
+			bizObject = CreateObject("EasyAccess.biz")
+			With bizObject
 				oRs = .EAGet("Association", "AssociationID", "(PrimaryAssociationType = '" & Replace(AssociationType.SelectedItem.Value, "'", "''") & "' And SecondaryAssociationType = '" & Replace(AssociationType.SelectedItem.Text, "'", "''") & "' And EAModule = 'Task' And EAModuleID = " & Session("RecordLockTaskID") & " And AssociatedEAModuleID = " & EAModuleID.Text & " And AssociatedEAModule = '" & Replace(AssociatedEAModule.SelectedItem.Text, "'", "''") & "' And Status = '" & Replace(Status.SelectedItem.Text, "'", "''") & "') And Not AssociationID = " & CStr(AssociationKey), 1, "AssociationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 			End With
 
 			If Not oRs.EOF() Then
 				oRs.Close()
-				cFW = Nothing
+				bizObject = Nothing
 				ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session.Item("Language") & " There is already an Association with the same values. Please specify a unique Association.") & " "", vbInformation, """ & Session.Item("MsgBoxTitle") & """</script>"
 				Exit Sub
 			End If
 			oRs.Close()
-			cFW = Nothing
+			bizObject = Nothing
 			'----------------------------------------------------------------------------
 
 			'Userinformation Enhancement
@@ -131,11 +131,11 @@ Partial Class TaskAssociations
 			QueryString(11) = "LastModifiedDate = '" & ModifiedDate & "'"
 			'--------------------------------
 
-			cFW = CreateObject("EasyAccess.biz")
-			With cFW
+			bizObject = CreateObject("EasyAccess.biz")
+			With bizObject
 				ReturnMessage = .EAUpdate(CStr(AssociationKey), "Association", "AssociationID = " & CStr(AssociationKey), Session("LoginID"), QueryString, Session("LoginType"), Session("LoginID"), Session.SessionID)
 			End With
-			cFW = Nothing
+			bizObject = Nothing
 		End If
 
 		AssociationDBID.Text = ReturnMessage
