@@ -25,7 +25,7 @@ Partial Public Class Asset
 
         Dim rs As New ADODB.Recordset
         Dim rsRecordCount As Object
-        Dim conx As Object
+        Dim bizObject As Object
         Dim sCriteria As String
         Dim LastContactID As String
 
@@ -61,10 +61,10 @@ Partial Public Class Asset
         Organization.Items.Item(0).Value = 0
 
         rsRecordCount = 0
-        conx = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' Organizations, departments and contacts all share one filter string, with 9999 rows at
         ' most.
-        rs = conx.EAGet("Organization", "OrganizationID, OrganizationName", sCriteria, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        rs = bizObject.EAGet("Organization", "OrganizationID, OrganizationName", sCriteria, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then
             rs.MoveFirst()
             Do While Not rs.EOF
@@ -81,7 +81,7 @@ Partial Public Class Asset
         End If
         ' The recordset is closed before the variable is reused for the next query.
         rs.Close()
-        conx = Nothing
+        bizObject = Nothing
 
         ' Fill the Department List
         Me.Department.Items.Clear()
@@ -90,8 +90,8 @@ Partial Public Class Asset
         Me.Department.Items.Add(New ListItem("", ""))
 
         rsRecordCount = 0
-        conx = CreateObject("EasyAccess.biz")
-        rs = conx.EAGet("Department", "DepartmentID, DepartmentName", sCriteria, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rs = bizObject.EAGet("Department", "DepartmentID, DepartmentName", sCriteria, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then
             rs.MoveFirst()
             Do While Not rs.EOF
@@ -105,7 +105,7 @@ Partial Public Class Asset
             Loop
         End If
         rs.Close()
-        conx = Nothing
+        bizObject = Nothing
 
         ' Fill the Contacts List
         If Not IsNothing(AssetSite.SelectedItem) Then
@@ -124,8 +124,8 @@ Partial Public Class Asset
             End If
             AssignedTo.Items.Add("")
 
-            conx = CreateObject("EasyAccess.biz")
-            rs = conx.EAGet("Contact", "ContactID", sCriteria, 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            rs = bizObject.EAGet("Contact", "ContactID", sCriteria, 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
             End If
@@ -141,7 +141,7 @@ Partial Public Class Asset
                 rs.MoveNext()
             Loop
             rs.Close()
-            conx = Nothing
+            bizObject = Nothing
         End If
 
         ' Moves focus to the next list in the cascade.
@@ -168,7 +168,7 @@ BarErrorHandler:
 
         Dim rs As New ADODB.Recordset
         Dim rsRecordCount As Object
-        Dim conx As Object
+        Dim bizObject As Object
         Dim sCriteria As Object
         Dim LastContactID As String
 
@@ -204,8 +204,8 @@ BarErrorHandler:
         Me.Department.Items.Item(0).Value = 0
 
         rsRecordCount = 0
-        conx = CreateObject("EasyAccess.biz")
-        rs = conx.EAGet("Department", "DepartmentID, DepartmentName", sCriteria, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rs = bizObject.EAGet("Department", "DepartmentID, DepartmentName", sCriteria, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then
             rs.MoveFirst()
             Do While Not rs.EOF
@@ -219,7 +219,7 @@ BarErrorHandler:
             Loop
         End If
         rs.Close()
-        conx = Nothing
+        bizObject = Nothing
 
         ' Fill the Contacts List
         If Not IsNothing(Organization.SelectedItem) Then
@@ -234,8 +234,8 @@ BarErrorHandler:
             End If
             AssignedTo.Items.Add("")
 
-            conx = CreateObject("EasyAccess.biz")
-            rs = conx.EAGet("Contact", "ContactID", sCriteria, 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            rs = bizObject.EAGet("Contact", "ContactID", sCriteria, 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
             End If
@@ -249,7 +249,7 @@ BarErrorHandler:
                 rs.MoveNext()
             Loop
             rs.Close()
-            conx = Nothing
+            bizObject = Nothing
         End If
 
         SetFocus(Department)
