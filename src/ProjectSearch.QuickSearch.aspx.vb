@@ -15,14 +15,14 @@ Partial Public Class ProjectSearch
 
         Dim sqlwhere As String
 
-        Dim temptext As String
-        Dim textand
+        Dim andOperator As String
+        Dim dateText
 
         'checkwhere is used for the custom where clause check
         Dim checkwhere As String
         Dim bIsValid As Boolean
         sqlwhere = ""
-        temptext = " And "
+        andOperator = " And "
 
         If (Not IsNothing(AdvancedSearchCriteria.Text)) And (Trim(AdvancedSearchCriteria.Text) <> "") Then
             checkwhere = AdvancedSearchCriteria.Text + " and 1=2"
@@ -64,28 +64,28 @@ Partial Public Class ProjectSearch
             If sqlwhere = "" Then
                 sqlwhere = "ProjectName LIKE '%" + Replace(Trim(ProjectName.Text), "'", "''") + "%'"
             Else
-                sqlwhere = sqlwhere + temptext + "ProjectName LIKE '%" + Replace(Trim(ProjectName.Text), "'", "''") + "%'"
+                sqlwhere = sqlwhere + andOperator + "ProjectName LIKE '%" + Replace(Trim(ProjectName.Text), "'", "''") + "%'"
             End If
         End If
         If Len((Trim(Status.SelectedItem.Text))) Then
             If sqlwhere = "" Then
                 sqlwhere = "Status = '" + Replace(Trim(Status.SelectedItem.Text), "'", "''") + "'"
             Else
-                sqlwhere = sqlwhere + temptext + "Status = '" + Replace(Trim(Status.SelectedItem.Text), "'", "''") + "'"
+                sqlwhere = sqlwhere + andOperator + "Status = '" + Replace(Trim(Status.SelectedItem.Text), "'", "''") + "'"
             End If
         End If
         If Len((Trim(Location.Text))) Then
             If sqlwhere = "" Then
                 sqlwhere = "Location LIKE '%" + Replace(Trim(Location.Text), "'", "''") + "%'"
             Else
-                sqlwhere = sqlwhere + temptext + "Location LIKE '%" + Replace(Trim(Location.Text), "'", "''") + "%'"
+                sqlwhere = sqlwhere + andOperator + "Location LIKE '%" + Replace(Trim(Location.Text), "'", "''") + "%'"
             End If
         End If
         If Len((Trim(Impact.SelectedItem.Text))) Then
             If sqlwhere = "" Then
                 sqlwhere = "Impact = '" + Replace(Trim(Impact.SelectedItem.Text), "'", "''") + "'"
             Else
-                sqlwhere = sqlwhere + temptext + "Impact = '" + Replace(Trim(Impact.SelectedItem.Text), "'", "''") + "'"
+                sqlwhere = sqlwhere + andOperator + "Impact = '" + Replace(Trim(Impact.SelectedItem.Text), "'", "''") + "'"
             End If
         End If
 
@@ -93,7 +93,7 @@ Partial Public Class ProjectSearch
             If sqlwhere = "" Then
                 sqlwhere = "Priority = '" + Replace(Trim(Priority.SelectedItem.Value), "'", "''") + "'"
             Else
-                sqlwhere = sqlwhere + temptext + "Priority = '" + Replace(Trim(Priority.SelectedItem.Value), "'", "''") + "'"
+                sqlwhere = sqlwhere + andOperator + "Priority = '" + Replace(Trim(Priority.SelectedItem.Value), "'", "''") + "'"
             End If
         End If
 
@@ -101,7 +101,7 @@ Partial Public Class ProjectSearch
             If sqlwhere = "" Then
                 sqlwhere = "Priority = '" + Replace(Trim(Priority.SelectedItem.Value), "'", "''") + "'"
             Else
-                sqlwhere = sqlwhere + temptext + "Priority = '" + Replace(Trim(Priority.SelectedItem.Value), "'", "''") + "'"
+                sqlwhere = sqlwhere + andOperator + "Priority = '" + Replace(Trim(Priority.SelectedItem.Value), "'", "''") + "'"
             End If
         End If
 
@@ -109,7 +109,7 @@ Partial Public Class ProjectSearch
             If sqlwhere = "" Then
                 sqlwhere = "Owner = '" + Replace(Trim(Owner.SelectedItem.Value), "'", "''") + "'"
             Else
-                sqlwhere = sqlwhere + temptext + "Owner = '" + Replace(Trim(Owner.SelectedItem.Value), "'", "''") + "'"
+                sqlwhere = sqlwhere + andOperator + "Owner = '" + Replace(Trim(Owner.SelectedItem.Value), "'", "''") + "'"
             End If
         End If
 
@@ -117,7 +117,7 @@ Partial Public Class ProjectSearch
             If sqlwhere = "" Then
                 sqlwhere = "Manager = '" + Replace(Trim(Manager.SelectedItem.Value), "'", "''") + "'"
             Else
-                sqlwhere = sqlwhere + temptext + "Manager = '" + Replace(Trim(Manager.SelectedItem.Value), "'", "''") + "'"
+                sqlwhere = sqlwhere + andOperator + "Manager = '" + Replace(Trim(Manager.SelectedItem.Value), "'", "''") + "'"
             End If
         End If
 
@@ -125,91 +125,91 @@ Partial Public Class ProjectSearch
             If sqlwhere = "" Then
                 sqlwhere = "SteeringCommittee = '" + Replace(Trim(Commitee.SelectedItem.Text), "'", "''") + "'"
             Else
-                sqlwhere = sqlwhere + temptext + "SteeringCommittee = '" + Replace(Trim(Commitee.SelectedItem.Text), "'", "''") + "'"
+                sqlwhere = sqlwhere + andOperator + "SteeringCommittee = '" + Replace(Trim(Commitee.SelectedItem.Text), "'", "''") + "'"
             End If
         End If
 
         If Len((Trim(ProposedStart.Text))) Then
-            textand = ""
+            dateText = ""
 
-            textand = CType(Year(CType(ProposedStart.Text, Date)), String) + "-" + _
+            dateText = CType(Year(CType(ProposedStart.Text, Date)), String) + "-" + _
                       CType(Month(CType(ProposedStart.Text, Date)), String) + "-" + _
                       CType(Day(CType(ProposedStart.Text, Date)), String)
 
             If sqlwhere = "" Then
-                sqlwhere = "ProposedStart = '" + Trim(textand) + "'"
+                sqlwhere = "ProposedStart = '" + Trim(dateText) + "'"
 
             Else
-                sqlwhere = sqlwhere + temptext + "ProposedStart = '" + Trim(textand) + "'"
+                sqlwhere = sqlwhere + andOperator + "ProposedStart = '" + Trim(dateText) + "'"
             End If
         End If
 
         If Len((Trim(ActualStart.Text))) Then
-            textand = ""
+            dateText = ""
 
-            textand = CType(Year(CType(ActualStart.Text, Date)), String) + "-" + _
+            dateText = CType(Year(CType(ActualStart.Text, Date)), String) + "-" + _
                                  CType(Month(CType(ActualStart.Text, Date)), String) + "-" + _
                                  CType(Day(CType(ActualStart.Text, Date)), String)
             If sqlwhere = "" Then
-                sqlwhere = "ActualStart = '" + Trim(textand) + "'"
+                sqlwhere = "ActualStart = '" + Trim(dateText) + "'"
 
             Else
-                sqlwhere = sqlwhere + temptext + "ActualStart = '" + Trim(textand) + "'"
+                sqlwhere = sqlwhere + andOperator + "ActualStart = '" + Trim(dateText) + "'"
             End If
         End If
 
         If Len((Trim(ProposedEnd.Text))) Then
-            textand = ""
-            textand = CType(Year(CType(ProposedEnd.Text, Date)), String) + "-" + _
+            dateText = ""
+            dateText = CType(Year(CType(ProposedEnd.Text, Date)), String) + "-" + _
                       CType(Month(CType(ProposedEnd.Text, Date)), String) + "-" + _
                       CType(Day(CType(ProposedEnd.Text, Date)), String)
             If sqlwhere = "" Then
-                sqlwhere = "ProposedEnd = '" + Trim(textand) + "'"
+                sqlwhere = "ProposedEnd = '" + Trim(dateText) + "'"
 
             Else
-                sqlwhere = sqlwhere + temptext + "ProposedEnd = '" + Trim(textand) + "'"
+                sqlwhere = sqlwhere + andOperator + "ProposedEnd = '" + Trim(dateText) + "'"
             End If
         End If
 
         If Len((Trim(ActualEnd.Text))) Then
-            textand = ""
-            textand = CType(Year(CType(ActualEnd.Text, Date)), String) + "-" + _
+            dateText = ""
+            dateText = CType(Year(CType(ActualEnd.Text, Date)), String) + "-" + _
                             CType(Month(CType(ActualEnd.Text, Date)), String) + "-" + _
                             CType(Day(CType(ActualEnd.Text, Date)), String)
             If sqlwhere = "" Then
-                sqlwhere = "ActualEnd = '" + Trim(textand) + "'"
+                sqlwhere = "ActualEnd = '" + Trim(dateText) + "'"
 
             Else
-                sqlwhere = sqlwhere + temptext + "ActualEnd = '" + Trim(textand) + "'"
+                sqlwhere = sqlwhere + andOperator + "ActualEnd = '" + Trim(dateText) + "'"
 
             End If
         End If
 
         If Len((Trim(Deadline.Text))) Then
-            textand = ""
+            dateText = ""
 
-            textand = CType(Year(CType(Deadline.Text, Date)), String) + "-" + _
+            dateText = CType(Year(CType(Deadline.Text, Date)), String) + "-" + _
                       CType(Month(CType(Deadline.Text, Date)), String) + "-" + _
                       CType(Day(CType(Deadline.Text, Date)), String)
             If sqlwhere = "" Then
-                sqlwhere = "Deadline >= '" + Trim(textand) + "' And Deadline <= '" + Trim(textand) + " 23:59:59'"
+                sqlwhere = "Deadline >= '" + Trim(dateText) + "' And Deadline <= '" + Trim(dateText) + " 23:59:59'"
 
             Else
-                sqlwhere = sqlwhere + temptext + "Deadline >= '" + Trim(textand) + "' And Deadline <= '" + Trim(textand) + " 23:59:59'"
+                sqlwhere = sqlwhere + andOperator + "Deadline >= '" + Trim(dateText) + "' And Deadline <= '" + Trim(dateText) + " 23:59:59'"
             End If
         End If
 
         If Len((Trim(AuditDate.Text))) Then
-            textand = ""
+            dateText = ""
 
-            textand = CType(Year(CType(AuditDate.Text, Date)), String) + "-" + _
+            dateText = CType(Year(CType(AuditDate.Text, Date)), String) + "-" + _
                       CType(Month(CType(AuditDate.Text, Date)), String) + "-" + _
                       CType(Day(CType(AuditDate.Text, Date)), String)
             If sqlwhere = "" Then
-                sqlwhere = "AuditDate >= '" + Trim(textand) + "' And AuditDate <= '" + Trim(textand) + " 23:59:59'"
+                sqlwhere = "AuditDate >= '" + Trim(dateText) + "' And AuditDate <= '" + Trim(dateText) + " 23:59:59'"
 
             Else
-                sqlwhere = sqlwhere + temptext + "AuditDate >= '" + Trim(textand) + "' And AuditDate <= '" + Trim(textand) + " 23:59:59'"
+                sqlwhere = sqlwhere + andOperator + "AuditDate >= '" + Trim(dateText) + "' And AuditDate <= '" + Trim(dateText) + " 23:59:59'"
             End If
         End If
 
@@ -218,7 +218,7 @@ Partial Public Class ProjectSearch
                 sqlwhere = Trim(AdvancedSearchCriteria.Text)
 
             Else
-                sqlwhere = sqlwhere + temptext + "(" + Trim(AdvancedSearchCriteria.Text) + ")"
+                sqlwhere = sqlwhere + andOperator + "(" + Trim(AdvancedSearchCriteria.Text) + ")"
             End If
         End If
 
