@@ -21,7 +21,6 @@ Partial Public Class KnownError
         Dim DBUser As String
         Dim KnownErrorFields(255) As Object
         Dim ReturnValue As String
-        Dim frs As New ADODB.Recordset
         Dim Answer As Object
         Dim MaxCount As Boolean
         Dim Sql As Object
