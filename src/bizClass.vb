@@ -33,9 +33,9 @@ Public Class bizClass
             SearchCriteria = "LockOwner = '" & Replace(Session("LoginID"), "'", "''") & "' and EAModule = 'Software' and EAModuleID = " & CType(p_SoftwareID, String)
             ' No error handler is set in this method. A failure creating the component or inside
             ' EADelete stops it before any session key is cleared.
-            Dim x2 = CreateObject("EasyAccess.biz")
-            ReturnValue = x2.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            x2 = Nothing
+            Dim bizObject = CreateObject("EasyAccess.biz")
+            ReturnValue = bizObject.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
 
         Session.Remove("RecordLockSoftwareIDTryAndGetLock")
@@ -256,9 +256,9 @@ Public Class bizClass
             Dim p_ComponentID As VariantType = CType(Session("RecordLockComponentID"), VariantType)
             Dim SearchCriteria As String = ""
             SearchCriteria = "LockOwner = '" & Replace(Session("LoginID"), "'", "''") & "' and EAModule = 'Component' and EAModuleID = " & CType(p_ComponentID, String)
-            Dim x3 = CreateObject("EasyAccess.biz")
-            ReturnValue = x3.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            x3 = Nothing
+            Dim bizObject = CreateObject("EasyAccess.biz")
+            ReturnValue = bizObject.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
 
         ' Removed after the release above has read it.
@@ -398,9 +398,9 @@ Public Class bizClass
             Dim p_AssetID As VariantType = CType(Session("RecordLockAssetID"), VariantType)
             Dim SearchCriteria As String = ""
             SearchCriteria = "LockOwner = '" & Replace(Session("LoginID"), "'", "''") & "' and EAModule = 'Asset' and EAModuleID = " & CType(p_AssetID, String)
-            Dim x4 = CreateObject("EasyAccess.biz")
-            ReturnValue = x4.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            x4 = Nothing
+            Dim bizObject = CreateObject("EasyAccess.biz")
+            ReturnValue = bizObject.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
 
         Session.Remove("RecordLockAssetIDTryAndGetLock")
@@ -499,23 +499,23 @@ Public Class bizClass
         Dim p_ChangeID As VariantType
         Dim ReturnValue
         Dim SearchCriteria As String = ""
-        Dim x11
+        Dim bizObject
 
         If Not IsNothing(Session("RecordLockChangeID")) Then
             p_ChangeID = CType(Session("RecordLockChangeID"), VariantType)
             SearchCriteria = "LockOwner = '" & Replace(Session("LoginID"), "'", "''") & "' and EAModule = 'Change' and EAModuleID = " & CType(p_ChangeID, String)
-            x11 = CreateObject("EasyAccess.biz")
-            ReturnValue = x11.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            x11 = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            ReturnValue = bizObject.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
 
         ' Runs whether or not a lock was held. Nothing in the filter restricts it to Change, so
         ' ClearIncidentDirtyData and ClearRequisitionDirtyData send the identical filter, and any
         ' of the three calls matches the same rows: those with EAModuleID 0 for this login.
         SearchCriteria = "EAModuleID = 0 and AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
-        x11 = CreateObject("EasyAccess.biz")
-        ReturnValue = x11.EADelete("Attribute", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        x11 = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        ReturnValue = bizObject.EADelete("Attribute", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         ' Removed only after the release above has read it.
         Session.Remove("RecordLockChangeID")
@@ -758,9 +758,9 @@ Public Class bizClass
             Dim p_KBID As VariantType = CType(Session("RecordLockKnowledgebaseID"), VariantType)
             Dim SearchCriteria As String = ""
             SearchCriteria = "LockOwner = '" & Replace(Session("LoginID"), "'", "''") & "' and EAModule = 'Knowledgebase' and EAModuleID = " & CType(p_KBID, String)
-            Dim x7 = CreateObject("EasyAccess.biz")
-            ReturnValue = x7.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            x7 = Nothing
+            Dim bizObject = CreateObject("EasyAccess.biz")
+            ReturnValue = bizObject.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
 
         Session.Remove("RecordLockKBID")
@@ -801,9 +801,9 @@ Public Class bizClass
             Dim p_KnownErrorID As VariantType = CType(Session("RecordLockKnownErrorID"), VariantType)
             Dim SearchCriteria As String = ""
             SearchCriteria = "LockOwner = '" & Replace(Session("LoginID"), "'", "''") & "' and EAModule = 'KnownError' and EAModuleID = " & CType(p_KnownErrorID, String)
-            Dim x8 = CreateObject("EasyAccess.biz")
-            ReturnValue = x8.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            x8 = Nothing
+            Dim bizObject = CreateObject("EasyAccess.biz")
+            ReturnValue = bizObject.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
 
         Session.Remove("RecordLockKnownErrorIDTryAndGetLock")
@@ -887,9 +887,9 @@ Public Class bizClass
             Dim p_ProblemID As VariantType = CType(Session("RecordLockProblemID"), VariantType)
             Dim SearchCriteria As String = ""
             SearchCriteria = "LockOwner = '" & Replace(Session("LoginID"), "'", "''") & "' and EAModule = 'Problem' and EAModuleID = " & CType(p_ProblemID, String)
-            Dim x9 = CreateObject("EasyAccess.biz")
-            ReturnValue = x9.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            x9 = Nothing
+            Dim bizObject = CreateObject("EasyAccess.biz")
+            ReturnValue = bizObject.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
 
         Session.Remove("RecordLockProblemIDTryAndGetLock")
@@ -1055,7 +1055,7 @@ Public Class bizClass
         If Session("Tracing") = "False" Then On Error GoTo NextStep
         Dim ReturnValue
         Dim p_IncidentID As VariantType
-        Dim x18
+        Dim bizObject
         Dim SearchCriteria As String = ""
         ' Only a lock owned by this login on this Incident ID matches the filter.
         If Not IsNothing(Session("RecordLockIncidentID")) Then
@@ -1063,17 +1063,17 @@ Public Class bizClass
             ' Quotes in the login ID are doubled as in the other modules; the Incident ID is
             ' appended unquoted as digits.
             SearchCriteria = "LockOwner = '" & Replace(Session("LoginID"), "'", "''") & "' and EAModule = 'Incident' and EAModuleID = " & CType(p_IncidentID, String)
-            x18 = CreateObject("EasyAccess.biz")
-            ReturnValue = x18.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            x18 = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            ReturnValue = bizObject.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
 
         ' Same filter as in ClearChangeDirtyData and ClearRequisitionDirtyData. It runs even when
         ' no lock was held.
         SearchCriteria = "EAModuleID = 0 and AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
-        x18 = CreateObject("EasyAccess.biz")
-        ReturnValue = x18.EADelete("Attribute", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        x18 = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        ReturnValue = bizObject.EADelete("Attribute", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         Session.Remove("IncidentSummary")
         Session.Remove("IncidentVendor")
@@ -1247,9 +1247,9 @@ NextStep:
             Dim p_ProjectID As VariantType = CType(Session("RecordLockProjectID"), VariantType)
             Dim SearchCriteria As String = ""
             SearchCriteria = "LockOwner = '" & Replace(Session("LoginID"), "'", "''") & "' and EAModule = 'Project' and EAModuleID = " & CType(p_ProjectID, String)
-            Dim x19 = CreateObject("EasyAccess.biz")
-            ReturnValue = x19.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            x19 = Nothing
+            Dim bizObject = CreateObject("EasyAccess.biz")
+            ReturnValue = bizObject.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
 
         Session.Remove("ProjectID")
@@ -1417,9 +1417,9 @@ NextStep:
             Dim p_TaskID As VariantType = CType(Session("RecordLockTaskID"), VariantType)
             Dim SearchCriteria As String = ""
             SearchCriteria = "LockOwner = '" & Replace(Session("LoginID"), "'", "''") & "' and EAModule = 'Task' and EAModuleID = " & CType(p_TaskID, String)
-            Dim x22 = CreateObject("EasyAccess.biz")
-            ReturnValue = x22.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            x22 = Nothing
+            Dim bizObject = CreateObject("EasyAccess.biz")
+            ReturnValue = bizObject.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
 
         ' Removed only after the release above has read it.
@@ -1512,24 +1512,24 @@ NextStep:
 
         Dim ReturnValue
         Dim p_RequisitionID As VariantType
-        Dim x25
+        Dim bizObject
         Dim SearchCriteria As String = ""
 
         ' Only a lock owned by this login on this Requisition ID matches.
         If Not IsNothing(Session("RecordLockRequisitionID")) Then
             p_RequisitionID = CType(Session("RecordLockRequisitionID"), VariantType)
             SearchCriteria = "LockOwner = '" & Replace(Session("LoginID"), "'", "''") & "' and EAModule = 'Requisition' and EAModuleID = " & CType(p_RequisitionID, String)
-            x25 = CreateObject("EasyAccess.biz")
-            ReturnValue = x25.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            x25 = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            ReturnValue = bizObject.EADelete("RecordLock", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
 
         ' Same filter as in ClearChangeDirtyData and ClearIncidentDirtyData; it runs whether or
         ' not a lock was held.
         SearchCriteria = "EAModuleID = 0 and AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
-        x25 = CreateObject("EasyAccess.biz")
-        ReturnValue = x25.EADelete("Attribute", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        x25 = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        ReturnValue = bizObject.EADelete("Attribute", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         Session.Remove("RequisitionSummary")
         Session.Remove("RequisitionContactID")
