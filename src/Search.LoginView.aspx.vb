@@ -226,12 +226,12 @@ EndSortResults:
             GoneOut()
             ' The key is read by the clicked item's index. It matches the clicked incident
             ' only when the grid holds the same rows the user saw.
-            Dim CarID As String = DataGrid1.DataKeys(e.Item.ItemIndex)
+            Dim selectedIncidentID As String = DataGrid1.DataKeys(e.Item.ItemIndex)
             ClearDirtyData()
             Session.Remove("RecordLockIncidentIDTryAndGetLock")
             ' The chosen ID is stored only as a lock request. RecordLockIncidentID, which
             ' enables the related-record buttons, is not set here.
-            Session.Add("RecordLockIncidentIDTryAndGetLock", CarID)
+            Session.Add("RecordLockIncidentIDTryAndGetLock", selectedIncidentID)
             Response.Redirect("Incident.aspx")
         End If
     End Sub
