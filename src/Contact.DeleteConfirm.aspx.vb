@@ -10,7 +10,7 @@ Partial Class Contact
         Dim App As Object
         Dim UrlPath As String
         Dim ContactID As String
-        Dim Response As Object
+        Dim deleteResult As Object
         Dim AttachmentServer As Object
         Dim strCriteria As String
         Dim rsTemp As New ADODB.Recordset
@@ -29,17 +29,17 @@ Partial Class Contact
         ' attachment rows. The contact is removed only after all of these.
         strCriteria = "EAModule = 'Contact' and EAModuleID = " & DBID.Text
         App = CreateObject("EasyAccess.biz")
-        Response = App.EADelete("JournalEntry", strCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+        deleteResult = App.EADelete("JournalEntry", strCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         App = Nothing
         strCriteria = "EAModule = 'Contact' and EAModuleID = " & DBID.Text
         App = CreateObject("EasyAccess.biz")
-        Response = App.EADelete("Attribute", strCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+        deleteResult = App.EADelete("Attribute", strCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         App = Nothing
         ' This matches rows owned by this record and also rows that point at it under
         ' AssociatedEAModule 'Contact'.
         strCriteria = "(EAModule = 'Contact' and EAModuleID = " & DBID.Text & ") or (AssociatedEAModule = 'Contact' and AssociatedEAModuleID = " & DBID.Text & ")"
         App = CreateObject("EasyAccess.biz")
-        Response = App.EADelete("Association", strCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+        deleteResult = App.EADelete("Association", strCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         App = Nothing
 
         If Session.Item("Auditing") = "Enabled" Then
@@ -53,12 +53,12 @@ Partial Class Contact
             Dim dtNow As Date = Now
             sqlParam(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             App = CreateObject("EasyAccess.biz")
-            Response = App.EASave("Audit", "AuditID", sqlParam, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+            deleteResult = App.EASave("Audit", "AuditID", sqlParam, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             App = Nothing
         End If
 
         App = CreateObject("EasyAccess.biz")
-        Response = App.EADelete("Attachments", "EAModule = 'Contact' And EAModuleID = " & DBID.Text, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+        deleteResult = App.EADelete("Attachments", "EAModule = 'Contact' And EAModuleID = " & DBID.Text, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         App = Nothing
 
         UrlPath = Session.Item("AttachmentUNC")
@@ -80,7 +80,7 @@ Partial Class Contact
         ' The final delete uses the ContactID text box, not DBID.
         ContactID = Me.ContactID.Text
         AttachmentServer = CreateObject("EasyAccess.biz")
-        Response = AttachmentServer.deleteContact(ContactID, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+        deleteResult = AttachmentServer.deleteContact(ContactID, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         AttachmentServer = Nothing
         ClearContact()
 ErrorHandler:
