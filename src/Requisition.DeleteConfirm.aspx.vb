@@ -34,7 +34,7 @@ Partial Public Class Requisition
         Dim Found As Boolean
         Dim Where As String
         Dim FileName As String
-        Dim [Object] As Object
+        Dim bizObject As Object
         Dim PurchaseOrderRst As New ADODB.Recordset
         Dim PurchaseOrderID As Integer
         Dim Service As Object
@@ -52,11 +52,11 @@ Partial Public Class Requisition
             Exit Sub
         End If
 
-        [Object] = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' The first argument has its quotes doubled; the later LoginID argument is passed as
         ' stored.
-        Found = [Object].CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Delete", "Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        [Object] = Nothing
+        Found = bizObject.CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Delete", "Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         If Found = False Then
             ' On refusal the page shows the Application text keyed by language plus " Delete",
@@ -72,44 +72,44 @@ Partial Public Class Requisition
 
         'Delete the requisition, the records corresponding to it in the association table.
 
-        [Object] = CreateObject("BizClass.NET")
-        Found = [Object].EADelete("Requisition", "RequisitionID = " & RequisitionIDDeleted, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        [Object] = Nothing
+        bizObject = CreateObject("BizClass.NET")
+        Found = bizObject.EADelete("Requisition", "RequisitionID = " & RequisitionIDDeleted, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
-        [Object] = CreateObject("BizClass.NET")
-        Found = [Object].EADelete("Approval", "EAModule = 'Requisition' and EAModuleID = " & RequisitionIDDeleted, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        [Object] = Nothing
+        bizObject = CreateObject("BizClass.NET")
+        Found = bizObject.EADelete("Approval", "EAModule = 'Requisition' and EAModuleID = " & RequisitionIDDeleted, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
-        [Object] = CreateObject("BizClass.NET")
-        Found = [Object].EASQL("Delete From RequisitionWorkLog Where RequisitionID = " & RequisitionIDDeleted, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        [Object] = Nothing
+        bizObject = CreateObject("BizClass.NET")
+        Found = bizObject.EASQL("Delete From RequisitionWorkLog Where RequisitionID = " & RequisitionIDDeleted, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
-        [Object] = CreateObject("BizClass.NET")
-        Found = [Object].EASQL("Delete From SLAMeasurement Where EAModuleID = " & RequisitionIDDeleted & " And EAModule = 'Requisition'", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        [Object] = Nothing
+        bizObject = CreateObject("BizClass.NET")
+        Found = bizObject.EASQL("Delete From SLAMeasurement Where EAModuleID = " & RequisitionIDDeleted & " And EAModule = 'Requisition'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
-        [Object] = CreateObject("BizClass.NET")
-        Found = [Object].EASQL("Delete From EscalationAudit Where EAModuleID = " & RequisitionIDDeleted & " And EAModule = 'Requisition'", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        [Object] = Nothing
+        bizObject = CreateObject("BizClass.NET")
+        Found = bizObject.EASQL("Delete From EscalationAudit Where EAModuleID = " & RequisitionIDDeleted & " And EAModule = 'Requisition'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
-        [Object] = CreateObject("BizClass.NET")
-        Found = [Object].EASQL("Delete From NotificationAudit Where EAModuleID = " & RequisitionIDDeleted & " And EAModule = 'Requisition'", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        [Object] = Nothing
+        bizObject = CreateObject("BizClass.NET")
+        Found = bizObject.EASQL("Delete From NotificationAudit Where EAModuleID = " & RequisitionIDDeleted & " And EAModule = 'Requisition'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Delete associated records in the Associate table for Requisition
 
         Where = "(EAModule = 'Requisition' and EAModuleID = " & RequisitionIDDeleted & ") or (AssociatedEAModule = 'Requisition' and AssociatedEAModuleID = " & RequisitionIDDeleted & ")"
 
         ' Removes links where the requisition is on either side of the association.
-        [Object] = CreateObject("BizClass.NET")
-        Found = [Object].EADelete("Association", Where, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        [Object] = Nothing
+        bizObject = CreateObject("BizClass.NET")
+        Found = bizObject.EADelete("Association", Where, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Delete any attachement entries for Requisition 
 
-        [Object] = CreateObject("EasyAccess.biz")
-        Found = [Object].EADelete("Attachments", "EAModule = 'Requisition' And EAModuleID = " & RequisitionIDDeleted, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        [Object] = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Found = bizObject.EADelete("Attachments", "EAModule = 'Requisition' And EAModuleID = " & RequisitionIDDeleted, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Delete the attachments in the UNC folder
 
@@ -156,26 +156,26 @@ Partial Public Class Requisition
 
                 'Delete any line items related to purchase order being deleted
 
-                [Object] = CreateObject("EasyAccess.biz")
+                bizObject = CreateObject("EasyAccess.biz")
                 ' Line items, links, attachments, files and SLA, escalation and notification
                 ' rows go before the purchase order row itself.
-                Found = [Object].EADelete("LineItem", "PurchaseOrderID = " & PurchaseOrderID, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                [Object] = Nothing
+                Found = bizObject.EADelete("LineItem", "PurchaseOrderID = " & PurchaseOrderID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
 
                 'Delete associated records in the Associate table
 
                 Where = "(EAModule = 'PurchaseOrder' and EAModuleID = " & PurchaseOrderID & ") or (AssociatedEAModule = 'PurchaseOrder' and AssociatedEAModuleID = " & PurchaseOrderID & ")"
 
                 ' Removes links where the purchase order is on either side of the association.
-                [Object] = CreateObject("BizClass.NET")
-                Found = [Object].EADelete("Association", Where, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                [Object] = Nothing
+                bizObject = CreateObject("BizClass.NET")
+                Found = bizObject.EADelete("Association", Where, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
 
                 'Delete any attachment entries
 
-                [Object] = CreateObject("EasyAccess.biz")
-                Found = [Object].EADelete("Attachments", "EAModule = 'PurchaseOrder' And EAModuleID = " & PurchaseOrderID, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                [Object] = Nothing
+                bizObject = CreateObject("EasyAccess.biz")
+                Found = bizObject.EADelete("Attachments", "EAModule = 'PurchaseOrder' And EAModuleID = " & PurchaseOrderID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
 
                 'Delete any attachment that are on the server
 
@@ -191,23 +191,23 @@ Partial Public Class Requisition
 
                 'Delete any SLA records associated with this purchase order.
 
-                [Object] = CreateObject("BizClass.NET")
-                Found = [Object].EASQL("Delete From SLAMeasurement Where EAModuleID = " & PurchaseOrderID & " And EAModule = 'PurchaseOrder'", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                [Object] = Nothing
+                bizObject = CreateObject("BizClass.NET")
+                Found = bizObject.EASQL("Delete From SLAMeasurement Where EAModuleID = " & PurchaseOrderID & " And EAModule = 'PurchaseOrder'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
 
-                [Object] = CreateObject("BizClass.NET")
-                Found = [Object].EASQL("Delete From EscalationAudit Where EAModuleID = " & PurchaseOrderID & " And EAModule = 'PurchaseOrder'", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                [Object] = Nothing
+                bizObject = CreateObject("BizClass.NET")
+                Found = bizObject.EASQL("Delete From EscalationAudit Where EAModuleID = " & PurchaseOrderID & " And EAModule = 'PurchaseOrder'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
 
-                [Object] = CreateObject("BizClass.NET")
-                Found = [Object].EASQL("Delete From NotificationAudit Where EAModuleID = " & PurchaseOrderID & " And EAModule = 'PurchaseOrder'", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                [Object] = Nothing
+                bizObject = CreateObject("BizClass.NET")
+                Found = bizObject.EASQL("Delete From NotificationAudit Where EAModuleID = " & PurchaseOrderID & " And EAModule = 'PurchaseOrder'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
 
                 'Delete the purchase order with the deleted requisition
 
-                [Object] = CreateObject("EasyAccess.biz")
-                Found = [Object].EADelete("PurchaseOrder", "PurchaseOrderID = " & PurchaseOrderID, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                [Object] = Nothing
+                bizObject = CreateObject("EasyAccess.biz")
+                Found = bizObject.EADelete("PurchaseOrder", "PurchaseOrderID = " & PurchaseOrderID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
 
                 ' Each purchase order gets its own audit row, written only after its delete
                 ' and only when auditing is on.
@@ -229,9 +229,9 @@ Partial Public Class Requisition
                     Dim dtNow As Date = Now
                     AuditValues(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
-                    [Object] = CreateObject("EasyAccess.biz")
-                    Found = [Object].EASave("Audit", "AuditID", AuditValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                    [Object] = Nothing
+                    bizObject = CreateObject("EasyAccess.biz")
+                    Found = bizObject.EASave("Audit", "AuditID", AuditValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    bizObject = Nothing
 
                 End If
 
@@ -260,9 +260,9 @@ SkipPurchaseOrder:
             Dim dtNow As Date = Now
             AuditValues(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
-            [Object] = CreateObject("EasyAccess.biz")
-            Found = [Object].EASave("Audit", "AuditID", AuditValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            [Object] = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            Found = bizObject.EASave("Audit", "AuditID", AuditValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
 
         End If
 
