@@ -31,7 +31,7 @@ Partial Public Class Requisition
 
 
         Dim RequisitionIDDeleted As Object
-        Dim Found As Boolean
+        Dim hasDeletePermission, deleteResult As Boolean
         Dim Where As String
         Dim FileName As String
         Dim bizObject As Object
@@ -55,10 +55,10 @@ Partial Public Class Requisition
         bizObject = CreateObject("EasyAccess.biz")
         ' The first argument has its quotes doubled; the later LoginID argument is passed as
         ' stored.
-        Found = bizObject.CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Delete", "Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        hasDeletePermission = bizObject.CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Delete", "Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
 
-        If Found = False Then
+        If hasDeletePermission = False Then
             ' On refusal the page shows the Application text keyed by language plus " Delete",
             ' and both confirm buttons are disabled.
             DeleteRequisition.Text = Application(Session("Language") & " Delete")
@@ -73,27 +73,27 @@ Partial Public Class Requisition
         'Delete the requisition, the records corresponding to it in the association table.
 
         bizObject = CreateObject("BizClass.NET")
-        Found = bizObject.EADelete("Requisition", "RequisitionID = " & RequisitionIDDeleted, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        deleteResult = bizObject.EADelete("Requisition", "RequisitionID = " & RequisitionIDDeleted, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
 
         bizObject = CreateObject("BizClass.NET")
-        Found = bizObject.EADelete("Approval", "EAModule = 'Requisition' and EAModuleID = " & RequisitionIDDeleted, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        deleteResult = bizObject.EADelete("Approval", "EAModule = 'Requisition' and EAModuleID = " & RequisitionIDDeleted, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
 
         bizObject = CreateObject("BizClass.NET")
-        Found = bizObject.EASQL("Delete From RequisitionWorkLog Where RequisitionID = " & RequisitionIDDeleted, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        deleteResult = bizObject.EASQL("Delete From RequisitionWorkLog Where RequisitionID = " & RequisitionIDDeleted, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
 
         bizObject = CreateObject("BizClass.NET")
-        Found = bizObject.EASQL("Delete From SLAMeasurement Where EAModuleID = " & RequisitionIDDeleted & " And EAModule = 'Requisition'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        deleteResult = bizObject.EASQL("Delete From SLAMeasurement Where EAModuleID = " & RequisitionIDDeleted & " And EAModule = 'Requisition'", Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
 
         bizObject = CreateObject("BizClass.NET")
-        Found = bizObject.EASQL("Delete From EscalationAudit Where EAModuleID = " & RequisitionIDDeleted & " And EAModule = 'Requisition'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        deleteResult = bizObject.EASQL("Delete From EscalationAudit Where EAModuleID = " & RequisitionIDDeleted & " And EAModule = 'Requisition'", Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
 
         bizObject = CreateObject("BizClass.NET")
-        Found = bizObject.EASQL("Delete From NotificationAudit Where EAModuleID = " & RequisitionIDDeleted & " And EAModule = 'Requisition'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        deleteResult = bizObject.EASQL("Delete From NotificationAudit Where EAModuleID = " & RequisitionIDDeleted & " And EAModule = 'Requisition'", Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
 
         'Delete associated records in the Associate table for Requisition
@@ -102,13 +102,13 @@ Partial Public Class Requisition
 
         ' Removes links where the requisition is on either side of the association.
         bizObject = CreateObject("BizClass.NET")
-        Found = bizObject.EADelete("Association", Where, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        deleteResult = bizObject.EADelete("Association", Where, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
 
         'Delete any attachement entries for Requisition 
 
         bizObject = CreateObject("EasyAccess.biz")
-        Found = bizObject.EADelete("Attachments", "EAModule = 'Requisition' And EAModuleID = " & RequisitionIDDeleted, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        deleteResult = bizObject.EADelete("Attachments", "EAModule = 'Requisition' And EAModuleID = " & RequisitionIDDeleted, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
 
         'Delete the attachments in the UNC folder
@@ -159,7 +159,7 @@ Partial Public Class Requisition
                 bizObject = CreateObject("EasyAccess.biz")
                 ' Line items, links, attachments, files and SLA, escalation and notification
                 ' rows go before the purchase order row itself.
-                Found = bizObject.EADelete("LineItem", "PurchaseOrderID = " & PurchaseOrderID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                deleteResult = bizObject.EADelete("LineItem", "PurchaseOrderID = " & PurchaseOrderID, Session("LoginType"), Session("LoginID"), Session.SessionID)
                 bizObject = Nothing
 
                 'Delete associated records in the Associate table
@@ -168,13 +168,13 @@ Partial Public Class Requisition
 
                 ' Removes links where the purchase order is on either side of the association.
                 bizObject = CreateObject("BizClass.NET")
-                Found = bizObject.EADelete("Association", Where, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                deleteResult = bizObject.EADelete("Association", Where, Session("LoginType"), Session("LoginID"), Session.SessionID)
                 bizObject = Nothing
 
                 'Delete any attachment entries
 
                 bizObject = CreateObject("EasyAccess.biz")
-                Found = bizObject.EADelete("Attachments", "EAModule = 'PurchaseOrder' And EAModuleID = " & PurchaseOrderID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                deleteResult = bizObject.EADelete("Attachments", "EAModule = 'PurchaseOrder' And EAModuleID = " & PurchaseOrderID, Session("LoginType"), Session("LoginID"), Session.SessionID)
                 bizObject = Nothing
 
                 'Delete any attachment that are on the server
@@ -192,21 +192,21 @@ Partial Public Class Requisition
                 'Delete any SLA records associated with this purchase order.
 
                 bizObject = CreateObject("BizClass.NET")
-                Found = bizObject.EASQL("Delete From SLAMeasurement Where EAModuleID = " & PurchaseOrderID & " And EAModule = 'PurchaseOrder'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                deleteResult = bizObject.EASQL("Delete From SLAMeasurement Where EAModuleID = " & PurchaseOrderID & " And EAModule = 'PurchaseOrder'", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 bizObject = Nothing
 
                 bizObject = CreateObject("BizClass.NET")
-                Found = bizObject.EASQL("Delete From EscalationAudit Where EAModuleID = " & PurchaseOrderID & " And EAModule = 'PurchaseOrder'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                deleteResult = bizObject.EASQL("Delete From EscalationAudit Where EAModuleID = " & PurchaseOrderID & " And EAModule = 'PurchaseOrder'", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 bizObject = Nothing
 
                 bizObject = CreateObject("BizClass.NET")
-                Found = bizObject.EASQL("Delete From NotificationAudit Where EAModuleID = " & PurchaseOrderID & " And EAModule = 'PurchaseOrder'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                deleteResult = bizObject.EASQL("Delete From NotificationAudit Where EAModuleID = " & PurchaseOrderID & " And EAModule = 'PurchaseOrder'", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 bizObject = Nothing
 
                 'Delete the purchase order with the deleted requisition
 
                 bizObject = CreateObject("EasyAccess.biz")
-                Found = bizObject.EADelete("PurchaseOrder", "PurchaseOrderID = " & PurchaseOrderID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                deleteResult = bizObject.EADelete("PurchaseOrder", "PurchaseOrderID = " & PurchaseOrderID, Session("LoginType"), Session("LoginID"), Session.SessionID)
                 bizObject = Nothing
 
                 ' Each purchase order gets its own audit row, written only after its delete
@@ -230,7 +230,7 @@ Partial Public Class Requisition
                     AuditValues(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
                     bizObject = CreateObject("EasyAccess.biz")
-                    Found = bizObject.EASave("Audit", "AuditID", AuditValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    deleteResult = bizObject.EASave("Audit", "AuditID", AuditValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
                     bizObject = Nothing
 
                 End If
@@ -261,7 +261,7 @@ SkipPurchaseOrder:
             AuditValues(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Microsoft.VisualBasic.Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
             bizObject = CreateObject("EasyAccess.biz")
-            Found = bizObject.EASave("Audit", "AuditID", AuditValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            deleteResult = bizObject.EASave("Audit", "AuditID", AuditValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
             bizObject = Nothing
 
         End If
