@@ -26,24 +26,24 @@ Partial Public Class ServiceRequestPurchaseOrderApprovals
             Exit Sub
         End If
         L_Text = L_ID
-        Dim L_EASiteSecurity_dll As Object
+        Dim bizObject As Object
         Dim MyApp As Object
         Dim L_Err As Boolean
-        L_EASiteSecurity_dll = CreateObject("EasyAccess.biz")
-        L_Err = L_EASiteSecurity_dll.EADelete("Approval", "ApprovalID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        L_EASiteSecurity_dll = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        L_Err = bizObject.EADelete("Approval", "ApprovalID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         'Delete associated Notification, Escalation and SLA records
-        L_EASiteSecurity_dll = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' The EAModule condition keeps other modules' audit records that share this ID out of the
         ' delete.
-        L_Err = L_EASiteSecurity_dll.EADelete("NotificationAudit", "EAModule = 'Approval' and EAModuleID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        L_EASiteSecurity_dll = Nothing
-        L_EASiteSecurity_dll = CreateObject("EasyAccess.biz")
-        L_Err = L_EASiteSecurity_dll.EADelete("EscalationAudit", "EAModule = 'Approval' and EAModuleID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        L_EASiteSecurity_dll = Nothing
-        L_EASiteSecurity_dll = CreateObject("EasyAccess.biz")
-        L_Err = L_EASiteSecurity_dll.EADelete("SLAMeasurement", "EAModule = 'Approval' and EAModuleID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        L_EASiteSecurity_dll = Nothing
+        L_Err = bizObject.EADelete("NotificationAudit", "EAModule = 'Approval' and EAModuleID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        L_Err = bizObject.EADelete("EscalationAudit", "EAModule = 'Approval' and EAModuleID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        L_Err = bizObject.EADelete("SLAMeasurement", "EAModule = 'Approval' and EAModuleID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         ClearFields()
         Yes.Enabled = False
         No.Enabled = False
