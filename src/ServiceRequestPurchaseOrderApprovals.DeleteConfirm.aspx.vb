@@ -28,21 +28,21 @@ Partial Public Class ServiceRequestPurchaseOrderApprovals
         L_Text = L_ID
         Dim bizObject As Object
         Dim MyApp As Object
-        Dim L_Err As Boolean
+        Dim deleteResult As Boolean
         bizObject = CreateObject("EasyAccess.biz")
-        L_Err = bizObject.EADelete("Approval", "ApprovalID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        deleteResult = bizObject.EADelete("Approval", "ApprovalID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
         'Delete associated Notification, Escalation and SLA records
         bizObject = CreateObject("EasyAccess.biz")
         ' The EAModule condition keeps other modules' audit records that share this ID out of the
         ' delete.
-        L_Err = bizObject.EADelete("NotificationAudit", "EAModule = 'Approval' and EAModuleID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        deleteResult = bizObject.EADelete("NotificationAudit", "EAModule = 'Approval' and EAModuleID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
         bizObject = CreateObject("EasyAccess.biz")
-        L_Err = bizObject.EADelete("EscalationAudit", "EAModule = 'Approval' and EAModuleID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        deleteResult = bizObject.EADelete("EscalationAudit", "EAModule = 'Approval' and EAModuleID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
         bizObject = CreateObject("EasyAccess.biz")
-        L_Err = bizObject.EADelete("SLAMeasurement", "EAModule = 'Approval' and EAModuleID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        deleteResult = bizObject.EADelete("SLAMeasurement", "EAModule = 'Approval' and EAModuleID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
         ClearFields()
         Yes.Enabled = False
