@@ -14,8 +14,6 @@ Partial Public Class ServiceRequestPurchaseOrderApprovals
         If Session("LoggedIn") Is Nothing Then
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
-        dim  L_Text
-        L_Text=DBID.Text
         if DBID.Text="" then
             exit sub
         end if
@@ -25,24 +23,23 @@ Partial Public Class ServiceRequestPurchaseOrderApprovals
         If Not Long.TryParse(DBID.Text, L_ID) Then
             Exit Sub
         End If
-        L_Text = L_ID
         Dim bizObject As Object
         Dim MyApp As Object
         Dim deleteResult As Boolean
         bizObject = CreateObject("EasyAccess.biz")
-        deleteResult = bizObject.EADelete("Approval", "ApprovalID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        deleteResult = bizObject.EADelete("Approval", "ApprovalID= " & L_ID, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
         'Delete associated Notification, Escalation and SLA records
         bizObject = CreateObject("EasyAccess.biz")
         ' The EAModule condition keeps other modules' audit records that share this ID out of the
         ' delete.
-        deleteResult = bizObject.EADelete("NotificationAudit", "EAModule = 'Approval' and EAModuleID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        deleteResult = bizObject.EADelete("NotificationAudit", "EAModule = 'Approval' and EAModuleID= " & L_ID, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
         bizObject = CreateObject("EasyAccess.biz")
-        deleteResult = bizObject.EADelete("EscalationAudit", "EAModule = 'Approval' and EAModuleID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        deleteResult = bizObject.EADelete("EscalationAudit", "EAModule = 'Approval' and EAModuleID= " & L_ID, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
         bizObject = CreateObject("EasyAccess.biz")
-        deleteResult = bizObject.EADelete("SLAMeasurement", "EAModule = 'Approval' and EAModuleID= " & L_Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        deleteResult = bizObject.EADelete("SLAMeasurement", "EAModule = 'Approval' and EAModuleID= " & L_ID, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
         ClearFields()
         Yes.Enabled = False
