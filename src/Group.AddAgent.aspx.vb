@@ -29,10 +29,10 @@ Partial Class Group
 
         Dim GroupIDToDelete As Integer
         GroupIDToDelete = dbid.Text
-        Dim ao As Object
-        ao = CreateObject("EasyAccess.biz")
-        ao.deleteGroup(GroupIDToDelete, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        ao = Nothing
+        Dim bizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
+        bizObject.deleteGroup(GroupIDToDelete, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         SelectAgent.ClearSelection()
         GroupStatus.SelectedItem.Text = " "
