@@ -144,19 +144,19 @@ ErrorHandler:
         insRec(0) = CStr(CInt(dbid.Text))
         insRec(1) = Replace(SelectAgent.SelectedItem.Text, "'", "''")
 
-        Dim ao As Object
+        Dim bizObject As Object
         Dim m_exists As Object
-        ao = CreateObject("EasyAccess.biz")
-        m_exists = ao.checkAgentMemberExists(Replace(SelectAgent.SelectedItem.Text, "'", "''"), insRec(0), Session("LoginType"), Session("LoginID"), Session.SessionID)
-        ao = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        m_exists = bizObject.checkAgentMemberExists(Replace(SelectAgent.SelectedItem.Text, "'", "''"), insRec(0), Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         If m_exists Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""This Agent is already a member of the Group. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If
 
-        ao = CreateObject("EasyAccess.biz")
-        ao.saveGroupMember(insRec, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        ao = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        bizObject.saveGroupMember(insRec, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         groupID = insRec(0)
         GroupMembers.Items.Clear()
@@ -183,12 +183,12 @@ ErrorHandler:
         SelectAgent.Items.Add(" ")
 
         'Add Agent IDs in the table "Agents" to the Select Agent drop down list.
-        Dim as3 As Object
-        as3 = CreateObject("EasyAccess.biz")
-        recordset1 = as3.EAGet("Agents", "AgentID", " AgentID Not In (Select AgentID from GroupMembers where GroupID = " & Val(dbid.Text) & ")", 2048, " AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim agentsBizObject As Object
+        agentsBizObject = CreateObject("EasyAccess.biz")
+        recordset1 = agentsBizObject.EAGet("Agents", "AgentID", " AgentID Not In (Select AgentID from GroupMembers where GroupID = " & Val(dbid.Text) & ")", 2048, " AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If recordset1.EOF Then
             recordset1.Close()
-            as3 = Nothing
+            agentsBizObject = Nothing
         Else
             recordset1.Sort = "AgentID ASC"
             recordset1.MoveFirst()
@@ -197,7 +197,7 @@ ErrorHandler:
                 recordset1.MoveNext()
             Loop
             recordset1.Close()
-            as3 = Nothing
+            agentsBizObject = Nothing
         End If
 
         SelectAgent.Items.Add(" ")
@@ -205,9 +205,9 @@ ErrorHandler:
         SelectAgent.Items.Add(" ")
 
         'Add Agent IDs in the table "Contact" to the Select Agent drop down list.
-        Dim as4 As Object
-        as4 = CreateObject("EasyAccess.biz")
-        recordset1 = as4.EAGet("Contact", "ContactID", " ContactID Not In (Select AgentID as ContactID from GroupMembers where GroupID = " & Val(dbid.Text) & ")", 2048, " ContactID", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim contactsBizObject As Object
+        contactsBizObject = CreateObject("EasyAccess.biz")
+        recordset1 = contactsBizObject.EAGet("Contact", "ContactID", " ContactID Not In (Select AgentID as ContactID from GroupMembers where GroupID = " & Val(dbid.Text) & ")", 2048, " ContactID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If Not recordset1.EOF Then
             recordset1.Sort = "ContactID ASC"
@@ -218,7 +218,7 @@ ErrorHandler:
             Loop
         End If
         recordset1.Close()
-        as4 = Nothing
+        contactsBizObject = Nothing
         Exit Sub
 
 ErrorHandler:
