@@ -11,7 +11,7 @@ Partial Public Class ServiceRequestConsole
 		' Errors are trapped only when Tracing is exactly "False". The jump goes to Err_Handler at
 		' the end, which leaves the grid as far as it got. With any other value, errors propagate.
 		If Session("Tracing") = "False" Then On Error GoTo Err_Handler
-	Dim DSridx As DataSet = New DataSet
+	Dim resultsDataSet As DataSet = New DataSet
 	Dim RequestTypeHeader As String
 	Dim RequestHeader As String
 	Dim StatusHeader As String
@@ -105,7 +105,7 @@ Partial Public Class ServiceRequestConsole
             End If
             ' The sort argument is the stored column and order, for example "C5 Desc". MaxRows
             ' from the session caps the rows returned.
-            DSridx = obj.EAGet("Change", ObjectSQL, WhereClause, MaxRows, Session("ServiceRequestConsoleSearchSortColumn") & " " & Session("ServiceRequestConsoleSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
+            resultsDataSet = obj.EAGet("Change", ObjectSQL, WhereClause, MaxRows, Session("ServiceRequestConsoleSearchSortColumn") & " " & Session("ServiceRequestConsoleSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
 
         If Session("ConsoleSearchCriteria") = "AllIncidents" Then
@@ -151,7 +151,7 @@ Partial Public Class ServiceRequestConsole
                 WhereClause = WhereClause & " And AssignedTo = '" & Replace(Session("LoginID"), "'", "''") & "'"
             End If
             ' ChangeID > 0 is appended here rather than kept in WhereClause.
-            DSridx = obj.EAGet("Change", ObjectSQL, WhereClause & " And ChangeID > 0", MaxRows, Session("ServiceRequestConsoleSearchSortColumn") & " " & Session("ServiceRequestConsoleSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
+            resultsDataSet = obj.EAGet("Change", ObjectSQL, WhereClause & " And ChangeID > 0", MaxRows, Session("ServiceRequestConsoleSearchSortColumn") & " " & Session("ServiceRequestConsoleSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
 
         If Session("ConsoleSearchCriteria") = "AllCompanies" Then
@@ -196,7 +196,7 @@ Partial Public Class ServiceRequestConsole
                 ' as contact are included either way, and closed or resolved changes are excluded.
                 WhereClause = "(Company in (Select CompanyName from Company where CompanyName in (Select CompanyName from Contact where ContactID = '" & Replace(Session("LoginID"), "'", "''") & "')) or (ContactID = '" & Replace(Session("LoginID"), "'", "''") & "')) and Status <> 'Closed' And Status <> 'Resolved'" 'Retreive all Company information
             End If
-            DSridx = obj.EAGet("Change", ObjectSQL, WhereClause & " And ChangeID > 0", MaxRows, Session("ServiceRequestConsoleSearchSortColumn") & " " & Session("ServiceRequestConsoleSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
+            resultsDataSet = obj.EAGet("Change", ObjectSQL, WhereClause & " And ChangeID > 0", MaxRows, Session("ServiceRequestConsoleSearchSortColumn") & " " & Session("ServiceRequestConsoleSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
 
         If Session("ConsoleSearchCriteria") = "ShowMyApprovals" Then
@@ -221,10 +221,10 @@ Partial Public Class ServiceRequestConsole
 				"(Select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))))"
 
             ' Approvals are capped at 9999 rows instead of the session MaxRows.
-            DSridx = obj.EAGet("Approval", ObjectSQL, WhereClause, 9999, Session("ServiceRequestConsoleSearchSortColumn") & " " & Session("ServiceRequestConsoleSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
+            resultsDataSet = obj.EAGet("Approval", ObjectSQL, WhereClause, 9999, Session("ServiceRequestConsoleSearchSortColumn") & " " & Session("ServiceRequestConsoleSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
         'We've got the DataTable now.
-        TotalColumns = DSridx.Tables(0).Rows.Count()
+        TotalColumns = resultsDataSet.Tables(0).Rows.Count()
                ' Columns are rebuilt on every bind, and their order fixes the cell indexes used
                ' later: 0 is C1, 1 is hidden C2, 2 is the C2 link, 3 is C3, 4 is C4, 5 is C5, and
                ' 6 to 8 are C6 to C8.
@@ -326,7 +326,7 @@ Partial Public Class ServiceRequestConsole
 		If DataGrid1.CurrentPageIndex * DataGrid1.PageSize >= CInt(TotalColumns) Then
 		    DataGrid1.CurrentPageIndex = Math.Max(0, (CInt(TotalColumns) - 1) \ DataGrid1.PageSize)
 		End If
-		DataGrid1.DataSource = DSridx.Tables(0)
+		DataGrid1.DataSource = resultsDataSet.Tables(0)
         DataGrid1.DataBind()
 
 		'If no records found then show label - " No Records Found"
@@ -358,7 +358,7 @@ Partial Public Class ServiceRequestConsole
 			NumFoundLabel.ForeColor = Color.White
 		End If
 
-        DSridx.Dispose()
+        resultsDataSet.Dispose()
 		obj = Nothing
         ' The sorted column is shaded in both header and cells. The stored number is a grid column
         ' index, not a field name.
