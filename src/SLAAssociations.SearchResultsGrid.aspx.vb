@@ -9,7 +9,7 @@ Partial Class SLAAssociations
             On Error GoTo PageError
         End If
         Dim RS As ADODB.Recordset = New ADODB.Recordset
-        Dim MobjEA As Object
+        Dim bizObject As Object
         Dim MaxRows As Object
         Dim TempSearchCriteria As String
         Dim FieldList As String
@@ -512,11 +512,11 @@ Partial Class SLAAssociations
             'grab all records based import on the MaxRows allowed. The sort order is applied on import here
             '1 paramter for the Module recordtype, 2nd parameter for the FieldList, 3rd Parameter for the TempSearchCriteria,
             ' 4th parameter for the rows they are allowed to return as MaxRows, and finally we send the sort order and filter on the page
-            MobjEA = CreateObject("EasyAccess.biz")
-            With MobjEA
+            bizObject = CreateObject("EasyAccess.biz")
+            With bizObject
                 RS = .EAGet([Module], FieldList, TempSearchCriteria, Session("MaxRows"), SortString, Session("LoginType"), Session("LoginID"), Session.SessionID)
             End With
-            MobjEA = Nothing
+            bizObject = Nothing
 
             Dim intStartRecord As Integer
             Dim intEndRecord As Integer
@@ -593,7 +593,7 @@ Partial Class SLAAssociations
             dbConn.Dispose()
 
             'Clean up the objects
-            MobjEA = Nothing
+            bizObject = Nothing
         End If
         'Set the selected index back to the selected row
         If Not IsNothing(Session("SLAHighlightedModuleAssociationID")) Then
