@@ -9,12 +9,12 @@ Partial Class ChangeSearch
         Dim i As Integer
         Dim intX As Integer
         Dim intY As Integer
-        Dim X As Object
+        Dim recordCount As Object
         Dim booFoundSort As Boolean
         Dim Y As Object
-        Dim B As Integer
+        Dim itemIndex As Integer
         Dim C As Integer
-        Dim D As Object
+        Dim bizObject As Object
         Dim E As Boolean
         Dim Col8 As System.Web.UI.WebControls.BoundColumn
         Dim Col7 As System.Web.UI.WebControls.BoundColumn
@@ -45,10 +45,10 @@ Partial Class ChangeSearch
         If (Session("LoginType") = "Agent" Or Session("LoginType") = "LDAP-Agent") And Session("IsAdmin") = False And CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Global View", "Change") = False Then 'Private view only
             strSearchCriteria = "(" & strSearchCriteria & ") and ((AssignedTo = '" & Replace(Session("LoginID"), "'", "''") & "') or ((AssignedToGroup = '' or AssignedToGroup is Null) and (AssignedTo = '' or AssignedTo is Null)) or (AssignedToGroup in (select GroupName from Groups where GroupID in (Select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))"
         End If
-        D = CreateObject("BizClass.NET") 'Calls class that processes stored procedures
-        ds = D.EAGet("Change", "*", "(" & strSearchCriteria & ") and ChangeID > 0", MaxRows, Session("ChangeSearchSortColumn") & " " & Session("ChangeSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("BizClass.NET") 'Calls class that processes stored procedures
+        ds = bizObject.EAGet("Change", "*", "(" & strSearchCriteria & ") and ChangeID > 0", MaxRows, Session("ChangeSearchSortColumn") & " " & Session("ChangeSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        X = ds.Tables(0).Rows.Count
+        recordCount = ds.Tables(0).Rows.Count
 
         DataGrid1.Columns.Clear()
         EditCol = New System.Web.UI.WebControls.ButtonColumn()
@@ -121,28 +121,28 @@ Partial Class ChangeSearch
             DataGrid1.Visible = True
             intX = ((DataGrid1.CurrentPageIndex + 1) * 20) - 19
             intY = intX + DataGrid1.Items.Count - 1
-            NumFoundLabel.Text = Application(Session("Language") & " Displaying") & " " & intX & "-" & intY & " " & Application(Session("Language") & " Of") & " " & X
+            NumFoundLabel.Text = Application(Session("Language") & " Displaying") & " " & intX & "-" & intY & " " & Application(Session("Language") & " Of") & " " & recordCount
             NumFoundLabel.ForeColor = Drawing.Color.White()
 
         End If
         ds.Dispose()
-        D = Nothing
+        bizObject = Nothing
         DataGrid1.Columns(Session("ChangeSearchSortColumnNumber")).HeaderStyle.BackColor = Drawing.Color.Gainsboro()
         DataGrid1.Columns(Session("ChangeSearchSortColumnNumber")).ItemStyle.BackColor = Drawing.Color.Gainsboro()
-        For B = 0 To (DataGrid1.Items.Count - 1) 'Turn High Priority change requests red
-            If DataGrid1.Items(B).Cells(4).Text = "1" Then
-                DataGrid1.Items(B).Cells(0).ForeColor = Drawing.Color.Red()
-                DataGrid1.Items(B).Cells(4).ForeColor = Drawing.Color.Red()
-                DataGrid1.Items(B).Cells(4).Font.Bold = True
+        For itemIndex = 0 To (DataGrid1.Items.Count - 1) 'Turn High Priority change requests red
+            If DataGrid1.Items(itemIndex).Cells(4).Text = "1" Then
+                DataGrid1.Items(itemIndex).Cells(0).ForeColor = Drawing.Color.Red()
+                DataGrid1.Items(itemIndex).Cells(4).ForeColor = Drawing.Color.Red()
+                DataGrid1.Items(itemIndex).Cells(4).Font.Bold = True
             End If
-            If DataGrid1.Items(B).Cells(3).Text = Application(Session("Language") & " Closed") Or DataGrid1.Items(B).Cells(3).Text = Application(Session("Language") & " Cancelled") Or DataGrid1.Items(B).Cells(3).Text = Application(Session("Language") & " Completed") Then
-                DataGrid1.Items(B).ForeColor = Drawing.Color.DimGray()
-                DataGrid1.Items(B).Cells(0).ForeColor = Drawing.Color.DimGray()
-                DataGrid1.Items(B).Cells(4).ForeColor = Drawing.Color.DimGray()
-                DataGrid1.Items(B).Cells(4).Font.Bold = False
+            If DataGrid1.Items(itemIndex).Cells(3).Text = Application(Session("Language") & " Closed") Or DataGrid1.Items(itemIndex).Cells(3).Text = Application(Session("Language") & " Cancelled") Or DataGrid1.Items(itemIndex).Cells(3).Text = Application(Session("Language") & " Completed") Then
+                DataGrid1.Items(itemIndex).ForeColor = Drawing.Color.DimGray()
+                DataGrid1.Items(itemIndex).Cells(0).ForeColor = Drawing.Color.DimGray()
+                DataGrid1.Items(itemIndex).Cells(4).ForeColor = Drawing.Color.DimGray()
+                DataGrid1.Items(itemIndex).Cells(4).Font.Bold = False
             End If
-            If DataGrid1.Items(B).Cells(3).Text = Application(Session("Language") & " Open") Or DataGrid1.Items(B).Cells(3).Text = Application(Session("Language") & " New") Then
-                DataGrid1.Items(B).ForeColor = Drawing.Color.DarkGreen()
+            If DataGrid1.Items(itemIndex).Cells(3).Text = Application(Session("Language") & " Open") Or DataGrid1.Items(itemIndex).Cells(3).Text = Application(Session("Language") & " New") Then
+                DataGrid1.Items(itemIndex).ForeColor = Drawing.Color.DarkGreen()
             End If
         Next
         Exit Sub
