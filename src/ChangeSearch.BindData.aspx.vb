@@ -11,11 +11,8 @@ Partial Class ChangeSearch
         Dim intY As Integer
         Dim recordCount As Object
         Dim booFoundSort As Boolean
-        Dim Y As Object
         Dim itemIndex As Integer
-        Dim C As Integer
         Dim bizObject As Object
-        Dim E As Boolean
         Dim Col8 As System.Web.UI.WebControls.BoundColumn
         Dim Col7 As System.Web.UI.WebControls.BoundColumn
         Dim Col11 As System.Web.UI.WebControls.BoundColumn
