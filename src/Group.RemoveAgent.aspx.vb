@@ -22,9 +22,9 @@ Partial Public Class Group
             On Error GoTo ErrorHandler    'Invoke Error Handler only when Debug turned off
         End If
 
-        ' Object(2) gives three slots, 0 to 2; only 0 and 1 are filled, so G(2) is passed as
+        ' Object(2) gives three slots, 0 to 2; only 0 and 1 are filled, so memberArgs(2) is passed as
         ' Nothing.
-        Dim G As Object() = New Object(2) {}
+        Dim memberArgs As Object() = New Object(2) {}
         Dim RS As New ADODB.Recordset
         Dim gid As Object
         Dim AgentID As Object
@@ -33,11 +33,11 @@ Partial Public Class Group
         gid = dbid.Text
         AgentID = Replace(GroupMembers.SelectedItem.Value, "'", "''")
 
-        G(0) = gid
-        G(1) = AgentID
+        memberArgs(0) = gid
+        memberArgs(1) = AgentID
 
         obj = CreateObject("EasyAccess.biz")
-        obj.deleteGroupMember(G, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        obj.deleteGroupMember(memberArgs, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         'Reload the GroupMembers List still.
 
