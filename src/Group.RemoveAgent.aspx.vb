@@ -168,7 +168,7 @@ ErrorHandler:
         End If
 
         ' Object(3) gives four slots, 0 to 3; only 0 to 2 are filled.
-        Dim G As Object() = New Object(3) {}
+        Dim permissionArgs As Object() = New Object(3) {}
         Dim RS As New ADODB.Recordset
         Dim obj As Object
         Dim gid As Object
@@ -210,12 +210,12 @@ ErrorHandler:
         End If
 
         'build the array to pass to saveGroupPermission.
-        G(0) = gid
-        G(1) = Permission
-        G(2) = Module_ID
+        permissionArgs(0) = gid
+        permissionArgs(1) = Permission
+        permissionArgs(2) = Module_ID
 
         obj = CreateObject("EasyAccess.biz")
-        obj.saveGroupPermission(G, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        obj.saveGroupPermission(permissionArgs, Session("LoginType"), Session("LoginID"), Session.SessionID)
         obj = Nothing
 
         'clear the SelectPermission and SelectModule Lists so you don't get duplicates Added into the List again.
