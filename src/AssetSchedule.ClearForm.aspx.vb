@@ -109,7 +109,7 @@ Partial Class AssetSchedule
                     ' The counter tracks the index of the item just added. Index 0 is the blank
                     ' entry, so the first unit lands at 1. Rows with a Null name are skipped
                     ' without advancing it, so Text and Value always hit the item just added.
-                    iBusinessUnitCount += CInt(1)
+                    iBusinessUnitCount += 1
                     BusinessUnit.Items.Add(lrsBusinessUnit.Fields("BusinessUnitName").Value)
                     BusinessUnit.Items.Item(iBusinessUnitCount).Text = lrsBusinessUnit.Fields("BusinessUnitName").Value
                     BusinessUnit.Items.Item(iBusinessUnitCount).Value = lrsBusinessUnit.Fields("BusinessUnitID").Value
@@ -138,7 +138,7 @@ Partial Class AssetSchedule
             lrsScheduleSite.MoveFirst()
             Do While Not lrsScheduleSite.EOF
                 If Not IsDBNull(lrsScheduleSite.Fields("SiteName").Value) Then
-                    iSiteCount += CInt(1)
+                    iSiteCount += 1
                     ScheduleSite.Items.Add(lrsScheduleSite.Fields("SiteName").Value)
                     ScheduleSite.Items.Item(iSiteCount).Text = lrsScheduleSite.Fields("SiteName").Value
                     ScheduleSite.Items.Item(iSiteCount).Value = lrsScheduleSite.Fields("SiteID").Value
@@ -166,7 +166,7 @@ Partial Class AssetSchedule
             lrsOrganization.MoveFirst()
             Do While Not lrsOrganization.EOF
                 If Not IsDBNull(lrsOrganization.Fields("OrganizationName").Value) Then
-                    iOrganizationCount += CInt(1)
+                    iOrganizationCount += 1
                     Organization.Items.Add(lrsOrganization.Fields("OrganizationName").Value)
                     Organization.Items.Item(iOrganizationCount).Text = lrsOrganization.Fields("OrganizationName").Value
                     Organization.Items.Item(iOrganizationCount).Value = lrsOrganization.Fields("OrganizationID").Value
@@ -194,7 +194,7 @@ Partial Class AssetSchedule
             lrsDepartment.MoveFirst()
             Do While Not lrsDepartment.EOF
                 If Not IsDBNull(lrsDepartment.Fields("DepartmentName").Value) Then
-                    iDepartmentCount += CInt(1)
+                    iDepartmentCount += 1
                     Department.Items.Add(lrsDepartment.Fields("DepartmentName").Value)
                     Department.Items.Item(iDepartmentCount).Text = lrsDepartment.Fields("DepartmentName").Value
                     Department.Items.Item(iDepartmentCount).Value = lrsDepartment.Fields("DepartmentID").Value

@@ -51,7 +51,7 @@ Partial Class Change
         ' is added, Items(j) always points at the item just added.
         BusinessUnit.Items.Add(" ")
         BusinessUnit.Items(0).Text = " "
-        BusinessUnit.Items(0).Value = CStr(0)
+        BusinessUnit.Items(0).Value = "0"
 
         ' *** Do Business Unit Lookup with external DLL ***
         j = 0
@@ -87,7 +87,7 @@ Partial Class Change
         SiteDropDown.Items.Clear()
         SiteDropDown.Items.Add(" ")
         SiteDropDown.Items(0).Text = " "
-        SiteDropDown.Items(0).Value = CStr(0)
+        SiteDropDown.Items(0).Value = "0"
 
         ' *** Do Site Lookup with external DLL ***
         j = 0
@@ -110,7 +110,7 @@ Partial Class Change
         biz = Nothing
 
         If SiteDropDown.Items.Count < 1 Then
-            SiteDropDown.Items.Add(New ListItem(" ", CStr(0)))
+            SiteDropDown.Items.Add(New ListItem(" ", "0"))
         End If
 
         If Not IsNothing(CompanyDropDownList.SelectedItem) Then
@@ -123,7 +123,7 @@ Partial Class Change
         Organization.Items.Clear()
         Organization.Items.Add(" ")
         Organization.Items(0).Text = " "
-        Organization.Items(0).Value = CStr(0)
+        Organization.Items(0).Value = "0"
 
         ' *** Do Organization Lookup with external DLL ***
         j = 0
@@ -145,7 +145,7 @@ Partial Class Change
         biz = Nothing
 
         If Organization.Items.Count < 1 Then
-            Organization.Items.Add(New ListItem(" ", CStr(0)))
+            Organization.Items.Add(New ListItem(" ", "0"))
         End If
 
         If Not IsNothing(CompanyDropDownList.SelectedItem) Then
@@ -158,7 +158,7 @@ Partial Class Change
         Department.Items.Clear()
         Department.Items.Add(" ")
         Department.Items(0).Text = " "
-        Department.Items(0).Value = CStr(0)
+        Department.Items(0).Value = "0"
 
         ' *** Do Department Lookup with external DLL ***
         j = 0

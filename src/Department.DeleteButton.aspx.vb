@@ -96,9 +96,9 @@ ErrorHandler:
         FullPath = Session("AttachmentUNC")
         On Error Resume Next
         If Right(FullPath, 1) = "\" Then
-            FullPath = FullPath & CType("Department", String) & DBID.Text
+            FullPath = FullPath & "Department" & DBID.Text
         Else
-            FullPath = FullPath & "\" & CType("Department", String) & DBID.Text
+            FullPath = FullPath & "\" & "Department" & DBID.Text
 
         End If
         Kill(FullPath & "\*.*")

@@ -196,7 +196,7 @@ Error_Handler:
         End If
 
         'Check that the user has selected an item to add 
-        i = CInt(1)
+        i = 1
 
         ' The first pass only checks whether anything is ticked, so nothing is saved when no
         ' box is checked.

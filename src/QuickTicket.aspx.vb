@@ -592,8 +592,8 @@ errorhandler:
         ' This returns to the first page, since removing a row can leave the previous page index
         ' past the last page.
         Session.Remove("QuickTicketDatagridPage")
-        Session.Add("QuickTicketDatagridPage", CInt("0"))
-        DataGrid1.CurrentPageIndex = CInt("0")
+        Session.Add("QuickTicketDatagridPage", 0)
+        DataGrid1.CurrentPageIndex = 0
 
         ' The redirect makes Page_Load rebind the grid without the deleted template.
         Response.Redirect("QuickTicket.aspx")

@@ -89,7 +89,7 @@ Partial Class TimeCalendar
         Session.Remove("DayTimerDate")
         ' Numbers above 14 stay in the displayed month. Numbers of 14 or less are taken as the
         ' first days of the next month.
-        If TempInt > CInt(14) Then
+        If TempInt > 14 Then
             TempDate = DateAdd(DateInterval.Day, (-Day(CDate(Session("CurrentMonthYear"))) + TempInt), CDate(Session("CurrentMonthYear")))
             Session.Add("DayTimerDate", TempDate)
         Else
@@ -114,7 +114,7 @@ Partial Class TimeCalendar
         Dim TempDate As Date
         TempInt = CInt(C52.Text)
         Session.Remove("DayTimerDate")
-        If TempInt > CInt(14) Then
+        If TempInt > 14 Then
             TempDate = DateAdd(DateInterval.Day, (-Day(CDate(Session("CurrentMonthYear"))) + TempInt), CDate(Session("CurrentMonthYear")))
             Session.Add("DayTimerDate", TempDate)
         Else
@@ -130,7 +130,7 @@ Partial Class TimeCalendar
         Dim TempDate As Date
         TempInt = CInt(C53.Text)
         Session.Remove("DayTimerDate")
-        If TempInt > CInt(14) Then
+        If TempInt > 14 Then
             TempDate = DateAdd(DateInterval.Day, (-Day(CDate(Session("CurrentMonthYear"))) + TempInt), CDate(Session("CurrentMonthYear")))
             Session.Add("DayTimerDate", TempDate)
         Else
@@ -146,7 +146,7 @@ Partial Class TimeCalendar
         Dim TempDate As Date
         TempInt = CInt(C54.Text)
         Session.Remove("DayTimerDate")
-        If TempInt > CInt(14) Then
+        If TempInt > 14 Then
             TempDate = DateAdd(DateInterval.Day, (-Day(CDate(Session("CurrentMonthYear"))) + TempInt), CDate(Session("CurrentMonthYear")))
             Session.Add("DayTimerDate", TempDate)
         Else
@@ -162,7 +162,7 @@ Partial Class TimeCalendar
         Dim TempDate As Date
         TempInt = CInt(C55.Text)
         Session.Remove("DayTimerDate")
-        If TempInt > CInt(14) Then
+        If TempInt > 14 Then
             TempDate = DateAdd(DateInterval.Day, (-Day(CDate(Session("CurrentMonthYear"))) + TempInt), CDate(Session("CurrentMonthYear")))
             Session.Add("DayTimerDate", TempDate)
         Else
@@ -178,7 +178,7 @@ Partial Class TimeCalendar
         Dim TempDate As Date
         TempInt = CInt(C56.Text)
         Session.Remove("DayTimerDate")
-        If TempInt > CInt(14) Then
+        If TempInt > 14 Then
             TempDate = DateAdd(DateInterval.Day, (-Day(CDate(Session("CurrentMonthYear"))) + TempInt), CDate(Session("CurrentMonthYear")))
             Session.Add("DayTimerDate", TempDate)
         Else
@@ -194,7 +194,7 @@ Partial Class TimeCalendar
         Dim TempDate As Date
         TempInt = CInt(C57.Text)
         Session.Remove("DayTimerDate")
-        If TempInt > CInt(14) Then
+        If TempInt > 14 Then
             TempDate = DateAdd(DateInterval.Day, (-Day(CDate(Session("CurrentMonthYear"))) + TempInt), CDate(Session("CurrentMonthYear")))
             Session.Add("DayTimerDate", TempDate)
         Else
@@ -210,7 +210,7 @@ Partial Class TimeCalendar
         Dim TempDate As Date
         TempInt = CInt(C61.Text)
         Session.Remove("DayTimerDate")
-        If TempInt > CInt(14) Then
+        If TempInt > 14 Then
             TempDate = DateAdd(DateInterval.Day, (-Day(CDate(Session("CurrentMonthYear"))) + TempInt), CDate(Session("CurrentMonthYear")))
             Session.Add("DayTimerDate", TempDate)
         Else
@@ -226,7 +226,7 @@ Partial Class TimeCalendar
         Dim TempDate As Date
         TempInt = CInt(C62.Text)
         Session.Remove("DayTimerDate")
-        If TempInt > CInt(14) Then
+        If TempInt > 14 Then
             TempDate = DateAdd(DateInterval.Day, (-Day(CDate(Session("CurrentMonthYear"))) + TempInt), CDate(Session("CurrentMonthYear")))
             Session.Add("DayTimerDate", TempDate)
         Else
@@ -242,7 +242,7 @@ Partial Class TimeCalendar
         Dim TempDate As Date
         TempInt = CInt(C63.Text)
         Session.Remove("DayTimerDate")
-        If TempInt > CInt(14) Then
+        If TempInt > 14 Then
             TempDate = DateAdd(DateInterval.Day, (-Day(CDate(Session("CurrentMonthYear"))) + TempInt), CDate(Session("CurrentMonthYear")))
             Session.Add("DayTimerDate", TempDate)
         Else
@@ -258,7 +258,7 @@ Partial Class TimeCalendar
         Dim TempDate As Date
         TempInt = CInt(C64.Text)
         Session.Remove("DayTimerDate")
-        If TempInt > CInt(14) Then
+        If TempInt > 14 Then
             TempDate = DateAdd(DateInterval.Day, (-Day(CDate(Session("CurrentMonthYear"))) + TempInt), CDate(Session("CurrentMonthYear")))
             Session.Add("DayTimerDate", TempDate)
         Else
@@ -274,7 +274,7 @@ Partial Class TimeCalendar
         Dim TempDate As Date
         TempInt = CInt(C65.Text)
         Session.Remove("DayTimerDate")
-        If TempInt > CInt(14) Then
+        If TempInt > 14 Then
             TempDate = DateAdd(DateInterval.Day, (-Day(CDate(Session("CurrentMonthYear"))) + TempInt), CDate(Session("CurrentMonthYear")))
             Session.Add("DayTimerDate", TempDate)
         Else
@@ -290,7 +290,7 @@ Partial Class TimeCalendar
         Dim TempDate As Date
         TempInt = CInt(C66.Text)
         Session.Remove("DayTimerDate")
-        If TempInt > CInt(14) Then
+        If TempInt > 14 Then
             TempDate = DateAdd(DateInterval.Day, (-Day(CDate(Session("CurrentMonthYear"))) + TempInt), CDate(Session("CurrentMonthYear")))
             Session.Add("DayTimerDate", TempDate)
         Else
@@ -306,7 +306,7 @@ Partial Class TimeCalendar
         Dim TempDate As Date
         TempInt = CInt(C67.Text)
         Session.Remove("DayTimerDate")
-        If TempInt > CInt(14) Then
+        If TempInt > 14 Then
             TempDate = DateAdd(DateInterval.Day, (-Day(CDate(Session("CurrentMonthYear"))) + TempInt), CDate(Session("CurrentMonthYear")))
             Session.Add("DayTimerDate", TempDate)
         Else
