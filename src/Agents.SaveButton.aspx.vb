@@ -20,7 +20,7 @@ Partial Public Class Agents
         Else
             'leave off the error trap to let them fall through to the master error handling page
         End If
-        Dim X As Object
+        Dim bizObject As Object
         Dim Args() As Object
         Dim FIUpdate As Boolean
 
@@ -68,11 +68,11 @@ Partial Public Class Agents
 
         If dbid.Text = "" Or IsNothing(dbid.Text) Then
             'agent ID check
-            X = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
 
-            Dim LoginExists As Boolean = X.checkAgentExists(AgentLoginID, 0, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            Dim LoginExists As Boolean = bizObject.checkAgentExists(AgentLoginID, 0, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-            X = Nothing
+            bizObject = Nothing
 
             'if the agent id already exists... cancel the save
             If LoginExists = True Then
@@ -578,11 +578,11 @@ Partial Public Class Agents
             'LastModifiedDate
             Args(49) = "LastModifiedDate = '" & Trim(CurrentDateTime) & "'"
 
-            X = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
 
-            Dim templateid As Object = X.EASave("Agents", "AgentIDInt", Args, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            Dim templateid As Object = bizObject.EASave("Agents", "AgentIDInt", Args, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-            X = Nothing
+            bizObject = Nothing
 
             dbid.Text = templateid
 
@@ -614,11 +614,11 @@ Partial Public Class Agents
 
             'Run the SQL statement
 
-            X = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
 
-            Dim aid As Object = X.EAUpdate(ID, "Agents", QualifierString, Submitter, Args, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            Dim aid As Object = bizObject.EAUpdate(ID, "Agents", QualifierString, Submitter, Args, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-            X = Nothing
+            bizObject = Nothing
 
         End If
 

@@ -21,7 +21,7 @@ Partial Public Class Agents
         Dim dataset1 As DataSet
         Dim datarows As DataRow
         Dim i As Object
-        Dim cn As Object
+        Dim bizObject As Object
 
         'Build the Query String
         If Trim(Company.SelectedItem.Text) = "" Then
@@ -52,8 +52,8 @@ Partial Public Class Agents
 
         'Populate the dropdown
         i = 0
-        cn = CreateObject("BizClass.NET")
-        dataset1 = cn.EAGet("Organization", "OrganizationID, OrganizationName", WhereClause, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("BizClass.NET")
+        dataset1 = bizObject.EAGet("Organization", "OrganizationID, OrganizationName", WhereClause, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each datarows In dataset1.Tables(0).Rows
             If Not IsDBNull(datarows("OrganizationName")) Then
                 ' i counts the items added after the blank entry, so Items.Item(i) is always the
@@ -66,16 +66,16 @@ Partial Public Class Agents
         Next
 
         dataset1.Dispose()
-        cn = Nothing
+        bizObject = Nothing
 
         'Populate the Department dropdown
         Department.Items.Clear()
         Department.Items.Add(New ListItem("", ""))
         i = 0
-        cn = CreateObject("BizClass.NET")
+        bizObject = CreateObject("BizClass.NET")
         ' This reuses the organization filter, so departments are limited by company, business
         ' unit and site, not by organization.
-        dataset1 = cn.EAGet("Department", "DepartmentID, DepartmentName", WhereClause, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        dataset1 = bizObject.EAGet("Department", "DepartmentID, DepartmentName", WhereClause, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each datarows In dataset1.Tables(0).Rows
             If Not IsDBNull(datarows("DepartmentName")) Then
                 i = i + 1
@@ -86,7 +86,7 @@ Partial Public Class Agents
         Next
 
         dataset1.Dispose()
-        cn = Nothing
+        bizObject = Nothing
 
         ' Organization is the next list the user picks from.
         SetFocus(Organization)

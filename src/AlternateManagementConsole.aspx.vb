@@ -588,8 +588,8 @@ ErrHandler: '   User pressed Cancel button
         ASCDESC = Session("gbl_SortByOrder")
         TestSQL = ""
         QueryString = ""
-        Dim db 'As Object
-        db = CreateObject("BizClass.NET")
+        Dim bizObject 'As Object
+        bizObject = CreateObject("BizClass.NET")
         If Session("ConsoleSearchCriteria") = "Incidents" Then
             QueryString = "IncidentID as C1, FirstName + ' ' + LastName  as C2, Priority as C3, StartDate as C4, ContactPhone as C5, AssignedToGroup as C6, AssignedTo as C7 "
             ColTitle1 = "Incident"
@@ -601,7 +601,7 @@ ErrHandler: '   User pressed Cancel button
             ColTitle7 = "Assigned To"
             SortBy = "IncidentID Desc"
             TestSQL = "IncidentID > 0 And Status <> 'Closed' And Status <> 'Resolved' And AssignedToGroup = '" & Replace(Session("AlternateManagementReportGroupID"), "'", "''") & "'"
-            DatagridIncidents = db.EAGet("Incident", QueryString, TestSQL, 9999, SortBy, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            DatagridIncidents = bizObject.EAGet("Incident", QueryString, TestSQL, 9999, SortBy, Session("LoginType"), Session("LoginID"), Session.SessionID)
             'datagrid1 specific
         End If
         If Session("ConsoleSearchCriteria") = "IncidentsForGroup" Then
@@ -617,7 +617,7 @@ ErrHandler: '   User pressed Cancel button
             ColTitle7 = "Assigned To"
             SortBy = "IncidentID Desc"
             TestSQL = "IncidentID > 0 And Status <> 'Closed' And Status <> 'Resolved' and AssignedToGroup = '" & Replace(AssignedToGroup.SelectedItem.Text, "'", "''") & "'"
-            DatagridIncidents = db.EAGet("Incident", QueryString, TestSQL, 9999, _
+            DatagridIncidents = bizObject.EAGet("Incident", QueryString, TestSQL, 9999, _
                                          SortBy)
             'datagrid1 specific
         End If
@@ -634,7 +634,7 @@ ErrHandler: '   User pressed Cancel button
             ColTitle7 = "Assigned To"
             SortBy = "IncidentID Desc"
             TestSQL = "IncidentID > 0 And Status <> 'Closed' And Status <> 'Resolved' And AssignedTo = '" & Replace(AssignedTo.SelectedItem.Text, "'", "''") & "'"
-            DatagridIncidents = db.EAGet("Incident", QueryString, TestSQL, 9999, _
+            DatagridIncidents = bizObject.EAGet("Incident", QueryString, TestSQL, 9999, _
                                          SortBy)
             'datagrid1 specific
         End If
@@ -649,7 +649,7 @@ ErrHandler: '   User pressed Cancel button
             ColTitle7 = "Completion Date"
             SortBy = "TaskID Desc"
             TestSQL = "Status <> 'Completed' And Status <> 'Postponed' And AssignedTo = '" & Replace(Session("LoginID"), "'", "''") & "'"
-            DatagridIncidents = db.EAGet("Task", QueryString, TestSQL, 999, _
+            DatagridIncidents = bizObject.EAGet("Task", QueryString, TestSQL, 999, _
                                          SortBy)
             'datagrid1 specific
         End If
@@ -664,7 +664,7 @@ ErrHandler: '   User pressed Cancel button
             ColTitle7 = "Message"
             SortBy = "ReminderID Desc"
             TestSQL = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
-            DatagridIncidents = db.EAGet("Reminder", QueryString, TestSQL, 999, _
+            DatagridIncidents = bizObject.EAGet("Reminder", QueryString, TestSQL, 999, _
                                          SortBy)
             'datagrid1 specific
         End If
@@ -709,7 +709,7 @@ ErrHandler: '   User pressed Cancel button
             NumFoundLabel.ForeColor = Color.White
         End If
         DatagridIncidents.Dispose()
-        db = Nothing
+        bizObject = Nothing
 ErrHandler:
 
     End Sub
@@ -888,9 +888,9 @@ ErrHandler:
         Dim Num_Found_datagrid3 As Object
         Dim FirstPos As Integer
         Dim LastPos As Integer
-        Dim db 'As Object
-        db = CreateObject("BizClass.NET")
-        DatagridIncidents = db.EAGet(" Agents", _
+        Dim bizObject 'As Object
+        bizObject = CreateObject("BizClass.NET")
+        DatagridIncidents = bizObject.EAGet(" Agents", _
                                      "AgentID, Status, AgentStatus,  AssignedIncidents", _
                                      "1=1", 99999, "AgentID Asc", _
                                      Session("LoginType"), _
@@ -921,7 +921,7 @@ ErrHandler:
             LastPos = FirstPos + DataGrid1.Items.Count - 1
         End If
         DatagridIncidents.Dispose()
-        db = Nothing
+        bizObject = Nothing
         If Not IsNothing(Session("AgentLoginIDDatagrid")) Then Datagrid3.CurrentPageIndex = Session("AgentLoginIDDatagrid")
 ErrHandler:
 
@@ -959,12 +959,12 @@ ErrHandler:
         Dim DatagridIncidents As New DataSet
         Dim Num_Found_datagrid3 As Object
         Dim SQL As String
-        Dim db 'As Object
+        Dim bizObject 'As Object
 
-        db = CreateObject("BizClass.NET")
+        bizObject = CreateObject("BizClass.NET")
         Dim dtNow As Date = Now()
         SQL = "IncidentID > 0 And AssignedToGroup = '" & Replace(Session("AlternateManagementReportGroupID"), "'", "''") & "' and (Status <> 'Closed' and Status <> 'Resolved') and Not IncidentID in (Select IncidentID from Incidentworklog where WorklogDate > '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & "')"
-        DatagridIncidents = db.EAGet("Incident", "IncidentID, Priority, AssignedTo, FirstName + ' ' + LastName as ContactName", SQL, 99999, "IncidentID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        DatagridIncidents = bizObject.EAGet("Incident", "IncidentID, Priority, AssignedTo, FirstName + ' ' + LastName as ContactName", SQL, 99999, "IncidentID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Num_Found_datagrid3 = DatagridIncidents.Tables(0).Rows.Count
         Datagrid2.Columns.Clear()
         ButtonColumn = New System.Web.UI.WebControls.ButtonColumn
@@ -1001,22 +1001,22 @@ ErrHandler:
             Datagrid2.Visible = True
         End If
         DatagridIncidents.Dispose()
-        db = Nothing
+        bizObject = Nothing
 ErrHandler:
 
     End Sub
 
     Private Sub ChangAvailability_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChangAvailability.Click
         Dim SQLResult As Object
-        Dim test As Object
-        test = CreateObject("EasyAccess.biz")
+        Dim bizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
         If Session("AgentAvailability") = "Available" Then
-            SQLResult = test.EASQL("Update Agents set AgentStatus = 'Absent' Where AgentID = '" & Replace(Session("SelectedAgentID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            SQLResult = bizObject.EASQL("Update Agents set AgentStatus = 'Absent' Where AgentID = '" & Replace(Session("SelectedAgentID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Else
-            SQLResult = test.EASQL("Update Agents set AgentStatus = 'Available' Where AgentID = '" & Replace(Session("SelectedAgentID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            SQLResult = bizObject.EASQL("Update Agents set AgentStatus = 'Available' Where AgentID = '" & Replace(Session("SelectedAgentID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
         SQLResult = Nothing
-        test = Nothing
+        bizObject = Nothing
         Session.Remove("SelectedAgentID")
         Session.Remove("HighlightedAgentLoginID")
         ChangAvailability.Enabled = False
@@ -1078,10 +1078,10 @@ ErrHandler: '   User pressed Cancel button
         On Error GoTo ErrHandler
         Dim Rst As ADODB.Recordset
         Dim AgentID As String
-        Dim DbC As Object
+        Dim bizObject As Object
         AgentID = Session("LoginID") 'This allows for passing in the contact/analyst ID manually, if needed
-        DbC = CreateObject("EasyAccess.biz")
-        Rst = DbC.EAGet("GroupMembers", "AgentID", "GroupID = 2 and AgentID = '" & Replace(AgentID, "'", "''") & "'", 2, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        Rst = bizObject.EAGet("GroupMembers", "AgentID", "GroupID = 2 and AgentID = '" & Replace(AgentID, "'", "''") & "'", 2, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not Rst.EOF Then
             IsManagement = True
         Else
@@ -1091,7 +1091,7 @@ ErrHandler: '   User pressed Cancel button
         Session.Add("IsManagement", IsManagement)
         Rst.Close()
         Rst.ActiveConnection = Nothing
-        DbC = Nothing
+        bizObject = Nothing
 ErrHandler:
     End Function
 

@@ -288,7 +288,7 @@ ErrorTrap:
         '
         Dim strStatus As String
         Dim intItems As Object
-        Dim j As Object
+        Dim bizObject As Object
 
         objStatusReason = New ADODB.Recordset
 
@@ -312,10 +312,10 @@ ErrorTrap:
 
             ' Retrieve and populate StatusReason here
             intItems = 0
-            j = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' Reasons are limited to the chosen status and to the Asset module, sorted
             ' alphabetically.
-            objStatusReason = j.EAGet("StatusReason", "Reason", "Status = '" & Replace(strStatus, "'", "''") & "' AND EAModule = 'Asset'", 9999, "Reason Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            objStatusReason = bizObject.EAGet("StatusReason", "Reason", "Status = '" & Replace(strStatus, "'", "''") & "' AND EAModule = 'Asset'", 9999, "Reason Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not objStatusReason.EOF Then
 
@@ -335,7 +335,7 @@ ErrorTrap:
 
             ' The recordset is closed only on the normal path. An error jumps past this line.
             objStatusReason.Close()
-            j = Nothing
+            bizObject = Nothing
 
         End If
 
@@ -373,7 +373,7 @@ ErrorTrap:
         '
         Dim strAssetClass As String
         Dim intItems As Object
-        Dim j As Object
+        Dim bizObject As Object
 
         objAssetType = New ADODB.Recordset
 
@@ -395,10 +395,10 @@ ErrorTrap:
 
             ' Retrieve and populate AssetType here
             intItems = 0
-            j = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' Types are limited to the chosen class and to the Asset module, sorted
             ' alphabetically.
-            objAssetType = j.EAGet("Type", "Type", "Class = '" & Replace(strAssetClass, "'", "''") & "' AND EAModule = 'Asset'", 9999, "Type Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            objAssetType = bizObject.EAGet("Type", "Type", "Class = '" & Replace(strAssetClass, "'", "''") & "' AND EAModule = 'Asset'", 9999, "Type Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not objAssetType.EOF Then
 
@@ -418,7 +418,7 @@ ErrorTrap:
             End If
 
             objAssetType.Close()
-            j = Nothing
+            bizObject = Nothing
 
         End If
 

@@ -15,11 +15,11 @@ Partial Class Asset
         If Session("LoginType") = "LDAP-Agent" Then AgentID = "LDAP-Agent"
         If Session("LoginType") = "LDAP-Contact" Then AgentID = "LDAP-Contact"
 
-        Dim Trans As Object
-        Trans = CreateObject("EasyAccess.biz")
+        Dim bizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
 
-        CheckPermissions = Trans.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        Trans = Nothing
+        CheckPermissions = bizObject.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
 ErrorHandler:
         If Err.Number = 0 Then
@@ -34,20 +34,20 @@ ErrorHandler:
         ' Quotes are doubled so the login ID fits inside a SQL string literal; O'Neil becomes
         ' O''Neil.
         Dim tmpWhere As String = "LockOwner = '" & Replace(Session("LoginID"), "'", "''") & "'"
-        Dim Trans As Object
+        Dim bizObject As Object
         Dim ReturnCode As Object
-        Trans = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' Record locks held by this login are released first, so other users can edit those
         ' records after logout.
-        ReturnCode = Trans.EADelete("RecordLock", tmpWhere, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        Trans = Nothing
+        ReturnCode = bizObject.EADelete("RecordLock", tmpWhere, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         '-------------------------------------------------------------
         'flag the AgentID and LDAPLoginID records as being Logged Out
         '-------------------------------------------------------------
-        Trans = CreateObject("EasyAccess.biz")
-        ReturnCode = Trans.SaveLoginStatus(Session("LoginID"), Session("LoginIDPassword"), "Logged Out", Session.SessionID, Session("LoginType"))
-        Trans = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        ReturnCode = bizObject.SaveLoginStatus(Session("LoginID"), Session("LoginIDPassword"), "Logged Out", Session.SessionID, Session("LoginType"))
+        bizObject = Nothing
 
         ' Abandon comes after both calls above because they still read LoginID, LoginType and
         ' SessionID from the session.
@@ -70,23 +70,23 @@ ErrorHandler:
         tmpLoginID = Replace(Session("LoginID"), "'", "''")
 
         'get status
-        Dim Trans As Object
-        Trans = CreateObject("EasyAccess.biz")
+        Dim bizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
         Dim RS As ADODB.Recordset
         ' The Agents table is checked first. If it has no row for this login, the LDAPLogin table
         ' is checked next.
-        RS = Trans.EAGet("Agents", "Status", "AgentID ='" & tmpLoginID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        RS = bizObject.EAGet("Agents", "Status", "AgentID ='" & tmpLoginID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         'if still logged in
         If RS.EOF Then
             StillLoggedIn = False
             RS.Close()
-            Trans = Nothing
+            bizObject = Nothing
 
             '//////////////////////////////////////////////////////////////////
             'Get LDAPLogin Status
             '//////////////////////////////////////////////////////////////////
-            Trans = CreateObject("EasyAccess.biz")
-            RS = Trans.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & tmpLoginID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            RS = bizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & tmpLoginID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             'if still logged in
             If RS.EOF Then
                 StillLoggedIn = False
@@ -118,7 +118,7 @@ ErrorHandler:
         End If
 
         RS.Close()
-        Trans = Nothing
+        bizObject = Nothing
 
 ErrorHandler:
         If Err.Number = 0 Then
@@ -197,7 +197,7 @@ ErrorHandler:
     Private Sub ViewAssigneeProfile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewAssigneeProfile.Click
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
 
-        Dim Trans As Object
+        Dim bizObject As Object
         Dim RS As ADODB.Recordset
 
         'Verify that the user has permission to proceed
@@ -236,9 +236,9 @@ ErrorHandler:
                 Session.Add("ContactRedirect", "True")
 
                 RS = New ADODB.RecordsetClass
-                Trans = CreateObject("EasyAccess.biz")
+                bizObject = CreateObject("EasyAccess.biz")
                 ' Only the first Contact_ID found is kept for record locking.
-                RS = Trans.EAGet("Contact", "Contact_ID", "ContactID = '" & Replace(Me.AssignedTo.SelectedItem.Value, "'", "''") & "'", 9999, "Contact_ID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                RS = bizObject.EAGet("Contact", "Contact_ID", "ContactID = '" & Replace(Me.AssignedTo.SelectedItem.Value, "'", "''") & "'", 9999, "Contact_ID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not RS.EOF Then
                     RS.MoveFirst()
                     Session.Remove("RecordLockContactID")
@@ -246,7 +246,7 @@ ErrorHandler:
 
                 End If
                 RS.Close()
-                Trans = Nothing
+                bizObject = Nothing
             End If
         End If
 

@@ -18,7 +18,7 @@ Partial Class AssetAttributes
 
         SaveDirtyData()
 
-        Dim Instance As Object
+        Dim bizObject As Object
         Dim RequestID As Long
         Dim Fields(255) As Object
         Dim TransactionLogFields As String
@@ -46,20 +46,20 @@ Partial Class AssetAttributes
 
         If DBID.Text = "" Then
             'Check to see if the Attribute already exists for this Asset
-            Instance = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
 
-            rstParameterCheck = Instance.EAGet("Attribute", "*", _
+            rstParameterCheck = bizObject.EAGet("Attribute", "*", _
               "Attribute = '" & Replace(Trim(Attribute.Text), "'", "''") & "' and EAModule = 'Asset' and EAModuleID = " & Session("RecordlockAssetID"), 9999, "Attribute Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             varCount = rstParameterCheck.RecordCount
 
             If varCount > 0 Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " This Attribute already exists.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 rstParameterCheck.Close()
-                Instance = Nothing
+                bizObject = Nothing
                 Exit Sub
             Else
                 rstParameterCheck.Close()
-                Instance = Nothing
+                bizObject = Nothing
             End If
 
             If DBID.Text = "" Then
@@ -92,24 +92,24 @@ Partial Class AssetAttributes
 
             If Trim(Session("LoginID")).Length <> 0 Then Fields(8) = "LastModifiedBy = '" & Trim(Replace(Session("LoginID"), "'", "''")) & "'"
 
-            Instance = CreateObject("EasyAccess.biz")
-            RequestID = Instance.EASave("Attribute", "AttributeID", Fields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            Instance = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            RequestID = bizObject.EASave("Attribute", "AttributeID", Fields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
 
             Me.DBID.Text = RequestID
 
             LastModifiedByLogin = Session("LoginID")
-            Instance = CreateObject("EasyAccess.biz")
-            blnCreateVariance = Instance.CheckNotificationCriteria(Me.DBID.Text(), LastModifiedByLogin, "Attribute", Session("LoginType"), Session("LoginID"), Session.SessionID)
-            Instance = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            blnCreateVariance = bizObject.CheckNotificationCriteria(Me.DBID.Text(), LastModifiedByLogin, "Attribute", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         Else
             NewRequestID = CLng(Me.DBID.Text)
             TransactionLogFields = "AttributeID = " & CStr(NewRequestID)
             LastModifiedByLogin = Session("LoginID")
 
-            Instance = CreateObject("EasyAccess.biz")
-            RequestID = Instance.EAUpdate(NewRequestID, "Attribute", TransactionLogFields, LastModifiedByLogin, Fields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            Instance = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            RequestID = bizObject.EAUpdate(NewRequestID, "Attribute", TransactionLogFields, LastModifiedByLogin, Fields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
 
         SaveAttribute.Text = Application(Session("Language") & " Modify")

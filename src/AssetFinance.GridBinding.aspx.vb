@@ -87,19 +87,19 @@ Err_Handler:
         'The class variables are saved in the Application_Error global.asax 
         'If EA.biz has terminated, re-create it/them to maintain current user session
         '***********************************************************
-        Dim entity As Object
-        entity = CreateObject("EasyAccess.biz")
+        Dim bizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
         'check if this Agents Status is still Logged In (Logged in or logged out)
         Dim rs As ADODB.Recordset
-        rs = entity.EAGet("Agents", "Status", "AgentID ='" & NewID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        rs = bizObject.EAGet("Agents", "Status", "AgentID ='" & NewID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rs.EOF Then
             StillLoggedIn = False
             rs.Close()
             'There were no records for this id in the Agents table, 
             'then may it is one of LDAP users in the LDAPLogin table
-            entity = Nothing
-            entity = CreateObject("EasyAccess.biz")
-            rs = entity.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & NewID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            rs = bizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & NewID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If rs.EOF Then
                 'The user is really logged out 
@@ -124,7 +124,7 @@ Err_Handler:
 
         End If
         rs.Close()
-        entity = Nothing
+        bizObject = Nothing
         Exit Function
 
 Err_Handler:

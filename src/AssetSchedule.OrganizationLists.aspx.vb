@@ -19,7 +19,7 @@ Partial Public Class AssetSchedule
 
         Dim rst = New ADODB.Recordset
         Dim lngCountSite
-        Dim rstCount
+        Dim bizObject
         lngCountSite = 0
 
         Dim strBusinessUnit As String
@@ -42,11 +42,11 @@ Partial Public Class AssetSchedule
             ScheduleSite.Items.Item(0).Text = " "
             ScheduleSite.Items.Item(0).Value = 0
             lngCountSite = 0
-            rstCount = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
 
             ' Apostrophes are doubled so that a name such as O'Neil stays one SQL string
             ' literal. Results come back ordered by SiteName.
-            rst = rstCount.EAGet("Site", "SiteID, SiteName", "BusinessUnitName = '" & Replace(Trim(strBusinessUnit), "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rst = bizObject.EAGet("Site", "SiteID, SiteName", "BusinessUnitName = '" & Replace(Trim(strBusinessUnit), "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rst.EOF Then
                 rst.MoveFirst()
                 Do While Not rst.EOF
@@ -67,7 +67,7 @@ Partial Public Class AssetSchedule
             End If
             ' The recordset is closed whether or not it returned any rows.
             rst.Close()
-            rstCount = Nothing
+            bizObject = Nothing
         End If
         ' These lists are cleared on every business unit change, blank or not, so
         ' organizations and departments from an earlier choice never remain.
@@ -84,7 +84,7 @@ Partial Public Class AssetSchedule
 
 ErrorHandler:
         If Not rst Is Nothing AndAlso rst.State <> 0 Then rst.Close()
-        rstCount = Nothing
+        bizObject = Nothing
     End Sub
 
     Private Sub ScheduleSite_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ScheduleSite.SelectedIndexChanged
@@ -92,7 +92,7 @@ ErrorHandler:
 
         Dim rst = New ADODB.Recordset
         Dim lngCountSite
-        Dim rstCount
+        Dim bizObject
         lngCountSite = 0
 
         Dim strSite As String = ScheduleSite.SelectedItem.Text
@@ -102,9 +102,9 @@ ErrorHandler:
             Organization.Items.Item(0).Text = " "
             Organization.Items.Item(0).Value = 0
             lngCountSite = 0
-            rstCount = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
 
-            rst = rstCount.EAGet("Organization", "OrganizationID, OrganizationName", "SiteName = '" & Replace(Trim(strSite), "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rst = bizObject.EAGet("Organization", "OrganizationID, OrganizationName", "SiteName = '" & Replace(Trim(strSite), "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rst.EOF Then
                 rst.MoveFirst()
                 Do While Not rst.EOF
@@ -118,7 +118,7 @@ ErrorHandler:
                 Loop
             End If
             rst.Close()
-            rstCount = Nothing
+            bizObject = Nothing
         End If
 
         ' In this handler the blank entry has empty text and an empty value. It is not the " "
@@ -135,7 +135,7 @@ ErrorHandler:
 
 ErrorHandler:
         If Not rst Is Nothing AndAlso rst.State <> 0 Then rst.Close()
-        rstCount = Nothing
+        bizObject = Nothing
     End Sub
 
     Private Sub Organization_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Organization.SelectedIndexChanged
@@ -147,7 +147,7 @@ ErrorHandler:
 
         Dim rst = New ADODB.Recordset
         Dim lngCountSite
-        Dim rstCount
+        Dim bizObject
         lngCountSite = 0
 
         Dim strOrganization As String = Organization.SelectedItem.Text
@@ -157,9 +157,9 @@ ErrorHandler:
             Me.Department.Items.Item(0).Text = " "
             Me.Department.Items.Item(0).Value = 0
             lngCountSite = 0
-            rstCount = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
 
-            rst = rstCount.EAGet("Department", "DepartmentID, DepartmentName", "OrganizationName = '" & Replace(Trim(strOrganization), "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rst = bizObject.EAGet("Department", "DepartmentID, DepartmentName", "OrganizationName = '" & Replace(Trim(strOrganization), "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rst.EOF Then
                 rst.MoveFirst()
                 Do While Not rst.EOF
@@ -173,7 +173,7 @@ ErrorHandler:
                 Loop
             End If
             rst.Close()
-            rstCount = Nothing
+            bizObject = Nothing
         End If
         If Trim(strOrganization) = "" Then
             Me.Department.Items.Clear()
@@ -184,7 +184,7 @@ ErrorHandler:
 
 ErrorHandler:
         If Not rst Is Nothing AndAlso rst.State <> 0 Then rst.Close()
-        rstCount = Nothing
+        bizObject = Nothing
     End Sub
 
     Private Sub Department_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Department.SelectedIndexChanged
@@ -196,7 +196,7 @@ ErrorHandler:
 
         Dim rst = New ADODB.Recordset
         Dim lngCountSite
-        Dim rstCount
+        Dim bizObject
         lngCountSite = 0
 
         Dim strBusinessUnit As String = BusinessUnit.SelectedItem.Text
@@ -212,13 +212,13 @@ ErrorHandler:
         AssignedTo.Items.Item(0).Text = " "
         If Not IsNothing(Me.Department.SelectedItem) And Not Trim(strDepartment) = "" Then
             lngCountSite = 0
-            rstCount = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
 
             ' Each level matches the selected name or a NULL. A contact not tied to a business
             ' unit, site, organization or department therefore shows for any choice at that
             ' level. Only the company name is trimmed; the other names are compared exactly as
             ' selected.
-            rst = rstCount.EAGet("Contact", _
+            rst = bizObject.EAGet("Contact", _
             "ContactID", _
                   "CompanyName = '" & Replace(Trim(strCompany), "'", "''") & "' and (BusinessUnitName = '" & Replace(strBusinessUnit, "'", "''") & "' OR BusinessUnitName IS NULL )" _
                 & "and (SiteName = '" & Replace(strSite, "'", "''") & "'OR SiteName IS NULL) and (OrganizationName = '" & Replace(strOrganization, "'", "''") & "' OR OrganizationName IS NULL) and " _
@@ -239,14 +239,14 @@ ErrorHandler:
                 Loop
             End If
             rst.Close()
-            rstCount = Nothing
+            bizObject = Nothing
         End If
 
         Exit Sub
 
 ErrorHandler:
         If Not rst Is Nothing AndAlso rst.State <> 0 Then rst.Close()
-        rstCount = Nothing
+        bizObject = Nothing
     End Sub
 
 End Class

@@ -118,7 +118,7 @@ Partial Class AssetSchedule
             LastModifiedDate.Text = Session("AssetSchedule_LastModifiedDate")
         End If
 
-        Dim myVB6Object As Object
+        Dim bizObject As Object
         Dim myADOR As New ADODB.Recordset
         Dim myADOR1 As New ADODB.Recordset
 
@@ -141,11 +141,11 @@ Partial Class AssetSchedule
 
                 ' Late-bound COM object. Every block creates its own instance and sets it to
                 ' Nothing when done, so no instance is shared between queries.
-                myVB6Object = CreateObject("EasyAccess.biz")
+                bizObject = CreateObject("EasyAccess.biz")
 
                 ' "1=1" applies no filter, so every company comes back, sorted by CompanyName. The
                 ' login type, login ID and session ID are passed on each call.
-                myADOR1 = myVB6Object.EAget("Company", "CompanyName, CompanyID", "1=1", 99999, "CompanyName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                myADOR1 = bizObject.EAget("Company", "CompanyName, CompanyID", "1=1", 99999, "CompanyName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                 If myADOR1.EOF = False Then
                     While myADOR1.EOF = False
@@ -158,7 +158,7 @@ Partial Class AssetSchedule
                 ' query.
                 myADOR1.Close()
 
-                myVB6Object = Nothing
+                bizObject = Nothing
 
             End If
         End If
@@ -178,11 +178,11 @@ Partial Class AssetSchedule
                 If IsNothing(Company.SelectedItem) = False Then
                     If Trim(Company.SelectedItem.Text) <> "" Then
 
-                        myVB6Object = CreateObject("EasyAccess.biz")
+                        bizObject = CreateObject("EasyAccess.biz")
 
                         ' Quotes are doubled so a name stays inside the SQL literal. For example,
                         ' Smith's Yard becomes 'Smith''s Yard'.
-                        myADOR1 = myVB6Object.EAGet("BusinessUnit", "BusinessUnitName, BusinessUnitID", "CompanyName = '" & Replace(Trim(Company.SelectedItem.Text), "'", "''") & "'", 99999, "BusinessUnitName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        myADOR1 = bizObject.EAGet("BusinessUnit", "BusinessUnitName, BusinessUnitID", "CompanyName = '" & Replace(Trim(Company.SelectedItem.Text), "'", "''") & "'", 99999, "BusinessUnitName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                         If myADOR1.EOF = False Then
                             While myADOR1.EOF = False
@@ -197,7 +197,7 @@ Partial Class AssetSchedule
 
                         myADOR1.Close()
 
-                        myVB6Object = Nothing
+                        bizObject = Nothing
 
                     End If
                 End If
@@ -207,8 +207,8 @@ Partial Class AssetSchedule
                 If Company.SelectedItem.Value = "" Then
                     If Trim(Company.SelectedItem.Text) = "" Then
 
-                        myVB6Object = CreateObject("EasyAccess.biz")
-                        myADOR1 = myVB6Object.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 99999, "BusinessUnitName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        bizObject = CreateObject("EasyAccess.biz")
+                        myADOR1 = bizObject.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 99999, "BusinessUnitName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                         If myADOR1.EOF = False Then
                             While myADOR1.EOF = False
@@ -221,7 +221,7 @@ Partial Class AssetSchedule
 
                         myADOR1.Close()
 
-                        myVB6Object = Nothing
+                        bizObject = Nothing
 
                     End If
 
@@ -244,9 +244,9 @@ Partial Class AssetSchedule
                 If IsNothing(BusinessUnit.SelectedItem) = False Then
                     If Trim(BusinessUnit.SelectedItem.Text) <> "" Then
 
-                        myVB6Object = CreateObject("EasyAccess.biz")
+                        bizObject = CreateObject("EasyAccess.biz")
 
-                        myADOR1 = myVB6Object.EAGet("Site", "SiteID, SiteName", "BusinessUnitName = '" & Replace(Trim(BusinessUnit.SelectedItem.Text), "'", "''") & "'", 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        myADOR1 = bizObject.EAGet("Site", "SiteID, SiteName", "BusinessUnitName = '" & Replace(Trim(BusinessUnit.SelectedItem.Text), "'", "''") & "'", 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                         If myADOR1.EOF = False Then
                             While myADOR1.EOF = False
@@ -259,7 +259,7 @@ Partial Class AssetSchedule
 
                         myADOR1.Close()
 
-                        myVB6Object = Nothing
+                        bizObject = Nothing
 
                     End If
                 End If
@@ -281,11 +281,11 @@ Partial Class AssetSchedule
 
                                     ScheduleSite.Items.Add(New System.Web.UI.WebControls.ListItem("", ""))
 
-                                    myVB6Object = CreateObject("EasyAccess.biz")
+                                    bizObject = CreateObject("EasyAccess.biz")
                                     ' Val reads only leading digits. "12" gives 12, and a value
                                     ' with no leading digits gives 0, which matches sites whose
                                     ' CompanyID is 0.
-                                    myADOR1 = myVB6Object.EAGet("Site", "SiteID, SiteName", "(CompanyID = " & Val(Company.SelectedItem.Value) & ") and (BusinessUnitID = 0 or BusinessUnitID Is Null)", 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                                    myADOR1 = bizObject.EAGet("Site", "SiteID, SiteName", "(CompanyID = " & Val(Company.SelectedItem.Value) & ") and (BusinessUnitID = 0 or BusinessUnitID Is Null)", 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                                     If myADOR1.EOF = False Then
                                         While myADOR1.EOF = False
@@ -298,7 +298,7 @@ Partial Class AssetSchedule
 
                                     myADOR1.Close()
 
-                                    myVB6Object = Nothing
+                                    bizObject = Nothing
 
                                 End If
                             End If
@@ -309,8 +309,8 @@ Partial Class AssetSchedule
                 ' With neither company nor business unit named, the sites tied to neither are
                 ' appended to the list.
                 If Trim(Company.SelectedItem.Text) = "" And Trim(BusinessUnit.SelectedItem.Text) = "" Then
-                    myVB6Object = CreateObject("EasyAccess.biz")
-                    myADOR1 = myVB6Object.EAGet("Site", "SiteID, SiteName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null)", 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    bizObject = CreateObject("EasyAccess.biz")
+                    myADOR1 = bizObject.EAGet("Site", "SiteID, SiteName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null)", 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                     If myADOR1.EOF = False Then
                         While myADOR1.EOF = False
@@ -323,7 +323,7 @@ Partial Class AssetSchedule
 
                     myADOR1.Close()
 
-                    myVB6Object = Nothing
+                    bizObject = Nothing
 
                 End If
 
@@ -346,11 +346,11 @@ Partial Class AssetSchedule
                 If IsNothing(ScheduleSite.SelectedItem) = False Then
                     If Trim(ScheduleSite.SelectedItem.Text) <> "" Then
 
-                        myVB6Object = CreateObject("EasyAccess.biz")
+                        bizObject = CreateObject("EasyAccess.biz")
 
                         ' Organizations are matched by site name, so the site list must already
                         ' hold its final selection at this point.
-                        myADOR1 = myVB6Object.EAGet("Organization", "OrganizationID, OrganizationName", "SiteName = '" & Replace(Trim(ScheduleSite.SelectedItem.Text), "'", "''") & "'", 99999, "OrganizationName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        myADOR1 = bizObject.EAGet("Organization", "OrganizationID, OrganizationName", "SiteName = '" & Replace(Trim(ScheduleSite.SelectedItem.Text), "'", "''") & "'", 99999, "OrganizationName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                         If myADOR1.EOF = False Then
                             While myADOR1.EOF = False
@@ -363,7 +363,7 @@ Partial Class AssetSchedule
 
                         myADOR1.Close()
 
-                        myVB6Object = Nothing
+                        bizObject = Nothing
 
                     End If
                 End If
@@ -372,8 +372,8 @@ Partial Class AssetSchedule
                 ' to none of them added.
                 If Trim(Company.SelectedItem.Text) = "" And Trim(BusinessUnit.SelectedItem.Text) = "" And Trim(ScheduleSite.SelectedItem.Text) = "" Then
 
-                    myVB6Object = CreateObject("EasyAccess.biz")
-                    myADOR1 = myVB6Object.EAGet("Organization", "OrganizationID, OrganizationName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null)", 99999, "OrganizationName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    bizObject = CreateObject("EasyAccess.biz")
+                    myADOR1 = bizObject.EAGet("Organization", "OrganizationID, OrganizationName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null)", 99999, "OrganizationName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
 
                     If myADOR1.EOF = False Then
@@ -387,7 +387,7 @@ Partial Class AssetSchedule
 
                     myADOR1.Close()
 
-                    myVB6Object = Nothing
+                    bizObject = Nothing
 
                 End If
 
@@ -415,11 +415,11 @@ Partial Class AssetSchedule
                 If IsNothing(Organization.SelectedItem) = False Then
                     If Trim(Organization.SelectedItem.Text) <> "" Then
 
-                        myVB6Object = CreateObject("EasyAccess.biz")
+                        bizObject = CreateObject("EasyAccess.biz")
 
                         ' Departments are matched by organization name, so the organization list
                         ' must be rebuilt before this point.
-                        myADOR1 = myVB6Object.EAGet("Department", "DepartmentID, DepartmentName", "OrganizationName = '" & Replace(Trim(Organization.SelectedItem.Text), "'", "''") & "'", 99999, "DepartmentName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        myADOR1 = bizObject.EAGet("Department", "DepartmentID, DepartmentName", "OrganizationName = '" & Replace(Trim(Organization.SelectedItem.Text), "'", "''") & "'", 99999, "DepartmentName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                         If myADOR1.EOF = False Then
                             While myADOR1.EOF = False
@@ -432,7 +432,7 @@ Partial Class AssetSchedule
 
                         myADOR1.Close()
 
-                        myVB6Object = Nothing
+                        bizObject = Nothing
 
                     End If
                 End If
@@ -440,8 +440,8 @@ Partial Class AssetSchedule
                 ' Only when all four upper levels are blank are departments tied to no company,
                 ' business unit, site or organization added.
                 If Trim(Company.SelectedItem.Text) = "" And Trim(BusinessUnit.SelectedItem.Text) = "" And Trim(ScheduleSite.SelectedItem.Text) = "" And Trim(Organization.SelectedItem.Text) = "" Then
-                    myVB6Object = CreateObject("EasyAccess.biz")
-                    myADOR1 = myVB6Object.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 99999, "DepartmentName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    bizObject = CreateObject("EasyAccess.biz")
+                    myADOR1 = bizObject.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 99999, "DepartmentName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                     If myADOR1.EOF = False Then
                         While myADOR1.EOF = False
@@ -454,7 +454,7 @@ Partial Class AssetSchedule
 
                     myADOR1.Close()
 
-                    myVB6Object = Nothing
+                    bizObject = Nothing
 
                 End If
 

@@ -388,10 +388,10 @@ err_Handler:
     End Sub
     Function GetServerTime() As Date
         If Session("Tracing") = "False" Then On Error GoTo err_Handler
-        Dim objDateTime
-        objDateTime = CreateObject("BeldaLia.biz")
-        GetServerTime = objDateTime.GetServerTime()
-        objDateTime = Nothing
+        Dim bizObject
+        bizObject = CreateObject("BeldaLia.biz")
+        GetServerTime = bizObject.GetServerTime()
+        bizObject = Nothing
         Exit Function
 Err_Handler:
         Return Now

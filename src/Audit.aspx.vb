@@ -271,15 +271,15 @@ ErrorHandler:
         ' Single quotes are doubled only in this first argument. The raw LoginID is still passed
         ' further down as the caller identity.
         Dim LoginID As String = Replace(CType(Session("LoginID"), String), "'", "''")
-        Dim x As Object
-        x = CreateObject("BizClass.NET")
+        Dim bizObject As Object
+        bizObject = CreateObject("BizClass.NET")
         Dim ReturnCode As Boolean
-        ReturnCode = x.SaveAgentStatus(LoginID, _
+        ReturnCode = bizObject.SaveAgentStatus(LoginID, _
             "Logged Out", _
             Session("LoginType"), _
             Session("LoginID"), _
             Session.SessionID)
-        x = Nothing
+        bizObject = Nothing
 
         ' The status is saved before Abandon because that call reads LoginType, LoginID and the
         ' session ID from the session being ended.
@@ -424,8 +424,8 @@ ErrorHandler:
             Exit Sub
         End If
 
-        Dim x As Object
-        x = CreateObject("BizClass.NET")
+        Dim bizObject As Object
+        bizObject = CreateObject("BizClass.NET")
 
         Dim SortByField As Object
         Dim SortByOrder As Object
@@ -448,7 +448,7 @@ ErrorHandler:
             ActionHeader = CType(Application(Session("Language") & " Action"), String)
             WhereString = CType("ID = " & IncidentID & " And (EAModule = 'Incident' Or EAModule = 'IncidentWorklog')", String)
             Dim AuditFieldDS As DataSet
-            AuditFieldDS = x.EAGet("Audit", _
+            AuditFieldDS = bizObject.EAGet("Audit", _
                 ReturnString, _
                 WhereString, _
                 999, _
@@ -477,7 +477,7 @@ ErrorHandler:
 
             Dim NotificationAuditDS As DataSet
 
-            NotificationAuditDS = x.EAGet("NotificationAudit", _
+            NotificationAuditDS = bizObject.EAGet("NotificationAudit", _
                 ReturnString, _
                 WhereString, _
                 999, _
@@ -503,7 +503,7 @@ ErrorHandler:
 
             Dim EscalationAuditDS As DataSet
 
-            EscalationAuditDS = x.EAGet("EscalationAudit", _
+            EscalationAuditDS = bizObject.EAGet("EscalationAudit", _
                 ReturnString, _
                 WhereString, _
                 999, _
@@ -590,7 +590,7 @@ ErrorHandler:
         End If
 
         Audit.Dispose()
-        x = Nothing
+        bizObject = Nothing
 ErrorHandler:
     End Sub
 

@@ -31,7 +31,7 @@ Partial Public Class BusinessUnit
 
         Dim Result As String
         Dim SearchCriteriaRecordSet As ADODB.Recordset
-        Dim Conn As Object
+        Dim bizObject As Object
         Dim SearchCriteria As String
 
         SearchCriteriaRecordSet = New ADODB.RecordsetClass()
@@ -40,11 +40,11 @@ Partial Public Class BusinessUnit
         ' value is missing, the criteria are incomplete, the call fails and the error is trapped
         ' above.
         SearchCriteria = "JournalEntryID = " & Session("RecordLockBusinessUnitJournalEntryID") & " And EAModuleID = " & Session("RecordLockBusinessUnitID") & " And EAModule = 'BusinessUnit'"
-        Conn = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
 
-        Result = Conn.EADelete("JournalEntry", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Result = bizObject.EADelete("JournalEntry", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        Conn = Nothing
+        bizObject = Nothing
 
         ' The deleted row can no longer be highlighted or locked. The page index is cleared so the
         ' rebind starts on the first page, even if the current page is now empty.

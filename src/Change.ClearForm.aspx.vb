@@ -15,7 +15,7 @@ Partial Public Class Change
         Dim rs As ADODB.Recordset
         Dim value As VariantType
         Dim result As Object
-        Dim optArg As Object
+        Dim bizObject As Object
         Dim WhereClause As String
         ' A lock is released only if this session recorded one.
         If IsNothing(Session("RecordLockChangeID")) = False Then
@@ -25,9 +25,9 @@ Partial Public Class Change
             ' e.g. O'Brien becomes O''Brien. Only the lock row owned by this login, for module
             ' Change and this ID, is deleted.
             WhereClause = "LockOwner = '" & Replace(Session("LoginID"), "'", "''") & "' and EAModule = 'Change' and EAModuleID = " & value
-            optArg = CreateObject("BizClass.NET")
-            result = optArg.EADelete("RecordLock", WhereClause, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            optArg = Nothing
+            bizObject = CreateObject("BizClass.NET")
+            result = bizObject.EADelete("RecordLock", WhereClause, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
         FirstName.Text = ""
         LastName.Text = ""

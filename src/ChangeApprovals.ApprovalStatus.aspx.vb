@@ -10,7 +10,7 @@ Partial Public Class ChangeApprovals
 
         Dim MyValueKeysArray(255) As Object
         Dim DBConnectionString As String
-        Dim oApproval, oAgent, con, ContainerID, result As Object
+        Dim oApproval, oAgent, bizObject, ContainerID, result As Object
         Dim MyDateTime As String
         Dim MyApprovalID As Long
 
@@ -23,8 +23,8 @@ Partial Public Class ChangeApprovals
 
             RejectionReason.Items.Add(" ")
 
-            con = CreateObject("EasyAccess.biz")
-            rejectionReasons = con.eaget("RejectionReason", "RejectionReason", "EAModule='Approval'", 9999, "RejectionReasonID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            rejectionReasons = bizObject.eaget("RejectionReason", "RejectionReason", "EAModule='Approval'", 9999, "RejectionReasonID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not rejectionReasons.EOF Then
                 rejectionReasons.MoveFirst()
@@ -36,7 +36,7 @@ Partial Public Class ChangeApprovals
             End While
 
             rejectionReasons.Close()
-            con = Nothing
+            bizObject = Nothing
 
         End If
 
@@ -165,7 +165,7 @@ PROC_ERR:
         End If
 
         Dim MyApproverName As String
-        Dim con, result As Object
+        Dim bizObject, result As Object
 
         If Session("IsAdmin") = False Then
 
@@ -191,9 +191,9 @@ PROC_ERR:
 
                     If Not Trim(ApprovalGroup.SelectedItem.Text) = "" Then
 
-                        con = CreateObject("EasyAccess.biz")
-                        result = con.CheckAgentInGroup(Session("LoginID"), ApprovalGroup.SelectedItem.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                        con = Nothing
+                        bizObject = CreateObject("EasyAccess.biz")
+                        result = bizObject.CheckAgentInGroup(Session("LoginID"), ApprovalGroup.SelectedItem.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                        bizObject = Nothing
 
                         If (result = False) Then
                             '-----------------------

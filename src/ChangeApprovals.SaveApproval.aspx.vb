@@ -26,7 +26,7 @@ Partial Public Class ChangeApprovals
         Dim rsCount As New ADODB.Recordset
 
         Dim bDeliverable As Boolean
-        Dim objReturn1 As Object
+        Dim bizObject As Object
 
         If Trim(Comments.Text) = "" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Please enter the Approval Description.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
@@ -185,13 +185,13 @@ Partial Public Class ChangeApprovals
 
         If Trim(DBID.Text) = "" Then
 
-            objReturn1 = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
 
-            With objReturn1
+            With bizObject
                 objResultsRS = .EASave("Approval", "ApprovalID", arrFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
             End With
 
-            objReturn1 = Nothing
+            bizObject = Nothing
             DBID.Text = objResultsRS
             ApprovalsLabel.Text = Application.Item(Session("Language") & " Approval") & " " & objResultsRS & Application.Item(Session("Language") & " For Change") & " " & (Session("RecordLockChangeID"))
 

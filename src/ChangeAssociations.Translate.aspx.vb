@@ -91,12 +91,12 @@ Err_Renamed:
         ' value instead of raising.
         If Session("Tracing") = "False" Then On Error GoTo Err_Renamed
         ' The server object is late-bound, so a wrong member name fails only at run time.
-        Dim server As Object = CreateObject("EasyAccess.biz")
+        Dim bizObject As Object = CreateObject("EasyAccess.biz")
 
         Dim retdate As Date
         ' The time comes from the business server rather than the web server's clock.
-        retdate = server.GetServerTime
-        server = Nothing
+        retdate = bizObject.GetServerTime
+        bizObject = Nothing
         Return retdate
 Err_Renamed:
         Return retdate

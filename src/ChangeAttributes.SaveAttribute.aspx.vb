@@ -11,7 +11,7 @@ Partial Public Class ChangeAttributes
         Dim Result As DataSet
         Dim Success As Boolean
         Dim ChangesID As Long
-        Dim ChangeID As Object
+        Dim bizObject As Object
         Dim TheID As Long
         Dim Criteria As String
         Dim Tnow As String
@@ -45,8 +45,8 @@ Partial Public Class ChangeAttributes
 
         If DBID.Text = "" Then
             'look for the name in the database before creating one...
-            ChangeID = CreateObject("BizClass.NET")
-            Result = ChangeID.EAGet("Attribute", "*", "Attribute = '" & Replace(Trim(Attribute.Text), "'", "''") & "' and EAModule = 'Change' and EAModuleID = " & Session("RecordLockChangeID"), 9999, "Attribute Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("BizClass.NET")
+            Result = bizObject.EAGet("Attribute", "*", "Attribute = '" & Replace(Trim(Attribute.Text), "'", "''") & "' and EAModule = 'Change' and EAModuleID = " & Session("RecordLockChangeID"), 9999, "Attribute Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Result.Tables(0).Rows.Count > 0 Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & _
                     " This Attribute already exists.") & _
@@ -55,7 +55,7 @@ Partial Public Class ChangeAttributes
                 Exit Sub
             End If
             Result.Dispose()
-            ChangeID = Nothing
+            bizObject = Nothing
 
             If DBID.Text = "" Then
                 'Build created info
@@ -88,16 +88,16 @@ Partial Public Class ChangeAttributes
             If Trim(Session("LoginID")).Length Then
                 EAValues(8) = "LastModifiedBy = '" & Trim(Replace(Session("LoginID"), "'", "''")) & "'"
             End If
-            ChangeID = CreateObject("BizClass.NET")
-            ChangesID = ChangeID.EASave("Attribute", "AttributeID", EAValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            ChangeID = Nothing
+            bizObject = CreateObject("BizClass.NET")
+            ChangesID = bizObject.EASave("Attribute", "AttributeID", EAValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
 
             DBID.Text = ChangesID
 
             LoginID = Session("LoginID")
-            ChangeID = CreateObject("BizClass.NET")
-            Success = ChangeID.CheckNotificationCriteria(DBID.Text, LoginID, "Attribute", Session("LoginType"), Session("LoginID"), Session.SessionID)
-            ChangeID = Nothing
+            bizObject = CreateObject("BizClass.NET")
+            Success = bizObject.CheckNotificationCriteria(DBID.Text, LoginID, "Attribute", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
 
             If Session("Auditing") = "Enabled" Then
                 Dim EAValues1(255) As Object
@@ -110,9 +110,9 @@ Partial Public Class ChangeAttributes
                 EAValues1(5) = "AuditDate = '" & CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow)) & "'"
                 EAValues1(6) = "BeforeValue = '" & Replace(Session("ChangeAttributeBeforeValue"), "'", "''") & "'"
                 EAValues1(7) = "AfterValue = '" & Replace(AttributeValueTextBox.Text, "'", "''") & "'"
-                ChangeID = CreateObject("BizClass.NET")
-                Success = ChangeID.EASave("Audit", "AuditID", EAValues1, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                ChangeID = Nothing
+                bizObject = CreateObject("BizClass.NET")
+                Success = bizObject.EASave("Audit", "AuditID", EAValues1, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
             End If
         Else
             'Build update Criteria
@@ -122,9 +122,9 @@ Partial Public Class ChangeAttributes
             Dim dtNow As Date = Now
             EAValues(6) = "LastModifiedDate = '" & CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow)) & "'"
             EAValues(8) = "LastModifiedBy = '" & Trim(Replace(Session("LoginID"), "'", "''")) & "'"
-            ChangeID = CreateObject("BizClass.NET")
-            ChangesID = ChangeID.EAUpdate(TheID, "Attribute", Criteria, LoginID, EAValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            ChangeID = Nothing
+            bizObject = CreateObject("BizClass.NET")
+            ChangesID = bizObject.EAUpdate(TheID, "Attribute", Criteria, LoginID, EAValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
             If Session("Auditing") = "Enabled" Then
                 Dim EAValuesA(255) As Object
                 EAValuesA(0) = "ID = " & Session("RecordLockChangeID")
@@ -135,9 +135,9 @@ Partial Public Class ChangeAttributes
                 EAValuesA(5) = "AuditDate = '" & CStr(Year(dtNow)) & "-" & CStr(Month(dtNow)) & "-" & CStr(Day(dtNow)) & " " & CStr(Hour(dtNow)) & ":" & CStr(Minute(dtNow)) & ":" & CStr(Second(dtNow)) & "'"
                 EAValuesA(6) = "BeforeValue = '" & Replace(Session("ChangeAttributeBeforeValue"), "'", "''") & "'"
                 EAValuesA(7) = "AfterValue = '" & Replace(AttributeValueTextBox.Text, "'", "''") & "'"
-                ChangeID = CreateObject("BizClass.NET")
-                Success = ChangeID.EASave("Audit", "AuditID", EAValuesA, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                ChangeID = Nothing
+                bizObject = CreateObject("BizClass.NET")
+                Success = bizObject.EASave("Audit", "AuditID", EAValuesA, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
             End If
         End If
 

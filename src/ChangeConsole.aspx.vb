@@ -697,13 +697,13 @@ ErrorHandler:
         Dim RecID As VariantType
         If Not IsNothing(Session("RecordLockChangeID")) Then
             Dim strTemp As String
-            Dim tempconn As Object
+            Dim bizObject As Object
             strTemp = ""
             RecID = Session("RecordLockChangeID")
             strTemp = "LockOwner = '" & Replace(CType(Session("LoginID"), String), "'", "''") & "' and EAModule = 'Change' and EAModuleID = " & CStr(RecID)
-            tempconn = CreateObject("BizClass.NET")
-            tempconn.EADelete("RecordLock", strTemp, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            tempconn = Nothing
+            bizObject = CreateObject("BizClass.NET")
+            bizObject.EADelete("RecordLock", strTemp, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
         'Delete any DirtyData for this UserID
         Dim delConnObject As bizClass

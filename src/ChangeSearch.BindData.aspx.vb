@@ -193,19 +193,19 @@ ErrHandler:
         Dim SafeLoginID As String
         SafeLoginID = Replace(Session("LoginID"), "'", "''")
 
-        Dim B As Object
+        Dim bizObject As Object
         Dim i As Boolean
         Dim Y As Object
-        B = CreateObject("EasyAccess.biz") 'Calls class that processes stored procedures
-        Rs = B.EAGet("Agents", "Status", "AgentID ='" & SafeLoginID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz") 'Calls class that processes stored procedures
+        Rs = bizObject.EAGet("Agents", "Status", "AgentID ='" & SafeLoginID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If Rs.EOF Then 'If there is not an agent see if it is an ldap user.
             StillLoggedIn = False
             Rs.Close()
-            B = Nothing
+            bizObject = Nothing
 
-            B = CreateObject("EasyAccess.biz") 'Calls class that processes stored procedures
-            Rs = B.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & SafeLoginID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz") 'Calls class that processes stored procedures
+            Rs = bizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & SafeLoginID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Rs.EOF Then
                 StillLoggedIn = False
             Else
@@ -228,7 +228,7 @@ ErrHandler:
             End If
         End If
         Rs.Close()
-        B = Nothing
+        bizObject = Nothing
 
         Exit Function
 ErrHandler:

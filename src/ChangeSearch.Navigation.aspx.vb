@@ -291,7 +291,7 @@ ErrorHandler:
 
     Sub ClearDirtyData()
         Dim sSQL As String
-        Dim rsOpModule As Object
+        Dim bizObject As Object
         Dim myRs As Object
         Dim NewBiz As bizClass
 
@@ -307,11 +307,11 @@ ErrorHandler:
             ' out-of-Int32 value raises an error, which skips both the lock delete and
             ' ClearChangeDirtyData. Doubling quotes turns a login like a'b into a''b.
             sSQL = "LockOwner = '" & Replace(Session("LoginID"), "'", "''") & "' and EAModule = 'Change' and EAModuleID = " & CStr(CInt(Session("RecordLockChangeID")))
-            rsOpModule = CreateObject("BizClass.NET")
+            bizObject = CreateObject("BizClass.NET")
             ' Deletes only locks owned by this login on this change, so another user's lock is
             ' never touched.
-            myRs = rsOpModule.EADelete("RecordLock", sSQL, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            rsOpModule = Nothing
+            myRs = bizObject.EADelete("RecordLock", sSQL, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
 
         'Call the clear dirty data function to clear the CGI form

@@ -692,14 +692,14 @@ err_Renamed:
         'ok, now go get it.  First, see how many rows you are going to have:
 
         maxRows = Session("MaxRows")
-        Dim PagingRecord As Object
+        Dim bizObject As Object
         'create object
-        PagingRecord = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         'put in values for object
         If Session("ShowInDatagrid") = "Available Tasks" Then
-            BaseRecord = PagingRecord.EAGet("Task", "TaskID, Status, ContactID, Phone, Priority, Sequence, Implementor, Summary, 'Add' as C4, 'Add' as C5, TaskID as C6", criteria, maxRows, Session("ChangeTaskSortColumn") & " " & Session("ChangeTaskSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
+            BaseRecord = bizObject.EAGet("Task", "TaskID, Status, ContactID, Phone, Priority, Sequence, Implementor, Summary, 'Add' as C4, 'Add' as C5, TaskID as C6", criteria, maxRows, Session("ChangeTaskSortColumn") & " " & Session("ChangeTaskSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
         Else
-            BaseRecord = PagingRecord.EAGet("Task", "TaskID, Status, ContactID, Phone, Priority, Sequence, Implementor, Summary, 'Remove' as C4, 'Remove' as C5, TaskID as C6", criteria, maxRows, Session("ChangeTaskSortColumn") & " " & Session("ChangeTaskSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
+            BaseRecord = bizObject.EAGet("Task", "TaskID, Status, ContactID, Phone, Priority, Sequence, Implementor, Summary, 'Remove' as C4, 'Remove' as C5, TaskID as C6", criteria, maxRows, Session("ChangeTaskSortColumn") & " " & Session("ChangeTaskSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
 
         NumberOfRows = BaseRecord.RecordCount
@@ -828,7 +828,7 @@ err_Renamed:
 
         'Close the resources
         DataAdapter1.Dispose()
-        PagingRecord = Nothing
+        bizObject = Nothing
 
         'Highlight the sort column
         DataGrid1.Columns(Session("ChangeTaskSortColumnNumber")).HeaderStyle.BackColor = Color.Gainsboro
@@ -993,7 +993,7 @@ err_Renamed:
         NewChangeID = Session("HighlightedTaskID")
         Dim criteria As String
         Dim sLastModifiedBy As String
-        Dim dsTask As Object
+        Dim bizObject As Object
 
         criteria = "TaskID = " & NewChangeID
 
@@ -1001,10 +1001,10 @@ err_Renamed:
 
         FieldNames(0) = "EAModuleID = '' , EAModule = ''"
 
-        dsTask = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         Dim retVal As Object
-        retVal = dsTask.EAUpdate(NewChangeID, "Task", criteria, sLastModifiedBy, FieldNames, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        dsTask = Nothing
+        retVal = bizObject.EAUpdate(NewChangeID, "Task", criteria, sLastModifiedBy, FieldNames, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Put the no available in case you do another one
         RemoveTask.Text = Application.Item(Session("Language") & " Remove Task")
@@ -1076,7 +1076,7 @@ err_Renamed:
         Dim ChangeID As String
         Dim criteria As String
         Dim sLastModifiedBy As String
-        Dim dsTask As Object
+        Dim bizObject As Object
 
         'First, get the change id so you can assign the task to that change
         NewChangeID = Session("HighlightedTaskID")
@@ -1087,10 +1087,10 @@ err_Renamed:
 
         FieldNames(0) = "EAModule='Change', EAModuleID = '" & ChangeID & "'"
 
-        dsTask = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         Dim retVal As Object
-        retVal = dsTask.EAUpdate(NewChangeID, "Task", criteria, sLastModifiedBy, FieldNames, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        dsTask = Nothing
+        retVal = bizObject.EAUpdate(NewChangeID, "Task", criteria, sLastModifiedBy, FieldNames, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         Session.Remove("ChangeTaskPageIndex")
         DataGrid1.CurrentPageIndex = 0

@@ -77,10 +77,10 @@ Partial Public Class ChangeWorklog
 
             Instruction(3) = "WorkLogDate = '" & newSubmitDate & "'"
             Instruction(4) = "Agent = '" & Replace(CType(Session("LoginID"), String), "'", "''") & "'"
-            Dim changerecord As Object
+            Dim bizObject As Object
             ' The component is late-bound through COM, which relies on Option Strict Off.
-            changerecord = CreateObject("EasyAccess.biz")
-            checkreturn = changerecord.EAUpdate(WorklogID, "ChangeWorkLog", "WorklogID = " & WorklogID, Session("LoginID"), Instruction, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            checkreturn = bizObject.EAUpdate(WorklogID, "ChangeWorkLog", "WorklogID = " & WorklogID, Session("LoginID"), Instruction, Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
         ' The lock is released whether or not a save happened, so the next submit is not tied to
         ' this entry.
@@ -140,12 +140,12 @@ errorhandler:
         If Session("LoginType") = "LDAP-Contact" Then
             AgentID = "LDAP-Contact"
         End If
-        Dim changerecord As Object
-        changerecord = CreateObject("EasyAccess.biz")
+        Dim bizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
         Dim checkreturn As Boolean
-        checkreturn = changerecord.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        checkreturn = bizObject.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
         CheckPermissions = checkreturn
-        changerecord = Nothing
+        bizObject = Nothing
 errorhandler:
 
     End Function

@@ -12,24 +12,24 @@ Partial Class c
         Dim Results As Object
         Dim rs As New ADODB.Recordset
         Dim SQLStatement As String
-        Dim rsObj As Object
+        Dim bizObject As Object
         If Not Regex.IsMatch(DBID.Text, "^[0-9]+$") Then Exit Sub
-        rsObj = CreateObject("EasyAccess.biz")
-        Results = rsObj.DeleteComponent(DBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        rsObj = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Results = bizObject.DeleteComponent(DBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
-        rsObj = CreateObject("EasyAccess.biz")
-        Results = rsObj.EADelete("Finance", "EAModule = 'Component' and EAModuleID = " & DBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        rsObj = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Results = bizObject.EADelete("Finance", "EAModule = 'Component' and EAModuleID = " & DBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
-        rsObj = CreateObject("EasyAccess.biz")
-        Results = rsObj.EADelete("Attribute", "EAModule = 'Component' and EAModuleID = " & DBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        rsObj = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Results = bizObject.EADelete("Attribute", "EAModule = 'Component' and EAModuleID = " & DBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         SQLStatement = "(EAModule = 'Component' and EAModuleID = " & DBID.Text & ") or (AssociatedEAModule = 'Component' and AssociatedEAModuleID = " & DBID.Text & ")"
-        rsObj = CreateObject("EasyAccess.biz")
-        Results = rsObj.EADelete("Association", SQLStatement, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        rsObj = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Results = bizObject.EADelete("Association", SQLStatement, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         If Session("Auditing") = "Enabled" Then
             Dim SQLStatements(255) As Object
@@ -42,13 +42,13 @@ Partial Class c
             SQLStatements(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & _
                 ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
-            rsObj = CreateObject("EasyAccess.biz")
-            Results = rsObj.EASave("Audit", "AuditID", SQLStatements, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            rsObj = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            Results = bizObject.EASave("Audit", "AuditID", SQLStatements, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
-        rsObj = CreateObject("EasyAccess.biz")
-        Results = rsObj.EADelete("Attachments", "EAModule = 'Component' And EAModuleID = " & DBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        rsObj = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Results = bizObject.EADelete("Attachments", "EAModule = 'Component' And EAModuleID = " & DBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         AttachmentUNC = Session("AttachmentUNC")
         On Error Resume Next
@@ -95,11 +95,11 @@ error_Renamed:
         End If
 
         Dim Results As Boolean
-        Dim rsObj As Object
-        rsObj = CreateObject("EasyAccess.biz")
-        Results = rsObj.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim bizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
+        Results = bizObject.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
         CheckPermissions = Results
-        rsObj = Nothing
+        bizObject = Nothing
 error_Renamed:
     End Function
 
@@ -132,17 +132,17 @@ error_Renamed:
 
         Dim rs As ADODB.Recordset
         Dim Results As Object
-        Dim rsObj As Object
-        rsObj = CreateObject("EasyAccess.biz")
-        Results = rsObj.EAGet("Agents", "Status", "AgentID ='" & LoginID & "'", 1,
+        Dim bizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
+        Results = bizObject.EAGet("Agents", "Status", "AgentID ='" & LoginID & "'", 1,
             "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         rs = Results
         If rs.EOF Then
             StillLoggedIn = False
             rs.Close()
-            rsObj = Nothing
-            rsObj = CreateObject("EasyAccess.biz")
-            Results = rsObj.EAGet("LDAPLogin", "Status",
+            bizObject = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            Results = bizObject.EAGet("LDAPLogin", "Status",
                 "LDAPLoginID ='" & LoginID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             rs = Results
             If rs.EOF Then
@@ -167,7 +167,7 @@ error_Renamed:
             End If
         End If
         rs.Close()
-        rsObj = Nothing
+        bizObject = Nothing
 
 error_Renamed:
     End Function
@@ -208,9 +208,9 @@ error_Renamed:
             Tier2.Items.Add("")
             Tier3.Items.Add("")
             Tier4.Items.Add("")
-            Dim rsObj As Object
-            rsObj = CreateObject("EasyAccess.biz")
-            Results = rsObj.EASelect("Select Distinct Version FROM Categorizations WHERE " &
+            Dim bizObject As Object
+            bizObject = CreateObject("EasyAccess.biz")
+            Results = bizObject.EASelect("Select Distinct Version FROM Categorizations WHERE " &
                 "(EAModule = 'Asset' or EAModule = '' or EAModule is Null) AND Product = '" & Replace(Trim(Tmp),
                 "'", "''") & "' ORDER BY Version", Session("LoginType"), Session("LoginID"), Session.SessionID)
             rs = Results
@@ -221,7 +221,7 @@ error_Renamed:
                 Loop
             End If
             rs.Close()
-            rsObj = Nothing
+            bizObject = Nothing
         Else
             Tier2.Items.Clear()
             Tier3.Items.Clear()

@@ -178,7 +178,7 @@ Partial Public Class c
         Dim rs As New ADODB.Recordset
         ' Late bound, so EAget and EAGet below reach the same method; VB late binding ignores
         ' case. This needs Option Strict Off.
-        Dim x = Nothing
+        Dim bizObject = Nothing
 
         If Not IsNothing(Session("ComponentCompany")) Then
             ' The compare is exact and not trimmed, so a difference only in spaces still triggers
@@ -191,10 +191,10 @@ Partial Public Class c
                     Me.Company.Items.Add(New ListItem(CStr(Session("ComponentCompany")), CStr(Session("ComponentCompany"))))
                 End If
                 Me.Company.Items.Add(New ListItem("", ""))
-                x = CreateObject("EasyAccess.biz")
+                bizObject = CreateObject("EasyAccess.biz")
                 ' Every lookup passes the login type, login ID and session ID along with the
                 ' table, the columns, the filter and the sort column.
-                rs = x.EAget( _
+                rs = bizObject.EAget( _
                     "Company", _
                     "CompanyName, CompanyID", _
                     "1=1", _
@@ -213,7 +213,7 @@ Partial Public Class c
                 ' Releasing the component reference after each lookup means the next one creates a
                 ' fresh instance.
                 rs.Close()
-                x = Nothing
+                bizObject = Nothing
             End If
         End If
 
@@ -231,10 +231,10 @@ Partial Public Class c
                 ' the saved and blank entries.
                 If Not IsNothing(Me.Company.SelectedItem) Then
                     If Trim(Me.Company.SelectedItem.Text) <> "" Then
-                        x = CreateObject("EasyAccess.biz")
+                        bizObject = CreateObject("EasyAccess.biz")
                         ' Single quotes are doubled so a name containing an apostrophe stays
                         ' inside the SQL string literal. For example, O'Neil becomes O''Neil.
-                        rs = x.EAGet( _
+                        rs = bizObject.EAGet( _
                             "BusinessUnit", _
                             "BusinessUnitName, BusinessUnitID", _
                             "CompanyName = '" & Replace(Trim(Me.Company.SelectedItem.Text), "'", "''") & "'", _
@@ -254,15 +254,15 @@ Partial Public Class c
                             Loop
                         End If
                         rs.Close()
-                        x = Nothing
+                        bizObject = Nothing
                     End If
                 End If
                 ' A company with no value and blank text lists the business units that belong to no
                 ' company, where CompanyID is 0 or null. These rows are appended after any
                 ' name-based rows.
                 If Me.Company.SelectedItem.Value = "" AndAlso Trim(Me.Company.SelectedItem.Text) = "" Then
-                    x = CreateObject("EasyAccess.biz")
-                    rs = x.EAGet( _
+                    bizObject = CreateObject("EasyAccess.biz")
+                    rs = bizObject.EAGet( _
                         "BusinessUnit", _
                         "BusinessUnitID, BusinessUnitName", _
                         "CompanyID = 0 or CompanyID Is Null", _
@@ -280,7 +280,7 @@ Partial Public Class c
                         Loop
                     End If
                     rs.Close()
-                    x = Nothing
+                    bizObject = Nothing
                 End If
             End If
         End If
@@ -298,8 +298,8 @@ Partial Public Class c
                 ' is the saved name entry.
                 If Not IsNothing(Me.BusinessUnit.SelectedItem) Then
                     If Trim(Me.BusinessUnit.SelectedItem.Text) <> "" Then
-                        x = CreateObject("EasyAccess.biz")
-                        rs = x.EAGet( _
+                        bizObject = CreateObject("EasyAccess.biz")
+                        rs = bizObject.EAGet( _
                             "Site", _
                             "SiteID, SiteName", _
                             "BusinessUnitName = '" & Replace(Trim(Me.BusinessUnit.SelectedItem.Text), "'", "''") & "'", _
@@ -317,7 +317,7 @@ Partial Public Class c
                             Loop
                         End If
                         rs.Close()
-                        x = Nothing
+                        bizObject = Nothing
                     End If
                 End If
                 If Not IsNothing(Me.Company.SelectedItem) Then
@@ -334,8 +334,8 @@ Partial Public Class c
                                 ComponentSite.Items.Add(New ListItem(CStr(Session("ComponentSite")), CStr(Session("ComponentSite"))))
                             End If
                             ComponentSite.Items.Add(New ListItem("", ""))
-                            x = CreateObject("EasyAccess.biz")
-                            rs = x.EAGet( _
+                            bizObject = CreateObject("EasyAccess.biz")
+                            rs = bizObject.EAGet( _
                                 "Site", _
                                 "SiteID, SiteName", _
                                 "(CompanyID = " & CLng(Me.Company.SelectedItem.Value) & ") and (BusinessUnitID = 0 or BusinessUnitID Is Null)", _
@@ -353,7 +353,7 @@ Partial Public Class c
                                 Loop
                             End If
                             rs.Close()
-                            x = Nothing
+                            bizObject = Nothing
                         End If
                     End If
                 End If
@@ -361,8 +361,8 @@ Partial Public Class c
                 ' a selected item. With both blank, unassigned sites are appended to whatever the
                 ' list already holds.
                 If Trim(Me.Company.SelectedItem.Text) = "" And Trim(Me.BusinessUnit.SelectedItem.Text) = "" Then
-                    x = CreateObject("EasyAccess.biz")
-                    rs = x.EAGet( _
+                    bizObject = CreateObject("EasyAccess.biz")
+                    rs = bizObject.EAGet( _
                         "Site", _
                         "SiteID, SiteName", _
                         "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null)", _
@@ -380,7 +380,7 @@ Partial Public Class c
                         Loop
                     End If
                     rs.Close()
-                    x = Nothing
+                    bizObject = Nothing
                 End If
             End If
         End If
@@ -398,8 +398,8 @@ Partial Public Class c
                 Organization.Items.Add(New ListItem("", ""))
                 If Not IsNothing(ComponentSite.SelectedItem) Then
                     If Trim(ComponentSite.SelectedItem.Text) <> "" Then
-                        x = CreateObject("EasyAccess.biz")
-                        rs = x.EAGet( _
+                        bizObject = CreateObject("EasyAccess.biz")
+                        rs = bizObject.EAGet( _
                             "Organization", _
                             "OrganizationID, OrganizationName", _
                             "SiteName = '" & Replace(Trim(ComponentSite.SelectedItem.Text), "'", "''") & "'", _
@@ -417,14 +417,14 @@ Partial Public Class c
                             Loop
                         End If
                         rs.Close()
-                        x = Nothing
+                        bizObject = Nothing
                     End If
                 End If
                 ' All three upper lists must have a selected item. When all are blank,
                 ' organizations with no company, business unit or site are appended.
                 If Trim(Me.Company.SelectedItem.Text) = "" And Trim(Me.BusinessUnit.SelectedItem.Text) = "" And Trim(ComponentSite.SelectedItem.Text) = "" Then
-                    x = CreateObject("EasyAccess.biz")
-                    rs = x.EAGet( _
+                    bizObject = CreateObject("EasyAccess.biz")
+                    rs = bizObject.EAGet( _
                         "Organization", _
                         "OrganizationID, OrganizationName", _
                         "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null)", _
@@ -442,7 +442,7 @@ Partial Public Class c
                         Loop
                     End If
                     rs.Close()
-                    x = Nothing
+                    bizObject = Nothing
                 End If
                 ' Discards every organization row added above and leaves only the blank entry
                 ' whenever the site has no value and either the business unit or the company has
@@ -467,8 +467,8 @@ Partial Public Class c
                 ' name is not blank.
                 If Not IsNothing(Organization.SelectedItem) Then
                     If Trim(Organization.SelectedItem.Text) <> "" Then
-                        x = CreateObject("EasyAccess.biz")
-                        rs = x.EAGet( _
+                        bizObject = CreateObject("EasyAccess.biz")
+                        rs = bizObject.EAGet( _
                             "Department", _
                             "DepartmentID, DepartmentName", _
                             "OrganizationName = '" & Replace(Trim(Organization.SelectedItem.Text), "'", "''") & "'", _
@@ -486,14 +486,14 @@ Partial Public Class c
                             Loop
                         End If
                         rs.Close()
-                        x = Nothing
+                        bizObject = Nothing
                     End If
                 End If
                 ' When all four upper lists are blank, departments tied to none of them are
                 ' appended.
                 If Trim(Me.Company.SelectedItem.Text) = "" And Trim(Me.BusinessUnit.SelectedItem.Text) = "" And Trim(ComponentSite.SelectedItem.Text) = "" And Trim(Organization.SelectedItem.Text) = "" Then
-                    x = CreateObject("EasyAccess.biz")
-                    rs = x.EAGet( _
+                    bizObject = CreateObject("EasyAccess.biz")
+                    rs = bizObject.EAGet( _
                         "Department", _
                         "DepartmentID, DepartmentName", _
                         "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", _
@@ -511,7 +511,7 @@ Partial Public Class c
                         Loop
                     End If
                     rs.Close()
-                    x = Nothing
+                    bizObject = Nothing
                 End If
                 ' Discards the department rows added above when any upper list has a value but the
                 ' organization has none, leaving only the blank entry.
@@ -526,7 +526,7 @@ Partial Public Class c
 ' nothing else is undone or logged.
 TryCatch:
         If Not IsNothing(rs) AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
-        x = Nothing
+        bizObject = Nothing
 
     End Sub
 

@@ -15,7 +15,7 @@ Partial Public Class c
 	If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
 
 		Dim oAdoRs As ADODB.Recordset
-		Dim oFlexiCapture As Object
+		Dim bizObject As Object
 		Dim lOrganizationID As Long
 
 		' Single quotes are doubled here, as in every filter built below, before the login ID is
@@ -45,9 +45,9 @@ Partial Public Class c
 			sName = Organization.SelectedItem.Text
 
 			' The COM object is late-bound, so EAGet is resolved only at run time.
-			oFlexiCapture = CreateObject("EasyAccess.biz")
+			bizObject = CreateObject("EasyAccess.biz")
 
-			oAdoRs = oFlexiCapture.EAGet("Organization", "OrganizationID", "OrganizationName = '" & Replace(sName, "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+			oAdoRs = bizObject.EAGet("Organization", "OrganizationID", "OrganizationName = '" & Replace(sName, "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
 			' With no matching row, any earlier RecordLockOrganizationID stays in the session.
 			' With several rows, only the first in name order is used.
@@ -60,7 +60,7 @@ Partial Public Class c
 			End If
 
 			oAdoRs.Close()
-			oFlexiCapture = Nothing
+			bizObject = Nothing
 
 		End If
 
@@ -83,7 +83,7 @@ ErrorHandler:
 	If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
 
 		Dim oAdoRs As ADODB.Recordset
-		Dim oFlexiCapture As Object
+		Dim bizObject As Object
 		Dim lDepartmentID As Long
 
 		If Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") Then
@@ -103,9 +103,9 @@ ErrorHandler:
 
 			sName = Department.SelectedItem.Text
 
-			oFlexiCapture = CreateObject("EasyAccess.biz")
+			bizObject = CreateObject("EasyAccess.biz")
 
-			oAdoRs = oFlexiCapture.EAGet("Department", "DepartmentID", "DepartmentName = '" & Replace(sName, "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+			oAdoRs = bizObject.EAGet("Department", "DepartmentID", "DepartmentName = '" & Replace(sName, "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
 			If Not oAdoRs.EOF Then
 				oAdoRs.MoveFirst()
@@ -115,7 +115,7 @@ ErrorHandler:
 			End If
 
 			oAdoRs.Close()
-			oFlexiCapture = Nothing
+			bizObject = Nothing
 
 		End If
 
@@ -215,7 +215,7 @@ ErrorHandler:
 	If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
 
 		Dim AssignedToRs As ADODB.Recordset
-		Dim oFlexiCapture As Object
+		Dim bizObject As Object
 
 		If Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") Then
 			ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " You do not have permission to view the Contact Management module.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
@@ -243,9 +243,9 @@ ErrorHandler:
 
 				'Set and open the AssignedToRs Recordset
 				AssignedToRs = New ADODB.Recordset
-				oFlexiCapture = CreateObject("EasyAccess.biz")
+				bizObject = CreateObject("EasyAccess.biz")
 
-				AssignedToRs = oFlexiCapture.EAGet("Contact", "Contact_ID", "ContactID = '" & Replace(AssignedTo.SelectedItem.Value, "'", "''") & "'", 9999, "Contact_ID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+				AssignedToRs = bizObject.EAGet("Contact", "Contact_ID", "ContactID = '" & Replace(AssignedTo.SelectedItem.Value, "'", "''") & "'", 9999, "Contact_ID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
 				'******************************************
 				'One found record, send to Contact profile page for selected record
@@ -258,7 +258,7 @@ ErrorHandler:
 
 			'Close Recordset
 			AssignedToRs.Close()
-			oFlexiCapture = Nothing
+			bizObject = Nothing
 			End If
 		End If
 

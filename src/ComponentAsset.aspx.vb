@@ -263,16 +263,16 @@ NoTrace:
             On Error GoTo NoTrace
         End If
 
-        Dim RecordNumber As Object
+        Dim bizObject As Object
         If Session.Item("LoginType") = "LDAP-Agent" Then
             AgentID = "LDAP-Agent"
         End If
         If Session.Item("LoginType") = "LDAP-Contact" Then
             AgentID = "LDAP-Contact"
         End If
-        RecordNumber = CreateObject("BeldaLia.biz")
-        CheckPermissions = RecordNumber.CheckPermissions(AgentID, PermissionType, EAModule, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
-        RecordNumber = Nothing
+        bizObject = CreateObject("BeldaLia.biz")
+        CheckPermissions = bizObject.CheckPermissions(AgentID, PermissionType, EAModule, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+        bizObject = Nothing
 NoTrace:
     End Function
 
@@ -361,7 +361,7 @@ NoTrace:
         Dim connect As System.Data.OleDb.OleDbDataAdapter
         Dim ds As DataSet
         Dim records As ADODB.Recordset
-        Dim RecordNumber As Object
+        Dim bizObject As Object
         Dim i As Integer
         Dim bc As System.Web.UI.WebControls.ButtonColumn
         Dim bound As System.Web.UI.WebControls.BoundColumn
@@ -398,13 +398,13 @@ NoTrace:
 
         records = New ADODB.Recordset
 
-        RecordNumber = CreateObject("BeldaLia.biz")
+        bizObject = CreateObject("BeldaLia.biz")
 
         If Session.Item("ShowInComponentAssetDataGrid") = "Available Assets" Then
-            records = RecordNumber.EAGet("Asset", "Asset as C1, AssetID as C2, AssetName as C3, Status as C4, Owner as C5, 'Add' as C6, 'Add' as C7,Asset as C8", "(" & SearchCriteria & _
+            records = bizObject.EAGet("Asset", "Asset as C1, AssetID as C2, AssetName as C3, Status as C4, Owner as C5, 'Add' as C6, 'Add' as C7,Asset as C8", "(" & SearchCriteria & _
                                                    ") And AssetID > 0", 9999, "Asset Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         Else
-            records = RecordNumber.EAGet("Asset", "Asset as C1, AssetID as C2, AssetName as C3, Status as C4, Owner as C5, 'Remove' as C6,'Remove' as C7,Asset as C8", "(" & SearchCriteria & _
+            records = bizObject.EAGet("Asset", "Asset as C1, AssetID as C2, AssetName as C3, Status as C4, Owner as C5, 'Remove' as C6,'Remove' as C7,Asset as C8", "(" & SearchCriteria & _
                                                    ") And AssetID > 0", 9999, "Asset Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         End If
 
@@ -487,7 +487,7 @@ NoTrace:
             NumFoundLabel.ForeColor = System.Drawing.Color.White
         End If
         connect.Dispose()
-        RecordNumber = Nothing
+        bizObject = Nothing
 NoTrace:
     End Sub
 
@@ -525,19 +525,19 @@ NoTrace:
             On Error GoTo NoTrace
         End If
         Dim Login As String
-        Dim RecordNumber As Object
+        Dim bizObject As Object
         Dim records As ADODB.Recordset
 
         Login = Replace(Session.Item("LoginID"), "'", "''")
-        RecordNumber = CreateObject("BeldaLia.biz")
-        records = RecordNumber.EAGet("Agents", "Status", "AgentID ='" & Login & "'", 1, "AgentID Asc", _
+        bizObject = CreateObject("BeldaLia.biz")
+        records = bizObject.EAGet("Agents", "Status", "AgentID ='" & Login & "'", 1, "AgentID Asc", _
                                      Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         If records.EOF Then
             StillLoggedIn = False
             records.Close()
-            RecordNumber = Nothing
-            RecordNumber = CreateObject("BeldaLia.biz")
-            records = RecordNumber.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & Login & "'", 1, "LDAPLoginID Asc", _
+            bizObject = Nothing
+            bizObject = CreateObject("BeldaLia.biz")
+            records = bizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & Login & "'", 1, "LDAPLoginID Asc", _
                                          Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             If records.EOF Then
                 StillLoggedIn = False
@@ -563,7 +563,7 @@ NoTrace:
             End If
         End If
         records.Close()
-        RecordNumber = Nothing
+        bizObject = Nothing
 NoTrace:
     End Function
 
@@ -676,7 +676,7 @@ NoTrace:
 
         Dim AssetID As String
         Dim records As New ADODB.Recordset
-        Dim RecordNumber As Object
+        Dim bizObject As Object
         Dim ComponentID As String
         Dim LoginID As String
         Dim Table As String
@@ -692,9 +692,9 @@ NoTrace:
 
         data(0) = "ComponentAssetID = ''"
 
-        RecordNumber = CreateObject("BeldaLia.biz")
-        RetVal = RecordNumber.EAUpdate(ComponentID, "Component", SearchCriteria, LoginID, data, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
-        RecordNumber = Nothing
+        bizObject = CreateObject("BeldaLia.biz")
+        RetVal = bizObject.EAUpdate(ComponentID, "Component", SearchCriteria, LoginID, data, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RemoveAsset.Text = Application.Item(Session.Item("Language") & " Remove Asset")
         RemoveAsset.Enabled = True
         YesClick.Enabled = False
@@ -829,7 +829,7 @@ NoTrace:
         Dim AssetComponentID As String
         Dim AssetID As String
         Dim records As New ADODB.Recordset
-        Dim RecordNumber As Object
+        Dim bizObject As Object
         Dim ComponentID As String
         Dim LoginID As String
         Dim Table As String
@@ -845,9 +845,9 @@ NoTrace:
 
         data(0) = "ComponentAssetID = " & "'" & Replace(AssetID, "'", "''") & "'"
 
-        RecordNumber = CreateObject("BeldaLia.biz")
-        RetVal = RecordNumber.EAUpdate(ComponentID, "Component", SearchCriteria, LoginID, data, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
-        RecordNumber = Nothing
+        bizObject = CreateObject("BeldaLia.biz")
+        RetVal = bizObject.EAUpdate(ComponentID, "Component", SearchCriteria, LoginID, data, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+        bizObject = Nothing
         ClearDirtyData()
         DataGrid1.DataSource = Nothing
         DataGrid1.CurrentPageIndex = 0

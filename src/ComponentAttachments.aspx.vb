@@ -343,7 +343,7 @@ Show_error:
         Dim Criteria As String
         Dim CurrentChar As Integer
         Dim InString As Integer
-        Dim X
+        Dim bizObject
         Dim FileName As String
         Dim Status
 
@@ -354,16 +354,16 @@ Show_error:
         Criteria = "EAModule = 'Component' And EAModuleID = " & ComponentID & " and Filename = '" & Session("AttachmentUNC") & _
                     "\Component" & Session("RecordLockComponentID") & "\" & Replace(AttachmentList.SelectedItem.Text, "'", "''") & "'"
 
-        X = CreateObject("BeldaLia.biz")
-        Status = X.EADelete("Attachments", Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("BeldaLia.biz")
+        Status = bizObject.EADelete("Attachments", Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        X = Nothing
+        bizObject = Nothing
         System.IO.File.Delete(Session("AttachmentUNC") & "\Component" & Session("RecordLockComponentID") & "\" & AttachmentList.SelectedItem.Text)
 
         AttachmentList.Items.Clear()
-        X = CreateObject("BeldaLia.biz")
-        RS = X.getAttachmentList(ComponentID, "Component", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        X = Nothing
+        bizObject = CreateObject("BeldaLia.biz")
+        RS = bizObject.getAttachmentList(ComponentID, "Component", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         If Not RS.EOF Then RS.MoveFirst()
 
@@ -380,7 +380,7 @@ Show_error:
             RS.MoveNext()
         End While
         RS.Close()
-        X = Nothing
+        bizObject = Nothing
 
         DeleteAttachment.Text = Application("Item")(Session("Language") & " Delete Attachment")
         DeleteAttachment.Enabled = True
@@ -407,14 +407,14 @@ Show_error:
     End Sub
 
     Function GetServerTime() As DateTime
-        Dim X
+        Dim bizObject
         Dim ServerTime As DateTime
 
         If Session("Tracing") = "False" Then On Error GoTo Show_error
 
-        X = CreateObject("BeldaLia.biz")
-        ServerTime = X.GetServerTime()
-        X = Nothing
+        bizObject = CreateObject("BeldaLia.biz")
+        ServerTime = bizObject.GetServerTime()
+        bizObject = Nothing
         Return ServerTime
 
 Show_error:

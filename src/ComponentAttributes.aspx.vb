@@ -53,8 +53,8 @@ Public Class ComponentAttributes
         If Attribute.Items.Count < 1 Then
             Attribute.Items.Clear()
             Attribute.Items.Add(" ")
-            Dim Cmp As Object = CreateObject("EasyAccess.biz")
-            NewData = Cmp.EASelect("Select Distinct AttributeName FROM PreDefinedAttribute WHERE EAModule = 'Component' ORDER BY AttributeName ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            Dim bizObject As Object = CreateObject("EasyAccess.biz")
+            NewData = bizObject.EASelect("Select Distinct AttributeName FROM PreDefinedAttribute WHERE EAModule = 'Component' ORDER BY AttributeName ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not NewData.EOF Then
                 NewData.MoveFirst()
                 While Not NewData.EOF
@@ -63,7 +63,7 @@ Public Class ComponentAttributes
                 End While
             End If
             NewData.Close()
-            Cmp = Nothing
+            bizObject = Nothing
         End If
 
         If AttributeValue.Items.Count < 1 Then
@@ -464,8 +464,8 @@ Error_Redirect:
             NewAttribute.Text = Trim(CStr(tempattribute))
             AttributeValue.Items.Clear()
             AttributeValue.Items.Add(" ")
-            Dim A As Object = CreateObject("EasyAccess.biz")
-            Data = A.EAget("PreDefinedAttribute", "PreDefinedAttributeID, AttributeValue", "EAModule = 'Component' AND AttributeName = '" & Replace(Trim(CStr(tempattribute)), "'", "''") & "'", 99999, "AttributeValue", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            Dim bizObject As Object = CreateObject("EasyAccess.biz")
+            Data = bizObject.EAget("PreDefinedAttribute", "PreDefinedAttributeID, AttributeValue", "EAModule = 'Component' AND AttributeName = '" & Replace(Trim(CStr(tempattribute)), "'", "''") & "'", 99999, "AttributeValue", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not Data.EOF Then
                 While Not Data.EOF
                     AttributeValue.Items.Add(New System.Web.UI.WebControls.ListItem(Data.Fields("AttributeValue").Value, Data.Fields("PreDefinedAttributeID").Value))
@@ -473,7 +473,7 @@ Error_Redirect:
                 End While
             End If
             Data.Close()
-            A = Nothing
+            bizObject = Nothing
 
             NewAttributeValue.Text = ""
             SaveAttribute.Text = Application.Item(Session("Language") & " Save")
@@ -904,8 +904,8 @@ Error_Redirect:
 
         AttributeValue.Items.Clear()
         AttributeValue.Items.Add(" ")
-        Dim A As Object = CreateObject("EasyAccess.biz")
-        Data = A.EASelect("Select Distinct Attribute FROM Attribute WHERE EAModule = 'Component' AND EAModuleID = " & Session("RecordLockComponentID") & " ORDER BY Attribute ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim bizObject As Object = CreateObject("EasyAccess.biz")
+        Data = bizObject.EASelect("Select Distinct Attribute FROM Attribute WHERE EAModule = 'Component' AND EAModuleID = " & Session("RecordLockComponentID") & " ORDER BY Attribute ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not Data.EOF Then
             Data.MoveFirst()
             While Not Data.EOF
@@ -914,7 +914,7 @@ Error_Redirect:
             End While
         End If
         Data.Close()
-        A = Nothing
+        bizObject = Nothing
 
         ClearDirtyData()
         Clear_Info()

@@ -40,7 +40,7 @@ Partial Public Class ComponentFinances
         Dim Result As Object
 
         Dim objBiz As Object
-        Dim rs As Object
+        Dim bizObject As Object
         objBiz = CreateObject("EasyAccess.biz")
 
         ''PurchaseOrder-Text(100)
@@ -198,8 +198,8 @@ Partial Public Class ComponentFinances
             If Not Trim(Session("LoginID")).Length = 0 Then
                 FinanceValues(22) = "Submitter = '" & Trim(Replace(Session("LoginID"), "'", "''")) & "'"
             End If
-            rs = CreateObject("EasyAccess.biz")
-            Result = rs.EASave("Finance", "FinanceID", FinanceValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            Result = bizObject.EASave("Finance", "FinanceID", FinanceValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
             DBID.Text = Result
 
         Else
@@ -207,8 +207,8 @@ Partial Public Class ComponentFinances
             Dim dd2 As String
             dd2 = Replace(Trim(Session("LoginID")), "'", "''")
             Effort = CLng(DBID.Text)
-            rs = CreateObject("EasyAccess.biz")
-            Result = rs.EAUpdate(Effort, "Finance", txtSQL, dd2, FinanceValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            Result = bizObject.EAUpdate(Effort, "Finance", txtSQL, dd2, FinanceValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
 
         'START CHECK IF THE SUPERVISOR IS IN THE CONTACTS AND SEND AN EMAIL IF REQUIRED
@@ -231,7 +231,7 @@ Partial Public Class ComponentFinances
         'END CHECK IF THE FINANCE RECORD IS PAST THE SLA
 
         SaveFinance.Text = Application.Item(Session("Language") & " Modify")
-        rs = Nothing
+        bizObject = Nothing
 
         BindData()
 

@@ -17,7 +17,7 @@ Partial Class Contact
         ClearContact()
 
         Dim intloop As Integer
-        Dim Result As Object
+        Dim bizObject As Object
         Dim daContact As New ADODB.Recordset
 
         ContactID.Text = ""
@@ -53,8 +53,8 @@ Partial Class Contact
 
         SaveContactButton.Text = Application(Session("Language") & " Save")
 
-        Result = CreateObject("EasyAccess.biz")
-        daContact = Result.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        daContact = bizObject.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not daContact.EOF Then
             daContact.MoveFirst()
             While Not daContact.EOF
@@ -64,7 +64,7 @@ Partial Class Contact
         End If
         ' The recordset is closed before the same variable is reused for the next query.
         daContact.Close()
-        Result = Nothing
+        bizObject = Nothing
 
         ' The language list is built only once. Later clears keep the existing items, and Spanish
         ' appears only when the session allows it.
@@ -83,9 +83,9 @@ Partial Class Contact
         CompanyDropDown.Items.Clear()
         CompanyDropDown.Items.Add(" ")
 
-        Result = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' The filter "1=1" selects every company, up to 99999 rows, ordered by name.
-        daContact = Result.EAGet("Company", "CompanyID, CompanyName", "1=1", 99999, "CompanyName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        daContact = bizObject.EAGet("Company", "CompanyID, CompanyName", "1=1", 99999, "CompanyName", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not daContact.EOF Then
             daContact.MoveFirst()
 
@@ -98,7 +98,7 @@ Partial Class Contact
             Loop
         End If
         daContact.Close()
-        Result = Nothing
+        bizObject = Nothing
 
         BusinessUnitDropdown.Items.Clear()
         BusinessUnitDropdown.Items.Add(" ")
@@ -111,10 +111,10 @@ Partial Class Contact
         ' non-null name, so it stays in step with the items actually added.
         intloop = 0
 
-        Result = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' No company is selected after clearing, so only business units not tied to any company
         ' are listed.
-        daContact = Result.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        daContact = bizObject.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not daContact.EOF Then
             daContact.MoveFirst()
             While Not daContact.EOF
@@ -128,7 +128,7 @@ Partial Class Contact
             End While
         End If
         daContact.Close()
-        Result = Nothing
+        bizObject = Nothing
         If BusinessUnitDropdown.Items.Count < 1 Then
             BusinessUnitDropdown.Items.Add(New ListItem(" ", 0))
         End If
@@ -140,9 +140,9 @@ Partial Class Contact
 
         intloop = 0
 
-        Result = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' Only sites unassigned at both the business unit and company level are listed.
-        daContact = Result.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        daContact = bizObject.EAGet("Site", "SiteID, SiteName", "(BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not daContact.EOF Then
             daContact.MoveFirst()
             While Not daContact.EOF
@@ -156,7 +156,7 @@ Partial Class Contact
             End While
         End If
         daContact.Close()
-        Result = Nothing
+        bizObject = Nothing
         If SiteDropDown.Items.Count < 1 Then
             SiteDropDown.Items.Add(New ListItem(" ", 0))
         End If
@@ -168,9 +168,9 @@ Partial Class Contact
 
         intloop = 0
 
-        Result = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' Only organizations with no site, business unit or company are listed.
-        daContact = Result.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        daContact = bizObject.EAGet("Organization", "OrganizationID, OrganizationName", "(SiteID = 0 or SiteID Is Null) And (BusinessUnitID = 0 or BusinessUnitID Is Null) and (CompanyID = 0 or CompanyID Is Null)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not daContact.EOF Then
             daContact.MoveFirst()
             While Not daContact.EOF
@@ -184,7 +184,7 @@ Partial Class Contact
             End While
         End If
         daContact.Close()
-        Result = Nothing
+        bizObject = Nothing
         If OrganizationDropDown.Items.Count < 1 Then
             OrganizationDropDown.Items.Add(New ListItem(" ", 0))
         End If
@@ -196,10 +196,10 @@ Partial Class Contact
 
         intloop = 0
 
-        Result = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' Only departments unassigned at every higher level are listed, matching the cleared
         ' selections above.
-        daContact = Result.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        daContact = bizObject.EAGet("Department", "DepartmentID, DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not daContact.EOF Then
             daContact.MoveFirst()
             While Not daContact.EOF
@@ -213,7 +213,7 @@ Partial Class Contact
             End While
         End If
         daContact.Close()
-        Result = Nothing
+        bizObject = Nothing
         If DepartmentDropDown.Items.Count < 1 Then
             DepartmentDropDown.Items.Add(New ListItem(" ", 0))
         End If
@@ -237,7 +237,7 @@ Partial Class Contact
 Err_Handler:
         If Err.Number <> 0 Then
             If Not daContact Is Nothing AndAlso daContact.State <> ADODB.ObjectStateEnum.adStateClosed Then daContact.Close()
-            Result = Nothing
+            bizObject = Nothing
             Session.Remove("RecordLockContactID")
             Session.Remove("HighlightedContactID")
             Session.Remove("HighlightedContactDatagridID")

@@ -235,7 +235,7 @@ ERROR_HANDLER:
         Dim filename, folder, strsource As String
         Dim vDate As String
         Dim vField(2555) As Object
-        Dim vNewAttachmentID As Object
+        Dim bizObject As Object
         Dim rstattachments As New ADODB.Recordset
 
         If Session("RecordLockContactID") Is Nothing Then
@@ -291,9 +291,9 @@ ERROR_HANDLER:
         vField(3) = "FileDate = '" & vDate & "'"
         vField(4) = "FileSize = " & FileInput.PostedFile.ContentLength   'Length of browsers file
         vField(5) = "Comments = '" & Replace(AttachmentComments.Text, "'", "''") & "'"
-        vNewAttachmentID = CreateObject("EasyAccess.biz")
-        vSaveResult = vNewAttachmentID.EASave("Attachments", "AttachmentID", vField, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        vNewAttachmentID = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        vSaveResult = bizObject.EASave("Attachments", "AttachmentID", vField, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         AttachmentComments.Text = ""
 

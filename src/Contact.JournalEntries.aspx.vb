@@ -14,7 +14,7 @@ Partial Public Class Contact
          Response.Redirect("Login.aspx?SessionTimeout=True")
       End If
       Dim ors As New ADODB.Recordset
-      Dim x
+      Dim bizObject
       Dim PreDefinedAttributeValue
       Dim PreDefinedAttributeName
       ' Only an item with a non-blank Value loads values; choosing the blank entry takes the Else
@@ -27,13 +27,13 @@ Partial Public Class Contact
          ' values.
          ValuesList.Items.Clear()
          ValuesList.Items.Add(" ")
-         x = CreateObject("EasyAccess.biz")
+         bizObject = CreateObject("EasyAccess.biz")
          ' AttributeName is matched against the selected item's Value, not its Text, with single
          ' quotes doubled. The 99999 and the sort column are passed straight to EAget.
-         ors = x.EAget("PreDefinedAttribute", "PreDefinedAttributeID, AttributeValue", _
+         ors = bizObject.EAget("PreDefinedAttribute", "PreDefinedAttributeID, AttributeValue", _
              "EAModule = 'Contact' AND AttributeName = '" & Replace(Trim(PreDefinedAttributeValue), "'", "''") & "'", _
              99999, "AttributeValue", Session("LoginType"), Session("LoginID"), Session.SessionID)
-         x = Nothing
+         bizObject = Nothing
          If ors.EOF Then
             'No data so nothing to do
          Else
@@ -76,7 +76,7 @@ NextStep:
    Private Sub SaveJournal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveJournal.Click
       If Session("Tracing") = "False" Then On Error GoTo NextStep
 
-      Dim x
+      Dim bizObject
       Dim ok
       Dim journalEntryDate As String
       If Trim(JournalEntry.Text) = "" Then
@@ -102,9 +102,9 @@ NextStep:
          ' With no journal entry held in the session, a new row is saved; otherwise the held entry
          ' is updated.
          If IsNothing(Session("RecordLockContactJournalEntryID")) Then
-            x = CreateObject("EasyAccess.biz")
-            ok = x.EASave("JournalEntry", "JournalEntryID", values, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            x = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            ok = bizObject.EASave("JournalEntry", "JournalEntryID", values, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
          Else
             ' Slots 0-6 are filled for both insert and update; only updates add the LastModified
             ' fields in slots 7 and 8.
@@ -114,9 +114,9 @@ NextStep:
             ' The session value is converted to Long here. A non-numeric value raises an error,
             ' which skips the rest of the handler when Tracing is "False".
             Dim JournalEntryID As Long = Session("RecordLockContactJournalEntryID")
-            x = CreateObject("EasyAccess.biz")
-            ok = x.EAUpdate(JournalEntryID, "JournalEntry", "JournalEntryID = " & Session("RecordLockContactJournalEntryID"), Replace(Session("LoginID"), "'", "''"), values, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            x = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            ok = bizObject.EAUpdate(JournalEntryID, "JournalEntry", "JournalEntryID = " & Session("RecordLockContactJournalEntryID"), Replace(Session("LoginID"), "'", "''"), values, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
 
          End If
       End If
@@ -214,13 +214,13 @@ NextStep:
       Dim ok As String
       Dim ors As New ADODB.Recordset
       Dim where As String
-      Dim x
+      Dim bizObject
       ' The delete is limited to the held contact and the Contact module, so an entry ID belonging
       ' to another record matches no rows.
       where = "JournalEntryID = " & Session("RecordLockContactJournalEntryID") & " And EAModuleID = " & Session("RecordLockContactID") & " And EAModule = 'Contact'"
-      x = CreateObject("EasyAccess.biz")
-      ok = x.EADelete("JournalEntry", where, Session("LoginType"), Session("LoginID"), Session.SessionID)
-      x = Nothing
+      bizObject = CreateObject("EasyAccess.biz")
+      ok = bizObject.EADelete("JournalEntry", where, Session("LoginType"), Session("LoginID"), Session.SessionID)
+      bizObject = Nothing
       ' Dropping the held ID, highlight and page index stops the grid from pointing at the deleted
       ' row.
       Session.Remove("RecordLockContactJournalEntryID")

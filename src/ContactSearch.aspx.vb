@@ -64,7 +64,7 @@ GetOut:
 
     Sub BindData()
         If Session("Tracing") = "False" Then On Error GoTo BindData_Exit
-        Dim resultDataSet As DataSet = CreateObject("BizClass.NET").EAGet("Incident", "IncidentID, Status, Priority, StartDate, AssignedTo, Left(Cast(Summary as varchar(512)), 512) as Summary", Session("ContactSearchCriteriaString") & " And IncidentID > 0", Session("MaxRows"), "IncidentID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim bizObject As DataSet = CreateObject("BizClass.NET").EAGet("Incident", "IncidentID, Status, Priority, StartDate, AssignedTo, Left(Cast(Summary as varchar(512)), 512) as Summary", Session("ContactSearchCriteriaString") & " And IncidentID > 0", Session("MaxRows"), "IncidentID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         DataGrid1.Columns.Clear()
         Dim incColumnID As New ButtonColumn
         incColumnID.HeaderText = Application.Item(Session("Language") & " ID")
@@ -78,8 +78,8 @@ GetOut:
             Column.DataField = Replace(Field, " ", "")
             DataGrid1.Columns.Add(Column)
         Next
-        If DataGrid1.CurrentPageIndex * DataGrid1.PageSize >= resultDataSet.Tables(0).Rows.Count Then DataGrid1.CurrentPageIndex = 0
-        DataGrid1.DataSource = resultDataSet.Tables(0)
+        If DataGrid1.CurrentPageIndex * DataGrid1.PageSize >= bizObject.Tables(0).Rows.Count Then DataGrid1.CurrentPageIndex = 0
+        DataGrid1.DataSource = bizObject.Tables(0)
         DataGrid1.DataBind()
 
         If DataGrid1.Items.Count = 0 Then
@@ -95,9 +95,9 @@ GetOut:
             PageLabel1.Visible = True
             DataGrid1.Visible = True
             Dim PageNum As Integer = DataGrid1.CurrentPageIndex * DataGrid1.PageSize + 1
-            NumFoundLabel.Text = Application.Item(Session("Language") & " Displaying") & " " & PageNum & "-" & PageNum + DataGrid1.Items.Count - 1 & " " & Application.Item(Session("Language") & " Of") & " " & resultDataSet.Tables(0).Rows.Count
+            NumFoundLabel.Text = Application.Item(Session("Language") & " Displaying") & " " & PageNum & "-" & PageNum + DataGrid1.Items.Count - 1 & " " & Application.Item(Session("Language") & " Of") & " " & bizObject.Tables(0).Rows.Count
         End If
-        resultDataSet.Dispose()
+        bizObject.Dispose()
 
         ' Priority 1 in red, as on the search page.
         For i As Integer = 0 To DataGrid1.Items.Count - 1

@@ -16,11 +16,11 @@ Partial Public Class Department
 
         If DepartmentDatagridType = "Clear" Then Exit Sub
 
-        Dim EAConnector 
-        EAConnector = CreateObject("EasyAccess.biz")
+        Dim bizObject 
+        bizObject = CreateObject("EasyAccess.biz")
 
         If DepartmentDatagridType = "Attachments" Then
-            MyRS = EAConnector.EAGet("Attachments", _
+            MyRS = bizObject.EAGet("Attachments", _
             "AttachmentID as C1, Comments as C2, FileName as C3, FileDate as C4, FileSize as C5", _
             "EAModule = 'Department' and EAModuleID = " & Session("RecordLockDepartmentID"), 9999, _
             "Comments Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -33,7 +33,7 @@ Partial Public Class Department
         End If
 
         If DepartmentDatagridType = "Attributes" Then
-            MyRS = EAConnector.EAGet("Attribute", _
+            MyRS = bizObject.EAGet("Attribute", _
             "AttributeID as C1, Attribute as C2, AttributeValue as C3, Submitter as C4, CreateDate as C5", _
             "EAModule = 'Department' and EAModuleID = " & Session("RecordLockDepartmentID"), 9999, _
             "Attribute Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -46,7 +46,7 @@ Partial Public Class Department
         End If
 
         If DepartmentDatagridType = "Department" Then
-            MyRS = EAConnector.EAGet("Department", _
+            MyRS = bizObject.EAGet("Department", _
             "DepartmentID as C1, DepartmentName as C2, StreetAddress as C3, City as C4, Phone as C5", _
             Session("DepartmentSearchCriteria"), 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Column1Name = Application(Session("Language") & " DepartmentID")
@@ -58,7 +58,7 @@ Partial Public Class Department
         End If
 
         If DepartmentDatagridType = "JournalEntries" Then
-            MyRS = EAConnector.EAGet("JournalEntry", _
+            MyRS = bizObject.EAGet("JournalEntry", _
             "JournalEntryID as C1, JournalEntry as C2, Agent as C3, JournalEntryDate as C4, '' as C5", _
             "EAModule = 'Department' and EAModuleID = " & Session("RecordLockDepartmentID"), 9999, _
             "JournalEntryID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -72,12 +72,12 @@ Partial Public Class Department
 		
         If DepartmentDatagridType = "Open Incidents" Then
             If Session("Version") = "MSSQL" Then
-                MyRS = EAConnector.EAGet("Incident", _
+                MyRS = bizObject.EAGet("Incident", _
                 "IncidentID as C1, FirstName + ' ' + LastName as C2, Status as C3, Priority as C4, Summary as C5", _
                 "Department = '" & Replace(Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Resolved') and IncidentID > 0", Session("MaxRows"), _
                 "IncidentID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
-                MyRS = EAConnector.EAGet("Incident", _
+                MyRS = bizObject.EAGet("Incident", _
                 "IncidentID as C1, FirstName || ' ' || LastName as C2, Status as C3, Priority as C4, Summary as C5", _
                 "Department = '" & Replace(Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Resolved') and IncidentID > 0", Session("MaxRows"), _
                 "IncidentID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -92,12 +92,12 @@ Partial Public Class Department
 
         If DepartmentDatagridType = "Change Requests" Then
             If Session("Version") = "MSSQL" Then
-                MyRS = EAConnector.EAGet("Change", _
+                MyRS = bizObject.EAGet("Change", _
                 "ChangeID as C1, FirstName + ' ' + LastName as C2, Status as C3, Priority as C4, Summary as C5", _
                 "Department = '" & Replace(Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Cancelled' and Status <> 'Completed') and ChangeID > 0", Session("MaxRows"), _
                 "ChangeID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
-                MyRS = EAConnector.EAGet("Change", _
+                MyRS = bizObject.EAGet("Change", _
                 "ChangeID as C1, FirstName || ' ' || LastName as C2, Status as C3, Priority as C4, Summary as C5", _
                 "Department = '" & Replace(Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Cancelled' and Status <> 'Completed') and ChangeID > 0", Session("MaxRows"), _
                 "ChangeID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -113,7 +113,7 @@ Partial Public Class Department
         End If
 
         If DepartmentDatagridType = "Projects" Then
-            MyRS = EAConnector.EAGet("Project", _
+            MyRS = bizObject.EAGet("Project", _
             "ProjectID as C1, Status as C2, Priority as C3, Manager as C4, Comments as C5", _
             "DepartmentName = '" & Replace(Name.Text, "'", "''") & "' And (Status <> 'Closed' and Status <> 'Cancelled' and Status <> 'Completed')", Session("MaxRows"), _
             "ProjectID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -126,7 +126,7 @@ Partial Public Class Department
         End If
 
         If DepartmentDatagridType = "Assets" Then
-            MyRS = EAConnector.EAGet("Asset", _
+            MyRS = bizObject.EAGet("Asset", _
             "AssetID as C1, Asset as C2, Owner as C3, Location as C4, Comments as C5", _
             "Department = '" & Replace(Name.Text, "'", "''") & "' and AssetID > 0", Session("MaxRows"), _
             "AssetID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -139,7 +139,7 @@ Partial Public Class Department
         End If
 
         If DepartmentDatagridType = "Audit" Then
-            MyRS = EAConnector.EAGet("Audit", _
+            MyRS = bizObject.EAGet("Audit", _
             "AuditField as C1, AgentID as C2, BeforeValue as C3, AfterValue as C4, AuditDate as C5", _
             "EAModule = 'Department' and ID = " & Session("RecordLockDepartmentID"), Session("MaxRows"), _
             "AuditDate Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -152,7 +152,7 @@ Partial Public Class Department
         End If
 		
         If DepartmentDatagridType = "Categorizations" Then
-            MyRS = EAConnector.EAGet("Categorizations", _
+            MyRS = bizObject.EAGet("Categorizations", _
             "CategorizationID as C1, Product as C2, Version as C3, Platform as C4, DB as C5", _
             "Department = '" & Replace(Name.Text, "'", "''") & "'", Session("MaxRows"), _
             "CategorizationID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -165,7 +165,7 @@ Partial Public Class Department
         End If
 		
         If DepartmentDatagridType = "Associations" Then
-            MyRS = EAConnector.EAGet("Association", _
+            MyRS = bizObject.EAGet("Association", _
             "AssociationID as C1, PrimaryAssociationType as C2, EAModule as C3, EAModuleID as C4, Status as C5" & _
             " from Association where (AssociatedEAModule = 'Department' and AssociatedEAModuleID = " & Session("RecordLockDepartmentID") & _
             ") union select AssociationID as C1, SecondaryAssociationType as C2, AssociatedEAModule as C3, AssociatedEAModuleID as C4, Status as C5", _
@@ -251,7 +251,7 @@ Partial Public Class Department
         End If
 
         MyDataAdapter.Dispose()
-        EAConnector = Nothing
+        bizObject = Nothing
 
         If Not IsNothing(Session("DepartmentPageIndex")) Then DataGrid1.CurrentPageIndex = Session("DepartmentPageIndex")
 

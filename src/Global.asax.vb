@@ -65,15 +65,15 @@ Partial Public Class Global_asax
             ' Cleanup runs only when InitialLoad is "False". Any other session is just abandoned.
             Dim crit As String
             Dim obj As Object
-            Dim e1 As Object
+            Dim bizObject As Object
             Dim x1 As String
 
             ' clean out RecordLock
             crit = "LockOwner = '" & Replace(Session("LoginID"), "'", "''") & "'"
             ' Single quotes are doubled so the ID sits inside a quoted literal, e.g. O'Neil gives
             ' LockOwner = 'O''Neil'.
-            e1 = CreateObject("EasyAccess.biz")
-            With e1
+            bizObject = CreateObject("EasyAccess.biz")
+            With bizObject
 
                 obj = .EADelete("RecordLock", _
                        crit, _
@@ -82,10 +82,10 @@ Partial Public Class Global_asax
                        Session.SessionID)
             End With
             x1 = Replace(Session("LoginID"), "'", "''")
-            e1 = Nothing
+            bizObject = Nothing
 
-            e1 = CreateObject("EasyAccess.biz")
-            With e1
+            bizObject = CreateObject("EasyAccess.biz")
+            With bizObject
                 obj = .SaveLoginStatus(Session("LoginID"), _
                                        Session("LoginIDPassword"), _
                                        "Logged Out", _
@@ -93,23 +93,23 @@ Partial Public Class Global_asax
                                        Session("LoginType"), _
                                        False)
             End With
-            e1 = Nothing
+            bizObject = Nothing
 
             ' need to update the metrics
             crit = "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
-            e1 = CreateObject("EasyAccess.biz")
-            With e1
+            bizObject = CreateObject("EasyAccess.biz")
+            With bizObject
                 obj = .EADelete("SLAMetric", _
                        crit, _
                        Session("LoginType"), _
                        Session("LoginID"), _
                        Session.SessionID)
             End With
-            e1 = Nothing
+            bizObject = Nothing
 
             ' clean out SLAStatistic
-            e1 = CreateObject("EasyAccess.biz")
-            With e1
+            bizObject = CreateObject("EasyAccess.biz")
+            With bizObject
                 ' This reuses the AgentID criterion built for SLAMetric, so it must stay after
                 ' that assignment and before crit is rebuilt for Attribute.
                 obj = .EADelete("SLAStatistic", _
@@ -118,11 +118,11 @@ Partial Public Class Global_asax
                        Session("LoginID"), _
                        Session.SessionID)
             End With
-            e1 = Nothing
+            bizObject = Nothing
 
             ' remove all LDAP logins
-            e1 = CreateObject("EasyAccess.biz")
-            With e1
+            bizObject = CreateObject("EasyAccess.biz")
+            With bizObject
                 ' This matches on the session ID, not the login, so only rows from this session
                 ' are removed.
                 obj = .EADelete("LDAPLogin", _
@@ -131,20 +131,20 @@ Partial Public Class Global_asax
                        Session("LoginID"), _
                        Session.SessionID)
             End With
-            e1 = Nothing
+            bizObject = Nothing
 
             '   other server cleanup
             crit = "EAModuleID = 0 and AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'"
             ' Only attributes with module ID 0 are cleared for this agent.
-            e1 = CreateObject("EasyAccess.biz")
-            With e1
+            bizObject = CreateObject("EasyAccess.biz")
+            With bizObject
                 obj = .EADelete("Attribute", _
                        crit, _
                        Session("LoginType"), _
                        Session("LoginID"), _
                        Session.SessionID)
             End With
-            e1 = Nothing
+            bizObject = Nothing
 
 
         End If
@@ -159,7 +159,7 @@ EndSession:
         Dim auditID As String
         Dim myArray() As Object
         Dim obj As Object
-        Dim x As Object
+        Dim bizObject As Object
         Dim objRuntime As System.Web.HttpRuntime
         Dim sordner As String
         Dim internalname As String
@@ -222,9 +222,9 @@ EndSession:
             ' characters.
             myArray(6) = "BeforeValue = 'Return Code: " & Left(Err.Number & " - " & Replace(Err.Description, "'", "''"), 2030) & "'"
 
-            x = CreateObject("BizClass.NET")
+            bizObject = CreateObject("BizClass.NET")
 
-            With x
+            With bizObject
                 obj = .EASave("Audit", _
                        "AuditID", _
                        myArray, _

@@ -23,7 +23,7 @@ Public Class groupassignments
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        Dim theRecord As Object
+        Dim bizObject As Object
         Dim EA As Object
 
         If Session("Tracing") = "False" Then
@@ -173,8 +173,8 @@ Public Class groupassignments
                 End If
 
                 'Load the Product table list based on the Module
-                theRecord = CreateObject("EasyAccess.biz")
-                RS = theRecord.getProductList(tempModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = CreateObject("EasyAccess.biz")
+                RS = bizObject.getProductList(tempModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
                 RS.Sort = "Product ASC"
                 If RS.EOF = False Then RS.MoveFirst()
 
@@ -185,7 +185,7 @@ Public Class groupassignments
                     RS.MoveNext()
                 Loop
                 RS.Close()
-                theRecord = Nothing
+                bizObject = Nothing
                 'End of Module & Product sort
             End If
             theRS.Close()
@@ -403,7 +403,7 @@ ErrorHandler:
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
 
-        Dim theRecord As Object
+        Dim bizObject As Object
         Dim theRS As New ADODB.Recordset
         Dim theArgs(4)
         Dim theProduct As String = Replace(Product.SelectedItem.Value, "'", "''")
@@ -431,8 +431,8 @@ ErrorHandler:
                 theModule = "Requisition"
             End If
 
-            theRecord = CreateObject("EasyAccess.biz")
-            theRS = theRecord.getVersionList(theModule, theProduct, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            theRS = bizObject.getVersionList(theModule, theProduct, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If theRS.EOF = False Then
                 theRS.MoveFirst()
@@ -445,7 +445,7 @@ ErrorHandler:
                 theRS.MoveNext()
             Loop
             theRS.Close()
-            theRecord = Nothing
+            bizObject = Nothing
         End If
 
 ErrorHandler:
@@ -465,7 +465,7 @@ ErrorHandler:
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
 
-        Dim theRecord As Object
+        Dim bizObject As Object
         Dim theRS As ADODB.Recordset
         Dim theArgs(4)
 
@@ -494,8 +494,8 @@ ErrorHandler:
             theModule = "Requisition"
         End If
 
-        theRecord = CreateObject("EasyAccess.biz")
-        theRS = theRecord.getPlatformList(theModule, theArgs, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        theRS = bizObject.getPlatformList(theModule, theArgs, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If theRS.EOF = True Then
             Platform.Items.Clear()
@@ -503,7 +503,7 @@ ErrorHandler:
             Database.Items.Clear()
             Database.Items.Add(" ")
             theRS.Close()
-            theRecord = Nothing
+            bizObject = Nothing
             Exit Sub
         End If
 
@@ -523,7 +523,7 @@ ErrorHandler:
             theRS.MoveNext()
         Loop
         theRS.Close()
-        theRecord = Nothing
+        bizObject = Nothing
 
 ErrorHandler:
 
@@ -541,7 +541,7 @@ ErrorHandler:
             Response.Redirect("Login.aspx")
         End If
 
-        Dim theRecord As Object
+        Dim bizObject As Object
         Dim theRS As ADODB.Recordset
         Dim theArgs(4)
 
@@ -564,14 +564,14 @@ ErrorHandler:
             theModule = "Requisition"
         End If
 
-        theRecord = CreateObject("EasyAccess.biz")
-        theRS = theRecord.getDatabaseList(theModule, theArgs, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        theRS = bizObject.getDatabaseList(theModule, theArgs, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If theRS.EOF = True Then
             Database.Items.Clear()
             Database.Items.Add(" ")
             theRS.Close()
-            theRecord = Nothing
+            bizObject = Nothing
             Exit Sub
         End If
 
@@ -589,7 +589,7 @@ ErrorHandler:
             theRS.MoveNext()
         Loop
         theRS.Close()
-        theRecord = Nothing
+        bizObject = Nothing
 
 ErrorHandler:
 
@@ -915,7 +915,7 @@ ErrorHandler:
             On Error GoTo ErrorHandler
         End If
 
-        Dim theRecord As Object
+        Dim bizObject As Object
         Dim theRS As New ADODB.Recordset
 
         Product.Items.Clear()
@@ -934,9 +934,9 @@ ErrorHandler:
         End If
 
         'Load the Product table list based on the Module
-        theRecord = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
 
-        theRS = theRecord.getProductList(theModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        theRS = bizObject.getProductList(theModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If theRS.EOF = True Then
             Version.Items.Clear()
@@ -947,7 +947,7 @@ ErrorHandler:
             Database.Items.Add(" ")
             Session.Remove("RecordLockGroupAssignmentID")
             theRS.Close()
-            theRecord = Nothing
+            bizObject = Nothing
             Exit Sub
         End If
 
@@ -961,7 +961,7 @@ ErrorHandler:
             theRS.MoveNext()
         Loop
         theRS.Close()
-        theRecord = Nothing
+        bizObject = Nothing
         'End of Module & Product sort
 
         Version.Items.Clear()

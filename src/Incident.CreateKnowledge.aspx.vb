@@ -8,7 +8,7 @@ Partial Public Class Incident
         'Never Allow Debugging on a Production Site
         If Session("Tracing") = "False" Then On Error GoTo Err_Handler
 
-        Dim EvntLogID As Object
+        Dim bizObject As Object
         Dim EventTime As Date
         Dim NowFormatted As String
         ' Only slots 0 to 9 are filled.
@@ -70,18 +70,18 @@ Partial Public Class Incident
         arrValues(9) = "KBIncidentID = '" & IncidentID.Text & "'"
 
         'Create a Record in the KnowledgeBase Table and get back the KBID of the newly created record.
-        EvntLogID = CreateObject("BizClass.NET")
+        bizObject = CreateObject("BizClass.NET")
         ' EASave returns the new KBID, which is converted with CLng below.
-        Dim strCreateKB As Object = EvntLogID.EASave("KnowledgeBase", "KBID", arrValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        EvntLogID = Nothing
+        Dim strCreateKB As Object = bizObject.EASave("KnowledgeBase", "KBID", arrValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Add the KBID of the new KB to the Incident record.
         If Trim(IncidentID.Text) <> "" Then
-        EvntLogID = CreateObject("BizClass.NET")
+        bizObject = CreateObject("BizClass.NET")
         ' The invariant culture keeps the numbers free of culture-specific formatting in the SQL
         ' text.
-        Dim strUpdateIncident As Object = EvntLogID.EASQL("Update Incident Set KBID = " & CLng(strCreateKB).ToString(System.Globalization.CultureInfo.InvariantCulture) & " Where IncidentID = " & CLng(IncidentID.Text).ToString(System.Globalization.CultureInfo.InvariantCulture), Session("LoginType"), Session("LoginID"), Session.SessionID)
-        EvntLogID = Nothing
+        Dim strUpdateIncident As Object = bizObject.EASQL("Update Incident Set KBID = " & CLng(strCreateKB).ToString(System.Globalization.CultureInfo.InvariantCulture) & " Where IncidentID = " & CLng(IncidentID.Text).ToString(System.Globalization.CultureInfo.InvariantCulture), Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         End If
         ' The new caption no longer matches the create text, so the next click opens this entry
         ' rather than creating a second one.

@@ -18,7 +18,7 @@ Partial Public Class Incident
     Dim success As Boolean
     Dim strWhere As String
     Dim varIncidentNumber As VariantType
-    Dim objResult As Object
+    Dim bizObject As Object
 
     On Error GoTo ErrorHandler
 
@@ -42,10 +42,10 @@ Partial Public Class Incident
 	End If
 	
 	'Make sure the user has permissions to delete this incident.
-	objResult = CreateObject( "BizClass.NET" )
-	success = objResult.CheckPermissions( Replace( Session( "LoginID"), "'", "''" ), "Delete", "Incident", Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
+	bizObject = CreateObject( "BizClass.NET" )
+	success = bizObject.CheckPermissions( Replace( Session( "LoginID"), "'", "''" ), "Delete", "Incident", Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
 	'Unload the object.
-	objResult = Nothing
+	bizObject = Nothing
 	If Not success Then
 		DeleteIncident.Text = Application( Session( "Language" ) & " Delete Incident" )
 		YesButton.Enabled = False
@@ -56,66 +56,66 @@ Partial Public Class Incident
 	varIncidentNumber = IncidentID.Text
 
 	'Delete the incident
-	objResult = CreateObject( "BizClass.NET" )
-	success = objResult.EASQL( "Delete From Incident Where IncidentID = " & varIncidentNumber, Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
+	bizObject = CreateObject( "BizClass.NET" )
+	success = bizObject.EASQL( "Delete From Incident Where IncidentID = " & varIncidentNumber, Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
 	'Unload the object.
-	objResult = Nothing
+	bizObject = Nothing
 
 	'Delete the work log entries for the incident.
-	objResult = CreateObject( "BizClass.NET" )
-	success = objResult.EASQL( "Delete From IncidentWorkLog Where IncidentID = " & varIncidentNumber, Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
+	bizObject = CreateObject( "BizClass.NET" )
+	success = bizObject.EASQL( "Delete From IncidentWorkLog Where IncidentID = " & varIncidentNumber, Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
 	'Unload the object.
-	objResult = Nothing
+	bizObject = Nothing
 
 	'Delete the service level agreement record.
-	objResult = CreateObject( "BizClass.NET" )
-	success = objResult.EASQL( "Delete From SLAMeasurement Where EAModuleID = " & varIncidentNumber & " And EAModule = 'Incident'", Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
+	bizObject = CreateObject( "BizClass.NET" )
+	success = bizObject.EASQL( "Delete From SLAMeasurement Where EAModuleID = " & varIncidentNumber & " And EAModule = 'Incident'", Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
 	'Unload the object.
-	objResult = Nothing
+	bizObject = Nothing
 
 	'Delete the escalation audit records for the incident.
-	objResult = CreateObject( "BizClass.NET" )
-	success = objResult.EASQL( "Delete From EscalationAudit Where EAModuleID = " & varIncidentNumber & " And EAModule = 'Incident'", Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
+	bizObject = CreateObject( "BizClass.NET" )
+	success = bizObject.EASQL( "Delete From EscalationAudit Where EAModuleID = " & varIncidentNumber & " And EAModule = 'Incident'", Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
 	'Unload the object.
-	objResult = Nothing
+	bizObject = Nothing
 
 	'Delete the notification audit records for the incident.
-	objResult = CreateObject( "BizClass.NET" )
-	success = objResult.EASQL( "Delete From NotificationAudit Where EAModuleID = " & varIncidentNumber & " And EAModule = 'Incident'", Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
+	bizObject = CreateObject( "BizClass.NET" )
+	success = bizObject.EASQL( "Delete From NotificationAudit Where EAModuleID = " & varIncidentNumber & " And EAModule = 'Incident'", Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
 	'Unload the object.
-	objResult = Nothing
+	bizObject = Nothing
 
 	'Delete the impacted areas for the incident.
-	objResult = CreateObject( "BizClass.NET" )
-	success = objResult.EADelete( "ImpactedArea", "EAModule = 'Incident' and EAModuleID = " & varIncidentNumber, Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
+	bizObject = CreateObject( "BizClass.NET" )
+	success = bizObject.EADelete( "ImpactedArea", "EAModule = 'Incident' and EAModuleID = " & varIncidentNumber, Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
 	'Unload the object.
-	objResult = Nothing
+	bizObject = Nothing
 
 	'Delete the associations.
 	strWhere = "(EAModule = 'Incident' and EAModuleID = " & varIncidentNumber & ")"
 	strWhere = strWhere & " or (AssociatedEAModule = 'Incident' and AssociatedEAModuleID = " & varIncidentNumber & ")"
-	objResult = CreateObject( "BizClass.NET" )
-	success = objResult.EADelete( "Association", strWhere, Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
+	bizObject = CreateObject( "BizClass.NET" )
+	success = bizObject.EADelete( "Association", strWhere, Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
 	'Unload the object.
-	objResult = Nothing
+	bizObject = Nothing
 
 	'Delete the access links.
-	objResult = CreateObject( "BizClass.NET" )
-	success = objResult.EADelete( "Attribute", "EAModule = 'Incident' And EAModuleID = " & varIncidentNumber, Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
+	bizObject = CreateObject( "BizClass.NET" )
+	success = bizObject.EADelete( "Attribute", "EAModule = 'Incident' And EAModuleID = " & varIncidentNumber, Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
 	'Unload the object.
-	objResult = Nothing
+	bizObject = Nothing
 
 	'Delete any approvals.
-	objResult = CreateObject("BizClass.NET")
-	success = objResult.EADelete("Approval","EAModule = 'Incident' and EAModuleID = " & varIncidentNumber, Session("LoginType"), Session("LoginID"), Session.SessionID)
+	bizObject = CreateObject("BizClass.NET")
+	success = bizObject.EADelete("Approval","EAModule = 'Incident' and EAModuleID = " & varIncidentNumber, Session("LoginType"), Session("LoginID"), Session.SessionID)
 	'Unload the object.
-	objResult = Nothing
+	bizObject = Nothing
 
 	'Delete the attachment records for the incident.
-	objResult = CreateObject( "BizClass.NET" )
-	success = objResult.EASQL( "Delete From Attachments Where EAModuleID = " & varIncidentNumber & " And EAModule = 'Incident'", Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
+	bizObject = CreateObject( "BizClass.NET" )
+	success = bizObject.EASQL( "Delete From Attachments Where EAModuleID = " & varIncidentNumber & " And EAModule = 'Incident'", Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
 	'Unload the object.
-	objResult = Nothing
+	bizObject = Nothing
 
 	'Delete the attachments folder for this incident if there is one.
 	'We do not use EAGetAttachments here because it is necessary
@@ -144,10 +144,10 @@ Partial Public Class Incident
 		aryNames(4) = "EAModule = 'Incident'"
 		Dim dtNow As Date = Now
 		aryNames(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
-		objResult = CreateObject( "BizClass.NET" )
-		success = objResult.EASave("Audit", "AuditID", aryNames, Session( "LoginType" ), Session( "LoginID" ), Session.SessionID)
+		bizObject = CreateObject( "BizClass.NET" )
+		success = bizObject.EASave("Audit", "AuditID", aryNames, Session( "LoginType" ), Session( "LoginID" ), Session.SessionID)
 		'Unload the object.
-		objResult = Nothing
+		bizObject = Nothing
 	End If
 
 	'Let the app know that the incident was updated.
@@ -230,7 +230,7 @@ ErrorHandler:
         Dim dsReasons As DataSet
         Dim drReason As DataRow
         Dim intID As Object = 0
-        Dim objResult As Object
+        Dim bizObject As Object
         Dim success As Boolean
         Dim strStatus As String
 
@@ -256,8 +256,8 @@ ErrorHandler:
 	StatusReason.Items( 0 ).Text = " "
 	If Not IsNothing(Status.SelectedItem) And Trim(strStatus) <> "" Then
 		intID = 0
-		objResult = CreateObject( "BizClass.NET" )
-		dsReasons = objResult.EAGet( "StatusReason", "Reason", "Status = '" & Replace( strStatus, "'", "''" ) & "' AND EAModule = 'Incident'", 9999, "Reason Asc", Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
+		bizObject = CreateObject( "BizClass.NET" )
+		dsReasons = bizObject.EAGet( "StatusReason", "Reason", "Status = '" & Replace( strStatus, "'", "''" ) & "' AND EAModule = 'Incident'", 9999, "Reason Asc", Session( "LoginType" ), Session( "LoginID" ), Session.SessionID )
 		If dsReasons.Tables(0).Rows.Count > 0 Then
 			For Each drReason In dsReasons.Tables(0).Rows
 				If Not IsDBNull( drReason( "Reason" ) ) Then
@@ -268,7 +268,7 @@ ErrorHandler:
 			Next
 		End If
 		dsReasons.Dispose()
-		objResult = Nothing
+		bizObject = Nothing
 	End If
 
 	'See if we should highlight the resolution date.

@@ -23,7 +23,7 @@ Partial Public Class Incident
         End If
 
         Dim rsNav As DataSet
-        Dim FetchRS As Object
+        Dim bizObject As Object
         Dim aRec As DataRow
 
         Dim l As Long
@@ -61,10 +61,10 @@ Partial Public Class Incident
 
             ' The business object is created late-bound from its ProgID on each click. It is
             ' released by setting the reference to Nothing.
-            FetchRS = CreateObject("BizClass.NET")
+            bizObject = CreateObject("BizClass.NET")
             ' Results are sorted by name ascending, so row 0 is the alphabetically first match
             ' among the selections.
-            rsNav = FetchRS.EAGet("BusinessUnit", "BusinessUnitID", sWhere, 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rsNav = bizObject.EAGet("BusinessUnit", "BusinessUnitID", sWhere, 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             ' The ID is stored only when at least one row matches. With no match, any
             ' RecordLockBusinessUnitID left from an earlier lookup stays in the session.
@@ -77,7 +77,7 @@ Partial Public Class Incident
                 Session.Add("RecordLockBusinessUnitID", l)
             End If
             rsNav.Dispose()
-            FetchRS = Nothing
+            bizObject = Nothing
 
         End If
 
@@ -106,7 +106,7 @@ ErrorHandler:
         End If
 
         Dim rsNav As DataSet
-        Dim FetchRS As Object
+        Dim bizObject As Object
         Dim aRec As DataRow
 
         Dim l As Long
@@ -144,8 +144,8 @@ ErrorHandler:
 
             SiteName = SiteDropDownList.SelectedItem.Text
 
-            FetchRS = CreateObject("BizClass.NET")
-            rsNav = FetchRS.EAGet("Site", "SiteID", sWhere, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("BizClass.NET")
+            rsNav = bizObject.EAGet("Site", "SiteID", sWhere, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If rsNav.Tables(0).Rows.Count > 0 Then
                 aRec = rsNav.Tables(0).Rows(0)
@@ -154,7 +154,7 @@ ErrorHandler:
                 Session.Add("RecordLockSiteID", l)
             End If
             rsNav.Dispose()
-            FetchRS = Nothing
+            bizObject = Nothing
         End If
 
         Session.Remove("SiteInitialLoad")
@@ -178,7 +178,7 @@ ErrorHandler:
         End If
 
         Dim rsNav As DataSet
-        Dim FetchRS As Object
+        Dim bizObject As Object
         Dim aRec As DataRow
 
         Dim l As Long
@@ -226,8 +226,8 @@ ErrorHandler:
 
             OrganizationName = Organization.SelectedItem.Text
 
-            FetchRS = CreateObject("BizClass.NET")
-            rsNav = FetchRS.EAGet("Organization", "OrganizationID", sWhere, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("BizClass.NET")
+            rsNav = bizObject.EAGet("Organization", "OrganizationID", sWhere, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If rsNav.Tables(0).Rows.Count > 0 Then
                 aRec = rsNav.Tables(0).Rows(0)
@@ -236,7 +236,7 @@ ErrorHandler:
                 Session.Add("RecordLockOrganizationID", l)
             End If
             rsNav.Dispose()
-            FetchRS = Nothing
+            bizObject = Nothing
         End If
 
         Session.Remove("OrganizationInitialLoad")
@@ -260,7 +260,7 @@ ErrorHandler:
         End If
 
         Dim rsNav As DataSet
-        Dim FetchRS As Object
+        Dim bizObject As Object
         Dim aRec As DataRow
 
         Dim l As Long
@@ -313,8 +313,8 @@ ErrorHandler:
 
             DepartmentName = Department.SelectedItem.Text
 
-            FetchRS = CreateObject("BizClass.NET")
-            rsNav = FetchRS.EAGet("Department", "DepartmentID", sWhere, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("BizClass.NET")
+            rsNav = bizObject.EAGet("Department", "DepartmentID", sWhere, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If rsNav.Tables(0).Rows.Count > 0 Then
                 aRec = rsNav.Tables(0).Rows(0)
@@ -323,7 +323,7 @@ ErrorHandler:
                 Session.Add("RecordLockDepartmentID", l)
             End If
             rsNav.Dispose()
-            FetchRS = Nothing
+            bizObject = Nothing
         End If
 
         Session.Remove("DepartmentInitialLoad")

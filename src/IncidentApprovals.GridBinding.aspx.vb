@@ -19,10 +19,10 @@ Partial Class IncidentApprovals
         End If
         'Connect to ClassExchangeNet component, instantiate an instance of the object 
         'Call the GetData Sub of the Component to grab data and place in the datagrid.
-        Dim myNet As Object
-        myNet = CreateObject("BizClass.NET")
+        Dim bizObject As Object
+        bizObject = CreateObject("BizClass.NET")
         'this page is tied to IncidentHeader through IncidentID
-        MyDataSet = myNet.EAGet("Approval", "*", "EAModuleID= " & MyValue & " And EAModule = 'Incident'", 999, "Sequence Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        MyDataSet = bizObject.EAGet("Approval", "*", "EAModuleID= " & MyValue & " And EAModule = 'Incident'", 999, "Sequence Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         lngCount = MyDataSet.Tables(0).Rows.Count
         DataGrid1.Columns.Clear()
@@ -103,7 +103,7 @@ Partial Class IncidentApprovals
         End If
 
         MyDataSet.Dispose()
-        myNet = Nothing
+        bizObject = Nothing
 
         If Not IsNothing(Session("IncidentApprovalsPageIndex")) Then
             DataGrid1.CurrentPageIndex = CInt(Session("IncidentApprovalsPageIndex"))
@@ -145,13 +145,13 @@ ErrorHandler:
         LoginID = Session("LoginID")
         Dim Module1
         Dim RecID
-        Dim m_Net As Object
+        Dim bizObject As Object
         RecID = "ApprovalID = " & Val(DBID.Text)
         Module1 = DBID.Text
-        m_Net = CreateObject("BizClass.NET")
+        bizObject = CreateObject("BizClass.NET")
         ''update the record
-        DateUpdated = m_Net.EAUpdate(Module1, "Approval", RecID, LoginID, myArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        m_Net = Nothing
+        DateUpdated = bizObject.EAUpdate(Module1, "Approval", RecID, LoginID, myArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         DecisionDate.Text = Trim(tmpDtTm)
 
 ErrorHandler:

@@ -46,22 +46,22 @@ vbErrorHandler:
         If Session("LoggedIn") Is Nothing Then
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
-        Dim objADO As Object, CommandText As String, Results As String, objData As DataSet, objRow As DataRow
+        Dim bizObject As Object, CommandText As String, Results As String, objData As DataSet, objRow As DataRow
         Dim count As Integer
         CommandText = "AttributeID = " & Val(DBID.Text)
-        objADO = CreateObject("BizClass.NET")
-        Results = objADO.EADelete("Attribute", CommandText, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        objADO = Nothing
+        bizObject = CreateObject("BizClass.NET")
+        Results = bizObject.EADelete("Attribute", CommandText, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         AttributesList.Items.Clear()
         AttributesList.Items.Add(" ")
         'Populate Attributes from Database
-        objADO = CreateObject("BizClass.NET")
-        objData = objADO.EASelect("Select Distinct Attribute FROM Attribute WHERE EAModule = 'Incident' AND EAModuleID = " & Session("RecordlockIncidentID") & " ORDER BY Attribute ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("BizClass.NET")
+        objData = bizObject.EASelect("Select Distinct Attribute FROM Attribute WHERE EAModule = 'Incident' AND EAModuleID = " & Session("RecordlockIncidentID") & " ORDER BY Attribute ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each objRow In objData.Tables(0).Rows
             AttributesList.Items.Add(New ListItem(objRow("Attribute").ToString, objRow("Attribute").ToString))
         Next
         objData.Dispose()
-        objADO = Nothing
+        bizObject = Nothing
         If Session("Auditing") = "Enabled" Then
             Dim auditData(255) As Object
             auditData(0) = "ID = " & Session("RecordLockIncidentID")
@@ -73,9 +73,9 @@ vbErrorHandler:
             auditData(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
             auditData(6) = "BeforeValue = '" & Replace(Session("IncidentAttributeBeforeValue"), "'", "''") & "'"
             auditData(7) = "AfterValue = ''"
-            objADO = CreateObject("BizClass.NET")
-            Results = objADO.EASave("Audit", "AuditID", auditData, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            objADO = Nothing
+            bizObject = CreateObject("BizClass.NET")
+            Results = bizObject.EASave("Audit", "AuditID", auditData, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
         Me.Clear_Info()
         Me.ClearDirtyData()

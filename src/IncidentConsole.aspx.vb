@@ -203,7 +203,7 @@ PageError:
     Public Function StillLoggedIn() As Boolean
         Dim str01 As String
         Dim Temp As String
-        Dim Temp0 As Object
+        Dim bizObject As Object
         Dim rs As ADODB.Recordset
 
         'Checks to see if the User is still logged into the application. If the user has closed down his
@@ -215,16 +215,16 @@ PageError:
             On Error GoTo PageError
         End If
         Temp = Replace(Session("LoginID"), "'", "''")
-        Temp0 = CreateObject("EasyAccess.biz")
-        rs = Temp0.EAGet("Agents", "Status", "AgentID ='" & Temp & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rs = bizObject.EAGet("Agents", "Status", "AgentID ='" & Temp & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rs.EOF() = True Then
             StillLoggedIn = False
             rs.Close()
-            Temp0 = Nothing
-            Temp0 = CreateObject("EasyAccess.biz")
+            bizObject = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
 
             'Check if the user ia a LDAP Contact
-            rs = Temp0.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & Temp & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & Temp & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rs.EOF() = True Then
                 StillLoggedIn = False
             Else
@@ -247,7 +247,7 @@ PageError:
             End If
         End If
         rs.Close()
-        Temp0 = Nothing
+        bizObject = Nothing
 PageError:
     End Function
 

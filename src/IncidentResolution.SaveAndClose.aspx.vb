@@ -145,7 +145,7 @@ Partial Public Class IncidentResolution
         RowID = lIncidentID.ToString()
 
         Dim objUpdate As Object
-        Dim objSLMAppts As Object
+        Dim bizObject As Object
         Dim objCheckNotification As Object
         Dim objApp As Object
 
@@ -159,9 +159,9 @@ Partial Public Class IncidentResolution
 
         '3. Check Assignment Count before Creating Notification
         If (Session("AgentAssignments") = "Enabled") Then
-            objSLMAppts = CreateObject("BizClass.NET")
-            Dim iAssignments As Object = objSLMAppts.checkAssignmentCount(Session("LoginType"), Session("LoginID"), Session.SessionID)
-            objSLMAppts = Nothing
+            bizObject = CreateObject("BizClass.NET")
+            Dim iAssignments As Object = bizObject.checkAssignmentCount(Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
 
         objApp = CreateObject("EasyAccess.biz")

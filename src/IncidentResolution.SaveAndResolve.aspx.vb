@@ -18,7 +18,7 @@ Partial Public Class IncidentResolution
         Dim do2date As DateTime
         Dim DOsla As String
         Dim currentTime As DateTime
-        Dim CountAssignments As Object
+        Dim bizObject As Object
         Dim OutageReply As Object
         Dim SessionRecordLockError As Object
         Dim RecordMode As String
@@ -172,17 +172,17 @@ Partial Public Class IncidentResolution
         Dim SuppresionTable As String
         SuppresionTable = Session("LoginID")
         If Session("AgentAssignments") = "Enabled" Then
-            CountAssignments = CreateObject("BizClass.NET")
-            DelayedResolveReply = CountAssignments.checkAssignmentCount(Session("LoginType"), Session("LoginID"), Session.SessionID)
-            CountAssignments = Nothing
+            bizObject = CreateObject("BizClass.NET")
+            DelayedResolveReply = bizObject.checkAssignmentCount(Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
-        CountAssignments = CreateObject("EasyAccess.biz")
-        SuppresionError = CountAssignments.CheckNotificationCriteria(SuppresionID, SuppresionTable, "Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        CountAssignments = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        SuppresionError = bizObject.CheckNotificationCriteria(SuppresionID, SuppresionTable, "Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
-        CountAssignments = CreateObject("BizClass.NET")
-        SessionRecordLockError = CountAssignments.checkSLA(SuppresionID, "Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        CountAssignments = Nothing
+        bizObject = CreateObject("BizClass.NET")
+        SessionRecordLockError = bizObject.checkSLA(SuppresionID, "Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         WorklogLabel.Text = Application(Session("Language") & " Resolution") & " " & Application(Session("Language") & " for Incident") & " " & Session("RecordLockIncidentID")
         If Session("RecordLockIncidentID") <> "" And Not Session("RecordLockIncidentID") Then
             SuppresionValue = Session("RecordLockIncidentID")

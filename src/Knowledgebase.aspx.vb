@@ -87,7 +87,7 @@ Public Class Knowledgebase
             On Error GoTo e_0
         End If
 
-        Dim dbc As Object
+        Dim bizObject As Object
         Dim UserNTID As ADODB.Recordset
         Dim Recordset As ADODB.Recordset
         Dim CurrentField As ADODB.Field
@@ -135,7 +135,7 @@ Public Class Knowledgebase
             End While
             UserNTID.Close()
 
-            dbc = Nothing
+            bizObject = Nothing
 
 
         End If
@@ -155,7 +155,7 @@ Public Class Knowledgebase
             End While
             UserNTID.Close()
 
-            dbc = Nothing
+            bizObject = Nothing
 
 
         End If
@@ -163,8 +163,8 @@ Public Class Knowledgebase
         If KBOwner.Items.Count < 1 Then
             KBOwner.Items.Clear()
             KBOwner.Items.Add(" ")
-            dbc = CreateObject("EasyAccess.biz")
-            UserNTID = dbc.getAgentList(Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            UserNTID = bizObject.getAgentList(Session("LoginType"), Session("LoginID"), Session.SessionID)
             If UserNTID.EOF = False Then
                 UserNTID.MoveFirst()
             End If
@@ -173,7 +173,7 @@ Public Class Knowledgebase
                 UserNTID.MoveNext()
             End While
             UserNTID.Close()
-            dbc = Nothing
+            bizObject = Nothing
 
         End If
 
@@ -200,8 +200,8 @@ Public Class Knowledgebase
 
                 KBID.Text = KBIDKey
                 KnowledgebaseLabel.Text = Application(Session("Language") & " Knowledgebase") & " " & KBIDKey
-                dbc = CreateObject("EasyAccess.biz")
-                UserNTID = dbc.getKBEntry(KBIDKey, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = CreateObject("EasyAccess.biz")
+                UserNTID = bizObject.getKBEntry(KBIDKey, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                 If IsDBNull(UserNTID.Fields("KBSummary").Value) = False Then
                     Summary.Text = UserNTID.Fields("KBSummary").Value
@@ -256,7 +256,7 @@ Public Class Knowledgebase
 
                 UserNTID.Close()
 
-                dbc = Nothing
+                bizObject = Nothing
 
                 SaveKnowledgebase.Text = Application(Session("Language") & " Modify")
                 DeleteKnowledgebase.Enabled = True
@@ -316,19 +316,19 @@ e_0:
         Dim Recordset As ADODB.Recordset
         Recordset = New ADODB.Recordset
         Dim ProductToUse As String = Replace(Product.SelectedItem.Value, "'", "''")
-        Dim dbc As Object
+        Dim bizObject As Object
         Version.Items.Clear()
         Version.Items.Add(" ")
         If ProductToUse <> " " Then
-            dbc = CreateObject("EasyAccess.biz")
-            Recordset = dbc.getVersionList("Incident", ProductToUse, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            Recordset = bizObject.getVersionList("Incident", ProductToUse, Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Recordset.EOF = False Then Recordset.MoveFirst()
             While Not Recordset.EOF
                 Version.Items.Add(Recordset.Fields("Version").Value)
                 Recordset.MoveNext()
             End While
             Recordset.Close()
-            dbc = Nothing
+            bizObject = Nothing
         End If
         Platform.Items.Clear()
         Platform.Items.Add(" ")
@@ -347,7 +347,7 @@ e_0:
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
 
-        Dim dbc As Object
+        Dim bizObject As Object
 
         Dim CriteriaVar(4) As Object
         Dim Recordset As ADODB.Recordset
@@ -364,11 +364,11 @@ e_0:
         CriteriaVar(2) = " "
         CriteriaVar(3) = " "
 
-        dbc = CreateObject("EasyAccess.biz")
-        Recordset = dbc.getPlatformList("Incident", CriteriaVar, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        Recordset = bizObject.getPlatformList("Incident", CriteriaVar, Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Recordset.EOF = True Then
             Recordset.Close()
-            dbc = Nothing
+            bizObject = Nothing
             Platform.Items.Clear()
             Platform.Items.Add(" ")
 
@@ -382,7 +382,7 @@ e_0:
             Recordset.MoveNext()
         End While
         Recordset.Close()
-        dbc = Nothing
+        bizObject = Nothing
         SetFocus(Platform)
 e_0:
     End Sub
@@ -395,7 +395,7 @@ e_0:
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
 
-        Dim dbc As Object
+        Dim bizObject As Object
 
 
         Dim CriteriaVar(4) As Object
@@ -406,11 +406,11 @@ e_0:
         CriteriaVar(1) = Replace(Version.SelectedItem.Value, "'", "''")
         CriteriaVar(2) = Replace(Platform.SelectedItem.Value, "'", "''")
         CriteriaVar(3) = ""
-        dbc = CreateObject("EasyAccess.biz")
-        Recordset = dbc.getDatabaseList("Incident", CriteriaVar, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        Recordset = bizObject.getDatabaseList("Incident", CriteriaVar, Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Recordset.EOF = True Then
             Recordset.Close()
-            dbc = Nothing
+            bizObject = Nothing
             Database.Items.Clear()
             Database.Items.Add(" ")
 
@@ -424,7 +424,7 @@ e_0:
             Recordset.MoveNext()
         End While
         Recordset.Close()
-        dbc = Nothing
+        bizObject = Nothing
         SetFocus(Database)
 
 e_0:
@@ -436,7 +436,7 @@ e_0:
 
 
         Dim KBID_Input As Object
-        Dim dbc As Object
+        Dim bizObject As Object
 
         If Session("LoggedIn") Is Nothing Then
             Response.Redirect("Login.aspx?SessionTimeout=True")
@@ -498,10 +498,10 @@ e_0:
             CriteriaVar(13) = "Update"
         End If
 
-        dbc = CreateObject("EasyAccess.biz")
-        KBID_Input = dbc.saveKBEntry(CriteriaVar, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        KBID_Input = bizObject.saveKBEntry(CriteriaVar, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        dbc = Nothing
+        bizObject = Nothing
         KBID.Text = KBID_Input
 
         KnowledgebaseLabel.Text = Application(Session("Language") & " Knowledgebase") & " " & KBID_Input
@@ -675,13 +675,13 @@ e_0:
 
 
         Dim UserNTID As ADODB.Recordset
-        Dim dbc As Object
+        Dim bizObject As Object
 
         UserNTID = New ADODB.Recordset
         KBOwner.Items.Clear()
         KBOwner.Items.Add(" ")
-        dbc = CreateObject("EasyAccess.biz")
-        UserNTID = dbc.getAgentList(Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        UserNTID = bizObject.getAgentList(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If UserNTID.EOF = False Then
             UserNTID.MoveFirst()
             While UserNTID.EOF = False
@@ -690,7 +690,7 @@ e_0:
             End While
         End If
         UserNTID.Close()
-        dbc = Nothing
+        bizObject = Nothing
 
 
         Response.Redirect("Knowledgebase.aspx")
@@ -854,19 +854,19 @@ e_0:
         Dim AttachmentDir As String
         KBID_Input = KBID.Text
 
-        Dim dbc As Object
+        Dim bizObject As Object
         KBID_Input = CreateObject("EasyAccess.biz").deleteKBEntry(KBID_Input, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        dbc = Nothing
-        dbc = CreateObject("EasyAccess.biz").EADelete("Attachments", "EAModule = 'KnowledgeBase' And EAModuleID = " & KBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
+        bizObject = CreateObject("EasyAccess.biz").EADelete("Attachments", "EAModule = 'KnowledgeBase' And EAModuleID = " & KBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        dbc = Nothing
+        bizObject = Nothing
 
-        dbc = CreateObject("EasyAccess.biz").EASQL("Update KnownError Set KBID = NULL  Where KBID = " & KBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        dbc = Nothing
-        dbc = CreateObject("EasyAccess.biz").EASQL("Update Problem Set KBID = NULL  Where KBID = " & KBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        dbc = Nothing
-        dbc = CreateObject("EasyAccess.biz").EASQL("Update Incident Set KBID = NULL  Where KBID = " & KBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        dbc = Nothing
+        bizObject = CreateObject("EasyAccess.biz").EASQL("Update KnownError Set KBID = NULL  Where KBID = " & KBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
+        bizObject = CreateObject("EasyAccess.biz").EASQL("Update Problem Set KBID = NULL  Where KBID = " & KBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
+        bizObject = CreateObject("EasyAccess.biz").EASQL("Update Incident Set KBID = NULL  Where KBID = " & KBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         If Session("Auditing") = "Enabled" Then
             Dim CriteriaVar(255) As Object
             CriteriaVar(0) = "ID = " & KBID.Text
@@ -876,9 +876,9 @@ e_0:
             CriteriaVar(4) = "EAModule = 'Knowledgebase'"
             Dim dtNow As Date = Now()
             CriteriaVar(5) = "AuditDate = '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
-            dbc = CreateObject("EasyAccess.biz")
-            dbc.EASave("Audit", "AuditID", CriteriaVar, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            dbc = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            bizObject.EASave("Audit", "AuditID", CriteriaVar, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
 
         AttachmentDir = Trim(Session("AttachmentUNC"))
@@ -931,8 +931,8 @@ e_0:
         UserNTID = New ADODB.Recordset
         KBOwner.Items.Clear()
         KBOwner.Items.Add(" ")
-        dbc = CreateObject("EasyAccess.biz")
-        UserNTID = dbc.getAgentList(Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        UserNTID = bizObject.getAgentList(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If UserNTID.EOF = False Then
             UserNTID.MoveFirst()
             While UserNTID.EOF = False
@@ -941,7 +941,7 @@ e_0:
             End While
         End If
         UserNTID.Close()
-        dbc = Nothing
+        bizObject = Nothing
 
         Session.Remove("KnowledgebaseSearchDatagridPage")
         Session.Add("KnowledgebaseSearchDatagridPage", 0)
@@ -974,11 +974,11 @@ e_0:
             On Error GoTo e_0
         End If
 
-        Dim dbc As Object
+        Dim bizObject As Object
 
-        dbc = CreateObject("EasyAccess.biz")
-        GetServerTime = dbc.GetServerTime()
-        dbc = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        GetServerTime = bizObject.GetServerTime()
+        bizObject = Nothing
 e_0:
     End Function
 
@@ -989,7 +989,7 @@ e_0:
         End If
 
         Dim CurrentField As ADODB.Field
-        Dim dbc As Object
+        Dim bizObject As Object
 
 
         If Session("LoginType") = "LDAP-Agent" Then
@@ -1000,9 +1000,9 @@ e_0:
             AgentID = "LDAP-Contact"
         End If
 
-        dbc = CreateObject("EasyAccess.biz")
-        CheckPermissions = dbc.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        dbc = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        CheckPermissions = bizObject.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
 e_0:
     End Function
@@ -1053,7 +1053,7 @@ e_0:
     End Sub
 
     Function StillLoggedIn() As Boolean
-        Dim dbc As Object
+        Dim bizObject As Object
         Dim Recordset As ADODB.Recordset
         Dim Permissions As String
         Dim AgentID As String
@@ -1063,14 +1063,14 @@ e_0:
         End If
 
         AgentID = Replace(Session("LoginID"), "'", "''")
-        dbc = CreateObject("EasyAccess.biz")
-        Recordset = dbc.EAGet("Agents", "Status", "AgentID ='" & AgentID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        Recordset = bizObject.EAGet("Agents", "Status", "AgentID ='" & AgentID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Recordset.EOF = True Then
             StillLoggedIn = False
             Recordset.Close()
-            dbc = Nothing
-            dbc = CreateObject("EasyAccess.biz")
-            Recordset = dbc.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & AgentID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            Recordset = bizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & AgentID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Recordset.EOF = True Then
                 StillLoggedIn = False
             ElseIf Not IsDBNull(Recordset.Fields("Status").Value) AndAlso Recordset.Fields("Status").Value = "Logged Out" Then
@@ -1089,7 +1089,7 @@ e_0:
             End If
         End If
         Recordset.Close()
-        dbc = Nothing
+        bizObject = Nothing
 
         Exit Function
 e_0:

@@ -39,7 +39,7 @@ Partial Public Class KnowledgebaseAssociations
         Dim Message As String
         Dim CriteriaID As Long
         Dim SessionID As String
-        Dim objRecordsets As Object
+        Dim bizObject As Object
         Dim rs As New ADODB.Recordset
         ' With no selection, or only the blank first entry, nothing is deleted and the buttons go
         ' back to their normal state.
@@ -52,18 +52,18 @@ Partial Public Class KnowledgebaseAssociations
         Else
             CriteriaID = PreSavedCriteria.SelectedItem.Value
             SessionID = Session("LoginID")
-            objRecordsets = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' The delete matches the selected CriteriaID among the Global entries and this user's
             ' own for the module. Single quotes are doubled so the text stays inside the quoted
             ' SQL literals.
-            Message = objRecordsets.EADelete("SearchCriteria", "CriteriaID = " & CStr(CriteriaID) & " And (AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
-            objRecordsets = Nothing
+            Message = bizObject.EADelete("SearchCriteria", "CriteriaID = " & CStr(CriteriaID) & " And (AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
             'Save the CriteriaID with the selected item so we can delete the right one
-            objRecordsets = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' The list shows Global entries plus this user's own for the selected module, at most
             ' 999 rows, sorted by name. This query must stay the same as the one in
             ' RestoreDirtyData.
-            rs = objRecordsets.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             PreSavedCriteria.Items.Clear()
             ' The blank first entry means "no saved criteria". The Trim(...) = "" checks in the
             ' delete handlers rely on it.
@@ -75,7 +75,7 @@ Partial Public Class KnowledgebaseAssociations
                 rs.MoveNext()
             Loop
             rs.Close()
-            objRecordsets = Nothing
+            bizObject = Nothing
             DeletePreSavedCriteria.Enabled = True
             DeletePreSavedCriteria.Text = Application(Session("Language") & " Delete Criteria")
             DeleteCriteriaNo.Enabled = False
@@ -205,11 +205,11 @@ Err_Handler:
         ' The module must be restored before the saved-criteria list is reloaded, because the
         ' reload query filters on it.
         If Not IsNothing(Session.Item("KnowledgeBaseEAModule")) Then EAModule.SelectedIndex = EAModule.Items.IndexOf(EAModule.Items.FindByValue(Session.Item("KnowledgeBaseEAModule")))
-        Dim objRecordsets As Object
+        Dim bizObject As Object
         Dim rs0 As New ADODB.Recordset
         If Trim(EAModule.SelectedItem.Text) <> "" Then
-            objRecordsets = CreateObject("EasyAccess.biz")
-            rs0 = objRecordsets.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            rs0 = bizObject.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             PreSavedCriteria.Items.Clear()
             PreSavedCriteria.Items.Add(" ")
             If Not rs0.EOF Then rs0.MoveFirst()
@@ -218,7 +218,7 @@ Err_Handler:
                 rs0.MoveNext()
             Loop
             rs0.Close()
-            objRecordsets = Nothing
+            bizObject = Nothing
         End If
 
         ' The search text and saved-criteria name are restored after the reload, because the

@@ -266,11 +266,11 @@ errorHandler:
 
         AssignedToGroup.Items.Clear()
         AssignedToGroup.Items.Add(" ")
-        Dim objG As Object
+        Dim bizObject As Object
         Dim rsG As ADODB.Recordset
-        objG = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' Inactive groups and the group named "Contacts" are excluded.
-        rsG = objG.EAGet("Groups", "*", "GroupStatus <> 'Inactive' and GroupName <> 'Contacts'", 9999, "GroupName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        rsG = bizObject.EAGet("Groups", "*", "GroupStatus <> 'Inactive' and GroupName <> 'Contacts'", 9999, "GroupName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rsG.EOF Then
             rsG.MoveFirst()
         End If
@@ -279,7 +279,7 @@ errorHandler:
             rsG.MoveNext()
         Loop
         rsG.Close()
-        objG = Nothing
+        bizObject = Nothing
 
         AssignedTo.Items.Clear()
         AssignedTo.Items.Add(" ")

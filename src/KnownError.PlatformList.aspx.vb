@@ -24,7 +24,7 @@ Partial Public Class KnownError
         End If
 
         Dim RS As ADODB.Recordset
-        Dim BizSession As Object
+        Dim bizObject As Object
         Dim Args(4) As Object
 
         RS = New ADODB.Recordset
@@ -38,17 +38,17 @@ Partial Public Class KnownError
         If Not IsNothing(Product.SelectedItem) And Not IsNothing(Version.SelectedItem) And Not IsNothing(Platform.SelectedItem) Then
 
             Dim TempDB As String = ""
-            BizSession = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             If Not IsNothing(CompanyDropDownList.SelectedItem) Then
                 ' Matches Incident rows (or rows with no module) for this product, version and
                 ' platform whose company is the chosen one, blank, or a group the login belongs
                 ' to. Quotes are doubled so names with apostrophes stay inside the SQL literal.
-                RS = BizSession.EAGet("Categorizations", "DB", _
+                RS = bizObject.EAGet("Categorizations", "DB", _
                  ("(EAModule='Incident' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And (Company = '" & Trim(Replace(CompanyDropDownList.SelectedItem.Text, "'", "''")) & "' or Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))") _
                  , 9999, "DB Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
                 ' Without a company only company-blank rows or the login's group rows match.
-                RS = BizSession.EAGet("Categorizations", "DB", _
+                RS = bizObject.EAGet("Categorizations", "DB", _
                    ("(EAModule='Incident' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'  And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))") _
                    , 9999, "DB Asc")
 
@@ -71,7 +71,7 @@ Partial Public Class KnownError
             Loop
             'Close the recordset.
             RS.Close()
-            BizSession = Nothing
+            bizObject = Nothing
         End If
         'Load the AssignedToGroup dropdown.
         If Session("GroupAssignments") = "Enabled" Then
@@ -101,16 +101,16 @@ Partial Public Class KnownError
                 Args(3) = ""
             End If
 
-            BizSession = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
 
-            RS = BizSession.getAssignToGroup("KnownError", Args, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            RS = bizObject.getAssignToGroup("KnownError", Args, Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' With no groups both lists are emptied and the handler exits before setting focus.
             If RS.EOF = True Then
                 AssignedToGroup.Items.Clear()
                 AssignedTo.Items.Clear()
                 'Close the recordset.
                 RS.Close()
-                BizSession = Nothing
+                bizObject = Nothing
                 Exit Sub
             End If
             AssignedToGroup.Items.Clear()
@@ -130,15 +130,15 @@ Partial Public Class KnownError
 
             'Close the recordset.
             RS.Close()
-            BizSession = Nothing
+            bizObject = Nothing
 
             Dim DataSet1 As New System.Data.DataSet
             Dim row1 As System.Data.DataRow
 
             ' This component returns a DataSet, not a Recordset.
-            BizSession = CreateObject("BizClass.NET")
+            bizObject = CreateObject("BizClass.NET")
 
-            DataSet1 = BizSession.EAGet("GroupAssignments", "GroupName", ("EAModule = 'KnownError' and AssignProduct = '" & Trim(Replace(Product.SelectedItem.Text, "'", "''")) & "' and AssignVersion = '" & Trim(Replace(Version.SelectedItem.Text, "'", "''")) & "' and AssignPlatform = '" & Trim(Replace(Platform.SelectedItem.Text, "'", "''")) & "' and AssignDatabase = ''"), 200, "GroupName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            DataSet1 = bizObject.EAGet("GroupAssignments", "GroupName", ("EAModule = 'KnownError' and AssignProduct = '" & Trim(Replace(Product.SelectedItem.Text, "'", "''")) & "' and AssignVersion = '" & Trim(Replace(Version.SelectedItem.Text, "'", "''")) & "' and AssignPlatform = '" & Trim(Replace(Platform.SelectedItem.Text, "'", "''")) & "' and AssignDatabase = ''"), 200, "GroupName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             ' Only a single matching row names the default; zero or several leave entry 0 blank.
             If DataSet1.Tables(0).Rows.Count = 1 Then
@@ -147,7 +147,7 @@ Partial Public Class KnownError
             End If
 
             DataSet1.Dispose()
-            BizSession = Nothing
+            bizObject = Nothing
 
             ' Three entries means the two placeholders plus exactly one group, so that group is
             ' selected.
@@ -157,9 +157,9 @@ Partial Public Class KnownError
 
             'Load the AssignedTo dropdown.
             If IsNothing(AssignedToGroup.SelectedItem) = False AndAlso Trim(AssignedToGroup.SelectedItem.Text) <> "" Then
-                BizSession = CreateObject("EasyAccess.biz")
+                bizObject = CreateObject("EasyAccess.biz")
 
-                RS = BizSession.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                RS = bizObject.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 Dim TempAgent As String
                 'To prevent the drop-down list from being reloaded every page it is fact checked.
                 'If it is checked reassign it back to itself. If not assign it back to blank.
@@ -181,7 +181,7 @@ Partial Public Class KnownError
                     'Close the recordset.
                     RS.Close()
 
-                    BizSession = Nothing
+                    bizObject = Nothing
                     Exit Sub
                 End If
 
@@ -195,7 +195,7 @@ Partial Public Class KnownError
                 'Close the recordset.
                 RS.Close()
 
-                BizSession = Nothing
+                bizObject = Nothing
 
             End If
 
@@ -223,14 +223,14 @@ ErrorHandler:
         End If
 
         Dim RS As ADODB.Recordset
-        Dim BizSession As Object
+        Dim bizObject As Object
         Dim TempAgent As String
 
         RS = New ADODB.Recordset
-        BizSession = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' Only agents marked Available in the chosen group, ordered by AgentID and capped at 200
         ' rows.
-        RS = BizSession.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        RS = bizObject.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
         'To prevent the drop-down list from being reloaded every page it is fact checked.
         'If it is checked reassign it back to itself. If not assign it back to blank.
         If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
@@ -249,7 +249,7 @@ ErrorHandler:
         If RS.EOF = True Then
             'Close the recordset.
             RS.Close()
-            BizSession = Nothing
+            bizObject = Nothing
             Exit Sub
         End If
 
@@ -262,7 +262,7 @@ ErrorHandler:
         'Close the recordset.
         RS.Close()
 
-        BizSession = Nothing
+        bizObject = Nothing
         SetFocus(AssignedTo)
 ErrorHandler:
         Exit Sub

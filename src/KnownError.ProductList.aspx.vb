@@ -15,7 +15,7 @@ Partial Class KnownError
         End If
 
         Dim rs As New ADODB.Recordset
-        Dim rs2 As Object
+        Dim bizObject As Object
         Dim arguments(4) As Object
         Dim ProductString As String
         Dim currentVersion As String
@@ -37,14 +37,14 @@ Partial Class KnownError
             Version.Items.Add(" ")
             currentVersion = ""
 
-            rs2 = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             If Not IsNothing(CompanyDropDownList.SelectedItem) Then
                 ' A version is listed if it is for Incident or has no module, and its company is
                 ' the selected one, is unset, or is one of the user's groups. Quotes are doubled
                 ' for the SQL string.
-                rs = rs2.EAGet("Categorizations", "Version", "Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And (EAModule='Incident' or EAModule = '' or EAModule is Null) and ( (Company = '" & Trim(Replace(CompanyDropDownList.SelectedItem.Text, "'", "''")) & "' or Company is NULL or Company = '')  or ( Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Version Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                rs = bizObject.EAGet("Categorizations", "Version", "Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And (EAModule='Incident' or EAModule = '' or EAModule is Null) and ( (Company = '" & Trim(Replace(CompanyDropDownList.SelectedItem.Text, "'", "''")) & "' or Company is NULL or Company = '')  or ( Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Version Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
-                rs = rs2.EAGet("Categorizations", "Version", "Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And (EAModule='Incident' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '')  or ( Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Version Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                rs = bizObject.EAGet("Categorizations", "Version", "Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And (EAModule='Incident' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '')  or ( Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Version Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
             ' Versions arrive sorted, so equal values sit together; skipping a repeat of the
             ' previous one gives a distinct list, e.g. 1.0, 1.0, 2.0 becomes 1.0, 2.0. Null
@@ -61,7 +61,7 @@ Partial Class KnownError
             End While
 
             rs.Close()
-            rs2 = Nothing
+            bizObject = Nothing
 
         End If
 
@@ -89,9 +89,9 @@ Partial Class KnownError
             Else
                 arguments(3) = ""
             End If
-            rs2 = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
 
-            rs = rs2.getAssignToGroup("KnownError", arguments, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.getAssignToGroup("KnownError", arguments, Session("LoginType"), Session("LoginID"), Session.SessionID)
             AssignedToGroup.Items.Clear()
             AssignedToGroup.Items.Add(" ")
             While Not rs.EOF
@@ -100,15 +100,15 @@ Partial Class KnownError
             End While
 
             rs.Close()
-            rs2 = Nothing
+            bizObject = Nothing
 
             ' Two items means the blank plus exactly one matching group, so that group is chosen
             ' and its available agents are loaded.
             If AssignedToGroup.Items.Count = 2 Then
                 AssignedToGroup.SelectedIndex = 1
-                rs2 = CreateObject("EasyAccess.biz")
+                bizObject = CreateObject("EasyAccess.biz")
 
-                rs = rs2.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                rs = bizObject.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not IsNothing(AssignedTo.SelectedItem) AndAlso AssignedTo.SelectedItem.Text <> " " Then
                     oldAssignedTo = AssignedTo.SelectedItem.Text
                 Else
@@ -129,7 +129,7 @@ Partial Class KnownError
                 End While
 
                 rs.Close()
-                rs2 = Nothing
+                bizObject = Nothing
             End If
         End If
 

@@ -15,7 +15,7 @@ Partial Class KnownError
             ' Response.Redirect ends the request here, so nothing below runs without a login.
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
-        Dim c
+        Dim bizObject
         Dim rs As New ADODB.Recordset
         Dim LastValue As String
         Dim o(4)
@@ -28,13 +28,13 @@ Partial Class KnownError
         Database.Items.Add(" ")
         If IsNothing(Product.SelectedItem) = False And IsNothing(Version.SelectedItem) = False Then
             LastValue = ""
-            c = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             If IsNothing(CompanyDropDownList.SelectedItem) = False Then
                 ' Matches Incident or unset-module rows that are either unscoped or for the chosen
                 ' company, plus rows whose Company is one of the agent's group names.
-                rs = c.EAGet("Categorizations", "Platform", "Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And (EAModule='Incident' or EAModule = '' or EAModule is Null) and ((Company = '" & Trim(Replace(CompanyDropDownList.SelectedItem.Text, "'", "''")) & "' or Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                rs = bizObject.EAGet("Categorizations", "Platform", "Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And (EAModule='Incident' or EAModule = '' or EAModule is Null) and ((Company = '" & Trim(Replace(CompanyDropDownList.SelectedItem.Text, "'", "''")) & "' or Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
-                rs = c.EAGet("Categorizations", "Platform", "Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And (EAModule='Incident' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                rs = bizObject.EAGet("Categorizations", "Platform", "Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And (EAModule='Incident' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
 
             If rs.EOF <> True Then rs.MoveFirst()
@@ -49,7 +49,7 @@ Partial Class KnownError
                 rs.MoveNext()
             Loop
             rs.Close()
-            c = Nothing
+            bizObject = Nothing
         End If
         If Session("GroupAssignments") = "Enabled" Then
             ' Slots 0-3 hold product, version, platform and database, with a blank entry passed as
@@ -59,15 +59,15 @@ Partial Class KnownError
             If IsNothing(Version.SelectedItem) = False AndAlso Version.SelectedItem.Value <> " " Then o(1) = Version.SelectedItem.Value Else o(1) = ""
             If IsNothing(Platform.SelectedItem) = False AndAlso Platform.SelectedItem.Value <> " " Then o(2) = Platform.SelectedItem.Value Else o(2) = ""
             If IsNothing(Database.SelectedItem) = False AndAlso Database.SelectedItem.Value <> " " Then o(3) = Database.SelectedItem.Value Else o(3) = ""
-            c = CreateObject("EasyAccess.biz")
-            rs = c.getAssignToGroup("KnownError", o, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            rs = bizObject.getAssignToGroup("KnownError", o, Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' With no matching group, both assignment lists are emptied and the focus step is
             ' skipped.
             If rs.EOF = True Then
                 AssignedToGroup.Items.Clear()
                 AssignedTo.Items.Clear()
                 rs.Close()
-                c = Nothing
+                bizObject = Nothing
                 Exit Sub
             End If
             AssignedToGroup.Items.Clear()
@@ -80,11 +80,11 @@ Partial Class KnownError
                 rs.MoveNext()
             Loop
             rs.Close()
-            c = Nothing
+            bizObject = Nothing
             Dim dsGroup As New DataSet
             Dim dr As DataRow
-            c = CreateObject("BizClass.NET")
-            dsGroup = c.EAGet("GroupAssignments", "GroupName", "EAModule = 'KnownError' and AssignProduct = '" & Trim(Replace(Product.SelectedItem.Text, "'", "''")) & "' and AssignVersion = '" & Trim(Replace(Version.SelectedItem.Text, "'", "''")) & "' and AssignPlatform = '' and AssignDatabase = ''", 200, "GroupName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("BizClass.NET")
+            dsGroup = bizObject.EAGet("GroupAssignments", "GroupName", "EAModule = 'KnownError' and AssignProduct = '" & Trim(Replace(Product.SelectedItem.Text, "'", "''")) & "' and AssignVersion = '" & Trim(Replace(Version.SelectedItem.Text, "'", "''")) & "' and AssignPlatform = '' and AssignDatabase = ''", 200, "GroupName", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' Only a single product/version rule with blank platform and database fills item 0;
             ' otherwise it stays blank.
             If dsGroup.Tables(0).Rows.Count = 1 Then
@@ -92,14 +92,14 @@ Partial Class KnownError
                 AssignedToGroup.Items(0).Text = dr("GroupName").ToString
             End If
             dsGroup.Dispose()
-            c = Nothing
+            bizObject = Nothing
             ' Three items means exactly one group came back, so it is selected.
             If AssignedToGroup.Items.Count = 3 Then AssignedToGroup.SelectedIndex = 2
             If IsNothing(AssignedToGroup.SelectedItem) = False Then
                 If Trim(AssignedToGroup.SelectedItem.Text) = "" Then
                 Else
-                    c = CreateObject("EasyAccess.biz")
-                    rs = c.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    bizObject = CreateObject("EasyAccess.biz")
+                    rs = bizObject.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                     ' The current agent is kept as the first item so it stays selected; the loop
                     ' below skips it to avoid a duplicate.
@@ -115,13 +115,13 @@ Partial Class KnownError
                         Loop
                     Else
                         rs.Close()
-                        c = Nothing
+                        bizObject = Nothing
                         ' With no available agents, the list keeps only the previous agent and a
                         ' blank, and auto-selection is skipped.
                         Exit Sub
                     End If
                     rs.Close()
-                    c = Nothing
+                    bizObject = Nothing
                 End If
             End If
         End If

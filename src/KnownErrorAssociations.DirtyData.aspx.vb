@@ -125,11 +125,11 @@ Skip:   'Do nothing, just get out of the procedure
         End If
 
         'Populate PreSavedCriteria for this EAModule and Login
-        Dim e As Object 'Our component for accessing DB
+        Dim bizObject As Object 'Our component for accessing DB
         Dim j As New ADODB.Recordset    'Our recordset
         If Not Trim(EAModule.SelectedItem.Text) = "" Then   'If they have an EAModule to search by
-            e = CreateObject("EasyAccess.biz")  'Create our component
-            j = e.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID) 'Call the Component
+            bizObject = CreateObject("EasyAccess.biz")  'Create our component
+            j = bizObject.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID) 'Call the Component
             PreSavedCriteria.Items.Clear()
             PreSavedCriteria.Items.Add(" ")
             If Not j.EOF Then j.MoveFirst()
@@ -138,7 +138,7 @@ Skip:   'Do nothing, just get out of the procedure
                 j.MoveNext()
             Loop
             j.Close()
-            e = Nothing
+            bizObject = Nothing
         End If
 
         If Not IsNothing(Session("KnownErrorSearchCriteria")) Then

@@ -73,10 +73,10 @@ ErrorHandler: Exit Sub
 
         ' Late-bound COM object created by ProgID. If creation or the call fails while trapping is
         ' on, the function returns the default DateTime value.
-        Dim LO_DB As Object = CreateObject("EasyAccess.biz")
-        GetServerTime = LO_DB.GetServerTime
+        Dim bizObject As Object = CreateObject("EasyAccess.biz")
+        GetServerTime = bizObject.GetServerTime
 
-        LO_DB = Nothing
+        bizObject = Nothing
 
 ErrorHandler: Exit Function
 

@@ -258,10 +258,10 @@ EndofMethod:
         If Session("Tracing") = "False" Then
             On Error GoTo EndofMethod
         End If
-        Dim TimeServer As Object
-        TimeServer = CreateObject("EasyAccess.biz")
-        GetServerTime = TimeServer.GetServerTime
-        TimeServer = Nothing
+        Dim bizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
+        GetServerTime = bizObject.GetServerTime
+        bizObject = Nothing
         Exit Function
 EndofMethod:
         Return Now
@@ -344,7 +344,7 @@ EndofMethod:
         strFields(9) = "LastModifiedDate = '" & LastModifiedDateString & "'"
         strFields(10) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
 
-        Dim Instance As Object
+        Dim bizObject As Object
         Dim Result As Object
         Dim UserName As String
         UserName = Session("LoginID")
@@ -356,9 +356,9 @@ EndofMethod:
         Dim ReturnValue As Object
         ReturnValue = DBID.Text
 
-        Instance = CreateObject("EasyAccess.biz")
-        Result = Instance.EAUpdate(ReturnValue, "KnownError", FieldName, UserName, strFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        Instance = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(ReturnValue, "KnownError", FieldName, UserName, strFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         ClearDirtyData()
 
@@ -433,12 +433,12 @@ EndofMethod:
             AgentID = "LDAP-Contact"
         End If
 
-        Dim Instance As Object
+        Dim bizObject As Object
         Dim Result As Boolean
-        Instance = CreateObject("EasyAccess.biz")
-        Result = Instance.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
         CheckPermissions = Result
-        Instance = Nothing
+        bizObject = Nothing
 
 
 EndofMethod:
@@ -859,7 +859,7 @@ EndofMethod:
         strFields(9) = "LastModifiedDate = '" & LastModifiedDateString & "'"
         strFields(10) = "LastModifiedBy = '" & Replace(Session("LoginID"), "'", "''") & "'"
 
-        Dim Instance As Object
+        Dim bizObject As Object
         Dim Result As Object
         Dim UserName As String
         UserName = Session("LoginID")
@@ -871,9 +871,9 @@ EndofMethod:
         Dim ReturnValue As Object
         ReturnValue = DBID.Text
 
-        Instance = CreateObject("EasyAccess.biz")
-        Result = Instance.EAUpdate(ReturnValue, "KnownError", FieldName, UserName, strFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        Instance = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(ReturnValue, "KnownError", FieldName, UserName, strFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         Call ClearDirtyData()
 

@@ -24,7 +24,7 @@ Partial Public Class LDAPContact
         End If
 
         Dim t As Integer
-        Dim ResponseRS As Object
+        Dim bizObject As Object
         Dim rs As New ADODB.Recordset
 
         Company.Text = ""
@@ -55,8 +55,8 @@ Partial Public Class LDAPContact
         State.Items.Add(" ")
         SaveContactButton.Text = "Save Contact"
 
-        ResponseRS = CreateObject("EasyAccess.biz")
-        rs = ResponseRS.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rs = bizObject.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rs.EOF Then
         Else
             rs.MoveFirst()
@@ -66,27 +66,27 @@ Partial Public Class LDAPContact
             End While
         End If
         rs.Close()
-        ResponseRS = Nothing
+        bizObject = Nothing
 
         SLA.Items.Clear()
         SLA.Items.Add(" ")
 
-        ResponseRS = CreateObject("EasyAccess.biz")
-        rs = ResponseRS.getSLAShortList("Contact", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rs = bizObject.getSLAShortList("Contact", Session("LoginType"), Session("LoginID"), Session.SessionID)
         While Not rs.EOF
             SLA.Items.Add(rs.Fields("SLAName").Value)
             rs.MoveNext()
         End While
         rs.Close()
-        ResponseRS = Nothing
+        bizObject = Nothing
 
         'Populate the Companydropdown combo box on the EditContact form.
         t = 1
         CompanyDropDown.Items.Clear()
         CompanyDropDown.Items.Add(" ")
 
-        ResponseRS = CreateObject("EasyAccess.biz")
-        rs = ResponseRS.EAGet("Company", "*", "1=1", 99999, "CompanyName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rs = bizObject.EAGet("Company", "*", "1=1", 99999, "CompanyName", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rs.EOF Then
         Else
             rs.MoveFirst()
@@ -103,7 +103,7 @@ Partial Public Class LDAPContact
             End While
         End If
         rs.Close()
-        ResponseRS = Nothing
+        bizObject = Nothing
 
         Session.Remove("ContactPassword")
         ' This leaves the key present with an empty string rather than absent.
@@ -272,7 +272,7 @@ CatchExceptionNow:
 
         Dim s As Object
         Dim strContactID As String
-        Dim ResponseRS As Object
+        Dim bizObject As Object
         Dim rs As New ADODB.Recordset
 
         If CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Delete", "Contact") = False Then
@@ -281,10 +281,10 @@ CatchExceptionNow:
         End If
 
         strContactID = ContactID.Text
-        ResponseRS = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' The delete uses ContactID.Text, while DeleteContactButton_Click checked DBID.Text.
-        s = ResponseRS.deleteContact(strContactID, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        ResponseRS = Nothing
+        s = bizObject.deleteContact(strContactID, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         ContactID.Text = ""
         FirstName.Text = ""
@@ -317,8 +317,8 @@ CatchExceptionNow:
 
         State.Items.Clear()
         State.Items.Add(" ")
-        ResponseRS = CreateObject("EasyAccess.biz")
-        rs = ResponseRS.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rs = bizObject.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rs.EOF Then
         Else
             rs.MoveFirst()
@@ -328,20 +328,20 @@ CatchExceptionNow:
             End While
         End If
         rs.Close()
-        ResponseRS = Nothing
+        bizObject = Nothing
 
         SLA.Items.Clear()
         SLA.Items.Add(" ")
 
-        ResponseRS = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' This list is requested with "Contact", as in ClearContactButton_Click.
-        rs = ResponseRS.getSLAShortList("Contact", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        rs = bizObject.getSLAShortList("Contact", Session("LoginType"), Session("LoginID"), Session.SessionID)
         While Not rs.EOF
             SLA.Items.Add(rs.Fields("SLAName").Value)
             rs.MoveNext()
         End While
         rs.Close()
-        ResponseRS = Nothing
+        bizObject = Nothing
 
         'Populate the Companydropdown combo box on the EditContact form.
         Dim t As Integer
@@ -349,8 +349,8 @@ CatchExceptionNow:
         CompanyDropDown.Items.Clear()
         CompanyDropDown.Items.Add(" ")
 
-        ResponseRS = CreateObject("EasyAccess.biz")
-        rs = ResponseRS.EAGet("Company", "*", "1=1", 99999, "CompanyName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rs = bizObject.EAGet("Company", "*", "1=1", 99999, "CompanyName", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then rs.MoveFirst()
         While Not rs.EOF
             CompanyDropDown.Items.Add(rs.Fields("CompanyName").Value)
@@ -360,7 +360,7 @@ CatchExceptionNow:
             rs.MoveNext()
         End While
         rs.Close()
-        ResponseRS = Nothing
+        bizObject = Nothing
 
         SelectContact.Enabled = False
         SelectContactForChange.Enabled = False

@@ -7,7 +7,7 @@ Partial Public Class LDAPContact
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim t As Object
+        Dim bizObject As Object
         If Session("Tracing") = "False" Then
             ' Errors jump to PageError and skip the rest of the load only when tracing is off.
             ' With tracing on, errors propagate to the caller.
@@ -90,8 +90,8 @@ Partial Public Class LDAPContact
             ' Index 0 is a blank placeholder. A directory lookup later writes the entry's state
             ' into this item instead of matching a list entry.
             State.Items.Add(" ")
-            t = CreateObject("EasyAccess.biz")
-            rs = t.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            rs = bizObject.getStates(Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' MoveFirst is guarded because the recordset may be empty.
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -101,7 +101,7 @@ Partial Public Class LDAPContact
                 rs.MoveNext()
             Loop
             rs.Close()
-            t = Nothing
+            bizObject = Nothing
         End If
 
         'Load the SLA DropDownList
@@ -112,10 +112,10 @@ Partial Public Class LDAPContact
         'Load the DataSources DropDownList
         If DataSources.Items.Count < 1 Then
             've komponent prije na ovaj nacin...
-            t = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' The item text is the target name and the value is the server. The server is the key
             ' used on postback to fetch the rest of the settings.
-            rs = t.EAGet("LDAPSettings", "LDAPTarget, LDAPServer", "1=1", 1000, "LDAPTarget Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("LDAPSettings", "LDAPTarget, LDAPServer", "1=1", 1000, "LDAPTarget Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             '...a ne s tim "CreateObject".
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -127,21 +127,21 @@ Partial Public Class LDAPContact
                 rs.MoveNext()
             End While
             rs.Close()
-            t = Nothing
+            bizObject = Nothing
         End If
 
         If Page.IsPostBack AndAlso DataSources.SelectedItem IsNot Nothing Then
             'Get Configuration information
-            t = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' Single quotes are doubled so the server name stays one SQL string literal. Only the
             ' first matching row is read.
-            rs = t.EAGet("LDAPSettings", "LDAPTarget, LDAPServer, LDAPUser, LDAPPassword", "LDAPServer = '" & Replace(DataSources.SelectedItem.Value, "'", "''") & "'", 1, "LDAPTarget Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("LDAPSettings", "LDAPTarget, LDAPServer, LDAPUser, LDAPPassword", "LDAPServer = '" & Replace(DataSources.SelectedItem.Value, "'", "''") & "'", 1, "LDAPTarget Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             ' With no matching row, the server, target and credentials already in the session are
             ' kept.
             If rs.EOF Then
                 rs.Close()
-                t = Nothing
+                bizObject = Nothing
             Else
                 rs.MoveFirst()
                 ' Remove followed by Add replaces the value. The directory lookup below reads
@@ -160,7 +160,7 @@ Partial Public Class LDAPContact
                 Session.Remove("LDAPDescription")
                 Session.Add("LDAPDescription", rs.Fields("LDAPTarget").Value)
                 rs.Close()
-                t = Nothing
+                bizObject = Nothing
             End If
         End If
         SetLoginView()

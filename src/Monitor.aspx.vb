@@ -273,12 +273,12 @@ Public Class Monitor
 
         Response.Write(ZZTemp)
 
-        Dim myIncidentCount As Object
+        Dim bizObject As Object
 
-        myIncidentCount = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
 
         Dim dtNow As Date = Now
-        MyObject1 = myIncidentCount.EAGet("Incident", "IncidentID", "StartDate >= '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:00' and StartDate < '" & Year(dtNow.AddDays(1)) & "-" & Month(dtNow.AddDays(1)) & "-" & Day(dtNow.AddDays(1)) & " 00:00:00' and IncidentID > 0", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        MyObject1 = bizObject.EAGet("Incident", "IncidentID", "StartDate >= '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " 00:00:00' and StartDate < '" & Year(dtNow.AddDays(1)) & "-" & Month(dtNow.AddDays(1)) & "-" & Day(dtNow.AddDays(1)) & " 00:00:00' and IncidentID > 0", 99999, "IncidentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         MyRecordset = MyObject1
 
@@ -286,11 +286,11 @@ Public Class Monitor
 
         MyRecordset.Close()
 
-        myIncidentCount = Nothing
+        bizObject = Nothing
 
-        myIncidentCount = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
 
-        MyObject1 = myIncidentCount.EAGet("Incident", "IncidentID", "ResolutionDate >= '" & _
+        MyObject1 = bizObject.EAGet("Incident", "IncidentID", "ResolutionDate >= '" & _
                                           Year(dtNow) & "-" & _
                                           Month(dtNow) & "-" & _
                                           Day(dtNow) & " 00:00:00' and ResolutionDate < '" & _
@@ -307,7 +307,7 @@ Public Class Monitor
 
         MyRecordset.Close()
 
-        myIncidentCount = Nothing
+        bizObject = Nothing
 
 GoHome:
 

@@ -198,7 +198,7 @@ L0:
     End Sub
     Private Sub SaveNotepad_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveNotepad.Click
         If Session("Tracing") = "False" Then On Error GoTo L0
-        Dim NoteData(255), ProcessData, NoteRecordID, NoteDBID, xQuery As Object
+        Dim NoteData(255), bizObject, NoteRecordID, NoteDBID, xQuery As Object
         Dim NewDate, xNoteAgent As String
         Dim UpdateResult As Long
         If Trim(Description.Text).Length = 0 Then
@@ -229,9 +229,9 @@ L0:
             '*************************************
             'New Note Entry
             '*************************************
-            ProcessData = CreateObject("EasyAccess.biz")
-            NoteDBID = ProcessData.EASave("Notepad", "NotepadID", NoteData, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            ProcessData = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            NoteDBID = bizObject.EASave("Notepad", "NotepadID", NoteData, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
             DBID.Text = NoteDBID
             Session.Remove("RecordLockNotePadID")
             Session.Add("RecordLockNotePadID", NoteDBID)
@@ -242,11 +242,11 @@ L0:
             NoteRecordID = DBID.Text
             xNoteAgent = Session("LoginID")
             xQuery = "NotepadID = " & CLng(Val(DBID.Text)) & " AND (Agent = 'Global' OR Agent = '" & Replace(Session("LoginID"), "'", "''") & "')"
-            ProcessData = CreateObject("EasyAccess.biz")
-            UpdateResult = ProcessData.EAUpdate(NoteRecordID, "Notepad", xQuery, xNoteAgent, NoteData, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            ProcessData = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            UpdateResult = bizObject.EAUpdate(NoteRecordID, "Notepad", xQuery, xNoteAgent, NoteData, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
-        ProcessData = Nothing
+        bizObject = Nothing
         BindData()
         SaveNotepad.Text = "Modify Note"
         DeleteNote.Text = "Delete Note"
@@ -295,7 +295,7 @@ L0:
         'delete the incident
         '*************************
         Dim Result As Boolean
-        Dim ModRec As Object
+        Dim bizObject As Object
 
         If Session("LoginType") = "LDAP-Agent" Then
             AgentID = "LDAP-Agent"
@@ -303,11 +303,11 @@ L0:
         If Session("LoginType") = "LDAP-Contact" Then
             AgentID = "LDAP-Contact"
         End If
-        ModRec = CreateObject("EasyAccess.biz")
-        Result = ModRec.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         CheckPermissions = Result
-        ModRec = Nothing
+        bizObject = Nothing
 
 L0:
         If Err.Number <> 0 And Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
@@ -324,13 +324,13 @@ L0:
         'close the incident
         '*************************
         Dim Result As Boolean
-        Dim ModRec As Object
+        Dim bizObject As Object
 
-        ModRec = CreateObject("EasyAccess.biz")
-        Result = ModRec.CheckCriteria(EAModule, Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.CheckCriteria(EAModule, Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         CheckCriteria = Result
-        ModRec = Nothing
+        bizObject = Nothing
 
 L0:
         If Err.Number <> 0 And Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
@@ -367,19 +367,19 @@ L0:
     Public Function StillLoggedIn() As Boolean
         If Session("Tracing") = "False" Then On Error GoTo L0
         Dim xSafety As String = Replace(Session("LoginID"), "'", "''")
-        Dim ModRec As Object
+        Dim bizObject As Object
         Dim Recordset1 As ADODB.Recordset
-        ModRec = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         'first check if user is an Agent
-        Recordset1 = ModRec.EAGet("Agents", "Status", "AgentID ='" & xSafety & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Recordset1 = bizObject.EAGet("Agents", "Status", "AgentID ='" & xSafety & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If Recordset1.EOF Then
             StillLoggedIn = False
             Recordset1.Close()
-            ModRec = Nothing
-            ModRec = CreateObject("EasyAccess.biz")
+            bizObject = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
             'Check if user is a contact in LDAPLogin table
-            Recordset1 = ModRec.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & xSafety & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            Recordset1 = bizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & xSafety & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Recordset1.EOF Then
                 StillLoggedIn = False
             ElseIf Not IsDBNull(Recordset1.Fields("Status").Value) AndAlso Recordset1.Fields("Status").Value = "Logged Out" Then
@@ -398,7 +398,7 @@ L0:
             End If
         End If
         Recordset1.Close()
-        ModRec = Nothing
+        bizObject = Nothing
 
 L0:
         If Err.Number <> 0 And Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
@@ -554,7 +554,7 @@ L0:
     Private Sub Yes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Yes.Click
         If Session("Tracing") = "False" Then On Error GoTo L0
         Dim DeleteMessage, xDelQuery As String
-        Dim ProcessData As Object
+        Dim bizObject As Object
         Dim NotePadRecords As ADODB.Recordset
         If Session("LoggedIn") Is Nothing Then
             Response.Redirect("Login.aspx?SessionTimeout=True")
@@ -563,9 +563,9 @@ L0:
 
         '----Delete the selected Note record
         xDelQuery = "NotepadID = " & CLng(Val(DBID.Text)) & " AND (Agent = 'Global' OR Agent = '" & Replace(Session("LoginID"), "'", "''") & "')"
-        ProcessData = CreateObject("EasyAccess.biz")
-        DeleteMessage = ProcessData.EADelete("NotePad", xDelQuery, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        ProcessData = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        DeleteMessage = bizObject.EADelete("NotePad", xDelQuery, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         Clear_Info()
         SaveNotepad.Text = "Save Note"

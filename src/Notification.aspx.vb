@@ -267,8 +267,8 @@ Public Class Notification
         Dim BoundEnabled As System.Web.UI.WebControls.BoundColumn
         Dim BoundEAModule As System.Web.UI.WebControls.BoundColumn
         Dim oRs As New ADODB.Recordset()
-        dim model = CreateObject("EasyAccess.biz")
-        oRs = model.EAGet("Notifications", "*", "1=1", 99999, "EAModule Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID, False, False, True, True, True)
+        dim bizObject = CreateObject("EasyAccess.biz")
+        oRs = bizObject.EAGet("Notifications", "*", "1=1", 99999, "EAModule Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID, False, False, True, True, True)
 
         Dim RecordCount = oRs.RecordCount
 
@@ -340,7 +340,7 @@ Public Class Notification
         End If
 
         objOleDbDataAdapter.Dispose()
-        model=Nothing
+        bizObject=Nothing
 
 ErrorHandler:
     End Sub
@@ -474,23 +474,23 @@ ErrorHandler:
         End If
 
         Dim result
-        Dim model 
+        Dim bizObject 
         Dim ID
-        model = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
 
         If dbid.Text = "" Then
-            result = model.EASave("Notifications", "NotificationID", saveFields, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID, False, False, True, True, True, False)
+            result = bizObject.EASave("Notifications", "NotificationID", saveFields, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID, False, False, True, True, True, False)
             dbid.Text = result
 
         Else
 
             id = dbid.Text
             Dim LoginID As String = Session.Item("LoginID")
-            result = model.EAupdate(id, "Notifications", "NotificationID = " & Val(id), LoginID, saveFields, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID, True, False, False, True, True, True, False)
+            result = bizObject.EAupdate(id, "Notifications", "NotificationID = " & Val(id), LoginID, saveFields, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID, True, False, False, True, True, True, False)
 
         End If
 
-        model=Nothing
+        bizObject=Nothing
 
 ErrorHandler:
 
@@ -543,10 +543,10 @@ ErrorHandler:
         If Session.Item("IsAdmin") = False Then Exit Sub
         If Session.Item("Tracing") = "False" Then On Error GoTo ErrorHandler
         Dim result
-        Dim model = CreateObject("EasyAccess.biz")
+        Dim bizObject = CreateObject("EasyAccess.biz")
         Dim Where = "NotificationID = " & Val(dbid.Text)
-        result = model.EADelete("Notifications", Where, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID, False, False, True, True, False) 
-        model=Nothing
+        result = bizObject.EADelete("Notifications", Where, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID, False, False, True, True, False) 
+        bizObject=Nothing
 
         SaveNotification.Text = "Save Notification"
         DeleteNotification.Text = "Delete Notification"
@@ -595,8 +595,8 @@ ErrorHandler:
             NewCriteria = Criteria
         end if
 
-        Dim model = CreateObject("EasyAccess.biz")
-        CheckCriteria = model.CheckCriteria(EAModule, NewCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+        Dim bizObject = CreateObject("EasyAccess.biz")
+        CheckCriteria = bizObject.CheckCriteria(EAModule, NewCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
 ErrorHandler:
 
@@ -624,17 +624,17 @@ ErrorHandler:
 
         Dim LoginID As String
         LoginID = Replace(session.Item("LoginID"),"'","''")
-        Dim model = CreateObject("EasyAccess.biz")
+        Dim bizObject = CreateObject("EasyAccess.biz")
         dim oRs As ADODB.Recordset
-        oRs = model.EAGet("Agents", "Status", "AgentID ='" & LoginID & "'", 1, "AgentID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID, False, False, False, False, True, True)
+        oRs = bizObject.EAGet("Agents", "Status", "AgentID ='" & LoginID & "'", 1, "AgentID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID, False, False, False, False, True, True)
 
         If oRs.EOF Then
             StillLoggedIn = False
             oRs.Close
-            model = Nothing
+            bizObject = Nothing
 
-            model = CreateObject("EasyAccess.biz")
-            oRs = model.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & LoginID & "'", 1, "LDAPLoginID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID, False, False, False, False, True, True)
+            bizObject = CreateObject("EasyAccess.biz")
+            oRs = bizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & LoginID & "'", 1, "LDAPLoginID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID, False, False, False, False, True, True)
 
             If oRs.EOF Then
                 StillLoggedIn = False
@@ -660,7 +660,7 @@ ErrorHandler:
         End If
 
         oRs.Close
-        model = Nothing
+        bizObject = Nothing
 
 ErrorHandler:
 

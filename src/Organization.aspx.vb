@@ -52,17 +52,17 @@ ErrorHandler:
         If Not IsNumeric(DBID.Text) Then Exit Sub
         '---Reset References
         Dim Criteria, myResult As String
-        Dim ReturnValue, objBizObject As Object
-        ReturnValue = CreateObject("EasyAccess.biz")
+        Dim bizObject, objBizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
         ' Departments and contacts are unlinked before the organization row is deleted, so no row
         ' points at a missing organization.
-        myResult = ReturnValue.EASQL("Update Department Set OrganizationName = NULL, OrganizationID = NULL Where OrganizationID = " & DBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        ReturnValue = Nothing
+        myResult = bizObject.EASQL("Update Department Set OrganizationName = NULL, OrganizationID = NULL Where OrganizationID = " & DBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         '---Reset Contacts
-        ReturnValue = CreateObject("EasyAccess.biz")
-        myResult = ReturnValue.EASQL("Update Contact Set OrganizationName = NULL, OrganizationID = NULL Where OrganizationID = " & DBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        myResult = bizObject.EASQL("Update Contact Set OrganizationName = NULL, OrganizationID = NULL Where OrganizationID = " & DBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
         'Enterprise Object Transaction Section
-        ReturnValue = Nothing
+        bizObject = Nothing
         '---Clear Organization selection
         Session.Remove("OriginalOrganizationName")
         'Delete the journal records

@@ -59,12 +59,12 @@ Partial Public Class PreDefinedServiceRequest
         Priority.SelectedIndex = 3
 
         Dim rs As ADODB.Recordset
-        Dim objrs
+        Dim bizObject
         rs = New ADODB.Recordset()
         Status.Items.Clear()
         Status.Items.Add(" ")
-        objrs = CreateObject("EasyAccess.biz")
-        rs = objrs.getStatusList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rs = bizObject.getStatusList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
         ' MoveFirst on an empty recordset raises an error, so it is only called when rows exist.
         If Not rs.EOF Then rs.MoveFirst()
         Do While Not rs.EOF
@@ -77,7 +77,7 @@ Partial Public Class PreDefinedServiceRequest
         Loop
 
         rs.Close()
-        objrs = Nothing
+        bizObject = Nothing
 
         ' Items(0) throws on an empty list, so the blank caption is only set when SLA already has
         ' entries.
@@ -123,8 +123,8 @@ Partial Public Class PreDefinedServiceRequest
         Product.Items.Clear()
         Product.Items.Add("")
 
-        objrs = CreateObject("EasyAccess.biz")
-        rs = objrs.getProductlist("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rs = bizObject.getProductlist("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then rs.MoveFirst()
         Do While Not rs.EOF
             Product.Items.Add(rs.Fields("Product").Value)
@@ -132,7 +132,7 @@ Partial Public Class PreDefinedServiceRequest
         Loop
 
         rs.Close()
-        objrs = Nothing
+        bizObject = Nothing
 
         ' Version
         Version.Items.Clear()
@@ -150,8 +150,8 @@ Partial Public Class PreDefinedServiceRequest
         SLA.Items.Clear()
         SLA.Items.Add(" ")
 
-        objrs = CreateObject("EasyAccess.biz")
-        rs = objrs.getSLAShortList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rs = bizObject.getSLAShortList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then rs.MoveFirst()
         Do While Not rs.EOF
             SLA.Items.Add(rs.Fields("SLAName").Value)
@@ -159,13 +159,13 @@ Partial Public Class PreDefinedServiceRequest
         Loop
 
         rs.Close()
-        objrs = Nothing
+        bizObject = Nothing
 
         AssignedToGroup.Items.Clear()
         AssignedToGroup.Items.Add(" ")
 
-        objrs = CreateObject("EasyAccess.biz")
-        rs = objrs.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rs = bizObject.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then rs.MoveFirst()
         Do While Not rs.EOF
             If Not IsDBNull(rs.Fields("GroupName").Value) Then
@@ -175,13 +175,13 @@ Partial Public Class PreDefinedServiceRequest
         Loop
 
         rs.Close()
-        objrs = Nothing
+        bizObject = Nothing
 
         AssignedTo.Items.Clear()
         AssignedTo.Items.Add(" ")
 
-        objrs = CreateObject("EasyAccess.biz")
-        rs = objrs.getAgentList(Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rs = bizObject.getAgentList(Session("LoginType"), Session("LoginID"), Session.SessionID)
         ' On an empty result the list keeps only the blank entry.
         If Not rs.EOF Then
             rs.MoveFirst()
@@ -195,7 +195,7 @@ Partial Public Class PreDefinedServiceRequest
         End If
 
         rs.Close()
-        objrs = Nothing
+        bizObject = Nothing
 
         RequestField.Text = ""
         RequestFieldValue.Text = ""

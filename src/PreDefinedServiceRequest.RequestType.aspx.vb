@@ -24,7 +24,7 @@ Partial Public Class PreDefinedServiceRequest
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
 
-        Dim OK As Object
+        Dim bizObject As Object
         Dim attributeWhereClause As String
         Dim ObjRs As New ADODB.Recordset
 
@@ -32,7 +32,7 @@ Partial Public Class PreDefinedServiceRequest
         ' selected, not from anything posted with this click.
         attributeWhereClause = "AttributeID = " & Session("RecordLockPreDefinedServiceRequestAttributeID")
 
-        OK = CreateObject("EasyAccess.biz").EADelete("Attribute", attributeWhereClause, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz").EADelete("Attribute", attributeWhereClause, Session("LoginType"), Session("LoginID"), Session.SessionID)
         ObjRs = Nothing
 
         BindData()
@@ -66,7 +66,7 @@ PROC_ERR:
 
     Private Sub RequestType_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RequestType.SelectedIndexChanged
 
-        Dim OK As Object
+        Dim bizObject As Object
         Dim ObjRs As New ADODB.Recordset
 
         'if editing record and type is Incident Request, disable ability to change request type to change request
@@ -102,8 +102,8 @@ PROC_ERR:
             ' A blank first entry lets the product stay unselected. Product uses "" while Status
             ' and SLA use " ".
             Product.Items.Add("")
-            OK = CreateObject("EasyAccess.biz")
-            ObjRs = OK.getProductlist("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            ObjRs = bizObject.getProductlist("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' Only step through the rows when the recordset is not empty. MoveFirst on an empty
             ' ADO recordset raises an error.
             If Not ObjRs.EOF = True Then
@@ -115,12 +115,12 @@ PROC_ERR:
                 Loop
             End If
             ObjRs.Close()
-            OK = Nothing
+            bizObject = Nothing
 
             'Populating Status for newly selected Type = Incident
             Status.Items.Clear()
-            OK = CreateObject("EasyAccess.biz")
-            ObjRs = OK.getStatusList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            ObjRs = bizObject.getStatusList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             'Add a blank option
             Status.Items.Add(" ")
@@ -134,14 +134,14 @@ PROC_ERR:
                 Loop
             End If
             ObjRs.Close()
-            OK = Nothing
+            bizObject = Nothing
 
             SLA.Items.Clear()
             ' This is always true right after Clear, so the SLA list is always reloaded.
             If SLA.Items.Count < 1 Then
                 SLA.Items.Add(" ")
-                OK = CreateObject("EasyAccess.biz")
-                ObjRs = OK.getSLAShortList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = CreateObject("EasyAccess.biz")
+                ObjRs = bizObject.getSLAShortList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not ObjRs.EOF = True Then
                     ObjRs.MoveFirst()
                     Do Until ObjRs.EOF
@@ -150,7 +150,7 @@ PROC_ERR:
                     Loop
                 End If
                 ObjRs.Close()
-                OK = Nothing
+                bizObject = Nothing
             End If
         End If
 
@@ -158,8 +158,8 @@ PROC_ERR:
 
             'Populating Status for newly selected Type = Change
             Status.Items.Clear()
-            OK = CreateObject("EasyAccess.biz")
-            ObjRs = OK.getStatusList("Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            ObjRs = bizObject.getStatusList("Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             'Add a blank option
             Status.Items.Add(" ")
@@ -172,13 +172,13 @@ PROC_ERR:
                 Loop
             End If
             ObjRs.Close()
-            OK = Nothing
+            bizObject = Nothing
 
             'Populating Product for newly selected Type = Change
             Product.Items.Clear()
             Product.Items.Add("")
-            OK = CreateObject("EasyAccess.biz")
-            ObjRs = OK.getProductlist("Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            ObjRs = bizObject.getProductlist("Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not ObjRs.EOF = True Then
                 ObjRs.MoveFirst()
                 Do Until ObjRs.EOF
@@ -187,13 +187,13 @@ PROC_ERR:
                 Loop
             End If
             ObjRs.Close()
-            OK = Nothing
+            bizObject = Nothing
 
             SLA.Items.Clear()
             If SLA.Items.Count < 1 Then
                 SLA.Items.Add(" ")
-                OK = CreateObject("EasyAccess.biz")
-                ObjRs = OK.getSLAShortList("Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = CreateObject("EasyAccess.biz")
+                ObjRs = bizObject.getSLAShortList("Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not ObjRs.EOF = True Then
                     ObjRs.MoveFirst()
                     Do Until ObjRs.EOF
@@ -202,7 +202,7 @@ PROC_ERR:
                     Loop
                 End If
                 ObjRs.Close()
-                OK = Nothing
+                bizObject = Nothing
             End If
 
         End If
@@ -212,8 +212,8 @@ PROC_ERR:
             'Populating Product for newly selected Type = Requisition
             Product.Items.Clear()
             Product.Items.Add("")
-            OK = CreateObject("EasyAccess.biz")
-            ObjRs = OK.getProductlist("Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            ObjRs = bizObject.getProductlist("Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not ObjRs.EOF = True Then
                 ObjRs.MoveFirst()
                 Do Until ObjRs.EOF
@@ -222,7 +222,7 @@ PROC_ERR:
                 Loop
             End If
             ObjRs.Close()
-            OK = Nothing
+            bizObject = Nothing
             ' Requisition requests have no SLA or resolution. Nothing in this handler enables
             ' these controls again when switching back to Incident or Change.
             SLA.Enabled = False
@@ -235,8 +235,8 @@ PROC_ERR:
             ' statuses are always loaded.
             If Status.Items.Count < 1 Then
                 Status.Items.Add(" ")
-                OK = CreateObject("EasyAccess.biz")
-                ObjRs = OK.getStatusList("Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = CreateObject("EasyAccess.biz")
+                ObjRs = bizObject.getStatusList("Requisition", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not ObjRs.EOF = True Then
                     ObjRs.MoveFirst()
                     Do Until ObjRs.EOF
@@ -245,7 +245,7 @@ PROC_ERR:
                     Loop
                 End If
                 ObjRs.Close()
-                OK = Nothing
+                bizObject = Nothing
             End If
 
         End If

@@ -12,7 +12,7 @@ Partial Public Class Problem
         Dim dtmCurrentDate As Date
         Dim strNow As String
         Dim strNewKBID As Object
-        Dim objConnection As Object
+        Dim bizObject As Object
         Dim objData2() As Object
         Dim objBiz As bizClass
 
@@ -49,14 +49,14 @@ Partial Public Class Problem
                 objData2(12) = ""
                 objData2(13) = "Insert"
 
-                objConnection = CreateObject("EasyAccess.biz")
-                strNewKBID = objConnection.saveKBEntry(objData2, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                objConnection = Nothing
+                bizObject = CreateObject("EasyAccess.biz")
+                strNewKBID = bizObject.saveKBEntry(objData2, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
 
                 If Trim(ProblemID.Text) <> "" Then
-                    objConnection = CreateObject("EasyAccess.biz")
-                    varRetVal = objConnection.EASQL("Update Problem Set KBID = " & strNewKBID & " Where ProblemID = " & ProblemID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                    objConnection = Nothing
+                    bizObject = CreateObject("EasyAccess.biz")
+                    varRetVal = bizObject.EASQL("Update Problem Set KBID = " & strNewKBID & " Where ProblemID = " & ProblemID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    bizObject = Nothing
                 End If
 
                 CreateKB.Text = "KB " & strNewKBID & " Created!"

@@ -193,7 +193,7 @@ Partial Public Class Problem
         'Restore the company dropdown, bu query against the company table and populate it with all
         'available companies
 
-        Dim oRS As Object
+        Dim bizObject As Object
         Dim oRecordset As New ADODB.Recordset
         Dim oStrs As New ADODB.Recordset
         If Not IsNothing(Session.Item("ProblemCompany")) Then
@@ -201,8 +201,8 @@ Partial Public Class Problem
                 CompanyDropDownList.Items.Clear()
                 If Not IsNothing(Session.Item("ProblemCompany")) Then CompanyDropDownList.Items.Add(New ListItem(Session.Item("ProblemCompany"), Session.Item("ProblemCompany")))
                 CompanyDropDownList.Items.Add(New ListItem("", ""))
-                oRS = CreateObject("EasyAccess.biz")
-                oStrs = oRS.EAget("Company", "CompanyName, CompanyID", "1=1", 99999, "CompanyName", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+                bizObject = CreateObject("EasyAccess.biz")
+                oStrs = bizObject.EAget("Company", "CompanyName, CompanyID", "1=1", 99999, "CompanyName", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
                 If Not oStrs.EOF Then
                     Do While Not oStrs.EOF
                         CompanyDropDownList.Items.Add(New ListItem(oStrs.Fields("CompanyName").Value, oStrs.Fields("CompanyID").Value))
@@ -210,7 +210,7 @@ Partial Public Class Problem
                     Loop
                 End If
                 oStrs.Close()
-                oRS = Nothing
+                bizObject = Nothing
             End If
         End If
 
@@ -234,8 +234,8 @@ Partial Public Class Problem
                     End If
                 End If
 
-                oRS = CreateObject("EasyAccess.biz")
-                oStrs = oRS.EAGet("BusinessUnit", "BusinessUnitName", WhereQueryLoc, 99999, "BusinessUnitName", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+                bizObject = CreateObject("EasyAccess.biz")
+                oStrs = bizObject.EAGet("BusinessUnit", "BusinessUnitName", WhereQueryLoc, 99999, "BusinessUnitName", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
                 If Not oStrs.EOF Then
                     Do While Not oStrs.EOF
                         If Not IsDBNull(oStrs.Fields("BusinessUnitName").Value) Then BusinessUnit.Items.Add(New ListItem(oStrs.Fields("BusinessUnitName").Value, oStrs.Fields("BusinessUnitName").Value))
@@ -244,7 +244,7 @@ Partial Public Class Problem
                 End If
 
                 oStrs.Close()
-                oRS = Nothing
+                bizObject = Nothing
 
             End If
         End If
@@ -270,8 +270,8 @@ Partial Public Class Problem
                 End If
 
                 'Query the recordset for matching sites
-                oRS = CreateObject("EasyAccess.biz")
-                oStrs = oRS.EAGet("Site", "SiteName", WhereQueryLoc, 99999, "SiteName", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+                bizObject = CreateObject("EasyAccess.biz")
+                oStrs = bizObject.EAGet("Site", "SiteName", WhereQueryLoc, 99999, "SiteName", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
                 If Not oStrs.EOF Then
                     Do While Not oStrs.EOF
                         If Not IsDBNull(oStrs.Fields("SiteName").Value) And Not IsDBNull(oStrs.Fields("SiteName").Value) Then SiteDropDown.Items.Add(New ListItem(oStrs.Fields("SiteName").Value, oStrs.Fields("SiteName").Value))
@@ -280,7 +280,7 @@ Partial Public Class Problem
                 End If
 
                 oStrs.Close()
-                oRS = Nothing
+                bizObject = Nothing
 
             End If
         End If
@@ -306,8 +306,8 @@ Partial Public Class Problem
                 End If
 
                 'Query the recordset for matching organizations
-                oRS = CreateObject("EasyAccess.biz")
-                oStrs = oRS.EAGet("Organization", "OrganizationName", WhereQueryLoc, 99999, "OrganizationName", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+                bizObject = CreateObject("EasyAccess.biz")
+                oStrs = bizObject.EAGet("Organization", "OrganizationName", WhereQueryLoc, 99999, "OrganizationName", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
                 If Not oStrs.EOF Then
                     Do While Not oStrs.EOF
@@ -317,7 +317,7 @@ Partial Public Class Problem
                 End If
 
                 oStrs.Close()
-                oRS = Nothing
+                bizObject = Nothing
             End If
         End If
 
@@ -344,8 +344,8 @@ Partial Public Class Problem
                 End If
 
                 'Query the recordset for matching dept
-                oRS = CreateObject("EasyAccess.biz")
-                oStrs = oRS.EAGet("Department", "DepartmentName", WhereQueryLoc, 99999, "DepartmentName", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+                bizObject = CreateObject("EasyAccess.biz")
+                oStrs = bizObject.EAGet("Department", "DepartmentName", WhereQueryLoc, 99999, "DepartmentName", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
                 If Not oStrs.EOF Then
                     Do While Not oStrs.EOF
                         If Not IsDBNull(oStrs.Fields("DepartmentName").Value) Then Department.Items.Add(New ListItem(oStrs.Fields("DepartmentName").Value, oStrs.Fields("DepartmentName").Value))
@@ -354,7 +354,7 @@ Partial Public Class Problem
                 End If
 
                 oStrs.Close()
-                oRS = Nothing
+                bizObject = Nothing
             End If
         End If
 

@@ -31,8 +31,8 @@ Partial Class ProblemAssociations
         ' Modify this to make the grid smaller or larger.
         Dim MaxRows = Session("MaxRows")
 
-        Dim result = CreateObject("EasyAccess.biz")
-        cmd = result.EAGet("Association", _
+        Dim bizObject = CreateObject("EasyAccess.biz")
+        cmd = bizObject.EAGet("Association", _
                         "AssociationID as C1, SecondaryAssociationType as C2, AssociatedEAModule as C3, AssociatedEAModuleID as C4, SecondaryDescription as C5, Status as C6, 'Modify' as C7, 'Secondary' as C8, CreateDate ", _
                         myQuery, _
                         MaxRows, _
@@ -156,7 +156,7 @@ Partial Class ProblemAssociations
         End If
 
         myDataAdapter.Dispose()
-        result = Nothing
+        bizObject = Nothing
         Exit Sub
 Error_Renamed:
         System.Diagnostics.Trace.TraceError("ProblemAssociations.BindData: " & Err.Description)

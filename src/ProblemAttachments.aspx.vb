@@ -324,7 +324,7 @@ PageError:
         Dim iFound As Integer
         Dim fieldName, strdeletefile, strReturn2 As String
 
-        Dim iReturn As Object
+        Dim bizObject As Object
         Dim RecordLock As Object
         Dim RS As ADODB.Recordset
 
@@ -342,9 +342,9 @@ PageError:
         strdeletefile = "EAModule = 'Problem' And EAModuleID = " & RecordLock & " and Filename = '" & Session("AttachmentUNC") & "\Problem" & Session("RecordLockProblemID") & "\" & Replace(AttachmentList.SelectedItem.Text, "'", "''") & "'"
 
         'Instruct EasyAccess server to delete attachment
-        iReturn = CreateObject("EasyAccess.biz")
-        strReturn2 = iReturn.EADelete("Attachments", strdeletefile, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        iReturn = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        strReturn2 = bizObject.EADelete("Attachments", strdeletefile, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'delete the file from the server
 
@@ -352,8 +352,8 @@ PageError:
 
         'show the user the updated list of attachments'
         AttachmentList.Items.Clear()
-        iReturn = CreateObject("EasyAccess.biz")
-        RS = iReturn.getAttachmentList(RecordLock, "Problem", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        RS = bizObject.getAttachmentList(RecordLock, "Problem", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not RS.EOF Then RS.MoveFirst()
 
         Do While Not RS.EOF
@@ -372,7 +372,7 @@ PageError:
         Loop
 
         RS.Close()
-        iReturn = Nothing
+        bizObject = Nothing
 
 PageError:
         DeleteAttachment.Text = Application("Item")(Session("Language") & " Delete Attachment")
@@ -405,10 +405,10 @@ PageError:
         'abort for trap errors
         If Session("Tracing") = "False" Then On Error GoTo PageError
 
-        Dim iReturn As Object
-        iReturn = CreateObject("EasyAccess.biz")
-        Dim TimeNow As Date = iReturn.GetServerTime()
-        iReturn = Nothing
+        Dim bizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
+        Dim TimeNow As Date = bizObject.GetServerTime()
+        bizObject = Nothing
 
         Return TimeNow
 

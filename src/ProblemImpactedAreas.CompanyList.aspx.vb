@@ -21,7 +21,7 @@ Partial Class ProblemImpactedAreas
 			Response.Redirect("Login.aspx?SessionTimeout=True")
 		End If
 
-		Dim I, rsTemp
+		Dim I, bizObject
 		Dim rs As New ADODB.Recordset
 		I = 0
 		Dim FieldDelimiter As String = "" ' int fields do not have delimiter, text fields use single parenthesis, dates use pound (#)
@@ -46,12 +46,12 @@ Partial Class ProblemImpactedAreas
 		BusinessUnit.Items(0).Value = 0
 		I = 0
 		' Add a new instance of the EasyAccess biz object
-		rsTemp = CreateObject("EasyAccess.biz")
+		bizObject = CreateObject("EasyAccess.biz")
 		'******************************************************************************************
 		' Note:  each call to the EasyAccess object should have new attributes for the call 
 		'				specific to the table or view being accessed.
 		'******************************************************************************************
-		rs = rsTemp.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", strWhere, 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID) ' Note: EAGet is a function
+		rs = bizObject.EAGet("BusinessUnit", "BusinessUnitID, BusinessUnitName", strWhere, 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID) ' Note: EAGet is a function
 
 		If Not rs.EOF Then
 			rs.MoveFirst()
@@ -73,7 +73,7 @@ Partial Class ProblemImpactedAreas
 		rs.Close()
 		' A new EasyAccess.biz object is created for each table, and this reference is dropped
 		' after each use.
-		rsTemp = Nothing ' Release this reference
+		bizObject = Nothing ' Release this reference
 
 
 		If Not IsNothing(Company.SelectedItem) Then
@@ -93,12 +93,12 @@ Partial Class ProblemImpactedAreas
 		ImpactedAreaSite.Items(0).Value = 0
 		I = 0
 		' Add a new instance of the EasyAccess biz object
-		rsTemp = CreateObject("EasyAccess.biz")
+		bizObject = CreateObject("EasyAccess.biz")
 		'******************************************************************************************
 		' Note:  each call to the EasyAccess object should have new attributes for the call 
 		'				specific to the table or view being accessed.
 		'******************************************************************************************
-		rs = rsTemp.EAGet("Site", "SiteID, SiteName", strWhere, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID) ' Note: EAGet is a function
+		rs = bizObject.EAGet("Site", "SiteID, SiteName", strWhere, 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID) ' Note: EAGet is a function
 
 		If Not rs.EOF Then
 			rs.MoveFirst()
@@ -115,7 +115,7 @@ Partial Class ProblemImpactedAreas
 			Loop
 		End If
 		rs.Close()
-		rsTemp = Nothing ' Release this reference
+		bizObject = Nothing ' Release this reference
 
 		' Avoids databinding an impacted area that doesn't exist
 		If ImpactedAreaSite.Items.Count < 1 Then
@@ -137,12 +137,12 @@ Partial Class ProblemImpactedAreas
 		Organization.Items(0).Value = 0
 		I = 0
 		' Add a new instance of the EasyAccess biz object
-		rsTemp = CreateObject("EasyAccess.biz")
+		bizObject = CreateObject("EasyAccess.biz")
 		'******************************************************************************************
 		' Note:  each call to the EasyAccess object should have new attributes for the call 
 		'				specific to the table or view being accessed.
 		'******************************************************************************************
-		rs = rsTemp.EAGet("Organization", "OrganizationID, OrganizationName", strWhere, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID) ' Note: EAGet is a function
+		rs = bizObject.EAGet("Organization", "OrganizationID, OrganizationName", strWhere, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID) ' Note: EAGet is a function
 
 		If Not rs.EOF Then
 			rs.MoveFirst()
@@ -159,7 +159,7 @@ Partial Class ProblemImpactedAreas
 			Loop
 		End If
 		rs.Close()
-		rsTemp = Nothing ' Release this reference
+		bizObject = Nothing ' Release this reference
 
 		' Avoids databinding an impacted area that doesn't exist
 		If Organization.Items.Count < 1 Then
@@ -181,12 +181,12 @@ Partial Class ProblemImpactedAreas
 		Department.Items(0).Value = 0
 		I = 0
 		' Add a new instance of the EasyAccess biz object
-		rsTemp = CreateObject("EasyAccess.biz")
+		bizObject = CreateObject("EasyAccess.biz")
 		'******************************************************************************************
 		' Note:  each call to the EasyAccess object should have new attributes for the call 
 		'				specific to the table or view being accessed.
 		'******************************************************************************************
-		rs = rsTemp.EAGet("Department", "DepartmentID, DepartmentName", strWhere, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID) ' Note: EAGet is a function
+		rs = bizObject.EAGet("Department", "DepartmentID, DepartmentName", strWhere, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID) ' Note: EAGet is a function
 
 		If Not rs.EOF Then
 			rs.MoveFirst()
@@ -203,7 +203,7 @@ Partial Class ProblemImpactedAreas
 			Loop
 		End If
 		rs.Close()
-		rsTemp = Nothing ' Release this reference
+		bizObject = Nothing ' Release this reference
 ProcError:
 
 	End Sub

@@ -59,21 +59,21 @@ Public Class ProblemSearch
             LoadToolTip()
         End If
 
-        Dim objOO2 As Object
+        Dim bizObject As Object
         Dim objRS2 As New ADODB.Recordset
         If Product.Items.Count < 1 Then
             'add blank entry to allow for blank selection
             Product.Items.Add(" ")
 
-            objOO2 = CreateObject("EasyAccess.biz")
-            objRS2 = objOO2.EAGet("Categorizations", "Product", "(EAModule='Incident' or EAModule = '' or EAModule is Null) Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            objRS2 = bizObject.EAGet("Categorizations", "Product", "(EAModule='Incident' or EAModule = '' or EAModule is Null) Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If objRS2.EOF = False Then objRS2.MoveFirst()
             Do While objRS2.EOF = False
                 Product.Items.Add(objRS2.Fields("Product").Value)
                 objRS2.MoveNext()
             Loop
             objRS2.Close()
-            objOO2 = Nothing
+            bizObject = Nothing
         End If
 
         If Priority.Items.Count < 1 Then
@@ -81,8 +81,8 @@ Public Class ProblemSearch
             'add blank entry to allow for blank selection
             Priority.Items.Add(" ")
 
-            objOO2 = CreateObject("EasyAccess.biz")
-            objRS2 = objOO2.getPriorityList("Problem", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            objRS2 = bizObject.getPriorityList("Problem", Session("LoginType"), Session("LoginID"), Session.SessionID)
             objRS2.Sort = "PriorityID Asc"
             If objRS2.EOF = False Then objRS2.MoveFirst()
             Do While objRS2.EOF = False
@@ -90,7 +90,7 @@ Public Class ProblemSearch
                 objRS2.MoveNext()
             Loop
             objRS2.Close()
-            objOO2 = Nothing
+            bizObject = Nothing
         End If
 
         'get group(s) for the ID that matches who is logged in
@@ -98,8 +98,8 @@ Public Class ProblemSearch
             AssignedToGroup.Items.Clear()
             AssignedToGroup.Items.Add(" ")
 
-            objOO2 = CreateObject("EasyAccess.biz")
-            objRS2 = objOO2.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            objRS2 = bizObject.getGroupNameList(Session("LoginType"), Session("LoginID"), Session.SessionID)
             objRS2.Sort = "GroupName Asc"
             If objRS2.EOF = False Then objRS2.MoveFirst()
             Do While objRS2.EOF = False
@@ -107,15 +107,15 @@ Public Class ProblemSearch
                 objRS2.MoveNext()
             Loop
             objRS2.Close()
-            objOO2 = Nothing
+            bizObject = Nothing
         End If
 
         'get the Agents that can be Problem Managers
         If ProblemManager.Items.Count < 1 Then
             ProblemManager.Items.Clear()
             ProblemManager.Items.Add(" ")
-            objOO2 = CreateObject("EasyAccess.biz")
-            objRS2 = objOO2.getAgentList(Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            objRS2 = bizObject.getAgentList(Session("LoginType"), Session("LoginID"), Session.SessionID)
             objRS2.Sort = "AgentID Asc"
             If objRS2.EOF = False Then
                 objRS2.MoveFirst()
@@ -125,7 +125,7 @@ Public Class ProblemSearch
                 Loop
             End If
             objRS2.Close()
-            objOO2 = Nothing
+            bizObject = Nothing
         End If
 
         'get list of urgencies
@@ -133,23 +133,23 @@ Public Class ProblemSearch
             'add blank entry to allow for blank selection
             Urgency.Items.Add(" ")
 
-            objOO2 = CreateObject("EasyAccess.biz")
-            objRS2 = objOO2.eaget("Urgency", "Urgency", "EAModule='Problem'", 9999, "Urgency Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            objRS2 = bizObject.eaget("Urgency", "Urgency", "EAModule='Problem'", 9999, "Urgency Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If objRS2.EOF = False Then objRS2.MoveFirst()
             Do While objRS2.EOF = False
                 Urgency.Items.Add(New System.Web.UI.WebControls.ListItem(objRS2.Fields("Urgency").Value))
                 objRS2.MoveNext()
             Loop
             objRS2.Close()
-            objOO2 = Nothing
+            bizObject = Nothing
         End If
 
         'get the SLAs
         If SLA.Items.Count < 1 Then
             'add blank entry to allow for blank selection
             SLA.Items.Add(" ")
-            objOO2 = CreateObject("EasyAccess.biz")
-            objRS2 = objOO2.getSLAShortList("Problem", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            objRS2 = bizObject.getSLAShortList("Problem", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             objRS2.Sort = "SLAName Asc"
             If objRS2.EOF = False Then objRS2.MoveFirst()
@@ -158,7 +158,7 @@ Public Class ProblemSearch
                 objRS2.MoveNext()
             Loop
             objRS2.Close()
-            objOO2 = Nothing
+            bizObject = Nothing
         End If
 
 
@@ -167,8 +167,8 @@ Public Class ProblemSearch
             'add blank entry to allow for blank selection
             Product.Items.Add(" ")
 
-            objOO2 = CreateObject("EasyAccess.biz")
-            objRS2 = objOO2.getProductlist("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            objRS2 = bizObject.getProductlist("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             objRS2.Sort = "Product Asc"
             If objRS2.EOF = False Then objRS2.MoveFirst()
@@ -177,7 +177,7 @@ Public Class ProblemSearch
                 objRS2.MoveNext()
             Loop
             objRS2.Close()
-            objOO2 = Nothing
+            bizObject = Nothing
         End If
 
         'get the impacts
@@ -185,8 +185,8 @@ Public Class ProblemSearch
             'add blank entry to allow for blank selection
             Impact.Items.Add(" ")
 
-            objOO2 = CreateObject("EasyAccess.biz")
-            objRS2 = objOO2.EAGet("Impact", "Impact", "EAModule='Problem'", 9999, "Impact Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            objRS2 = bizObject.EAGet("Impact", "Impact", "EAModule='Problem'", 9999, "Impact Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If objRS2.EOF = False Then objRS2.MoveFirst()
             Do While objRS2.EOF = False
@@ -194,15 +194,15 @@ Public Class ProblemSearch
                 objRS2.MoveNext()
             Loop
             objRS2.Close()
-            objOO2 = Nothing
+            bizObject = Nothing
         End If
 
         'add blank entry to allow for blank selection
         'if there is an Agent in the database that has a NULL AgentID, it will not be shown!
         If AssignedTo.Items.Count < 1 Then
 
-            objOO2 = CreateObject("EasyAccess.biz")
-            objRS2 = objOO2.getAgents(Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            objRS2 = bizObject.getAgents(Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             AssignedTo.Items.Add(" ")
 
@@ -217,7 +217,7 @@ Public Class ProblemSearch
             Loop
             objRS2.Close()
 
-            objOO2 = Nothing
+            bizObject = Nothing
         End If
 
         If SortBy.Items.Count < 1 Then
@@ -750,17 +750,17 @@ ErrorHandler:
         End If
 
         ' set a reference to the component we're using
-        Dim objOO2 = CreateObject("EasyAccess.biz")
+        Dim bizObject = CreateObject("EasyAccess.biz")
 
         ' do the work by calling a function inside the component
-        bPermission = objOO2.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bPermission = bizObject.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         ' return information to caller
 
         CheckPermissions = bPermission
 
         ' clean up memory
-        objOO2 = Nothing
+        bizObject = Nothing
 
         Exit Function
 
@@ -909,7 +909,7 @@ ErrorHandler:
         Dim btnColumn As System.Web.UI.WebControls.ButtonColumn
         Dim iRows As Integer
         Dim sLeftPartOfCriteriaString As String
-        Dim objOO2 As Object
+        Dim bizObject As Object
         Dim i As Integer
         Dim FirstRow As Integer
         Dim LastRow As Integer
@@ -943,8 +943,8 @@ ErrorHandler:
 
         maxrows_string = Session("MaxRows")
 
-        objOO2 = CreateObject("BizClass.NET")
-        dsResults = objOO2.EAGet("Problem", "*", sLeftPartOfCriteriaString, maxrows_string, Session("ProblemSearchSortColumn") & " " & Session("ProblemSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("BizClass.NET")
+        dsResults = bizObject.EAGet("Problem", "*", sLeftPartOfCriteriaString, maxrows_string, Session("ProblemSearchSortColumn") & " " & Session("ProblemSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         iRows = dsResults.Tables(0).Rows.Count
 
@@ -1035,7 +1035,7 @@ ErrorHandler:
         End If
 
         dsResults.Dispose()
-        objOO2 = Nothing
+        bizObject = Nothing
 
         'highlight the sort column here
         DataGrid1.Columns(Session("ProblemSearchSortColumnNumber")).HeaderStyle.BackColor = Color.Gainsboro
@@ -1127,24 +1127,24 @@ ErrorHandler:
     Public Function StillLoggedIn() As Boolean
 
         Dim strLogin As String
-        Dim objOO2 As Object
+        Dim bizObject As Object
         Dim objRS As ADODB.Recordset
 
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
 
         strLogin = Replace(Session("LoginID"), "'", "''")
 
-        objOO2 = CreateObject("EasyAccess.biz")
-        objRS = objOO2.EAGet("Agents", "Status", "AgentID ='" & strLogin & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        objRS = bizObject.EAGet("Agents", "Status", "AgentID ='" & strLogin & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         If objRS.EOF = True Then
             'might be LDAP Agent
             StillLoggedIn = False
             objRS.Close()
-            objOO2 = Nothing
+            bizObject = Nothing
 
-            objOO2 = CreateObject("EasyAccess.biz")
-            objRS = objOO2.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & strLogin & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            objRS = bizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & strLogin & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If objRS.EOF = True Then
                 StillLoggedIn = False
             Else
@@ -1170,7 +1170,7 @@ ErrorHandler:
         End If
 
         objRS.Close()
-        objOO2 = Nothing
+        bizObject = Nothing
 
 
         Exit Function
@@ -1281,7 +1281,7 @@ ErrorHandler:
     End Sub
 
     Private Sub Product_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Product.SelectedIndexChanged
-        Dim objOO As Object
+        Dim bizObject As Object
         Dim objRS As New ADODB.Recordset
         Dim vRecord(4)
         Dim sTemp As String
@@ -1303,15 +1303,15 @@ ErrorHandler:
         If sTemp <> " " Then
             'add blank entry to allow for blank selection
 
-            objOO = CreateObject("EasyAccess.biz")
-            objRS = objOO.getVersionList("Incident", sTemp, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            objRS = bizObject.getVersionList("Incident", sTemp, Session("LoginType"), Session("LoginID"), Session.SessionID)
             If objRS.EOF = False Then objRS.MoveFirst()
             Do While objRS.EOF = False
                 Me.Version.Items.Add(objRS.Fields("Version").Value)
                 objRS.MoveNext()
             Loop
             objRS.Close()
-            objOO = Nothing
+            bizObject = Nothing
         End If
 
         Exit Sub
@@ -1321,7 +1321,7 @@ ErrorHandler:
     End Sub
 
     Private Sub Version_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Version.SelectedIndexChanged
-        Dim objOO As Object
+        Dim bizObject As Object
         Dim objRS As New ADODB.Recordset
         Dim vRecord(4)
 
@@ -1341,8 +1341,8 @@ ErrorHandler:
         vRecord(2) = " "
         vRecord(3) = " "
 
-        objOO = CreateObject("EasyAccess.biz")
-        objRS = objOO.getPlatformList("Incident", vRecord, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        objRS = bizObject.getPlatformList("Incident", vRecord, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         'Following bullet proofs the list to make sure the methods worked OK
         If objRS.EOF = True Then
@@ -1351,7 +1351,7 @@ ErrorHandler:
             Me.Database.Items.Clear()
             Me.Database.Items.Add(" ")
             objRS.Close()
-            objOO = Nothing
+            bizObject = Nothing
             Exit Sub
         End If
 
@@ -1368,7 +1368,7 @@ ErrorHandler:
         Loop
 
         objRS.Close()
-        objOO = Nothing
+        bizObject = Nothing
 
         Exit Sub
 ErrorHandler:
@@ -1377,7 +1377,7 @@ ErrorHandler:
     End Sub
 
     Private Sub Platform_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Platform.SelectedIndexChanged
-        Dim objOO As Object
+        Dim bizObject As Object
         Dim objRS As New ADODB.Recordset
         Dim vRecord(4)
 
@@ -1391,14 +1391,14 @@ ErrorHandler:
         vRecord(1) = Version.SelectedItem.Text
         vRecord(2) = Platform.SelectedItem.Text
         vRecord(3) = ""
-        objOO = CreateObject("EasyAccess.biz")
-        objRS = objOO.getDatabaseList("Incident", vRecord, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        objRS = bizObject.getDatabaseList("Incident", vRecord, Session("LoginType"), Session("LoginID"), Session.SessionID)
         'Following bullet proofs the list to make sure the methods worked OK
         If objRS.EOF = True Then
             Me.Database.Items.Clear()
             Me.Database.Items.Add(" ")
             objRS.Close()
-            objOO = Nothing
+            bizObject = Nothing
             Exit Sub
         End If
         Me.Database.Items.Clear()
@@ -1412,7 +1412,7 @@ ErrorHandler:
         Loop
 
         objRS.Close()
-        objOO = Nothing
+        bizObject = Nothing
         Exit Sub
 ErrorHandler:
         Exit Sub

@@ -66,7 +66,7 @@ Partial Public Class Project
 
         Dim oRecordSet As New ADODB.Recordset
         Dim strSQL As String
-        Dim Item As Object
+        Dim bizObject As Object
 
         ' The company list is rebuilt from scratch on every clear.
         Me.Company.Items.Clear()
@@ -75,10 +75,10 @@ Partial Public Class Project
             ' The blank first entry keeps any company from being preselected. Non-agents get only
             ' this blank entry.
             Me.Company.Items.Add(" ")
-            Item = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' The "1=1" condition matches every company, and the login type, ID and session ID are
             ' passed along with it.
-            oRecordSet = Item.getCompanyNameList("1=1", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+            oRecordSet = bizObject.getCompanyNameList("1=1", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             ' MoveFirst is skipped on an empty recordset, where there is no row to move to.
             If oRecordSet.EOF = False Then
                 oRecordSet.MoveFirst()
@@ -88,7 +88,7 @@ Partial Public Class Project
                 oRecordSet.MoveNext()
             Loop
             oRecordSet.Close()
-            item = Nothing
+            bizObject = Nothing
         Else
             Me.Company.Items.Add(" ")
         End If

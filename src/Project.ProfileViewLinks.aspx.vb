@@ -51,23 +51,23 @@ ErrorHandler:
         Dim AgentID As String
         Dim RecordsetTemp As Recordset
         Dim LoginGood As Boolean
-        Dim userSession As Object
+        Dim bizObject As Object
 
         ' Single quotes are doubled because the ID is embedded in a quoted SQL literal below.
         AgentID = Replace(Session("LoginID"), "'", "''")
         
-        userSession = CreateObject("EasyAccess.biz")
-        RecordsetTemp = userSession.EAGet("Agents","Status","AgentID ='" & AgentID & "'",1,"AgentID Asc",Session("LoginType"),Session("LoginID"),Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        RecordsetTemp = bizObject.EAGet("Agents","Status","AgentID ='" & AgentID & "'",1,"AgentID Asc",Session("LoginType"),Session("LoginID"),Session.SessionID)
 
         ' No Agents row means the login may be an LDAP login, so the LDAPLogin table is checked
         ' next.
         If RecordsetTemp.EOF Then
             LoginGood = False
             RecordsetTemp.Close()
-            userSession = Nothing
+            bizObject = Nothing
 
-            userSession = CreateObject("EasyAccess.biz")
-            RecordsetTemp = userSession.EAGet("LDAPLogin","Status","LDAPLoginID ='" & AgentID & "'",1,"LDAPLoginID Asc",Session("LoginType"),Session("LoginID"),Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            RecordsetTemp = bizObject.EAGet("LDAPLogin","Status","LDAPLoginID ='" & AgentID & "'",1,"LDAPLoginID Asc",Session("LoginType"),Session("LoginID"),Session.SessionID)
             If RecordsetTemp.EOF Then
                 LoginGood = False
             Else
@@ -92,7 +92,7 @@ ErrorHandler:
             
         End If
         RecordsetTemp.Close()
-        userSession = Nothing
+        bizObject = Nothing
 
 ErrorHandler:
         Return LoginGood

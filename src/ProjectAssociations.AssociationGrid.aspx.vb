@@ -22,7 +22,7 @@ Partial Public Class ProjectAssociations
 
         'Load Primary Associations into datagrid
         Dim myReader As New ADODB.Recordset
-        Dim myeacxn As Object
+        Dim bizObject As Object
         Dim MyDataAdapter As OleDbDataAdapter
         Dim MyDataSet As System.Data.DataSet
         Dim RowCount As Object
@@ -49,10 +49,10 @@ Partial Public Class ProjectAssociations
         MaxSelectRows = Session("MaxRows")
 
         'Get Associations recordset  -- use custom select columns for association 
-        myeacxn = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' This column list is the secondary-side half of the UNION. It must stay aligned C1..C8
         ' plus CreateDate with the SELECT built above.
-        myReader = myeacxn.EAGet("Association", "AssociationID as C1, SecondaryAssociationType as C2, AssociatedEAModule as C3, AssociatedEAModuleID as C4, SecondaryDescription as C5, Status as C6, 'Modify' as C7, 'Secondary' as C8, CreateDate ", _
+        myReader = bizObject.EAGet("Association", "AssociationID as C1, SecondaryAssociationType as C2, AssociatedEAModule as C3, AssociatedEAModuleID as C4, SecondaryDescription as C5, Status as C6, 'Modify' as C7, 'Secondary' as C8, CreateDate ", _
         mySearchCriteriaString, MaxSelectRows, "C3, CreateDate Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         ' RowCount is the total behind the "of N" text, while Items.Count is only the current
@@ -150,7 +150,7 @@ Partial Public Class ProjectAssociations
         End If
 
         MyDataAdapter.Dispose()
-        myeacxn = Nothing
+        bizObject = Nothing
         Exit Sub
 
 ErrorHandler:

@@ -13,7 +13,7 @@ Partial Public Class ProjectAssociations
         End If
 
         Dim strLoginID As String
-        Dim resultobj
+        Dim bizObject
         Dim rs As ADODB.Recordset
         Dim strEAModuleName As String
         Dim strSQLCriteria As String
@@ -36,8 +36,8 @@ Partial Public Class ProjectAssociations
 
             strEAModuleName = EAModule.SelectedItem.Text
 
-            resultobj = CreateObject("EasyAccess.biz")
-            If Not resultobj.CheckCriteria(strEAModuleName, strSQLCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID) Then
+            bizObject = CreateObject("EasyAccess.biz")
+            If Not bizObject.CheckCriteria(strEAModuleName, strSQLCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID) Then
 
 
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & (" The Advanced Search Criteria is invalid. Please use valid SQL Where Clause syntax.")) & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
@@ -53,16 +53,16 @@ Partial Public Class ProjectAssociations
         'Check if CriteriaID with same Criteria for the user already exists....
         '-----------------------------------------------------------------------------------------------------------------------------------
         sqlString = ("(AgentID = 'Global' or AgentID = '" & Replace(Session.Item("LoginID"), "'", "''") & "') and  EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Replace(SearchCriteria.Text, "'", "''") & "'")
-        resultobj = CreateObject("EasyAccess.biz")
-        rs = resultobj.EAGet("SearchCriteria", "CriteriaID", sqlString, 1, "CriteriaID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rs = bizObject.EAGet("SearchCriteria", "CriteriaID", sqlString, 1, "CriteriaID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rs.EOF Then
             rs.Close()
-            resultobj = Nothing
+            bizObject = Nothing
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & (" This Search Criteria has already been saved for this Module.")) & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
         End If
         rs.Close()
-        resultobj = Nothing
+        bizObject = Nothing
 
         Dim strUserReplace As String
         '-----------------------------------------
@@ -71,16 +71,16 @@ Partial Public Class ProjectAssociations
 
         '-----------------------------------------
         'Save the Criteria as a Global Criteria or for a user....
-        resultobj = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         If GlobalCriteria.Checked = False Then
-            strCriteria1 = resultobj.SaveSearchCriteria(strLoginID, strUserReplace, EAModule.SelectedItem.Text, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+            strCriteria1 = bizObject.SaveSearchCriteria(strLoginID, strUserReplace, EAModule.SelectedItem.Text, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         Else
-            strCriteria1 = resultobj.SaveSearchCriteria("Global", strUserReplace, EAModule.SelectedItem.Text, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+            strCriteria1 = bizObject.SaveSearchCriteria("Global", strUserReplace, EAModule.SelectedItem.Text, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
         End If
-        resultobj = Nothing
+        bizObject = Nothing
 
-        resultobj = CreateObject("EasyAccess.biz")
-        rs = resultobj.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session.Item("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rs = bizObject.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session.Item("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         PreSavedCriteria.Items.Clear()
         PreSavedCriteria.Items.Add(" ")
         If Not rs.EOF Then rs.MoveFirst()
@@ -91,7 +91,7 @@ Partial Public Class ProjectAssociations
             rs.MoveNext()
         Loop
         rs.Close()
-        resultobj = Nothing
+        bizObject = Nothing
 
         DeletePreSavedCriteria.Enabled = True
         DeletePreSavedCriteria.Text = Application.Item(Session("Language") & (" Delete Criteria"))
@@ -101,7 +101,7 @@ Partial Public Class ProjectAssociations
 
 Err_Trap:
         If Not rs Is Nothing AndAlso rs.State <> ObjectStateEnum.adStateClosed Then rs.Close()
-        resultobj = Nothing
+        bizObject = Nothing
         ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
@@ -132,7 +132,7 @@ Err_Trap:
         Dim strLoginID As String
         Dim strCriteria As String
         Dim lCriteriaID As Long
-        Dim resultobj
+        Dim bizObject
         Dim rs As New ADODB.Recordset
 
 
@@ -147,12 +147,12 @@ Err_Trap:
         lCriteriaID = CLng(PreSavedCriteria.SelectedItem.Value)
         strLoginID = Session.Item("LoginID")
 
-        resultobj = CreateObject("EasyAccess.biz")
-        strCriteria = resultobj.EADelete("SearchCriteria", "CriteriaID = " & CStr(lCriteriaID) & " And (AgentID = 'Global' or AgentID = '" & Replace(Session.Item("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        resultobj = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        strCriteria = bizObject.EADelete("SearchCriteria", "CriteriaID = " & CStr(lCriteriaID) & " And (AgentID = 'Global' or AgentID = '" & Replace(Session.Item("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
-        resultobj = CreateObject("EasyAccess.biz")
-        rs = resultobj.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session.Item("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rs = bizObject.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session.Item("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         PreSavedCriteria.Items.Clear()
         PreSavedCriteria.Items.Add(" ")
         If Not rs.EOF Then rs.MoveFirst()
@@ -164,7 +164,7 @@ Err_Trap:
             rs.MoveNext()
         Loop
         rs.Close()
-        resultobj = Nothing
+        bizObject = Nothing
 
         DeletePreSavedCriteria.Enabled = True
         DeletePreSavedCriteria.Text = Application.Item(Session("Language") & (" Delete Criteria"))
@@ -174,7 +174,7 @@ Err_Trap:
 
 Err_Trap:
         If Not rs Is Nothing AndAlso rs.State <> ObjectStateEnum.adStateClosed Then rs.Close()
-        resultobj = Nothing
+        bizObject = Nothing
         DeletePreSavedCriteria.Enabled = True
         DeletePreSavedCriteria.Text = Application.Item(Session("Language") & (" Delete Criteria"))
         DeleteCriteriaNo.Enabled = False

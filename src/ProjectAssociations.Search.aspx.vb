@@ -14,7 +14,7 @@ Partial Class ProjectAssociations
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         Dim strEAModule As String
         Dim Validate As Boolean = True
-        Dim Screen As Object
+        Dim bizObject As Object
 
         ' Reset Page Index and session var to first page before performing search
         Session.Remove("ProjectAssociationsDatagrid2PageIndex")
@@ -64,9 +64,9 @@ Partial Class ProjectAssociations
 
             Validate = True
         Else
-            Screen = CreateObject("EasyAccess.biz")
-            Validate = Screen.CheckCriteria(strEAModule, SearchCriteria1, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            Screen = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            Validate = bizObject.CheckCriteria(strEAModule, SearchCriteria1, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
 
             If Not Validate Then
                 Session.Remove("ProjectAssociationSearchCriteria")

@@ -251,7 +251,7 @@ EndActivities:
 
     Private Sub AddAttachment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddAttachment.Click
         Dim ReturnString As String
-        Dim myADODBConnection As Object
+        Dim bizObject As Object
         Dim rs As ADODB.Recordset
         Dim AttachmentFilename As String
         Dim PathName As String
@@ -335,16 +335,16 @@ EndActivities:
             EAParameterArray(3) = Now
         End If
         EAParameterArray(4) = FileInput.PostedFile.ContentLength
-        myADODBConnection = CreateObject("BeldaLia.biz")
-        ReturnString = myADODBConnection.saveAttachment(EAParameterArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        myADODBConnection = Nothing
+        bizObject = CreateObject("BeldaLia.biz")
+        ReturnString = bizObject.saveAttachment(EAParameterArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         AttachmentList.Items.Clear()
-        myADODBConnection = CreateObject("BeldaLia.biz")
-        rs = myADODBConnection.getAttachmentList(ProjectID, "Project", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("BeldaLia.biz")
+        rs = bizObject.getAttachmentList(ProjectID, "Project", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rs.RecordCount = 0 Then
             rs.Close()
-            myADODBConnection = Nothing
+            bizObject = Nothing
             Exit Sub
         Else
             rs.MoveFirst()
@@ -359,7 +359,7 @@ EndActivities:
                 rs.MoveNext()
             End While
             rs.Close()
-            myADODBConnection = Nothing
+            bizObject = Nothing
         End If
 
 EndActivities:
@@ -434,7 +434,7 @@ EndActivities:
         Dim EAWhereClause As String
         Dim ReturnString As String
         Dim ProjectID As String
-        Dim myADODBConnection As Object
+        Dim bizObject As Object
         Dim AttachmentFilename As String
 
         On Error GoTo EndActivities
@@ -463,18 +463,18 @@ EndActivities:
 
         EAWhereClause = "EAModule = 'Project' And EAModuleID = " & ProjectID & " and FileName = '" & Session("AttachmentUNC") & "\Project" & Session("RecordLockProjectID") & "\" & Replace(Me.AttachmentList.SelectedItem.Text, "'", "''") & "'"
 
-        myADODBConnection = CreateObject("BeldaLia.biz")
-        ReturnString = myADODBConnection.EADelete("Attachments", EAWhereClause, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        myADODBConnection = Nothing
+        bizObject = CreateObject("BeldaLia.biz")
+        ReturnString = bizObject.EADelete("Attachments", EAWhereClause, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         System.IO.File.Delete(Session("AttachmentUNC") & "\Project" & Session("RecordLockProjectID") & "\" & Me.AttachmentList.SelectedItem.Text)
 
         AttachmentList.Items.Clear()
-        myADODBConnection = CreateObject("BeldaLia.biz")
-        rs = myADODBConnection.getAttachmentList(ProjectID, "Project", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("BeldaLia.biz")
+        rs = bizObject.getAttachmentList(ProjectID, "Project", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rs.RecordCount = 0 Then
             rs.Close()
-            myADODBConnection = Nothing
+            bizObject = Nothing
         Else
             If rs.EOF = False Then
                 rs.MoveFirst()
@@ -490,7 +490,7 @@ EndActivities:
                 rs.MoveNext()
             End While
             rs.Close()
-            myADODBConnection = Nothing
+            bizObject = Nothing
         End If
 
         DeleteAttachment.Text = Application("Item")(Session("Language") & " Delete Attachment")
@@ -523,7 +523,7 @@ EndActivities:
     End Sub
 
     Public Function GetServerTime() As DateTime
-        Dim myADODBConnection As Object
+        Dim bizObject As Object
 
         On Error GoTo EndActivities
 
@@ -531,9 +531,9 @@ EndActivities:
             On Error GoTo 0
         End If
 
-        myADODBConnection = CreateObject("BeldaLia.biz")
-        GetServerTime = myADODBConnection.GetServerTime()
-        myADODBConnection = Nothing
+        bizObject = CreateObject("BeldaLia.biz")
+        GetServerTime = bizObject.GetServerTime()
+        bizObject = Nothing
         Exit Function
 
 EndActivities:
@@ -562,7 +562,7 @@ EndActivities:
     End Sub
 
     Public Function CheckPermissions(ByVal AgentID As String, ByVal PermissionType As String, ByVal EAModule As String) As Boolean
-        Dim myADODBConnection As Object
+        Dim bizObject As Object
 
         On Error GoTo EndActivities
 
@@ -577,9 +577,9 @@ EndActivities:
             AgentID = "LDAP-Contact"
         End If
 
-        myADODBConnection = CreateObject("BeldaLia.biz")
-        CheckPermissions = myADODBConnection.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        myADODBConnection = Nothing
+        bizObject = CreateObject("BeldaLia.biz")
+        CheckPermissions = bizObject.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
 EndActivities:
     End Function

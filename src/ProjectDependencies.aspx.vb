@@ -302,7 +302,7 @@ Err_Handler:
     End Sub
 
     Function CheckPermissions(AgentID As String, PermissionType As String, EAModule As String) As Boolean
-        Dim objTest
+        Dim bizObject
         Dim boolReturnValue As Boolean
 
         If Session("Tracing") = "False" Then On Error GoTo Err_Handler
@@ -315,13 +315,13 @@ Err_Handler:
             AgentID = "LDAP-Contact"
         End If
 
-        objTest = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
 
-        boolReturnValue = objTest.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        boolReturnValue = bizObject.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         CheckPermissions = boolReturnValue
 
-        objTest = Nothing
+        bizObject = Nothing
 
 Err_Handler:
 
@@ -841,7 +841,7 @@ Err_Handler:
         End If
 
         ' Update the record
-        Dim objResults
+        Dim bizObject
         Dim i As Object
         Dim strUserName As String
         Dim varFields(255)
@@ -856,17 +856,17 @@ Err_Handler:
         varFields(7) = "LockDownCriteria = '" & Replace(LockDownCriteria.Text, "'", "''") & "'"
         varFields(8) = "DependencyMessage = '" & Replace(Message.Text, "'", "''") & "'"
 
-        objResults = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
 
         If Trim(DBID.Text) = "" Then
-            DBID.Text = objResults.EASave("Dependency", "DependencyID", varFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            DBID.Text = bizObject.EASave("Dependency", "DependencyID", varFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
         Else
             i = DBID.Text
             strUserName = Session("LoginID")
-            varReturnValue = objResults.EAupdate(i, "Dependency", "DependencyID = " & i, strUserName, varFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            varReturnValue = bizObject.EAupdate(i, "Dependency", "DependencyID = " & i, strUserName, varFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
 
-        objResults = Nothing
+        bizObject = Nothing
 
         Session.Remove("ProjectDependenciesDatagridType")
         Session.Add("ProjectDependenciesDatagridType", "ShowAllDependencies")

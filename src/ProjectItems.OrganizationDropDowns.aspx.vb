@@ -22,7 +22,7 @@ Partial Class ProjectItems
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
         Dim objRs As New ADODB.Recordset
-        Dim objRs1, objCon As Object
+        Dim objRs1, bizObject As Object
         Dim intCount As Object = 0
         Dim strBusiness As String = BusinessUnit.SelectedItem.Text
         If Trim(strBusiness) = "" Then
@@ -42,10 +42,10 @@ Partial Class ProjectItems
 
             intCount = 0
 
-            objCon = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' Doubling single quotes keeps the name inside the quoted SQL literal, e.g. O'Neil
             ' becomes 'O''Neil'. At most 9999 rows are returned, sorted by name.
-            objRs1 = objCon.EAGet("Site", "SiteID, SiteName", "BusinessUnitName = '" & Replace(Trim(strBusiness), "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            objRs1 = bizObject.EAGet("Site", "SiteID, SiteName", "BusinessUnitName = '" & Replace(Trim(strBusiness), "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             objRs = CType(objRs1, ADODB.Recordset)
             If Not objRs.EOF Then
                 objRs.MoveFirst()
@@ -65,7 +65,7 @@ Partial Class ProjectItems
                 Loop
             End If
             objRs.Close()
-            objCon = Nothing
+            bizObject = Nothing
         End If
 
         ' A new business unit invalidates any previously loaded organisations and departments.
@@ -85,7 +85,7 @@ ErrHandler:
     Private Sub SiteDropDown_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SiteDropDown.SelectedIndexChanged
         If Session("Tracing") = "False" Then On Error GoTo ErrHandler
         Dim objRs As New ADODB.Recordset
-        Dim objRs1, objCon As Object
+        Dim objRs1, bizObject As Object
         Dim intCount As Object = 0
         Dim strSite As String = SiteDropDown.SelectedItem.Text
         If Not IsNothing(SiteDropDown.SelectedItem.Text) And Trim(strSite) <> "" Then
@@ -96,8 +96,8 @@ ErrHandler:
             Organization.Items.Item(0).Value = 0
 
             intCount = 0
-            objCon = CreateObject("EasyAccess.biz")
-            objRs1 = objCon.EAGet("Organization", "OrganizationID, OrganizationName", "SiteName = '" & Replace(Trim(strSite), "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            objRs1 = bizObject.EAGet("Organization", "OrganizationID, OrganizationName", "SiteName = '" & Replace(Trim(strSite), "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             objRs = CType(objRs1, ADODB.Recordset)
             If Not objRs.EOF Then
                 objRs.MoveFirst()
@@ -112,7 +112,7 @@ ErrHandler:
                 Loop
             End If
             objRs.Close()
-            objCon = Nothing
+            bizObject = Nothing
         End If
         ' A blank site leaves a single entry with empty text and empty value. This differs from
         ' the " " / "0" placeholder used when sites are loaded.
@@ -134,7 +134,7 @@ ErrHandler:
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
         Dim objRs As New ADODB.Recordset
-        Dim objRs1, objCon As Object
+        Dim objRs1, bizObject As Object
         Dim intCount As Object = 0
         Dim strOrganization As String = Organization.SelectedItem.Text
         If Not IsNothing(Organization.SelectedItem.Text) And Trim(strOrganization) <> "" Then
@@ -145,8 +145,8 @@ ErrHandler:
             Department.Items.Item(0).Value = 0
 
             intCount = 0
-            objCon = CreateObject("EasyAccess.biz")
-            objRs1 = objCon.EAGet("Department", "DepartmentID, DepartmentName", "OrganizationName = '" & Replace(Trim(strOrganization), "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            objRs1 = bizObject.EAGet("Department", "DepartmentID, DepartmentName", "OrganizationName = '" & Replace(Trim(strOrganization), "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             objRs = CType(objRs1, ADODB.Recordset)
             If Not objRs.EOF Then
                 objRs.MoveFirst()
@@ -161,7 +161,7 @@ ErrHandler:
                 Loop
             End If
             objRs.Close()
-            objCon = Nothing
+            bizObject = Nothing
         End If
         If Trim(strOrganization) = "" Then
             Department.Items.Clear()
@@ -181,7 +181,7 @@ ErrHandler:
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
         Dim objRs As New ADODB.Recordset
-        Dim objRs1, objCon As Object
+        Dim objRs1, bizObject As Object
         Dim intCount As Object = 0
         Dim strBusiness As String = BusinessUnit.SelectedItem.Text
         Dim strCompany As String = Company.SelectedItem.Text
@@ -196,10 +196,10 @@ ErrHandler:
         If Not IsNothing(Department.SelectedItem) And Trim(strDepartment) <> "" Then
 
             intCount = 0
-            objCon = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' Each level matches its exact name or is NULL, so contacts recorded only at a higher
             ' level (for example, a company with no department) still appear in the list.
-            objRs1 = objCon.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Trim(strCompany), "'", "''") & "' and (BusinessUnitName = '" & Replace(strBusiness, "'", "''") & "' OR BusinessUnitName IS NULL )and (SiteName = '" & Replace(strSite, "'", "''") & "'OR SiteName IS NULL) and (OrganizationName = '" & Replace(strOrganization, "'", "''") & "' OR OrganizationName IS NULL) and (DepartmentName = '" & Replace(strDepartment, "'", "''") & "' OR DepartmentName IS NULL)", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            objRs1 = bizObject.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Trim(strCompany), "'", "''") & "' and (BusinessUnitName = '" & Replace(strBusiness, "'", "''") & "' OR BusinessUnitName IS NULL )and (SiteName = '" & Replace(strSite, "'", "''") & "'OR SiteName IS NULL) and (OrganizationName = '" & Replace(strOrganization, "'", "''") & "' OR OrganizationName IS NULL) and (DepartmentName = '" & Replace(strDepartment, "'", "''") & "' OR DepartmentName IS NULL)", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             objRs = CType(objRs1, ADODB.Recordset)
             If Not objRs.EOF Then
                 objRs.MoveFirst()
@@ -213,7 +213,7 @@ ErrHandler:
                 Loop
             End If
             objRs.Close()
-            objCon = Nothing
+            bizObject = Nothing
 
             Dim objData As System.Data.DataSet = New System.Data.DataSet
             Dim lDrCollect As System.Data.DataRow
@@ -221,13 +221,13 @@ ErrHandler:
             AssignedTo.Items.Add("")
             ' This source returns a DataSet rather than an ADO recordset. Only its first table is
             ' read, capped at 99999 rows.
-            objCon = CreateObject("BizClass.NET")
-            objData = objCon.EAGet("Agents", "AgentID", "AgentStatus <> 'Absent'", 99999, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("BizClass.NET")
+            objData = bizObject.EAGet("Agents", "AgentID", "AgentStatus <> 'Absent'", 99999, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each lDrCollect In objData.Tables(0).Rows
                 AssignedTo.Items.Add(lDrCollect("AgentID").ToString)
             Next
             objData.Dispose()
-            objCon = Nothing
+            bizObject = Nothing
 
         End If
 ErrHandler:

@@ -52,7 +52,7 @@ Partial Class ProjectItems
         Dim Recordset2 As New ADODB.Recordset
         Dim Dataset1 As New DataSet
         Dim Count As Integer
-        Dim oStyleRs, oStyleRsPhase As Object
+        Dim oStyleRs, bizObject As Object
         Dim Row As DataRow
         Dim Obj As Object
         Dim ProjectItemId, StrProjectItemID As Object
@@ -518,8 +518,8 @@ Partial Class ProjectItems
                 ' Company always holds at least the blank entry added above, so SelectedItem is
                 ' set. A stored company limits business units to that company's name.
                 If IsNothing(Company.SelectedItem) = False AndAlso Trim(Company.SelectedItem.Text) <> "" Then
-                    oStyleRsPhase = CreateObject("EasyAccess.biz")
-                    oStyleRs = oStyleRsPhase.EAGet("BusinessUnit", "BusinessUnitName", "CompanyName = '" & Replace(Trim(Company.SelectedItem.Text), "'", "''") & "'", 99999, "BusinessUnitName", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    bizObject = CreateObject("EasyAccess.biz")
+                    oStyleRs = bizObject.EAGet("BusinessUnit", "BusinessUnitName", "CompanyName = '" & Replace(Trim(Company.SelectedItem.Text), "'", "''") & "'", 99999, "BusinessUnitName", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If oStyleRs.EOF = False Then
                         While oStyleRs.EOF() = False
 
@@ -531,14 +531,14 @@ Partial Class ProjectItems
                         End While
                     End If
                     oStyleRs.Close()
-                    oStyleRsPhase = Nothing
+                    bizObject = Nothing
                 End If
 
                 ' With no company, only business units not tied to any company are offered. A
                 ' company ID of 0 and Null both mean unassigned.
                 If Trim(Company.SelectedItem.Text) = "" Then
-                    oStyleRsPhase = CreateObject("EasyAccess.biz")
-                    oStyleRs = oStyleRsPhase.EAGet("BusinessUnit", "BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 99999, "BusinessUnitName", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    bizObject = CreateObject("EasyAccess.biz")
+                    oStyleRs = bizObject.EAGet("BusinessUnit", "BusinessUnitName", "CompanyID = 0 or CompanyID Is Null", 99999, "BusinessUnitName", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If oStyleRs.EOF = False Then
                         While oStyleRs.EOF() = False
 
@@ -550,7 +550,7 @@ Partial Class ProjectItems
                         End While
                     End If
                     oStyleRs.Close()
-                    oStyleRsPhase = Nothing
+                    bizObject = Nothing
                 End If
 
                 SiteDropDown.Items.Clear()
@@ -564,8 +564,8 @@ Partial Class ProjectItems
                 ' of that unit and sites of that company with no unit are both listed.
                 If IsNothing(BusinessUnit.SelectedItem) = False AndAlso Trim(BusinessUnit.SelectedItem.Text) <> "" Then
 
-                    oStyleRsPhase = CreateObject("EasyAccess.biz")
-                    oStyleRs = oStyleRsPhase.EAGet("Site", "SiteName", "BusinessUnitName = '" & Replace(Trim(BusinessUnit.SelectedItem.Text), "'", "''") & "'", 99999, "SiteName", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    bizObject = CreateObject("EasyAccess.biz")
+                    oStyleRs = bizObject.EAGet("Site", "SiteName", "BusinessUnitName = '" & Replace(Trim(BusinessUnit.SelectedItem.Text), "'", "''") & "'", 99999, "SiteName", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If oStyleRs.EOF = False Then
                         While oStyleRs.EOF() = False
 
@@ -577,13 +577,13 @@ Partial Class ProjectItems
                         End While
                     End If
                     oStyleRs.Close()
-                    oStyleRsPhase = Nothing
+                    bizObject = Nothing
                 End If
 
                 If IsNothing(Company.SelectedItem) = False AndAlso Trim(Company.SelectedItem.Text) <> "" Then
 
-                    oStyleRsPhase = CreateObject("EasyAccess.biz")
-                    oStyleRs = oStyleRsPhase.EAGet("Site", "SiteName", "(CompanyName = '" & Replace(Trim(Company.SelectedItem.Text), "'", "''") & "') and (BusinessUnitID = 0 or BusinessUnitID Is Null)", 99999, "SiteName", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    bizObject = CreateObject("EasyAccess.biz")
+                    oStyleRs = bizObject.EAGet("Site", "SiteName", "(CompanyName = '" & Replace(Trim(Company.SelectedItem.Text), "'", "''") & "') and (BusinessUnitID = 0 or BusinessUnitID Is Null)", 99999, "SiteName", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If oStyleRs.EOF = False Then
                         While oStyleRs.EOF() = False
                             If IsDBNull(oStyleRs.Fields("SiteName").Value) = False Then
@@ -593,15 +593,15 @@ Partial Class ProjectItems
                         End While
                     End If
                     oStyleRs.Close()
-                    oStyleRsPhase = Nothing
+                    bizObject = Nothing
                 End If
 
 
                 ' Only when company and business unit are both empty are sites with neither
                 ' offered. This mirrors the first-request Site fill.
                 If (Trim(Company.SelectedItem.Text) = "") And (Trim(BusinessUnit.SelectedItem.Text) = "") Then
-                    oStyleRsPhase = CreateObject("EasyAccess.biz")
-                    oStyleRs = oStyleRsPhase.EAGet("Site", "SiteName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null)", 99999, "SiteName", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    bizObject = CreateObject("EasyAccess.biz")
+                    oStyleRs = bizObject.EAGet("Site", "SiteName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null)", 99999, "SiteName", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If oStyleRs.EOF = False Then
                         While oStyleRs.EOF() = False
                             If IsDBNull(oStyleRs.Fields("SiteName").Value) = False Then
@@ -611,7 +611,7 @@ Partial Class ProjectItems
                         End While
                     End If
                     oStyleRs.Close()
-                    oStyleRsPhase = Nothing
+                    bizObject = Nothing
                 End If
 
 
@@ -623,8 +623,8 @@ Partial Class ProjectItems
 
                 If IsNothing(SiteDropDown.SelectedItem) = False AndAlso Trim(SiteDropDown.SelectedItem.Text) <> "" Then
 
-                    oStyleRsPhase = CreateObject("EasyAccess.biz")
-                    oStyleRs = oStyleRsPhase.EAGet("Organization", "OrganizationName", "SiteName = '" & Replace(Trim(SiteDropDown.SelectedItem.Text), "'", "''") & "'", 99999, "OrganizationName", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    bizObject = CreateObject("EasyAccess.biz")
+                    oStyleRs = bizObject.EAGet("Organization", "OrganizationName", "SiteName = '" & Replace(Trim(SiteDropDown.SelectedItem.Text), "'", "''") & "'", 99999, "OrganizationName", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If oStyleRs.EOF = False Then
                         While oStyleRs.EOF() = False
 
@@ -636,7 +636,7 @@ Partial Class ProjectItems
                         End While
                     End If
                     oStyleRs.Close()
-                    oStyleRsPhase = Nothing
+                    bizObject = Nothing
                 End If
 
                 ' Each level's fallback needs every level above it to be empty, not just the one
@@ -644,8 +644,8 @@ Partial Class ProjectItems
                 ' organisations.
                 If (Trim(Company.SelectedItem.Text) = "") And (Trim(BusinessUnit.SelectedItem.Text) = "") And (Trim(SiteDropDown.SelectedItem.Text) = "") Then
 
-                    oStyleRsPhase = CreateObject("EasyAccess.biz")
-                    oStyleRs = oStyleRsPhase.EAGet("Organization", "OrganizationName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null)", 99999, "OrganizationName", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    bizObject = CreateObject("EasyAccess.biz")
+                    oStyleRs = bizObject.EAGet("Organization", "OrganizationName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null)", 99999, "OrganizationName", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If oStyleRs.EOF = False Then
                         While oStyleRs.EOF() = False
 
@@ -657,7 +657,7 @@ Partial Class ProjectItems
                         End While
                     End If
                     oStyleRs.Close()
-                    oStyleRsPhase = Nothing
+                    bizObject = Nothing
                 End If
 
                 Department.Items.Clear()
@@ -668,8 +668,8 @@ Partial Class ProjectItems
 
                 If IsNothing(Organization.SelectedItem) = False AndAlso Trim(Organization.SelectedItem.Text) <> "" Then
 
-                    oStyleRsPhase = CreateObject("EasyAccess.biz")
-                    oStyleRs = oStyleRsPhase.EAGet("Department", "DepartmentName", "OrganizationName = '" & Replace(Trim(Organization.SelectedItem.Text), "'", "''") & "'", 99999, "DepartmentName", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    bizObject = CreateObject("EasyAccess.biz")
+                    oStyleRs = bizObject.EAGet("Department", "DepartmentName", "OrganizationName = '" & Replace(Trim(Organization.SelectedItem.Text), "'", "''") & "'", 99999, "DepartmentName", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If oStyleRs.EOF = False Then
                         While oStyleRs.EOF() = False
 
@@ -681,15 +681,15 @@ Partial Class ProjectItems
                         End While
                     End If
                     oStyleRs.Close()
-                    oStyleRsPhase = Nothing
+                    bizObject = Nothing
                 End If
 
 
                 ' Same rule as for organisations: unassigned departments are offered only when
                 ' company, business unit, site and organisation are all empty.
                 If (Trim(Company.SelectedItem.Text) = "") And (Trim(BusinessUnit.SelectedItem.Text) = "") And (Trim(SiteDropDown.SelectedItem.Text) = "") And (Trim(Organization.SelectedItem.Text) = "") Then
-                    oStyleRsPhase = CreateObject("EasyAccess.biz")
-                    oStyleRs = oStyleRsPhase.EAGet("Department", "DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 99999, "DepartmentName", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    bizObject = CreateObject("EasyAccess.biz")
+                    oStyleRs = bizObject.EAGet("Department", "DepartmentName", "(CompanyID = 0 or CompanyID Is Null) and (BusinessUnitID = 0 or BusinessUnitID Is Null) and (SiteID = 0 or SiteID Is Null) and (OrganizationID = 0 or OrganizationID Is Null)", 99999, "DepartmentName", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If oStyleRs.EOF = False Then
                         While oStyleRs.EOF() = False
 
@@ -701,7 +701,7 @@ Partial Class ProjectItems
                         End While
                     End If
                     oStyleRs.Close()
-                    oStyleRsPhase = Nothing
+                    bizObject = Nothing
                 End If
 
 

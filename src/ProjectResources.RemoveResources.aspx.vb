@@ -172,10 +172,10 @@ ErrorHandler:
         End If
 
         Dim o As Object
-        Dim t As Object = CreateObject("EasyAccess.biz")
+        Dim bizObject As Object = CreateObject("EasyAccess.biz")
 
-        o = t.EADelete("ProjectResource", "ProjectResourceID = " & CLng(Val(AssetResourceID.Text)), Session("LoginType"), Session("LoginID"), Session.SessionID)
-        t = Nothing
+        o = bizObject.EADelete("ProjectResource", "ProjectResourceID = " & CLng(Val(AssetResourceID.Text)), Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         aAsset.SelectedIndex = 0
         aAsset.SelectedItem.Text = ""

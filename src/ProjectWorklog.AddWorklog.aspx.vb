@@ -185,10 +185,10 @@ Error_Renamed:
 
     Public Function GetServerTime() As DateTime
         If Session("Tracing") = "False" Then On Error GoTo Error_Renamed
-        Dim obizDate As Object
-        obizDate = CreateObject("EasyAccess.biz")
-        GetServerTime = obizDate.GetServerTime
-        obizDate = Nothing
+        Dim bizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
+        GetServerTime = bizObject.GetServerTime
+        bizObject = Nothing
         Exit Function
 Error_Renamed:
         GetServerTime = Now()

@@ -440,20 +440,20 @@ ErrorHandler:
 			Response.Redirect("Login.aspx?SessionTimeout=True")
 		End If
 
-		Dim R As Object
+		Dim bizObject As Object
 		Dim Rs As DataSet
 		Dim RRow As DataRow
 		Dim S As String = Replace(SupplierContact.SelectedItem.Value, "'", "''")
 
-		R = CreateObject("BizClass.NET")
+		bizObject = CreateObject("BizClass.NET")
 
 		' At most one row is requested for the chosen contact.
-		Rs = R.EAGet("Contact", "*", "ContactID = '" & S & "'", 1, "ContactID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+		Rs = bizObject.EAGet("Contact", "*", "ContactID = '" & S & "'", 1, "ContactID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
 		' When no contact matches, the contact and address fields keep their current values.
 		If Rs.Tables(0).Rows.Count < 1 Then
 			Rs.Dispose()
-			R = Nothing
+			bizObject = Nothing
 			Exit Sub
 		End If
 
@@ -495,7 +495,7 @@ ErrorHandler:
 
 		Rs.Dispose()
 
-		R = Nothing
+		bizObject = Nothing
 
 		Exit Sub
 

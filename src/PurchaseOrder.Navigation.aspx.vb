@@ -95,41 +95,41 @@ Err_Renamed:
         Dim myConn As New SqlConnection
         Dim fltAgentID As String
         fltAgentID = Replace(Session("LoginID"), "'", "''")
-        Dim AgentsRS As ADODB.Recordset
+        Dim bizObject As ADODB.Recordset
         ' The user is looked up in Agents first. Only when no agent row exists is LDAPLogin
         ' checked.
-        AgentsRS = CreateObject("EasyAccess.biz").EAGet("Agents", "Status", "AgentID ='" & fltAgentID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        If AgentsRS.EOF = True Then
+        bizObject = CreateObject("EasyAccess.biz").EAGet("Agents", "Status", "AgentID ='" & fltAgentID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        If bizObject.EOF = True Then
             StillLoggedIn = False
             ' The first recordset is closed before the variable is reused for the LDAP lookup.
-            AgentsRS.Close()
+            bizObject.Close()
             'LDAP Code 
-            AgentsRS = CreateObject("EasyAccess.biz").EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & fltAgentID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-            If AgentsRS.EOF = True Then
+            bizObject = CreateObject("EasyAccess.biz").EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & fltAgentID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            If bizObject.EOF = True Then
                 StillLoggedIn = False
             Else
                 ' In the LDAP branch, any status other than "Logged Out" counts as logged in.
-                If Not IsDBNull(AgentsRS.Fields("Status").Value) AndAlso AgentsRS.Fields("Status").Value = "Logged Out" Then
+                If Not IsDBNull(bizObject.Fields("Status").Value) AndAlso bizObject.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True
                 End If
             End If
         Else
-            AgentsRS.MoveFirst()
+            bizObject.MoveFirst()
 
             ' A null Status is treated as logged out.
-            If IsDBNull(AgentsRS.Fields("Status").Value) = True Then
+            If IsDBNull(bizObject.Fields("Status").Value) = True Then
                 StillLoggedIn = False
             Else
-                If AgentsRS.Fields("Status").Value = "Logged Out" Then
+                If bizObject.Fields("Status").Value = "Logged Out" Then
                     StillLoggedIn = False
                 Else
                     StillLoggedIn = True
                 End If
             End If
         End If
-        AgentsRS.Close()
+        bizObject.Close()
         Exit Function
 Err_Renamed:
 

@@ -130,21 +130,21 @@ ErrorTrap:
             AttentionTo.Items.Clear()
             AttentionTo.Items.Add(strRestoreAttentionTo)
             AttentionTo.Items.Add("")
-            Dim dstContact As DataSet = CreateObject("BizClass.NET").EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Company.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
-            For Each drwContact As DataRow In dstContact.Tables(0).Rows
+            Dim bizObject As DataSet = CreateObject("BizClass.NET").EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Company.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+            For Each drwContact As DataRow In bizObject.Tables(0).Rows
                 If strLastContactID <> drwContact("ContactID").ToString() Then AttentionTo.Items.Add(drwContact("ContactID").ToString())
                 strLastContactID = drwContact("ContactID").ToString()
             Next
-            dstContact.Dispose()
+            bizObject.Dispose()
         End If
 ErrorTrap:
     End Sub
 
     Protected Sub BillingAttentionTo_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles BillingAttentionTo.SelectedIndexChanged
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
-        Dim ds As DataSet = CreateObject("BizClass.NET").EAGet("Contact", "*", "ContactID = '" & Replace(BillingAttentionTo.SelectedItem.Value, "'", "''") & "'", 1, "ContactID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        If ds.Tables(0).Rows.Count > 0 Then
-            Dim drContact As DataRow = ds.Tables(0).Rows(0)
+        Dim bizObject As DataSet = CreateObject("BizClass.NET").EAGet("Contact", "*", "ContactID = '" & Replace(BillingAttentionTo.SelectedItem.Value, "'", "''") & "'", 1, "ContactID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        If bizObject.Tables(0).Rows.Count > 0 Then
+            Dim drContact As DataRow = bizObject.Tables(0).Rows(0)
             BillingAddress.Text = drContact.Item("StreetAddress").ToString
             BillingPhone.Text = drContact.Item("Phone").ToString
             BillingEMail.Text = drContact.Item("EMail").ToString
@@ -154,7 +154,7 @@ ErrorTrap:
             BillingState.SelectedIndex = 0
             BillingZip.Text = drContact.Item("PCode").ToString
         End If
-        ds.Dispose()
+        bizObject.Dispose()
 ErrorHandler:
     End Sub
 

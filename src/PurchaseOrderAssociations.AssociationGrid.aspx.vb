@@ -24,11 +24,11 @@ Partial Public Class PurchaseOrderAssociations
         ' name the other record. C8 records which side that record is on.
         SelectCommand = SelectCommand & "Select AssociationID as C1, PrimaryAssociationType as C2, EAModule as C3, EAModuleID as C4,  PrimaryDescription as C5, Status as C6, 'Modify' as C7, 'Primary' as C8, CreateDate  from Association where ( AssociatedEAModule = 'PurchaseOrder' And AssociatedEAModuleID = " & PurchaseOrderID & ")"
         Dim MaxRows = Session("MaxRows")
-        Dim MyCount As Object
-        MyCount = CreateObject("EasyAccess.biz")
+        Dim bizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
         ' The sort uses the C3 alias and applies to the whole union: grouped by module, newest
         ' first.
-        rs = MyCount.EAGet("Association", "AssociationID as C1, SecondaryAssociationType as C2, AssociatedEAModule as C3, AssociatedEAModuleID as C4, SecondaryDescription as C5, Status as C6, 'Modify' as C7, 'Secondary' as C8, CreateDate ", SelectCommand, MaxRows, "C3, CreateDate Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        rs = bizObject.EAGet("Association", "AssociationID as C1, SecondaryAssociationType as C2, AssociatedEAModule as C3, AssociatedEAModuleID as C4, SecondaryDescription as C5, Status as C6, 'Modify' as C7, 'Secondary' as C8, CreateDate ", SelectCommand, MaxRows, "C3, CreateDate Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Dim MyCount2 As Object
         MyCount2 = rs.RecordCount
         Dim dscmd As New OleDbDataAdapter()
@@ -126,7 +126,7 @@ Partial Public Class PurchaseOrderAssociations
         End If
         dscmd.Dispose()
 
-        MyCount = Nothing
+        bizObject = Nothing
 ProcError:
     End Sub
 

@@ -395,13 +395,13 @@ ErrorHandler:
     End Sub
 
     Function GetServerTime() As Date
-        Dim DateObject
+        Dim bizObject
         If Session("Tracing") = "False" Then
             On Error GoTo ErrorHandler
         End If
-        DateObject = CreateObject("BeldaLia.biz")
-        GetServerTime = DateObject.GetServerTime
-        DateObject = Nothing
+        bizObject = CreateObject("BeldaLia.biz")
+        GetServerTime = bizObject.GetServerTime
+        bizObject = Nothing
         Exit Function
 ErrorHandler:
         Return Now

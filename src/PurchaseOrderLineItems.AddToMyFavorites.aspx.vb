@@ -149,7 +149,7 @@ Error_Handler:
         If Session("Tracing") = "False" Then On Error GoTo Error_Handler
 
         Dim strQuery(255) As Object
-        Dim ID As Object, obj As Object, objResult As Object
+        Dim bizObject As Object, obj As Object, objResult As Object
         Dim EAModuleID As Integer, objRecordset As New Recordset
         Dim CheckBox1 As System.Web.UI.WebControls.CheckBox, Textbox1 As System.Web.UI.WebControls.TextBox, strOrderBy As String, MyItem As System.Web.UI.WebControls.DataGridItem, i As Integer
         Dim strCheckQuery(255)
@@ -160,8 +160,8 @@ Error_Handler:
         ' type is treated as a contact.
         If Session("LoginType") = "Agent" Or Session("LoginType") = "LDAP-Agent" Then
 
-            ID = CreateObject("EasyAccess.biz")
-            With ID
+            bizObject = CreateObject("EasyAccess.biz")
+            With bizObject
                 objRecordset = .EAGet("Agents", "AgentIDInt", "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'", 1, "AgentIDInt Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End With
 
@@ -174,12 +174,12 @@ Error_Handler:
             End If
 
             objRecordset.Close()
-            ID = Nothing
+            bizObject = Nothing
 
         Else
 
-            ID = CreateObject("EasyAccess.biz")
-            With ID
+            bizObject = CreateObject("EasyAccess.biz")
+            With bizObject
                 objRecordset = .EAGet("Contact", "Contact_ID", "ContactID = '" & Replace(Session("LoginID"), "'", "''") & "'", 1, "ContactID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End With
 
@@ -191,7 +191,7 @@ Error_Handler:
             End If
 
             objRecordset.Close()
-            ID = Nothing
+            bizObject = Nothing
 
         End If
 

@@ -216,7 +216,7 @@ ErrorHandler:
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
         Dim strSQL As String
         Dim strRequestDate As String
-        Dim oturkCOM As Object
+        Dim bizObject As Object
         Dim ID As Object
         Dim Arraylist() As Object
 
@@ -328,23 +328,23 @@ ErrorHandler:
         Arraylist.SetValue("LastModifiedDate = '" + strRequestDate + "'", 17)
 
         ' A new COM instance is created for each call and released afterwards.
-        oturkCOM = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
 
-        ID = oturkCOM.EASave("LineItem", "LineItemID", Arraylist, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        ID = bizObject.EASave("LineItem", "LineItemID", Arraylist, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        oturkCOM = Nothing
+        bizObject = Nothing
 
         Session.Remove("RecordLockLineItemID")
-        oturkCOM = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
 
         ' The new row's key is negated, so the catalogue copy saved above is stored under a
         ' negative LineItemID. For example, a returned ID of 57 becomes -57. The second EASQL call
         ' reuses ID only to hold its result.
         strSQL = "Update LineItem Set LineItemID = -" & ID & " Where LineItemID = " & ID
 
-        ID = oturkCOM.EASQL(strSQL, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        ID = bizObject.EASQL(strSQL, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-        oturkCOM = Nothing
+        bizObject = Nothing
         ' After saving, the add button's caption changes to the modify caption.
         AddLineItem.Text = Application.Item(Session("Language") & " Modify Line Item")
         BindData()
@@ -414,12 +414,12 @@ ErrorHandler:
         End If
 
         Dim HasPermission As Boolean
-        Dim oturkCOM As Object = CreateObject("EasyAccess.biz")
+        Dim bizObject As Object = CreateObject("EasyAccess.biz")
 
-        HasPermission = oturkCOM.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        HasPermission = bizObject.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
         CheckPermissions = HasPermission
 
-        oturkCOM = Nothing
+        bizObject = Nothing
 ' On error this falls to the label and returns False without logging. The normal path also passes
 ' through the label, returning HasPermission.
 ErrorHandler:

@@ -7,7 +7,7 @@ Partial Public Class ReportSelection
         ' errors are raised normally. With the handler on, any error jumps to the label at the
         ' end, and the remaining steps are skipped silently.
         If Session("Tracing") = "False" Then On Error GoTo errorhandler
-        Dim x As Object
+        Dim bizObject As Object
         Dim sqlAssets As String
         Dim adoAssetRS As New ADODB.Recordset
 
@@ -18,15 +18,15 @@ Partial Public Class ReportSelection
             ReportList.Items.Clear()
             ReportList.Items.Add(" ")
 
-            x = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' Single quotes are doubled so the module name stays inside the SQL string literal. At
             ' most 9999 names are read, sorted by name.
-            adoAssetRS = x.EAGet("Report", "ReportName", "EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 9999, "ReportName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            adoAssetRS = bizObject.EAGet("Report", "ReportName", "EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 9999, "ReportName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             ' With no reports, this exits before the stored filters are cleared and before
             ' BindData runs. The list then holds only the blank item.
             If adoAssetRS.EOF Then
                 adoAssetRS.Close()
-                x = Nothing
+                bizObject = Nothing
                 Exit Sub
             Else
                 adoAssetRS.MoveFirst()
@@ -36,7 +36,7 @@ Partial Public Class ReportSelection
                 adoAssetRS.MoveNext()
             Loop
             adoAssetRS.Close()
-            x = Nothing
+            bizObject = Nothing
 
             ' Index 0 is the blank item, so no report is preselected.
             ReportList.SelectedIndex = 0
@@ -269,10 +269,10 @@ errorhandler:
 
         Dim adoServiceTargetRS As New ADODB.Recordset
         Dim vItems As Object
-        Dim x As Object
-        x = CreateObject("EasyAccess.biz")
+        Dim bizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
         ' Up to 99999 reports are read, sorted by module.
-        adoServiceTargetRS = x.EAGet("Report", "*", sqlReports, 99999, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        adoServiceTargetRS = bizObject.EAGet("Report", "*", sqlReports, 99999, "EAModule Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         ' The full record count feeds the "of N Reports Found" text, whereas Items.Count covers
         ' only the visible page.
         vItems = adoServiceTargetRS.RecordCount
@@ -351,7 +351,7 @@ errorhandler:
 
         objDataAdapter.Dispose()
 
-        x = Nothing
+        bizObject = Nothing
 errorhandler:
     End Sub
 
@@ -362,19 +362,19 @@ errorhandler:
     Private Sub ReportList_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ReportList.SelectedIndexChanged
 
         If Session("Tracing") = "False" Then On Error GoTo errorhandler
-        Dim v As Object
+        Dim bizObject As Object
         Dim adoReportRS As New ADODB.Recordset
         Dim sqlParams As String
         Dim intPos As Integer
 
         If Not IsNothing(ReportList.SelectedItem) Then
             If Not Trim(ReportList.SelectedItem.Text) = "" Then
-                v = CreateObject("EasyAccess.biz")
+                bizObject = CreateObject("EasyAccess.biz")
                 ' The lookup matches both report name and module and returns at most one row.
-                adoReportRS = v.EAGet("Report", "*", "ReportName = '" & Replace(ReportList.SelectedItem.Text, "'", "''") & "' And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 1, "ReportName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                adoReportRS = bizObject.EAGet("Report", "*", "ReportName = '" & Replace(ReportList.SelectedItem.Text, "'", "''") & "' And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 1, "ReportName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If adoReportRS.EOF Then
                     adoReportRS.Close()
-                    v = Nothing
+                    bizObject = Nothing
                     ' The message is written into the page as a client-side VBScript MsgBox. Its
                     ' title comes from the MsgBoxTitle session value.
                     ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The report could not be found. Please contact your .Biz Administrator.  "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
@@ -511,7 +511,7 @@ errorhandler:
                     End If
                 End If
                 adoReportRS.Close()
-                v = Nothing
+                bizObject = Nothing
             End If
         End If
 errorhandler:

@@ -32,13 +32,13 @@ Partial Public Class Requisition
         Dim dsUserList, dsLookup As DataSet
         Dim drUser, drSite As DataRow
         Dim ContactID1 As String
-        Dim objBA, objLookup As Object
+        Dim bizObject, objLookup As Object
         Dim group As String
 
         ContactID1 = Replace(ContactID.SelectedItem.Value, "'", "''")
 
-        objBA = CreateObject("BizClass.NET")
-        dsUserList = objBA.EAGet("Contact", "*", "ContactID = '" & ContactID1 & "'", 1, "ContactID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("BizClass.NET")
+        dsUserList = bizObject.EAGet("Contact", "*", "ContactID = '" & ContactID1 & "'", 1, "ContactID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         'Read datarow.
         'Get user returns one row or no rows..
@@ -46,7 +46,7 @@ Partial Public Class Requisition
             drUser = dsUserList.Tables(0).Rows(0)
         Else
             dsUserList.Dispose()
-            objBA = Nothing
+            bizObject = Nothing
             Exit Sub
         End If
 
@@ -293,21 +293,21 @@ Partial Public Class Requisition
         End If
 
         dsUserList.Dispose()
-        objBA = Nothing
+        bizObject = Nothing
 
 
         AssetDropDownList.Items.Clear()
         AssetDropDownList.Items.Add(" ")
-        objBA = CreateObject("BizClass.NET")
+        bizObject = CreateObject("BizClass.NET")
         'Put all assets for the contactid
-        dsUserList = objBA.EAGet("Asset", "Asset", "AssetID > 0 and Owner = '" & Replace(ContactID.SelectedItem.Value, "'", "''") & "'", 99999, "Asset Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        dsUserList = bizObject.EAGet("Asset", "Asset", "AssetID > 0 and Owner = '" & Replace(ContactID.SelectedItem.Value, "'", "''") & "'", 99999, "Asset Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         For Each drUser In dsUserList.Tables(0).Rows
             If Not (IsDBNull(drUser("Asset"))) Then
                 AssetDropDownList.Items.Add(drUser("Asset").ToString)
             End If
         Next
         dsUserList.Dispose()
-        objBA = Nothing
+        bizObject = Nothing
 
         If Not IsNothing(CompanyDropDownList.SelectedItem) AndAlso Not IsNothing(CompanyDropDownList.SelectedItem) Then
             Dim productid As String = ""

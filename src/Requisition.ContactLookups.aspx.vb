@@ -75,10 +75,10 @@ bypass:
         If Session("Tracing") = "False" Then On Error GoTo bypass
         If Session("LoginType") = "LDAP-Agent" Then AgentID = "LDAP-Agent"
         If Session("LoginType") = "LDAP-Contact" Then AgentID = "LDAP-Contact"
-        Dim MSHTMLBiz As Object
-        MSHTMLBiz = CreateObject("EasyAccess.biz")
-        CheckPermissions = MSHTMLBiz.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        MSHTMLBiz = Nothing
+        Dim bizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
+        CheckPermissions = bizObject.CheckPermissions(AgentID, PermissionType, EAModule, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 bypass:
     End Function
 

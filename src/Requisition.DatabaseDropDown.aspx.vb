@@ -60,7 +60,7 @@ ErrorHandler:
         Dim thisData As DataRow
         Dim tempName As String
         Dim tempstring As String
-        Dim X As Object
+        Dim bizObject As Object
 
         Dim myStringArray(4)
 
@@ -94,8 +94,8 @@ ErrorHandler:
                 myStringArray(3) = ""
             End If
 
-            X = CreateObject("BizClass.NET")
-            tempDS = X.getAssignToGroup("Requisition", myStringArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("BizClass.NET")
+            tempDS = bizObject.getAssignToGroup("Requisition", myStringArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             AssignedToGroup.Items.Clear()
             AssignedToGroup.Items.Add(tempstring)
@@ -105,17 +105,17 @@ ErrorHandler:
             Next
 
             tempDS.Dispose()
-            X = Nothing
+            bizObject = Nothing
 
             ' The kept choice plus exactly one matching group gives 2 items, so the single match
             ' is selected and its available agents are loaded.
             If AssignedToGroup.Items.Count = 2 Then
                 AssignedToGroup.SelectedIndex = 1
 
-                X = CreateObject("BizClass.NET")
+                bizObject = CreateObject("BizClass.NET")
                 ' Single quotes are doubled because the group name is placed inside a SQL string
                 ' literal.
-                tempDS = X.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                tempDS = bizObject.EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                 If Not AssignedTo.SelectedItem.Text = " " Then
                     tempName = AssignedTo.SelectedItem.Text
@@ -133,7 +133,7 @@ ErrorHandler:
                 ' skipped.
                 If tempDS.Tables(0).Rows.Count < 1 Then
                     tempDS.Dispose()
-                    X = Nothing
+                    bizObject = Nothing
                     Exit Sub
                 End If
 
@@ -143,7 +143,7 @@ ErrorHandler:
                 Next
 
                 tempDS.Dispose()
-                X = Nothing
+                bizObject = Nothing
             End If
         End If
 

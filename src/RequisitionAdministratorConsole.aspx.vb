@@ -200,17 +200,17 @@ PageError:
 
         Dim rs As ADODB.Recordset
 
-        Dim wb As Object
-        wb = CreateObject("EasyAccess.biz")
-        rs = wb.EAGet("Agents", "Status", "AgentID ='" & MyUserID & "'", 1, , , "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim bizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
+        rs = bizObject.EAGet("Agents", "Status", "AgentID ='" & MyUserID & "'", 1, , , "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rs.EOF Then
             StillLoggedIn = False
             rs.Close()
-            wb = Nothing
+            bizObject = Nothing
 
             ' The first recordset is closed and a fresh object is created before the LDAP lookup.
-            wb = CreateObject("EasyAccess.biz")
-            rs = wb.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & MyUserID & "'", 1, , , "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            rs = bizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & MyUserID & "'", 1, , , "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If rs.EOF Then
                 StillLoggedIn = False
             ElseIf Not IsDBNull(rs.Fields("Status").Value) AndAlso rs.Fields("Status").Value = "Logged Out" Then
@@ -232,7 +232,7 @@ PageError:
 
 
         rs.Close()
-        wb = Nothing
+        bizObject = Nothing
 
 
         Exit Function
@@ -404,8 +404,8 @@ PageError:
         SortByField = Session("gbl_SortByField")
         SortByOrder = Session("gbl_SortByOrder")
 
-        Dim wb As Object
-        wb = CreateObject("EasyAccess.biz")
+        Dim bizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
 
         ' All three queries alias their columns C1 to C7, so one set of grid columns serves every
         ' criterion. Only the header texts differ.
@@ -426,7 +426,7 @@ PageError:
             SearchField = "Status <> 'Rejected' And Status <> 'Completed' And Status <> 'Cancelled' and ActualEnd is NULL and ProposedEnd < '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
             ' At most 9999 rows, with the highest ProjectID first.
-            rs = wb.EAGet("Project", DisplayColumn, SearchField, , 9999, , "ProjectID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("Project", DisplayColumn, SearchField, , 9999, , "ProjectID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
         If Session("ProjectConsoleSearchCriteria") = "ProjectsAwaitingApproval" Then
             DisplayColumn = "ProjectID as C1, ProjectName as C2, Status as C3, Manager as C4, Owner as C5, ActualStart as C6, ProposedEnd as C7 "
@@ -441,7 +441,7 @@ PageError:
 
             SearchField = "Status = 'Proposed'"
 
-            rs = wb.EAGet("Project", DisplayColumn, SearchField, , 9999, , "ProjectID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("Project", DisplayColumn, SearchField, , 9999, , "ProjectID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
         If Session("ProjectConsoleSearchCriteria") = "LateProjectItems" Then
             DisplayColumn = "ProjectItemID as C1, ItemName as C2, Description as C3, Status as C4, AssignedTo as C5, ActualStartDate as C6, ProposedEndDate as C7 "
@@ -458,7 +458,7 @@ PageError:
             SearchField = "Status <> 'Rejected' And Status <> 'Completed' And Status <> 'Cancelled' and ActualEndDate is NULL and ProposedEndDate < '" & Year(dtNow) & "-" & Month(dtNow) & "-" & Day(dtNow) & " " & Hour(dtNow) & ":" & Minute(dtNow) & ":" & Second(dtNow) & "'"
 
             ' Oldest proposed end date first.
-            rs = wb.EAGet("ProjectItem", DisplayColumn, SearchField, , 9999, , "ProposedEndDate Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("ProjectItem", DisplayColumn, SearchField, , 9999, , "ProposedEndDate Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
 
 
@@ -546,7 +546,7 @@ PageError:
         End If
 
         adap.Dispose()
-        wb = Nothing
+        bizObject = Nothing
 
         Exit Sub
 

@@ -84,9 +84,9 @@ NextStep:
 	''' </summary>
 	Public Function GetServerTime() As Date
 		On Error GoTo NextSub
-		Dim MyScript As Object = CreateObject("EasyAccess.biz")
-		GetServerTime = MyScript.GetServerTime
-		MyScript = Nothing
+		Dim bizObject As Object = CreateObject("EasyAccess.biz")
+		GetServerTime = bizObject.GetServerTime
+		bizObject = Nothing
 NextSub:
 	End Function
 	''' <summary>

@@ -79,9 +79,9 @@ debugend:
         ' The object is created late-bound, so its members are resolved at run time. If creation
         ' or the call fails with tracing off, control falls through to End Function and the
         ' default DateTime is returned.
-        Dim x As Object = CreateObject("EasyAccess.biz")
-        Dim y As DateTime = x.GetServerTime
-        x = Nothing
+        Dim bizObject As Object = CreateObject("EasyAccess.biz")
+        Dim y As DateTime = bizObject.GetServerTime
+        bizObject = Nothing
         Return y
 debugend:
     End Function

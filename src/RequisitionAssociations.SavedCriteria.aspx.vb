@@ -6,7 +6,7 @@ Partial Public Class RequisitionAssociations
     Private Sub SaveCriteria_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SaveCriteria.Click
         If Session("Tracing") = "False" Then On Error GoTo lerror
         Dim strLoginID, strCriteriaID, strCriteria As String
-        Dim sErrorInfo As Object
+        Dim bizObject As Object
         Dim rstCriteria As ADODB.Recordset
         If Trim(EAModule.SelectedItem.Text) = "" Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Please select the EAModule the Search Criteria relates to.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
@@ -28,39 +28,39 @@ Partial Public Class RequisitionAssociations
             If EAModule.SelectedItem.Text = "TaskWorklog" Then
                 sEAModule = "TaskWorkLog"
             End If
-            sErrorInfo = CreateObject("EasyAccess.biz")
-            If Not sErrorInfo.CheckCriteria(sEAModule, sSearch, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
+            bizObject = CreateObject("EasyAccess.biz")
+            If Not bizObject.CheckCriteria(sEAModule, sSearch, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Advanced Search Criteria is invalid. Please use Valid SQL Where Clause Syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
                 Exit Sub
             End If
         End If
 
         rstCriteria = New ADODB.Recordset
-        sErrorInfo = CreateObject("EasyAccess.biz")
-        rstCriteria = sErrorInfo.EAGet("SearchCriteria", "CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') and  EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Replace(SearchCriteria.Text, "'", "''") & "'", 1, "CriteriaID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rstCriteria = bizObject.EAGet("SearchCriteria", "CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') and  EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "' And Criteria = '" & Replace(SearchCriteria.Text, "'", "''") & "'", 1, "CriteriaID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If rstCriteria.EOF = False Then
             'criteria exists
             rstCriteria.Close()
-            sErrorInfo = Nothing
+            bizObject = Nothing
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " This Search Criteria has already been saved for this Module.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
             Exit Sub
         End If
         rstCriteria.Close()
-        sErrorInfo = Nothing
+        bizObject = Nothing
 
         strCriteria = Replace(SearchCriteria.Text, "'", "''")
-        sErrorInfo = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
 
         If Not GlobalCriteria.Checked Then
-            strCriteriaID = sErrorInfo.SaveSearchCriteria(strLoginID, strCriteria, EAModule.SelectedItem.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            strCriteriaID = bizObject.SaveSearchCriteria(strLoginID, strCriteria, EAModule.SelectedItem.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
         Else
-            strCriteriaID = sErrorInfo.SaveSearchCriteria("Global", strCriteria, EAModule.SelectedItem.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            strCriteriaID = bizObject.SaveSearchCriteria("Global", strCriteria, EAModule.SelectedItem.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
 
-        sErrorInfo = Nothing
+        bizObject = Nothing
 
-        sErrorInfo = CreateObject("EasyAccess.biz")
-        rstCriteria = sErrorInfo.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rstCriteria = bizObject.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         PreSavedCriteria.Items.Clear()
         PreSavedCriteria.Items.Add(" ")
         If Not rstCriteria.EOF Then rstCriteria.MoveFirst()
@@ -71,7 +71,7 @@ Partial Public Class RequisitionAssociations
             rstCriteria.MoveNext()
         End While
         rstCriteria.Close()
-        sErrorInfo = Nothing
+        bizObject = Nothing
         DeletePreSavedCriteria.Enabled = True
         DeletePreSavedCriteria.Text = Application.Item(Session("Language") & " Delete Criteria")
         DeleteCriteriaYes.Enabled = False
@@ -100,7 +100,7 @@ lerror:
         If Session("Tracing") = "False" Then On Error GoTo lerror
         Dim lCriteriaID As Long
         Dim strLoginID, strResult As String
-        Dim sErrorInfo As Object
+        Dim bizObject As Object
         Dim rstCriteria As New ADODB.Recordset
         If IsNothing(PreSavedCriteria.SelectedItem) OrElse Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
             DeletePreSavedCriteria.Enabled = True
@@ -111,12 +111,12 @@ lerror:
         End If
         lCriteriaID = PreSavedCriteria.SelectedItem.Value
         strLoginID = Session("LoginID")
-        sErrorInfo = CreateObject("EasyAccess.biz")
-        strResult = sErrorInfo.EADelete("SearchCriteria", "CriteriaID = " & CStr(lCriteriaID) & " And (AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        sErrorInfo = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        strResult = bizObject.EADelete("SearchCriteria", "CriteriaID = " & CStr(lCriteriaID) & " And (AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
-        sErrorInfo = CreateObject("EasyAccess.biz")
-        rstCriteria = sErrorInfo.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rstCriteria = bizObject.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & Replace(Session("LoginID"), "'", "''") & "') And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         PreSavedCriteria.Items.Clear()
         PreSavedCriteria.Items.Add(" ")
         If Not rstCriteria.EOF Then rstCriteria.MoveFirst()
@@ -127,7 +127,7 @@ lerror:
             rstCriteria.MoveNext()
         End While
         rstCriteria.Close()
-        sErrorInfo = Nothing
+        bizObject = Nothing
         DeletePreSavedCriteria.Enabled = True
         DeletePreSavedCriteria.Text = Application.Item(Session("Language") & " Delete Criteria")
         DeleteCriteriaYes.Enabled = False

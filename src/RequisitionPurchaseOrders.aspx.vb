@@ -325,7 +325,7 @@ ErrorHandler:
         MyAgentID = Session.Item("RecordLockRequisitionID")
         If MyAgentID Is Nothing Then Exit Sub
 
-        Dim sql As String, RecordCount As Object, Temp As Object
+        Dim sql As String, RecordCount As Object, bizObject As Object
 
         ' Only one view flag is set at a time. The handlers remove both before adding one. If
         ' neither is set, the grid is left as it was.
@@ -338,8 +338,8 @@ ErrorHandler:
             MySortByField = Session.Item("gbl_SortByField")
             MySortByOrder = Session.Item("gbl_SortByOrder")
 
-            Temp = CreateObject("EasyAccess.biz")
-            myRecordset = Temp.EAGet("PurchaseOrder", "PurchaseOrderID, Supplier, Status, OrderDate, Summary", sql, 999, "PurchaseOrderID Desc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            myRecordset = bizObject.EAGet("PurchaseOrder", "PurchaseOrderID, Supplier, Status, OrderDate, Summary", sql, 999, "PurchaseOrderID Desc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
 
             ' ADO reports -1 for RecordCount when the cursor cannot give a count. That value would
@@ -423,8 +423,8 @@ ErrorHandler:
             MySortByField = Session.Item("gbl_SortByField")
             MySortByOrder = Session.Item("gbl_SortByOrder")
 
-            Temp = CreateObject("EasyAccess.biz")
-            myRecordset = Temp.EAGet("LineItem", "*", sql, 999, "PurchaseOrderID, LineItemID Desc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            myRecordset = bizObject.EAGet("LineItem", "*", sql, 999, "PurchaseOrderID, LineItemID Desc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
 
             RecordCount = myRecordset.RecordCount
             myCommand.Fill(UserResults, myRecordset, "Results")
@@ -497,7 +497,7 @@ ErrorHandler:
 
 
         myCommand.Dispose()
-        Temp = Nothing
+        bizObject = Nothing
         ' Disposal and release of the COM object happen only on success. An error jumps past them.
         Exit Sub
 ErrorHandler:

@@ -20,7 +20,7 @@ Partial Public Class RequisitionSearch
 
         Dim oRs As New ADODB.Recordset
         Dim SearchCriteriaString As String
-        Dim RecordCount, MaxRows, Form As Object
+        Dim RecordCount, MaxRows, bizObject As Object
 
         SearchCriteriaString = Session("gbl_RequisitionSearchCriteriaString")
         MaxRows = Session("MaxRows")
@@ -45,8 +45,8 @@ Partial Public Class RequisitionSearch
 
         On Error GoTo EH2
 
-        Form = CreateObject("EasyAccess.biz")
-        oRs = Form.EAGet("Requisition", "RequisitionID, CompanyName, FirstName + ' ' + LastName as Contact, Status, Priority, CreateDate, ContactPhone, AssignedTo, Left(Cast(Summary as varchar(512)), 512)  as Summary", SearchCriteriaString, MaxRows, Session("RequisitionSearchSortColumn") & " " & Session("RequisitionSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        oRs = bizObject.EAGet("Requisition", "RequisitionID, CompanyName, FirstName + ' ' + LastName as Contact, Status, Priority, CreateDate, ContactPhone, AssignedTo, Left(Cast(Summary as varchar(512)), 512)  as Summary", SearchCriteriaString, MaxRows, Session("RequisitionSearchSortColumn") & " " & Session("RequisitionSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         RecordCount = oRs.RecordCount
         objDataAdapter = New System.Data.OleDb.OleDbDataAdapter
@@ -168,7 +168,7 @@ Partial Public Class RequisitionSearch
         End If
 
         objDataAdapter.Dispose()
-        Form = Nothing
+        bizObject = Nothing
 
         DataGrid1.Columns(Session("RequisitionSearchSortColumnNumber")).HeaderStyle.BackColor = System.Drawing.Color.Gainsboro
         DataGrid1.Columns(Session("RequisitionSearchSortColumnNumber")).ItemStyle.BackColor = System.Drawing.Color.Gainsboro

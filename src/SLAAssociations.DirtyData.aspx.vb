@@ -165,16 +165,16 @@ Partial Class SLAAssociations
         '**************************************************************************
 
         Dim RS As New ADODB.Recordset
-        Dim A
+        Dim bizObject
 
         'restore the search criteria 
         'get the current search criteria from the database
         If Trim(EAModule.SelectedItem.Text) <> "" Then
             'Get the Search Criteria for this EA Module
-            A = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' Single quotes are doubled so that the login and module names stay inside their SQL
             ' string literals. Both global criteria and this user's own criteria are returned.
-            RS = A.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & _
+            RS = bizObject.EAGet("SearchCriteria", "Criteria, CriteriaID", "(AgentID = 'Global' or AgentID = '" & _
                                 Replace(Session("LoginID"), "'", "''") & "') " & _
                                 "And EAModule = '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 999, "Criteria Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             'fill the drop down list with the Pre Saved Search Criteria
@@ -196,7 +196,7 @@ Partial Class SLAAssociations
             End While
             RS.Close()
             ' Releases the late-bound COM object once the recordset is closed.
-            A = Nothing
+            bizObject = Nothing
         End If
 
         ' The search text is restored after the list is rebuilt, so rebuilding the list does not

@@ -703,19 +703,19 @@ ErrorHandler:
             On Error GoTo ErrorHandler
         End If
 
-        Dim objAE
+        Dim bizObject
         ' This selects measurements that are still open (no end date), each paired with the SLA
         ' definition of the same name.
         Dim FindCriteria As String = "SLAMeasurement.SLAEndDate is Null and SLA.SLAName = SLAMeasurement.SLAName"
-        objAE = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' SLAStatistic holds only this agent's rows, so they are deleted here before being
         ' recalculated. Skipping this step would leave duplicate violations from earlier runs in
         ' the grid.
-        objAE.EADelete("SLAStatistic", "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject.EADelete("SLAStatistic", "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         'find all the Violations and throw them in new table.
 
-        Dim rs As Recordset = objAE.EAGet("SLA, SLAMeasurement", "SLAMeasurement.EAModule, SLAMeasurement.SLAName, SLAMeasurement.SLAStartDate, SLAMeasurement.SLAEndDate, SLAMeasurement.SLAMeasurement, SLA.SLAMeasurement as SLASLAMeasurement, SLAMeasurement.EAModuleID, SLA.Enabled ", FindCriteria, 100000, "SLAMeasurement.SLAName Asc, SLAMeasurement.EAModuleID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim rs As Recordset = bizObject.EAGet("SLA, SLAMeasurement", "SLAMeasurement.EAModule, SLAMeasurement.SLAName, SLAMeasurement.SLAStartDate, SLAMeasurement.SLAEndDate, SLAMeasurement.SLAMeasurement, SLA.SLAMeasurement as SLASLAMeasurement, SLAMeasurement.EAModuleID, SLA.Enabled ", FindCriteria, 100000, "SLAMeasurement.SLAName Asc, SLAMeasurement.EAModuleID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         ' Here the grid is left as it was and the page flag is not set.
         If rs.EOF = True Then
@@ -723,7 +723,7 @@ ErrorHandler:
             NumFoundLabel.Text = "There are currently no SLA Violations"
             PageLabel1.Text = ""
             rs.Close()
-            objAE = Nothing
+            bizObject = Nothing
             Exit Sub
         End If
 
@@ -783,7 +783,7 @@ ErrorHandler:
                 ' With no recorded value, the elapsed outage is worked out by the business
                 ' component from the start time to now. It receives SLAName with its quotes
                 ' already doubled.
-                SLADurationfl = objAE.CalculateOutage(StartDateDate, EndDateDate, SLAName)   'StartDateDate is incident Creation time, now is now
+                SLADurationfl = bizObject.CalculateOutage(StartDateDate, EndDateDate, SLAName)   'StartDateDate is incident Creation time, now is now
             End If
             If Microsoft.VisualBasic.IsDBNull(rs.Fields("EAModuleID").Value) = False Then
                 EAModuleID = rs.Fields("EAModuleID").Value
@@ -819,7 +819,7 @@ ErrorHandler:
             ' has a Status column.
             If Status = "Violation" Then
                 'insert the Violation
-                Dim rs1 = objAE.EASQL(InsertStatText, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                Dim rs1 = bizObject.EASQL(InsertStatText, Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
             rs.MoveNext()
         End While
@@ -834,8 +834,8 @@ ErrorHandler:
         Dim SLAStatisticResults As Recordset
         SLAStatisticResults = New Recordset
 
-        objAE = CreateObject("EasyAccess.biz")
-        SLAStatisticResults = objAE.EAGet("SLAStatistic", "*", "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'", 99999, "SLAStartDate ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        SLAStatisticResults = bizObject.EAGet("SLAStatistic", "*", "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'", 99999, "SLAStartDate ASC", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         Dim TaskCount As Integer
         ' TaskCount is the total across all pages, used for the "Of" figure.
@@ -910,7 +910,7 @@ ErrorHandler:
         End If
 
         ObjDataAdapter.Dispose()
-        objAE = Nothing
+        bizObject = Nothing
 
 ErrorHandler:
     End Sub

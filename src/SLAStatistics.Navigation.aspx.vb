@@ -18,9 +18,9 @@ Partial Public Class SLAStatistics
         If Session("Tracing") = "False" Then
             On Error GoTo Err_Description
         End If
-        Dim E As Object = CreateObject("EasyAccess.biz")
-        CheckCriteria = E.CheckCriteria(EAModule, Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        E = Nothing
+        Dim bizObject As Object = CreateObject("EasyAccess.biz")
+        CheckCriteria = bizObject.CheckCriteria(EAModule, Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 Err_Description:
     End Function
     Private Sub Logout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logout.Click
@@ -38,18 +38,18 @@ Err_Description:
         End If
         ' Single quotes are doubled because the ID is embedded inside a quoted filter string.
         Dim Id As String = Replace(Session("LoginID"), "'", "''")
-        Dim E As Object = CreateObject("EasyAccess.biz")
-        Dim RS As Recordset = E.EAGet("Agents", "Status", "AgentID ='" & Id & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim bizObject As Object = CreateObject("EasyAccess.biz")
+        Dim RS As Recordset = bizObject.EAGet("Agents", "Status", "AgentID ='" & Id & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         With RS
             Select Case .EOF
                 Case True
                     StillLoggedIn = False
                     .Close()
-                    E = Nothing
+                    bizObject = Nothing
                     ' An agent with no Agents row is looked up again in LDAPLogin by the same ID
                     ' before being treated as logged out.
-                    E = CreateObject("EasyAccess.biz")
-                    RS = E.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & Id & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    bizObject = CreateObject("EasyAccess.biz")
+                    RS = bizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & Id & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     With RS
                         Select Case .EOF
                             Case True
@@ -77,7 +77,7 @@ Err_Description:
         ' In the fallback branch RS now holds the LDAPLogin recordset, since the Agents one was
         ' already closed, so this closes whichever lookup was read last.
         RS.Close()
-        E = Nothing
+        bizObject = Nothing
 Err_Description:
     End Function
 #End Region

@@ -19,7 +19,7 @@ Partial Public Class SLAStatistics
         Dim SLASLAMeasurement1, SLAMeasurement As Decimal
         Dim Outage As Object
         Dim SLASLAName, EAModuleID As String
-        Dim oADExt, oADExt1 As Object
+        Dim bizObject, oADExt1 As Object
         Dim o As ADODB.Recordset
         Dim SQLWhereClause As String
         Dim SLAType As String
@@ -59,13 +59,13 @@ Partial Public Class SLAStatistics
 
         ' This agent's earlier rows are removed before refilling, so the grid shows only this
         ' run's results.
-        oADExt = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
 
         ' Délete räus vun der temporärer Tabell
-        oADExt1 = oADExt.EADelete("SLAStatistic", "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        oADExt1 = bizObject.EADelete("SLAStatistic", "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         ' Maachen Stack fir den Ozog
-        o = oADExt.EAGet("SLA, SLAMeasurement", "SLAMeasurement.SLAName, SLAMeasurement.SLAStartDate, SLAMeasurement.SLAEndDate, SLAMeasurement.SLAMeasurement, SLA.SLAMeasurement as SLASLAMeasurement, SLAMeasurement.EAModuleID, SLAMeasurement.EAModule, SLA.Enabled ", SQLWhereClause, 100000, "EAModuleID", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        o = bizObject.EAGet("SLA, SLAMeasurement", "SLAMeasurement.SLAName, SLAMeasurement.SLAStartDate, SLAMeasurement.SLAEndDate, SLAMeasurement.SLAMeasurement, SLA.SLAMeasurement as SLASLAMeasurement, SLAMeasurement.EAModuleID, SLAMeasurement.EAModule, SLA.Enabled ", SQLWhereClause, 100000, "EAModuleID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         ' Füllen d'DB mat den Entrée déi direct aus der SLAMeasurement an d'Statistiquen iwnerholen
         While Not o.EOF
@@ -126,7 +126,7 @@ Partial Public Class SLAStatistics
             Else
                 ' The outage is computed only when no measurement is stored. It covers start to
                 ' end (or now) for this SLA name.
-                Outage = oADExt.CalculateOutage(SLAStartDate1, SLAEndDate1, SLASLAName)
+                Outage = bizObject.CalculateOutage(SLAStartDate1, SLAEndDate1, SLASLAName)
                 SLAMeasurement = Outage
             End If
 
@@ -169,7 +169,7 @@ Partial Public Class SLAStatistics
                 ' Appending "" turns a DBNull module into an empty string before Replace.
                 SQLStatement = SQLStatement & EAModuleID & "', '" & Replace(o.Fields("EAModule").Value & "", "'", "''") & "', '" & SLAType & "', '" & Replace(Session("LoginID"), "'", "''") & "')"
 
-                oADExt1 = oADExt.EASQL(SQLStatement, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                oADExt1 = bizObject.EASQL(SQLStatement, Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
 
             If Status.SelectedItem.Text = "Within" And SLAType = "Within" Then
@@ -190,7 +190,7 @@ Partial Public Class SLAStatistics
 
                 SQLStatement = SQLStatement & EAModuleID & "', '" & Replace(o.Fields("EAModule").Value & "", "'", "''") & "', '" & SLAType & "', '" & Replace(Session("LoginID"), "'", "''") & "')"
 
-                oADExt1 = oADExt.EASQL(SQLStatement, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                oADExt1 = bizObject.EASQL(SQLStatement, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             End If
 
@@ -212,7 +212,7 @@ Partial Public Class SLAStatistics
 
                 SQLStatement = SQLStatement & EAModuleID & "', '" & Replace(o.Fields("EAModule").Value & "", "'", "''") & "', '" & SLAType & "', '" & Replace(Session("LoginID"), "'", "''") & "')"
 
-                oADExt1 = oADExt.EASQL(SQLStatement, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                oADExt1 = bizObject.EASQL(SQLStatement, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             End If
 
@@ -224,7 +224,7 @@ Partial Public Class SLAStatistics
 
         o.Close()
 
-        oADExt = Nothing
+        bizObject = Nothing
 
         ' Delete Remember CurrentPage
         Session.Remove("SLAStats")
@@ -248,7 +248,7 @@ ErrorHandler:
         If Not o Is Nothing Then
             If o.State <> ObjectStateEnum.adStateClosed Then o.Close()
         End If
-        oADExt = Nothing
+        bizObject = Nothing
 
     End Sub
 

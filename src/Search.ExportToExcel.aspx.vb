@@ -17,7 +17,7 @@ Partial Public Class Search
         Dim Filename As String
         Dim htmlTextWriter As HtmlTextWriter
         Dim SearchStr As String
-        Dim objBzSec As Object
+        Dim bizObject As Object
         Dim BooleanStr As String
         Dim KeywordSearchCriteria As String
         Dim SearchDescription As String
@@ -221,14 +221,14 @@ Partial Public Class Search
             KeywordSearchCriteria = ""
             KeywordSearchCriteria = AdvancedSearchCriteria.Text
             'check the keywords for SQL injection
-            objBzSec = CreateObject("BizClass.NET")
-            If objBzSec.SQLInjection(KeywordSearchCriteria) Then
-                objBzSec = Nothing
+            bizObject = CreateObject("BizClass.NET")
+            If bizObject.SQLInjection(KeywordSearchCriteria) Then
+                bizObject = Nothing
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  ""Your Keywords contain words that may be considered SQL Injection. Please choose other keywords. "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
                 Exit Sub
             End If
 
-            objBzSec = Nothing
+            bizObject = Nothing
 
             If (Me.KeywordSearchType.Items.Item(0).Selected) Then
                 SearchDescription = " Summary Like '%" & Replace(KeywordSearchCriteria, "'", "''") & "%' "

@@ -23,7 +23,7 @@ Partial Class ServiceRequest
         Dim oRs1 As Recordset
         Dim strSecond As String
         Dim oDbClass2 As Object 
-        Dim vTemp as Object
+        Dim bizObject as Object
         
         'if exist then we are deleting record
         If Not IsNothing(Session("RecordLockServiceRequestID")) Then
@@ -38,9 +38,9 @@ Partial Class ServiceRequest
             ' literal.
             strSql = "LockOwner = '" & Replace(CType(Session("LoginID"), String), "'", "''") & "' and (EAModule = 'Incident' or EAModule = 'Change') and EAModuleID = " & CType(CType(vTemp1, Integer), String)
             
-            vTemp = CreateObject("EasyAccess.biz")
-            vTemp.EADelete("RecordLock", strSql, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            vTemp = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            bizObject.EADelete("RecordLock", strSql, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
             ' The lock key is dropped right after the delete so a second call does not delete
             ' again.
             Session.Remove("RecordLockServiceRequestID")
@@ -110,9 +110,9 @@ Partial Class ServiceRequest
 
 
         oRs1 = New Recordset
-        vTemp = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
 
-        oRs1 = vTemp.getStatusList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        oRs1 = bizObject.getStatusList("Incident", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         ' MoveFirst is called only on a non-empty recordset, because on an empty one ADO raises an
         ' error. The same guard precedes every loop below.
@@ -123,7 +123,7 @@ Partial Class ServiceRequest
         End While
 
         oRs1.Close()
-        vTemp = Nothing
+        bizObject = Nothing
         If SLA.Items.Count > 0 Then
             SLA.Items(0).Text = " "
             SLA.SelectedIndex = 0
@@ -182,9 +182,9 @@ Partial Class ServiceRequest
             intNoOfCompanies = 1
 
             CompanyDropDownList.Items.Add(" ")
-            vTemp = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' All companies are read, ordered by CompanyID, capped at 99999 rows.
-            oRs = vTemp.EAget("Company", "CompanyName, CompanyID", "1=1", 99999, "CompanyID", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            oRs = bizObject.EAget("Company", "CompanyName, CompanyID", "1=1", 99999, "CompanyID", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not oRs.EOF Then oRs.MoveFirst()
             While Not oRs.EOF
@@ -196,7 +196,7 @@ Partial Class ServiceRequest
             End While
 
             oRs.Close()
-            vTemp = Nothing
+            bizObject = Nothing
         Else
             CompanyDropDownList.Items.Add(" ")
         End If
@@ -232,9 +232,9 @@ Partial Class ServiceRequest
             ' other ContactViaLDAP value fills no contact details.
             If CType(VB.UCase(VB.Trim(Session("LDAPServer"))), String) <> VB.UCase(VB.Trim(Session("LDAPAuthenticationServer"))) _
             OR Session("LoginType") = "Contact" OR Session("ContactViaLDAP") = "Disabled" Then
-                vTemp = CreateObject("EasyAccess.biz")
+                bizObject = CreateObject("EasyAccess.biz")
                 ' The ContactID filter uses the quote-doubled login ID and is capped at 99 rows.
-                oRs = vTemp.EAget("Contact", "*", "ContactID = '" & CType(seconds, String) & "'", 99, "ContactID", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                oRs = bizObject.EAget("Contact", "*", "ContactID = '" & CType(seconds, String) & "'", 99, "ContactID", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 ContactID.Items.Clear()
                 ' The contact list is cut down to the login's own ID. This means a contact can
                 ' only raise requests for themselves.
@@ -295,7 +295,7 @@ Partial Class ServiceRequest
 
                 End If
                 oRs.Close()
-                vTemp = Nothing
+                bizObject = Nothing
             ElseIf Session("LoginType") = "LDAP-Contact" AND CType(VB.UCase(VB.Trim(Session("LDAPServer"))), String) = VB.UCase(VB.Trim(Session("LDAPAuthenticationServer"))) _
             AND Session("ContactViaLDAP") = "Enabled" Then
                 ContactID.Items.Clear()
@@ -366,10 +366,10 @@ Partial Class ServiceRequest
             ' Added values to the sql statement.
             AssetDropDownList.Items.Clear()
             AssetDropDownList.Items.Add(" ")
-            vTemp = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             
             ' 2.0.1 - recreating relationships to category and contact
-            oRs = vTemp.getContactAssetList("Owner = '" & Replace(CType(Session("LoginID"), String), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            oRs = bizObject.getContactAssetList("Owner = '" & Replace(CType(Session("LoginID"), String), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
             
             If Not oRs.EOF Then oRs.MoveFirst()
             While Not oRs.EOF
@@ -382,21 +382,21 @@ Partial Class ServiceRequest
             End While
 
             oRs.Close()
-            vTemp = Nothing
+            bizObject = Nothing
             
         End If
 
 
         Product.Items.Clear()
         Product.Items.Add(" ")
-        vTemp = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' The product list is filtered by the selected company's text. It also takes products with
         ' no company and products whose company is named after a group the login belongs to.
         ' "Group by Product" rides at the end of the criteria so each product is listed once.
         If Not IsNothing(CompanyDropDownList.SelectedItem) Then
-            oRs = vTemp.EAGet("Categorizations", "Product", "(EAModule='Incident' or EAModule = '' or EAModule is Null) And ((Company = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "' or (Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(CType(Session("LoginID"), String), "'", "''") & "'))))) Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            oRs = bizObject.EAGet("Categorizations", "Product", "(EAModule='Incident' or EAModule = '' or EAModule is Null) And ((Company = '" & Replace(CompanyDropDownList.SelectedItem.Text, "'", "''") & "' or (Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(CType(Session("LoginID"), String), "'", "''") & "'))))) Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Else
-            oRs = vTemp.EAGet("Categorizations", "Product", "(EAModule='Incident' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(CType(Session("LoginID"), String), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            oRs = bizObject.EAGet("Categorizations", "Product", "(EAModule='Incident' or EAModule = '' or EAModule is Null) and ((Company is NULL or Company = '') or (Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(CType(Session("LoginID"), String), "'", "''") & "'))))  Group by Product", 9999, "Product Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
 
         If Not oRs.EOF Then oRs.MoveFirst()
@@ -406,7 +406,7 @@ Partial Class ServiceRequest
         End While
 
         oRs.Close()
-        vTemp = Nothing
+        bizObject = Nothing
         'remove session might have been created.
         Session.Remove("CommonRequest")
 

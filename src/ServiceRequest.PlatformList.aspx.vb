@@ -25,7 +25,7 @@ Partial Public Class ServiceRequest
         End If
 
         Dim Categorizations As DataSet
-        Dim objAL As Object
+        Dim bizObject As Object
 
         Dim Row As DataRow
         Dim tempDatabase As String
@@ -42,13 +42,13 @@ Partial Public Class ServiceRequest
             '----------------------------------------------------'---------------------------------------
             'Get the Recordset for the Database pulldown
 
-            objAL = CreateObject("BizClass.NET")
+            bizObject = CreateObject("BizClass.NET")
 
             If Session("RecordLockPreDefinedServiceRequestType") = "Incident Request" Then
 
                 If Not IsNothing(CompanyDropDownList.SelectedItem) Then
 
-                    Categorizations = objAL.EAGet(
+                    Categorizations = bizObject.EAGet(
                         "Categorizations",
                         "DB",
                         "(EAModule='Incident' or EAModule = '' or EAModule Is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And (Company = '" & Trim(Replace(CompanyDropDownList.SelectedItem.Text, "'", "''")) & "' or Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))",
@@ -60,7 +60,7 @@ Partial Public Class ServiceRequest
 
                 Else
 
-                    Categorizations = objAL.EAGet(
+                    Categorizations = bizObject.EAGet(
                         "Categorizations",
                         "DB",
                         "(EAModule='Incident' or EAModule = '' or EAModule Is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'  And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))",
@@ -76,7 +76,7 @@ Partial Public Class ServiceRequest
 
                 If Not IsNothing(CompanyDropDownList.SelectedItem) Then
 
-                    Categorizations = objAL.EAGet(
+                    Categorizations = bizObject.EAGet(
                         "Categorizations",
                         "DB",
                         "(EAModule='Change' or EAModule = '' or EAModule Is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And (Company = '" & Trim(Replace(CompanyDropDownList.SelectedItem.Text, "'", "''")) & "' or Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))",
@@ -88,7 +88,7 @@ Partial Public Class ServiceRequest
 
                 Else
 
-                    Categorizations = objAL.EAGet(
+                    Categorizations = bizObject.EAGet(
                         "Categorizations",
                         "DB",
                         "(EAModule='Change' or EAModule = '' or EAModule Is Null) and (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "'  And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Platform.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))",
@@ -117,7 +117,7 @@ Partial Public Class ServiceRequest
             Next
 
             Categorizations.Dispose()
-            objAL = Nothing
+            bizObject = Nothing
             '-------------------------------------------------------------------------------------------
 
         End If
@@ -146,12 +146,12 @@ Partial Public Class ServiceRequest
                 RSArray(3) = ""
             End If
 
-            objAL = CreateObject("BizClass.NET")
+            bizObject = CreateObject("BizClass.NET")
 
             If Session("RecordLockPreDefinedServiceRequestType") = "Incident Request" Then
-                Categorizations = objAL.getAssignToGroup("Incident", RSArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                Categorizations = bizObject.getAssignToGroup("Incident", RSArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
-                Categorizations = objAL.getAssignToGroup("Change", RSArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                Categorizations = bizObject.getAssignToGroup("Change", RSArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
 
             If Categorizations.Tables(0).Rows.Count < 1 Then
@@ -159,7 +159,7 @@ Partial Public Class ServiceRequest
                 AssignedToGroup.Items.Clear()
                 AssignedTo.Items.Clear()
                 Categorizations.Dispose()
-                objAL = Nothing
+                bizObject = Nothing
                 Exit Sub
             Else
                 'below will reset the AssignedToGroup and AssignedTo dropdown
@@ -173,10 +173,10 @@ Partial Public Class ServiceRequest
             Next
 
             Categorizations.Dispose()
-            objAL = Nothing
+            bizObject = Nothing
 
-            objAL = CreateObject("BizClass.NET")
-            Categorizations = objAL.EAGet(
+            bizObject = CreateObject("BizClass.NET")
+            Categorizations = bizObject.EAGet(
                 "GroupAssignments",
                 "GroupName",
                 "EAModule = '" & If(Session("RecordLockPreDefinedServiceRequestType") = "Incident Request", "Incident", "Change") & "' and AssignProduct = '" & Trim(Replace(Product.SelectedItem.Text, "'", "''")) & "' and AssignVersion = '" & Trim(Replace(Version.SelectedItem.Text, "'", "''")) & "' and AssignPlatform = '" & Trim(Replace(Platform.SelectedItem.Text, "'", "''")) & "' and AssignDatabase = ''",
@@ -193,7 +193,7 @@ Partial Public Class ServiceRequest
             End If
 
             Categorizations.Dispose()
-            objAL = Nothing
+            bizObject = Nothing
 
             If AssignedToGroup.Items.Count = 3 Then
                 'select the 1st and only item in the list
@@ -203,8 +203,8 @@ Partial Public Class ServiceRequest
             If Not IsNothing(AssignedToGroup.SelectedItem) Then
                 If Trim(AssignedToGroup.SelectedItem.Text) <> "" Then
 
-                    objAL = CreateObject("BizClass.NET")
-                    Categorizations = objAL.EAGet(
+                    bizObject = CreateObject("BizClass.NET")
+                    Categorizations = bizObject.EAGet(
                         "GroupMembers, Groups, Agents",
                         "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name",
                         "GroupName='" & Replace(AssignedToGroup.SelectedItem.Value, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ",
@@ -228,7 +228,7 @@ Partial Public Class ServiceRequest
 
                     If Categorizations.Tables(0).Rows.Count < 1 Then
                         Categorizations.Dispose()
-                        objAL = Nothing
+                        bizObject = Nothing
                         Exit Sub
                     End If
 
@@ -240,7 +240,7 @@ Partial Public Class ServiceRequest
 
                     Next
                     Categorizations.Dispose()
-                    objAL = Nothing
+                    bizObject = Nothing
                 End If
             End If
 

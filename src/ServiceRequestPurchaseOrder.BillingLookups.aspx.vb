@@ -11,7 +11,7 @@ Partial Class ServiceRequestPurchaseOrder
         Dim CompanyID As Long
         Dim CompanyName As String
 
-        Dim objADO As Object
+        Dim bizObject As Object
         Dim objRS As ADODB.Recordset
 
         If Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") Then
@@ -27,9 +27,9 @@ Partial Class ServiceRequestPurchaseOrder
             objRS = New ADODB.Recordset
             CompanyName = Supplier.SelectedItem.Text
 
-            objADO = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
 
-            objRS = objADO.EAGet("Company", "CompanyID", "CompanyName = '" & Replace(CompanyName, "'", "''") & "'", 9999, "CompanyName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            objRS = bizObject.EAGet("Company", "CompanyID", "CompanyName = '" & Replace(CompanyName, "'", "''") & "'", 9999, "CompanyName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
 
             If objRS.EOF = False Then
@@ -45,7 +45,7 @@ Partial Class ServiceRequestPurchaseOrder
             End If
 
             objRS.Close()
-            objADO = Nothing
+            bizObject = Nothing
 
         Else
             Session.Remove("CompanySearchCriteria")
@@ -79,7 +79,7 @@ ErrorHandler:
 
         Dim objXMLDoc As DataSet
         Dim intTotalRecords As Object = 0
-        Dim objADO As Object
+        Dim bizObject As Object
         Dim objRow As DataRow
         Dim strLastContactID As String = ""
 
@@ -93,9 +93,9 @@ ErrorHandler:
             BillingAttentionTo.Items.Add(strSelected)
             BillingAttentionTo.Items.Add("")
 
-            objADO = CreateObject("BizClass.NET")
+            bizObject = CreateObject("BizClass.NET")
 
-            objXMLDoc = objADO.EAGet("Contact", "ContactID",
+            objXMLDoc = bizObject.EAGet("Contact", "ContactID",
                                      "CompanyName = '" & Replace(BillingCompany.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc",
                                      Session("LoginType"), Session("LoginID"), Session.SessionID)
 
@@ -110,7 +110,7 @@ ErrorHandler:
             Next
 
             objXMLDoc.Dispose()
-            objADO = Nothing
+            bizObject = Nothing
         End If
         Exit Sub
 
@@ -131,21 +131,21 @@ ErrorHandler:
             AttentionTo.Items.Clear()
             AttentionTo.Items.Add(strRestoreAttentionTo)
             AttentionTo.Items.Add("")
-            Dim dstContact As DataSet = CreateObject("BizClass.NET").EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Company.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
-            For Each drwContact As DataRow In dstContact.Tables(0).Rows
+            Dim bizObject As DataSet = CreateObject("BizClass.NET").EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Company.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+            For Each drwContact As DataRow In bizObject.Tables(0).Rows
                 If strLastContactID <> drwContact("ContactID").ToString() Then AttentionTo.Items.Add(drwContact("ContactID").ToString())
                 strLastContactID = drwContact("ContactID").ToString()
             Next
-            dstContact.Dispose()
+            bizObject.Dispose()
         End If
 ErrorTrap:
     End Sub
 
     Protected Sub BillingAttentionTo_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles BillingAttentionTo.SelectedIndexChanged
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
-        Dim ds As DataSet = CreateObject("BizClass.NET").EAGet("Contact", "*", "ContactID = '" & Replace(BillingAttentionTo.SelectedItem.Value, "'", "''") & "'", 1, "ContactID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        If ds.Tables(0).Rows.Count > 0 Then
-            Dim drContact As DataRow = ds.Tables(0).Rows(0)
+        Dim bizObject As DataSet = CreateObject("BizClass.NET").EAGet("Contact", "*", "ContactID = '" & Replace(BillingAttentionTo.SelectedItem.Value, "'", "''") & "'", 1, "ContactID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        If bizObject.Tables(0).Rows.Count > 0 Then
+            Dim drContact As DataRow = bizObject.Tables(0).Rows(0)
             BillingAddress.Text = drContact.Item("StreetAddress").ToString
             BillingPhone.Text = drContact.Item("Phone").ToString
             BillingEMail.Text = drContact.Item("EMail").ToString
@@ -155,7 +155,7 @@ ErrorTrap:
             BillingState.SelectedIndex = 0
             BillingZip.Text = drContact.Item("PCode").ToString
         End If
-        ds.Dispose()
+        bizObject.Dispose()
 ErrorHandler:
     End Sub
 

@@ -18,7 +18,7 @@ Partial Class ServiceRequestPurchaseOrderLineItems
         End If
 
         Dim rsData As New ADODB.Recordset
-        Dim esData As Object
+        Dim bizObject As Object
 
         Dim sWhereClause As String
         Dim iRecordCount
@@ -61,7 +61,7 @@ Partial Class ServiceRequestPurchaseOrderLineItems
 
         'Create instance of Business Logic Engine object
 
-        esData = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
 
         Dim CriteriaString As String
 
@@ -99,9 +99,9 @@ Partial Class ServiceRequestPurchaseOrderLineItems
                 ' Catalogue items are the rows with a negative LineItemID. Rows with a blank or
                 ' null CompanyName match every supplier. Description is cut to 512 characters so
                 ' it can be bound as a plain varchar.
-                rsData = esData.EAGet("LineItem", "CompanyName, CompanyID, Status, LineItemID, ItemNumber, PartNumber, QuantityRequested, ItemCost, Left(Cast(Description as varchar(512)), 512) as Description, Amount", "LineItemID < 0 and (CompanyName = '" & Replace(Session("PurchaseOrderSupplier"), "'", "''") & "' or CompanyName = '' or CompanyName is Null) and " & CriteriaString, 99999, Session("PurchaseOrderLineItemsSearchSortColumn") & " " & Session("PurchaseOrderLineItemsSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                rsData = bizObject.EAGet("LineItem", "CompanyName, CompanyID, Status, LineItemID, ItemNumber, PartNumber, QuantityRequested, ItemCost, Left(Cast(Description as varchar(512)), 512) as Description, Amount", "LineItemID < 0 and (CompanyName = '" & Replace(Session("PurchaseOrderSupplier"), "'", "''") & "' or CompanyName = '' or CompanyName is Null) and " & CriteriaString, 99999, Session("PurchaseOrderLineItemsSearchSortColumn") & " " & Session("PurchaseOrderLineItemsSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
-                rsData = esData.EAGet("LineItem", "Status, LineItemID, ItemNumber, PartNumber, QuantityRequested, itemcost, Left(Cast(Description as varchar(512)), 512)  as Description, Amount", sWhereClause, 99999, Session("PurchaseOrderLineItemsSearchSortColumn") & " " & Session("PurchaseOrderLineItemsSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                rsData = bizObject.EAGet("LineItem", "Status, LineItemID, ItemNumber, PartNumber, QuantityRequested, itemcost, Left(Cast(Description as varchar(512)), 512)  as Description, Amount", sWhereClause, 99999, Session("PurchaseOrderLineItemsSearchSortColumn") & " " & Session("PurchaseOrderLineItemsSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
 
             ' The count comes from the recordset before paging, so it is the total across all
@@ -284,9 +284,9 @@ Partial Class ServiceRequestPurchaseOrderLineItems
             ' 'Agent' and 'LDAP-Agent' look under module 'Agent', and every other login type looks
             ' under 'Contact'.
             If Session("LoginType") = "Agent" Or Session("LoginType") = "LDAP-Agent" Then
-                rsData = esData.EAGet("LineItem", "CompanyName, CompanyID, Status, LineItemID, ItemNumber, PartNumber, QuantityRequested, ItemCost, Left(Cast(Description as varchar(512)), 512) as Description, Amount", "LineItemID in (select AssociatedEAModuleID as LineItemID from Association where EAModule = 'Agent' and EAModuleID = " & Session("AgentIDInt") & ")", 99999, Session("PurchaseOrderLineItemsSearchSortColumn") & " " & Session("PurchaseOrderLineItemsSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                rsData = bizObject.EAGet("LineItem", "CompanyName, CompanyID, Status, LineItemID, ItemNumber, PartNumber, QuantityRequested, ItemCost, Left(Cast(Description as varchar(512)), 512) as Description, Amount", "LineItemID in (select AssociatedEAModuleID as LineItemID from Association where EAModule = 'Agent' and EAModuleID = " & Session("AgentIDInt") & ")", 99999, Session("PurchaseOrderLineItemsSearchSortColumn") & " " & Session("PurchaseOrderLineItemsSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
-                rsData = esData.EAGet("LineItem", "CompanyName, CompanyID, Status, LineItemID, ItemNumber, PartNumber, QuantityRequested, ItemCost, Left(Cast(Description as varchar(512)), 512) as Description, Amount", "LineItemID in (select AssociatedEAModuleID as LineItemID from Association where EAModule = 'Contact' and EAModuleID = " & Session("AgentIDInt") & ")", 99999, Session("PurchaseOrderLineItemsSearchSortColumn") & " " & Session("PurchaseOrderLineItemsSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
+                rsData = bizObject.EAGet("LineItem", "CompanyName, CompanyID, Status, LineItemID, ItemNumber, PartNumber, QuantityRequested, ItemCost, Left(Cast(Description as varchar(512)), 512) as Description, Amount", "LineItemID in (select AssociatedEAModuleID as LineItemID from Association where EAModule = 'Contact' and EAModuleID = " & Session("AgentIDInt") & ")", 99999, Session("PurchaseOrderLineItemsSearchSortColumn") & " " & Session("PurchaseOrderLineItemsSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
 
             iRecordCount = rsData.RecordCount
@@ -434,7 +434,7 @@ Partial Class ServiceRequestPurchaseOrderLineItems
             End If
 
         End If
-        esData = Nothing
+        bizObject = Nothing
 
         ' The session column number indexes the column list rebuilt in this call. An index outside
         ' that list raises an error, and with the handler active that ends the method at EH. The

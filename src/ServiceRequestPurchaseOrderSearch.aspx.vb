@@ -701,7 +701,7 @@ PageError:
     End Function
     Function SetLoginView()
         Dim objDS As DataSet
-        Dim objBF As Object
+        Dim bizObject As Object
 
         If Session("Tracing") = "False" Then
             On Error GoTo PageError
@@ -725,10 +725,10 @@ PageError:
             PreviewPurchaseOrderButton.Enabled = True
 
             objDS = New DataSet
-            objBF = CreateObject("BizClass.NET")
+            bizObject = CreateObject("BizClass.NET")
             ' The ID is joined into the filter without quotes, so it must be numeric.
             ' DataGrid1_Click stores it from the grid's data keys.
-            objDS = objBF.EAGet("LineItem", "LineItemID", "EAModule = 'PurchaseOrder' and PurchaseOrderID = " & Session("RecordLockPurchaseOrderID"), 999, "PurchaseOrderID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            objDS = bizObject.EAGet("LineItem", "LineItemID", "EAModule = 'PurchaseOrder' and PurchaseOrderID = " & Session("RecordLockPurchaseOrderID"), 999, "PurchaseOrderID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If objDS.Tables(0).Rows.Count > 0 Then
                 Schedule.ForeColor = Drawing.Color.DarkBlue
                 Schedule.Font.Bold = True
@@ -742,8 +742,8 @@ PageError:
             End If
 
             'Count Attachments of the PurchaseOrder
-            objBF = CreateObject("BizClass.NET")
-            objDS = objBF.EAGet("Attachments", "EAModuleID", "EAModule = 'PurchaseOrder' and EAModuleID = " & Session("RecordLockPurchaseOrderID"), 999, "EAModuleID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("BizClass.NET")
+            objDS = bizObject.EAGet("Attachments", "EAModuleID", "EAModule = 'PurchaseOrder' and EAModuleID = " & Session("RecordLockPurchaseOrderID"), 999, "EAModuleID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If objDS.Tables(0).Rows.Count > 0 Then
                 Whiteboard.ForeColor = Drawing.Color.DarkBlue
                 Whiteboard.Font.Bold = True
@@ -756,10 +756,10 @@ PageError:
             End If
 
             objDS.Dispose()
-            objBF = Nothing
+            bizObject = Nothing
 
-            objBF = CreateObject("BizClass.NET")
-            objDS = objBF.EAGet("Association", "AssociationID", "EAModule = 'PurchaseOrder' and EAModuleID = " & Session("RecordLockPurchaseOrderID"), 999, "AssociationID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("BizClass.NET")
+            objDS = bizObject.EAGet("Association", "AssociationID", "EAModule = 'PurchaseOrder' and EAModuleID = " & Session("RecordLockPurchaseOrderID"), 999, "AssociationID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If objDS.Tables(0).Rows.Count > 0 Then
                 Associations.ForeColor = Drawing.Color.DarkBlue
                 Associations.Font.Bold = True
@@ -772,7 +772,7 @@ PageError:
             End If
 
             objDS.Dispose()
-            objBF = Nothing
+            bizObject = Nothing
         End If
 
 PageError:
@@ -900,7 +900,7 @@ PageError:
         Dim column2 As BoundColumn
         Dim column3 As ButtonColumn
         Dim numRows As Object
-        Dim objBF As Object
+        Dim bizObject As Object
         Dim column5 As BoundColumn
         Dim column6 As BoundColumn
 
@@ -931,9 +931,9 @@ PageError:
             Session.Add("PurchaseOrderSearchSortColumnNumber", 0)
         End If
 
-        objBF = CreateObject("BizClass.NET")
+        bizObject = CreateObject("BizClass.NET")
         ' Summary is cut to its first 512 characters for the grid.
-        objDS = objBF.EAGet("PurchaseOrder", "PurchaseOrderID, PurchaseOrder, Supplier, Status, OrderDate, Tier1, Left(Cast(Summary as varchar(512)), 512)  as Summary", strSearchCriteria2, numRows, Session("PurchaseOrderSearchSortColumn") & " " & Session("PurchaseOrderSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
+        objDS = bizObject.EAGet("PurchaseOrder", "PurchaseOrderID, PurchaseOrder, Supplier, Status, OrderDate, Tier1, Left(Cast(Summary as varchar(512)), 512)  as Summary", strSearchCriteria2, numRows, Session("PurchaseOrderSearchSortColumn") & " " & Session("PurchaseOrderSearchSortOrder"), Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         ' Columns are rebuilt on every bind, so each bind sets the headers again in the current
         ' language.
@@ -1035,7 +1035,7 @@ PageError:
             NumFoundLabel.Text = Application.Item(Session("Language") & " Displaying") & " " & integerPageStart & "-" & integerPageEnd & " " & Application.Item(Session("Language") & " Of") & " " & numRows
             NumFoundLabel.ForeColor = Drawing.Color.White
         End If
-        objBF = Nothing
+        bizObject = Nothing
 
         ' SortColumnNumber is an index into the columns added above. The numbers set in
         ' SortResults (0 to 6) must stay in the same order as those Columns.Add calls.
@@ -1235,12 +1235,12 @@ PageError:
             Dim objDR2 As DataRow
             Dim tmp2 As String = ""
 
-            Dim objBF As Object
-            objBF = CreateObject("BizClass.NET")
+            Dim bizObject As Object
+            bizObject = CreateObject("BizClass.NET")
 
             ' The module filter applies to both branches: no-company rows and rows for the login's
             ' group companies.
-            objDS2 = objBF.EAGet("Categorizations", "Version", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '')  or ( Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Version Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            objDS2 = bizObject.EAGet("Categorizations", "Version", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '')  or ( Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Version Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objDR2 In objDS2.Tables(0).Rows
                 If IsDBNull(objDR2("Version")) = False Then
                     ' Rows come sorted, so skipping a value equal to the previous one removes
@@ -1252,7 +1252,7 @@ PageError:
                 End If
             Next
             objDS2.Dispose()
-            objBF = Nothing
+            bizObject = Nothing
 
         End If
         SetFocus(Version)
@@ -1283,12 +1283,12 @@ PageError:
             Dim objDR2 As DataRow
             Dim tmp2 As String = ""
 
-            Dim objBF As Object
-            objBF = CreateObject("BizClass.NET")
+            Dim bizObject As Object
+            bizObject = CreateObject("BizClass.NET")
 
             ' Platforms must match both the selected Product and the selected Version, within the
             ' same company rules as Tier 2.
-            objDS2 = objBF.EAGet("Categorizations", "Platform", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Me.Version.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Me.Version.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            objDS2 = bizObject.EAGet("Categorizations", "Platform", "(EAModule='Requisition' or EAModule = '' or EAModule is Null) and (Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Me.Version.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Me.Version.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objDR2 In objDS2.Tables(0).Rows
                 If IsDBNull(objDR2("Platform")) = False Then
                     If tmp2 <> objDR2("Platform").ToString Then
@@ -1298,7 +1298,7 @@ PageError:
                 End If
             Next
             objDS2.Dispose()
-            objBF = Nothing
+            bizObject = Nothing
         End If
 PageError:
     End Sub
@@ -1324,11 +1324,11 @@ PageError:
             Dim objDR2 As DataRow
             Dim tmp2 As String = ""
 
-            Dim objBF As Object
-            objBF = CreateObject("BizClass.NET")
+            Dim bizObject As Object
+            bizObject = CreateObject("BizClass.NET")
 
             ' The DB column fills the Tier 4 list.
-            objDS2 = objBF.EAGet("Categorizations", "DB", "(EAModule='Requisition' or EAModule = '' or EAModule Is Null) and (Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Me.Version.SelectedItem.Text, "'", "''") & "'  And Platform = '" & Replace(Me.Platform.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Me.Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Me.Platform.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "DB Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            objDS2 = bizObject.EAGet("Categorizations", "DB", "(EAModule='Requisition' or EAModule = '' or EAModule Is Null) and (Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Me.Version.SelectedItem.Text, "'", "''") & "'  And Platform = '" & Replace(Me.Platform.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') or (Product = '" & Replace(Me.Product.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Me.Version.SelectedItem.Text, "'", "''") & "' And Platform = '" & Replace(Me.Platform.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))))", 9999, "DB Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             For Each objDR2 In objDS2.Tables(0).Rows
                 If IsDBNull(objDR2("DB")) = False Then
@@ -1340,7 +1340,7 @@ PageError:
 
             Next
             objDS2.Dispose()
-            objBF = Nothing
+            bizObject = Nothing
         End If
 PageError:
     End Sub
@@ -1360,7 +1360,7 @@ PageError:
         End If
 
         Dim objDS As DataSet
-        Dim objBF As Object = 0
+        Dim bizObject As Object = 0
         Dim tmp1 As String = ""
         Dim objDR2 As DataRow
         Dim tmp2 As String = ""
@@ -1377,8 +1377,8 @@ PageError:
             Me.SupplierContact.Items.Add("")
 
 
-            objBF = CreateObject("BizClass.NET")
-            objDS = objBF.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Me.Supplier.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("BizClass.NET")
+            objDS = bizObject.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Me.Supplier.SelectedItem.Text, "'", "''") & "'", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             For Each objDR2 In objDS.Tables(0).Rows
                 If IsDBNull(objDR2("ContactID")) = False Then
                     If tmp2 <> objDR2("ContactID").ToString Then
@@ -1388,7 +1388,7 @@ PageError:
                 End If
             Next
             objDS.Dispose()
-            objBF = Nothing
+            bizObject = Nothing
 
         End If
 PageError:

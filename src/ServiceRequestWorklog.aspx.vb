@@ -573,11 +573,11 @@ PROC_ERR:
         Dim SortByField As Object = Session("gbl_SortByField")
         Dim SortBYOrder As Object = Session("gbl_SortByOrder")
 
-        Dim objDC, objLoginDetails As Object
-        objDC = CreateObject("EasyAccess.biz")
-        If Session("RecordLockPreDefinedServiceRequestType") = "Incident Request" Then objRecordSet = objDC.EAGet("IncidentWorklog", "IncidentID as C1, WorklogDate as C2, Agent as C3, HoursWorked as C4, Comments as C5", SearchCriteria, 999, "WorklogDate Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        If Session("RecordLockPreDefinedServiceRequestType") = "Change Request" Then objRecordSet = objDC.EAGet("ChangeWorklog", "ChangeID as C1, WorklogDate as C2, Agent as C3, HoursWorked as C4, Comments as C5", SearchCriteria, 999, "WorklogDate Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        If Session("RecordLockPreDefinedServiceRequestType") = "Requisition Request" Then objRecordSet = objDC.EAGet("RequisitionWorklog", "RequisitionID as C1, WorklogDate as C2, Agent as C3, HoursWorked as C4, Comments as C5", SearchCriteria, 999, "WorklogDate Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim bizObject, objLoginDetails As Object
+        bizObject = CreateObject("EasyAccess.biz")
+        If Session("RecordLockPreDefinedServiceRequestType") = "Incident Request" Then objRecordSet = bizObject.EAGet("IncidentWorklog", "IncidentID as C1, WorklogDate as C2, Agent as C3, HoursWorked as C4, Comments as C5", SearchCriteria, 999, "WorklogDate Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        If Session("RecordLockPreDefinedServiceRequestType") = "Change Request" Then objRecordSet = bizObject.EAGet("ChangeWorklog", "ChangeID as C1, WorklogDate as C2, Agent as C3, HoursWorked as C4, Comments as C5", SearchCriteria, 999, "WorklogDate Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        If Session("RecordLockPreDefinedServiceRequestType") = "Requisition Request" Then objRecordSet = bizObject.EAGet("RequisitionWorklog", "RequisitionID as C1, WorklogDate as C2, Agent as C3, HoursWorked as C4, Comments as C5", SearchCriteria, 999, "WorklogDate Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         Dim PageNum As Object = objRecordSet.RecordCount
         Dim adapter As New OleDbDataAdapter
@@ -642,7 +642,7 @@ PROC_ERR:
 
         'close the file and dispose of the variables
         adapter.Dispose()
-        objDC = Nothing
+        bizObject = Nothing
 
 PROC_EXIT:
         Exit Sub

@@ -98,7 +98,7 @@ Err_Handler:
 
         Dim AttributeVal As Object
         Dim SelectedAttribute As Object
-        Dim idoEA As Object
+        Dim bizObject As Object
         Dim rdoEA As New ADODB.Recordset
 
         ' A blank value means the placeholder entry was chosen. That clears the modify section
@@ -119,10 +119,10 @@ Err_Handler:
             ValuesList.Items.Add(" ")
 
             'Retrieve the AttributeValues
-            idoEA = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' Single quotes are doubled so a name containing an apostrophe still forms a valid
             ' literal. For example, Joe's becomes Joe''s.
-            rdoEA = idoEA.EAget("PreDefinedAttribute", "PreDefinedAttributeID, AttributeValue", "EAModule = 'Contact' AND AttributeName = '" & Replace(Trim(CStr(SelectedAttribute)), "'", "''") & "'", 99999, "AttributeValue", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rdoEA = bizObject.EAget("PreDefinedAttribute", "PreDefinedAttributeID, AttributeValue", "EAModule = 'Contact' AND AttributeName = '" & Replace(Trim(CStr(SelectedAttribute)), "'", "''") & "'", 99999, "AttributeValue", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rdoEA.EOF Then
                 While Not rdoEA.EOF
 
@@ -134,7 +134,7 @@ Err_Handler:
             End If
 
             rdoEA.Close()
-            idoEA = Nothing
+            bizObject = Nothing
 
             AttributeValue.Text = ""
             SaveAttribute.Text = Application(Session("Language") & " Save Attribute")
@@ -186,7 +186,7 @@ Err_Handler:
             On Error GoTo Err_Handler
         End If
 
-        Dim idoEA As Object
+        Dim bizObject As Object
         Dim rdoEA As Object
 
         ' A blank or whitespace-only entry is rejected with a client-side VBScript MsgBox written
@@ -225,9 +225,9 @@ Err_Handler:
                 '*********************************************************************************
                 'Save the JournalEntry
                 '*********************************************************************************
-                idoEA = CreateObject("EasyAccess.biz")
-                rdoEA = idoEA.EASave("JournalEntry", "JournalEntryID", Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                idoEA = Nothing
+                bizObject = CreateObject("EasyAccess.biz")
+                rdoEA = bizObject.EASave("JournalEntry", "JournalEntryID", Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
 
             Else
                 '*********************************************************************************
@@ -239,9 +239,9 @@ Err_Handler:
                 ' The locked ID is converted to Long here. A non-numeric session value raises an
                 ' error.
                 Dim JournalEntryID As Long = Session("RecordLockSiteJournalEntryID")
-                idoEA = CreateObject("EasyAccess.biz")
-                rdoEA = idoEA.EAUpdate(JournalEntryID, "JournalEntry", "JournalEntryID = " & Session("RecordLockSiteJournalEntryID"), Replace(Session("LoginID"), "'", "''"), Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                idoEA = Nothing
+                bizObject = CreateObject("EasyAccess.biz")
+                rdoEA = bizObject.EAUpdate(JournalEntryID, "JournalEntry", "JournalEntryID = " & Session("RecordLockSiteJournalEntryID"), Replace(Session("LoginID"), "'", "''"), Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
 
             End If
 

@@ -21,7 +21,7 @@ Partial Class SoftwareAssociations
         Dim objDataTable As DataSet
         Dim rsData As ADODB.Recordset = New ADODB.Recordset
         Dim sError As String
-        Dim objValue As Object
+        Dim bizObject As Object
         Dim objMaxRows As Object
         Dim objOrderBy As Object
         Dim intRecordCount As Integer
@@ -432,9 +432,9 @@ Partial Class SoftwareAssociations
 
 
             If Trim(strAppName).Length <> 0 Then
-                objValue = CreateObject("EasyAccess.biz")
+                bizObject = CreateObject("EasyAccess.biz")
 
-                rsData = objValue.EAGet(strAppName, PK1Column, SearchCriteria, Session("MaxRows"), objOrderBy, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                rsData = bizObject.EAGet(strAppName, PK1Column, SearchCriteria, Session("MaxRows"), objOrderBy, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                 intRecordCount = rsData.RecordCount
 
@@ -505,7 +505,7 @@ Partial Class SoftwareAssociations
                 End If
 
                 objDataSet.Dispose()
-                objValue = Nothing
+                bizObject = Nothing
             End If
 
             If Not IsNothing(Session("SoftwareHighlightedModuleAssociationID")) AndAlso CInt(Session("SoftwareHighlightedModuleAssociationID")) < Datagrid2.Items.Count Then

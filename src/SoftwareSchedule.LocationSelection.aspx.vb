@@ -16,7 +16,7 @@ Partial Class SoftwareSchedule
         End If
 
         Dim rs As New ADODB.Recordset
-        Dim ctr, EAConnection As Object, pBusinessUnit As String
+        Dim ctr, bizObject As Object, pBusinessUnit As String
 
         ctr = 0
         pBusinessUnit = Me.BusinessUnit.SelectedItem.Text
@@ -38,10 +38,10 @@ Partial Class SoftwareSchedule
 
             ctr = 0
 
-            EAConnection = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
 
             'changed from Organization to Site
-            rs = EAConnection.EAGet("Site", "SiteID, SiteName", "BusinessUnitName = '" & Replace(Trim(pBusinessUnit), "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("Site", "SiteID, SiteName", "BusinessUnitName = '" & Replace(Trim(pBusinessUnit), "'", "''") & "'", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             ' MoveFirst is called only when rows exist, since ADO raises an error for
             ' MoveFirst on an empty recordset.
@@ -65,7 +65,7 @@ Partial Class SoftwareSchedule
             ' A new component instance is created for each change and dropped here together
             ' with the closed recordset.
             rs.Close()
-            EAConnection = Nothing
+            bizObject = Nothing
         End If
 
         ' Organizations and departments are reset on every business unit change, including a
@@ -87,7 +87,7 @@ errorhandler:
     Private Sub ScheduleSite_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ScheduleSite.SelectedIndexChanged
         If Session("Tracing") = "False" Then On Error GoTo errorhandler
         Dim rs As New ADODB.Recordset
-        Dim ctr, EAConnection As Object, pSite As String
+        Dim ctr, bizObject As Object, pSite As String
 
         ctr = 0
         pSite = ScheduleSite.SelectedItem.Text
@@ -100,9 +100,9 @@ errorhandler:
 
             ctr = 0
 
-            EAConnection = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
 
-            rs = EAConnection.EAGet("Organization", "OrganizationID, OrganizationName", "SiteName = '" & Replace(Trim(pSite), "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("Organization", "OrganizationID, OrganizationName", "SiteName = '" & Replace(Trim(pSite), "'", "''") & "'", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -118,7 +118,7 @@ errorhandler:
                 End While
             End If
             rs.Close()
-            EAConnection = Nothing
+            bizObject = Nothing
         End If
 
         ' With no site chosen, the organization list gets a single entry whose text and value
@@ -141,7 +141,7 @@ errorhandler:
         End If
 
         Dim rs As New ADODB.Recordset
-        Dim ctr, EAConnection As Object, pOrganization As String
+        Dim ctr, bizObject As Object, pOrganization As String
 
         ctr = 0
         pOrganization = Organization.SelectedItem.Text
@@ -154,9 +154,9 @@ errorhandler:
 
             ctr = 0
 
-            EAConnection = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
 
-            rs = EAConnection.EAGet("Department", "DepartmentID, DepartmentName", "OrganizationName = '" & Replace(Trim(pOrganization), "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("Department", "DepartmentID, DepartmentName", "OrganizationName = '" & Replace(Trim(pOrganization), "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -172,7 +172,7 @@ errorhandler:
                 End While
             End If
             rs.Close()
-            EAConnection = Nothing
+            bizObject = Nothing
 
         End If
 
@@ -191,7 +191,7 @@ errorhandler:
             Me.Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
         Dim rs As New ADODB.Recordset
-        Dim ctr, EAConnection As Object, pBusinessUnit, pCompany, pDepartment, pOrganization, pSite As String
+        Dim ctr, bizObject As Object, pBusinessUnit, pCompany, pDepartment, pOrganization, pSite As String
 
         ctr = 0
         ' The contact filter reads the current selection of every upper list, including
@@ -210,11 +210,11 @@ errorhandler:
         If Not IsNothing(Me.Department.SelectedItem) And Not Trim(pDepartment) = "" Then
 
             ctr = 0
-            EAConnection = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' Company must match exactly, but at each lower level a contact whose value is
             ' NULL matches any choice. A contact with no department, for example, is offered
             ' for every department of its organization.
-            rs = EAConnection.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Trim(pCompany), "'", "''") & "' and (BusinessUnitName = '" & Replace(pBusinessUnit, "'", "''") & "' OR BusinessUnitName IS NULL )and (SiteName = '" & Replace(pSite, "'", "''") & "'OR SiteName IS NULL) and (OrganizationName = '" & Replace(pOrganization, "'", "''") & "' OR OrganizationName IS NULL) and (DepartmentName = '" & Replace(pDepartment, "'", "''") & "' OR DepartmentName IS NULL)", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(Trim(pCompany), "'", "''") & "' and (BusinessUnitName = '" & Replace(pBusinessUnit, "'", "''") & "' OR BusinessUnitName IS NULL )and (SiteName = '" & Replace(pSite, "'", "''") & "'OR SiteName IS NULL) and (OrganizationName = '" & Replace(pOrganization, "'", "''") & "' OR OrganizationName IS NULL) and (DepartmentName = '" & Replace(pDepartment, "'", "''") & "' OR DepartmentName IS NULL)", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -231,7 +231,7 @@ errorhandler:
                 End While
             End If
             rs.Close()
-            EAConnection = Nothing
+            bizObject = Nothing
         End If
 
 errorhandler:

@@ -22,20 +22,20 @@ Inherits System.Web.UI.Page
         If Session("LoggedIn") Is Nothing Then Response.Redirect("Login.aspx?SessionTimeout=True")
 
         'Declare all variables
-        Dim Ob As Object
+        Dim bizObject As Object
         Dim rsData As ADODB.Recordset = New ADODB.Recordset
         Dim strProduct As Object
 
-        Ob = CreateObject("BeldaLia.biz")
+        bizObject = CreateObject("BeldaLia.biz")
 
         If Not IsNothing(Tier1.SelectedItem.Text) And Not Trim(Tier1.SelectedItem.Value).Length = 0 Then
             ' AND binds before OR, so the group-membership branch repeats the EAModule filter.
             ' Quotes are doubled so each value stays inside its SQL string literal.
-            rsData = Ob.EASelect("Select Distinct Version FROM Categorizations WHERE EAModule = 'Asset' AND Product = '" & Replace(Trim(Tier1.SelectedItem.Text), "'", "''") & "' And (Company = '" & Trim(Replace(Company.SelectedItem.Text, "'", "''")) & "' or Company is NULL or Company = '')  or ( EAModule = 'Asset' AND Product = '" & Replace(Tier1.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))) ORDER BY Version", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rsData = bizObject.EASelect("Select Distinct Version FROM Categorizations WHERE EAModule = 'Asset' AND Product = '" & Replace(Trim(Tier1.SelectedItem.Text), "'", "''") & "' And (Company = '" & Trim(Replace(Company.SelectedItem.Text, "'", "''")) & "' or Company is NULL or Company = '')  or ( EAModule = 'Asset' AND Product = '" & Replace(Tier1.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))) ORDER BY Version", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Else
             ' With no usable product value, only entries with no company, or whose company is one
             ' of the user's groups, are listed.
-            rsData = Ob.EASelect("Select Distinct Version FROM Categorizations WHERE EAModule = 'Asset' AND Product = '" & Replace(Trim(Tier1.SelectedItem.Text), "'", "''") & "' And (Company is NULL or Company = '')  or ( Product = '" & Replace(Tier1.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))) ORDER BY Version", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rsData = bizObject.EASelect("Select Distinct Version FROM Categorizations WHERE EAModule = 'Asset' AND Product = '" & Replace(Trim(Tier1.SelectedItem.Text), "'", "''") & "' And (Company is NULL or Company = '')  or ( Product = '" & Replace(Tier1.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'))) ORDER BY Version", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
         strProduct = Tier1.SelectedItem.Text
 
@@ -53,7 +53,7 @@ Inherits System.Web.UI.Page
             Loop
         End If
         ' Object and Reference Cleanup
-        rsData.Close() : Ob = Nothing
+        rsData.Close() : bizObject = Nothing
         Exit Sub
 ' This label is reached only through On Error. The handler then ends silently, and the dropdown
 ' lists keep whatever had been filled before the error.
@@ -66,7 +66,7 @@ PROC_ERR:
         If Session("LoggedIn") Is Nothing Then Response.Redirect("Login.aspx?SessionTimeout=True")
 
         'Declare all variables
-        Dim Ob As Object
+        Dim bizObject As Object
         Dim rsData As ADODB.Recordset = New ADODB.Recordset
         Dim strProduct As Object
         Dim strVersion As Object
@@ -81,13 +81,13 @@ PROC_ERR:
             ' counts as no selection, the same as "".
             Tier3.Items.Add(" ") : Tier4.Items.Add(" ")
 
-            Ob = CreateObject("BeldaLia.biz")
+            bizObject = CreateObject("BeldaLia.biz")
             If Not IsNothing(Company.SelectedItem) Then
                 ' Both branches send the same filter, so company and group limits do not apply to
                 ' this platform list.
-                rsData = Ob.EASelect("Select Distinct Platform FROM Categorizations WHERE EAModule = 'Asset' AND Product = '" & Replace(Trim(strProduct), "'", "''") & "' AND Version = '" & Replace(Trim(strVersion), "'", "''") & "' ORDER BY Platform", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                rsData = bizObject.EASelect("Select Distinct Platform FROM Categorizations WHERE EAModule = 'Asset' AND Product = '" & Replace(Trim(strProduct), "'", "''") & "' AND Version = '" & Replace(Trim(strVersion), "'", "''") & "' ORDER BY Platform", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
-                rsData = Ob.EASelect("Select Distinct Platform FROM Categorizations WHERE EAModule = 'Asset' AND Product = '" & Replace(Trim(strProduct), "'", "''") & "'AND  Version = '" & Replace(Trim(strVersion), "'", "''") & "' ORDER BY Platform", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                rsData = bizObject.EASelect("Select Distinct Platform FROM Categorizations WHERE EAModule = 'Asset' AND Product = '" & Replace(Trim(strProduct), "'", "''") & "'AND  Version = '" & Replace(Trim(strVersion), "'", "''") & "' ORDER BY Platform", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
 
             'If any rows are returned, add the platforms to Tier3
@@ -98,7 +98,7 @@ PROC_ERR:
                 Loop
             End If
             ' Object and Reference Cleanup
-            rsData.Close() : Ob = Nothing
+            rsData.Close() : bizObject = Nothing
         Else
             'Clear out any Tier3 values.
             Tier3.Items.Clear()
@@ -106,13 +106,13 @@ PROC_ERR:
             Tier3.Items.Add("")
 
             'Add the platforms to the dropdown list
-            Ob = CreateObject("BeldaLia.biz")
+            bizObject = CreateObject("BeldaLia.biz")
             If Not IsNothing(Company.SelectedItem) Then
                 ' In this query, only the group-membership branch also matches on the version.
-                rsData = Ob.EAGet("Categorizations", "Platform", "EAModule = 'Asset' and Product = '" & Replace(Tier1.SelectedItem.Text, "'", "''") & "' And (Company = '" & Trim(Replace(Company.SelectedItem.Text, "'", "''")) & "' or Company is NULL or Company = '') " & _
+                rsData = bizObject.EAGet("Categorizations", "Platform", "EAModule = 'Asset' and Product = '" & Replace(Tier1.SelectedItem.Text, "'", "''") & "' And (Company = '" & Trim(Replace(Company.SelectedItem.Text, "'", "''")) & "' or Company is NULL or Company = '') " & _
                             "or (Product = '" & Replace(Tier1.SelectedItem.Text, "'", "''") & "' And Version = '" & Replace(Tier2.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             Else
-                rsData = Ob.EAGet("Categorizations", "Platform", "EAModule = 'Asset' and Product = '" & Replace(Tier1.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') " & _
+                rsData = bizObject.EAGet("Categorizations", "Platform", "EAModule = 'Asset' and Product = '" & Replace(Tier1.SelectedItem.Text, "'", "''") & "' And (Company is NULL or Company = '') " & _
                             "or (Product = '" & Replace(Tier1.SelectedItem.Text, "'", "''") & "' And Company in (select GroupName from Groups where GroupID in (select GroupID from GroupMembers where AgentID = '" & Replace(Session("LoginID"), "'", "''") & "')))", 9999, "Platform Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
 
@@ -125,7 +125,7 @@ PROC_ERR:
             End If
 
             ' Object and Reference Cleanup
-            rsData.Close() : Ob = Nothing
+            rsData.Close() : bizObject = Nothing
             ' Tier4 is cleared without a blank item being added back, so it is left empty.
             Tier4.Items.Clear()
         End If
@@ -141,7 +141,7 @@ PROC_ERR:
         If Session("LoggedIn") Is Nothing Then Response.Redirect("Login.aspx?SessionTimeout=True")
 
         'Declare all variables
-        Dim Ob As Object
+        Dim bizObject As Object
         Dim rsData As ADODB.Recordset = New ADODB.Recordset
         Dim strPlatform As Object
 
@@ -154,10 +154,10 @@ PROC_ERR:
             Tier4.Items.Add(" ")
 
             'Add the databases to the Tier4 dropdown list
-            Ob = CreateObject("BeldaLia.biz")
+            bizObject = CreateObject("BeldaLia.biz")
             ' Databases come from 'Schedule' rows and are matched by platform alone, not by
             ' product or version. The earlier tiers read 'Asset' rows.
-            rsData = Ob.EASelect("Select Distinct DB FROM Categorizations WHERE EAModule = 'Schedule' AND Platform = '" & Replace(Trim(strPlatform), "'", "''") & "' ORDER BY DB", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rsData = bizObject.EASelect("Select Distinct DB FROM Categorizations WHERE EAModule = 'Schedule' AND Platform = '" & Replace(Trim(strPlatform), "'", "''") & "' ORDER BY DB", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             'If any rows are returned
             If Not rsData.EOF Then
@@ -167,7 +167,7 @@ PROC_ERR:
                 Loop
             End If
             ' Object and Reference Cleanup
-            rsData.Close() : Ob = Nothing
+            rsData.Close() : bizObject = Nothing
         Else
             'Clear out any Tier3 values.
             Tier3.Items.Clear()
@@ -175,10 +175,10 @@ PROC_ERR:
             Tier3.Items.Add("")
 
             'Add the platforms for the selected version
-            Ob = CreateObject("BeldaLia.biz")
+            bizObject = CreateObject("BeldaLia.biz")
             ' Platforms here are matched by version only, from 'Schedule' rows. This can differ
             ' from the 'Asset' list that Tier2 builds.
-            rsData = Ob.EASelect("Select Distinct Platform FROM Categorizations WHERE EAModule = 'Schedule' AND Version = '" & Replace(Trim(Tier2.SelectedItem.Text), "'", "''") & "' ORDER BY Platform", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rsData = bizObject.EASelect("Select Distinct Platform FROM Categorizations WHERE EAModule = 'Schedule' AND Version = '" & Replace(Trim(Tier2.SelectedItem.Text), "'", "''") & "' ORDER BY Platform", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             'If any rows are returned
             If Not rsData.EOF Then
@@ -188,7 +188,7 @@ PROC_ERR:
                 Loop
             End If
             ' Object and Reference Cleanup
-            rsData.Close() : Ob = Nothing
+            rsData.Close() : bizObject = Nothing
             ' As in the Tier2 handler, Tier4 is left with no items, not even a blank one.
             Tier4.Items.Clear()
         End If

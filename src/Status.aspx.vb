@@ -394,11 +394,11 @@ EndThisClickProcedure:
 
         'DELETE the record.  It should already be confirmed above.
         If Not IsNumeric(DBID.Text) Then Exit Sub
-        Dim x
-        x = CreateObject("EasyAccess.biz")
+        Dim bizObject
+        bizObject = CreateObject("EasyAccess.biz")
         Dim myRecordCount
-        myRecordCount = x.EADelete("Status", "StatusID = " & DBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        x = Nothing
+        myRecordCount = bizObject.EADelete("Status", "StatusID = " & DBID.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         StatusField.Text = ""
         StatusValue.Text = ""
@@ -479,18 +479,18 @@ EndThisClickProcedure:
         StrArr(3) = "Language = 'English'" 'This is a required Field
         StrArr(4) = "EnglishStatus = '" & Replace(StatusField.Text, "'", "''") & "'"
 
-        Dim x
+        Dim bizObject
         Dim y
         Dim RecID
         Dim UserID As String
-        x = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
 
         ' A blank DBID means a new record. EASave's return value is placed in DBID, so a later
         ' Save takes the update path.
         If Trim(DBID.Text) = "" Then
 
             'Save as New Record
-            y = x.EASave("Status", "StatusID", StrArr, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            y = bizObject.EASave("Status", "StatusID", StrArr, Session("LoginType"), Session("LoginID"), Session.SessionID)
             DBID.Text = y
 
         Else
@@ -499,11 +499,11 @@ EndThisClickProcedure:
             RecID = DBID.Text
             If Not IsNumeric(RecID) Then Exit Sub
             UserID = Session("LoginID")
-            y = x.EAupdate(RecID, "Status", "StatusID = " & RecID, UserID, StrArr, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            y = bizObject.EAupdate(RecID, "Status", "StatusID = " & RecID, UserID, StrArr, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         End If
 
-        x = Nothing
+        bizObject = Nothing
 
         Save.Text = "Save Status"
         Delete.Text = "Delete Status"

@@ -43,7 +43,7 @@ Public Class StatusTransitions
             End If
         End If
 
-        Dim eaConnector
+        Dim bizObject
         Dim oRs1 As ADODB.Recordset
         oRs1 = New ADODB.Recordset
 
@@ -60,9 +60,9 @@ Public Class StatusTransitions
         If IsNothing(Session("RecordLockStatusTransitionID")) = False And Me.Page.IsPostBack = False Then
             Dim strSQL As [String]
             strSQL = "StatusTransitionID = " & Session("RecordLockStatusTransitionID")
-            eaConnector = CreateObject("EasyAccess.biz")
-            oRs1 = eaConnector.EAGet("StatusTransition", "*", strSQL, 200, "StatusTransitionID", Session("LoginType"), Session("LoginID"), Session.SessionID)
-            eaConnector = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            oRs1 = bizObject.EAGet("StatusTransition", "*", strSQL, 200, "StatusTransitionID", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
             If Not oRs1.EOF Then
 
                 DBID.Text = oRs1.Fields("StatusTransitionID").Value
@@ -195,13 +195,13 @@ NoTrace:
         Dim iFinish As Integer
         Dim rc As Object
 
-        Dim eaConnector As Object, rs As ADODB.Recordset
+        Dim bizObject As Object, rs As ADODB.Recordset
         rs = New ADODB.Recordset
 
-        eaConnector = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' The "1=1" criteria returns every row, with 1000 as the row limit. rc counts only the
         ' rows actually returned.
-        rs = eaConnector.EAGet("StatusTransition", "*", "1=1", 1000, "EAModule, FromStatus Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        rs = bizObject.EAGet("StatusTransition", "*", "1=1", 1000, "EAModule, FromStatus Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         rc = rs.RecordCount
 
@@ -271,7 +271,7 @@ NoTrace:
         End If
 
         da.Dispose()
-        eaConnector = Nothing
+        bizObject = Nothing
 NoTrace:
     End Sub
 
@@ -314,7 +314,7 @@ NoTrace:
         If Session("Tracing") = "False" Then On Error GoTo NoTrace
 
         Dim strFields(255)
-        Dim eaConnector, rc As Object
+        Dim bizObject, rc As Object
 
         ' A blank From or To status, including the single-space placeholder, is rejected before
         ' anything is written.
@@ -341,12 +341,12 @@ NoTrace:
 
         Dim DBID1
 
-        eaConnector = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
 
         ' An empty DBID means a new record. The value EASave returns is placed in DBID as the new
         ' ID.
         If Trim(DBID.Text) = "" Then
-            rc = eaConnector.EASave("StatusTransition", "StatusTransitionID", strFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rc = bizObject.EASave("StatusTransition", "StatusTransitionID", strFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
             DBID1 = rc
             DBID.Text = DBID1
         Else
@@ -354,9 +354,9 @@ NoTrace:
             Dim iContactID As String = Session("LoginID")
             ' Val keeps only the leading number in the criteria. For example, "12abc" gives 12 and
             ' "abc" gives 0.
-            rc = eaConnector.EAupdate(DBID1, "StatusTransition", "StatusTransitionID = " & Val(DBID1), iContactID, strFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rc = bizObject.EAupdate(DBID1, "StatusTransition", "StatusTransitionID = " & Val(DBID1), iContactID, strFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
         End If
-        eaConnector = Nothing
+        bizObject = Nothing
 
         If IsNothing(ToStatus.SelectedItem) = False Then
             ToStatus.SelectedIndex = 0
@@ -410,11 +410,11 @@ NoTrace:
 
     Private Sub Yes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Yes.Click
         If Session("Tracing") = "False" Then On Error GoTo NoTrace
-        Dim eaConnector, rc
-        eaConnector = CreateObject("EasyAccess.biz")
+        Dim bizObject, rc
+        bizObject = CreateObject("EasyAccess.biz")
         ' As in Save, Val turns DBID into a number before it goes into the criteria.
-        rc = eaConnector.EADelete("StatusTransition", "StatusTransitionID = " & Val(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
-        eaConnector = Nothing
+        rc = bizObject.EADelete("StatusTransition", "StatusTransitionID = " & Val(DBID.Text), Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         FromStatus.SelectedIndex = 0
         FromStatus.SelectedItem.Text = ""
         ToStatus.SelectedIndex = 0
@@ -451,7 +451,7 @@ NoTrace:
 
         If Session("Tracing") = "False" Then On Error GoTo NoTrace
 
-        Dim eaConnector
+        Dim bizObject
         Dim oRs As ADODB.Recordset
         oRs = New ADODB.Recordset
 
@@ -463,9 +463,9 @@ NoTrace:
             ' The single-space first item is a placeholder that trims to blank, so Save rejects
             ' it.
             ToStatus.Items.Add(" ")
-            eaConnector = CreateObject("EasyAccess.biz")
-            oRs = eaConnector.getStatusList(EAModule.SelectedItem.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            eaConnector = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            oRs = bizObject.getStatusList(EAModule.SelectedItem.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
             If Not oRs.EOF Then
                 oRs.MoveFirst()
             End If
@@ -474,7 +474,7 @@ NoTrace:
                 oRs.MoveNext()
             Loop
             oRs.Close()
-            eaConnector = Nothing
+            bizObject = Nothing
         End If
 
         If FromStatus.Items.Count < 1 Then
@@ -482,9 +482,9 @@ NoTrace:
             ' "Initial Create" is offered only as a From status, for transitions out of record
             ' creation.
             FromStatus.Items.Add("Initial Create")
-            eaConnector = CreateObject("EasyAccess.biz")
-            oRs = eaConnector.getStatusList(EAModule.SelectedItem.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
-            eaConnector = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            oRs = bizObject.getStatusList(EAModule.SelectedItem.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
             If Not oRs.EOF Then
                 oRs.MoveFirst()
             End If
@@ -493,14 +493,14 @@ NoTrace:
                 oRs.MoveNext()
             Loop
             oRs.Close()
-            eaConnector = Nothing
+            bizObject = Nothing
         End If
 
         If Not Trim(EAModule.SelectedItem.Text) = "" Then
-            eaConnector = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' This reads the module's StatusTransition flag from the EAModule table.
-            oRs = eaConnector.eaget("EAModule", "StatusTransition", "EAModule='" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 9999, "StatusTransition Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-            eaConnector = Nothing
+            oRs = bizObject.eaget("EAModule", "StatusTransition", "EAModule='" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", 9999, "StatusTransition Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
             If Not oRs.EOF Then
                 oRs.MoveFirst()
                 ' Only the exact value "Enabled" counts as on. Any other value shows the Enable
@@ -514,7 +514,7 @@ NoTrace:
                 End If
             End If
             oRs.Close()
-            eaConnector = Nothing
+            bizObject = Nothing
         Else
             ' With no module selected, the toggle is disabled, because EnableTransitions_Click
             ' needs a module name.

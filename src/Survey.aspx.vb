@@ -486,7 +486,7 @@ ErrorHandler:
         End If
         Dim result As Object
         Dim l As Long
-        Dim i As Object
+        Dim bizObject As Object
         Dim s As Long
         Dim iEAModuleID As Object
         Dim sEAModule As String
@@ -515,9 +515,9 @@ ErrorHandler:
         Else
             AEAFields(11) = "EAModuleID = NULL"
         End If
-        i = CreateObject("EasyAccess.biz")
-        s = i.EASave("SurveyResponse", "SurveyResponseID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        i = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        s = bizObject.EASave("SurveyResponse", "SurveyResponseID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Save the first answer's response score.
         AEAFields(0) = "SurveyID = 1"
@@ -536,9 +536,9 @@ ErrorHandler:
         Else
             AEAFields(11) = "EAModuleID = NULL"
         End If
-        i = CreateObject("EasyAccess.biz")
-        l = i.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        i = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        l = bizObject.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Save the second answer's response score.
         AEAFields(0) = "SurveyID = 1"
@@ -583,9 +583,9 @@ ErrorHandler:
         Else
             AEAFields(11) = "EAModuleID = NULL"
         End If
-        i = CreateObject("EasyAccess.biz")
-        l = i.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        i = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        l = bizObject.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Save the third answer's response score.
         AEAFields(0) = "SurveyID = 1"
@@ -630,9 +630,9 @@ ErrorHandler:
         Else
             AEAFields(11) = "EAModuleID = NULL"
         End If
-        i = CreateObject("EasyAccess.biz")
-        l = i.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        i = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        l = bizObject.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
 
         'Save the fourth answer's response score.
@@ -678,9 +678,9 @@ ErrorHandler:
         Else
             AEAFields(11) = "EAModuleID = NULL"
         End If
-        i = CreateObject("EasyAccess.biz")
-        l = i.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        i = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        l = bizObject.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Save the fifth answer's response score.
         AEAFields(0) = "SurveyID = 1"
@@ -719,9 +719,9 @@ ErrorHandler:
         Else
             AEAFields(11) = "EAModuleID = NULL"
         End If
-        i = CreateObject("EasyAccess.biz")
-        l = i.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        i = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        l = bizObject.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
 
         'Save the Sixth answer's response score.
@@ -761,9 +761,9 @@ ErrorHandler:
         Else
             AEAFields(11) = "EAModuleID = NULL"
         End If
-        i = CreateObject("EasyAccess.biz")
-        l = i.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        i = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        l = bizObject.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
 
         'Save the seven answer's response score.
@@ -803,9 +803,9 @@ ErrorHandler:
         Else
             AEAFields(11) = "EAModuleID = NULL"
         End If
-        i = CreateObject("EasyAccess.biz")
-        l = i.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        i = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        l = bizObject.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Save the eighth answer's response score.
         AEAFields(0) = "SurveyID = 1"
@@ -844,9 +844,9 @@ ErrorHandler:
         Else
             AEAFields(11) = "EAModuleID = NULL"
         End If
-        i = CreateObject("EasyAccess.biz")
-        l = i.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        i = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        l = bizObject.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Save the Ninth answer's response score.
         AEAFields(0) = "SurveyID = 1"
@@ -859,9 +859,9 @@ ErrorHandler:
         AEAFields(7) = "QuestionScore = 0"
         AEAFields(8) = "AnswerIndex = 0"
         AEAFields(9) = ""
-        i = CreateObject("EasyAccess.biz")
-        l = i.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        i = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        l = bizObject.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Save the Tenth answer's response score.
         AEAFields(0) = "SurveyID = 1"
@@ -895,25 +895,25 @@ ErrorHandler:
         Else
             AEAFields(11) = "EAModuleID = NULL"
         End If
-        i = CreateObject("EasyAccess.biz")
-        l = i.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        i = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        l = bizObject.EASave("SurveyResponseEntry", "SurveyResponseEntryID", AEAFields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Update the survey score.
-        i = CreateObject("EasyAccess.biz")
-        result = i.EASQL("Update SurveyResponse set SurveyScore = (Select Sum(QuestionScore) from SurveyQuestion where SurveyID = 1) where SurveyResponseID = " & s, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        i = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        result = bizObject.EASQL("Update SurveyResponse set SurveyScore = (Select Sum(QuestionScore) from SurveyQuestion where SurveyID = 1) where SurveyResponseID = " & s, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Update the response score.
-        i = CreateObject("EasyAccess.biz")
-        result = i.EASQL("Update SurveyResponse set ResponseScore = (Select Sum(ResponseScore) from SurveyResponseEntry where SurveyResponseID = " & s & ") where SurveyResponseID = " & s, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        i = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        result = bizObject.EASQL("Update SurveyResponse set ResponseScore = (Select Sum(ResponseScore) from SurveyResponseEntry where SurveyResponseID = " & s & ") where SurveyResponseID = " & s, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Update the response score percentage.
-        i = CreateObject("EasyAccess.biz")
-        result = i.EASQL("Update SurveyResponse set ResponsePercentage =  (ResponseScore * 100) / SurveyScore  " & _
+        bizObject = CreateObject("EasyAccess.biz")
+        result = bizObject.EASQL("Update SurveyResponse set ResponsePercentage =  (ResponseScore * 100) / SurveyScore  " & _
                 " Where SurveyResponseID =  " & s, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        i = Nothing
+        bizObject = Nothing
 
         Response.Redirect("SurveyThankYou.aspx")
         Exit Sub

@@ -32,7 +32,7 @@ Public Class SurveyResponse
     ''' writes into item 0 of those lists.
     ''' </summary>
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim cn As Object
+        Dim bizObject As Object
         Dim rs As Recordset = New Recordset
         Dim iMaxRecords As Long
         Dim fld As Field
@@ -66,8 +66,8 @@ Public Class SurveyResponse
             AssignedToGroup.Items.Clear()
             AssignedToGroup.Items.Add(" ")
             'get a list of groups
-            cn = CreateObject("EasyAccess.biz")
-            With cn
+            bizObject = CreateObject("EasyAccess.biz")
+            With bizObject
                 ' Inactive groups and the 'Contacts' group are left out. Names are listed in
                 ' ascending order, with up to 99999 rows.
                 rs = .EAGet("Groups", "*", "GroupStatus <> 'Inactive' and GroupName <> 'Contacts'", 99999, "GroupName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -82,7 +82,7 @@ Public Class SurveyResponse
             End With
             ' This releases the reference to the data object before the next list creates a new
             ' one.
-            cn = Nothing
+            bizObject = Nothing
         End If
 
         ' Index 0 is again a blank slot for the stored assignee. Agent IDs follow in the order
@@ -91,8 +91,8 @@ Public Class SurveyResponse
             AssignedTo.Items.Clear()
             AssignedTo.Items.Add(" ")
             'get a list of agents
-            cn = CreateObject("EasyAccess.biz")
-            With cn
+            bizObject = CreateObject("EasyAccess.biz")
+            With bizObject
                 rs = .getAgentList(Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not rs.EOF Then
                     rs.MoveFirst()
@@ -103,7 +103,7 @@ Public Class SurveyResponse
                 End If
                 rs.Close()
             End With
-            cn = Nothing
+            bizObject = Nothing
         End If
 
         ' This makes sure EAModule has a selection, so the SelectedItem writes for question 1
@@ -116,8 +116,8 @@ Public Class SurveyResponse
         If SurveyStatus.Items.Count < 1 Then
             SurveyStatus.Items.Add(" ")
             'get a list of statuses
-            cn = CreateObject("EasyAccess.biz")
-            With cn
+            bizObject = CreateObject("EasyAccess.biz")
+            With bizObject
                 rs = .getStatusList("Survey", Session("LoginType"), Session("LoginID"), Session.SessionID)
                 If Not rs.EOF Then
                     rs.MoveFirst()
@@ -128,7 +128,7 @@ Public Class SurveyResponse
                 Loop
                 rs.Close()
             End With
-            cn = Nothing
+            bizObject = Nothing
         End If
 
         ' The saved response is loaded only on the first request. On postbacks the controls keep
@@ -136,8 +136,8 @@ Public Class SurveyResponse
         ' ones.
         If Not Page.IsPostBack Then 'Fill the survey in the boxes of the screen.
             'get a list of questions
-            cn = CreateObject("EasyAccess.biz")
-            With cn
+            bizObject = CreateObject("EasyAccess.biz")
+            With bizObject
                 ' Only survey 1 is read. Rows are placed by SurveyQuestionOrder 1 to 10; other
                 ' order values and null orders are ignored. Question11 is never filled here.
                 rs = .EAGet("SurveyQuestion", "SurveyQuestion, SurveyQuestionOrder, QuestionScore", "SurveyID = 1", 1000, "SurveyQuestionID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
@@ -179,10 +179,10 @@ Public Class SurveyResponse
                 Loop
                 rs.Close()
             End With
-            cn = Nothing
+            bizObject = Nothing
             'get a list of answers
-            cn = CreateObject("EasyAccess.biz")
-            With cn
+            bizObject = CreateObject("EasyAccess.biz")
+            With bizObject
                 ' Answer templates are placed by SurveyQuestionID and ValueOrder, not by question
                 ' order. Question 9 has no templates, and only ValueOrder values with a matching
                 ' box are shown.
@@ -321,18 +321,18 @@ Public Class SurveyResponse
                 Loop
                 rs.Close()
             End With
-            cn = Nothing
+            bizObject = Nothing
 
             ' The response to show is chosen by Session("RecordLockSurveyResponseID"). Without it,
             ' the page shows only the question and answer templates.
             If Not IsNothing(Session("RecordLockSurveyResponseID")) Then
-                cn = CreateObject("EasyAccess.biz")
-                With cn
+                bizObject = CreateObject("EasyAccess.biz")
+                With bizObject
                     rs = .EAGet("SurveyResponse", "*", "SurveyResponseID = " & Session("RecordLockSurveyResponseID"), 1, "SurveyResponseID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     ' Leaving here also skips the Translate call at the end of Page_Load.
                     If rs.EOF Then 'no survey response saved in the "SurveyResponse" table
                         rs.Close()
-                        cn = Nothing
+                        bizObject = Nothing
                         Exit Sub
                     End If
                     rs.MoveFirst()
@@ -377,11 +377,11 @@ Public Class SurveyResponse
                     End If
                     rs.Close()
                 End With
-                cn = Nothing
+                bizObject = Nothing
 
                 'fill the questions and answers from the saved response entries.
-                cn = CreateObject("EasyAccess.biz")
-                With cn
+                bizObject = CreateObject("EasyAccess.biz")
+                With bizObject
                     rs = .EAGet("SurveyResponseEntry", "*", "SurveyResponseID = " & Session("RecordLockSurveyResponseID"), 1000, "SurveyResponseID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If Not rs.EOF Then
                         rs.MoveFirst()
@@ -670,7 +670,7 @@ Public Class SurveyResponse
                     Loop
                     rs.Close()
                 End With
-                cn = Nothing
+                bizObject = Nothing
             End If
         End If
         ' Translation runs only on the first load for non-English sessions. Translated texts then
@@ -738,7 +738,7 @@ TrapError:
 
     Private Sub SaveSurvey_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveSurvey.Click
         If Session("Tracing") = "False" Then On Error GoTo TrapError
-        Dim cn As Object
+        Dim bizObject As Object
         ' Each used slot holds one "Column = value" assignment string. Only slots 0 to 2 are set
         ' here; the rest stay Nothing.
         Dim arrParams(255) As Object
@@ -757,13 +757,13 @@ TrapError:
         If Not IsNothing(AssignedToGroup.SelectedItem) Then
             arrParams(2) = "AssignedToGroup = '" & Replace(AssignedToGroup.SelectedItem.Text, "'", "''") & "'"
         End If
-        cn = CreateObject("EasyAccess.biz")
-        With cn
+        bizObject = CreateObject("EasyAccess.biz")
+        With bizObject
             ' The same response ID is passed both as the record key and in the filter, and the
             ' logged-in user is passed as the one making the update.
             lRecordsAffected = .EAUpdate(Session("RecordLockSurveyResponseID"), "SurveyResponse", "SurveyResponseID = " & Session("RecordLockSurveyResponseID"), Session("LoginID"), arrParams, Session("LoginType"), Session("LoginID"), Session.SessionID)
         End With
-        cn = Nothing
+        bizObject = Nothing
 Resume1:
         Exit Sub
 TrapError:
@@ -784,17 +784,17 @@ TrapError:
     ''' </summary>
     Private Sub AssignedToGroup_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AssignedToGroup.SelectedIndexChanged
         Dim ssAgent As String
-        Dim cn As Object
+        Dim bizObject As Object
         Dim rs As New Recordset
         'get a list of agents
-        cn = CreateObject("EasyAccess.biz")
-        With cn
+        bizObject = CreateObject("EasyAccess.biz")
+        With bizObject
             ' The three tables are joined in the filter. Only agents whose status is 'Available'
             ' are returned, up to 200, ordered by AgentID. Apostrophes in the group name are
             ' doubled to stay inside the SQL string literal.
             rs = .EAGet("GroupMembers, Groups, Agents", "GroupMembers.AgentID, Agents.AssignedIncidents, Agents.Name", "GroupName='" & Replace(AssignedToGroup.SelectedItem.Text, "'", "''") & "' And Agents.AgentStatus = 'Available' And GroupMembers.GroupID = Groups.GroupID And GroupMembers.AgentID = Agents.AgentID ", 200, "GroupMembers.AgentID", Session("LoginType"), Session("LoginID"), Session.SessionID)
         End With
-        cn = Nothing
+        bizObject = Nothing
 
         If Not IsNothing(AssignedTo.SelectedItem) Then
             If Trim(AssignedTo.SelectedItem.Text) <> "" Then
@@ -819,7 +819,7 @@ TrapError:
         ' blank entry.
         If rs.EOF Then
             rs.Close()
-            cn = Nothing
+            bizObject = Nothing
             Exit Sub
         End If
         Do While Not rs.EOF
@@ -830,7 +830,7 @@ TrapError:
             rs.MoveNext()
         Loop
         rs.Close()
-        cn = Nothing
+        bizObject = Nothing
     End Sub
 
     Private Sub Linkbutton3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Linkbutton3.Click

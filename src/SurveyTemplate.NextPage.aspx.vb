@@ -11,7 +11,7 @@ Partial Public Class SurveyTemplate
         End If
         Dim LoginID As String
         Dim Result As Boolean
-        Dim RUS As Object
+        Dim bizObject As Object
         Dim RecordValuesX(255) As Object
         Dim rs As New Recordset
         If Trim(SurveyName.Text).Length = 0 Then
@@ -245,9 +245,9 @@ Partial Public Class SurveyTemplate
         Dim RQ As String = "SurveyID = 1"
         LoginID = Session("LoginID")
         Dim RID As Long = 1
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "Survey", RQ, LoginID, RecordValuesX, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "Survey", RQ, LoginID, RecordValuesX, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         If Not Result Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Survey could not be saved."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
             Exit Sub
@@ -259,9 +259,9 @@ Partial Public Class SurveyTemplate
         RecordValues(3) = "QuestionEnabled = 'Enabled'"
         RQ = "SurveyQuestionOrder  = 1 and SurveyID = 1"
         RID = 1
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         'Question 1 
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q1Answer1.Text), "'", "''") & "'"
@@ -269,18 +269,18 @@ Partial Public Class SurveyTemplate
         RecordValues(3) = "AnswerWeight = 100"
         RQ = "SurveyID = 1 and SurveyQuestionID = 1 and ValueOrder = 1"
         RID = 1
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q1Answer2.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight = 100"
         RQ = "SurveyID = 1 and SurveyQuestionID = 1 and ValueOrder = 2"
         RID = 1
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         'Question 2
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyQuestion = '" & Replace(Trim(Question2.Text), "'", "''") & "'"
@@ -288,54 +288,54 @@ Partial Public Class SurveyTemplate
         RecordValues(3) = "QuestionEnabled = 'Enabled'"
         RQ = "SurveyQuestionID = 2"
         RID = 2
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q2Answer1.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight = " & Replace(Q2Answer1Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 2 and ValueOrder = 1"
         RID = 1
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q2Answer2.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight = " & Replace(Q2Answer2Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 2 and ValueOrder = 2"
         RID = 2
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q2Answer3.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight = " & Replace(Q2Answer3Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 2 and ValueOrder = 3"
         RID = 3
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q2Answer4.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight = " & Replace(Q2Answer4Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 2 and ValueOrder = 4"
         RID = 4
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q2Answer5.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight = " & Replace(Q2Answer5Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 2 and ValueOrder = 5"
         RID = 5
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         'Question 3
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyQuestion = '" & Replace(Trim(Question3.Text), "'", "''") & "'"
@@ -343,54 +343,54 @@ Partial Public Class SurveyTemplate
         RecordValues(3) = "QuestionEnabled = 'Enabled'"
         RQ = "SurveyQuestionID = 3"
         RID = 3
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q3Answer1.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight = " & Replace(Q3Answer1Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 3 and ValueOrder = 1"
         RID = 6
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q3Answer2.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight = " & Replace(Q3Answer2Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 3 and ValueOrder = 2"
         RID = 7
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q3Answer3.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =  " & Replace(Q3Answer3Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 3 and ValueOrder = 3"
         RID = 8
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q3Answer4.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =  " & Replace(Q3Answer4Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 3 and ValueOrder = 4"
         RID = 9
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q3Answer5.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =  " & Replace(Q3Answer5Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 3 and ValueOrder = 5"
         RID = 10
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Question 4
         RecordValues(0) = "SurveyID = 1"
@@ -399,54 +399,54 @@ Partial Public Class SurveyTemplate
         RecordValues(3) = "QuestionEnabled = 'Enabled'"
         RQ = "SurveyQuestionID = 4"
         RID = 4
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q4Answer1.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =  " & Replace(Q4Answer1Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 4 and ValueOrder = 1"
         RID = 11
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q4Answer2.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =   " & Replace(Q4Answer2Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 4 and ValueOrder = 2"
         RID = 12
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q4Answer3.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =   " & Replace(Q4Answer3Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 4 and ValueOrder = 3"
         RID = 13
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q4Answer4.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =   " & Replace(Q4Answer4Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 4 and ValueOrder = 4"
         RID = 14
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q4Answer5.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =   " & Replace(Q4Answer5Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 4 and ValueOrder = 5"
         RID = 15
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Question 5
         RecordValues(0) = "SurveyID = 1"
@@ -455,45 +455,45 @@ Partial Public Class SurveyTemplate
         RecordValues(3) = "QuestionEnabled = 'Enabled'"
         RQ = "SurveyQuestionID = 5"
         RID = 5
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q5Answer1.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =   " & Replace(Q5Answer1Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 5 and ValueOrder = 1"
         RID = 16
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q5Answer2.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =   " & Replace(Q5Answer2Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 5 and ValueOrder = 2"
         RID = 17
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q5Answer3.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =   " & Replace(Q5Answer3Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 5 and ValueOrder = 3"
         RID = 18
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q5Answer4.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =   " & Replace(Q5Answer4Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 5 and ValueOrder = 4"
         RID = 19
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Question 6
         RecordValues(0) = "SurveyID = 1"
@@ -502,45 +502,45 @@ Partial Public Class SurveyTemplate
         RecordValues(3) = "QuestionEnabled = 'Enabled'"
         RQ = "SurveyQuestionID = 6"
         RID = 6
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q6Answer1.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =   " & Replace(Q6Answer1Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 6 and ValueOrder = 1"
         RID = 20
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q6Answer2.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight = " & Replace(Q6Answer2Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 6 and ValueOrder = 2"
         RID = 21
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q6Answer3.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =  " & Replace(Q6Answer3Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 6 and ValueOrder = 3"
         RID = 22
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q6Answer4.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =  " & Replace(Q6Answer4Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 6 and ValueOrder = 4"
         RID = 23
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Question 7
         RecordValues(0) = "SurveyID = 1"
@@ -549,45 +549,45 @@ Partial Public Class SurveyTemplate
         RecordValues(3) = "QuestionEnabled = 'Enabled'"
         RQ = "SurveyQuestionID = 7"
         RID = 7
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q7Answer1.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =  " & Replace(Q7Answer1Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 7 and ValueOrder = 1"
         RID = 24
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q7Answer2.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =   " & Replace(Q7Answer2Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 7 and ValueOrder = 2"
         RID = 25
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q7Answer3.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =   " & Replace(Q7Answer3Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 7 and ValueOrder = 3"
         RID = 26
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q7Answer4.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =   " & Replace(Q7Answer4Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 7 and ValueOrder = 4"
         RID = 27
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Question 8
         RecordValues(0) = "SurveyID = 1"
@@ -596,45 +596,45 @@ Partial Public Class SurveyTemplate
         RecordValues(3) = "QuestionEnabled = 'Enabled'"
         RQ = "SurveyQuestionID = 8"
         RID = 8
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q8Answer1.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =   " & Replace(Q8Answer1Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 8 and ValueOrder = 1"
         RID = 28
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q8Answer2.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =   " & Replace(Q8Answer2Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 8 and ValueOrder = 2"
         RID = 29
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q8Answer3.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =   " & Replace(Q8Answer3Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 8 and ValueOrder = 3"
         RID = 30
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q8Answer4.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight =   " & Replace(Q8Answer4Weight.Text, "%", "")
         RQ = "SurveyID = 1 and SurveyQuestionID = 8 and ValueOrder = 4"
         RID = 31
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Question 9
         RecordValues(0) = "SurveyID = 1"
@@ -643,9 +643,9 @@ Partial Public Class SurveyTemplate
         RecordValues(3) = "QuestionEnabled = 'Enabled'"
         RQ = "SurveyQuestionID = 9"
         RID = 9
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Question 10
         RecordValues(0) = "SurveyID = 1"
@@ -654,9 +654,9 @@ Partial Public Class SurveyTemplate
         RecordValues(3) = "QuestionEnabled = 'Enabled'"
         RQ = "SurveyQuestionID = 10"
         RID = 10
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyQuestion", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 
         'Question 10 - first answer--open - ended
         RecordValues(0) = "SurveyID = 1"
@@ -665,27 +665,27 @@ Partial Public Class SurveyTemplate
         RecordValues(3) = "AnswerWeight = 0"
         RQ = "SurveyID = 1 and SurveyQuestionID = 10 and ValueOrder = 1"
         RID = 32
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q10Answer2.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight = 0"
         RQ = "SurveyID = 1 and SurveyQuestionID = 10 and ValueOrder = 2"
         RID = 33
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         RecordValues(0) = "SurveyID = 1"
         RecordValues(1) = "SurveyAnswer = '" & Replace(Trim(Q10Answer3.Text), "'", "''") & "'"
         RecordValues(2) = "Enabled = 'Enabled'"
         RecordValues(3) = "AnswerWeight = 0"
         RQ = "SurveyID = 1 and SurveyQuestionID = 10 and ValueOrder = 3"
         RID = 34
-        RUS = CreateObject("EasyAccess.biz")
-        Result = RUS.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        RUS = Nothing
+        bizObject = CreateObject("EasyAccess.biz")
+        Result = bizObject.EAUpdate(RID, "SurveyAnswer", RQ, LoginID, RecordValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 ErrorHandler:
         If Err.Number <> 0 Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Survey could not be saved completely."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"

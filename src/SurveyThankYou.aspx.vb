@@ -40,10 +40,10 @@ Public Class SurveyThankYou
 
         End If
         Dim rs1 As New ADODB.Recordset
-        Dim BW As New Object
-        BW = CreateObject("EasyAccess.biz")
+        Dim bizObject As New Object
+        bizObject = CreateObject("EasyAccess.biz")
 
-        rs1 = BW.EAGet("Survey", "SurveyName, SurveyThankYouMessage", "SurveyID = 1", 1, "SurveyID", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        rs1 = bizObject.EAGet("Survey", "SurveyName, SurveyThankYouMessage", "SurveyID = 1", 1, "SurveyID", Session("LoginType"), Session("LoginID"), Session.SessionID)
         ' With no row, both labels keep their markup text. A null closing message also leaves
         ' ThankYouMessage unchanged.
         If rs1.EOF = False Then
@@ -57,7 +57,7 @@ Public Class SurveyThankYou
         End If
 
         rs1.Close()
-        BW = Nothing
+        bizObject = Nothing
 
 Err1:
     End Sub

@@ -207,7 +207,7 @@ Partial Public Class Task
         End If
         ' Left untyped so the EAget calls on the COM object are resolved at run time under Option
         ' Strict Off.
-        Dim iRs
+        Dim bizObject
         Dim iRs1 As ADODB.Recordset = New ADODB.Recordset
         Dim iRs2 As ADODB.Recordset = New ADODB.Recordset
         Dim strListQual As String
@@ -222,10 +222,10 @@ Partial Public Class Task
                 ' while the rows added below carry CompanyID as Value.
                 If Not IsNothing(Session("TaskCompany")) Then CompanyDropDownList.Items.Add(New ListItem(Session("TaskCompany"), Session("TaskCompany")))
                 CompanyDropDownList.Items.Add(New ListItem("", ""))
-                iRs = CreateObject("EasyAccess.biz")
+                bizObject = CreateObject("EasyAccess.biz")
                 ' The qualification 1=1 is always true, so every company is requested, up to 99999
                 ' rows, ordered by CompanyName.
-                iRs2 = iRs.EAget("Company", "CompanyName, CompanyID", "1=1", 99999, "CompanyName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                iRs2 = bizObject.EAget("Company", "CompanyName, CompanyID", "1=1", 99999, "CompanyName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                 If iRs2.EOF = False Then
                     While Not iRs2.EOF
@@ -236,7 +236,7 @@ Partial Public Class Task
                 ' Closed before the object is released, since the same variables are reused by the
                 ' next list.
                 iRs2.Close()
-                iRs = Nothing
+                bizObject = Nothing
             End If
         End If
         If Not IsNothing(Session("TaskBusinessUnit")) Then
@@ -260,8 +260,8 @@ Partial Public Class Task
                         strListQual = "(CompanyID = 0 or CompanyID Is Null) "
                     End If
                 End If
-                iRs = CreateObject("EasyAccess.biz")
-                iRs2 = iRs.EAGet("BusinessUnit", "BusinessUnitName", strListQual, 99999, "BusinessUnitName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = CreateObject("EasyAccess.biz")
+                iRs2 = bizObject.EAGet("BusinessUnit", "BusinessUnitName", strListQual, 99999, "BusinessUnitName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                 If iRs2.EOF = False Then
                     While Not iRs2.EOF
@@ -271,7 +271,7 @@ Partial Public Class Task
                     End While
                 End If
                 iRs2.Close()
-                iRs = Nothing
+                bizObject = Nothing
             End If
         End If
         If Not IsNothing(Session("TaskSite")) Then
@@ -293,8 +293,8 @@ Partial Public Class Task
                         End If
                     End If
                 End If
-                iRs = CreateObject("EasyAccess.biz")
-                iRs2 = iRs.EAGet("Site", "SiteName", strListQual, 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = CreateObject("EasyAccess.biz")
+                iRs2 = bizObject.EAGet("Site", "SiteName", strListQual, 99999, "SiteName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                 If iRs2.EOF = False Then
                     While Not iRs2.EOF
@@ -303,7 +303,7 @@ Partial Public Class Task
                     End While
                 End If
                 iRs2.Close()
-                iRs = Nothing
+                bizObject = Nothing
             End If
         End If
         If Not IsNothing(Session("TaskOrganization")) Then
@@ -324,8 +324,8 @@ Partial Public Class Task
                         End If
                     End If
                 End If
-                iRs = CreateObject("EasyAccess.biz")
-                iRs2 = iRs.EAGet("Organization", "OrganizationName", strListQual, 99999, "OrganizationName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = CreateObject("EasyAccess.biz")
+                iRs2 = bizObject.EAGet("Organization", "OrganizationName", strListQual, 99999, "OrganizationName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                 If iRs2.EOF = False Then
                     While Not iRs2.EOF
@@ -334,7 +334,7 @@ Partial Public Class Task
                     End While
                 End If
                 iRs2.Close()
-                iRs = Nothing
+                bizObject = Nothing
             End If
         End If
         If Not IsNothing(Session("TaskDepartment")) Then
@@ -353,8 +353,8 @@ Partial Public Class Task
                         End If
                     End If
                 End If
-                iRs = CreateObject("EasyAccess.biz")
-                iRs2 = iRs.EAGet("Department", "DepartmentName", strListQual, 99999, "DepartmentName", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = CreateObject("EasyAccess.biz")
+                iRs2 = bizObject.EAGet("Department", "DepartmentName", strListQual, 99999, "DepartmentName", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
                 If iRs2.EOF = False Then
                     While Not iRs2.EOF
@@ -363,7 +363,7 @@ Partial Public Class Task
                     End While
                 End If
                 iRs2.Close()
-                iRs = Nothing
+                bizObject = Nothing
             End If
         End If
 ' Errors end here without being reported. The form shows whatever was restored before the failing

@@ -233,7 +233,7 @@ ErrorHandler:
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
 
         Dim rsValue As New ADODB.Recordset
-        Dim rsTempValue As Object
+        Dim bizObject As Object
         Dim i As Object
         Dim FilterText As String
 
@@ -269,8 +269,8 @@ ErrorHandler:
         Organization.Items.Item(0).Value = 0
 
         i = 0
-        rsTempValue = CreateObject("EasyAccess.biz")
-        rsValue = rsTempValue.EAGet("Organization", "OrganizationID, OrganizationName", FilterText, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rsValue = bizObject.EAGet("Organization", "OrganizationID, OrganizationName", FilterText, 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rsValue.EOF Then
             rsValue.MoveFirst()
             Do While Not rsValue.EOF()
@@ -284,14 +284,14 @@ ErrorHandler:
             Loop
         End If
         rsValue.Close()
-        rsTempValue = Nothing
+        bizObject = Nothing
 
         Department.Items.Clear()
         Department.Items.Add(New ListItem("", ""))
 
         i = 0
-        rsTempValue = CreateObject("EasyAccess.biz")
-        rsValue = rsTempValue.EAGet("Department", "DepartmentID, DepartmentName", FilterText, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = CreateObject("EasyAccess.biz")
+        rsValue = bizObject.EAGet("Department", "DepartmentID, DepartmentName", FilterText, 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not rsValue.EOF Then
             rsValue.MoveFirst()
             Do While Not rsValue.EOF()
@@ -305,7 +305,7 @@ ErrorHandler:
             Loop
         End If
         rsValue.Close()
-        rsTempValue = Nothing
+        bizObject = Nothing
 
 
         ' Focus moves to the organization list, the next choice after site.

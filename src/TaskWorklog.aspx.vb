@@ -181,7 +181,7 @@ ErrorHandler:
     Private Sub AddWorklog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddWorklog.Click
         If Session("Tracing") = "False" Then On Error GoTo ErrorHandler
 
-        Dim WorklogBizID As Object
+        Dim bizObject As Object
         Dim Lock As Object
         Dim Success As Object
         Dim RSChangeWorklog As ADODB.Recordset
@@ -276,16 +276,16 @@ ErrorHandler:
             End If
             'Save Worklog
             If WorklogID.Text = "" Then     ' New worklog
-                WorklogBizID = CreateObject("BeldaLia.biz")
-                Success = WorklogBizID.EASave("TaskWorkLog", "TaskWorkLogID", Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                WorklogBizID = Nothing
+                bizObject = CreateObject("BeldaLia.biz")
+                Success = bizObject.EASave("TaskWorkLog", "TaskWorkLogID", Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
             Else                            ' Existing worklog
                 ChangeWorklogID = Session("LoginID")
                 ChangesincidentID = "TaskWorkLogID = " & WorklogID.Text
                 ChangeDateField = WorklogID.Text
-                WorklogBizID = CreateObject("BeldaLia.biz")
-                Success = WorklogBizID.EAUpdate(ChangeDateField, "TaskWorkLog", ChangesincidentID, ChangeWorklogID, Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
-                WorklogBizID = Nothing
+                bizObject = CreateObject("BeldaLia.biz")
+                Success = bizObject.EAUpdate(ChangeDateField, "TaskWorkLog", ChangesincidentID, ChangeWorklogID, Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
                 Success = ChangeDateField
             End If
         End If

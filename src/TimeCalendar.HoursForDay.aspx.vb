@@ -26,7 +26,7 @@ Partial Class TimeCalendar
         Dim oDR As ADODB.Recordset
         Dim oRs As ADODB.Recordset
         Dim obj As Object
-        Dim oParams As Object
+        Dim bizObject As Object
         Dim o As Object
         Dim strFromDate As String
         Dim strToDate As String
@@ -89,12 +89,12 @@ Partial Class TimeCalendar
             oDR.MoveFirst()
             While Not oDR.EOF
 
-                oParams = CreateObject("EasyAccess.biz")
+                bizObject = CreateObject("EasyAccess.biz")
                 ' Values are positional: C1 is the login ID, C2 the day without its time, and C3
                 ' the hours. A comma decimal separator becomes a dot so the SQL gets a numeric
                 ' literal, e.g. 1,5 becomes 1.5.
-                o = oParams.EASQL("Insert into TimeEntryData values ('" & Replace(Session("LoginID"), "'", "''") & "', '" & Year(oDR.Fields("TimeEntryDate").Value) & "-" & Month(oDR.Fields("TimeEntryDate").Value) & "-" & Day(oDR.Fields("TimeEntryDate").Value) & "', " & Replace((oDR.Fields("Duration").Value), ",", ".") & ")", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                oParams = Nothing
+                o = bizObject.EASQL("Insert into TimeEntryData values ('" & Replace(Session("LoginID"), "'", "''") & "', '" & Year(oDR.Fields("TimeEntryDate").Value) & "-" & Month(oDR.Fields("TimeEntryDate").Value) & "-" & Day(oDR.Fields("TimeEntryDate").Value) & "', " & Replace((oDR.Fields("Duration").Value), ",", ".") & ")", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
                 oDR.MoveNext()
             End While
         End If
@@ -111,9 +111,9 @@ Partial Class TimeCalendar
             oDR.MoveFirst()
             While Not oDR.EOF
 
-                oParams = CreateObject("EasyAccess.biz")
-                o = oParams.EASQL("Insert into TimeEntryData values ('" & Replace(Session("LoginID"), "'", "''") & "', '" & Year(oDR.Fields("WorkLogDate").Value) & "-" & Month(oDR.Fields("WorkLogDate").Value) & "-" & Day(oDR.Fields("WorkLogDate").Value) & "', " & Replace((oDR.Fields("HoursWorked").Value), ",", ".") & ")", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                oParams = Nothing
+                bizObject = CreateObject("EasyAccess.biz")
+                o = bizObject.EASQL("Insert into TimeEntryData values ('" & Replace(Session("LoginID"), "'", "''") & "', '" & Year(oDR.Fields("WorkLogDate").Value) & "-" & Month(oDR.Fields("WorkLogDate").Value) & "-" & Day(oDR.Fields("WorkLogDate").Value) & "', " & Replace((oDR.Fields("HoursWorked").Value), ",", ".") & ")", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
                 oDR.MoveNext()
             End While
         End If
@@ -129,9 +129,9 @@ Partial Class TimeCalendar
             oDR.MoveFirst()
             While Not oDR.EOF
 
-                oParams = CreateObject("EasyAccess.biz")
-                o = oParams.EASQL("Insert into TimeEntryData values ('" & Replace(Session("LoginID"), "'", "''") & "', '" & Year(oDR.Fields("WorkLogDate").Value) & "-" & Month(oDR.Fields("WorkLogDate").Value) & "-" & Day(oDR.Fields("WorkLogDate").Value) & "', " & Replace((oDR.Fields("HoursWorked").Value), ",", ".") & ")", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                oParams = Nothing
+                bizObject = CreateObject("EasyAccess.biz")
+                o = bizObject.EASQL("Insert into TimeEntryData values ('" & Replace(Session("LoginID"), "'", "''") & "', '" & Year(oDR.Fields("WorkLogDate").Value) & "-" & Month(oDR.Fields("WorkLogDate").Value) & "-" & Day(oDR.Fields("WorkLogDate").Value) & "', " & Replace((oDR.Fields("HoursWorked").Value), ",", ".") & ")", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
                 oDR.MoveNext()
             End While
         End If
@@ -148,9 +148,9 @@ Partial Class TimeCalendar
             oDR.MoveFirst()
             While Not oDR.EOF
 
-                oParams = CreateObject("EasyAccess.biz")
-                o = oParams.EASQL("Insert into TimeEntryData values ('" & Replace(Session("LoginID"), "'", "''") & "', '" & Year(oDR.Fields("WorkLogDate").Value) & "-" & Month(oDR.Fields("WorkLogDate").Value) & "-" & Day(oDR.Fields("WorkLogDate").Value) & "', " & Replace((oDR.Fields("HoursWorked").Value), ",", ".") & ")", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                oParams = Nothing
+                bizObject = CreateObject("EasyAccess.biz")
+                o = bizObject.EASQL("Insert into TimeEntryData values ('" & Replace(Session("LoginID"), "'", "''") & "', '" & Year(oDR.Fields("WorkLogDate").Value) & "-" & Month(oDR.Fields("WorkLogDate").Value) & "-" & Day(oDR.Fields("WorkLogDate").Value) & "', " & Replace((oDR.Fields("HoursWorked").Value), ",", ".") & ")", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
                 oDR.MoveNext()
             End While
         End If
@@ -166,9 +166,9 @@ Partial Class TimeCalendar
             oDR.MoveFirst()
             While Not oDR.EOF
 
-                oParams = CreateObject("EasyAccess.biz")
-                o = oParams.EASQL("Insert into TimeEntryData values ('" & Replace(Session("LoginID"), "'", "''") & "', '" & Year(oDR.Fields("WorkLogDate").Value) & "-" & Month(oDR.Fields("WorkLogDate").Value) & "-" & Day(oDR.Fields("WorkLogDate").Value) & "', " & Replace((oDR.Fields("HoursWorked").Value), ",", ".") & ")", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                oParams = Nothing
+                bizObject = CreateObject("EasyAccess.biz")
+                o = bizObject.EASQL("Insert into TimeEntryData values ('" & Replace(Session("LoginID"), "'", "''") & "', '" & Year(oDR.Fields("WorkLogDate").Value) & "-" & Month(oDR.Fields("WorkLogDate").Value) & "-" & Day(oDR.Fields("WorkLogDate").Value) & "', " & Replace((oDR.Fields("HoursWorked").Value), ",", ".") & ")", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
                 oDR.MoveNext()
             End While
         End If
@@ -184,9 +184,9 @@ Partial Class TimeCalendar
             oDR.MoveFirst()
             While Not oDR.EOF
 
-                oParams = CreateObject("EasyAccess.biz")
-                o = oParams.EASQL("Insert into TimeEntryData values ('" & Replace(Session("LoginID"), "'", "''") & "', '" & Year(oDR.Fields("WorkLogDate").Value) & "-" & Month(oDR.Fields("WorkLogDate").Value) & "-" & Day(oDR.Fields("WorkLogDate").Value) & "', " & Replace((oDR.Fields("HoursWorked").Value), ",", ".") & ")", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                oParams = Nothing
+                bizObject = CreateObject("EasyAccess.biz")
+                o = bizObject.EASQL("Insert into TimeEntryData values ('" & Replace(Session("LoginID"), "'", "''") & "', '" & Year(oDR.Fields("WorkLogDate").Value) & "-" & Month(oDR.Fields("WorkLogDate").Value) & "-" & Day(oDR.Fields("WorkLogDate").Value) & "', " & Replace((oDR.Fields("HoursWorked").Value), ",", ".") & ")", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
                 oDR.MoveNext()
             End While
         End If
@@ -202,9 +202,9 @@ Partial Class TimeCalendar
             oDR.MoveFirst()
             While Not oDR.EOF
 
-                oParams = CreateObject("EasyAccess.biz")
-                o = oParams.EASQL("Insert into TimeEntryData values ('" & Replace(Session("LoginID"), "'", "''") & "', '" & Year(oDR.Fields("WorkLogDate").Value) & "-" & Month(oDR.Fields("WorkLogDate").Value) & "-" & Day(oDR.Fields("WorkLogDate").Value) & "', " & Replace((oDR.Fields("HoursWorked").Value), ",", ".") & ")", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                oParams = Nothing
+                bizObject = CreateObject("EasyAccess.biz")
+                o = bizObject.EASQL("Insert into TimeEntryData values ('" & Replace(Session("LoginID"), "'", "''") & "', '" & Year(oDR.Fields("WorkLogDate").Value) & "-" & Month(oDR.Fields("WorkLogDate").Value) & "-" & Day(oDR.Fields("WorkLogDate").Value) & "', " & Replace((oDR.Fields("HoursWorked").Value), ",", ".") & ")", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                bizObject = Nothing
                 oDR.MoveNext()
             End While
         End If

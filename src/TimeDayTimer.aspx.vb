@@ -553,16 +553,16 @@ PageError:
     ''' store.
     ''' </summary>
     Private Sub SaveSchedule_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveSchedule.Click
-        Dim temp, objRS As Object
+        Dim temp, bizObject As Object
         Dim SQLStr As String
         If Session("Tracing") = "False" Then On Error GoTo PageError
         ' This must produce the same string as Page_Load and SaveDayTimerEntry, or the delete
         ' misses rows saved under a different format.
         SQLStr = Year(CDate(Session("DayTimerDate"))) & "-" & Month(CDate(Session("DayTimerDate"))) & "-" & Day(CDate(Session("DayTimerDate"))) & " 00:00:00"
-        objRS = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' Single quotes in the login ID are doubled, so it's becomes it''s inside the SQL literal.
-        temp = objRS.EASQL("Delete from DayTimer where DayTimerDate = '" & SQLStr & "' And LoginID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
-        objRS = Nothing
+        temp = bizObject.EASQL("Delete from DayTimer where DayTimerDate = '" & SQLStr & "' And LoginID = '" & Replace(Session("LoginID"), "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
         '**********************************
         'Saves the schedule for day timer.
         '**********************************
@@ -655,7 +655,7 @@ PageError:
     ''' It returns 0 if an error is trapped, because that is the function's default Integer value.
     ''' </summary>
     Function SaveDayTimerEntry(ByVal DayTimerEntryPosition As Integer, ByVal Description As Object, ByVal Duration As Object, ByVal EntryType As Object) As Integer
-        Dim objRS As Object
+        Dim bizObject As Object
         ' Each element holds one "column = value" pair. Only indices 0 to 9 are filled, and the
         ' rest stay Nothing.
         Dim strSQL(255)
@@ -688,10 +688,10 @@ PageError:
         strSQL(9) = "LastModifiedBy = '" & Trim(Replace(Session("LoginID"), "'", "''")) & "'"
 
 
-        objRS = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' "DayTimerID" is passed to EASave together with the table name and the column pairs.
-        SaveDayTimerEntry = objRS.EASave("DayTimer", "DayTimerID", strSQL, Session("LoginType"), Session("LoginID"), Session.SessionID)
-        objRS = Nothing
+        SaveDayTimerEntry = bizObject.EASave("DayTimer", "DayTimerID", strSQL, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        bizObject = Nothing
 PageError:
 
     End Function

@@ -197,14 +197,14 @@ ErrorHandler:
 
 		Dim oRst As New ADODB.Recordset
 
-		Dim oConn As Object
+		Dim bizObject As Object
 
-		oConn = CreateObject("EasyAccess.biz")
+		bizObject = CreateObject("EasyAccess.biz")
 
 		'Delete the selected Audit field
-		lngReteurnVal = oConn.EADelete("AuditFields", "FieldAuditID = " & Session("RecordLockAuditID"), Session("LoginType"), Session("LoginID"), Session.SessionID)
+		lngReteurnVal = bizObject.EADelete("AuditFields", "FieldAuditID = " & Session("RecordLockAuditID"), Session("LoginType"), Session("LoginID"), Session.SessionID)
 
-		oConn = Nothing
+		bizObject = Nothing
 
 		'Reset the Datagrid 
 		Session.Remove("AuditingPageIndex")
@@ -264,21 +264,21 @@ ErrorHandler:
 
 		Dim oRst As New ADODB.Recordset
 
-		Dim oConn As Object
-		oConn = CreateObject("EasyAccess.biz")
+		Dim bizObject As Object
+		bizObject = CreateObject("EasyAccess.biz")
 
 
-		oRst = oConn.EAGet("AuditFields", "FieldAuditID", "AuditField = '" & Replace(SelectFieldtoAudit.SelectedItem.Text, "'", "''") & "' And EAModule = '" & Replace(Trim(EAModule.SelectedItem.Text), "'", "''") & "'", 2, "FieldAuditID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+		oRst = bizObject.EAGet("AuditFields", "FieldAuditID", "AuditField = '" & Replace(SelectFieldtoAudit.SelectedItem.Text, "'", "''") & "' And EAModule = '" & Replace(Trim(EAModule.SelectedItem.Text), "'", "''") & "'", 2, "FieldAuditID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
 		If Not oRst.EOF Then
 			oRst.Close()
-			oConn = Nothing
+			bizObject = Nothing
 			'If the field already exist in the listing, Clear the Field Controls and Return
 			Response.Write("<script language=""vbscript"">MsgBox(""This field is already being Audited. Please select another Field."")</script>")
 			Exit Sub
 		Else
 			oRst.Close()
-			oConn = Nothing
+			bizObject = Nothing
 		End If
 
 		Dim strWhere(255) As Object
@@ -287,9 +287,9 @@ ErrorHandler:
 		strWhere(1) = "EAModule = '" & Replace(Trim(EAModule.SelectedItem.Text), "'", "''") & "'"
 
 		'add the field.
-		oConn = CreateObject("EasyAccess.biz")
-		lngReteurnVal = oConn.EASave("AuditFields", "FieldAuditID", strWhere, Session("LoginType"), Session("LoginID"), Session.SessionID)
-		oConn = Nothing
+		bizObject = CreateObject("EasyAccess.biz")
+		lngReteurnVal = bizObject.EASave("AuditFields", "FieldAuditID", strWhere, Session("LoginType"), Session("LoginID"), Session.SessionID)
+		bizObject = Nothing
 
 		'Set the Datagrid Page Index if they campe back to this page
 		Session.Remove("AuditingPageIndex")
@@ -332,19 +332,19 @@ ErrorHandler:
 		Dim myStr As String
 		myStr = Replace(Session("LoginID"), "'", "''")
 
-		Dim oConn As Object
+		Dim bizObject As Object
 		Dim oRst As ADODB.Recordset
 
-		oConn = CreateObject("EasyAccess.biz")
-		oRst = oConn.EAGet("Agents", "Status", "AgentID ='" & myStr & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+		bizObject = CreateObject("EasyAccess.biz")
+		oRst = bizObject.EAGet("Agents", "Status", "AgentID ='" & myStr & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 		If oRst.EOF Then
 			StillLoggedIn = False
 
 			oRst.Close()
-			oConn = Nothing
+			bizObject = Nothing
 
-			oConn = CreateObject("EasyAccess.biz")
-			oRst = oConn.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & myStr & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+			bizObject = CreateObject("EasyAccess.biz")
+			oRst = bizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & myStr & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
 
 			If oRst.EOF Then
 				StillLoggedIn = False
@@ -365,7 +365,7 @@ ErrorHandler:
 		End If
 
 		oRst.Close()
-		oConn = Nothing
+		bizObject = Nothing
 
 		Exit Function
 
@@ -562,11 +562,11 @@ ErrorHandler:
 		'Now get the Table field listing
 		If Trim(EAModule.SelectedItem.Text) <> "" Then
 			'Create object
-			Dim oConn As Object
-			oConn = CreateObject("EasyAccess.biz")
+			Dim bizObject As Object
+			bizObject = CreateObject("EasyAccess.biz")
 
 			'Get the Field Listing
-			oRst = oConn.EASPGet("sp_columns '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
+			oRst = bizObject.EASPGet("sp_columns '" & Replace(EAModule.SelectedItem.Text, "'", "''") & "'", Session("LoginType"), Session("LoginID"), Session.SessionID)
 			oRst.Sort = "COLUMN_NAME Asc"
 
 			SelectFieldtoAudit.Items.Clear()
@@ -579,7 +579,7 @@ ErrorHandler:
 			End While
 
 			oRst.Close()
-			oConn = Nothing
+			bizObject = Nothing
 		End If
 
 		Exit Sub

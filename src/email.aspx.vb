@@ -56,8 +56,8 @@ Public Class email
                 If IsNumeric(Session("RecordLockEMailSettingsID")) Then
                     'populate from the RecordLockID - if the session and the data is good.
                     Dim EVFrs As ADODB.Recordset
-                    Dim EVFc As Object = CreateObject("EasyAccess.biz")
-                    EVFrs = EVFc.EAGet("EMailSettings", "*", "EMailSettingsID = " & Session("RecordLockEMailSettingsID"), 1, "EMailSettingsID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+                    Dim bizObject As Object = CreateObject("EasyAccess.biz")
+                    EVFrs = bizObject.EAGet("EMailSettings", "*", "EMailSettingsID = " & Session("RecordLockEMailSettingsID"), 1, "EMailSettingsID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
                     If EVFrs.EOF = False Then
                         EVFrs.MoveFirst()
                         If IsDBNull(EVFrs.Fields("DeliveryMethod").Value) = False Then DeliveryMethod.Items(0).Text = EVFrs.Fields("DeliveryMethod").Value
@@ -72,7 +72,7 @@ Public Class email
                         DeleteEMailSetting.Enabled = True
                     End If
                     EVFrs.Close()
-                    EVFc = Nothing
+                    bizObject = Nothing
                 End If
             End If
         End If
@@ -222,14 +222,14 @@ L0:
         End If
         AgentID = Replace(Session("LoginID"), "'", "''")
         Dim Results As ADODB.Recordset
-        Dim EVGc As Object = CreateObject("EasyAccess.biz")
-        Results = EVGc.EAGet("Agents", "Status", "AgentID ='" & AgentID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim bizObject As Object = CreateObject("EasyAccess.biz")
+        Results = bizObject.EAGet("Agents", "Status", "AgentID ='" & AgentID & "'", 1, "AgentID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Results.EOF = True Then
             StillLoggedIn = False
             Results.Close()
-            EVGc = Nothing
-            EVGc = CreateObject("EasyAccess.biz")
-            Results = EVGc.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & AgentID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
+            bizObject = CreateObject("EasyAccess.biz")
+            Results = bizObject.EAGet("LDAPLogin", "Status", "LDAPLoginID ='" & AgentID & "'", 1, "LDAPLoginID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Results.EOF = True Then
                 StillLoggedIn = False
             Else
@@ -252,7 +252,7 @@ L0:
             End If
         End If
         Results.Close()
-        EVGc = Nothing
+        bizObject = Nothing
 L0:
     End Function
 
@@ -324,8 +324,8 @@ L0:
         End If
 
         'Populate the datagrid based on the return of information in MyRecordset
-        Dim EVGc As Object = CreateObject("EasyAccess.biz")
-        MyRecordset = EVGc.EAGet("EMailSettings", "*", "1=1", 999, "EMailSettingsID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim bizObject As Object = CreateObject("EasyAccess.biz")
+        MyRecordset = bizObject.EAGet("EMailSettings", "*", "1=1", 999, "EMailSettingsID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Dim ResultCount As Object = MyRecordset.RecordCount
         Dim DataAdapter As New OleDb.OleDbDataAdapter
         Dim DataSet As New Dataset
@@ -360,7 +360,7 @@ L0:
             LastRec = FirstRec + DataGrid1.Items.Count - 1
         End If
         DataAdapter.Dispose()
-        EVGc = Nothing
+        bizObject = Nothing
 L0:
 
     End Sub
@@ -385,9 +385,9 @@ L0:
             Exit Sub
         Else
             Dim dbAction As Object
-            Dim EVSQLc As Object = CreateObject("EasyAccess.biz")
-            dbAction = EVSQLc.EASQL("Delete from EMailSettings where EMailSettingsID = " & Session("RecordLockEMailSettingsID"), Session("LoginType"), Session("LoginID"), Session.SessionID)
-            EVSQLc = Nothing
+            Dim bizObject As Object = CreateObject("EasyAccess.biz")
+            dbAction = bizObject.EASQL("Delete from EMailSettings where EMailSettingsID = " & Session("RecordLockEMailSettingsID"), Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = Nothing
         End If
         OperatingSystem.SelectedIndex = 0
         DeliveryMethod.SelectedIndex = 0

@@ -25,7 +25,7 @@ Partial Class sla
             Session.Abandon()
             Response.Redirect("Login.aspx?SessionTimeout=True")
         End If
-        Dim c As Object
+        Dim bizObject As Object
         Dim I As Object
         Dim rs As New ADODB.Recordset
         Dim SelectedName As String
@@ -53,10 +53,10 @@ Partial Class sla
         If Not IsNothing(ProviderCompany.SelectedItem) And Not Trim(SelectedName) = "" Then
             'Business Unit
             I = 0
-            c = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' Single quotes are doubled so the name stays inside the SQL literal, e.g. O'Neil
             ' becomes O''Neil.
-            rs = c.EAGet("BusinessUnit", "BusinessUnitName", "CompanyName = '" & Replace(SelectedName, "'", "''") & "'", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("BusinessUnit", "BusinessUnitName", "CompanyName = '" & Replace(SelectedName, "'", "''") & "'", 9999, "BusinessUnitName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rs.EOF Then
                 rs.MoveFirst()
                 Do While Not rs.EOF
@@ -69,11 +69,11 @@ Partial Class sla
                 Loop
             End If
             rs.Close()
-            c = Nothing
+            bizObject = Nothing
             'Site
-            c = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' Only sites tied directly to the company are listed, not those under a business unit.
-            rs = c.EAGet("Site", "SiteName", "CompanyName = '" & Replace(SelectedName, "'", "''") & "' AND BusinessUnitName IS NULL", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("Site", "SiteName", "CompanyName = '" & Replace(SelectedName, "'", "''") & "' AND BusinessUnitName IS NULL", 9999, "SiteName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             I = 0
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -87,13 +87,13 @@ Partial Class sla
                 Loop
             End If
             rs.Close()
-            c = Nothing
+            bizObject = Nothing
 
             'Organization
-            c = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' Each deeper level also excludes rows tied to any level above it, so only entries
             ' directly under the company appear.
-            rs = c.EAGet("Organization", "OrganizationName", "CompanyName = '" & Replace(SelectedName, "'", "''") & "' AND BusinessUnitName IS NULL AND SiteName IS NULL", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rs = bizObject.EAGet("Organization", "OrganizationName", "CompanyName = '" & Replace(SelectedName, "'", "''") & "' AND BusinessUnitName IS NULL AND SiteName IS NULL", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             I = 0
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -107,11 +107,11 @@ Partial Class sla
                 Loop
             End If
             rs.Close()
-            c = Nothing
+            bizObject = Nothing
 
             'Department
-            c = CreateObject("EasyAccess.biz")
-            rs = c.EAGet("Department", "DepartmentName", "CompanyName = '" & Replace(SelectedName, "'", "''") & "' AND BusinessUnitName IS NULL AND SiteName IS NULL and OrganizationName IS NULL", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bizObject = CreateObject("EasyAccess.biz")
+            rs = bizObject.EAGet("Department", "DepartmentName", "CompanyName = '" & Replace(SelectedName, "'", "''") & "' AND BusinessUnitName IS NULL AND SiteName IS NULL and OrganizationName IS NULL", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             I = 0
             If Not rs.EOF Then
                 rs.MoveFirst()
@@ -125,13 +125,13 @@ Partial Class sla
                 Loop
             End If
             rs.Close()
-            c = Nothing
+            bizObject = Nothing
         End If
         'Contact
-        c = CreateObject("EasyAccess.biz")
+        bizObject = CreateObject("EasyAccess.biz")
         ' Unlike the lists above, this query runs even when the selected name is blank. It lists
         ' ContactID values and filters on DepartmentID rather than a department name.
-        rs = c.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(SelectedName, "'", "''") & "' AND BusinessUnitName IS NULL AND SiteName IS NULL and OrganizationName IS NULL AND DepartmentID IS NULL", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        rs = bizObject.EAGet("Contact", "ContactID", "CompanyName = '" & Replace(SelectedName, "'", "''") & "' AND BusinessUnitName IS NULL AND SiteName IS NULL and OrganizationName IS NULL AND DepartmentID IS NULL", 9999, "ContactID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         I = 0
         If Not rs.EOF Then
             rs.MoveFirst()
@@ -145,7 +145,7 @@ Partial Class sla
             Loop
         End If
         rs.Close()
-        c = Nothing
+        bizObject = Nothing
         ' Focus moves to the next level down, the business unit list.
         SetFocus(ProviderBusinessUnit)
 L0:

@@ -125,7 +125,7 @@ PROC_ERR:
     Private Sub ProviderSite_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ProviderSite.SelectedIndexChanged
         ' `This procedure populates Drop Down List Boxes dynamically
         Dim myCounter
-        Dim myKey
+        Dim bizObject
         Dim rsList As New ADODB.Recordset
 
         If Session("Tracing") = "False" Then On Error GoTo PROC_ERR
@@ -153,11 +153,11 @@ PROC_ERR:
 
         If Not IsNothing(ProviderSite.SelectedItem) And Trim(mySite) <> "" Then
             myCounter = 0
-            myKey = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' The site-or-company test is bracketed, so the business unit and site conditions
             ' apply to every row. No Value is set, so each
             ' item's value falls back to its name.
-            rsList = myKey.EAGet("Organization", "OrganizationName", "(SiteName = '" & Replace(Trim(mySite), "'", "''") & "' OR CompanyName = '" & Replace(myCompany, "'", "''") & "') and (BusinessUnitName = '" & Replace(myBusinessUnit, "'", "''") & "'OR BusinessUnitName IS NULL) AND (SiteName = '" & Replace(mySite, "'", "''") & "' OR SiteName IS NULL)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rsList = bizObject.EAGet("Organization", "OrganizationName", "(SiteName = '" & Replace(Trim(mySite), "'", "''") & "' OR CompanyName = '" & Replace(myCompany, "'", "''") & "') and (BusinessUnitName = '" & Replace(myBusinessUnit, "'", "''") & "'OR BusinessUnitName IS NULL) AND (SiteName = '" & Replace(mySite, "'", "''") & "' OR SiteName IS NULL)", 9999, "OrganizationName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rsList.EOF Then
                 rsList.MoveFirst()
                 While Not rsList.EOF
@@ -170,12 +170,12 @@ PROC_ERR:
                 End While
             End If
             rsList.Close()
-            myKey = Nothing
+            bizObject = Nothing
 
             myCounter = 0
-            myKey = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' Only departments at the site that belong to no organization are listed.
-            rsList = myKey.EAGet("Department", "DepartmentID, DepartmentName", "SiteName = '" & Replace(Trim(mySite), "'", "''") & "' AND OrganizationID = 0", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rsList = bizObject.EAGet("Department", "DepartmentID, DepartmentName", "SiteName = '" & Replace(Trim(mySite), "'", "''") & "' AND OrganizationID = 0", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rsList.EOF Then
                 rsList.MoveFirst()
                 While Not rsList.EOF
@@ -189,7 +189,7 @@ PROC_ERR:
                 End While
             End If
             rsList.Close()
-            myKey = Nothing
+            bizObject = Nothing
         End If
 
         ' Focus moves on to the organization list.
@@ -204,7 +204,7 @@ PROC_ERR:
     Private Sub ProviderOrganization_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ProviderOrganization.SelectedIndexChanged
         ' `This procedure populates Drop Down List Boxes dynamically
         Dim myCounter
-        Dim myKey
+        Dim bizObject
         Dim rsList As New ADODB.Recordset
 
         If Session("Tracing") = "False" Then On Error GoTo PROC_ERR
@@ -229,10 +229,10 @@ PROC_ERR:
 
         If Not IsNothing(ProviderOrganization.SelectedItem) And Trim(myOrganization) <> "" Then
             myCounter = 0
-            myKey = CreateObject("EasyAccess.biz")
+            bizObject = CreateObject("EasyAccess.biz")
             ' Departments are matched by organization name only, so the value of each item is its
             ' name rather than an ID.
-            rsList = myKey.EAGet("Department", "DepartmentName", "OrganizationName = '" & Replace(Trim(myOrganization), "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            rsList = bizObject.EAGet("Department", "DepartmentName", "OrganizationName = '" & Replace(Trim(myOrganization), "'", "''") & "'", 9999, "DepartmentName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not rsList.EOF Then
                 rsList.MoveFirst()
                 While Not rsList.EOF
@@ -245,7 +245,7 @@ PROC_ERR:
                 End While
             End If
             rsList.Close()
-            myKey = Nothing
+            bizObject = Nothing
         End If
 
         ' Focus moves on to the department list.

@@ -37,9 +37,9 @@ Partial Class sla
             On Error GoTo SubExit
         End If
         Dim myRecordSet As New ADODB.Recordset
-        Dim Fn As Object
-        Fn = CreateObject("EasyAccess.biz")
-        myRecordSet = Fn.EAGet("SLA", "*", "1=1", 99999, "SLAID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Dim bizObject As Object
+        bizObject = CreateObject("EasyAccess.biz")
+        myRecordSet = bizObject.EAGet("SLA", "*", "1=1", 99999, "SLAID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         Dim Mydata As Object
         ' This is the total across all pages. It is read before the fill and shown as the "of"
         ' figure, while Items.Count holds only the current page.
@@ -109,7 +109,7 @@ Partial Class sla
             NumFoundLabel.ForeColor = Drawing.Color.White
         End If
         DataAdapter.Dispose()
-        Fn = Nothing
+        bizObject = Nothing
 SubExit:
     End Sub
 End Class
