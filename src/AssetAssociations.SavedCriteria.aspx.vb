@@ -47,7 +47,7 @@ Partial Public Class AssetAssociations
                 TempModule = "TaskWorkLog"
             End If
             myBiz = CreateObject("EasyAccess.biz")
-            If Not CBool(myBiz.CheckCriteria(TempModule, TempSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)) Then
+            If Not IsPlainCriteria(SearchCriteria.Text) OrElse Not CBool(myBiz.CheckCriteria(TempModule, TempSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " The Advanced Search Criteria is invalid. Please use valid SQL Where clause syntax.") & """, vbInformation, """ & Session("MsgBoxTitle") & """" & "</" & "script>"
                 Exit Sub
             End If

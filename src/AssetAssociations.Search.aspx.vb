@@ -50,7 +50,7 @@ Partial Public Class AssetAssociations
             bIsValid = True
         Else
             oBiz = CreateObject("EasyAccess.biz")
-            bIsValid = oBiz.CheckCriteria(sModule, PreSavedSearch, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bIsValid = IsPlainCriteria(PreSavedSearch) AndAlso oBiz.CheckCriteria(sModule, PreSavedSearch, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             oBiz = Nothing
             If bIsValid = False Then
