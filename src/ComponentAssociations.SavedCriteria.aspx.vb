@@ -50,7 +50,7 @@ Partial Public Class ComponentAssociations
             'tests a non returning statement to see if syntax is ok
             objEAHelper = CreateObject("EasyAccess.biz")
 
-            If Not objEAHelper.CheckCriteria(strSQLSyntax, strTestSQL, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
+            If Not IsPlainCriteria(SearchCriteria.Text) OrElse Not objEAHelper.CheckCriteria(strSQLSyntax, strTestSQL, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " Advanced Search Criteria is invalid. Please use Valid SQL Where Clause Syntax.") & """, vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
                 Exit Sub
             End If

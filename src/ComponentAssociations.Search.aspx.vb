@@ -59,7 +59,7 @@ Partial Public Class ComponentAssociations
             boolIsSearchCriteriaValid = True
         Else
             objZero = CreateObject("EasyAccess.biz")
-            boolIsSearchCriteriaValid = objZero.CheckCriteria(strModuleName, strGeneratedSearchCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+            boolIsSearchCriteriaValid = IsPlainCriteria(strGeneratedSearchCriteria) AndAlso objZero.CheckCriteria(strModuleName, strGeneratedSearchCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             objZero = Nothing
             If boolIsSearchCriteriaValid = False Then
                 Session.Remove("ComponentAssociationSearchCriteria")
