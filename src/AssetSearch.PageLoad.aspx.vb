@@ -280,9 +280,9 @@ Partial Public Class AssetSearch
         End If
         If Not IsNothing(AdvancedSearchCriteria.Text) And Trim(AdvancedSearchCriteria.Text) <> "" Then
             If Len(CriteriaString) < 1 Then
-                CriteriaString = AdvancedSearchCriteria.Text
+                CriteriaString = "(" & AdvancedSearchCriteria.Text & ")"
             Else
-                CriteriaString = CriteriaString & " And " & AdvancedSearchCriteria.Text
+                CriteriaString = CriteriaString & " And (" & AdvancedSearchCriteria.Text & ")"
             End If
         End If
 
@@ -334,7 +334,7 @@ Partial Public Class AssetSearch
         If Not IsNothing(AdvancedSearchCriteria.Text) And Trim(AdvancedSearchCriteria.Text) <> "" Then
             SelectString = AdvancedSearchCriteria.Text & " and 1=2"
             Obj = CreateObject("EasyAccess.biz")
-            If Not Obj.CheckCriteria("Asset", SelectString, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
+            If Not IsPlainCriteria(AdvancedSearchCriteria.Text) OrElse Not Obj.CheckCriteria("Asset", SelectString, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " The Advanced Search Criteria is invalid. Please use standard SQL Where clause syntax.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub
             End If

@@ -51,7 +51,7 @@ Partial Public Class AssetSearch
         If Not IsNothing(AdvancedSearchCriteria.Text) And Not Trim(AdvancedSearchCriteria.Text) = "" Then
             QuickSearchCriteria = AdvancedSearchCriteria.Text
             objBiz = CreateObject("EasyAccess.biz")
-            If Not objBiz.CheckCriteria("Asset", QuickSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
+            If Not IsPlainCriteria(QuickSearchCriteria) OrElse Not objBiz.CheckCriteria("Asset", QuickSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " The Advanced Search Criteria is invalid. Please using SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 BindData()  'change 365 - SessionLost
                 Exit Sub
@@ -69,7 +69,7 @@ Partial Public Class AssetSearch
         If Not IsNothing(PreSavedCriteria.SelectedItem) AndAlso Not Trim(PreSavedCriteria.SelectedItem.Text) = "" Then
             PreSavedSearchCriteria = PreSavedCriteria.SelectedItem.Text
             objBiz = CreateObject("EasyAccess.biz")
-            If Not objBiz.CheckCriteria("Asset", PreSavedSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
+            If Not IsPlainCriteria(PreSavedSearchCriteria) OrElse Not objBiz.CheckCriteria("Asset", PreSavedSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " The Advanced Search Criteria is invalid. Please using SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 BindData()  'change 365 - SessionLost
                 Exit Sub
