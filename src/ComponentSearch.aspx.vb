@@ -331,7 +331,7 @@ Partial Public Class ComponentSearch
             BizCriteria = AdvancedSearchCriteria.Text
 
             biz = CreateObject("EasyAccess.biz")
-            If Not CBool(biz.CheckCriteria("Component", BizCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)) Then
+            If Not IsPlainCriteria(BizCriteria) OrElse Not CBool(biz.CheckCriteria("Component", BizCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ &
                                     Application(Session("Language") & " The Advanced Search Criteria is invalid. Please use standard SQL Where clause syntax.") &
                                     """, vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
@@ -444,7 +444,7 @@ ErrorHandler:
             SearchCriteria = AdvancedSearchCriteria.Text
 
             Dim biz As Object = CreateObject("EasyAccess.biz")
-            AdvCriteriaEval = biz.CheckCriteria("Component", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            AdvCriteriaEval = IsPlainCriteria(SearchCriteria) AndAlso biz.CheckCriteria("Component", SearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
             biz = Nothing
             If Not AdvCriteriaEval Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ &
@@ -460,7 +460,7 @@ ErrorHandler:
             Dim PreCriteria As String
             PreCriteria = PreSavedCriteria.SelectedItem.Text
             Dim biz As Object = CreateObject("EasyAccess.biz")
-            If Not CBool(biz.CheckCriteria("Component", PreCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)) Then
+            If Not IsPlainCriteria(PreCriteria) OrElse Not CBool(biz.CheckCriteria("Component", PreCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " The Predefined Advanced Search Criteria is invalid. Please using SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
                 BindData()
                 Exit Sub
