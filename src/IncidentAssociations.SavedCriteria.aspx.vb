@@ -39,7 +39,7 @@ Partial Public Class IncidentAssociations
             End If
 
             oSearch = CreateObject("BizDataSet")
-            If Not oSearch.CheckCriteria([Module], TestSearch, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
+            If Not IsPlainCriteria(SearchCriteria.Text) OrElse Not oSearch.CheckCriteria([Module], TestSearch, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " The Advanced Search Criteria is Invalid. Please use standard SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub
             End If

@@ -61,7 +61,7 @@ Partial Public Class IncidentAssociations
         Else
             Dim objBiz As Object
             objBiz = CreateObject("BizClass.NET")
-            success = objBiz.CheckCriteria(ModuleName, SearchCriteria2, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            success = IsPlainCriteria(SearchCriteria2) AndAlso objBiz.CheckCriteria(ModuleName, SearchCriteria2, Session("LoginType"), Session("LoginID"), Session.SessionID)
             objBiz = Nothing
             If success = False Then
                 Session.Remove("IncidentAssociationSearchCriteria")

@@ -356,6 +356,10 @@ Public Class IncidentTests
         s.PostBack("IncidentAssociations.aspx", Fields("EAModule", "Problem"), eventTarget:="EAModule")
         s.PostBack("IncidentAssociations.aspx", Fields("EAModule", "Problem", "SearchCriteria", "ProblemID = " & problem), "SaveCriteria")
         Dim criterion = CStr(Db("SELECT CriteriaID FROM SearchCriteria WHERE EAModule = 'Problem' AND AgentID = 'admin' AND Criteria = @p0", "ProblemID = " & problem))
+        ' A criterion that reads another table is refused and not saved.
+        Dim reader = "ProblemID in (select ProblemID from Problem where ProblemID = " & problem & ")"
+        AssertMsgBox(s.PostBack("IncidentAssociations.aspx", Fields("EAModule", "Problem", "SearchCriteria", reader), "SaveCriteria"), "The Advanced Search Criteria is")
+        Assert.Equal(0L, CLng(Db("SELECT count(*) FROM SearchCriteria WHERE Criteria = @p0", reader)))
         s.GetPage("IncidentAssociations.aspx")
         s.PostBack("IncidentAssociations.aspx", Fields("EAModule", "Problem"), eventTarget:="EAModule")
         Dim html = s.PostBack("IncidentAssociations.aspx", Fields("EAModule", "Problem", "PreSavedCriteria", criterion, "SearchCriteria", ""), "Search")
