@@ -26,7 +26,7 @@ Partial Class ProblemAssociations
             strSearchCriteria = SearchCriteria.Text & " and 1=2"
             strSelect = EAModule.SelectedItem.Text
             obj = CreateObject("EasyAccess.biz")
-            If Not obj.CheckCriteria(strSelect, strSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
+            If Not IsPlainCriteria(SearchCriteria.Text) OrElse Not obj.CheckCriteria(strSelect, strSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox "" The Advanced Search Criteria is invalid. Please use valid SQL Where clause syntax. "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub
             End If

@@ -55,7 +55,7 @@ Partial Public Class ProblemAssociations
         Else
             Dim bizObject As Object
             bizObject = CreateObject("EasyAccess.biz")
-            vErrorFlag = bizObject.CheckCriteria(vModuleName, vSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            vErrorFlag = IsPlainCriteria(vSearchCriteria) AndAlso bizObject.CheckCriteria(vModuleName, vSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
             bizObject = Nothing
             If vErrorFlag = False Then
                 Session.Remove("ProblemAssociationSearchCriteria")
