@@ -30,7 +30,7 @@ Partial Public Class KnownErrorAssociations
             strSQLWhere = SearchCriteria.Text & " and 1=2"
             strEAModule = EAModule.SelectedItem.Text
             objBiz = CreateObject("EasyAccess.biz")
-            If Not objBiz.CheckCriteria(strEAModule, strSQLWhere, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
+            If Not IsPlainCriteria(SearchCriteria.Text) OrElse Not objBiz.CheckCriteria(strEAModule, strSQLWhere, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 'Error Message.
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " The Advanced Search Criteria is invalid. Please using SQL Where clause syntax.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub

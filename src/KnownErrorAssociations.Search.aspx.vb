@@ -53,7 +53,7 @@ Partial Public Class KnownErrorAssociations
             CheckOk = 1
         Else
             oBiz = CreateObject("EasyAccess.biz")
-            CheckOk = oBiz.CheckCriteria(vTableName, vPreCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
+            CheckOk = IsPlainCriteria(vPreCriteria) AndAlso oBiz.CheckCriteria(vTableName, vPreCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)
             oBiz = Nothing
             If Not CheckOk Then
                 Session.Remove("KnownErrorAssociationSearchCriteria")
