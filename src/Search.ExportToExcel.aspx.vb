@@ -208,6 +208,10 @@ Partial Public Class Search
         End If
         'Preserved Criteria
         If (Not IsNothing(Me.PreSavedCriteria.SelectedItem)) AndAlso (Trim(Me.PreSavedCriteria.SelectedItem.Text) <> "") Then
+            If Not IsPlainCriteria(PreSavedCriteria.Text) Then
+                ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " The Advanced Search Criteria is invalid. Please use standard SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+                Exit Sub
+            End If
             If (SearchStr = "") Or (SearchStr = "Not ") Then
                 SearchStr = SearchStr & " " & PreSavedCriteria.Text
             Else

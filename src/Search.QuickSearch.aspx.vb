@@ -280,6 +280,10 @@ Partial Public Class Search
 
         If Not IsNothing(PreSavedCriteria.SelectedItem) Then
             If Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
+                If Not IsPlainCriteria(PreSavedCriteria.Text) Then
+                    ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " The Advanced Search Criteria is invalid. Please use standard SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+                    Exit Sub
+                End If
                 If strBuildCriteria = "" Or strBuildCriteria = "Not " Then
 
                     strBuildCriteria = strBuildCriteria & " " & PreSavedCriteria.Text

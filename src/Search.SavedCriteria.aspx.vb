@@ -60,6 +60,10 @@ PROC_ERR:
         If IsNothing(AdvancedSearchCriteria) = True Or Trim(AdvancedSearchCriteria.Text) = "" Then
             Exit Sub
         End If
+        If Not IsPlainCriteria(AdvancedSearchCriteria.Text) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " The Advanced Search Criteria is invalid. Please use standard SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+            Exit Sub
+        End If
 
         Dim lintReturn As String
         Dim lstrLoginID As String
