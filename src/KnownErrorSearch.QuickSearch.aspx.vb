@@ -61,7 +61,7 @@ Partial Public Class KnownErrorSearch
             Dim obj As Object
             TestCriteriaString = AdvancedSearchCriteria.Text & " and 1=2"
             obj = CreateObject("EasyAccess.biz")
-            If CBool(obj.CheckCriteria("KnownError", TestCriteriaString, Session("LoginType"), Session("LoginID"), Session.SessionID)) <> True Then
+            If Not IsPlainCriteria(AdvancedSearchCriteria.Text) OrElse CBool(obj.CheckCriteria("KnownError", TestCriteriaString, Session("LoginType"), Session("LoginID"), Session.SessionID)) <> True Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " The Advanced Search Criteria is invalid. Please specify valid SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub
             End If
@@ -216,6 +216,10 @@ Partial Public Class KnownErrorSearch
 
         If Not IsNothing(PreSavedCriteria) Then
             If Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
+                If Not IsPlainCriteria(PreSavedCriteria.SelectedItem.Text) Then
+                    ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " The Advanced Search Criteria is invalid. Please specify valid SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+                    Exit Sub
+                End If
                 If SearchCriteriaString = "" Or SearchCriteriaString = "Not " Then
                     SearchCriteriaString = SearchCriteriaString & "(" & PreSavedCriteria.SelectedItem.Text & ")"
                 Else

@@ -18,7 +18,7 @@ Partial Class KnownErrorSearch
             strCriteriaList = AdvancedSearchCriteria.Text & " and 1=2"
 
             oCriteria = CreateObject("EasyAccess.biz")
-            If CBool(oCriteria.CheckCriteria("KnownError", strCriteriaList, Session("LoginType"), Session("LoginID"), Session.SessionID)) = False Then
+            If Not IsPlainCriteria(AdvancedSearchCriteria.Text) OrElse CBool(oCriteria.CheckCriteria("KnownError", strCriteriaList, Session("LoginType"), Session("LoginID"), Session.SessionID)) = False Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " The Advanced Search Criteria is invalid. Please use valid SQL Where Clause Syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub
             End If
