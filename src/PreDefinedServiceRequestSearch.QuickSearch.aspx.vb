@@ -27,7 +27,7 @@ Partial Public Class PreDefinedServiceRequestSearch
 
             Dim bizobject As Object
             bizobject = CreateObject("EasyAccess.biz")
-            If bizobject.CheckCriteria("Incident", Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID) = False Then
+            If Not IsPlainCriteria(Criteria) OrElse bizobject.CheckCriteria("Incident", Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID) = False Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " The Advanced Search Criteria is invalid. Please using SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 BindData()
                 Exit Sub
@@ -88,6 +88,11 @@ Partial Public Class PreDefinedServiceRequestSearch
 
 
         If Not IsNothing(PreSavedCriteria) AndAlso Not IsNothing(PreSavedCriteria.SelectedItem) AndAlso Trim(PreSavedCriteria.SelectedItem.Text) <> "" Then
+            If Not IsPlainCriteria(PreSavedCriteria.SelectedItem.Text) Then
+                ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " The Advanced Search Criteria is invalid. Please using SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+                BindData()
+                Exit Sub
+            End If
             If Len(IncidentCriteria) < 1 Then
                 IncidentCriteria = "(" & PreSavedCriteria.SelectedItem.Text & ")"
             Else
