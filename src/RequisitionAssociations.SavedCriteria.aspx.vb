@@ -29,7 +29,7 @@ Partial Public Class RequisitionAssociations
                 sEAModule = "TaskWorkLog"
             End If
             bizObject = CreateObject("EasyAccess.biz")
-            If Not bizObject.CheckCriteria(sEAModule, sSearch, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
+            If Not IsPlainCriteria(SearchCriteria.Text) OrElse Not bizObject.CheckCriteria(sEAModule, sSearch, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Advanced Search Criteria is invalid. Please use Valid SQL Where Clause Syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
                 Exit Sub
             End If

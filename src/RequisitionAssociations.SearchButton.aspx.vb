@@ -54,7 +54,7 @@ Partial Public Class RequisitionAssociations
             Checked = True
         Else
             Bizobject = CreateObject("EasyAccess.biz")
-            Checked = Bizobject.CheckCriteria(ModuleType, UserCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            Checked = IsPlainCriteria(UserCriteria) AndAlso Bizobject.CheckCriteria(ModuleType, UserCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
             Bizobject = Nothing
             If Checked = False Then
                 Session.Remove("RequisitionAssociationSearchCriteria")
