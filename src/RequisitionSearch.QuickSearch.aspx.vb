@@ -41,12 +41,19 @@ Partial Public Class RequisitionSearch
             strCpy = AdvancedSearchCriteria.Text + " and 1=2"
             Dim oBiz As Object = CreateObject("EasyAccess.biz")
 
-            If Not CBool(oBiz.CheckCriteria("Requisition", strCpy, Session("LoginType"), Session("LoginID"), Session.SessionID)) Then
+            If Not IsPlainCriteria(AdvancedSearchCriteria.Text) OrElse Not CBool(oBiz.CheckCriteria("Requisition", strCpy, Session("LoginType"), Session("LoginID"), Session.SessionID)) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & _
                   Application.Item(Session("Language") & " The Advanced Search Criteira is invalid. It must be valid SQL Where-Clause syntax.") & _
                   " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub
             End If
+        End If
+
+        If Not IsPlainCriteria(PreSavedCriteria.SelectedItem.Text) Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & _
+              Application.Item(Session("Language") & " The Advanced Search Criteira is invalid. It must be valid SQL Where-Clause syntax.") & _
+              " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+            Exit Sub
         End If
 
         Session.Remove("OpenIncidentRedirect")
