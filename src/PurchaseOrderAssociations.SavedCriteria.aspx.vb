@@ -22,7 +22,7 @@ Partial Public Class PurchaseOrderAssociations
             sSql = sSql & " and 1=2"
             Dim sModule As String = EAModule.SelectedItem.Text
             oComp = CreateObject("EasyAccess.biz")
-            If CBool(oComp.CheckCriteria(sModule, sSql, Session("LoginType"), Session("LoginID"), Session.SessionID)) = False Then
+            If Not IsPlainCriteria(SearchCriteria.Text) OrElse CBool(oComp.CheckCriteria(sModule, sSql, Session("LoginType"), Session("LoginID"), Session.SessionID)) = False Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Advanced Search Criteria is invalid. Please use Valid SQL Where Clause Syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub
             End If

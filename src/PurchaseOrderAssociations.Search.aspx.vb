@@ -51,7 +51,7 @@ Partial Class PurchaseOrderAssociations
             ErrorFound = True
         Else
             AdvancedSearch = CreateObject("EasyAccess.biz")
-            ErrorFound = AdvancedSearch.CheckCriteria(EAModuleName, FinalSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            ErrorFound = IsPlainCriteria(FinalSearchCriteria) AndAlso AdvancedSearch.CheckCriteria(EAModuleName, FinalSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
             AdvancedSearch = Nothing
             If ErrorFound = False Then
                 Session.Remove("PurchaseOrderAssociationSearchCriteria")
