@@ -42,7 +42,7 @@ If Not IsNothing(SearchCriteria.Text) And Trim(SearchCriteria.Text) <> "" Then
 	Dim MyObject
 	MyObject = CreateObject("EasyAccess.biz")
 	'call the method here that will check that our criteria matches the correct syntax
-    If Not MyObject.CheckCriteria(newEAModule, newsearchcriteria, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
+    If Not IsPlainCriteria(SearchCriteria.Text) OrElse Not MyObject.CheckCriteria(newEAModule, newsearchcriteria, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
         ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Advanced Search Criteria is invalid. Please use valid SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
         Exit sub
     end if

@@ -63,7 +63,7 @@ Partial Public Class SLAAssociations
         Else
 
             bizObject = CreateObject("EasyAccess.biz")
-            CriteriaIsValid = bizObject.CheckCriteria(ModuleIsSelected, WhereClause, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            CriteriaIsValid = IsPlainCriteria(WhereClause) AndAlso bizObject.CheckCriteria(ModuleIsSelected, WhereClause, Session("LoginType"), Session("LoginID"), Session.SessionID)
             bizObject = Nothing
             If Not CriteriaIsValid Then
                 Session.Remove("SLAAssociationSearchCriteria")
