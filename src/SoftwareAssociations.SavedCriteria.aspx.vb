@@ -41,7 +41,7 @@ Partial Public Class SoftwareAssociations
                 End If
 
                 EAObject = CreateObject("EasyAccess.biz")
-                If Not EAObject.CheckCriteria(EAModuleText, WhereClause, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
+                If Not IsPlainCriteria(SearchCriteria.Text) OrElse Not EAObject.CheckCriteria(EAModuleText, WhereClause, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                     ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application(Session("Language") & " The Advanced Search Criteria is invalid. Please use valid SQL Where clause syntax.") & """, vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
                     Exit Sub
                 End If

@@ -69,7 +69,7 @@ Partial Public Class SoftwareAssociations
 
             bizObject = CreateObject("EasyAccess.biz")
             'Check if the criteria is well formed and has the correct syntax.
-            alpha_flag = bizObject.CheckCriteria(ModuleName, Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            alpha_flag = IsPlainCriteria(Criteria) AndAlso bizObject.CheckCriteria(ModuleName, Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
             bizObject = Nothing
             If alpha_flag = False Then
                 Session.Remove("SoftwareAssociationSearchCriteria")
