@@ -749,7 +749,7 @@ Public Class SoftwareSearch
         Else
             Dim CriteriaString As String = AdvancedSearchCriteria.Text & " and 1=2"
             bizObj = CreateObject("EasyAccess.biz")
-            Dim Tester As Boolean = bizObj.CheckCriteria("Software", CriteriaString, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            Dim Tester As Boolean = IsPlainCriteria(AdvancedSearchCriteria.Text) AndAlso bizObj.CheckCriteria("Software", CriteriaString, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             If Tester = False Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " The Advanced Search Criteria is invalid. Please use standard SQL Where clause syntax.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
@@ -981,6 +981,10 @@ ErrorHandler:
 
         If Trim(AdvancedSearchCriteria.Text).Length = 0 Then
         Else
+            If Not IsPlainCriteria(AdvancedSearchCriteria.Text) Then
+                ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " The Advanced Search Criteria is invalid. Please use standard SQL Where clause syntax.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
+                Exit Sub
+            End If
             If WhereClause = "" Then
                 WhereClause = "(" & Trim(AdvancedSearchCriteria.Text) & ")"
             Else
