@@ -139,7 +139,7 @@ Err_Renamed:
             Criteria = SearchCriteria.Text & " and 1=2"
             SelectedModule = EAModule.SelectedItem.Text
             biz = CreateObject("EasyAccess.biz")
-            returned_data2 = biz.CheckCriteria(SelectedModule, Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            returned_data2 = IsPlainCriteria(SearchCriteria.Text) AndAlso biz.CheckCriteria(SelectedModule, Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
             biz = Nothing
             If CBool(returned_data2) = False Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application.Item(Session("Language") & " The Advanced Search Criteria is invalid. Please using SQL Where clause syntax.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"

@@ -59,7 +59,7 @@ Partial Class KnowledgebaseAssociations
             GoAhead = True
         Else
             oGet = CreateObject("EasyAccess.biz")
-            GoAhead = oGet.CheckCriteria([Module], whereClause, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            GoAhead = IsPlainCriteria(whereClause) AndAlso oGet.CheckCriteria([Module], whereClause, Session("LoginType"), Session("LoginID"), Session.SessionID)
             oGet = Nothing
 
             If GoAhead = False Then
