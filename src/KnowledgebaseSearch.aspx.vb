@@ -1009,7 +1009,7 @@ UnexpectedError:
         If Not (IsNothing(AdvancedSearchCriteria.Text)) And (Trim(AdvancedSearchCriteria.Text) <> "") Then
             DateCriteriaString = AdvancedSearchCriteria.Text & " and 1=2"
             BizObj = CreateObject("EasyAccess.biz")
-            If Not (BizObj.CheckCriteria("Knowledgebase", DateCriteriaString, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)) Then
+            If Not IsPlainCriteria(AdvancedSearchCriteria.Text) OrElse Not (BizObj.CheckCriteria("Knowledgebase", DateCriteriaString, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID)) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session.Item("Language") & " The Advanced Search Criteria is invalid. Please using SQL Where clause syntax.") & " "", vbInformation, """ & Session.Item("MsgBoxTitle") & """</script>"
                 Exit Sub
             End If
