@@ -35,7 +35,7 @@ Partial Class ChangeSearch
         If Not IsNothing(AdvancedSearchCriteria.Text) And Trim(AdvancedSearchCriteria.Text) <> "" Then
             WS_DAS = AdvancedSearchCriteria.Text & " and 1=2"
             EasyAccessBiz = CreateObject("EasyAccess.biz")
-            CheckLogic = EasyAccessBiz.CheckCriteria("Change", WS_DAS, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            CheckLogic = IsPlainCriteria(AdvancedSearchCriteria.Text) AndAlso EasyAccessBiz.CheckCriteria("Change", WS_DAS, Session("LoginType"), Session("LoginID"), Session.SessionID)
             If Not CheckLogic Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  """ & Application.Item(Session("Language") & " The Advanced Search Criteria is invalid. Please using SQL Where clause syntax.") & """, vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub

@@ -603,6 +603,7 @@ Public Class ChangeTests
         s.GetPage("ChangeSearch.aspx")
         Assert.Contains("ChangeID is not a Numeric", Message(s.PostBack("ChangeSearch.aspx", Fields("ChangeID", "12a"), "QuickSearch")))
         Assert.Contains("Advanced Search Criteria is invalid", Message(s.PostBack("ChangeSearch.aspx", Fields("ChangeID", "", "AdvancedSearchCriteria", "Summary = = 'x'"), "QuickSearch")))
+        Assert.Contains("Advanced Search Criteria is invalid", Message(s.PostBack("ChangeSearch.aspx", Fields("ChangeID", "", "AdvancedSearchCriteria", "ContactID in (select AgentID from Agents)"), "QuickSearch")))
         s.GetPage("TaskSearch.aspx")
         Assert.Contains("Advanced Search Criteria is invalid", Message(s.PostBack("TaskSearch.aspx", Fields("AdvancedSearchCriteria", "Summery = 'x'"), "QuickSearch")))
 
