@@ -41,7 +41,7 @@ Partial Public Class ChangeAssociations
                 FullSearchCriteria = SearchCriteria.Text & " and 1=2"
                 EAModuleName = EAModule.SelectedItem.Text
                 BizObj = CreateObject("EasyAccess.biz")
-                If Not BizObj.CheckCriteria(EAModuleName, FullSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
+                If Not IsPlainCriteria(SearchCriteria.Text) OrElse Not BizObj.CheckCriteria(EAModuleName, FullSearchCriteria, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                     ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " Advanced Search Criteria is invalid. Please use Valid SQL Where Clause Syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
                     Exit Sub
                 End If

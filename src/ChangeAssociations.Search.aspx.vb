@@ -62,7 +62,7 @@ Partial Public Class ChangeAssociations
 
             Dim objEAObject As Object
             objEAObject = CreateObject("EasyAccess.biz")
-            boolCriteriaOK = objEAObject.CheckCriteria(ModuleName, SQLWhere, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            boolCriteriaOK = IsPlainCriteria(SQLWhere) AndAlso objEAObject.CheckCriteria(ModuleName, SQLWhere, Session("LoginType"), Session("LoginID"), Session.SessionID)
             objEAObject = Nothing
             If boolCriteriaOK = False Then
                 Session.Remove("ChangeAssociationSearchCriteria")
