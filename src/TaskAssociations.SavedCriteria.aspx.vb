@@ -40,7 +40,7 @@ Partial Class TaskAssociations
             SearchCriteria1 = SearchCriteria.Text & " and 1=2"
             EAModule1 = EAModule.SelectedItem.Text
             EAContext = CreateObject("EasyAccess.biz")
-            If Not EAContext.CheckCriteria(EAModule1, SearchCriteria1, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
+            If Not IsPlainCriteria(SearchCriteria.Text) OrElse Not EAContext.CheckCriteria(EAModule1, SearchCriteria1, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 'An invalid Search criteria has been passed. Warn the User.
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " Advanced Search Criteria is invalid. Please use standard SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub

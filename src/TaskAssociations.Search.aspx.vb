@@ -64,7 +64,7 @@ Partial Class TaskAssociations
             Valid = True
         Else
             Dim oValid As Object = CreateObject("EasyAccess.biz")
-            Valid = oValid.CheckCriteria(EASearch, Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            Valid = IsPlainCriteria(Criteria) AndAlso oValid.CheckCriteria(EASearch, Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
             oValid = Nothing
             If Valid = False Then
                 ' Set Session variable to hold records from db
