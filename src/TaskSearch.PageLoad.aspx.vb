@@ -498,7 +498,7 @@ Partial Class TaskSearch
 
             LoginObj = CreateObject("EasyAccess.biz")
 
-            If Not LoginObj.CheckCriteria("Task", AdvancedSearchString, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
+            If Not IsPlainCriteria(AdvancedSearchCriteria.Text) OrElse Not LoginObj.CheckCriteria("Task", AdvancedSearchString, Session("LoginType"), Session("LoginID"), Session.SessionID) Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " The Advanced Search Criteria is invalid. Please specify valid SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub
             End If

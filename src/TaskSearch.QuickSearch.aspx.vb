@@ -29,7 +29,7 @@ Partial Public Class TaskSearch
             'The "1=2" has been added; otherwise it will retrieve all the records from the Task table if no value is selected on the dropdown lists.
 
             obj = CreateObject("EasyAccess.biz")
-            CriteriaOK = obj.CheckCriteria("Task", strSQL, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            CriteriaOK = IsPlainCriteria(AdvancedSearchCriteria.Text) AndAlso obj.CheckCriteria("Task", strSQL, Session("LoginType"), Session("LoginID"), Session.SessionID)
             If CriteriaOK = False Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""The Advanced Search Criteria is invalid. Please use valid SQL Where-clause syntax."", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
                 Exit Sub
