@@ -27,7 +27,7 @@ Partial Public Class ProjectSearch
         If (Not IsNothing(AdvancedSearchCriteria.Text)) And (Trim(AdvancedSearchCriteria.Text) <> "") Then
             checkwhere = AdvancedSearchCriteria.Text + " and 1=2"
             tobj = CreateObject("EasyAccess.biz")
-            bIsValid = tobj.CheckCriteria("Project", checkwhere, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            bIsValid = IsPlainCriteria(AdvancedSearchCriteria.Text) AndAlso tobj.CheckCriteria("Project", checkwhere, Session("LoginType"), Session("LoginID"), Session.SessionID)
             tobj = Nothing
             If bIsValid = False Then
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application(Session("Language") & " The Advanced Search Criteria is invalid. Please specify SQL Where clause syntax.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"
