@@ -37,7 +37,7 @@ Partial Public Class ProjectAssociations
             strEAModuleName = EAModule.SelectedItem.Text
 
             bizObject = CreateObject("EasyAccess.biz")
-            If Not bizObject.CheckCriteria(strEAModuleName, strSQLCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID) Then
+            If Not IsPlainCriteria(SearchCriteria.Text) OrElse Not bizObject.CheckCriteria(strEAModuleName, strSQLCriteria, Session.Item("LoginType"), Session.Item("LoginID"), Session.SessionID) Then
 
 
                 ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & (" The Advanced Search Criteria is invalid. Please use valid SQL Where Clause syntax.")) & " "", vbInformation, """ & Session("MsgBoxTitle") & """</script>"

@@ -65,7 +65,7 @@ Partial Class ProjectAssociations
             Validate = True
         Else
             bizObject = CreateObject("EasyAccess.biz")
-            Validate = bizObject.CheckCriteria(strEAModule, SearchCriteria1, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            Validate = IsPlainCriteria(SearchCriteria1) AndAlso bizObject.CheckCriteria(strEAModule, SearchCriteria1, Session("LoginType"), Session("LoginID"), Session.SessionID)
             bizObject = Nothing
 
             If Not Validate Then
