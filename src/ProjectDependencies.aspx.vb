@@ -812,7 +812,7 @@ Err_Handler:
 
         objClassName = CreateObject("EasyAccess.biz")
 
-        varReturnValue = objClassName.CheckCriteria("Project", Criteria.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        varReturnValue = IsPlainCriteria(Criteria.Text) AndAlso objClassName.CheckCriteria("Project", Criteria.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
         objClassName = Nothing
 
@@ -825,7 +825,7 @@ Err_Handler:
         If Trim(LockDownCriteria.Text) <> "" Then
             objClassName = CreateObject("EasyAccess.biz")
 
-            varReturnValue = objClassName.CheckCriteria("Project", LockDownCriteria.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
+            varReturnValue = IsPlainCriteria(LockDownCriteria.Text) AndAlso objClassName.CheckCriteria("Project", LockDownCriteria.Text, Session("LoginType"), Session("LoginID"), Session.SessionID)
 
             objClassName = Nothing
 
