@@ -22,8 +22,10 @@ Partial Public Class Change
             Response.Write("<LI>Enter ViewLN_Click")
         End If
 
-        If Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") Then _
+        If Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " You do not have permission to view the Contact Management module.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+            Exit Sub
+        End If
         If Session("LoginType") <> "Reader" And Session("LoginType") <> "Restricted_Reader" Then
             SaveDirtyData()
             Session.Remove("ContactSearchCriteria")
@@ -59,8 +61,10 @@ ErrorHandler:
             Response.Write("<LI>Enter ViewPhone_Click")
         End If
 
-        If Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") Then _
-           ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " You do not have permission to view the Contact Management module.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+        If Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " You do not have permission to view the Contact Management module.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+            Exit Sub
+        End If
         If Session("LoginType") <> "Reader" And Session("LoginType") <> "Restricted_Reader" Then
             SaveDirtyData()
             Session.Remove("ContactSearchCriteria")
@@ -97,8 +101,10 @@ ErrorHandler:
             Response.Write("<LI>Enter ViewEmail_Click")
         End If
 
-        If Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") Then _
-           ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " You do not have permission to view the Contact Management module.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+        If Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " You do not have permission to view the Contact Management module.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+            Exit Sub
+        End If
         If Session("LoginType") <> "Reader" And Session("LoginType") <> "Restricted_Reader" Then
             SaveDirtyData()
             Session.Remove("ContactSearchCriteria")
@@ -135,8 +141,10 @@ ErrorHandler:
             Response.Write("<LI>Enter ViewAssetID_Click")
         End If
 
-        If Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Asset") Then _
-           ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " You do not have permission to view the Contact Management module.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+        If Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Asset") Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " You do not have permission to view the Contact Management module.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+            Exit Sub
+        End If
         If Session("LoginType") <> "Reader" And Session("LoginType") <> "Restricted_Reader" Then
             Dim AssetID As Long
             SaveDirtyData()
@@ -175,8 +183,10 @@ ErrorHandler:
             Response.Write("<LI>Enter ViewContactID_Click")
         End If
 
-        If Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") Then _
-           ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " You do not have permission to view the Contact Management module.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+        If Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Contact") Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Application.Item(Session("Language") & " You do not have permission to view the Contact Management module.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+            Exit Sub
+        End If
         If Session("LoginType") <> "Reader" And Session("LoginType") <> "Restricted_Reader" Then
             SaveDirtyData()
             Dim TheResultSet As Recordset = New Recordset
