@@ -143,6 +143,9 @@ L0:
         odConn = New System.Data.OleDb.OleDbDataAdapter
         dsData = New System.Data.DataSet
         odConn.Fill(dsData, Recordset1, "Results")
+        For Each NoteRow As System.Data.DataRow In dsData.Tables(0).Rows
+            NoteRow("Agent") = Server.HtmlEncode(NoteRow("Agent") & "") : NoteRow("NoteDescription") = Server.HtmlEncode(NoteRow("NoteDescription") & "") : NoteRow("NoteValue") = Server.HtmlEncode(NoteRow("NoteValue") & "")
+        Next
         DataGrid1.Columns.Clear()
 
         buttonColumn1 = New System.Web.UI.WebControls.ButtonColumn
