@@ -641,4 +641,46 @@ Public Class ContactTests
         e.Post("Organization.aspx", F("Name", "OrgNew" & u), "SaveCompany")
         Assert.Equal("OrgNew" & u, Db("select OrganizationName from Organization where OrganizationID = @p0", ids(3)))
     End Sub
+
+    ' Rule: an agent who may read changes but not contacts or assets is told so, and stays on the change page,
+    ' when he clicks its contact search or its view-assets button.
+    <Fact> Public Sub ChangeContactAndAssetLinksRefuseAnAgentWithoutReadPermission()
+        Dim u = Unique()
+        Db("insert into Agents (AgentID, Name, AgentPassword, Status, Language) values (@p0, 'Change Reader', 'pw', 'Logged Out', 'English')", "cr" & u)
+        Dim g = CInt(Db("insert into Groups (GroupName, GroupStatus) values (@p0, 'Active') returning GroupID", "cr" & u))
+        Db("insert into GroupMembers (GroupID, AgentID) values (@p0, @p1)", g, "cr" & u)
+        Db("insert into GroupPermissions (GroupID, PermissionType, EAModule) values (@p0, 'Read', 'Change')", g)
+        Dim e As New OrgBrowser()
+        e.Login("cr" & u, "pw")
+        Dim id = Db("insert into Change (Summary, Status) values (@p0, 'New') returning ChangeID", "cr" & u)
+        For Each button In {"ViewLN", "ViewAssets"}
+            e.GetPage("ChangeSearch.aspx")
+            e.Post("ChangeSearch.aspx", F("ChangeID", id), "ChangeIDLookup")
+            Dim html = e.Post("Change.aspx", button:=button)
+            Assert.EndsWith("/Change.aspx", e.Url.AbsolutePath)
+            Assert.Contains("You do not have permission to view the Contact Management module.", html)
+        Next
+    End Sub
+
+    ' Rule: a Global note with markup in it reads as typed on another agent's notepad, and opens unchanged.
+    <Fact> Public Sub GlobalNoteWithMarkupReadsAsTypedOnAnotherAgentsNotepad()
+        Dim u = Unique(), text = "<b>bold</b> & co " & u
+        Db("insert into Agents (AgentID, Name, AgentPassword, Status, Language) values (@p0, 'Note Writer', 'pw', 'Logged Out', 'English')", "nw" & u)
+        Try
+            Dim w As New OrgBrowser()
+            w.Login("nw" & u, "pw")
+            w.GetPage("Notepad.aspx")
+            w.Post("Notepad.aspx", F("Description", text, "NoteValue", "a < b", "NoteAgent", "Global"), "SaveNotepad")
+            Dim id = Db("select NotepadID from Notepad where NoteDescription = @p0", text)
+            Dim b = Admin()
+            Dim html = b.GetPage("Notepad.aspx")
+            Assert.Contains("&lt;b&gt;bold&lt;/b&gt; &amp; co " & u, html)
+            Assert.DoesNotContain("<b>bold</b>", html)
+            html = b.Post("Notepad.aspx", target:=WebSession.LinkTarget(html, id))
+            Assert.Equal(text, WebUtility.HtmlDecode(Regex.Match(html, "value=""([^""]*)""[^<]*name=""Description""").Groups(1).Value))
+            Assert.Equal("a < b", b.Field("Notepad.aspx", "NoteValue"))
+        Finally
+            Db("delete from Notepad where NoteDescription = @p0", text)
+        End Try
+    End Sub
 End Class
