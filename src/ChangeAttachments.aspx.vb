@@ -610,7 +610,7 @@ Err_Handler:
         End If
         x = Session("AttachmentSelected")
         AttachmentPath = Session("AttachmentURL") & "/Change" & Session("RecordLockChangeID") & "/" & AttachmentList.SelectedItem.Value
-        AttachmentPath = Replace(Replace(AttachmentPath, "\", "\\"), "'", "\'")
+        AttachmentPath = System.Web.HttpUtility.JavaScriptStringEncode(AttachmentPath)
         Response.Write("<script language='JavaScript'>" & vbLf)
         Response.Write("window.open('" & AttachmentPath & "')" & vbLf)
         Response.Write("</script>" & vbLf)
