@@ -144,7 +144,9 @@ L0:
         dsData = New System.Data.DataSet
         odConn.Fill(dsData, Recordset1, "Results")
         For Each NoteRow As System.Data.DataRow In dsData.Tables(0).Rows
-            NoteRow("Agent") = Server.HtmlEncode(NoteRow("Agent") & "") : NoteRow("NoteDescription") = Server.HtmlEncode(NoteRow("NoteDescription") & "") : NoteRow("NoteValue") = Server.HtmlEncode(NoteRow("NoteValue") & "")
+            NoteRow("Agent") = Server.HtmlEncode(NoteRow("Agent") & "")
+            NoteRow("NoteDescription") = Server.HtmlEncode(NoteRow("NoteDescription") & "")
+            NoteRow("NoteValue") = Server.HtmlEncode(NoteRow("NoteValue") & "")
         Next
         DataGrid1.Columns.Clear()
 
