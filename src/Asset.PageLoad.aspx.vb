@@ -480,7 +480,8 @@ Inherits System.Web.UI.Page
             Exit Sub
         End If
 
-        If IsNothing(RecordLockID) Then
+        ' RecordLockID is an Integer, so a missing try-and-get-lock key leaves it 0, not Nothing.
+        If RecordLockID = 0 Then
             RecordLockID = Session("RecordlockAssetID")
         End If
         ' Locking and loading happen only on the first request for a nonzero numeric ID. Postbacks

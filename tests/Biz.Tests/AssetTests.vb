@@ -160,6 +160,17 @@ Public Class AssetTests
         Assert.Equal(tag, Field(html, "AssetID"))
         html = s.PostBack("Asset.aspx", F("Location", "Room 7"), "SaveAsset")
         Assert.Equal("Room 7", Q("select Location from Asset where Asset = @p0", tag))
+        ' opened in a new session from a change's asset list, which names the asset alone
+        Dim owner = "i9o" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        WebSession.DbScalar("INSERT INTO Contact (ContactID, FirstName, LastName) VALUES (@p0, 'Ann', 'Lee')", owner)
+        WebSession.DbScalar("UPDATE Asset SET Owner = @p1 WHERE Asset = @p0", tag, owner)
+        Dim v = Admin()
+        v.GetPage("Change.aspx")
+        v.PostBack("Change.aspx", F("ContactID", owner), eventTarget:="ContactID")
+        html = v.PostBack("Change.aspx", F("AssetDropDownList", tag), "ViewAssets")
+        Assert.EndsWith("/Asset.aspx", v.Url.AbsolutePath)
+        Assert.Equal(tag, Field(html, "AssetID"))
+        Assert.Equal("Room 7", Field(html, "Location"))
         ' saved as a template, a new asset made from it
         Dim tpl = Unique("TPL")
         html = s.PostBack("Asset.aspx", F("AssetID", tpl, "AssetName", tpl), "SavePreDefinedAsset")
