@@ -55,6 +55,9 @@ Partial Public Class AssetAttributes
 
         Dim SearchField As String = "AttributeID = " & Trim(DBID.Text)
         Dim SearchValue As Long = DBID.Text
+        EasyAccess = CreateObject("EasyAccess.biz") 'NOTRANS
+        DBIDValue = EasyAccess.EAUpdate(SearchValue, "Attribute", SearchField, Session("LoginID"), Criteria, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        EasyAccess = Nothing
         DBID.Text = DBIDValue
 
         AttributesList.Items.Clear()
