@@ -220,6 +220,9 @@ Err_Handler:
 
         criteria = "AttributeID = " & Trim(DBID.Text)
         sql = CLng(DBID.Text)
+        Dim objBizUpdate = CreateObject("BizClass.NET")
+        newDBID = objBizUpdate.EAUpdate(sql, "Attribute", criteria, Session("LoginID"), values, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        objBizUpdate = Nothing
 
         DBID.Text = newDBID
         AttributesList.Items.Clear()
