@@ -74,7 +74,7 @@ ErrorHandler:
 		Session.Remove("PreDefinedServiceRequestSearchSortColumn")
 		Session.Add("PreDefinedServiceRequestSearchSortColumn", e.SortExpression)
 		Session.Remove("PreDefinedServiceRequestSearchSortColumnNumber")
-		If Session("PreDefinedServiceRequestSearchSortColumn") = "IncidentID" Then
+		If Session("PreDefinedServiceRequestSearchSortColumn") = "C2" Then
 			Session.Add("PreDefinedServiceRequestSearchSortColumnNumber", 0) 'This Code Will Be Used In BindData To Change The BackColor Of Each Cell In The Column Being Sorted On
 		End If
 		If Session("PreDefinedServiceRequestSearchSortColumn") = "C3" Then
@@ -209,7 +209,7 @@ ErrorHandler:
 		ServiceRequestSearchResultsTypeColumn = New BoundColumn
 		ServiceRequestSearchResultsTypeColumn.HeaderText = "Type"
 		ServiceRequestSearchResultsTypeColumn.DataField = "C1"
-		ServiceRequestSearchResultsTypeColumn.SortExpression = "Type"
+		ServiceRequestSearchResultsTypeColumn.SortExpression = "C1"
 		DataGrid1.Columns.Add(ServiceRequestSearchResultsTypeColumn)
 
 		Dim ServiceRequestSearchResultsIncidentIDColumn As ButtonColumn
@@ -217,7 +217,7 @@ ErrorHandler:
 		ServiceRequestSearchResultsIncidentIDColumn.HeaderText = Application.Item(Session("Language") & " ID")
 		ServiceRequestSearchResultsIncidentIDColumn.DataTextField = "C2"
 		ServiceRequestSearchResultsIncidentIDColumn.CommandName = "IncidentID_Click"
-		ServiceRequestSearchResultsIncidentIDColumn.SortExpression = "IncidentID"
+		ServiceRequestSearchResultsIncidentIDColumn.SortExpression = "C2"
 		ServiceRequestSearchResultsIncidentIDColumn.ItemStyle.ForeColor = Color.Blue
 		DataGrid1.Columns.Add(ServiceRequestSearchResultsIncidentIDColumn)
 
@@ -232,21 +232,21 @@ ErrorHandler:
 		ServiceRequestSearchResultsTier2Column = New BoundColumn
 		ServiceRequestSearchResultsTier2Column.HeaderText = "Tier 2"
 		ServiceRequestSearchResultsTier2Column.DataField = "C4"
-		ServiceRequestSearchResultsTier2Column.SortExpression = "Version"
+		ServiceRequestSearchResultsTier2Column.SortExpression = "C4"
 		DataGrid1.Columns.Add(ServiceRequestSearchResultsTier2Column)
 
 		Dim ServiceRequestSearchResultsTier3Column As BoundColumn
 		ServiceRequestSearchResultsTier3Column = New BoundColumn
 		ServiceRequestSearchResultsTier3Column.HeaderText = "Tier 3"
 		ServiceRequestSearchResultsTier3Column.DataField = "C5"
-		ServiceRequestSearchResultsTier3Column.SortExpression = "Platform"
+		ServiceRequestSearchResultsTier3Column.SortExpression = "C5"
 		DataGrid1.Columns.Add(ServiceRequestSearchResultsTier3Column)
 
 		Dim ServiceRequestSearchResultsTier4Column As BoundColumn
 		ServiceRequestSearchResultsTier4Column = New BoundColumn
 		ServiceRequestSearchResultsTier4Column.HeaderText = "Tier 4"
 		ServiceRequestSearchResultsTier4Column.DataField = "C6"
-		ServiceRequestSearchResultsTier4Column.SortExpression = "DB"
+		ServiceRequestSearchResultsTier4Column.SortExpression = "C6"
 		DataGrid1.Columns.Add(ServiceRequestSearchResultsTier4Column)
 
 		Dim ServiceRequestSearchResultsAssignedToGroupColumn As BoundColumn
@@ -308,7 +308,7 @@ ErrorHandler:
 
 	Private Function SortColumnOrDefault(ByVal Column As Object) As String
 		Select Case CStr(Column)
-			Case "C2", "Type", "IncidentID", "C3", "Version", "Platform", "DB", "C7", "C8", "Summary"
+			Case "C1", "C2", "C3", "C4", "C5", "C6", "C7", "C8", "Summary"
 				Return CStr(Column)
 		End Select
 		Return "C2"

@@ -114,6 +114,12 @@ Public Class ServiceRequestTests
         Assert.Contains("The IncidentID must be Numeric.", html)
         html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Fields("IncidentID", CStr(-incident)), "QuickSearch")
         Assert.Matches("Displaying 1-\d+ of \d+", html)
+        ' Sorted by a column header, the results still come back, and so does the same search run again.
+        For Each header In {"Type", "ID", "Tier 2", "Tier 3", "Tier 4"}
+            s.PostBack("PreDefinedServiceRequestSearch.aspx", Nothing, Nothing, WebSession.LinkTarget(html, header))
+            html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Fields("IncidentID", CStr(-incident)), "QuickSearch")
+            Assert.Contains("New laptop " & tag, html)
+        Next
         html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Nothing, Nothing, WebSession.RowLinkTarget(html, "New laptop " & tag))
         Assert.EndsWith("/PreDefinedServiceRequest.aspx", s.Url.AbsolutePath)
         Assert.Contains("New laptop " & tag, html)
