@@ -563,6 +563,9 @@ ErrorHandler:
             sStartDateString & "' And CreateDate <= '" & sEndDateString & "'"
         End If
 
+        Session.Remove("OpenProblemRedirect")
+        Session.Add("OpenProblemRedirect", "False")
+
         Session.Remove("gbl_ProblemSearchCriteriaString")
         Session.Add("gbl_ProblemSearchCriteriaString", sCreateDateString)
         Session.Remove("ProblemSearchDatagridPage")

@@ -104,6 +104,8 @@ Public Class ProblemTests
         s.GetPage("ProblemSearch.aspx")
         Dim html = s.PostBack("ProblemSearch.aspx", F("SDate", "not a date"), "QuickSearch")
         Assert.Contains("The Start Date is not a correct Date / Time format", Message(html))
+        ' After the open-problems link, a search of one's own keeps its results over the next postbacks.
+        s.PostBack("ProblemSearch.aspx", Nothing, Nothing, "LinkButton2")
         html = SearchAndOpenProblem(s, "Summary = '" & summary & "'")
         Assert.Contains("Problem " & id, html)
         html = s.PostBack("Problem.aspx", F("Sequence", "1.5"), "SaveIncident")
