@@ -175,7 +175,7 @@ ErrorHandler:
 
         'Update the Knowledgebase ID to the KnownError record
         objCall = CreateObject("EasyAccess.biz")
-        varKnownErrorIDPrimaryKey = objCall.EASQL("Update KnownError Set KBID = " & varKBID & " Where KnownErrorID = " & CStr(CLng(KnownErrorDBID.Text)), Session("LoginType"), Session("LoginID"), Session.SessionID)
+        varKnownErrorIDPrimaryKey = objCall.EASQL("Update KnownError Set KBID = " & varKBID & " Where KnownErrorID = " & CStr(CLng(TempKBID(3))), Session("LoginType"), Session("LoginID"), Session.SessionID)
         objCall = Nothing
 
         CreateKB.Text = "KB " & varKBID & " Created!"

@@ -164,6 +164,11 @@ Public Class ProblemTests
         Assert.Equal(summary & " changed|Open", Db("SELECT Summary || '|' || Status FROM KnownError WHERE KnownErrorID = @p0", keid))
         html = s.PostBack("KnownError.aspx", Nothing, "PrintIncident")
         Assert.StartsWith("%PDF", html)
+        ' Knowledge created with the known error ID box left empty: the entry is made and the button says so.
+        s.GetPage("KnownError.aspx")
+        html = s.PostBack("KnownError.aspx", F("KnownErrorDBID", ""), "CreateKB")
+        Dim kbid = Db("SELECT max(KBID) FROM KnowledgeBase WHERE KBSummary = @p0", summary & " changed")
+        Assert.Contains("value=""KB " & kbid & " Created!""", html)
         s.GetPage("KnownError.aspx")
         s.PostBack("KnownError.aspx", Nothing, "DeleteIncident")
         s.PostBack("KnownError.aspx", Nothing, "NoButton")
