@@ -425,8 +425,10 @@ ErrorHandler:
             Response.Write("<LI>Enter Attributes_Click")
         End If
 
-        If Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Change") Then _
-           ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Session("Language") & " You do not have permission to view the Change and Configuration Management module."" " & ", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+        If Not CheckPermissions(Replace(Session("LoginID"), "'", "''"), "Read", "Change") Then
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox  "" " & Session("Language") & " You do not have permission to view the Change and Configuration Management module."" " & ", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"
+            Exit Sub
+        End If
         SaveDirtyData()
         Response.Redirect("ChangeAttributes.aspx")
 

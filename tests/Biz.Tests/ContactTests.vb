@@ -660,6 +660,11 @@ Public Class ContactTests
             Assert.EndsWith("/Change.aspx", e.Url.AbsolutePath)
             Assert.Contains("You do not have permission to view the Contact Management module.", html)
         Next
+        ' With the Read right on Change taken away while the change is open, Request Fields does not open its page.
+        e.GetPage("Change.aspx")
+        Db("delete from GroupPermissions where GroupID = @p0", g)
+        e.Post("Change.aspx", button:="Attributes")
+        Assert.DoesNotContain("ChangeAttributes", e.Url.AbsolutePath)
     End Sub
 
     ' Rule: a Global note with markup in it reads as typed on another agent's notepad, and opens unchanged.
