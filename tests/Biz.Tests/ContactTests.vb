@@ -653,7 +653,7 @@ Public Class ContactTests
         Dim e As New OrgBrowser()
         e.Login("cr" & u, "pw")
         Dim id = Db("insert into Change (Summary, Status) values (@p0, 'New') returning ChangeID", "cr" & u)
-        For Each button In {"ViewLN", "ViewAssets"}
+        For Each button In {"ViewLN", "ViewAssets", "ViewContactid"}
             e.GetPage("ChangeSearch.aspx")
             e.Post("ChangeSearch.aspx", F("ChangeID", id), "ChangeIDLookup")
             Dim html = e.Post("Change.aspx", button:=button)
