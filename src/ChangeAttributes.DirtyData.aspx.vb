@@ -177,6 +177,10 @@ NoJump:
         Qualifier = "AttributeID = " & Trim(DBID.Text)
         AttributeID = DBID.Text
 
+        BizObject = CreateObject("BizClass.NET")
+        AttributeID = BizObject.EAUpdate(AttributeID, "Attribute", Qualifier, Session("LoginID"), qfields, Session("LoginType"), Session("LoginID"), Session.SessionID)
+        BizObject = Nothing
+
         DBID.Text = AttributeID
 
         AttributesList.Items.Clear()
