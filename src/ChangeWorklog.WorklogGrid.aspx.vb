@@ -166,6 +166,11 @@ Skip:
         vBoundColumn.ItemStyle.Width = System.Web.UI.WebControls.Unit.Pixel(400)
         DataGrid1.Columns.Add(vBoundColumn)
 
+        ' The saved page index is set before DataBind, so this bind shows the saved page.
+        If Not IsNothing(Session("ChangeWorklogSelectionPageIndex")) Then
+            DataGrid1.CurrentPageIndex = Session("ChangeWorklogSelectionPageIndex")
+        End If
+
         DataGrid1.DataSource = oDS.Tables(0)
         DataGrid1.DataBind()
 
@@ -195,12 +200,6 @@ Skip:
         End If
         oCmd.Dispose()
         oBiz = Nothing
-
-        ' The saved page index is set after DataBind, so it takes effect on the next bind;
-        ' this bind has already used the current index.
-        If Not IsNothing(Session("ChangeWorklogSelectionPageIndex")) Then
-            DataGrid1.CurrentPageIndex = Session("ChangeWorklogSelectionPageIndex")
-        End If
 Skip:
     End Sub
 
