@@ -163,10 +163,13 @@ ErrorHandler:
                     MyReference = Nothing
                     Session.Remove("RecordLockAssetID")
                     Session.Add("RecordLockAssetID", AssetID)
+                    Session.Remove("RecordLockAssetIDTryAndGetLock")
+                    Session.Add("RecordLockAssetIDTryAndGetLock", AssetID)
                     Response.Redirect("Asset.aspx")
                 End If
             Else
                 Session.Remove("RecordLockAssetID")
+                Session.Remove("RecordLockAssetIDTryAndGetLock")
                 Response.Redirect("Asset.aspx")
             End If
         End If

@@ -182,6 +182,11 @@ Public Class AssetTests
         Dim copy = Unique("AC")
         html = s.PostBack("Asset.aspx", F("AssetID", copy), "SaveAsset")
         Assert.Equal("Room 7", Q("select Location from Asset where Asset = @p0 and AssetID > 0", copy))
+        ' a change's asset list opens the asset it names, not the one this session opened last
+        html = OpenAsset(s, copy)
+        s.GetPage("Change.aspx")
+        s.PostBack("Change.aspx", F("ContactID", owner), eventTarget:="ContactID")
+        Assert.Equal(tag, Field(s.PostBack("Change.aspx", F("AssetDropDownList", tag), "ViewAssets"), "AssetID"))
         ' deleted after Yes
         html = OpenAsset(s, copy)
         html = s.PostBack("Asset.aspx", Nothing, "DeleteAsset")
