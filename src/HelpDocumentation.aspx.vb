@@ -440,6 +440,7 @@ PROC_EXIT:
         gstrAttachmentName = Mid(gstrAttachmentName, InStrRev(Replace(gstrAttachmentName, "\", "/"), "/") + 1)
 
         gstrAttachmentPath = Session("AttachmentURL") & "/help/" & gstrAttachmentName
+        gstrAttachmentPath = System.Web.HttpUtility.JavaScriptStringEncode(gstrAttachmentPath)
 
         Response.Write("<script language='JavaScript'>" & ControlChars.Lf)
         Response.Write("window.open('" & gstrAttachmentPath & "')" & ControlChars.Lf)
@@ -556,7 +557,7 @@ PROC_EXIT:
                 Session.Add("RecordLockHelpDocumentID", gintHelpDocumentID)
 
                 Session.Remove("RecordLockHelpDocumentFileName")
-                Session.Add("RecordLockHelpDocumentFileName", e.Item.Cells(1).Text)
+                Session.Add("RecordLockHelpDocumentFileName", Server.HtmlDecode(e.Item.Cells(1).Text))
 
                 Response.Redirect("HelpDocumentation.aspx")
 
@@ -590,6 +591,10 @@ PROC_EXIT:
         Dim gobjDataSet As New System.Data.DataSet()
 
         gobjDataAdapter.Fill(gobjDataSet, gobjRecordset, "Results")
+        For Each HelpRow As System.Data.DataRow In gobjDataSet.Tables(0).Rows
+            HelpRow("C2") = Server.HtmlEncode(HelpRow("C2") & "")
+            HelpRow("C5") = Server.HtmlEncode(HelpRow("C5") & "")
+        Next
 
         DataGrid1.Columns.Clear()
 

@@ -432,20 +432,24 @@ Public Class SettingsTests
     ' ---- Help ----
 
     <Fact> Public Sub HelpDocumentIsUploadedViewedSavedToDiskAndDeleted()
-        Dim name = "t4help" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".txt"
+        ' A name with an apostrophe and a description with markup are shown as typed.
+        Dim name = "t4help o'neil " & Guid.NewGuid().ToString("N").Substring(0, 8) & ".txt"
         Dim s = Admin()
         Dim html = s.GetPage("HelpDocumentation.aspx")
-        html = PostFile(s, "HelpDocumentation.aspx", html, Fields("Description", "T4 guide"), "AddAttachment", "FileInput", name, Nothing)
+        html = PostFile(s, "HelpDocumentation.aspx", html, Fields("Description", "T4 <b> guide"), "AddAttachment", "FileInput", name, Nothing)
         Assert.Contains("Please select a file to attach", Messages(html))
-        html = PostFile(s, "HelpDocumentation.aspx", html, Fields("Description", "T4 guide"), "AddAttachment", "FileInput", name, Text.Encoding.UTF8.GetBytes("hello help doc"))
+        html = PostFile(s, "HelpDocumentation.aspx", html, Fields("Description", "T4 <b> guide"), "AddAttachment", "FileInput", name, Text.Encoding.UTF8.GetBytes("hello help doc"))
         Dim id = DbText("SELECT AttachmentID FROM Attachments WHERE EAModule = 'Help' AND FileName LIKE @p0", "%" & name)
         Assert.NotEqual("", id)
         Dim stored = DbText("SELECT FileName FROM Attachments WHERE AttachmentID = " & id)
         Assert.Equal("hello help doc", IO.File.ReadAllText(stored.Replace("\", "/")))
         html = s.GetPage("HelpDocumentation.aspx")
+        Assert.Contains(">T4 &lt;b&gt; guide<", html)
         html = s.PostBack("HelpDocumentation.aspx", Nothing, Nothing, LinkTarget(html, id))
         html = s.PostBack("HelpDocumentation.aspx", Nothing, "ShowAttachment")
-        Assert.Contains("window.open('" & DbText("SELECT PurgeCriteria FROM EAConfiguration WHERE ConfigurationID = 1") & "/help/" & name & "')", html)
+        Dim opened = Regex.Match(html, "window\.open\('((?:[^'\\]|\\.)*)'\)")
+        Assert.True(opened.Success, "no window.open of a whole string")
+        Assert.Equal(DbText("SELECT PurgeCriteria FROM EAConfiguration WHERE ConfigurationID = 1") & "/help/" & name, Regex.Unescape(opened.Groups(1).Value))
         Assert.Equal("hello help doc", s.PostBack("HelpDocumentation.aspx", Nothing, "SaveToDisk"))
         s.GetPage("HelpDocumentation.aspx")
         s.PostBack("HelpDocumentation.aspx", Nothing, "DeleteAttachment")
