@@ -659,6 +659,7 @@ ErrorHandler:
 
         For Each CommentRow As DataRow In ds.Tables(0).Rows
             If Not IsDBNull(CommentRow("Comments")) Then CommentRow("Comments") = Server.HtmlEncode(CStr(CommentRow("Comments")))
+            If Not IsDBNull(CommentRow("Agent")) Then CommentRow("Agent") = Server.HtmlEncode(CStr(CommentRow("Agent")))
         Next
 
         DataGrid1.DataSource = ds.Tables(0)
