@@ -845,6 +845,9 @@ err_heaven:
         TempColumn2.SortExpression() = "C10"
         DataGrid1.Columns.Add(TempColumn2)
 
+        For Each SummaryRow As System.Data.DataRow In UserRecordset.Tables(0).Rows
+            SummaryRow("C10") = Server.HtmlEncode(SummaryRow("C10") & "")
+        Next
         DataGrid1.DataSource = UserRecordset.Tables(0)
         DataGrid1.DataBind()
         If DataGrid1.Items.Count = 0 Then

@@ -330,6 +330,8 @@ Public Class ServiceRequestTests
         OpenFromConsole(c, incident)
         c.PostBack("ServiceRequest.aspx", Nothing, "CopyToNew")
         Dim copy = CInt(WebSession.DbScalar("select max(IncidentID) from Incident where ContactID = @p0", contact))
+        ' The copy's summary, with markup typed in it, is listed as typed.
+        c.PostBack("ServiceRequest.aspx", Fields("Summary", "Toner a <b> c " & tag, "Phone", "555-0111"), "SaveIncident")
 
         c.GetPage("ServiceRequestSearch.aspx")
         Dim html = c.PostBack("ServiceRequestSearch.aspx", Fields("IncidentID", "x1"), "QuickSearch")
@@ -343,6 +345,7 @@ Public Class ServiceRequestTests
         Dim grid As Func(Of String, String) = Function(h) Regex.Match(h, "<table[^>]*id=""DataGrid1"".*?</table>", RegexOptions.Singleline).Value
         Assert.Contains(">" & incident & "<", grid(html))
         Assert.Contains(">" & copy & "<", grid(html))
+        Assert.Contains(">Toner a &lt;b&gt; c " & tag & "<", grid(html))
 
         ' Sorted by the request ID one way, then the other.
         Dim header = WebSession.LinkTarget(html, "RequestID")
