@@ -828,13 +828,13 @@ err_heaven:
 
 
         TempColumn = New BoundColumn
-        TempColumn.HeaderText() = Application.Item(Session("Language") & " Assigned To Group")
+        TempColumn.HeaderText() = Application.Item(Session("Language") & " Assigned To")
         TempColumn.DataField() = "C8"
         TempColumn.SortExpression() = "C8"
         DataGrid1.Columns.Add(TempColumn)
 
         TempColumn = New BoundColumn
-        TempColumn.HeaderText() = Application.Item(Session("Language") & " Assigned To")
+        TempColumn.HeaderText() = Application.Item(Session("Language") & " Assigned To Group")
         TempColumn.DataField() = "C9"
         TempColumn.SortExpression() = "C9"
         DataGrid1.Columns.Add(TempColumn)

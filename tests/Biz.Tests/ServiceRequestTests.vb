@@ -332,6 +332,8 @@ Public Class ServiceRequestTests
         Dim copy = CInt(WebSession.DbScalar("select max(IncidentID) from Incident where ContactID = @p0", contact))
         ' The copy's summary, with markup typed in it, is listed as typed.
         c.PostBack("ServiceRequest.aspx", Fields("Summary", "Toner a <b> c " & tag, "Phone", "555-0111"), "SaveIncident")
+        ' The request, assigned to an agent and a group, lists each under its own heading.
+        WebSession.DbScalar("update Incident set AssignedTo = 'admin', AssignedToGroup = @p1 where IncidentID = @p0", incident, "Desk " & tag)
 
         c.GetPage("ServiceRequestSearch.aspx")
         Dim html = c.PostBack("ServiceRequestSearch.aspx", Fields("IncidentID", "x1"), "QuickSearch")
@@ -346,6 +348,11 @@ Public Class ServiceRequestTests
         Assert.Contains(">" & incident & "<", grid(html))
         Assert.Contains(">" & copy & "<", grid(html))
         Assert.Contains(">Toner a &lt;b&gt; c " & tag & "<", grid(html))
+        Dim cells As Func(Of String, List(Of String)) = Function(row) Regex.Matches(row, "<t[dh]\b[^>]*>(.*?)</t[dh]>", RegexOptions.Singleline).Cast(Of Match)().Select(Function(m) Regex.Replace(m.Groups(1).Value, "<[^>]*>", "").Trim()).ToList()
+        Dim heads = cells(Regex.Match(grid(html), "<tr.*?</tr>", RegexOptions.Singleline).Value).Select(Function(h) h.ToLower()).ToList()
+        Dim mine = cells(Regex.Match(grid(html), "<tr[^>]*>(?:(?!</tr>).)*>" & incident & "<(?:(?!</tr>).)*</tr>", RegexOptions.Singleline).Value)
+        Assert.Equal("admin", mine(heads.IndexOf("assigned to")))
+        Assert.Equal("Desk " & tag, mine(heads.IndexOf("assigned to group")))
 
         ' Sorted by the request ID one way, then the other.
         Dim header = WebSession.LinkTarget(html, "RequestID")
