@@ -677,7 +677,7 @@ Cont:
             obj0 = Nothing
 
             ' Delete attachment from disk
-            File.Delete(Session("AttachmentUNC") & "\Change" & Session("RecordLockChangeID") & "\" & AttachmentList.SelectedItem.Text)
+            File.Delete(Session("AttachmentUNC") & "\Change" & Session("RecordLockServiceRequestID") & "\" & AttachmentList.SelectedItem.Text)
 
             ' Show the new list of attachments
             AttachmentList.Items.Clear()

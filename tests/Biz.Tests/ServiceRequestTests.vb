@@ -443,6 +443,19 @@ Public Class ServiceRequestTests
             Assert.Equal("Firewall change " & tag, CStr(WebSession.DbScalar("select Summary from Change where ChangeID = @p0", change)))
             Assert.Equal("443", CStr(WebSession.DbScalar("select AttributeValue from Attribute where EAModule = 'Change' and EAModuleID = @p0", change)))
 
+            ' A file attached to the change request and deleted after Yes leaves neither its row nor its file.
+            OpenFromConsole(c, change)
+            html = c.PostBack("ServiceRequest.aspx", Nothing, "Attach")
+            Dim name = "plan-" & tag & ".txt"
+            html = Upload(c, html, name, "plan " & tag)
+            Dim stored = CStr(WebSession.DbScalar("select FileName from Attachments where EAModule = 'Change' and EAModuleID = @p0", change))
+            Assert.True(IO.File.Exists(stored.Replace("\", "/")), stored)
+            c.GetPage("ServiceRequestAttachments.aspx")
+            c.PostBack("ServiceRequestAttachments.aspx", Fields("AttachmentList", name), "DeleteAttachment")
+            html = c.PostBack("ServiceRequestAttachments.aspx", Fields("AttachmentList", name), "DeleteYes")
+            Assert.Equal(0L, CLng(WebSession.DbScalar("select count(*) from Attachments where EAModule = 'Change' and EAModuleID = @p0", change)))
+            Assert.False(IO.File.Exists(stored.Replace("\", "/")), stored)
+
             ' An agent files one for a caller: the caller's name is asked for first.
             html = PickTemplate(agent, "Firewall change " & tag)
             html = agent.PostBack("ServiceRequest.aspx", Fields("RequestFieldValue", "8443"), "FinishRequest")
