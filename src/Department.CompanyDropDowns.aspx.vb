@@ -230,6 +230,8 @@ Partial Public Class Department
                     bizObj = Nothing
 
                     'PROCESS ORGANIZATION
+                    OrganizationDropDown.Items.Clear()
+                    OrganizationDropDown.Items.Add(New ListItem("", 0))
                     bizObj = CreateObject("EasyAccess.biz")
                     'made all parameter specific because the defaults in the class end up messing parameters
                     'up with passed objects

@@ -311,6 +311,13 @@ Public Class ContactTests
         Dim list = Regex.Match(html, "<select[^>]*name=""BusinessUnitDropDown""[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
         Assert.Contains("Bus" & u, list)
         Assert.DoesNotContain("Bus" & v, list)
+        ' An organisation straight under each company: after switching companies only the chosen one's is listed.
+        Db("insert into Organization (OrganizationName, CompanyID) values (@p0, @p1), (@p2, @p3) returning 1", "Top" & u, a(0), "Top" & v, other(0))
+        b.Post("Department.aspx", F("CompanyDropDown", other(0).ToString()), target:="CompanyDropDown")
+        html = b.Post("Department.aspx", F("CompanyDropDown", a(0).ToString()), target:="CompanyDropDown")
+        list = Regex.Match(html, "<select[^>]*name=""OrganizationDropDown""[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
+        Assert.Contains("Top" & u, list)
+        Assert.DoesNotContain("Top" & v, list)
     End Sub
 
     ' Creates a contact in the chain's department (each pick fills the next list); returns its Contact_ID.
