@@ -214,6 +214,10 @@ Partial Public Class LDAPContact
                 Session.Remove("RecordlockLDAPContactID")
 
                 Response.Redirect("Contact.aspx")
+            Else 'Edit Mode
+                Obj = CreateObject("EasyAccess.biz")
+                result = Obj.EAUpdate(DBID.Text, "Contact", "Contact_ID = " & CLng(Val(DBID.Text)) & " And ContactID = '" & Replace(ContactID.Text, "'", "''") & "'", Session("LoginID"), strFieldSQLs, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                Obj = Nothing
             End If
         End If
         Exit Sub
