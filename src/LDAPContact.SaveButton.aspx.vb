@@ -215,6 +215,8 @@ Partial Public Class LDAPContact
 
                 Response.Redirect("Contact.aspx")
             Else 'Edit Mode
+                'The stored password is not shown here, so an empty box leaves it as it is.
+                If Password.Text = "" Then strFieldSQLs(16) = Nothing
                 Obj = CreateObject("EasyAccess.biz")
                 result = Obj.EAUpdate(DBID.Text, "Contact", "Contact_ID = " & CLng(Val(DBID.Text)) & " And ContactID = '" & Replace(ContactID.Text, "'", "''") & "'", Session("LoginID"), strFieldSQLs, Session("LoginType"), Session("LoginID"), Session.SessionID)
                 Obj = Nothing

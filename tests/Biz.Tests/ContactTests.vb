@@ -590,13 +590,14 @@ Public Class ContactTests
         Assert.Equal("Bob|Dir" & u & "|b" & u & "@example.test", Db("select FirstName || '|' || LastName || '|' || EMailAddress from Agents where AgentID = @p0", "b" & u))
 
         ' The imported contact, found again and given its DBID, is changed and saved.
-        Dim alice = Db("select Contact_ID from Contact where ContactID = @p0", "a" & u)
+        Dim alice = Db("update Contact set ContactPassword = @p1 where ContactID = @p0 returning Contact_ID", "a" & u, "pw" & u)
         b.Post("LDAPContact.aspx", button:="ClearContactButton")
         b.Post("LDAPContact.aspx", F("DataSources", source, "LastName", "Dir" & u), "SearchContactButton")
         b.GridClick("LDAPContact.aspx", 0)
         Assert.Equal("a" & u, b.Field("LDAPContact.aspx", "ContactID"))
         b.Post("LDAPContact.aspx", F("DBID", alice, "City", "Shelbyville"), "SaveContactButton")
-        Assert.Equal("Shelbyville|1", Db("select City || '|' || count(*) over () from Contact where ContactID = @p0", "a" & u))
+        ' The password, which this page does not show, is kept when its box is left empty.
+        Assert.Equal("Shelbyville|pw" & u & "|1", Db("select City || '|' || ContactPassword || '|' || count(*) over () from Contact where ContactID = @p0", "a" & u))
     End Sub
 
     ' Job: an agent imported on LDAPContact is changed and saved again from the same page; the change is kept.
