@@ -348,7 +348,7 @@ SkipSaveAgent_Click_Trace:
                                                          Session("LoginID"),
                                                          Session.SessionID)
             Else
-                ResultsLogAgent = logAgentLookup.EAUpdate(DBID.Text, "Agents", "AgentIDInt = " & CLng(Val(DBID.Text)), Session("LoginID"), valueArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
+                ResultsLogAgent = logAgentLookup.EAUpdate(DBID.Text, "Agents", "AgentIDInt = " & CLng(Val(DBID.Text)) & " And AgentID = '" & Replace(ContactID.Text, "'", "''") & "'", Session("LoginID"), valueArray, Session("LoginType"), Session("LoginID"), Session.SessionID)
             End If
 
             logAgentLookup = Nothing

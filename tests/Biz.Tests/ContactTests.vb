@@ -612,6 +612,15 @@ Public Class ContactTests
         b.Post("LDAPContact.aspx", button:="SaveAgent")
         b.Post("LDAPContact.aspx", F("Title", "Lead"), "SaveAgent")
         Assert.Equal("1|Lead", Db("select count(*) || '|' || max(Title) from Agents where AgentID = @p0", "c" & u))
+        ' With another agent's number in the DBID box, Save Agent for the next person leaves that agent as it was.
+        AddPerson("e" & u, "Eve", "Dir" & u)
+        Dim other = Db("insert into Agents (AgentID, FirstName, LastName) values (@p0, 'Dan', @p1) returning AgentIDInt", "d" & u, "Dir" & u)
+        b.Post("LDAPContact.aspx", button:="ClearContactButton")
+        b.Post("LDAPContact.aspx", F("DataSources", "127.0.0.1:" & LdapPort & "/" & LdapBase, "FirstName", "Eve", "LastName", "Dir" & u), "SearchContactButton")
+        b.GridClick("LDAPContact.aspx", 0)
+        Assert.Equal("e" & u, b.Field("LDAPContact.aspx", "ContactID"))
+        b.Post("LDAPContact.aspx", F("DBID", other), "SaveAgent")
+        Assert.Equal("d" & u & "|Dan", Db("select AgentID || '|' || FirstName from Agents where AgentIDInt = @p0", CInt(other)))
     End Sub
 
     ' Rule: a site renamed and then renamed back brings its new name to its children both times.
