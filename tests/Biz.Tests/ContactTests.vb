@@ -141,6 +141,17 @@ Public Class ContactTests
         Return b
     End Function
 
+    ' An agent (password pw) in a group of his own that holds the given rights, each "Type Module"; returns the group's ID.
+    Private Shared Function AgentWithRights(id As String, name As String, ParamArray rights() As String) As Integer
+        Db("insert into Agents (AgentID, Name, AgentPassword, Status, Language) values (@p0, @p1, 'pw', 'Logged Out', 'English')", id, name)
+        Dim g = CInt(Db("insert into Groups (GroupName, GroupStatus) values (@p0, 'Active') returning GroupID", id))
+        Db("insert into GroupMembers (GroupID, AgentID) values (@p0, @p1)", g, id)
+        For Each r In rights
+            Db("insert into GroupPermissions (GroupID, PermissionType, EAModule) values (@p0, @p1, @p2)", g, r.Split(" "c)(0), r.Split(" "c)(1))
+        Next
+        Return g
+    End Function
+
     ' Job: a company is created, found, changed (its new name reaching its children) and deleted;
     ' the harmless mistake: saving without a name.
     <Fact> Public Sub CompanyIsCreatedFoundRenamedAndDeleted()
@@ -639,10 +650,7 @@ Public Class ContactTests
         Dim ids As New List(Of Integer) From {Create(b, "Company", "Com" & u, {})}
         ids.Add(Create(b, "BusinessUnit", "Bus" & u, ids))
         ids.Add(Create(b, "Site", "Sit" & u, ids))
-        Db("insert into Agents (AgentID, Name, AgentPassword, Status, Language) values (@p0, 'Site Editor', 'pw', 'Logged Out', 'English')", "se" & u)
-        Dim g = CInt(Db("insert into Groups (GroupName, GroupStatus) values (@p0, 'Active') returning GroupID", "se" & u))
-        Db("insert into GroupMembers (GroupID, AgentID) values (@p0, @p1)", g, "se" & u)
-        Db("insert into GroupPermissions (GroupID, PermissionType, EAModule) values (@p0, 'Read', 'Contact'), (@p0, 'Modify', 'Contact')", g)
+        AgentWithRights("se" & u, "Site Editor", "Read Contact", "Modify Contact")
         Dim e As New OrgBrowser()
         e.Login("se" & u, "pw")
         FindAndOpen(e, "Site", "Sit" & u)
@@ -657,10 +665,7 @@ Public Class ContactTests
         ids.Add(Create(b, "BusinessUnit", "Bus" & u, ids))
         ids.Add(Create(b, "Site", "Sit" & u, ids))
         ids.Add(Create(b, "Organization", "Org" & u, ids))
-        Db("insert into Agents (AgentID, Name, AgentPassword, Status, Language) values (@p0, 'Org Editor', 'pw', 'Logged Out', 'English')", "oe" & u)
-        Dim g = CInt(Db("insert into Groups (GroupName, GroupStatus) values (@p0, 'Active') returning GroupID", "oe" & u))
-        Db("insert into GroupMembers (GroupID, AgentID) values (@p0, @p1)", g, "oe" & u)
-        Db("insert into GroupPermissions (GroupID, PermissionType, EAModule) values (@p0, 'Read', 'Contact'), (@p0, 'Modify', 'Contact')", g)
+        AgentWithRights("oe" & u, "Org Editor", "Read Contact", "Modify Contact")
         Dim e As New OrgBrowser()
         e.Login("oe" & u, "pw")
         FindAndOpen(e, "Organization", "Org" & u)
@@ -672,10 +677,7 @@ Public Class ContactTests
     ' when he clicks its contact search or its view-assets button.
     <Fact> Public Sub ChangeContactAndAssetLinksRefuseAnAgentWithoutReadPermission()
         Dim u = Unique()
-        Db("insert into Agents (AgentID, Name, AgentPassword, Status, Language) values (@p0, 'Change Reader', 'pw', 'Logged Out', 'English')", "cr" & u)
-        Dim g = CInt(Db("insert into Groups (GroupName, GroupStatus) values (@p0, 'Active') returning GroupID", "cr" & u))
-        Db("insert into GroupMembers (GroupID, AgentID) values (@p0, @p1)", g, "cr" & u)
-        Db("insert into GroupPermissions (GroupID, PermissionType, EAModule) values (@p0, 'Read', 'Change')", g)
+        Dim g = AgentWithRights("cr" & u, "Change Reader", "Read Change")
         Dim e As New OrgBrowser()
         e.Login("cr" & u, "pw")
         Dim id = Db("insert into Change (Summary, Status) values (@p0, 'New') returning ChangeID", "cr" & u)
