@@ -185,10 +185,6 @@ Partial Public Class Project
             Oracle = Nothing
         End If
 
-        If AssignedTo.Items.Count < 1 Then
-            AssignedTo.Items.Add("")
-        End If
-
         If Company.Items.Count < 1 Then
             Company.Items.Add(New ListItem("", ""))
             Oracle = CreateObject("BeldaLia.biz")

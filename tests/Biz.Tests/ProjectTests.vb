@@ -67,6 +67,10 @@ Public Class ProjectTests
     <Fact> Public Sub ProjectIsCreatedFoundChangedAndDeleted()
         Dim s = Login()
         Dim name = "Prj" & Stamp()
+        ' The assignee list holds the contacts.
+        Db("INSERT INTO Contact (ContactID, FirstName, LastName) VALUES (@p0, 'Ann', 'Lee') RETURNING 1", name & "c")
+        Assert.Contains("<option value=""" & name & "c"">", s.GetPage("Project.aspx"))
+        Db("DELETE FROM Contact WHERE ContactID = @p0 RETURNING 1", name & "c")
         ' The harmless mistake: no name.
         s.GetPage("Project.aspx")
         Assert.Contains("Please enter a Project Name", Message(s.PostBack("Project.aspx", F("Name", ""), "Save")))
