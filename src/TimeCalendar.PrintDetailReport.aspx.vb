@@ -7,6 +7,9 @@ Partial Public Class TimeCalendar
         If Session.Item("Tracing") = "False" Then On Error GoTo TracingON
         Dim StartDateS, EndDateS As String
         Session.Remove("ShowToday")
+        ' The report covers the month the calendar shows, its dates written as the timesheet report's are.
+        StartDateS = Year(Session.Item("CurrentMonthYear")) & "-" & Month(Session.Item("CurrentMonthYear")) & "-1 00:00:00"
+        EndDateS = Year(Session.Item("CurrentMonthYear")) & "-" & Month(Session.Item("CurrentMonthYear")) & "-" & Date.DaysInMonth(Year(Session.Item("CurrentMonthYear")), Month(Session.Item("CurrentMonthYear"))) & " 23:59:59"
 
         If Session.Item("Tracing") = "False" Then On Error GoTo TracingON
         Dim myReportDocument As CrystalDecisions.CrystalReports.Engine.ReportDocument

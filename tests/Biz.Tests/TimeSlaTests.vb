@@ -201,6 +201,10 @@ Public Class TimeSlaTests
         s.GetPage("TimeCalendar.aspx")
         pdf = s.PostBack("TimeCalendar.aspx", Nothing, "PrintDetailReport")
         Assert.Contains("Report: DetailedActivity.rpt", pdf)
+        ' The detail report covers the month shown.
+        Dim m = DateTime.Now
+        Assert.Contains("ReportStartDate = " & m.Year & "-" & m.Month & "-1 00:00:00", pdf)
+        Assert.Contains("ReportEndDate = " & m.Year & "-" & m.Month & "-" & DateTime.DaysInMonth(m.Year, m.Month) & " 23:59:59", pdf)
     End Sub
 
     Private Shared Function OptionValue(html As String, list As String, text As String) As String
