@@ -31,7 +31,8 @@ Public Class IncidentConsole : Inherits System.Web.UI.Page
         'HELP(2301)
         If Session("Tracing") = "False" Then
             ' When Tracing is "False", any runtime error jumps to PageError at the end of the Sub,
-            ' so the steps after the failing line do not run. Otherwise errors propagate normally.
+            ' which shows the error and runs the session checks; the steps after the failing line
+            ' do not run. Otherwise errors propagate normally.
             On Error GoTo PageError
         End If
         ' Contact logins never use this console; they go to their own console page.
@@ -150,6 +151,8 @@ Public Class IncidentConsole : Inherits System.Web.UI.Page
 
 PageError:
         If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
+            ' The error is shown before the checks, whose StillLoggedIn call clears Err.
+            ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
             If IsNothing(Session("LoggedIn")) Then Response.Redirect("Login.aspx?SessionTimeout=True")
             If StillLoggedIn() = False Then Response.Redirect("Login.aspx")
         End If
