@@ -9,8 +9,8 @@ Partial Class ChangeImpactedAreas
         'below prevents user from setting to false, while allowing resetting to false even if an error occurs in any page.  False speeds page load when set to false.
         Dim strWhere As String
         ' When Session("Tracing") is "False", any runtime error jumps to LineLocal at the end of
-        ' this handler. Every step after the failing one is then skipped without a message. With
-        ' any other value, errors are raised normally.
+        ' this handler, which shows the error in a message box; the steps after the failing one are
+        ' skipped. With any other value, errors are raised normally.
         If Session("Tracing") = "False" Then On Error GoTo LineLocal 'Used for tracing
         ' Contact logins are sent back to their console before any permission or data work.
         ' Response.Redirect ends the request here.
@@ -573,8 +573,9 @@ Partial Class ChangeImpactedAreas
         ds.Dispose()
         bizObj = Nothing
 ' This is the target of the tracing error handler; reaching it by error leaves all later updates
-' undone.
+' undone and shows the error (a redirect's thread abort is no error to show).
 LineLocal:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 End Class

@@ -484,6 +484,11 @@ Public Class ChangeTests
         Assert.Contains("Are you sure?", s.PostBack("ChangeImpactedAreas.aspx", Nothing, "DeleteImpactedArea"))
         s.PostBack("ChangeImpactedAreas.aspx", Nothing, "Yes")
         Assert.Equal("0", Scalar("SELECT count(*) FROM ImpactedArea WHERE ImpactedAreaID = @p0", CInt(areaId)))
+        ' An open area another agent deletes: reloading the page says what failed.
+        areaId = CStr(WebSession.DbScalar("INSERT INTO ImpactedArea (EAModule, EAModuleID, Description) VALUES ('Change', @p0, 'Gone') RETURNING ImpactedAreaID", changeId))
+        s.PostBack("ChangeImpactedAreas.aspx", Nothing, eventTarget:=LinkTarget(s.GetPage("ChangeImpactedAreas.aspx"), areaId))
+        WebSession.DbScalar("DELETE FROM ImpactedArea WHERE ImpactedAreaID = @p0", CInt(areaId))
+        Assert.NotEqual("", Message(s.GetPage("ChangeImpactedAreas.aspx")))
     End Sub
 
     <Fact> Public Sub AnAmountWithAThousandsSeparatorIsSavedWhole()
