@@ -11,7 +11,7 @@ Partial Public Class IncidentImpactedAreas
         Dim MyDataRow2 As DataRow
         If Session("Tracing") = "False" Then
             ' Error handling is set up only when tracing is "False". A runtime error then jumps to
-            ' L0 and ends the load quietly, so later steps such as the counts and grid binding do
+            ' L0, which shows it in a message box; later steps such as the counts and grid binding do
             ' not run. With tracing on, errors are raised to the caller.
             On Error GoTo L0
         End If
@@ -478,6 +478,7 @@ Partial Public Class IncidentImpactedAreas
             DataGrid1.SelectedItem.ForeColor = Drawing.Color.White
         End If
 L0:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 

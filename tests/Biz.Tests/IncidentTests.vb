@@ -318,6 +318,11 @@ Public Class IncidentTests
         Assert.Equal(Net.HttpStatusCode.OK, s.Status)
         Assert.EndsWith("/IncidentImpactedAreas.aspx", s.Url.AbsolutePath)
         Assert.Equal(0L, CLng(Db("SELECT count(*) FROM ImpactedArea WHERE EAModule = 'Incident' AND EAModuleID = @p0", id)))
+        ' An open area another agent deletes: reloading the page says what failed.
+        Db("INSERT INTO ImpactedArea (EAModule, EAModuleID, Description) VALUES ('Incident', @p0, 'Gone')", id)
+        s.PostBack("IncidentImpactedAreas.aspx", Nothing, eventTarget:=Regex.Match(s.GetPage("IncidentImpactedAreas.aspx"), "__doPostBack\(&#39;(DataGrid1\$[^&]+)&#39;").Groups(1).Value)
+        Db("DELETE FROM ImpactedArea WHERE EAModule = 'Incident' AND EAModuleID = @p0", id)
+        Assert.NotEqual("", MsgBoxes(s.GetPage("IncidentImpactedAreas.aspx")))
     End Sub
     ' Job: an agent whose login ID holds an apostrophe saves an impacted area.
     <Fact> Public Sub ImpactedAreaIsSavedByALoginWithAnApostrophe()
