@@ -5,8 +5,8 @@ Partial Public Class IncidentResolution
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         'Put user code to initialize the page here
         If Session("Tracing") = "False" Then
-            ' When tracing is off, any runtime error below jumps to ErrorHandler and ends the load
-            ' silently, leaving the page partly filled. When tracing is on, errors are raised
+            ' When tracing is off, any runtime error below jumps to ErrorHandler, which shows it in a
+            ' message box; the page is left partly filled. When tracing is on, errors are raised
             ' normally.
             On Error GoTo ErrorHandler
         End If
@@ -328,8 +328,9 @@ Partial Public Class IncidentResolution
             RestoreDirtyData()
         End If
 ' Target of On Error. Steps after the failing line are skipped, so controls keep whatever values
-' they had reached.
+' they had reached; the error is shown (a redirect's thread abort is no error to show).
 ErrorHandler:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
     End Sub
 
 
