@@ -9,8 +9,8 @@ Partial Public Class KnowledgebaseAssociations
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
-        ' Err_ is the last line of the sub, so with trapping on, any error silently skips every
-        ' step after it.
+        ' Err_ is the last line of the sub, so with trapping on, any error skips every step after
+        ' it and is shown in a message box.
         If Session("Tracing") = "False" Then 'if tracing is off, enable error trapping
             On Error GoTo Err_
         End If
@@ -206,6 +206,7 @@ Partial Public Class KnowledgebaseAssociations
         End If
 
 Err_:
+        If Err.Number <> 0 Then ShowErrorMessage(Err.Description)
     End Sub
 
 #End Region
