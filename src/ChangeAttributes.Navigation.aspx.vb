@@ -206,8 +206,19 @@ ErrorHandler:
         End If
 
         Call SaveDirtyData()
-        ' The ImpactedAreas button opens the finance page.
+        ' The ImpactedAreas button opens the impacted areas page.
         Response.Redirect("ChangeImpactedAreas.aspx")
+        Exit Sub
+ErrorHandler:
+    End Sub
+
+    Private Sub Finances_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Finances.Click
+        If Session("Tracing") = "False" Then
+            On Error GoTo ErrorHandler
+        End If
+
+        Call SaveDirtyData()
+        Response.Redirect("ChangeFinance.aspx")
         Exit Sub
 ErrorHandler:
     End Sub

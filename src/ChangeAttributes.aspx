@@ -42,6 +42,7 @@
     <div><asp:Button ID="Incident" runat="server" Text="Change" /></div>
     <div><asp:Button ID="Worklogs" runat="server" Text="Worklogs" /></div>
     <div><asp:Button ID="ImpactedAreas" runat="server" Text="Impacted Areas" /></div>
+    <div><asp:Button ID="Finances" runat="server" Text="Finances" /></div>
     <div><asp:Button ID="Resolution" runat="server" Text="Resolution" /></div>
     <div><asp:Button ID="Associations" runat="server" Text="Associations" /></div>
     <div><asp:Button ID="Attachments" runat="server" Text="Attachments" /></div>

@@ -401,6 +401,15 @@ Partial Public Class ChangeAttributes
     Protected WithEvents ImpactedAreas As Global.System.Web.UI.WebControls.Button
 
     '''<summary>
+    '''Finances control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Finances As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
     '''Resolution control.
     '''</summary>
     '''<remarks>

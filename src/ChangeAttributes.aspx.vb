@@ -214,12 +214,12 @@ Partial Public Class ChangeAttributes
             CO = CreateObject("BizClass.NET")
             ds = CO.EAGet("Finance", "FinanceID", "EAModule = 'Change' and EAModuleID = " & Session("RecordLockChangeID"), 999, "FinanceID Desc", Session("LoginType"), Session("LoginID"), Session.SessionID)
             If ds.Tables(0).Rows.Count > 0 Then
-                ImpactedAreas.ForeColor = Color.DarkBlue
-                ImpactedAreas.Font.Bold = True
+                Finances.ForeColor = Color.DarkBlue
+                Finances.Font.Bold = True
                 If ds.Tables(0).Rows.Count = 1 Then
-                    ImpactedAreas.Text = ds.Tables(0).Rows.Count & " " & Application(Session("Language") & " Finance")
+                    Finances.Text = ds.Tables(0).Rows.Count & " " & Application(Session("Language") & " Finance")
                 Else
-                    ImpactedAreas.Text = ds.Tables(0).Rows.Count & " " & Application(Session("Language") & " Finances")
+                    Finances.Text = ds.Tables(0).Rows.Count & " " & Application(Session("Language") & " Finances")
                 End If
             End If
             ds.Dispose()

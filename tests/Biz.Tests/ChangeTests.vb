@@ -506,10 +506,13 @@ Public Class ChangeTests
         Dim changeId = NewChange(s, Unique("Impacting change"))
         ' An impacted area but no approval: the count is on the Impacted Areas button, not on Approvals.
         WebSession.DbScalar("INSERT INTO ImpactedArea (EAModule, EAModuleID, Description) VALUES ('Change', @p0, 'Counted')", changeId)
+        ' And a finance line: its count is on the Finances button, not on Impacted Areas.
+        WebSession.DbScalar("INSERT INTO Finance (EAModule, EAModuleID, Description) VALUES ('Change', @p0, 'Counted')", changeId)
         OpenChange(s, changeId)
         Dim page = s.PostBack("Change.aspx", Nothing, "Attributes")
         Assert.Equal("1 Impacted Area", Field(page, "ImpactedAreas"))
         Assert.NotEqual("1 Impacted Area", Field(page, "Approvals"))
+        Assert.Equal("1 Finance", Field(page, "Finances"))
     End Sub
 
     <Fact> Public Sub AttachmentsAreUploadedShownDownloadedAndDeletedAndTheAuditsShowThem()
