@@ -848,12 +848,13 @@ Partial Public Class ServiceRequest
 						objBizCommand = CreateObject("BizClass.NET")
 						LockedBy = objBizCommand.checkRecordLock(ServiceRequestID, "Change", Session("LoginType"), Session("LoginID"), Session.SessionID)
 						objBizCommand = Nothing
-						'See if we really got the lock
-						If LockedBy <> Session("LoginID") Then
+						'See if we really got the lock ("False" when no one holds it)
+						If LockedBy <> "False" And LockedBy <> Session("LoginID") Then
 							Response.Write("<script language=""vbscript"">MsgBox(""The record is currently locked by " & LockedBy & ". You will not be able to make changes to this Incident."")</" & "script>")
 							Session.Remove("RecordLockServiceRequestID")
 							Session.Add("RecordLockServiceRequestID", ServiceRequestID)
 							LockIncident()
+							Exit Sub
 						Else
 							'Got the lock, need to set it back to available to continue with the submitter lock
 							objBizCommand = CreateObject("BizClass.NET")

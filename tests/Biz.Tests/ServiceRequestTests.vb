@@ -485,7 +485,12 @@ Public Class ServiceRequestTests
             Assert.Equal("vpn1", CStr(WebSession.DbScalar("select AttributeValue from Attribute where EAModule = 'Change' and EAModuleID = @p0", copy)))
             Assert.Matches("name=""IncidentID""[^>]*value=""" & copy & """|value=""" & copy & """[^>]*name=""IncidentID""", html)
 
-            ' Modify changes the copy in place.
+            ' Not while another login holds the copy's lock; then Modify changes the copy in place.
+            WebSession.DbScalar("insert into RecordLock (EAModule, EAModuleID, LockOwner) values ('Change', @p0, @p1)", copy, "lock" & tag)
+            Assert.Contains("currently locked by lock" & tag, c.PostBack("ServiceRequest.aspx", Fields("Summary", "VPN for two " & tag), "SaveIncident"))
+            Assert.Equal("VPN access " & tag, CStr(WebSession.DbScalar("select Summary from Change where ChangeID = @p0", copy)))
+            WebSession.DbScalar("delete from RecordLock where LockOwner = @p0", "lock" & tag)
+            OpenFromConsole(c, copy)
             c.PostBack("ServiceRequest.aspx", Fields("Summary", "VPN for two " & tag), "SaveIncident")
             Assert.Equal("VPN for two " & tag, CStr(WebSession.DbScalar("select Summary from Change where ChangeID = @p0", copy)))
             Assert.Equal(2L, CLng(WebSession.DbScalar("select count(*) from Change where ContactID = @p0", contact)))
