@@ -279,6 +279,10 @@ Public Class ServiceRequestTests
         Assert.Equal("Two monitors " & tag, CStr(WebSession.DbScalar("select Summary from Incident where IncidentID = @p0", copy)))
         Assert.Equal(2L, CLng(WebSession.DbScalar("select count(*) from Incident where ContactID = @p0", contact)))
 
+        ' A resolution date that is no date is reported.
+        OpenFromConsole(c, copy)
+        Assert.Contains("vbCritical", c.PostBack("ServiceRequest.aspx", Fields("ResolutionDate", "next week"), "SaveIncident"))
+
         ' Printed: the report stand-in's PDF names the request.
         OpenFromConsole(c, incident)
         html = c.PostBack("ServiceRequest.aspx", Nothing, "PrintIncident")
