@@ -240,6 +240,10 @@ PROC_EXIT:
 
         gobjEasyAccess = Nothing
 
+        ' The grid was bound before this click: bind it again without the deleted document.
+        Session.Remove("HighlightedHelpDocument")
+        BindData()
+
         DeleteAttachment.Text = Application(Session("Language") & " Delete Attachment")
 
         DeleteAttachment.Enabled = True

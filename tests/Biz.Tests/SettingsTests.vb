@@ -453,8 +453,9 @@ Public Class SettingsTests
         Assert.Equal("hello help doc", s.PostBack("HelpDocumentation.aspx", Nothing, "SaveToDisk"))
         s.GetPage("HelpDocumentation.aspx")
         s.PostBack("HelpDocumentation.aspx", Nothing, "DeleteAttachment")
-        s.PostBack("HelpDocumentation.aspx", Nothing, "DeleteYes")
+        html = s.PostBack("HelpDocumentation.aspx", Nothing, "DeleteYes")
         Assert.Equal("0", DbText("SELECT count(*) FROM Attachments WHERE AttachmentID = " & id))
+        Assert.DoesNotMatch(">\s*" & id & "\s*</a>", html)
         Assert.False(IO.File.Exists(stored.Replace("\", "/")))
     End Sub
 
