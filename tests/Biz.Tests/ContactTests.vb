@@ -367,10 +367,15 @@ Public Class ContactTests
         OpenContact(b, "L" & u)
         b.Post("Contact.aspx", button:="SelectContact")
         Assert.EndsWith("/Incident.aspx", b.Url.AbsolutePath)
+        ' The delete removes the contact's own attachment folder, not the same-numbered company's.
+        Dim unc = Db("select AttachmentUNC from EAConfiguration")
+        For Each d In {"Contact", "Company"} : IO.Directory.CreateDirectory(IO.Path.Combine(unc, d & id)) : IO.File.WriteAllText(IO.Path.Combine(unc, d & id, u & ".txt"), u) : Next
         OpenContact(b, "L" & u)
         b.Post("Contact.aspx", button:="DeleteContactButton")
         b.Post("Contact.aspx", button:="Yes")
         Assert.Equal("0", Db("select count(*) from Contact where ContactID = @p0", "c" & u))
+        Assert.False(IO.Directory.Exists(IO.Path.Combine(unc, "Contact" & id)))
+        Assert.True(IO.File.Exists(IO.Path.Combine(unc, "Company" & id, u & ".txt"))) : IO.File.Delete(IO.Path.Combine(unc, "Company" & id, u & ".txt"))
     End Sub
 
     ' Rule: a state picked before a look-up is still picked on the way back, and is saved.
