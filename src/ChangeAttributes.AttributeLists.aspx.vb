@@ -40,6 +40,7 @@ Partial Public Class ChangeAttributes
         Attributes.Text = Application.Item(Session("Language") & " Request Fields")
         Approvals.Text = Application.Item(Session("Language") & " Approvals")
         ImpactedAreas.Text = Application.Item(Session("Language") & " Impacted Areas")
+        Finances.Text = Application.Item(Session("Language") & " Finances")
         Associations.Text = Application.Item(Session("Language") & " Associations")
         Attachments.Text = Application.Item(Session("Language") & " Attachments")
         Audit.Text = Application.Item(Session("Language") & " Audit")
