@@ -281,6 +281,11 @@ Public Class ContactTests
         Dim p = OrgPage.All(entity)
         Dim id = ids(Array.IndexOf({"Company", "BusinessUnit", "Site", "Organization", "Department"}, entity))
         FindAndOpen(b, entity, entity.Substring(0, 3) & u)
+        If entity = "Organization" Then
+            ' An attribute name longer than its column is not saved, and the user is told.
+            b.Post(p.Page, button:="AttributesButton")
+            Assert.Contains("MsgBox", b.Post(p.Page, F("Attribute", New String("x"c, 256), "AttributeValue", "Gold"), p.SaveAttribute))
+        End If
         TabsAddAndDelete(b, p.Page, entity, id, p.SaveAttribute, u)
     End Sub
 
