@@ -129,6 +129,10 @@ Public Class ServiceRequestTests
         s.PostBack("PreDefinedServiceRequest.aspx", Nothing, "YesButton")
         Assert.Equal(0L, CLng(WebSession.DbScalar("select count(*) from Incident where IncidentID = @p0", incident)))
         Assert.Equal(0L, CustomFieldCount("Incident", incident))
+        ' A change's completion text longer than its column is not saved, and the user is told.
+        s.PostBack("PreDefinedServiceRequest.aspx", Nothing, "StartNewIncident")
+        s.PostBack("PreDefinedServiceRequest.aspx", Fields("RequestType", "Change"), Nothing, "RequestType$1")
+        Assert.Contains("MsgBox", s.PostBack("PreDefinedServiceRequest.aspx", Fields("Summary", "Rule " & tag, "Resolution", New String("r"c, 101)), "SaveIncident"))
         Dim change = MakeTemplate(s, "Change", "Firewall rule " & tag, "Port", "")
         Dim requisition = MakeTemplate(s, "Requisition", "Office chair " & tag)
         Assert.True(change < 0 And requisition < 0)
