@@ -19,7 +19,7 @@ Partial Public Class Problem
 
         If Session("Tracing") = "False" Then
             ' The handler only traps errors when Tracing is "False". Any runtime error then
-            ' jumps to the label at the end, which leaves the sub with no message. Steps that
+            ' jumps to the label at the end, which shows the error to the user. Steps that
             ' already ran are not undone here, so a failure after the save leaves the record
             ' saved but notification, SLA and lock steps skipped.
             On Error GoTo CreateProblemSave_Err
@@ -168,7 +168,7 @@ Partial Public Class Problem
             If Trim(Priority.SelectedItem.Text) <> "" Then
                 ' Priority is written unquoted as a number, so every Priority list entry must
                 ' convert with CLng. Text that does not convert raises an error and, with
-                ' tracing off, ends the save.
+                ' tracing off, ends the save with that error shown.
                 Condition(7) = "Priority = " & CLng(Trim(Priority.SelectedItem.Text))
             End If
         End If
@@ -629,8 +629,9 @@ Partial Public Class Problem
         ' post the save again.
         Response.Redirect("Problem.aspx")
 
-' Empty handler target: reaching here ends the save quietly, with no message to the user.
+' Handler target: an error (not the redirect's thread abort) that ends the save is shown to the user.
 CreateProblemSave_Err:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
 
     End Sub
 

@@ -77,6 +77,9 @@ Public Class ProblemTests
         s.GetPage("Problem.aspx")
         Dim html = s.PostBack("Problem.aspx", F("FirstName", "Pat", "LastName", "Tester", "Phone", "555", "Status", "New", "Priority", "3", "Summary", ""), "SaveIncident")
         Assert.Equal("Please enter a Summary.", Message(html))
+        ' A last name longer than its column is not saved, and the user is told.
+        html = s.PostBack("Problem.aspx", F("FirstName", "Pat", "LastName", New String("T"c, 101), "Phone", "555", "Status", "New", "Priority", "3", "Summary", "Long name"), "SaveIncident")
+        Assert.Contains("value too long", Message(html))
         Dim summary = "Printer jams " & Stamp()
         Dim id = CreateProblem(s, summary)
         Assert.True(id > 0)
