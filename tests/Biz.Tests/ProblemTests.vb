@@ -417,6 +417,9 @@ Public Class ProblemTests
         Dim html = s.PostBack("ProblemFinance.aspx", F("CostCenterCode", "", "CostAmount", "10"), "SaveFinance")
         Assert.Equal("Please select a Cost Center Code.", Message(html))
         s.PostBack("ProblemFinance.aspx", F("CostCenterCode", "CC-100"), Nothing, "CostCenterCode")
+        ' An amount too large for its column is not saved, and the user is told.
+        html = s.PostBack("ProblemFinance.aspx", F("CostAmount", "10000000000000000", "Description", "huge roller", "CostCategory", "Hardware"), "SaveFinance")
+        Assert.Contains("overflow", Message(html))
         html = s.PostBack("ProblemFinance.aspx", F("CostAmount", "125.50", "Description", "new roller", "CostCategory", "Hardware", "CostDate", "12/1/2026"), "SaveFinance")
         Assert.Contains("new roller", html)
         Assert.Equal("125.50|CC-100|Service Desk", Db("SELECT CostAmount || '|' || CostCenterCode || '|' || CostCenterName FROM Finance WHERE EAModule = 'Problem' AND EAModuleID = @p0", id))
