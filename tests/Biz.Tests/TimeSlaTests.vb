@@ -499,6 +499,7 @@ Public Class TimeSlaTests
             s.GetPage("SLA.aspx")
             AssertMsgBox(s.PostBack("SLA.aspx", SlaFields(""), "SaveSLA"), "Please enter the SLA Name")
             AssertMsgBox(s.PostBack("SLA.aspx", SlaFields(name, "Measurement", "an hour"), "SaveSLA"), "Numeric value for the Measurement")
+            AssertMsgBox(s.PostBack("SLA.aspx", SlaFields(name, "Measurement", "1,000.5"), "SaveSLA"), "syntax error")
             AssertMsgBox(s.PostBack("SLA.aspx", SlaFields(name, "StartCriteria", "Summary = = 'x'"), "SaveSLA"), "Start Criteria is invalid")
             AssertMsgBox(s.PostBack("SLA.aspx", SlaFields(name, "EndTime", "17:75"), "SaveSLA"), "End Time Minutes are not valid")
             AssertMsgBox(s.PostBack("SLA.aspx", SlaFields(name, "SLAStartDate", "someday"), "SaveSLA"), "SLA Start Date is not a valid date")
