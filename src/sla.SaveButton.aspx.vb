@@ -140,7 +140,7 @@ Partial Public Class sla
         End If
 
         If Measurement.Text <> "" And Not IsNothing(Measurement.Text) Then
-            values(2) = "SLAMeasurement = " & Replace(Measurement.Text, ",", ".")
+            values(2) = "SLAMeasurement = " & CDec(Measurement.Text).ToString(System.Globalization.CultureInfo.InvariantCulture)
         End If
 
         If Not IsNothing(EAModule.SelectedItem) AndAlso EAModule.SelectedItem.Text <> " " Then

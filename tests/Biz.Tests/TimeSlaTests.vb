@@ -260,6 +260,8 @@ Public Class TimeSlaTests
         ' Changed.
         html = s.PostBack("SLA.aspx", F("Name", name & " v2", "Measurement", "90"), "SaveSLA")
         Assert.Equal(name & " v2|90", Db("SELECT SLAName || '|' || SLAMeasurement FROM SLA WHERE SLAID = @p0", CInt(id)))
+        s.PostBack("SLA.aspx", F("Measurement", "1,000"), "SaveSLA")
+        Assert.Equal("1000", Db("SELECT SLAMeasurement FROM SLA WHERE SLAID = @p0", CInt(id)))
         ' Opened from the list and deleted.
         html = s.GetPage("SLA.aspx")
         html = s.PostBack("SLA.aspx", Nothing, Nothing, WebSession.LinkTarget(html, id))
@@ -499,7 +501,7 @@ Public Class TimeSlaTests
             s.GetPage("SLA.aspx")
             AssertMsgBox(s.PostBack("SLA.aspx", SlaFields(""), "SaveSLA"), "Please enter the SLA Name")
             AssertMsgBox(s.PostBack("SLA.aspx", SlaFields(name, "Measurement", "an hour"), "SaveSLA"), "Numeric value for the Measurement")
-            AssertMsgBox(s.PostBack("SLA.aspx", SlaFields(name, "Measurement", "1,000.5"), "SaveSLA"), "syntax error")
+            AssertMsgBox(s.PostBack("SLA.aspx", SlaFields(name, "Name", name & New String("x"c, 255)), "SaveSLA"), "value too long")
             AssertMsgBox(s.PostBack("SLA.aspx", SlaFields(name, "StartCriteria", "Summary = = 'x'"), "SaveSLA"), "Start Criteria is invalid")
             AssertMsgBox(s.PostBack("SLA.aspx", SlaFields(name, "EndTime", "17:75"), "SaveSLA"), "End Time Minutes are not valid")
             AssertMsgBox(s.PostBack("SLA.aspx", SlaFields(name, "SLAStartDate", "someday"), "SaveSLA"), "SLA Start Date is not a valid date")
