@@ -575,7 +575,7 @@ Partial Class ChangeImpactedAreas
 ' This is the target of the tracing error handler; reaching it by error leaves all later updates
 ' undone and shows the error (a redirect's thread abort is no error to show).
 LineLocal:
-        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ShowMessage(Err.Description)
     End Sub
 
 End Class

@@ -152,7 +152,7 @@ Public Class IncidentConsole : Inherits System.Web.UI.Page
 PageError:
         If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then
             ' The error is shown before the checks, whose StillLoggedIn call clears Err.
-            ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
+            ShowMessage(Err.Description)
             If IsNothing(Session("LoggedIn")) Then Response.Redirect("Login.aspx?SessionTimeout=True")
             If StillLoggedIn() = False Then Response.Redirect("Login.aspx")
         End If

@@ -330,7 +330,7 @@ Partial Public Class IncidentResolution
 ' Target of On Error. Steps after the failing line are skipped, so controls keep whatever values
 ' they had reached; the error is shown (a redirect's thread abort is no error to show).
 ErrorHandler:
-        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ShowMessage(Err.Description)
     End Sub
 
 

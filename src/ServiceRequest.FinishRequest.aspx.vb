@@ -1047,7 +1047,7 @@ Partial Public Class ServiceRequest
 		ErrorMessage.Text = "<script language=""vbscript"">MsgBox ""Thank you. Your Service Request has been submitted for processing. " & """, vbInformation, """ & Session("MsgBoxTitle") & """" & "</" & "script>"
 
 ErrorCatch:
-		If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Replace(Replace(Replace(Err.Description, """", """"""), vbCr, " "), vbLf, " ") & """, vbCritical, """ & Session("MsgBoxTitle") & """</script>"
+		If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ShowMessage(Err.Description)
 	End Sub
 
 
