@@ -669,8 +669,6 @@ Err_Handler:
         Response.Flush()
         Response.WriteFile(Attachpath)
         Response.Flush() : Response.SuppressContent = True
-        'IMPORTANT!!! END THE RESPONSE WITH THAT LINE
-        Response.End()
 
 
         If Session("Auditing") = "Enabled" Then
@@ -692,6 +690,8 @@ Err_Handler:
                                         Session("LoginType"), Session("LoginID"), Session.SessionID)
             AuditBS = Nothing
         End If
+        'IMPORTANT!!! END THE RESPONSE WITH THAT LINE
+        Response.End()
 
 Err_Handler:
         If Err.Number <> (0) Then

@@ -259,6 +259,7 @@ Public Class RequisitionTests
         Assert.Contains("window.open('/Attachments/Requisition" & id & "/" & name & "')", html)
         html = s.PostBack(P, F("AttachmentList", name), "SaveToDisk")
         Assert.Equal("two chairs, 300", html)
+        Assert.Equal("1", Db("SELECT count(*) FROM Audit WHERE EAModule = 'Requisition' AND ID = @p0 AND Action = 'Save Attachment to Disk'", id))
         s.GetPage(P)
         s.PostBack(P, F("AttachmentList", name), "DeleteAttachment")
         html = s.PostBack(P, F("AttachmentList", name), "DeleteYes")
