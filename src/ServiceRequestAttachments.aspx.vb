@@ -867,8 +867,6 @@ Cont:
             Response.WriteFile(OutputAttachmentPath)
             Response.Flush() : Response.SuppressContent = True
 
-            Response.End()
-
             ' Audit
             If Session("Auditing") = "Enabled" Then
                 ReDim Parameters(255)
@@ -887,6 +885,8 @@ Cont:
                 obj1 = Nothing
 
             End If
+
+            Response.End()
 
 
         End If
@@ -930,8 +930,6 @@ Cont:
             Response.WriteFile(OutputAttachmentPath)
             Response.Flush() : Response.SuppressContent = True
 
-            Response.End()
-
             ' Audit
             If Session("Auditing") = "Enabled" Then
                 ReDim Parameters(255)
@@ -950,6 +948,8 @@ Cont:
                 obj2 = Nothing
 
             End If
+
+            Response.End()
 
 
         End If

@@ -414,6 +414,7 @@ Public Class ServiceRequestTests
         Assert.Contains("/i" & incident & "/" & name, html)
         html = c.PostBack("ServiceRequestAttachments.aspx", Fields("AttachmentList", name), "SaveAttachmentToDisk")
         Assert.Equal("scanner quote " & tag, html)
+        Assert.Equal(1L, CLng(WebSession.DbScalar("select count(*) from Audit where EAModule = 'Incident' and ID = @p0 and Action = 'Save Attachment to Disk'", incident)))
 
         ' Deleting asks first: nothing selected is refused, then Yes removes the row and the file.
         html = c.GetPage("ServiceRequestAttachments.aspx")
@@ -458,6 +459,9 @@ Public Class ServiceRequestTests
             html = Upload(c, html, name, "plan " & tag)
             Dim stored = CStr(WebSession.DbScalar("select FileName from Attachments where EAModule = 'Change' and EAModuleID = @p0", change))
             Assert.True(IO.File.Exists(stored.Replace("\", "/")), stored)
+            c.GetPage("ServiceRequestAttachments.aspx")
+            Assert.Equal("plan " & tag, c.PostBack("ServiceRequestAttachments.aspx", Fields("AttachmentList", name), "SaveAttachmentToDisk"))
+            Assert.Equal(1L, CLng(WebSession.DbScalar("select count(*) from Audit where EAModule = 'Change' and ID = @p0 and Action = 'Save Attachment to Disk'", change)))
             c.GetPage("ServiceRequestAttachments.aspx")
             c.PostBack("ServiceRequestAttachments.aspx", Fields("AttachmentList", name), "DeleteAttachment")
             html = c.PostBack("ServiceRequestAttachments.aspx", Fields("AttachmentList", name), "DeleteYes")
