@@ -403,6 +403,7 @@ ErrorHandler:
         End If
         Response.Redirect("ChangeContactProfile.aspx") 'Test
 ErrorHandler:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ShowMessage(Err.Description)
     End Sub
     Private Sub HelpLink_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles HelpLink.Click
         Response.Redirect("HelpConsole.aspx")
