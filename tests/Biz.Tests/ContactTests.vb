@@ -491,6 +491,8 @@ Public Class ContactTests
         Assert.Equal("Springfield", c.Field("ChangeContactProfile.aspx", "City"))
         ' The language list was saved as shown (blank): the pages still speak English.
         Assert.Contains("Please enter the E-Mail Address", c.Post("ChangeContactProfile.aspx", F("Email", ""), "SaveSettings"))
+        ' A pager number too long for its column: the failed save says why.
+        Assert.Contains("too long", c.Post("ChangeContactProfile.aspx", F("Email", "new" & u & "@example.test", "Pager", New String("5"c, 101)), "SaveSettings"))
     End Sub
 
     ' Job: the contact changes their own password, from their profile page through Change Password.
