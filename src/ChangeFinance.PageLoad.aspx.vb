@@ -17,8 +17,8 @@ Partial Public Class ChangeFinance
     ''' </summary>
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         ' Error trapping is on only when Tracing is exactly "False". Any error then jumps to L0,
-        ' which leaves the page half filled and shows no message. With any other setting, errors
-        ' propagate normally.
+        ' which leaves the page half filled and shows the error in a message box. With any other
+        ' setting, errors propagate normally.
         If Session("Tracing") = "False" Then
             On Error GoTo L0
         End If
@@ -457,8 +457,9 @@ Partial Public Class ChangeFinance
         bizObject = Nothing
 
 ' Target of the error trap set at the top. Reaching this label through a trapped error skips every
-' step that had not yet run.
+' step that had not yet run and shows the error (a redirect's thread abort is no error to show).
 L0:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ShowMessage(Err.Description)
     End Sub
 
 #End Region

@@ -469,6 +469,9 @@ Public Class ChangeTests
         Assert.Contains("Are you sure?", s.PostBack("ChangeFinance.aspx", Nothing, "RemoveFinance"))
         s.PostBack("ChangeFinance.aspx", Nothing, "Yes")
         Assert.Equal("0", Scalar("SELECT count(*) FROM Finance WHERE FinanceID = @p0", CInt(financeId)))
+        ' A search on a cost date that is no date: the page, loaded again, says what failed.
+        s.PostBack("ChangeFinance.aspx", Fields("CostDate", "someday"), "Search")
+        Assert.NotEqual("", Message(s.GetPage("ChangeFinance.aspx")))
 
         ' Impacted area: the harmless mistake (nothing picked), an area saved, then deleted after Yes.
         WebSession.DbScalar("INSERT INTO Company (CompanyName) SELECT 'Acme Corp' WHERE NOT EXISTS (SELECT 1 FROM Company WHERE CompanyName = 'Acme Corp')")
