@@ -10,8 +10,8 @@ Partial Public Class Problem
     Inherits System.Web.UI.Page
 
 	Private Sub YesButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles YesButton.Click
-		' Errors are trapped only when Tracing is "False"; the handler is empty, so any failure
-		' silently skips every remaining step. Otherwise errors surface to the caller.
+		' Errors are trapped only when Tracing is "False"; the handler shows the error, and every
+		' remaining step is skipped. Otherwise errors surface to the caller.
 		If Session("Tracing") = "False" Then On Error GoTo errorhandler
 		Dim AttachmentUNC As String
 		Dim SQLStmt As String
@@ -149,6 +149,7 @@ Partial Public Class Problem
 		Exit Sub
 
 errorhandler:
+		If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ShowMessage(Err.Description)
 
 	End Sub
 
