@@ -12,8 +12,8 @@ Partial Class ProjectPhases
         Dim ProjectID
         Dim oPlaceHolder
         ' Error trapping is on only when Tracing is exactly "False". Any error then jumps to
-        ' Err_Handler, which ends the Sub silently and skips the rest of the load. With any other
-        ' value, errors surface.
+        ' Err_Handler, which shows the error in a message box and skips the rest of the load. With
+        ' any other value, errors surface.
         If Session("Tracing") = "False" Then On Error GoTo Err_Handler 'Turn off error Trapping if tracing is set to "True"
         ErrorMessage.Text = ""
 
@@ -302,10 +302,10 @@ Partial Class ProjectPhases
 
             End If
         End If
-        ' This stops the normal path from falling into Err_Handler, which does nothing with the
-        ' error.
+        ' This stops the normal path from falling into Err_Handler, which shows the error.
         Exit Sub
 Err_Handler:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ShowMessage(Err.Description)
     End Sub
 
 End Class
