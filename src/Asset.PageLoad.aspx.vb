@@ -605,7 +605,7 @@ Inherits System.Web.UI.Page
                         If Not Trim(Status.SelectedItem.Text) = "" Then
                             tempobj = CreateObject("EasyAccess.biz")
                             rs2 = tempobj.EAGet("StatusReason", "Reason", "EAModule = 'Asset' AND Status = '" & Replace(Status.SelectedItem.Value, "'", "''") & "'", 9999, "Reason Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
-                            ' FoundRowCount starts at 1 here because the blank reason occupies
+                            ' FoundRowCount starts at 1 here because the stored reason occupies
                             ' index 0. It is incremented after the add, so it points to the item
                             ' just added.
                             FoundRowCount = 1

@@ -158,6 +158,7 @@ Public Class AssetTests
         ' found by the search, opened, changed
         html = OpenAsset(s, tag)
         Assert.Equal(tag, Field(html, "AssetID"))
+        Assert.Contains(">Under repair<", html)
         html = s.PostBack("Asset.aspx", F("Location", "Room 7"), "SaveAsset")
         Assert.Equal("Room 7", Q("select Location from Asset where Asset = @p0", tag))
         ' opened in a new session from a change's asset list, which names the asset alone
