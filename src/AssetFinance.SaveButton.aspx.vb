@@ -165,9 +165,9 @@ Partial Public Class AssetFinance
 
         ' *** Unit Price Field ***
         If Not Trim(UnitPrice.Text).Length = 0 And IsNumeric(Trim(UnitPrice.Text)) Then
-            ' The value goes into the SQL unquoted. A decimal comma is turned into a point, so
-            ' "12,50" is stored as 12.50. Text that IsNumeric rejects is stored as NULL rather
-            ' than reported.
+            ' The value goes into the SQL unquoted. It is read as a number and written with a
+            ' decimal point, so "1,250.50" is stored as 1250.50. Text that IsNumeric rejects is
+            ' stored as NULL rather than reported.
             objData(10) = "UnitPrice = " & CDec(Trim(UnitPrice.Text)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             ' *** Unit Price Field Empty ***
