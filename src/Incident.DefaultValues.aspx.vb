@@ -126,10 +126,10 @@ Partial Public Class Incident
         oClass = CreateObject("BizClass.NET")
         
         ' Single quotes in the login ID are doubled so it stays inside the quoted literal. For
-        ' example, O'Neil becomes O''Neil. Unlike the global query, this filter has no EAModule
-        ' condition.
+        ' example, O'Neil becomes O''Neil. Like the global query, only rows for Incident.aspx are
+        ' read.
         oData = oClass.EAGet("DefaultValues", "DefaultField, DefaultValue, AgentID", _
-            "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "'", 99999, "DefaultValuesID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+            "AgentID = '" & Replace(Session("LoginID"), "'", "''") & "' and EAModule = 'Incident.aspx' ", 99999, "DefaultValuesID Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         ' This pass handles fewer fields than the global one. SLA, Impact, Urgency and ServiceType
         ' come only from global defaults.
         For Each oRow In oData.Tables(0).Rows

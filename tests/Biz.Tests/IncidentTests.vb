@@ -88,6 +88,14 @@ Public Class IncidentTests
         AssertMsgBox(html, "Please enter a Summary.")
         s.PostBack("Incident.aspx", Fields("Status", "New", "Priority", "3", "Summary", "Printer on fire " & t), "SaveIncident")
         Assert.Equal(group & "|admin|" & contact, CStr(Db("SELECT AssignedToGroup || '|' || AssignedTo || '|' || ContactID FROM Incident WHERE Summary = @p0", "Printer on fire " & t)))
+        ' A new incident takes none of the defaults an agent keeps for another page.
+        Db("INSERT INTO Agents (AgentID, Name, AgentPassword, Status, Language) VALUES (@p0, 'I6 D', 'pw', 'Logged Out', 'English')", "i6d" & t)
+        Db("INSERT INTO GroupMembers (GroupID, AgentID) VALUES (1, @p0)", "i6d" & t)
+        Db("INSERT INTO DefaultValues (DefaultField, DefaultValue, AgentID, EAModule) VALUES ('Summary', 'For changes', @p0, 'Change.aspx')", "i6d" & t)
+        Dim d As New WebSession()
+        d.Login("i6d" & t, "pw")
+        d.GetPage("Incident.aspx")
+        Assert.Equal("", WebSession.FormValues(d.PostBack("Incident.aspx", Nothing, "StartNewIncident"))("Summary"))
     End Sub
 
     ' A company change keeps the chosen contact once, the contact lookup lists only the matching contacts,
