@@ -603,7 +603,7 @@ Partial Class KnownError
 
             'DOV 1.5.10 - this is to make sure that the assignedTo field only shows the values for the AssignedToGroup if something comes in on a
             'created alert
-            If AssignedToGroup.SelectedItem.Value <> "" Then
+            If Trim(AssignedToGroup.SelectedItem.Value) <> "" Then
                 'so the assigned to drop down has only those for the  selected group and the existing selection for the ticket
                 If Not IsDBNull(Rst.Fields("AssignedTo").Value) Then
                     AssignedTo.Items(0).Text = Rst.Fields("AssignedTo").Value

@@ -147,6 +147,7 @@ Public Class ProblemTests
         Dim html = s.PostBack("Problem.aspx", Nothing, "CreateKnownError")
         Dim keid = CInt(Db("SELECT KnownErrorID FROM Problem WHERE ProblemID = @p0", pid))
         Assert.Equal(summary, Db("SELECT Summary FROM KnownError WHERE KnownErrorID = @p0", keid))
+        Db("UPDATE KnownError SET AssignedToGroup = NULL WHERE KnownErrorID = @p0 RETURNING 1", keid)
         s.GetPage("KnownErrorSearch.aspx")
         html = s.PostBack("KnownErrorSearch.aspx", F("AdvancedSearchCriteria", "Summry = 1"), "SaveCriteria")
         Assert.Contains("The Advanced Search Criteria is invalid", Message(html))
@@ -161,6 +162,8 @@ Public Class ProblemTests
             If s.Url.AbsolutePath.EndsWith("KnownError.aspx") Then Exit For
         Next
         Assert.EndsWith("KnownError.aspx", s.Url.AbsolutePath)
+        ' With no group the assignee list still offers every agent.
+        Assert.Contains(">" & Agent & "<", Regex.Match(html, "name=""AssignedTo"".*?</select>", RegexOptions.Singleline).Value)
         html = s.PostBack("KnownError.aspx", F("Summary", ""), "SaveIncident")
         Assert.Equal("Please enter a Summary.", Message(html))
         s.PostBack("KnownError.aspx", F("Summary", summary & " changed", "Status", "Open"), "SaveIncident")
