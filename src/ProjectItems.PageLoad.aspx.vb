@@ -734,7 +734,7 @@ Partial Class ProjectItems
         ' Lists project resources not yet assigned to any item of this project, not just this
         ' item. ResourceName is aliased to AgentID so the read below uses the same field name as
         ' the other resource lists.
-        Recordset1 = Obj.EAGet("ProjectResource", "ResourceName as AgentID", "ResourceName Not in (Select AgentID from ProjectItemResource where ProjectID = " & Session("RecordLockProjectID") & " )", 9999, "ResourceName Asc ", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Recordset1 = Obj.EAGet("ProjectResource", "ResourceName as AgentID", "ProjectID = " & Session("RecordLockProjectID") & " and ResourceName Not in (Select AgentID from ProjectItemResource where ProjectID = " & Session("RecordLockProjectID") & " )", 9999, "ResourceName Asc ", , , , , Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Recordset1.EOF = False Then
             Recordset1.MoveFirst()
             While Recordset1.EOF = False

@@ -51,7 +51,7 @@ Partial Class ProjectItems
         'add all agents besides the one just added
         Dim objService As Object = CreateObject("EasyAccess.biz")
 
-        Results = objService.EAGet("ProjectResource", "ResourceName as AgentID", "ResourceName Not in (Select AgentID from ProjectItemResource where ProjectID = " & Session("RecordLockProjectID") & " )", 9999, "ResourceName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
+        Results = objService.EAGet("ProjectResource", "ResourceName as AgentID", "ProjectID = " & Session("RecordLockProjectID") & " and ResourceName Not in (Select AgentID from ProjectItemResource where ProjectID = " & Session("RecordLockProjectID") & " )", 9999, "ResourceName Asc", Session("LoginType"), Session("LoginID"), Session.SessionID)
         If Not Results.EOF Then
             Results.MoveFirst()
             Do While Not Results.EOF

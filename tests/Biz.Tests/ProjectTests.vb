@@ -196,12 +196,15 @@ Public Class ProjectTests
         Assert.Contains("value=""Alpha""", html)
         s.PostBack("ProjectItems.aspx", F("Name", "Alpha2"), "SaveProjectItem")
         Assert.Equal("Alpha2", Db("SELECT ItemName FROM ProjectItem WHERE ProjectItemID = @p0", CInt(alpha)))
-        ' Given a resource (one of the project's resources, the resources page's job).
+        ' Given a resource (one of the project's resources, the resources page's job); another project's is not offered.
         Db("INSERT INTO ProjectResource (ProjectID, ResourceName, ResourceType) VALUES (@p0, @p1, 'Project Player') RETURNING 1", id, Agent)
+        Db("INSERT INTO ProjectResource (ProjectID, ResourceName, ResourceType) VALUES (@p0, @p1, 'Project Player') RETURNING 1", CInt(Db("INSERT INTO Project (ProjectName) VALUES (@p0) RETURNING ProjectID", name & "b")), name & "other")
         html = s.GetPage("ProjectItems.aspx")
         Assert.Contains("<option value=""" & Agent & """>", html)
+        Assert.DoesNotContain(name & "other", html)
         html = s.PostBack("ProjectItems.aspx", F("SelectResource", Agent), "AddResource")
         Assert.Equal("1", Db("SELECT count(*) FROM ProjectItemResource WHERE ProjectItemID = @p0 AND AgentID = @p1", CInt(alpha), Agent))
+        Assert.DoesNotContain(name & "other", html)
         ' Deleted after Yes.
         s.PostBack("ProjectItems.aspx", F(), "Delete")
         s.PostBack("ProjectItems.aspx", F(), "Yes")
