@@ -648,11 +648,12 @@ PageError:
         Response.Redirect("TimeDayTimer.aspx")
         Exit Sub
 PageError:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ShowMessage(Err.Description)
     End Sub
 
     ''' <summary>
     ''' Inserts one planner row for the session's date and login, and returns what EASave returns.
-    ''' It returns 0 if an error is trapped, because that is the function's default Integer value.
+    ''' A trapped error is raised again, so the caller stops and shows it.
     ''' </summary>
     Function SaveDayTimerEntry(ByVal DayTimerEntryPosition As Integer, ByVal Description As Object, ByVal Duration As Object, ByVal EntryType As Object) As Integer
         Dim bizObject As Object
@@ -693,6 +694,7 @@ PageError:
         SaveDayTimerEntry = bizObject.EASave("DayTimer", "DayTimerID", strSQL, Session("LoginType"), Session("LoginID"), Session.SessionID)
         bizObject = Nothing
 PageError:
+        If Err.Number <> 0 Then Err.Raise(Err.Number, Err.Source, Err.Description)
 
     End Function
     Private Sub HelpLink_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles HelpLink.Click

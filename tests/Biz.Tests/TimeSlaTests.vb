@@ -122,6 +122,8 @@ Public Class TimeSlaTests
         ' it counts as an entry and adds no hours.
         html = s.PostBack("TimeCalendar.aspx", Nothing, c & "TotalEntries")
         Assert.EndsWith("TimeDayTimer.aspx", s.Url.AbsolutePath)
+        ' A duration longer than its column is not saved, and the user is told.
+        AssertMsgBox(s.PostBack("TimeDayTimer.aspx", F("D1", "Team meeting", "Duration1", "1.5 hours, then the rest of the afternoon with the supplier"), "SaveSchedule"), "value too long")
         html = s.PostBack("TimeDayTimer.aspx", F("D1", "Team meeting", "Duration1", "1.5", "D2", "Customer call", "Duration2", "2", "D3", "Lunch", "Duration3", "an hour"), "SaveSchedule")
         Assert.Equal("Team meeting", InputValue(html, "D1"))
         Assert.Equal("3", Db("SELECT count(*) FROM DayTimer WHERE LoginID = 'admin' AND DayTimerDate = @p0", planned))
