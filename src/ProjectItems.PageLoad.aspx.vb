@@ -23,8 +23,8 @@ Partial Class ProjectItems
 
         If Session("Tracing") = "False" Then
             ' When tracing is off, any runtime error from here on jumps to GetOut and ends the
-            ' load silently, leaving controls half filled. When tracing is on, errors surface
-            ' normally.
+            ' load with the error shown, leaving controls half filled. When tracing is on, errors
+            ' surface normally.
             On Error GoTo GetOut
         End If
 
@@ -938,8 +938,10 @@ Partial Class ProjectItems
         End If
 
 ' Target of the On Error jump above. Every later step is skipped once an error occurs, including
-' the resource lists, grid binding and count labels.
+' the resource lists, grid binding and count labels; the error is shown (a redirect's thread abort
+' is no error to show).
 GetOut:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ShowMessage(Err.Description)
 
 	End Sub
 

@@ -607,6 +607,12 @@ Public Class ProjectTests
         Assert.Contains("Please enter the Item Name", Message(s.PostBack("ProjectItems.aspx", F("Name", "", "Sequence", "1"), "SaveProjectItem")))
         Assert.Contains("Please enter the Item Description", Message(s.PostBack("ProjectItems.aspx", F("Name", "x", "Sequence", "1", "Description", ""), "SaveProjectItem")))
         Assert.Contains("Please select a Project Item", Message(s.PostBack("ProjectItems.aspx", F(), "AddResource")))
+        ' The other item is deleted meanwhile (another user): the load of the open item's page fails, and says so.
+        Dim first = Db("INSERT INTO ProjectItem (ProjectID, ItemName, Sequence, Description) VALUES (@p0, 'first', 1, 'd') RETURNING ProjectItemID", id)
+        Dim second = Db("INSERT INTO ProjectItem (ProjectID, ItemName, Sequence, Description) VALUES (@p0, 'second', 2, 'd') RETURNING ProjectItemID", id)
+        s.PostBack("ProjectItems.aspx", F(), Nothing, WebSession.LinkTarget(s.GetPage("ProjectItems.aspx"), first))
+        Db("DELETE FROM ProjectItem WHERE ProjectItemID = @p0 RETURNING 1", CInt(second))
+        Assert.NotEqual("", Message(s.GetPage("ProjectItems.aspx")))
         ' Deleting a phase clears it from the items filed under it.
         s.GetPage("ProjectPhases.aspx")
         Assert.Contains("Please enter the Sequence", Message(s.PostBack("ProjectPhases.aspx", F("Name", "Test", "Sequence", ""), "Save")))
