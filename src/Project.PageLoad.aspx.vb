@@ -11,8 +11,8 @@ Partial Public Class Project
 
 
         ' With tracing off, any runtime error jumps to ExitSub and the page is sent as far as it
-        ' got, with no message. With tracing on, or if the session value is missing, errors are
-        ' raised normally.
+        ' got, with the error shown. With tracing on, or if the session value is missing, errors
+        ' are raised normally.
         If Session("Tracing") = "False" Then
             On Error GoTo ExitSub
         End If
@@ -874,8 +874,9 @@ Partial Public Class Project
         End If
 
 ' The target of the error handler set at the top. Errors skip every step between the failing line
-' and here.
+' and here, and are shown (a redirect's thread abort is no error to show).
 ExitSub:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ShowMessage(Err.Description)
 
     End Sub
 
