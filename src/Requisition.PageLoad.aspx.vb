@@ -1081,6 +1081,7 @@ Partial Public Class Requisition
         End If
         Exit Sub
 ErrorHandler:
+        If Err.Number <> 0 AndAlso Not TypeOf Err.GetException() Is System.Threading.ThreadAbortException Then ShowMessage(Err.Description)
     End Sub
 
     Private Function VBScriptStringText(ByVal value As String) As String
