@@ -807,7 +807,7 @@ Partial Public Class Problem
             If Not IsDBNull(rs.Fields("AssignedToGroup").Value) Then AssignedToGroup.Items(0).Text = rs.Fields("AssignedToGroup").Value
             If Not IsDBNull(rs.Fields("AssignedTo").Value) Then AssignedTo.Items(0).Text = rs.Fields("AssignedTo").Value
 
-            If AssignedToGroup.SelectedItem.Value <> "" Then
+            If Trim(AssignedToGroup.SelectedItem.Value) <> "" Then
 
                 If Not IsDBNull(rs.Fields("AssignedTo").Value) Then
                     AssignedTo.Items(0).Text = rs.Fields("AssignedTo").Value

@@ -104,6 +104,7 @@ Public Class ProblemTests
         Dim s = Login()
         Dim summary = "Scanner fails " & Stamp()
         Dim id = CreateProblem(s, summary)
+        Db("UPDATE Problem SET AssignedToGroup = NULL WHERE ProblemID = @p0 RETURNING 1", id)
         s.GetPage("ProblemSearch.aspx")
         Dim html = s.PostBack("ProblemSearch.aspx", F("SDate", "not a date"), "QuickSearch")
         Assert.Contains("The Start Date is not a correct Date / Time format", Message(html))
@@ -111,6 +112,8 @@ Public Class ProblemTests
         s.PostBack("ProblemSearch.aspx", Nothing, Nothing, "LinkButton2")
         html = SearchAndOpenProblem(s, "Summary = '" & summary & "'")
         Assert.Contains("Problem " & id, html)
+        ' With no group the assignee list still offers every agent.
+        Assert.Contains(">" & Agent & "<", Regex.Match(html, "name=""AssignedTo"".*?</select>", RegexOptions.Singleline).Value)
         html = s.PostBack("Problem.aspx", F("Sequence", "1.5"), "SaveIncident")
         Assert.Contains("Sequence", Message(html))
         s.PostBack("Problem.aspx", F("Sequence", "", "Summary", summary & " changed", "Status", "Open"), "SaveIncident")
