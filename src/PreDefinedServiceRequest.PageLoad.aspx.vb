@@ -417,7 +417,7 @@ Partial Public Class PreDefinedServiceRequest
 
                 ' The agent list is rebuilt from the members of the group now selected. Because
                 ' the list is rebuilt, it only offers agents from that group.
-                If AssignedToGroup.SelectedItem.Value <> "" Then
+                If Trim(AssignedToGroup.SelectedItem.Value) <> "" Then
 
                     If IsDBNull(RS.Fields("AssignedTo").Value) <> True Then
                         AssignedTo.Items(0).Text = RS.Fields("AssignedTo").Value
@@ -734,7 +734,7 @@ Partial Public Class PreDefinedServiceRequest
 
                 If IsDBNull(RS.Fields("AssignedTo").Value) <> True Then AssignedTo.Items(0).Text = RS.Fields("AssignedTo").Value
 
-                If AssignedToGroup.SelectedItem.Value <> "" Then
+                If Trim(AssignedToGroup.SelectedItem.Value) <> "" Then
 
                     If IsDBNull(RS.Fields("AssignedTo").Value) <> True Then
                         AssignedTo.Items(0).Text = RS.Fields("AssignedTo").Value
@@ -1037,7 +1037,7 @@ Partial Public Class PreDefinedServiceRequest
 
                 If IsDBNull(RS.Fields("AssignedTo").Value) <> True Then AssignedTo.Items(0).Text = RS.Fields("AssignedTo").Value
 
-                If AssignedToGroup.SelectedItem.Value <> "" Then
+                If Trim(AssignedToGroup.SelectedItem.Value) <> "" Then
 
                     If IsDBNull(RS.Fields("AssignedTo").Value) <> True Then
                         AssignedTo.Items(0).Text = RS.Fields("AssignedTo").Value

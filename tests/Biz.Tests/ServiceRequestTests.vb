@@ -106,6 +106,7 @@ Public Class ServiceRequestTests
         Dim html = s.PostBack("PreDefinedServiceRequest.aspx", Fields("RequestField", "", "RequestFieldValue", "x"), "SaveAttribute")
         Assert.Contains("Please specify a Service Request field.", html)
 
+        WebSession.DbScalar("update Incident set AssignedToGroup = null where IncidentID = @p0", incident)
         ' The template search: a mistaken ID is refused, the right one finds the template. (The ID search spans
         ' incident, change and requisition templates, whose numbers coincide on a fresh database, so the
         ' change and requisition templates are made after it.)
@@ -123,6 +124,8 @@ Public Class ServiceRequestTests
         html = s.PostBack("PreDefinedServiceRequestSearch.aspx", Nothing, Nothing, WebSession.RowLinkTarget(html, "New laptop " & tag))
         Assert.EndsWith("/PreDefinedServiceRequest.aspx", s.Url.AbsolutePath)
         Assert.Contains("New laptop " & tag, html)
+        ' With no group an opened template's assignee list still offers every agent (so for a change and a requisition below).
+        Assert.Contains(">admin<", Regex.Match(html, "name=""AssignedTo"".*?</select>", RegexOptions.Singleline).Value)
 
         ' Deleted after the confirmation.
         s.PostBack("PreDefinedServiceRequest.aspx", Nothing, "DeleteIncident")
@@ -134,7 +137,11 @@ Public Class ServiceRequestTests
         s.PostBack("PreDefinedServiceRequest.aspx", Fields("RequestType", "Change"), Nothing, "RequestType$1")
         Assert.Contains("MsgBox", s.PostBack("PreDefinedServiceRequest.aspx", Fields("Summary", "Rule " & tag, "Resolution", New String("r"c, 101)), "SaveIncident"))
         Dim change = MakeTemplate(s, "Change", "Firewall rule " & tag, "Port", "")
+        WebSession.DbScalar("update Change set AssignedToGroup = null where ChangeID = @p0", change)
+        Assert.Contains(">admin<", Regex.Match(s.GetPage("PreDefinedServiceRequest.aspx"), "name=""AssignedTo"".*?</select>", RegexOptions.Singleline).Value)
         Dim requisition = MakeTemplate(s, "Requisition", "Office chair " & tag)
+        WebSession.DbScalar("update Requisition set AssignedToGroup = null where RequisitionID = @p0", requisition)
+        Assert.Contains(">admin<", Regex.Match(s.GetPage("PreDefinedServiceRequest.aspx"), "name=""AssignedTo"".*?</select>", RegexOptions.Singleline).Value)
         Assert.True(change < 0 And requisition < 0)
         Assert.Equal(1L, CustomFieldCount("Change", change))
         DropTemplate("Change", change)
