@@ -720,7 +720,6 @@ ErrorHandler:
 
         Response.WriteFile(File)
         Response.Flush() : Response.SuppressContent = True
-        Response.End()
 
         If Session("Auditing") = "Enabled" Then
             Dim AuditArgument(255)
@@ -743,6 +742,7 @@ ErrorHandler:
                             Session.SessionID)
             objAudit = Nothing
         End If
+        Response.End()
 
 ErrorHandler:
         If Err.Number <> 0 Then

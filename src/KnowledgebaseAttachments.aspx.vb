@@ -669,7 +669,6 @@ ErrorHandler:
         Response.WriteFile(templatepath2) 'Use UNC path to get physical location
         Response.Flush()
         Response.SuppressContent = True
-        Response.End()
 
         If Session("Auditing") = "Enabled" Then
 
@@ -694,6 +693,7 @@ ErrorHandler:
             objEasy = Nothing
 
         End If
+        Response.End()
 
 ErrorHandler:
         If Err.Number <> 0 Then

@@ -523,7 +523,6 @@ ErrorHandler:
         Response.Flush()
         Response.WriteFile(pfile)
         Response.Flush() : Response.SuppressContent = True
-        Response.End()
 
         If Session("Auditing") = "Enabled" Then
             ReDim args(255)
@@ -545,6 +544,7 @@ ErrorHandler:
             Result = RecordLockObject.EASave("Audit", "AuditID", args, Session("LoginType"), Session("LoginID"), Session.SessionID)
             RecordLockObject = Nothing
         End If
+        Response.End()
 ErrorHandler:
         If Err.Number <> 0 Then
             ErrorMessage.Text = "<script language=""vbscript"">MsgBox """ & Application("Item")(Session("Language") & " Please select an Attachment to Save to Disk.") & " "", vbInformation, """ & Session("MsgBoxTitle") & """" & "</script>"

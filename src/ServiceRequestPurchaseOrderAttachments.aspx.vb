@@ -530,7 +530,6 @@ ERROR_HANDLER:
         Response.Flush()
         Response.WriteFile(sPath2)
         Response.Flush() : Response.SuppressContent = True
-        Response.End()
 
         If Session("Auditing") = "Enabled" Then
             Dim aValues(255) As Object
@@ -547,6 +546,7 @@ ERROR_HANDLER:
             sAudit = oClass.EASave("Audit", "AuditID", aValues, Session("LoginType"), Session("LoginID"), Session.SessionID)
             oClass = Nothing
         End If
+        Response.End()
 ERROR_HANDLER:
 
         If Not Err.Number = 0 Then

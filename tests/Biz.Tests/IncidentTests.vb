@@ -234,6 +234,7 @@ Public Class IncidentTests
         Assert.Contains("/i" & id & "/" & name, html)
         html = s.PostBack("Attachments.aspx", Fields("AttachmentList", name), "SaveToDisk")
         Assert.Equal("hello " & t, html)
+        Assert.Equal(1L, CLng(Db("SELECT count(*) FROM Audit WHERE EAModule = 'Incident' AND ID = @p0 AND Action = 'Save Attachment to Disk'", id)))
         s.GetPage("Attachments.aspx")
         s.PostBack("Attachments.aspx", Fields("AttachmentList", name), "DeleteAttachment")
         s.PostBack("Attachments.aspx", Fields("AttachmentList", name), "DeleteYes")

@@ -241,6 +241,7 @@ Public Class KnowledgeSurveyTests
         Assert.Contains("/k" & id & "/" & name, html)
         html = s.PostBack("KnowledgebaseAttachments.aspx", Fields("KBAttachments", name), "SaveToDisk")
         Assert.Equal("hello " & t, html)
+        Assert.Equal(1L, CLng(Db("SELECT count(*) FROM Audit WHERE AuditField = 'Knowledgebase Attachment' AND ID = @p0 AND Action = 'Save Attachment to Disk'", id)))
         s.GetPage("KnowledgebaseAttachments.aspx")
         html = s.PostBack("KnowledgebaseAttachments.aspx", Fields("KBAttachments", name), "DeleteAttachment")
         Assert.True(Enabled(html, "DeleteYes"))

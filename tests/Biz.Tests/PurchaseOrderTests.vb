@@ -416,6 +416,7 @@ Public Class PurchaseOrderTests
         Assert.Contains("window.open('/Attachments/PurchaseOrder" & id & "/" & name & "')", html)
         html = s.PostBack(A, F("AttachmentList", name), "SaveToDisk")
         Assert.Equal("ten reams", html)
+        Assert.Equal("1", Db("SELECT count(*) FROM Audit WHERE EAModule = 'PurchaseOrder' AND ID = @p0 AND Action = 'Save Attachment to Disk'", id))
         s.GetPage(A)
         s.PostBack(A, F("AttachmentList", name), "DeleteAttachment")
         html = s.PostBack(A, F("AttachmentList", name), "DeleteYes")
